@@ -1,0 +1,17 @@
+Imports System.Collections
+
+Namespace Interfaces
+    Public Interface IDiscretisable
+#Region "Proprietes"
+        'Element utilisé dans le process Général pour définir la position de l'outil
+        Property TP() As Carte.Fonctions.TypeDeParent
+        Property NomCouche() As String
+        Property FichierMSH() As String
+        Property Identifiant() As String
+        Property TableauCarteItems() As ArrayList
+#End Region
+#Region "Méthodes"
+        Function GetSyntaxe() As String
+#End Region
+    End Interface
+End Namespace

@@ -1,0 +1,6 @@
+''' <summary>
+''' Implementers expose a single ImageString property and nothing else.
+''' </summary>
+Public Interface IMyForm
+    Property ImageString As String
+End Interface

@@ -1,0 +1,25 @@
+Partial Class MyListViewDoubleBuffer
+    Inherits ListView
+
+    ' Component overrides dispose to clean up the component list.
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Standard Dispose pattern:
+        ' Components management does not work with inheritance.
+        If disposing Then
+            If Not (components Is Nothing) Then components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+    ' Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+
+    ' NOTE: The following procedure is required by the Component Designer
+    ' It can be modified using the Component Designer.
+    ' Do not modify it using the code editor.
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container
+    End Sub
+End Class

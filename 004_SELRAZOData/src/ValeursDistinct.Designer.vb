@@ -1,0 +1,92 @@
+Partial Class ValeursDistinct
+    Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(ValeursDistinct))
+        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.Fermer = New SELRAZO.Windows.Forms.Button(Me.components)
+        Me.Panel2 = New System.Windows.Forms.Panel()
+        Me.Liste = New System.Windows.Forms.ListBox()
+        Me.PanelControls.SuspendLayout()
+        Me.Panel1.SuspendLayout()
+        Me.Panel2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelControls
+        '
+        Me.PanelControls.Controls.Add(Me.Panel2)
+        Me.PanelControls.Controls.Add(Me.Panel1)
+        Me.PanelControls.Name = "PanelControls"
+        Me.PanelControls.Size = New System.Drawing.Size(370, 280)
+        '
+        'Panel1
+        '
+        Me.Panel1.Controls.Add(Me.Fermer)
+        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.Panel1.Location = New System.Drawing.Point(0, 240)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(370, 40)
+        Me.Panel1.TabIndex = 0
+        '
+        'Fermer
+        '
+        Me.Fermer.Image = CType(resources.GetObject("Fermer.Image"), System.Drawing.Image)
+        Me.Fermer.ImageString = "Valider"
+        Me.Fermer.Location = New System.Drawing.Point(264, 8)
+        Me.Fermer.Name = "Fermer"
+        Me.Fermer.Size = New System.Drawing.Size(96, 24)
+        Me.Fermer.TabIndex = 53
+        Me.Fermer.Text = "Fermer"
+        '
+        'Panel2
+        '
+        Me.Panel2.Controls.Add(Me.Liste)
+        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel2.Location = New System.Drawing.Point(0, 0)
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(370, 240)
+        Me.Panel2.TabIndex = 1
+        '
+        'Liste
+        '
+        Me.Liste.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Liste.ItemHeight = 14
+        Me.Liste.Location = New System.Drawing.Point(0, 0)
+        Me.Liste.Name = "Liste"
+        Me.Liste.SelectionMode = System.Windows.Forms.SelectionMode.MultiSimple
+        Me.Liste.Size = New System.Drawing.Size(370, 228)
+        Me.Liste.TabIndex = 0
+        '
+        'ValeursDistinct
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(370, 330)
+        Me.Font = New System.Drawing.Font("Arial", 8.0!)
+        Me.ForeColor = System.Drawing.Color.Black
+        Me.IsHeader = True
+        Me.Name = "ValeursDistinct"
+        Me.Text = "ValeursDistinct"
+        Me.PanelControls.ResumeLayout(False)
+        Me.Panel1.ResumeLayout(False)
+        Me.Panel2.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

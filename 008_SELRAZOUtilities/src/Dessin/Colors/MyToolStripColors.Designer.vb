@@ -1,0 +1,4 @@
+Namespace Dessin.Colors
+  Partial Class MyToolStripColors
+  End Class
+End Namespace

@@ -1,0 +1,76 @@
+Imports System.Drawing.Drawing2D
+Imports System.IO
+Public Class MiseAJour
+
+    Public Sub New()
+
+        ' Cet appel est requise par le Concepteur Windows Form.
+        InitializeComponent()
+
+        ' Ajoutez du code d'initialisation après l'appel InitializeComponent().
+        Me.SetStyle(ControlStyles.ResizeRedraw, True)
+        Dim AsmFormMain As Reflection.Assembly
+        AsmFormMain = Reflection.Assembly.GetExecutingAssembly
+
+        Dim mStream As New StreamReader(AsmFormMain.GetManifestResourceStream("SolbeZo.BarreFenetre.bmp"))
+        mBitmap = New Bitmap(mStream.BaseStream)
+        mStream.Close()
+    End Sub
+
+    Private Sub MiseAJour_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        Button1.Visible = False
+        MyMain.Start(Me)
+        If Not MyMain.IsOK Then
+            MyMain.Close()
+        End If
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        Button1.Visible = True
+        Button2.Visible = False
+        MyMain.Main()
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        MyMain.IsOK = False
+    End Sub
+
+    Private mBitmap As Bitmap
+
+    Private Sub BarreTitre_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel1.Paint
+        Dim mGradBitmap As Bitmap
+        If Me.Width > 600 Then
+            mGradBitmap = New Bitmap(mBitmap, Me.Width + 5, 50)
+        Else
+            mGradBitmap = New Bitmap(mBitmap, 605, 50)
+        End If
+        mGradBitmap.MakeTransparent(Color.White)
+        e.Graphics.DrawImage(mGradBitmap, -5, 0)
+        mGradBitmap.Dispose()
+
+        'Ecriture du texte
+        Dim strTitre As String = "Mise à jour de Cynorel"
+        Dim monfont As Font
+        Dim professionalBrush As SolidBrush
+        Dim myRectF As RectangleF
+        myRectF = New RectangleF(0, -5, Me.Width + 5, Panel1.Height)
+        Dim stringSize As SizeF
+        Dim stringFormat As New StringFormat
+        stringFormat.Alignment = StringAlignment.Center
+        stringFormat.LineAlignment = StringAlignment.Center
+        professionalBrush = New SolidBrush(Color.White)
+        monfont = New Font(Me.Font.FontFamily, 20, FontStyle.Bold)
+        stringSize = e.Graphics.MeasureString(strTitre, monfont)
+        While stringSize.Height > 50 Or stringSize.Width > Me.Width
+            If monfont.Size - 2 <= 0 Then Exit While
+            monfont = New Font(Me.Font.FontFamily, monfont.Size - 2, FontStyle.Bold)
+            stringSize = e.Graphics.MeasureString(strTitre, monfont)
+        End While
+        If monfont.Size - 2 > 0 Then
+            e.Graphics.DrawString(strTitre, monfont, professionalBrush, myRectF, stringFormat)
+        End If
+        monfont.Dispose()
+        professionalBrush.Dispose()
+        stringFormat.Dispose()
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Friend Class AsyncBaseControl
+
+End Class

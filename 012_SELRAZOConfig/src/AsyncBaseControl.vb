@@ -1,0 +1,4 @@
+Partial Friend Class AsyncBaseControl
+    Inherits UserControl
+
+End Class

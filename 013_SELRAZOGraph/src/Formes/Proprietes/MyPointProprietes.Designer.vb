@@ -1,0 +1,309 @@
+Namespace Formes.Proprietes
+Partial Public Class MyPointProprietes
+    Inherits Selrazo.Windows.Forms.MyToolBoxStyle
+
+    Friend WithEvents SchCoul As Selrazo.Windows.Forms.MyComboBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Button7 As Selrazo.Windows.Forms.Button
+    Friend WithEvents IsSchema As System.Windows.Forms.CheckBox
+    Friend WithEvents Button9 As Selrazo.Windows.Forms.Button
+    Friend WithEvents NomFic As Selrazo.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents SchRadar As Selrazo.Windows.Forms.MyComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Button11 As Selrazo.Windows.Forms.Button
+    Friend WithEvents Button10 As Selrazo.Windows.Forms.Button
+    Friend WithEvents Button5 As Selrazo.Windows.Forms.Button
+
+    'Form remplace la méthode Dispose pour nettoyer la liste des composants.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Requise par le Concepteur Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    'REMARQUE : la procédure suivante est requise par le Concepteur Windows Form
+    'Elle peut être modifiée à l'aide du Concepteur Windows Form.  
+    'Ne la modifiez pas à l'aide de l'éditeur de code.
+    Friend WithEvents P As System.Windows.Forms.PictureBox
+    Friend WithEvents Button6 As Selrazo.Windows.Forms.Button
+    Friend WithEvents Button4 As Selrazo.Windows.Forms.Button
+    Friend WithEvents Button3 As Selrazo.Windows.Forms.Button
+    Friend WithEvents FD As System.Windows.Forms.FontDialog
+    Friend WithEvents CDCol As System.Windows.Forms.ColorDialog
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MyPointProprietes))
+        Me.P = New System.Windows.Forms.PictureBox
+        Me.Button6 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.Button4 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.Button3 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.FD = New System.Windows.Forms.FontDialog
+        Me.CDCol = New System.Windows.Forms.ColorDialog
+        Me.SchCoul = New Selrazo.Windows.Forms.MyComboBox
+        Me.Label20 = New System.Windows.Forms.Label
+        Me.Button7 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.IsSchema = New System.Windows.Forms.CheckBox
+        Me.Button9 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.NomFic = New Selrazo.Windows.Forms.TextBox
+        Me.Label16 = New System.Windows.Forms.Label
+        Me.SchRadar = New Selrazo.Windows.Forms.MyComboBox
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.Button11 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.Button10 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.Button5 = New Selrazo.Windows.Forms.Button(Me.components)
+        Me.PanelControls.SuspendLayout()
+        CType(Me.P, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'PanelControls
+        '
+        Me.PanelControls.Controls.Add(Me.Button5)
+        Me.PanelControls.Controls.Add(Me.Button10)
+        Me.PanelControls.Controls.Add(Me.NomFic)
+        Me.PanelControls.Controls.Add(Me.Label16)
+        Me.PanelControls.Controls.Add(Me.SchRadar)
+        Me.PanelControls.Controls.Add(Me.Label2)
+        Me.PanelControls.Controls.Add(Me.Button11)
+        Me.PanelControls.Controls.Add(Me.Button9)
+        Me.PanelControls.Controls.Add(Me.IsSchema)
+        Me.PanelControls.Controls.Add(Me.Button7)
+        Me.PanelControls.Controls.Add(Me.SchCoul)
+        Me.PanelControls.Controls.Add(Me.Label20)
+        Me.PanelControls.Controls.Add(Me.P)
+        Me.PanelControls.Controls.Add(Me.Button6)
+        Me.PanelControls.Controls.Add(Me.Button4)
+        Me.PanelControls.Controls.Add(Me.Button3)
+        Me.PanelControls.Size = New System.Drawing.Size(541, 216)
+        '
+        'P
+        '
+        Me.P.BackColor = System.Drawing.Color.White
+        Me.P.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.P.Location = New System.Drawing.Point(178, 50)
+        Me.P.Name = "P"
+        Me.P.Size = New System.Drawing.Size(358, 175)
+        Me.P.TabIndex = 285
+        Me.P.TabStop = False
+        '
+        'Button6
+        '
+        Me.Button6.Back = Nothing
+        Me.Button6.Bord = Nothing
+        Me.Button6.Image = CType(resources.GetObject("Button6.Image"), System.Drawing.Image)
+        Me.Button6.ImageString = "Etiquettes"
+        Me.Button6.IsBack = False
+        Me.Button6.IsBord = False
+        Me.Button6.IsTexte = False
+        Me.Button6.Location = New System.Drawing.Point(2, 150)
+        Me.Button6.Name = "Button6"
+        Me.Button6.Size = New System.Drawing.Size(168, 34)
+        Me.Button6.TabIndex = 282
+        Me.Button6.Text = "Apparence"
+        Me.Button6.Texte = Nothing
+        '
+        'Button4
+        '
+        Me.Button4.Back = Nothing
+        Me.Button4.Bord = Nothing
+        Me.Button4.Image = CType(resources.GetObject("Button4.Image"), System.Drawing.Image)
+        Me.Button4.ImageString = "Valider"
+        Me.Button4.IsBack = False
+        Me.Button4.IsBord = False
+        Me.Button4.IsTexte = False
+        Me.Button4.Location = New System.Drawing.Point(440, 231)
+        Me.Button4.Name = "Button4"
+        Me.Button4.Size = New System.Drawing.Size(96, 32)
+        Me.Button4.TabIndex = 280
+        Me.Button4.Text = "Fermer"
+        Me.Button4.Texte = Nothing
+        '
+        'Button3
+        '
+        Me.Button3.Back = Nothing
+        Me.Button3.Bord = Nothing
+        Me.Button3.Image = CType(resources.GetObject("Button3.Image"), System.Drawing.Image)
+        Me.Button3.ImageString = "ValiderVert"
+        Me.Button3.IsBack = False
+        Me.Button3.IsBord = False
+        Me.Button3.IsTexte = False
+        Me.Button3.Location = New System.Drawing.Point(328, 231)
+        Me.Button3.Name = "Button3"
+        Me.Button3.Size = New System.Drawing.Size(88, 32)
+        Me.Button3.TabIndex = 279
+        Me.Button3.Text = "Appliquer"
+        Me.Button3.Texte = Nothing
+        '
+        'SchCoul
+        '
+        Me.SchCoul.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
+        Me.SchCoul.ItemHeight = 16
+        Me.SchCoul.Location = New System.Drawing.Point(2, 114)
+        Me.SchCoul.Name = "SchCoul"
+        Me.SchCoul.Size = New System.Drawing.Size(168, 22)
+        Me.SchCoul.TabIndex = 327
+        '
+        'Label20
+        '
+        Me.Label20.BackColor = System.Drawing.Color.Transparent
+        Me.Label20.Location = New System.Drawing.Point(2, 98)
+        Me.Label20.Name = "Label20"
+        Me.Label20.Size = New System.Drawing.Size(170, 13)
+        Me.Label20.TabIndex = 326
+        Me.Label20.Text = "Schémas de couleurs prédéfinis"
+        Me.Label20.TextAlign = System.Drawing.ContentAlignment.BottomLeft
+        '
+        'Button7
+        '
+        Me.Button7.Back = Nothing
+        Me.Button7.Bord = Nothing
+        Me.Button7.Image = CType(resources.GetObject("Button7.Image"), System.Drawing.Image)
+        Me.Button7.ImageString = "Etiquettes"
+        Me.Button7.IsBack = False
+        Me.Button7.IsBord = False
+        Me.Button7.IsTexte = False
+        Me.Button7.Location = New System.Drawing.Point(2, 190)
+        Me.Button7.Name = "Button7"
+        Me.Button7.Size = New System.Drawing.Size(168, 32)
+        Me.Button7.TabIndex = 337
+        Me.Button7.Text = "Apparence"
+        Me.Button7.Texte = Nothing
+        '
+        'IsSchema
+        '
+        Me.IsSchema.AutoSize = True
+        Me.IsSchema.Location = New System.Drawing.Point(4, 77)
+        Me.IsSchema.Name = "IsSchema"
+        Me.IsSchema.Size = New System.Drawing.Size(127, 18)
+        Me.IsSchema.TabIndex = 338
+        Me.IsSchema.Text = "Utilisation du schéma"
+        Me.IsSchema.UseVisualStyleBackColor = True
+        '
+        'Button9
+        '
+        Me.Button9.Back = Nothing
+        Me.Button9.Bord = Nothing
+        Me.Button9.Image = CType(resources.GetObject("Button9.Image"), System.Drawing.Image)
+        Me.Button9.ImageString = "Etiquettes"
+        Me.Button9.IsBack = False
+        Me.Button9.IsBord = False
+        Me.Button9.IsTexte = False
+        Me.Button9.Location = New System.Drawing.Point(2, 228)
+        Me.Button9.Name = "Button9"
+        Me.Button9.Size = New System.Drawing.Size(168, 32)
+        Me.Button9.TabIndex = 340
+        Me.Button9.Text = "Légende"
+        Me.Button9.Texte = Nothing
+        '
+        'NomFic
+        '
+        Me.NomFic.BackColor = System.Drawing.Color.White
+        Me.NomFic.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.NomFic.Lines = New String(-1) {}
+        Me.NomFic.Location = New System.Drawing.Point(334, 21)
+        Me.NomFic.Name = "NomFic"
+        Me.NomFic.Size = New System.Drawing.Size(135, 24)
+        Me.NomFic.TabIndex = 368
+        '
+        'Label16
+        '
+        Me.Label16.BackColor = System.Drawing.Color.Transparent
+        Me.Label16.Location = New System.Drawing.Point(331, 2)
+        Me.Label16.Name = "Label16"
+        Me.Label16.Size = New System.Drawing.Size(98, 16)
+        Me.Label16.TabIndex = 367
+        Me.Label16.Text = "Nom"
+        Me.Label16.TextAlign = System.Drawing.ContentAlignment.BottomLeft
+        '
+        'SchRadar
+        '
+        Me.SchRadar.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
+        Me.SchRadar.ItemHeight = 16
+        Me.SchRadar.Location = New System.Drawing.Point(178, 22)
+        Me.SchRadar.Name = "SchRadar"
+        Me.SchRadar.Size = New System.Drawing.Size(147, 22)
+        Me.SchRadar.TabIndex = 366
+        '
+        'Label2
+        '
+        Me.Label2.BackColor = System.Drawing.Color.Transparent
+        Me.Label2.Location = New System.Drawing.Point(175, 5)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(150, 16)
+        Me.Label2.TabIndex = 365
+        Me.Label2.Text = "Points prédéfinis"
+        Me.Label2.TextAlign = System.Drawing.ContentAlignment.BottomLeft
+        '
+        'Button11
+        '
+        Me.Button11.Back = Nothing
+        Me.Button11.Bord = Nothing
+        Me.Button11.Image = CType(resources.GetObject("Button11.Image"), System.Drawing.Image)
+        Me.Button11.ImageString = "Creer"
+        Me.Button11.IsBack = False
+        Me.Button11.IsBord = False
+        Me.Button11.IsTexte = False
+        Me.Button11.Location = New System.Drawing.Point(475, 22)
+        Me.Button11.Name = "Button11"
+        Me.Button11.Size = New System.Drawing.Size(61, 22)
+        Me.Button11.TabIndex = 364
+        Me.Button11.Text = "Créer"
+        Me.Button11.Texte = Nothing
+        '
+        'Button10
+        '
+        Me.Button10.Back = Nothing
+        Me.Button10.Bord = Nothing
+        Me.Button10.Image = CType(resources.GetObject("Button10.Image"), System.Drawing.Image)
+        Me.Button10.ImageString = "VariableAnalyse"
+        Me.Button10.IsBack = False
+        Me.Button10.IsBord = False
+        Me.Button10.IsTexte = False
+        Me.Button10.Location = New System.Drawing.Point(4, 34)
+        Me.Button10.Name = "Button10"
+        Me.Button10.Size = New System.Drawing.Size(143, 37)
+        Me.Button10.TabIndex = 370
+        Me.Button10.Text = "Puces"
+        Me.Button10.Texte = Nothing
+        '
+        'Button5
+        '
+        Me.Button5.Back = Nothing
+        Me.Button5.Bord = Nothing
+        Me.Button5.Image = CType(resources.GetObject("Button5.Image"), System.Drawing.Image)
+        Me.Button5.ImageString = "DatabaseConnect"
+        Me.Button5.IsBack = False
+        Me.Button5.IsBord = False
+        Me.Button5.IsTexte = False
+        Me.Button5.Location = New System.Drawing.Point(4, 5)
+        Me.Button5.Name = "Button5"
+        Me.Button5.Size = New System.Drawing.Size(141, 23)
+        Me.Button5.TabIndex = 371
+        Me.Button5.Text = "Données"
+        Me.Button5.Texte = Nothing
+        '
+        'MyPointProprietes
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(541, 266)
+        Me.Font = New System.Drawing.Font("Arial", 8.0!)
+        Me.ForeColor = System.Drawing.Color.Black
+        Me.IsHeader = True
+        Me.Name = "MyPointProprietes"
+        Me.Text = "Proprietes des Points"
+        Me.PanelControls.ResumeLayout(False)
+        Me.PanelControls.PerformLayout()
+        CType(Me.P, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,12 @@
+Imports Selrazo.Parseur.GeoProjections
+
+Namespace Base.Divers
+''' <summary>
+''' Item of a discretisable layer. As an IQuadObject it fits in MyQuadTripointIndex.
+''' </summary>
+Public Interface IItemDiscretisable
+    Inherits IQuadObject
+
+    Sub SetCategorie(ByVal Value As String, ByVal IsMissing As Boolean)
+End Interface
+End Namespace

@@ -1,0 +1,638 @@
+Imports Selrazo.Carte.Couches
+Imports Selrazo.Utilities
+Imports Selrazo.Parseur
+Imports Selrazo.Config
+Imports Selrazo.Carte.Base.Discretisation
+Imports Selrazo.Carte.Formats
+Imports Selrazo.Carte.Themes
+Imports System.ComponentModel
+Imports System.Math
+
+Namespace Base
+Partial Public Class MyCarte
+    Inherits MyCoucheItemFactory
+
+
+    Public mPath() As Drawing2D.GraphicsPath
+    Public mPathMajeur As Drawing2D.GraphicsPath
+    Public mBoundsMajeur As GeoProjections.MyRectangleF
+    Public mPointsMajeur As GeoProjections.MyTriPointArray
+
+    Public ZonesLimitroves As ArrayList
+
+    Public DernierTypeLissage As MyLissageCouleurs.TypeDeLissage = MyLissageCouleurs.TypeDeLissage.Discret
+    Public DernierRayonLissage As MyLissageCouleurs.RayonLissage = MyLissageCouleurs.RayonLissage.VoisinsImmediats
+    Public DernierRayon As Integer = 50
+
+
+    Public mRapport As Single = 1
+    Public mPts As New MyPoints
+
+
+    Public Sub New()
+        Back = New Utilities.Dessin.MyBackground(CONFIG.CARTE.DefautZone)
+    End Sub
+    Public ReadOnly Property GetParentCarte() As MyCartes
+        Get
+            Return CType(Me.Parent, MyCartes)
+        End Get
+    End Property
+    Public Overrides Property ParentCarte() As MyCartes
+        Get
+            Return CType(Parent, MyCartes)
+        End Get
+        Set(ByVal value As MyCartes)
+            Parent = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' A zone is never treated as already drawn; the setter ignores the value.
+    ''' </summary>
+    Public Overrides Property IsDessine() As Boolean
+        Get
+            Return False
+        End Get
+        Set(ByVal value As Boolean)
+
+        End Set
+    End Property
+#Region "Proprietes de settings"
+    <Description("Style du trait")> _
+        <Category("Description")> Public Property StyleDeTrait() As IBord.TypeBordure
+        Get
+            Return Back.Bord.mType
+        End Get
+        Set(ByVal value As IBord.TypeBordure)
+            Back.Bord.mType = value
+        End Set
+    End Property
+    <Description("Epaisseur du trait")> _
+    <Category("Description")> Public Property DWidth() As Short
+        Get
+            Return CShort(Back.Bord.DWidth1)
+        End Get
+        Set(ByVal value As Short)
+            Back.Bord.DWidth1 = value
+        End Set
+    End Property
+    <Description("Couleur du contour")> _
+    <Category("Couleurs")> _
+    Public Property CouleurBord() As System.Drawing.Color
+        Get
+            Return Back.Bord.Color1
+        End Get
+        Set(ByVal Couleur As Color)
+            Back.Bord.Color1 = Couleur
+        End Set
+    End Property
+
+    <Description("Couleur de l'interieur de la zone")> _
+    <Category("Couleurs")> _
+    Public Property CouleurInterieure() As System.Drawing.Color
+        Get
+            Return Back.Interieur.Color1
+        End Get
+        Set(ByVal Couleur As Color)
+            Back.Interieur.Color1 = Couleur
+        End Set
+    End Property
+
+    <Description("2ème Couleur de l'interieur de la zone quand il y a des hachures")> _
+    <Category("Couleurs")> _
+    Public Property CouleurHachures() As System.Drawing.Color
+        Get
+            Return Back.Interieur.Color2
+        End Get
+        Set(ByVal Couleur As Color)
+            Back.Interieur.Color2 = Couleur
+        End Set
+    End Property
+
+    <Description("Type de remplissage de la zone")> _
+    <Category("Couleurs")> _
+    Public Property Hachure() As Boolean
+        Get
+            Return Back.Interieur.IsHachure
+        End Get
+        Set(ByVal value As Boolean)
+            Back.Interieur.IsHachure = value
+        End Set
+    End Property
+    <Category("Couleurs")> _
+    <Description("Type de hachures")> _
+    Public Property TypeHachure() As Drawing2D.HatchStyle
+        Get
+            Return Back.Interieur.TypeHachure
+        End Get
+        Set(ByVal value As Drawing2D.HatchStyle)
+            Back.Interieur.TypeHachure = value
+        End Set
+    End Property
+#End Region
+
+    Public Sub ChangeRapport(ByVal R As Double)
+
+        mPts.ChangeRapport(R)
+        mPath = GetPath()
+        If IsNothing(mPath) Then Exit Sub
+        Dim b1 As GeoProjections.MyRectangleF = GetBoundsMajeur(mPath)
+
+
+    End Sub
+
+    ''' <summary>
+    ''' The position is the centre of the bounds of the main outline, not of the whole zone.
+    ''' </summary>
+    Public Overrides Function GetPosition() As Selrazo.Parseur.GeoProjections.MyTriPoint
+        Return mPts.GetMajeurPoints().GetBounds().Centre
+    End Function
+
+    Public Overrides Function GetPositionCarte() As Point
+        Dim ptf As Point = Point.Round(GetParentCarte.GetPTPBoxFromReelCoordonnees(GetPosition()))
+        Return ptf
+    End Function
+    Public Overrides Function GetCarteBounds() As Selrazo.Parseur.GeoProjections.MyRectangleF
+        Dim R1 As RectangleF = ParentCarte.GetBoundsPBoxFromReelCoordonnees(Bounds)
+        Return New Selrazo.Parseur.GeoProjections.MyRectangleF(R1.X, R1.Y, R1.Width, R1.Height)
+    End Function
+
+    Public Overrides Sub RecalculBounds()
+        OpenPTS()
+    End Sub
+
+    Public Overrides Function IsDrawable(ByVal RealScreenBounds As RectangleF) As Boolean
+        Try
+            If Me.Bounds.Width > 0 And Me.Bounds.Height > 0 Then
+                Dim R As RectangleF = RectangleF.Intersect(Me.Bounds.ToRectangleF, RealScreenBounds)
+                If R.Width = 0 And R.Height = 0 Then
+                    Return False
+                End If
+            End If
+        Catch ex As Exception
+            Return False
+        End Try
+        Return True
+    End Function
+
+    Public Overrides Sub OpenPTS()
+        If Parent IsNot Nothing AndAlso IO.File.Exists(Parent.FichierSourceMSH) AndAlso Parent.MSH IsNot Nothing Then
+            'il peut y avoir eu une insersion de points à
+            'l'intérieur du polygone car il a été simplifié lors de son insertion
+            Try
+                ' Points are read from the map source file and then passed through the map's
+                ' transform, so Bounds is taken from the transformed points. If reading fails,
+                ' mPts and IsOpenPTS keep their previous values.
+                mPts = Parent.MSH.GetPointsCarte(Parent.FichierSourceMSH, IndexPostionDansFichier, GetParentCarte.OrigineBounds, Nothing)
+                mPts = GetParentCarte.mTransform.Execute(mPts)
+                IsOpenPTS = True
+                Bounds = mPts.GetBounds
+            Catch ex As Exception
+                'NE RIEN FAIRE : message erreur
+            End Try
+        End If
+    End Sub
+    Public Overrides Sub ClosePTS()
+        IsOpenPTS = False
+        ' Only the points are cleared; Bounds keeps its last value for IsDrawable and the hit-test
+        ' box.
+        If Parent IsNot Nothing AndAlso IO.File.Exists(Parent.FichierSourceMSH) AndAlso mPts IsNot Nothing Then
+            mPts.Clear()
+        End If
+    End Sub
+    Friend Function GetMajeurPoints() As Selrazo.Parseur.GeoProjections.MyTriPointArray
+        Return mPts.GetMajeurPoints.mOp
+    End Function
+
+    Public Sub DrawIcone(ByVal g As Drawing.Graphics)
+        If IsDrawable() AndAlso mPts.Count > 0 Then
+            Dim BRF As GeoProjections.MyRectangleF = mPts.GetMajeurPoints().GetBounds
+            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+            Back.Interieur.DrawIcone(g, CInt(BRF.X + BRF.Width / 2), CInt(BRF.Y + BRF.Height / 2), Back)
+        End If
+    End Sub
+    Public Sub DrawInterieur(ByVal g As Drawing.Graphics)
+        ' "Vierge" means no fill at all, so nothing is drawn.
+        If Back.Interieur.Nom = "Vierge" Then Exit Sub
+        Dim Cl As Color = Back.Interieur.Color1
+        ' A hatched fill uses Color2 as well, so the fill is skipped only when both colours are
+        ' transparent.
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+            Exit Sub
+        End If
+        If IsDrawable() Then
+            If Parent IsNot Nothing AndAlso Parent.CarteControl IsNot Nothing Then
+
+                Dim R As New GeoProjections.MyRectangleF(0, 0, GetParentCarte.mWidth, GetParentCarte.mHeight)
+                Dim reg As Region = GetDrawableRegion(R)
+                g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                Back.Interieur.Draw(g, reg)
+            End If
+        End If
+    End Sub
+    Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal Paths() As Drawing2D.GraphicsPath)
+        If Back.Interieur.Nom = "Vierge" Then Exit Sub
+        Dim Cl As Color = Back.Interieur.Color1
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+            Exit Sub
+        End If
+
+        If Parent IsNot Nothing Then
+            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+            If Paths IsNot Nothing Then
+                For i As Integer = 0 To Paths.Length - 1
+                    Back.Interieur.Draw(g, Paths(i))
+                Next
+            End If
+        End If
+    End Sub
+    ''' <summary>
+    ''' Path1 est a remettre a zero dans la carteControl
+    ''' </summary>
+    ''' <param name="g"></param>
+    ''' <remarks></remarks>
+    Public Sub DrawSymbole(ByVal g As Drawing.Graphics)
+        If PuceSchema IsNot Nothing Then
+            ' mBoundsMajeur is only set by GetPath, so it is built here on first use.
+            If mBoundsMajeur Is Nothing Then GetPath()
+            Dim Pt = mBoundsMajeur.Centre
+            PuceSchema.Draw(g, Pt.X, Pt.Y)
+        End If
+    End Sub
+    Public Sub DrawContour(ByVal g As Drawing.Graphics, ByVal Paths() As Drawing2D.GraphicsPath)
+        If Back.Bord.Nom = "Vierge" Then Exit Sub
+        If Back.Bord.DWidth1 <= 0 Then Exit Sub
+        If Parent IsNot Nothing AndAlso Paths IsNot Nothing Then
+
+
+            Dim r As Single = GetParentCarte.GetTransformRapportTrait()
+
+            ' Scales the shared border width by the map's stroke ratio for this pass. The second
+            ' Inflate divides by the same ratio so the width is unchanged after the call.
+            Back.Bord.Inflate(r)
+            For i As Integer = 0 To Paths.Length - 1
+                Back.Bord.Draw(g, Paths(i), True)
+            Next
+            Back.Bord.Inflate(1 / r)
+        End If
+    End Sub
+    Public Sub DrawContour(ByVal g As Drawing.Graphics)
+        If Back.Bord.Nom = "Vierge" Then Exit Sub
+        If Back.Bord.DWidth1 > 0 Then 'Jamais plus à zéro
+            If IsDrawable() Then
+                Dim R As New GeoProjections.MyRectangleF
+                If Parent IsNot Nothing Then
+                    R = New GeoProjections.MyRectangleF(0, 0, GetParentCarte.mWidth, GetParentCarte.mHeight)
+                End If
+
+                ' The previous paths are disposed before GetPath builds new ones. Each new path is
+                ' disposed once drawn, so mPath only holds disposed paths after this call.
+                If IsNothing(mPath) = False Then
+                    For Each p In mPath
+                        p.Dispose()
+                    Next
+                End If
+
+                mPath = GetPath()
+
+                Dim ExcludePath = GetExcludePath()
+
+                If IsNothing(mPath) Then Exit Sub
+                For Each p In mPath
+                    Dim RF As GeoProjections.MyRectangleF = GeoProjections.MyRectangleF.FromRectangleF(p.GetBounds())
+                    Back.Bord.Draw(g, p, True)
+                    p.Dispose()
+                Next
+                For Each p In ExcludePath
+
+                    Dim RF As GeoProjections.MyRectangleF = GeoProjections.MyRectangleF.FromRectangleF(p.GetBounds())
+                    Back.Bord.Draw(g, p, True)
+                    p.Dispose()
+                Next
+            End If
+        End If
+    End Sub
+
+    Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal B As Utilities.Dessin.MyBackground)
+        If B.Interieur.Nom = "Vierge" Then Exit Sub
+        Dim Cl As Color = B.Interieur.Color1
+        If Cl.Equals(Color.Transparent) And B.Interieur.Color2.Equals(Color.Transparent) Then
+            Exit Sub
+        End If
+
+
+        If IsDrawable() Then
+
+            Dim R As New GeoProjections.MyRectangleF
+
+            If Parent IsNot Nothing Then
+                R = New GeoProjections.MyRectangleF(0, 0, GetParentCarte.mWidth, GetParentCarte.mHeight)
+            End If
+
+            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+
+            Dim Paths() = GetPath()
+            If IsNothing(Paths) = False Then
+                ' Holes are cut out of the clip so the fill does not cover them. The clip is saved
+                ' first and restored afterwards so later drawing is not clipped.
+                Dim State = g.Save
+
+                Dim ExcludeP = GetExcludePath()
+
+                For i = 0 To ExcludeP.Length - 1
+                    Dim p = ExcludeP(i)
+                    Dim ExcReg As New Region(ExcludeP(i))
+                    g.ExcludeClip(ExcReg)
+                Next
+
+                For i As Integer = 0 To Paths.Length - 1
+                    B.Interieur.Draw(g, Paths(i))
+                Next
+
+                g.Restore(State)
+            End If
+        End If
+    End Sub
+
+
+    Public Sub DrawContour(ByVal g As Drawing.Graphics, ByVal B As Utilities.Dessin.MyBackground)
+        If B.Bord.Nom = "Vierge" Then Exit Sub
+        If B.Bord.DWidth1 > 0 Then 'Jamais plus à zéro
+
+            If IsDrawable() Then
+                Dim R As New GeoProjections.MyRectangleF
+                If Parent IsNot Nothing Then
+                    R = New GeoProjections.MyRectangleF(0, 0, GetParentCarte.mWidth, GetParentCarte.mHeight)
+                End If
+
+                ' As in the other DrawContour, the paths left in mPath are disposed by the end of
+                ' this call.
+                If IsNothing(mPath) = False Then
+                    For Each p In mPath
+                        p.Dispose()
+                    Next
+                End If
+
+                mPath = GetPath()
+
+                If IsNothing(mPath) Then Exit Sub
+
+                Dim ExcludePaths = GetExcludePath()
+
+                g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                For Each p In mPath
+                    Dim RF As GeoProjections.MyRectangleF = GeoProjections.MyRectangleF.FromRectangleF(p.GetBounds())
+                    ' Skips outlines whose bounds have zero width and zero height, such as a
+                    ' single point.
+                    If RF.Width > 0 Or RF.Height > 0 Then
+                        B.Bord.Draw(g, p, True)
+                    End If
+                    p.Dispose()
+                Next
+                For Each p In ExcludePaths
+
+                    Dim RF As GeoProjections.MyRectangleF = GeoProjections.MyRectangleF.FromRectangleF(p.GetBounds())
+                    If RF.Width > 0 Or RF.Height > 0 Then
+                        B.Bord.Draw(g, p, True)
+                    End If
+                    p.Dispose()
+                Next
+            End If
+        End If
+    End Sub
+    Public Sub DrawContourOnly(ByVal g As Drawing.Graphics)
+        mPath = GetPath()
+        If IsNothing(mPath) Then Exit Sub
+        g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+
+        For Each p In mPath
+
+            Back.Bord.Draw(g, p, True)
+            p.Dispose()
+        Next
+
+    End Sub
+
+    Friend Function IsBoundsOK() As Boolean
+        Return mPts.IsBoundsOK
+    End Function
+
+    Friend Function HasLowBounds() As Boolean
+        Return mPts.HasLowBounds()
+    End Function
+    Public Function GetLowBounds() As Double
+        Return mPts.GetLowBounds
+    End Function
+    ''' <summary>
+    ''' Also refreshes mPathMajeur, mBoundsMajeur and mPointsMajeur, which DrawSymbole and other
+    ''' members read. Returns Nothing when no points are loaded.
+    ''' </summary>
+    Friend Function GetPath() As Drawing2D.GraphicsPath()
+        If mPts.Count = 0 Then Return Nothing
+        Dim P = mPts.GetPaths
+        mPathMajeur = GetMajeurPath(P)
+        mBoundsMajeur = GetBoundsMajeur(P)
+        mPointsMajeur = GetMajeurPoints()
+        Return P
+    End Function
+    Friend Function GetExcludePath() As Drawing2D.GraphicsPath()
+
+        If mPts.Count = 0 Then Return Nothing
+        Return mPts.GetExcludePaths
+    End Function
+
+    Friend Function GetPathAndExcludePath(ByVal R As GeoProjections.MyRectangleF) As Drawing2D.GraphicsPath()
+        Dim NumberOf As Integer
+
+        Dim PathIn() As Drawing2D.GraphicsPath = GetPath()
+        Dim PathEx() As Drawing2D.GraphicsPath = GetExcludePath()
+
+        NumberOf = 0
+        If PathIn IsNot Nothing Then
+            NumberOf += PathIn.Length
+        End If
+
+        If PathEx IsNot Nothing Then
+            NumberOf += PathEx.Length
+
+        End If
+        ' Outer outlines come first, then holes. When both lists are Nothing the size is 0 and the
+        ' array is empty.
+        Dim Pts(NumberOf - 1) As Drawing2D.GraphicsPath
+        Dim Index As Integer = 0
+        If PathIn IsNot Nothing Then
+
+
+            For i = 0 To PathIn.Length - 1
+
+                Pts(i) = PathIn(i)
+            Next
+            Index = PathIn.Length
+        End If
+
+
+        If PathEx IsNot Nothing Then
+
+
+            For i = 0 To PathEx.Length - 1
+
+                Pts(Index + i) = PathEx(i)
+            Next
+
+        End If
+        Return Pts
+    End Function
+    Friend Function GetRegion() As Drawing.Region
+        If mPts.Count = 0 Then Return Nothing
+        Return mPts.GetRegion
+    End Function
+    Friend Function GetDrawableRegion(ByVal RF As GeoProjections.MyRectangleF) As Drawing.Region
+        If mPts.Count = 0 Then Return Nothing
+        If RF IsNot Nothing Then
+            Return mPts.GetDrawableRegion(RF)
+        Else
+            Return GetRegion()
+        End If
+    End Function
+    ''' <summary>
+    ''' Uses the same wider-or-taller rule as GetMajeurPath. Starts from an empty rectangle, so an
+    ''' empty P gives a zero-size rectangle rather than Nothing.
+    ''' </summary>
+    Public Function GetBoundsMajeur(ByVal P() As Drawing2D.GraphicsPath) As GeoProjections.MyRectangleF
+        Dim R As New GeoProjections.MyRectangleF
+        Dim Rectang As GeoProjections.MyRectangleF
+        For Each p1 In P
+            Rectang = GeoProjections.MyRectangleF.FromRectangleF(p1.GetBounds())
+            If Rectang.Width > R.Width Or Rectang.Height > R.Height Then
+                R = Rectang
+            End If
+        Next
+        Return R
+
+    End Function
+    Public Function GetMajeurPointsIndex() As Integer
+        Return mPts.GetMajeurPointsIndex
+    End Function
+    Public Function GetMajeurPath(ByVal P() As Drawing2D.GraphicsPath) As Drawing2D.GraphicsPath
+        Dim R As RectangleF = Nothing
+        Dim Rectang As New RectangleF(0, 0, 0, 0)
+        For Each p1 In P
+            Rectang = p1.GetBounds()
+            ' Replaces the current pick when the outline is wider or taller than it, not larger in
+            ' area. With bounds 10x2 then 5x8, the second wins because 8 > 2. Returns Nothing when
+            ' P is empty or every outline has zero bounds.
+            If Rectang.Width > R.Width Or Rectang.Height > R.Height Then
+                R = Rectang
+                GetMajeurPath = p1
+            End If
+        Next
+    End Function
+    Public Sub SetReelBounds()
+        Bounds = mPts.GetBounds()
+    End Sub
+
+    Public Overrides Function IsOnObject(ByVal x As Single, ByVal y As Single) As Boolean
+
+        ' The mouse position is in screen coordinates, while the outlines are in map coordinates.
+        Dim T As Selrazo.Parseur.GeoProjections.MyTriPoint = GetParentCarte.GetReelCoordonneesFromPTPBox(x, y)
+        IsOnObject = False
+
+        ' Simplification is done on a copy so the drawn outline in mPts keeps all its points.
+        Dim ParentClone As MyPoints = CType(mPts.Clone(), MyPoints)
+
+        For i = 0 To ParentClone.Count - 1
+            ' Only outlines with more than 100 points are simplified; smaller ones are tested as
+            ' loaded.
+            If ParentClone.Item(i).mOp.Length > 100 Then
+                Dim MyArrayOp As New List(Of Selrazo.Parseur.GeoProjections.MyTriPointArray)
+                MyArrayOp.Add(ParentClone.Item(i).mOp)
+                Dim r As Selrazo.Parseur.GeoProjections.MyRectangleF = ParentClone.Item(i).mOp.Bounds
+
+                ' Tolerance is one tenth of the larger side of the outline, e.g. 50 for a 500x200
+                ' outline. Hit-testing works on this coarse shape, so clicks near the edge can
+                ' land on either side.
+                Dim DistanceReduction As Double = Max(r.Width, r.Height) / 10
+
+                Dim D_P As New Selrazo.Parseur.GeoProjections.MyDouglasPeuker(MyArrayOp, DistanceReduction)
+                D_P.Execute()
+                ParentClone.Item(i).mOp = D_P.mArrayOpOut(0)
+            End If
+        Next
+
+        ' A point outside the zone bounds returns False without testing any outline.
+        If Bounds.Contains(T) Then
+            For i As Integer = 0 To ParentClone.Count - 1
+                ' An outline's own bounds are checked first, so the polygon test runs only on
+                ' outlines whose box holds the point.
+                If ParentClone.Item(i).mOp.Bounds.Contains(T) Then
+
+                    Dim IsOnApprox As Boolean = ParentClone.Item(i).mOp.IsVisible(T)
+
+
+                    If IsOnApprox Then
+
+                        Return True
+                    End If
+                End If
+            Next
+
+        End If
+    End Function
+
+    Public Function CloneToPolygone() As Couches.MyPolygone
+        Dim Newitem As MyCoucheItemFactory = MyCoucheItemFactory.GetNewCoucheItem(Fonctions.TypeDeParent.Polygone)
+        SetCloneBase(Newitem)
+        Return CType(Newitem, MyPolygone)
+    End Function
+
+    Public Overrides Function Clone() As MyCoucheItemFactory
+        ' Clone copies the points, while CloneOnlyCartesSansPts copies only the settings.
+        Dim NewCarte As MyCarte = CloneOnlyCartesSansPts()
+        NewCarte.mPts = CType(mPts.Clone(), MyPoints)
+        Return NewCarte
+    End Function
+
+    Public Function CloneOnlyCartesSansPts() As MyCarte
+        Dim NewCarte As MyCarte = CType(MyBase.Clone(), MyCarte)
+        NewCarte.mRapport = mRapport
+        If ZonesLimitroves IsNot Nothing Then
+            NewCarte.ZonesLimitroves = CType(ZonesLimitroves.Clone(), ArrayList)
+        End If
+        NewCarte.DernierRayon = DernierRayon
+        NewCarte.DernierRayonLissage = DernierRayonLissage
+        NewCarte.DernierTypeLissage = DernierTypeLissage
+
+        Return NewCarte
+    End Function
+
+    Public Overrides Sub Dispose()
+        If mPts IsNot Nothing Then
+            mPts.Dispose()
+            mPts = Nothing
+        End If
+        If mPathMajeur IsNot Nothing Then
+            mPathMajeur.Dispose()
+        End If
+        If IsNothing(mPath) = False Then
+            For i = 0 To mPath.Length - 1
+                If mPath(i) IsNot Nothing Then
+                    mPath(i).Dispose()
+                End If
+            Next
+            mPath = Nothing
+        End If
+        If PuceSchema IsNot Nothing AndAlso PuceSchema.Symbol IsNot Nothing Then
+            PuceSchema.Symbol.Dispose()
+        End If
+        Me.Groupes.Clear()
+
+    End Sub
+
+    Public Overrides Sub DrawLegende(ByVal g As System.Drawing.Graphics, ByVal R As System.Drawing.RectangleF)
+        'non implémenté
+    End Sub
+
+    Public Overrides Sub OpenPath()
+
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,255 @@
+Namespace Formes.Transformations
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Globe
+#Region " Windows Fenêtetrsique génétré "
+
+	<System.Diagnostics.DebuggerNonUserCode()> _
+	Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+		If disposing Then
+			If Not (components Is Nothing) Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(disposing)
+	End Sub
+
+	'Requise par le Fenêtetrs Windows Form
+	Private components As System.ComponentModel.IContainer
+
+	' REMARQUE : la procédure suivante est requise par le Fenêtetrs Windows Form
+	' Elle peut être modifiée à l'aide de Windows Form.  Ne la modifiez pas à l'aide de
+	' l'éditeur de code.
+	Friend WithEvents Button2 As Selrazo.Windows.Forms.Button
+	Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+	Friend WithEvents Label9 As System.Windows.Forms.Label
+	Friend WithEvents Label10 As System.Windows.Forms.Label
+	Friend WithEvents MEst As Selrazo.Windows.Forms.MyNumericUpDown
+	Friend WithEvents MO As Selrazo.Windows.Forms.MyNumericUpDown
+	Friend WithEvents Datum_WGS84 As System.Windows.Forms.RadioButton
+	Friend WithEvents Datum_Autre As System.Windows.Forms.RadioButton
+	Friend WithEvents Button1 As Selrazo.Windows.Forms.Button
+	Friend WithEvents Button3 As Selrazo.Windows.Forms.Button
+	Friend WithEvents IsGlobe As System.Windows.Forms.CheckBox
+	Friend WithEvents Label1 As System.Windows.Forms.Label
+	Friend WithEvents Label2 As System.Windows.Forms.Label
+	Friend WithEvents LNord As Selrazo.Windows.Forms.MyNumericUpDown
+	Friend WithEvents LSud As Selrazo.Windows.Forms.MyNumericUpDown
+	Friend WithEvents Button4 As Selrazo.Windows.Forms.Button
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.components = New System.ComponentModel.Container()
+		Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(Globe))
+		Me.Button2 = New Selrazo.Windows.Forms.Button(Me.components)
+		Me.GroupBox2 = New System.Windows.Forms.GroupBox
+		Me.Button4 = New Selrazo.Windows.Forms.Button(Me.components)
+		Me.Label1 = New System.Windows.Forms.Label
+		Me.Label2 = New System.Windows.Forms.Label
+		Me.LNord = New Selrazo.Windows.Forms.MyNumericUpDown
+		Me.LSud = New Selrazo.Windows.Forms.MyNumericUpDown
+		Me.Button3 = New Selrazo.Windows.Forms.Button(Me.components)
+		Me.IsGlobe = New System.Windows.Forms.CheckBox
+		Me.Label9 = New System.Windows.Forms.Label
+		Me.Label10 = New System.Windows.Forms.Label
+		Me.MEst = New Selrazo.Windows.Forms.MyNumericUpDown
+		Me.MO = New Selrazo.Windows.Forms.MyNumericUpDown
+		Me.Datum_WGS84 = New System.Windows.Forms.RadioButton
+		Me.Datum_Autre = New System.Windows.Forms.RadioButton
+		Me.Button1 = New Selrazo.Windows.Forms.Button(Me.components)
+		Me.GroupBox2.SuspendLayout()
+		CType(Me.LNord, System.ComponentModel.ISupportInitialize).BeginInit()
+		CType(Me.LSud, System.ComponentModel.ISupportInitialize).BeginInit()
+		CType(Me.MEst, System.ComponentModel.ISupportInitialize).BeginInit()
+		CType(Me.MO, System.ComponentModel.ISupportInitialize).BeginInit()
+		Me.SuspendLayout()
+		'
+		'Button2
+		'
+		Me.Button2.Image = CType(resources.GetObject("Button2.Image"), System.Drawing.Image)
+		Me.Button2.ImageString = "Valider"
+		Me.Button2.Location = New System.Drawing.Point(272, 168)
+		Me.Button2.Name = "Button2"
+		Me.Button2.Size = New System.Drawing.Size(88, 32)
+		Me.Button2.TabIndex = 125
+		Me.Button2.Text = "Fermer"
+		'
+		'GroupBox2
+		'
+		Me.GroupBox2.BackColor = System.Drawing.Color.Transparent
+		Me.GroupBox2.Controls.Add(Me.Button4)
+		Me.GroupBox2.Controls.Add(Me.Label1)
+		Me.GroupBox2.Controls.Add(Me.Label2)
+		Me.GroupBox2.Controls.Add(Me.LNord)
+		Me.GroupBox2.Controls.Add(Me.LSud)
+		Me.GroupBox2.Controls.Add(Me.Button3)
+		Me.GroupBox2.Controls.Add(Me.IsGlobe)
+		Me.GroupBox2.Controls.Add(Me.Label9)
+		Me.GroupBox2.Controls.Add(Me.Label10)
+		Me.GroupBox2.Controls.Add(Me.MEst)
+		Me.GroupBox2.Controls.Add(Me.MO)
+		Me.GroupBox2.Location = New System.Drawing.Point(8, 8)
+		Me.GroupBox2.Name = "GroupBox2"
+		Me.GroupBox2.Size = New System.Drawing.Size(352, 144)
+		Me.GroupBox2.TabIndex = 135
+		Me.GroupBox2.TabStop = False
+		Me.GroupBox2.Text = "Méridiens"
+		'
+		'Button4
+		'
+		Me.Button4.Location = New System.Drawing.Point(208, 80)
+		Me.Button4.Name = "Button4"
+		Me.Button4.Size = New System.Drawing.Size(136, 24)
+		Me.Button4.TabIndex = 146
+		Me.Button4.Text = "Dessin de l'arrière plan"
+		'
+		'Label1
+		'
+		Me.Label1.BackColor = System.Drawing.Color.Transparent
+		Me.Label1.Location = New System.Drawing.Point(232, 48)
+		Me.Label1.Name = "Label1"
+		Me.Label1.Size = New System.Drawing.Size(72, 24)
+		Me.Label1.TabIndex = 145
+		Me.Label1.Text = "Latitude nord"
+		Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+		'
+		'Label2
+		'
+		Me.Label2.BackColor = System.Drawing.Color.Transparent
+		Me.Label2.Location = New System.Drawing.Point(232, 24)
+		Me.Label2.Name = "Label2"
+		Me.Label2.Size = New System.Drawing.Size(96, 24)
+		Me.Label2.TabIndex = 144
+		Me.Label2.Text = "Latitude sud"
+		Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+		'
+		'LNord
+		'
+		Me.LNord.Location = New System.Drawing.Point(176, 48)
+		Me.LNord.Maximum = New Decimal(New Integer() {90, 0, 0, 0})
+		Me.LNord.Minimum = New Decimal(New Integer() {90, 0, 0, -2147483648})
+		Me.LNord.Name = "LNord"
+		Me.LNord.Size = New System.Drawing.Size(48, 20)
+		Me.LNord.TabIndex = 143
+		Me.LNord.Value = New Decimal(New Integer() {90, 0, 0, 0})
+		'
+		'LSud
+		'
+		Me.LSud.Location = New System.Drawing.Point(176, 24)
+		Me.LSud.Maximum = New Decimal(New Integer() {90, 0, 0, 0})
+		Me.LSud.Minimum = New Decimal(New Integer() {90, 0, 0, -2147483648})
+		Me.LSud.Name = "LSud"
+		Me.LSud.Size = New System.Drawing.Size(48, 20)
+		Me.LSud.TabIndex = 142
+		Me.LSud.Value = New Decimal(New Integer() {90, 0, 0, -2147483648})
+		'
+		'Button3
+		'
+		Me.Button3.Location = New System.Drawing.Point(208, 112)
+		Me.Button3.Name = "Button3"
+		Me.Button3.Size = New System.Drawing.Size(136, 24)
+		Me.Button3.TabIndex = 141
+		Me.Button3.Text = "Dessin du bord"
+		'
+		'IsGlobe
+		'
+		Me.IsGlobe.Location = New System.Drawing.Point(16, 80)
+		Me.IsGlobe.Name = "IsGlobe"
+		Me.IsGlobe.Size = New System.Drawing.Size(160, 16)
+		Me.IsGlobe.TabIndex = 136
+		Me.IsGlobe.Text = "Afficher les méridiens"
+		'
+		'Label9
+		'
+		Me.Label9.BackColor = System.Drawing.Color.Transparent
+		Me.Label9.Location = New System.Drawing.Point(72, 48)
+		Me.Label9.Name = "Label9"
+		Me.Label9.Size = New System.Drawing.Size(72, 24)
+		Me.Label9.TabIndex = 135
+		Me.Label9.Text = "Longitude est"
+		Me.Label9.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+		'
+		'Label10
+		'
+		Me.Label10.BackColor = System.Drawing.Color.Transparent
+		Me.Label10.Location = New System.Drawing.Point(72, 24)
+		Me.Label10.Name = "Label10"
+		Me.Label10.Size = New System.Drawing.Size(96, 24)
+		Me.Label10.TabIndex = 134
+		Me.Label10.Text = "Longitude ouest"
+		Me.Label10.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+		'
+		'MEst
+		'
+		Me.MEst.Location = New System.Drawing.Point(16, 48)
+		Me.MEst.Maximum = New Decimal(New Integer() {180, 0, 0, 0})
+		Me.MEst.Minimum = New Decimal(New Integer() {180, 0, 0, -2147483648})
+		Me.MEst.Name = "MEst"
+		Me.MEst.Size = New System.Drawing.Size(48, 20)
+		Me.MEst.TabIndex = 1
+		Me.MEst.Value = New Decimal(New Integer() {180, 0, 0, 0})
+		'
+		'MO
+		'
+		Me.MO.Location = New System.Drawing.Point(16, 24)
+		Me.MO.Maximum = New Decimal(New Integer() {180, 0, 0, 0})
+		Me.MO.Minimum = New Decimal(New Integer() {180, 0, 0, -2147483648})
+		Me.MO.Name = "MO"
+		Me.MO.Size = New System.Drawing.Size(48, 20)
+		Me.MO.TabIndex = 0
+		Me.MO.Value = New Decimal(New Integer() {180, 0, 0, -2147483648})
+		'
+		'Datum_WGS84
+		'
+		Me.Datum_WGS84.BackColor = System.Drawing.Color.Transparent
+		Me.Datum_WGS84.Checked = True
+		Me.Datum_WGS84.Location = New System.Drawing.Point(8, 160)
+		Me.Datum_WGS84.Name = "Datum_WGS84"
+		Me.Datum_WGS84.Size = New System.Drawing.Size(144, 16)
+		Me.Datum_WGS84.TabIndex = 142
+		Me.Datum_WGS84.TabStop = True
+		Me.Datum_WGS84.Text = "Datum WGS84"
+		'
+		'Datum_Autre
+		'
+		Me.Datum_Autre.BackColor = System.Drawing.Color.Transparent
+		Me.Datum_Autre.Location = New System.Drawing.Point(8, 184)
+		Me.Datum_Autre.Name = "Datum_Autre"
+		Me.Datum_Autre.Size = New System.Drawing.Size(144, 16)
+		Me.Datum_Autre.TabIndex = 143
+		Me.Datum_Autre.Text = "Datum de la projection"
+		'
+		'Button1
+		'
+		Me.Button1.Image = CType(resources.GetObject("Button1.Image"), System.Drawing.Image)
+		Me.Button1.ImageString = "ValiderVert"
+		Me.Button1.Location = New System.Drawing.Point(176, 168)
+		Me.Button1.Name = "Button1"
+		Me.Button1.Size = New System.Drawing.Size(88, 32)
+		Me.Button1.TabIndex = 144
+		Me.Button1.Text = "Appliquer"
+		'
+		'Globe
+		'
+		Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+		Me.ClientSize = New System.Drawing.Size(370, 208)
+		Me.ControlBox = False
+		Me.PanelControls.Controls.Add(Me.Button1)
+		Me.PanelControls.Controls.Add(Me.Datum_Autre)
+		Me.PanelControls.Controls.Add(Me.Datum_WGS84)
+		Me.PanelControls.Controls.Add(Me.GroupBox2)
+		Me.PanelControls.Controls.Add(Me.Button2)
+		Me.Font = New System.Drawing.Font("Arial", 8.0!)
+		Me.ForeColor = System.Drawing.Color.Black
+		Me.Name = "Globe"
+		Me.Text = "Définition du Globe"
+		Me.GroupBox2.ResumeLayout(False)
+		CType(Me.LNord, System.ComponentModel.ISupportInitialize).EndInit()
+		CType(Me.LSud, System.ComponentModel.ISupportInitialize).EndInit()
+		CType(Me.MEst, System.ComponentModel.ISupportInitialize).EndInit()
+		CType(Me.MO, System.ComponentModel.ISupportInitialize).EndInit()
+		Me.ResumeLayout(False)
+
+	End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,159 @@
+Imports Selrazo.Carte.Couches
+Imports Selrazo.Carte.Formes
+Imports Selrazo.Utilities.Dessin
+Imports Selrazo.Carte.Objets
+Imports Selrazo.Carte.Base.Divers
+
+
+Public Class MyClipBoard
+    Inherits System.Windows.Forms.UserControl
+
+    Public Event Supprimer(ByVal Sender As Object)
+    Public Event Coller(ByVal Sender As IClipBoardable)
+    Private mVisible As Boolean = True
+    Private mIClip As IClipBoardable
+    Public mThumb As Bitmap
+    Public IsTemp As Boolean = False
+    Public IsLocked As Boolean = False
+
+#Region " Designer "
+
+#Region " Déclarations "
+    Private RText As RectangleF
+#End Region
+
+    Public Sub New()
+        InitializeComponent()
+        Me.SetStyle(ControlStyles.ResizeRedraw, True)
+        Me.SetStyle(ControlStyles.DoubleBuffer, True)
+        Me.SetStyle(ControlStyles.UserPaint, True)
+        Me.SetStyle(ControlStyles.AllPaintingInWmPaint, True)
+        AddHandler Me.Load, AddressOf Me.MyCalque_Load
+        AddHandler Me.Resize, AddressOf Me.MyClipBoard_Resize
+    End Sub
+
+#End Region
+
+#Region " Coding IClipBoardable"
+
+    <System.ComponentModel.DefaultValue("Objet Clipboard")> _
+    Public Property IClip() As IClipBoardable
+        Get
+            Return mIClip
+        End Get
+        Set(ByVal Value As IClipBoardable)
+            ' Stores Value.Clone, not Value. A Nothing value throws here.
+            mIClip = Value.Clone
+            If TypeOf Value Is MyEtiquette Then
+                ' For a label, the stored object is given the source's ParentObjet.
+                Dim a As MyEtiquette = CType(Value, MyEtiquette)
+                CType(mIClip, MyEtiquette).ParentObjet = a.ParentObjet
+            End If
+
+        End Set
+    End Property
+
+#End Region
+
+
+#Region " Drawing & MouseEvents "
+
+    Private Sub MyCalque_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+        ' A release inside RText raises Coller whatever the button.
+        If RText.Contains(e.X, e.Y) Then
+            RaiseEvent Coller(mIClip)
+        End If
+
+    End Sub
+    Private Sub MyCalque_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+        ' A right press builds a new ContextMenuStrip every time.
+        ContextMenu = Nothing
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.Left Then
+            If RText.Contains(e.X, e.Y) Then
+
+            End If
+        ElseIf Control.MouseButtons = System.Windows.Forms.MouseButtons.Right Then
+            ContextMenuIClip()
+        End If
+
+    End Sub
+
+    Private Sub MyCalque_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) _
+      Handles MyBase.MouseMove
+        If RText.Contains(e.X, e.Y) Then
+            Cursor.Current = Cursors.Hand
+        End If
+    End Sub
+
+    Private Sub MyCalque_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) _
+        Handles MyBase.Paint
+        ' Nothing is painted until IClip has been set.
+        If IClip Is Nothing Then Exit Sub
+        e.Graphics.Clear(Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1)
+        Dim f As New Drawing2D.LinearGradientBrush(e.ClipRectangle, Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, Drawing2D.LinearGradientMode.Horizontal)
+        e.Graphics.FillRectangle(f, e.ClipRectangle)
+        f.Dispose()
+        DrawText(e.Graphics)
+        DrawIClip(e.Graphics)
+        Dim P As New Pen(Color.Black)
+        ' One-pixel separator along the bottom edge.
+        e.Graphics.DrawLine(P, 0, Me.Height - 1, Me.Width, Me.Height - 1)
+        P.Dispose()
+    End Sub
+
+    Private Sub DrawText(ByVal g As Graphics)
+
+        Dim BCP As Color
+        ' The text turns grey when mVisible is False.
+        If mVisible Then
+            BCP = Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+        Else
+            BCP = SystemColors.GrayText
+        End If
+
+        Dim SF As New StringFormat
+        With SF
+            .LineAlignment = StringAlignment.Center
+            .Alignment = StringAlignment.Near
+        End With
+        ' A 9-pixel underlined caption, shown with a hand cursor over RText.
+        Dim F3 As New Font(Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont.FontFamily, 9, FontStyle.Underline, GraphicsUnit.Pixel)
+        g.DrawString("Coller", F3, New SolidBrush(BCP), RText, SF)
+        F3.Dispose()
+        SF.Dispose()
+
+    End Sub
+
+    ''' <summary>
+    ''' MenuCLIP_Click identifies items by position, so the order here matters: the first item
+    ''' pastes, the second deletes.
+    ''' </summary>
+    Public Function ContextMenuIClip()
+        Dim m As New ContextMenuStrip
+        Dim h As EventHandler = AddressOf MenuCLIP_Click
+        m.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Clipboard.Context.1"), h, Keys.None))
+        m.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Clipboard.Context.2"), h, Keys.None))
+
+        Me.ContextMenuStrip = m
+    End Function
+
+
+    Private Sub MenuCLIP_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim m As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
+        Dim i As Integer = m.GetCurrentParent.Items.IndexOf(m)
+
+        Select Case i
+            Case 0
+                RaiseEvent Coller(mIClip)
+            Case 1
+                ' Returns before the parent is invalidated. Only pasting repaints the parent.
+                RaiseEvent Supprimer(Me)
+                Exit Sub
+        End Select
+        Me.Parent.Invalidate(True)
+
+    End Sub
+
+#End Region
+
+End Class

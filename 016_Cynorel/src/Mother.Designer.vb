@@ -1,0 +1,57 @@
+Partial Class Mother
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents HGButton92 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton93 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton94 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton96 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton97 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton98 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton99 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton95 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HoverGradientButton14 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton910 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton911 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton912 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton913 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton914 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton915 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HBBand1 As SELRAZO.Windows.Forms.HoverButtonBand
+    Friend WithEvents HGButton11 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton12 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton13 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton14 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton15 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton16 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton19 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton110 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HBBand2 As SELRAZO.Windows.Forms.HoverButtonBand
+    Friend WithEvents HGButton21 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton22 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton23 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton24 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton25 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton26 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton27 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton28 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton29 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton210 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton211 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HBBand6 As SELRAZO.Windows.Forms.HoverButtonBand
+    Friend WithEvents HGButton61 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton62 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton63 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton64 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton65 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton66 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton67 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton68 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton69 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton610 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton611 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton612 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents HGButton613 As SELRAZO.Windows.Forms.HoverGradientButton
+    Friend WithEvents PanelExplo As SELRAZO.Windows.Forms.MyDockFormPanelNew
+    Friend WithEvents PanelBDD As SELRAZO.Windows.Forms.MyDockFormPanelNew
+    Friend WithEvents PanelJournal As SELRAZO.Windows.Forms.MyDockFormPanelNew
+End Class
