@@ -1,6 +1,6 @@
 Imports Selrazo.Matrice
-Imports Selrazo.Parseur.Fonctions
 Imports System.Math
+Namespace Fonctions
 
 ''' <summary>
 ''' Module regroupant des outils relatifs aux matrices
@@ -541,3 +541,4 @@ Public Module m_OperationsClasseMatrices
         Next i
     End Function
 End Module
+End Namespace

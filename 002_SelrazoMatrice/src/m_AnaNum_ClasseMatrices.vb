@@ -1,5 +1,5 @@
 Imports Selrazo.Matrice
-Imports Selrazo.Parseur.Fonctions
+Namespace Fonctions
 ''' <summary>
 ''' Module regroupant des outils relatifs aux matrices
 ''' déclarée dans Selrazo.Matrice.ClasseMatrice
@@ -300,3 +300,4 @@ L0:
     End Sub
 
 End Module
+End Namespace

@@ -1,4 +1,5 @@
 Imports Selrazo.Matrice
+Namespace Fonctions
 
 ''' <summary>
 ''' Eigenvalue and eigenvector routines on ClasseMatrice. Vectors are N x 1 matrices indexed from 1
@@ -194,3 +195,4 @@ Public Module m_VP_ClasseMatrices
 #End Region
 
 End Module
+End Namespace
