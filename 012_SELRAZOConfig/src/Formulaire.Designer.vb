@@ -1,4 +1,3 @@
-Namespace Formes
 Partial Class Formulaire
     Inherits System.Windows.Forms.Form
 
@@ -68,4 +67,3 @@ Partial Class Formulaire
     Friend WithEvents Button4 As System.Windows.Forms.Button
     Friend WithEvents Button1 As System.Windows.Forms.Button
 End Class
-End Namespace

@@ -1,4 +1,3 @@
-Namespace Formes
 Public Class Formulaire
     Private mLicence As String
     Public Sub New(ByVal Lic As String)
@@ -23,4 +22,3 @@ Public Class Formulaire
         Clipboard.SetDataObject(mLicence)
     End Sub
 End Class
-End Namespace

@@ -12,27 +12,32 @@ Public Class MiseAJour
         Dim AsmFormMain As Reflection.Assembly
         AsmFormMain = Reflection.Assembly.GetExecutingAssembly
 
-        Dim mStream As New StreamReader(AsmFormMain.GetManifestResourceStream("SolbeZo.BarreFenetre.bmp"))
+        Dim mStream As New StreamReader(AsmFormMain.GetManifestResourceStream("Selrazo.Config.BarreFenetre.bmp"))
         mBitmap = New Bitmap(mStream.BaseStream)
         mStream.Close()
     End Sub
 
+    ''' <summary>
+    ''' The updater (SolbeZo) runs its steps on these events; a download window opened by Config
+    ''' handles none of them.
+    ''' </summary>
+    Public Event Demarrage(ByVal F As MiseAJour)
+    Public Event Lancement()
+    Public Event Interruption()
+
     Private Sub MiseAJour_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Button1.Visible = False
-        MyMain.Start(Me)
-        If Not MyMain.IsOK Then
-            MyMain.Close()
-        End If
+        RaiseEvent Demarrage(Me)
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Button1.Visible = True
         Button2.Visible = False
-        MyMain.Main()
+        RaiseEvent Lancement()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        MyMain.IsOK = False
+        RaiseEvent Interruption()
     End Sub
 
     Private mBitmap As Bitmap

@@ -367,6 +367,143 @@ Public Class Carte
 
     End Function
 
+    ''' <summary>
+    ''' Reads back the "Carte" element that GetXElement writes. As in the other sections, every
+    ''' element read must be present; with no Carte element, the fields keep their values.
+    ''' </summary>
+    Public Sub Load(gpxDoc As XDocument, fTcx As XNamespace)
+        Dim lstCarte = From c In gpxDoc.Descendants(fTcx + "Configuration").Elements(fTcx + "Carte")
+                       Select New MyCarteXMLHelper With {
+                           .Fond = (From f In c.Elements(fTcx + "Fond") Select New MyCarteFondXMLHelper With {
+                                .FondCarte = f.Element(fTcx + "Carte").Value,
+                                .OpenRaster = f.Element(fTcx + "Raster").Value,
+                                .IsFond = f.Element(fTcx + "IsFond").Value,
+                                .IsRaster = f.Element(fTcx + "IsRaster").Value}),
+                           .Defauts = (From d In c.Elements(fTcx + "Defaut") Select New MyCarteDefautXMLHelper With {
+                                .ArrierePlan = d.Element(fTcx + "ArrierePlan").Value,
+                                .Cadre = d.Element(fTcx + "Cadre").Value,
+                                .Legende = d.Element(fTcx + "Legende").Value,
+                                .Fiches = d.Element(fTcx + "Fiches").Value,
+                                .Etiquette = d.Element(fTcx + "Etiquette").Value,
+                                .Rapport = d.Element(fTcx + "Rapport").Value,
+                                .Manquant = d.Element(fTcx + "Manquant").Value,
+                                .TexteManquant = d.Element(fTcx + "TexteManquant").Value,
+                                .DefautZone = d.Element(fTcx + "DefautZone").Value,
+                                .DefautPolygone = d.Element(fTcx + "DefautPolygone").Value,
+                                .DefautBord = d.Element(fTcx + "DefautBord").Value,
+                                .DefautPuce = d.Element(fTcx + "DefautPuce").Value}),
+                           .Selections = (From s In c.Elements(fTcx + "Selection") Select New MyCarteSelectionXMLHelper With {
+                                .SelectionBack = s.Element(fTcx + "SelectionBack").Value,
+                                .SelectionPuce = s.Element(fTcx + "SelectionPuce").Value,
+                                .SelectionBord = s.Element(fTcx + "SelectionBord").Value,
+                                .SurvolBack = s.Element(fTcx + "SurvolBack").Value,
+                                .SurvolPuce = s.Element(fTcx + "SurvolPuce").Value,
+                                .SurvolBord = s.Element(fTcx + "SurvolBord").Value}),
+                           .Schemas = (From s In c.Elements(fTcx + "Schemas") Select New MyCarteSchemaXMLHelper With {
+                                .SchemaCouleur = s.Element(fTcx + "SchemaCouleurDefaut").Value,
+                                .SchemaPuce = s.Element(fTcx + "SchemaPuceDefaut").Value,
+                                .SchemaFlux = s.Element(fTcx + "SchemaCouleurDefautFlux").Value,
+                                .SchemaReseau = s.Element(fTcx + "SchemaCouleurDefautReseaux").Value}),
+                           .Bounds = (From b In c.Elements(fTcx + "Bounds") Select New MyCarteBoundsXMLHelper With {
+                                .X = b.Element(fTcx + "X").Value, .Y = b.Element(fTcx + "Y").Value,
+                                .Width = b.Element(fTcx + "Width").Value, .Height = b.Element(fTcx + "Height").Value}),
+                           .LL = (From l In c.Elements(fTcx + "LL") Select New MyCarteBoundsXMLHelper With {
+                                .X = l.Element(fTcx + "Longitude1").Value, .Y = l.Element(fTcx + "Latitude1").Value,
+                                .ZoomLevel = l.Element(fTcx + "ZoomLevel").Value}),
+                           .Size = (From s In c.Elements(fTcx + "Size") Select New MyCarteSizeXMLHelper With {
+                                .X = s.Element(fTcx + "Width").Value, .Y = s.Element(fTcx + "Height").Value}),
+                           .Keys = (From k In c.Elements(fTcx + "Keys") Select New MyCarteKeysXMLHelper With {
+                                .HereApiCode = k.Element(fTcx + "HereApiCode").Value,
+                                .HereApiID = k.Element(fTcx + "HereApiID").Value,
+                                .GoogleApiKey = k.Element(fTcx + "GoogleApiKey").Value,
+                                .MapQuestApiKey = k.Element(fTcx + "MapQuestApiKey").Value}),
+                           .ToolsSelection = GetToolLocation(c, fTcx, "ToolsSelection"),
+                           .ToolsDiagrammes = GetToolLocation(c, fTcx, "ToolsDiagrammes"),
+                           .ToolsZoom = GetToolLocation(c, fTcx, "ToolsZoom"),
+                           .ToolsDistance = GetToolLocation(c, fTcx, "ToolsDistance"),
+                           .ToolsStats = GetToolLocation(c, fTcx, "ToolsStats"),
+                           .ToolsRechercheDonnees = GetToolLocation(c, fTcx, "ToolsRechercheDonnees"),
+                           .ToolsCalques = GetTool(c, fTcx, "ToolsCalques"),
+                           .ToolsDonnees = GetTool(c, fTcx, "ToolsDonnees"),
+                           .ToolsDonneesPanel = GetTool(c, fTcx, "ToolsDonneesPanel"),
+                           .ToolsDonneesEditeurLigne = GetTool(c, fTcx, "ToolsDonneesEditeurLigne")}
+
+        For Each h As MyCarteXMLHelper In lstCarte
+            For Each f In h.Fond
+                FondCarteDefaut = f.FondCarte
+                OpenRaster = f.OpenRaster
+                Boolean.TryParse(f.IsFond, IsFond)
+                Boolean.TryParse(f.IsRaster, IsRaster)
+            Next
+            For Each d In h.Defauts
+                BackArrierePlan = d.ArrierePlan : BackCadre = d.Cadre : Legende = d.Legende : Fiches = d.Fiches
+                Etiquette = d.Etiquette : BackRapport = d.Rapport : BackMissing = d.Manquant : mAPTEXTManquant = d.TexteManquant
+                DefautZone = d.DefautZone : DefautPolygone = d.DefautPolygone : DefautBord = d.DefautBord : DefautPuce = d.DefautPuce
+            Next
+            For Each s In h.Selections
+                SelectionBack = s.SelectionBack : SelectionPuce = s.SelectionPuce : SelectionBord = s.SelectionBord
+                SurvolBack = s.SurvolBack : SurvolPuce = s.SurvolPuce : SurvolBord = s.SurvolBord
+            Next
+            For Each s In h.Schemas
+                SchemaCouleurDefaut = s.SchemaCouleur : SchemaPuceDefaut = s.SchemaPuce
+                SchemaCouleurDefautFlux = s.SchemaFlux : SchemaCouleurDefautReseaux = s.SchemaReseau
+            Next
+            For Each b In h.Bounds
+                Integer.TryParse(b.X, CarteLeft) : Integer.TryParse(b.Y, CarteTop)
+                Integer.TryParse(b.Width, CarteWidth) : Integer.TryParse(b.Height, CarteHeight)
+            Next
+            For Each l In h.LL
+                Single.TryParse(l.X, Lon1) : Single.TryParse(l.Y, Lat1) : Single.TryParse(l.ZoomLevel, zLevel)
+            Next
+            For Each s In h.Size
+                Integer.TryParse(s.X, CadreWidth) : Integer.TryParse(s.Y, CadreHeight)
+            Next
+            For Each k In h.Keys
+                HereApiCode = k.HereApiCode : HereApiID = k.HereApiID : GoogleApiKey = k.GoogleApiKey : MapQuestApiKey = k.MapQuestApiKey
+            Next
+            SetToolLocation(h.ToolsSelection, ToolSelectionLocation, ToolSelectionVisible)
+            SetToolLocation(h.ToolsDiagrammes, ToolDiagrammesLocation, ToolDiagrammesVisible)
+            SetToolLocation(h.ToolsZoom, ToolZoomLocation, ToolZoomVisible)
+            SetToolLocation(h.ToolsDistance, ToolDistanceLocation, ToolDistanceVisible)
+            SetToolLocation(h.ToolsStats, ToolStatsLocation, ToolStatsVisible)
+            SetToolLocation(h.ToolsRechercheDonnees, ToolRechercheDonneesLocation, ToolRechercheDonneesVisible)
+            SetTool(h.ToolsCalques, ToolCalquesLocation, ToolCalquesVisible)
+            SetTool(h.ToolsDonnees, ToolDonneesLocation, ToolDonneesVisible)
+            SetTool(h.ToolsDonneesPanel, ToolDonneesPanelLocation, ToolDonneesPanelVisible)
+            SetTool(h.ToolsDonneesEditeurLigne, ToolDonneesEditeurLigneLocation, ToolDonneesEditeurLigneVisible)
+        Next
+    End Sub
+
+    Private Shared Function GetToolLocation(c As XElement, fTcx As XNamespace, Nom As String) As IEnumerable(Of MyCarteToolLocationXMLHelper)
+        Return From t In c.Elements(fTcx + Nom) Select New MyCarteToolLocationXMLHelper With {
+                   .X = t.Element(fTcx + "X").Value, .Y = t.Element(fTcx + "Y").Value, .Visible = t.Element(fTcx + "Visible").Value}
+    End Function
+
+    Private Shared Function GetTool(c As XElement, fTcx As XNamespace, Nom As String) As IEnumerable(Of MyCarteToolXMLHelper)
+        Return From t In c.Elements(fTcx + Nom) Select New MyCarteToolXMLHelper With {
+                   .X = t.Element(fTcx + "X").Value, .Y = t.Element(fTcx + "Y").Value,
+                   .Width = t.Element(fTcx + "Width").Value, .Height = t.Element(fTcx + "Height").Value,
+                   .Visible = t.Element(fTcx + "Visible").Value}
+    End Function
+
+    Private Shared Sub SetToolLocation(Tools As IEnumerable(Of MyCarteToolLocationXMLHelper), ByRef Location As Point, ByRef Visible As Boolean)
+        For Each t In Tools
+            Dim x, y As Integer
+            Integer.TryParse(t.X, x) : Integer.TryParse(t.Y, y)
+            Location = New Point(x, y)
+            Boolean.TryParse(t.Visible, Visible)
+        Next
+    End Sub
+
+    Private Shared Sub SetTool(Tools As IEnumerable(Of MyCarteToolXMLHelper), ByRef Location As Rectangle, ByRef Visible As Boolean)
+        For Each t In Tools
+            Dim x, y, w, h As Integer
+            Integer.TryParse(t.X, x) : Integer.TryParse(t.Y, y) : Integer.TryParse(t.Width, w) : Integer.TryParse(t.Height, h)
+            Location = New Rectangle(x, y, w, h)
+            Boolean.TryParse(t.Visible, Visible)
+        Next
+    End Sub
+
 
 End Class
 End Namespace

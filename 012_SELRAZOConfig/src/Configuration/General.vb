@@ -30,10 +30,10 @@ Public Class General
     Public mProcs As New MyProcs
     Public mLibs As New MyLibrairies
     ''' <summary>
-    ''' BaseDirectory ends with a backslash, so cutting at the last one drops it, for example
+    ''' BaseDirectory ends with a separator, so its directory name drops it, for example
     ''' "C:\Appli\" gives "C:\Appli".
     ''' </summary>
-    Public mAppRacine As String = AppDomain.CurrentDomain.BaseDirectory.Substring(0, AppDomain.CurrentDomain.BaseDirectory.LastIndexOf("\"))
+    Public mAppRacine As String = IO.Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory)
     Public mPathMAJ As String = ""
     Public LastMaj As Date
     Public mAutoExeFile As String = ""
@@ -96,7 +96,7 @@ Public Class General
 
     Public mPrinters As New MyPrinters
 
-    Sub New(isModule As Boolean)
+    Sub New(Optional isModule As Boolean = False)
 
 
     End Sub
@@ -344,17 +344,17 @@ Public Class General
     Public Sub Load(gpxDoc As XDocument, fTcx As XNamespace)
         Dim General = From gnr In gpxDoc.Descendants(fTcx + "Configuration").Descendants(fTcx + "General")
                       Select New MyGeneralXMLHelper() With {
-                          .Proxy = From px In gnr.Descendants(fTcx + "Proxy")
+                          .Proxy = (From px In gnr.Descendants(fTcx + "Proxy")
                                     Select New InternetParm With {
                                         .ProxyAddress = px.Element(fTcx + "Adresse").Value,
                                          .User = px.Element(fTcx + "Utilisateur").Value,
                                          .PassWord = px.Element(fTcx + "MotDePasse").Value
-                                   },
-                           .Libs = From xcfg In gnr.Descendants(fTcx + "Librairies").Descendants(fTcx + "Librairie")
+                                   }),
+                           .Libs = (From xcfg In gnr.Descendants(fTcx + "Librairies").Descendants(fTcx + "Librairie")
                                    Select New MyXMLLib() With {
                                        .Nom = xcfg.Attribute("Nom").Value,
                                        .Path = xcfg.Value
-                                   },
+                                   }),
                            .EncodageSELRAZO = gnr.Element(fTcx + "EncodageSELRAZO").Value,
                             .ExplorateurWidth = gnr.Element(fTcx + "ExplorateurWidth").Value,
                                    .IsCarteVisible = gnr.Element(fTcx + "IsCarteVisible").Value,
@@ -370,7 +370,7 @@ Public Class General
                                    .IsMessageMAJ = gnr.Element(fTcx + "IsMessageMAJ").Value,
                                    .AutoExeFile = gnr.Element(fTcx + "AutoExeFile").Value,
                                    .IsAfficheLicence = gnr.Element(fTcx + "IsAfficheLicence").Value,
-                                   .SQLParms = From sq In gnr.Descendants(fTcx + "SQL")
+                                   .SQLParms = (From sq In gnr.Descendants(fTcx + "SQL")
                                                 Select New SQLParm With {
                                                     .Base = sq.Element(fTcx + "Base").Value,
                                                     .ConnexionString = sq.Element(fTcx + "ConnexionString").Value,
@@ -378,7 +378,7 @@ Public Class General
                                                     .Pwd = sq.Element(fTcx + "Pwd").Value,
                                                     .Server = sq.Element(fTcx + "Server").Value,
                                                     .User = sq.Element(fTcx + "User").Value
-                                                }
+                                                })
                       }
         Dim id As MyGeneralXMLHelper
         Dim lb As MyXMLLib

@@ -198,15 +198,15 @@ Namespace Configuration
                 .MarginTop = gpx.Element(fTcx + "MarginTop").Value, _
                 .MarginRight = gpx.Element(fTcx + "MarginRight").Value, _
                 .MarginBottom = gpx.Element(fTcx + "MarginBottom").Value, _
-                .Printer = From Prt In gpx.Descendants(fTcx + "Printer") _
+                .Printer = (From Prt In gpx.Descendants(fTcx + "Printer") _
                 Select New MyPrinterXMLHelper With _
                 {
                     .PrinterName = Prt.Attribute("PrinterName").Value, _
                     .DefaultPaperName = Prt.Element(fTcx + "DefaultPaperName").Value, _
                     .DefaultResolution = Prt.Element(fTcx + "DefaultResolution").Value, _
-                    .PaperNames = From pp In Prt.Descendants(fTcx + "PaperNames").Descendants(fTcx + "PaperName") Select pp.Value, _
-                    .Resolutions = From pp2 In Prt.Descendants(fTcx + "PaperResolutions").Descendants(fTcx + "PaperResolution") Select pp2.Value _
-                }
+                    .PaperNames = (From pp In Prt.Descendants(fTcx + "PaperNames").Descendants(fTcx + "PaperName") Select pp.Value), _
+                    .Resolutions = (From pp2 In Prt.Descendants(fTcx + "PaperResolutions").Descendants(fTcx + "PaperResolution") Select pp2.Value) _
+                })
             }
 
             ' Existing printers are dropped, not merged. With no Printers element the collection

@@ -15,6 +15,7 @@ Namespace Index
         Property T As ArrayList
         Property TOrder As MyOrderValueArray
         Property Row As Integer
+        Default ReadOnly Property Item(i As Integer) As Object
         ReadOnly Property Order(i As Integer) As Integer
         Property LongueurLigne As Integer
 

@@ -55,7 +55,7 @@ Public MustInherit Class MyIndexValueFactory
     ''' Positions at or past Count read as an empty string instead of throwing; i must not be
     ''' negative.
     ''' </summary>
-    Public Overridable ReadOnly Property Item(ByVal i As Integer) As Object
+    Default Public Overridable ReadOnly Property Item(ByVal i As Integer) As Object Implements IIndexValue.Item
         Get
             If i < Count Then
                 Return T.Item(i)

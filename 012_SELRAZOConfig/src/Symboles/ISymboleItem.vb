@@ -13,6 +13,7 @@ Namespace Symboles
         Property Rotation() As Integer
         Property Tension() As Integer ' Type d'arrondi
         Property Position() As MyTriPoint
+        Property Bounds() As MyRectangleF
 
         ''' <summary>
         ''' Draw comes with two rectangles and optionally a smoothing mode, or with the Graphics

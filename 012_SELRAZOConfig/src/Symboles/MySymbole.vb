@@ -547,7 +547,7 @@ Public Class MySymbole
         If MyR.Width <= 0 Or MyR.Height <= 0 Then
             If MyP2.Count = 1 And Count = 1 Then
                 If Me.Item(0).TypeItem = MyMIS.ShapesEnum.Texte Then
-                    MyR = DirectCast(Me.Item(0), Symboles.MySymboleItemTexte).TextBounds(g).ToRectangleF
+                    MyR = DirectCast(Me.Item(0), Symboles.MySymboleItemTexte).Bounds(g).ToRectangleF
                     If MyR.Width <= 0 Or MyR.Height <= 0 Then
                         Exit Sub
                     End If

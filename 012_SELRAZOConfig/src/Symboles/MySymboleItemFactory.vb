@@ -91,7 +91,7 @@ Namespace Symboles
         ''' <summary>
         ''' The bounds are recomputed from the points on every read.
         ''' </summary>
-        Public Overridable Property Bounds() As MyRectangleF
+        Public Overridable Property Bounds() As MyRectangleF Implements ISymboleItem.Bounds
             Get
                 If Me.Points Is Nothing = False Then
                     Me.Points.mOp.CalculBounds()

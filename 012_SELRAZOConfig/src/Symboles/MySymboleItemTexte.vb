@@ -57,7 +57,7 @@ Public Class MySymboleItemTexte
     ''' half its size, then offset by the first point. For example, a 40 x 20 measure at the origin
     ''' with the anchor at (100,50) gives (80,40,40,20).
     ''' </summary>
-    Public Overloads Default Property Bounds(ByVal g As Graphics) As MyRectangleF
+    Public Overloads Property Bounds(ByVal g As Graphics) As MyRectangleF
         Get
             If Points IsNot Nothing Then
                 Dim R As Rectangle = Texte.GetBounds(g)
