@@ -10,11 +10,11 @@ Public Module Déclarations
 
     Public AppRacine As String = CType(System.Windows.Forms.Application.StartupPath, String)
     Public CONFIG As New Configuration.MyCONFIG()
-    Public NEWLANG As MyLangueManager
-    Public LANGMESSAGES As MyLangueManager
-    Public LANGBOUTONS As MyLangueManager
-    Public LANGTOOLTIPS As MyLangueManager
-    Public LANGFORMS As MyLangueManager
+    Public NEWLANG As New MyLangueManager(MyLangueManager.TypeLang.Menu)
+    Public LANGMESSAGES As New MyLangueManager(MyLangueManager.TypeLang.Message)
+    Public LANGBOUTONS As New MyLangueManager(MyLangueManager.TypeLang.Bouton)
+    Public LANGTOOLTIPS As New MyLangueManager(MyLangueManager.TypeLang.Tooltip)
+    Public LANGFORMS As New MyLangueManager(MyLangueManager.TypeLang.Form)
     Public RepTemp As String
     Public TabFonctions As New MyTabFoncs
     Public TabLogiques As New MyTabFoncs

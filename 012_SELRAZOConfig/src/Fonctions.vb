@@ -5,25 +5,24 @@ Public Module Fonctions
 #Region "Fonctions et procedures de fichiers"
 
     ''' <summary>
-    ''' Accepts only a full path: a backslash after the first character, or a UNC path starting with
-    ''' "\\". Only the file name part is checked, after .MSH or .SELRAZO is removed. Any other extension
-    ''' leaves a dot in the name, and IsValidNomFichier rejects it.
+    ''' Accepts only a full (rooted) path. Only the file name part is checked, after .MSH or .SELRAZO
+    ''' is removed. Any other extension leaves a dot in the name, and IsValidNomFichier rejects it.
     ''' </summary>
     Function IsValidePathMSHorSELRAZO(ByVal Path As String) As Boolean
 
 
         If Path = "" Then Return False
-        If Not (Path.IndexOf("\") > 0 Or Path.IndexOf("\\") = 0) Then Return False
+        If Not System.IO.Path.IsPathRooted(Path) Then Return False
 
         ' On vide le chemin
 
-        Dim Nom As String = Path.Substring(Path.LastIndexOf("\") + 1)
+        Dim Nom As String = System.IO.Path.GetFileName(Path)
 
         If Nom = "" Then Return False
 
         Nom = Nom.ToUpper
 
-        If Nom.EndsWith(".MSH") Or Nom.EndsWith(".SELRAZO") Then Nom = Nom.Remove(Nom.Length - 4, 4)
+        If Nom.EndsWith(".MSH") Or Nom.EndsWith(".SELRAZO") Then Nom = System.IO.Path.GetFileNameWithoutExtension(Nom)
 
         Return IsValidNomFichier(Nom)
 

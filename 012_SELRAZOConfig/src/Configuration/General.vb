@@ -303,7 +303,7 @@ Public Class General
                                         New XElement(ns + "Utilisateur", mInternet.User),
                                         New XElement(ns + "MotDePasse", mInternet.PassWord)),
                            New XElement(ns + "SQL",
-                                        New XElement(ns + "Adresse", mSQLParms.Base),
+                                        New XElement(ns + "Base", mSQLParms.Base),
                                         New XElement(ns + "ConnexionString", mSQLParms.ConnexionString),
                                         New XElement(ns + "Provider", mSQLParms.Provider),
                                         New XElement(ns + "Pwd", mSQLParms.Pwd),
@@ -370,6 +370,7 @@ Public Class General
                                    .IsMessageMAJ = gnr.Element(fTcx + "IsMessageMAJ").Value,
                                    .AutoExeFile = gnr.Element(fTcx + "AutoExeFile").Value,
                                    .IsAfficheLicence = gnr.Element(fTcx + "IsAfficheLicence").Value,
+                                   .LastDirectoryVisited = gnr.Element(fTcx + "LastDirectoryVisited").Value,
                                    .SQLParms = (From sq In gnr.Descendants(fTcx + "SQL")
                                                 Select New SQLParm With {
                                                     .Base = sq.Element(fTcx + "Base").Value,
@@ -403,6 +404,8 @@ Public Class General
                 End With
             End If
 
+            If id.SQLParms.Count > 0 Then mSQLParms = id.SQLParms(0)
+
             ' When parsing fails, TryParse sets the target to False or 0, so an unreadable value
             ' overwrites the default instead of keeping it.
             Boolean.TryParse(id.IsCarteVisible, Me.IsCarteVisible)
@@ -419,8 +422,6 @@ Public Class General
 
             Boolean.TryParse(id.IsMessageMAJ, IsMessageMAJ)
             Boolean.TryParse(id.IsAfficheLicence, IsAfficheLicence)
-            ' LastDirectoryVisited is not filled by the query above, so this takes whatever the
-            ' helper holds by default.
             Me.LastDirectoryVisited = id.LastDirectoryVisited
             Me.Culture = id.Culture
             Me.mAutoExeFile = id.AutoExeFile

@@ -229,10 +229,10 @@ Public Class Journal
         Dim xDir As String = CONFIG.GENERAL.mLibs.Item("JOURNAL")
         Dim xFile As String = "Journal_"
         Dim xIndex As Integer = 1
-        While IO.File.Exists(xDir & "\" & xFile & xIndex.ToString & ".log")
+        While IO.File.Exists(IO.Path.Combine(xDir, xFile & xIndex.ToString & ".log"))
             xIndex += 1
         End While
-        mFile = xDir & "\" & xFile & xIndex.ToString & ".log"
+        mFile = IO.Path.Combine(xDir, xFile & xIndex.ToString & ".log")
     End Sub
 End Class
 
