@@ -163,4 +163,10 @@ Public Class ConfigTests
             Assert.True(Bleus > 0)
         End Using
     End Sub
+    <Fact>
+    Public Sub UneCleInventeeEstRefusee()
+        Assert.False(MyLicenceProvider.IsValidCompletIllimite("ABCDEFGHIJKLMNOPQRSTUVWXYZ"))
+        Assert.False(MyLicenceProvider.IsValidCompletIllimite(""))
+        Assert.False(MyLicenceProvider.IsValidModuleGeocodage("ABCDEFGHIJKLMNOPQRSTUVWXYZ"))
+    End Sub
 End Class
