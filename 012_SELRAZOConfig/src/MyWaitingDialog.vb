@@ -13,15 +13,31 @@ Public Class MyWaitingDialog
         Carte
         PGM
         Traitement
+        Graph
+        Modeles
+        Projet
+        mycarte
+        NE
     End Enum
     Public mParentTraitement As ParentTraitement = ParentTraitement.Aucun
 
 
     Private rct, bForm As Rectangle
 
+    ''' <summary>
+    ''' Shows the waiting screen on its own thread, centred on Mother (or on the screen), until
+    ''' CloseWaitScreen is called for the same treatment. The thread name carries the message and
+    ''' whether the treatment can be interrupted (only when someone handles Interruption).
+    ''' </summary>
     Public Sub ShowWaitScreen(ByVal strMessage As String, ByVal traitement As ParentTraitement, ByVal Mother As Windows.Forms.Form)
 
         IsWaitingDemarre = True
+        mParentTraitement = traitement
+        bForm = If(Mother IsNot Nothing, Mother.Bounds, Screen.PrimaryScreen.WorkingArea)
+        Thread1 = New Thread(AddressOf MakeItHappen)
+        Thread1.Name = strMessage & ";" & (InterruptionEvent IsNot Nothing).ToString
+        Thread1.IsBackground = True
+        Thread1.Start(strMessage)
     End Sub
 
     Private mIsStarted As Boolean = False
@@ -73,7 +89,13 @@ Public Class MyWaitingDialog
         mIsOpened = True
     End Sub
     Public Sub CloseWaitScreen(ByVal traitement As ParentTraitement)
-
+        'Si le formulaire actif peut arrete le traitement
+        If traitement = mParentTraitement Then
+            'Annule le traitement
+            mParentTraitement = ParentTraitement.Aucun
+            IsWaitingDemarre = False
+            Thread1.Abort(Nothing)
+        End If
     End Sub
 
 
