@@ -115,17 +115,17 @@ Public Class ClasseDatabaseEDITEUR
         mToolLV.Visible = False
     End Sub
         Public Sub ReInitOptions()           'sert principalement lorsque les options sont modifiées et que le texte doit être reintégré avec le nouveau style
-        mNumBack = CONFIG.EDITEUR.NumberBackColor
-        mNumSel = CONFIG.EDITEUR.NumberSelected
-        mNumNormal = CONFIG.EDITEUR.NumberNormal
-        mIsNumber = CONFIG.EDITEUR.IsNumber
+        mNumBack = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberBackColor
+        mNumSel = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberSelected
+        mNumNormal = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberNormal
+        mIsNumber = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.IsNumber
         Try
             ' The Font setter reads mText, which is still Nothing when this runs from the
             ' constructor. The setter then fails, and the catch only stores the font in mFont
             ' without touching any text box.
-            Me.Font = CONFIG.EDITEUR.Font
+            Me.Font = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         Catch ex As Exception
-            mFont = CONFIG.EDITEUR.Font
+            mFont = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         End Try
 
 
@@ -154,8 +154,8 @@ Public Class ClasseDatabaseEDITEUR
         Set(ByVal value As RichTextBox)
             mText = value
             Lignes.SetRTOri(mText)
-            mText.BackColor = CONFIG.EDITEUR.BackColor
-            mText.ForeColor = CONFIG.EDITEUR.NORMALE.Couleur
+            mText.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
+            mText.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE.Couleur
         End Set
 
         Get
@@ -568,7 +568,7 @@ Public Class ClasseDatabaseEDITEUR
         Dim glist As MyProc
         Dim j As Integer
         Dim st As String
-        glist = CONFIG.GENERAL.mProcs(Procedure)
+        glist = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         For j = 0 To glist.Count - 1
             st &= vbTab & glist(j).Nom & vbCrLf
         Next j
@@ -638,7 +638,7 @@ Public Class ClasseDatabaseEDITEUR
         Dim st As String
         Dim gfunc As MyDefFONC
         st = st & "Fonctions Matricielles" & vbCrLf
-        For Each gfunc In CONFIG.EDITEUR.FonctionsMatrix
+        For Each gfunc In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             st = st & vbTab & gfunc.NomDeLaFonction.ToUpper & "(" & gfunc.ParametresDeLaFonction & ") as " & gfunc.TypeDeLaFonction & vbTab & " : " & gfunc.DefinitionDeLaFonction & vbCrLf
         Next
         Return st
@@ -647,8 +647,8 @@ Public Class ClasseDatabaseEDITEUR
     Public Function ListeDesProc() As String
         Dim lp As Short
         Dim St As String
-        For lp = 0 To CONFIG.GENERAL.mProcs.Count - 1
-            St = St & vbTab & CONFIG.GENERAL.mProcs(lp).NomProc & vbCrLf
+        For lp = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+            St = St & vbTab & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(lp).NomProc & vbCrLf
         Next
         Return St
     End Function
@@ -736,8 +736,8 @@ Public Class ClasseDatabaseEDITEUR
     Private Function onMacroSub(ByVal Mot As String) As Boolean
         ' Macros are keyed without the leading '%'. A macro with an empty body gets no tooltip,
         ' and the function returns False.
-        If Not CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
-        Dim Fonc As MySubRoutine = CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
+        Dim Fonc As MySubRoutine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
         If Fonc.CorpsDeLaSubroutine <> Nothing Then
             mToolDesc.MacroSub = Fonc
             If mToolDesc.Visible = False Then
@@ -785,8 +785,8 @@ Public Class ClasseDatabaseEDITEUR
                 If mToolLV.Visible = True Then
                     ' Painting of both controls is suspended here and resumed with a refresh in
                     ' mText_KeyUp. The two must stay paired, or the controls stop repainting.
-                    SendMessage(mText.Handle, WM_SETREDRAW, 0, New IntPtr(0))
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+                    mText.SuspendLayout()
+                    mNum.SuspendLayout()
                 End If
         End Select
 
@@ -815,9 +815,9 @@ Public Class ClasseDatabaseEDITEUR
                         CacheAide()
                         ArrowMoveOnly(mText.SelectionStart)
                     End If
-                    SendMessage(mText.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mText.ResumeLayout()
                     mText.Refresh()
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mNum.ResumeLayout()
                     mNum.Refresh()
 
                 Else
@@ -854,7 +854,7 @@ Public Class ClasseDatabaseEDITEUR
         End If
 
         TT = CType(mText.Parent, DatabaseEditeurControl).TTip
-        Abbr = CONFIG.EDITEUR.Abbreviations
+        Abbr = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         Select Case e.KeyCode
             Case Keys.Tab
                 If TT.Active = True Then
@@ -896,7 +896,7 @@ Public Class ClasseDatabaseEDITEUR
         Dim CleAbb As KeyValuePair(Of String, String)
         Dim bl As Boolean
         Dim TT As ToolTip
-        Abbr = CONFIG.EDITEUR.Abbreviations
+        Abbr = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         TT = CType(mText.Parent, DatabaseEditeurControl).TTip
 
         Abb = Abbr
@@ -958,7 +958,7 @@ Public Class ClasseDatabaseEDITEUR
                 j = 0
                 Dim GK As String
                 Dim MyF As KeyValuePair(Of String, MySubRoutine)
-                For Each MyF In CONFIG.EDITEUR.FoncMacros
+                For Each MyF In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                     GK = "%" & MyF.Value.NomDeLaSubroutine
                     ' ind is the position of the first macro whose "%name" starts with the
                     ' upper-cased prefix. It indexes mToolLV.Items, so it relies on the list being
@@ -967,14 +967,14 @@ Public Class ClasseDatabaseEDITEUR
                     j = j + 1
                 Next
                 ' The list is refilled only when it is hidden or the macro count has changed.
-                If mToolLV.Visible = False Or mToolLV.Items.Count <> CONFIG.EDITEUR.FoncMacros.Count Then
+                If mToolLV.Visible = False Or mToolLV.Items.Count <> Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.Count Then
                     mToolLV.BeginUpdate()
                     mToolLV.SetBounds(RefPoint.X, RefPoint.Y, 150, 200)
                     mToolLV.Items.Clear()
                     mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                     mToolLV.SelectionStart = mText.SelectionStart
                     Dim MyF2 As KeyValuePair(Of String, MySubRoutine)
-                    For Each MyF2 In CONFIG.EDITEUR.FoncMacros
+                    For Each MyF2 In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                         GK = "%" & MyF2.Value.NomDeLaSubroutine
                         mToolLV.Items.Add(GK)
                         mToolLV.Items(mToolLV.Items.Count - 1).ImageIndex = 0

@@ -248,31 +248,31 @@ Public Class ClasseEDITEUR
     End Sub
 
     Public Sub ReInitOptions()
-        ColTabProc = CONFIG.EDITEUR.TabProc
-        ColProcédure = CONFIG.EDITEUR.Procédure
-        ColMath = CONFIG.EDITEUR.Math
-        ColCode = CONFIG.EDITEUR.Code
-        ColOp = CONFIG.EDITEUR.OptionsProc
-        ColLogique = CONFIG.EDITEUR.Logique
-        ColOper = CONFIG.EDITEUR.Operateur
-        ColChaine = CONFIG.EDITEUR.Chaine
-        ColCommentaires = CONFIG.EDITEUR.Commentaires
-        ColMacro = CONFIG.EDITEUR.Macro
-        ColMacroFonc = CONFIG.EDITEUR.MacroFonc
-        ColNormale = CONFIG.EDITEUR.NORMALE
-        ColBackGround = CONFIG.EDITEUR.BackColor
+        ColTabProc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.TabProc
+        ColProcédure = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Procédure
+        ColMath = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Math
+        ColCode = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Code
+        ColOp = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.OptionsProc
+        ColLogique = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Logique
+        ColOper = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Operateur
+        ColChaine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Chaine
+        ColCommentaires = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Commentaires
+        ColMacro = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Macro
+        ColMacroFonc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.MacroFonc
+        ColNormale = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE
+        ColBackGround = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
 
-        mNumBack = CONFIG.EDITEUR.NumberBackColor
-        mNumSel = CONFIG.EDITEUR.NumberSelected
-        mNumNormal = CONFIG.EDITEUR.NumberNormal
-        mIsNumber = CONFIG.EDITEUR.IsNumber
+        mNumBack = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberBackColor
+        mNumSel = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberSelected
+        mNumNormal = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberNormal
+        mIsNumber = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.IsNumber
 
         ' In the constructor mText is still Nothing, so the Font setter throws on its first use of
         ' mText, before assigning mFont. The catch then stores the font in mFont alone.
         Try
-            Font = CONFIG.EDITEUR.Font
+            Font = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         Catch ex As Exception
-            mFont = CONFIG.EDITEUR.Font
+            mFont = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         End Try
 
 
@@ -696,8 +696,8 @@ Public Class ClasseEDITEUR
                         ' word of the statement holding the caret.
                         StworkM = RenvoiLigneEnCours(SelStart)
                         Stwork = FirstMot(StworkM)
-                        If Not CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then Exit For
-                        UneProc = CONFIG.GENERAL.mProcs(ProcEnCours)
+                        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then Exit For
+                        UneProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)
                         If UneProc.OptionExist(Stwork) Then
                             OptionEnCours = Stwork.ToUpper
                             ArgumentEnCours = Nothing
@@ -815,7 +815,7 @@ Public Class ClasseEDITEUR
 
         ' ReplaceFonc matches without regard to case and writes its third argument, so passing the
         ' configured name twice rewrites a typed '%name(' in any case to the configured spelling.
-        For Each Monkvp As KeyValuePair(Of String, Config.Configuration.MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+        For Each Monkvp As KeyValuePair(Of String, Config.Configuration.MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
             St = ReplaceFonc(St, "%" & Monkvp.Value.NomDeLaSubroutine & "(", "%" & Monkvp.Value.NomDeLaSubroutine & "(")
         Next
 
@@ -881,7 +881,7 @@ Public Class ClasseEDITEUR
         ElseIf WhereAreWe = "INPROC" Then
             St = ReplaceCase(St, "proc", "Proc", True)
 
-            Dim Proc As Config.MyProcs = CONFIG.GENERAL.mProcs
+            Dim Proc As Config.MyProcs = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs
             For I = 0 To Proc.Count - 1
                 St = ReplaceCase(St, Proc(I).NomProc, Proc(I).NomProc)
             Next
@@ -928,7 +928,7 @@ Public Class ClasseEDITEUR
 
             St = ReplaceCase(St, "macvar", "MacVar", True)
 
-            For Each MatFonc As Config.Configuration.MyDefFONC In CONFIG.EDITEUR.FonctionsMatrix
+            For Each MatFonc As Config.Configuration.MyDefFONC In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
                 St = ReplaceFonc(St, MatFonc.NomDeLaFonction & "(", MatFonc.NomDeLaFonction & "(")
             Next
         ElseIf WhereAreWe = "INCLASSE" Then
@@ -1304,7 +1304,7 @@ Public Class ClasseEDITEUR
     ''' </summary>
     Public Sub RenvoiTabProc(ByVal Procedure As String, ByRef Temp() As String)
 
-        Dim Proc As Config.MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim Proc As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim I As Integer
 
         ReDim Temp(Proc.Count)
@@ -1320,7 +1320,7 @@ Public Class ClasseEDITEUR
     ''' </summary>
     Public Sub RenvoiTabArguments(ByVal Procedure As String, ByVal Opt As String, ByRef Temp() As String)
 
-        Dim Proc As Config.MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim Proc As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim Option1 As Config.MyOption = Proc(Opt)
         Dim I As Integer
 
@@ -1344,7 +1344,7 @@ Public Class ClasseEDITEUR
                                           ByVal Arg As String,
                                           ByRef Temp() As String)
 
-        Dim Proc As Config.MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim Proc As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim Option1 As Config.MyOption = Proc(Opt)
         Dim Arg1 As Config.MyArg = Option1.Args(Arg)
         Dim I As Integer
@@ -1362,7 +1362,7 @@ Public Class ClasseEDITEUR
                                                     ByVal Arg As String,
                                                     ByRef IL As Generic.List(Of Bitmap))
 
-        Dim Proc As Config.MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim Proc As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim Option1 As Config.MyOption = Proc(Opt)
         Dim Arg1 As Config.MyArg = Option1.Args(Arg)
 
@@ -1545,7 +1545,7 @@ Public Class ClasseEDITEUR
     Public Shared Function ListeDesOptions(ByVal Procedure As String) As String
         Dim I As Integer
         Dim Temp As String = ""
-        Dim Proc As Config.MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim Proc As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
 
         For I = 0 To Proc.Count - 1
             Temp = Temp & ControlChars.Tab & Proc(I).Nom & ControlChars.NewLine
@@ -1609,7 +1609,7 @@ Public Class ClasseEDITEUR
         Dim Temp As String = ""
 
         Temp = "Fonctions Matricielles" & ControlChars.NewLine
-        For Each MatFonc As Config.Configuration.MyDefFONC In CONFIG.EDITEUR.FonctionsMatrix
+        For Each MatFonc As Config.Configuration.MyDefFONC In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             Temp = Temp & ControlChars.Tab & MatFonc.NomDeLaFonction.ToUpper & "(" & MatFonc.ParametresDeLaFonction & ") as " & MatFonc.TypeDeLaFonction & ControlChars.Tab & " : " & MatFonc.DefinitionDeLaFonction & ControlChars.NewLine
         Next
 
@@ -1621,8 +1621,8 @@ Public Class ClasseEDITEUR
         Dim I As Short
         Dim Temp As String = ""
 
-        For I = 0 To CONFIG.GENERAL.mProcs.Count - 1
-            Temp = Temp & ControlChars.Tab & CONFIG.GENERAL.mProcs(I).NomProc & ControlChars.NewLine
+        For I = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+            Temp = Temp & ControlChars.Tab & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(I).NomProc & ControlChars.NewLine
         Next
 
         Return Temp
@@ -1745,7 +1745,7 @@ Public Class ClasseEDITEUR
         While name = "" And IndLigne >= 0
             If FirstMot(Lignes(IndLigne).TexteLigne.Replace(";", "").Replace(vbLf, "").Replace(vbCr, "")).ToUpper = "PROC" Then
                 name = WhichProc(Lignes(IndLigne).TexteLigne.Replace(";", "").Replace(vbLf, "").Replace(vbCr, ""))
-                aP = CONFIG.GENERAL.mProcs(name)
+                aP = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(name)
                 Exit While
             End If
             IndLigne -= 1
@@ -1814,8 +1814,8 @@ Public Class ClasseEDITEUR
     Private Function onMacroSub(ByVal Mot As String) As Boolean
         Dim oSub As Config.Configuration.MySubRoutine
         ' FoncMacros keys carry no '%', so it is stripped from the hovered word.
-        If Not CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
-        oSub = CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
+        oSub = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
         If oSub.CorpsDeLaSubroutine <> Nothing Then
             mToolDesc.MacroSub = oSub
             If Not mToolDesc.Visible Then
@@ -1847,8 +1847,8 @@ Public Class ClasseEDITEUR
 
     Private Function onFonctionMatrix(ByVal Mot As String) As Boolean
         Dim aF As Config.Configuration.MyDefFONC
-        If CONFIG.EDITEUR.FonctionsMatrix.NomExist(Mot) Then
-            aF = CONFIG.EDITEUR.FonctionsMatrix(Mot)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix.NomExist(Mot) Then
+            aF = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix(Mot)
         Else : Return False
         End If
 
@@ -1873,8 +1873,8 @@ Public Class ClasseEDITEUR
                     ' Painting of the text and of the number gutter is suspended until
                     ' mText_KeyUp, which resumes and refreshes both under the same mToolLV.Visible
                     ' test.
-                    SendMessage(mText.Handle, WM_SETREDRAW, 0, New IntPtr(0))
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+                    mText.SuspendLayout()
+                    mNum.SuspendLayout()
                 End If
         End Select
     End Sub
@@ -1904,9 +1904,9 @@ Public Class ClasseEDITEUR
                         ArrowMoveOnly(mText.SelectionStart)
                     End If
                     ' Resumes the painting suspended in mText_KeyDown.
-                    SendMessage(mText.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mText.ResumeLayout()
                     mText.Refresh()
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mNum.ResumeLayout()
                     mNum.Refresh()
                 Else
                     CacheAide()
@@ -1945,7 +1945,7 @@ Public Class ClasseEDITEUR
         ' mText must sit directly in an EditeurControl_old; CType throws InvalidCastException
         ' otherwise.
         Dim ttip As ToolTip = CType(mText.Parent, EditeurControl_old).TTip
-        Dim abbr As Config.Configuration.MyAbbreviations = CONFIG.EDITEUR.Abbreviations
+        Dim abbr As Config.Configuration.MyAbbreviations = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
 
         Select Case e.KeyCode
             Case Keys.Tab
@@ -1986,7 +1986,7 @@ Public Class ClasseEDITEUR
     ''' case can match. The first key in enumeration order that ends the text wins.
     ''' </summary>
     Public Sub IsAbbreviation()
-        Dim abbr As Config.Configuration.MyAbbreviations = CONFIG.EDITEUR.Abbreviations
+        Dim abbr As Config.Configuration.MyAbbreviations = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         Dim ok As Boolean
         Dim ttip As ToolTip = CType(mText.Parent, EditeurControl_old).TTip
 
@@ -2079,11 +2079,11 @@ Public Class ClasseEDITEUR
             Else
                 StAide = Trim(Replace(DebMot, "PROC", ""))
                 N = -1
-                ReDim oFonc1(CONFIG.GENERAL.mProcs.Count - 1)
-                ReDim oDefFonc1(CONFIG.GENERAL.mProcs.Count - 1)
+                ReDim oFonc1(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1)
+                ReDim oDefFonc1(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1)
 
-                For X = 0 To CONFIG.GENERAL.mProcs.Count - 1
-                    oFonc1(X) = CONFIG.GENERAL.mProcs(X).NomProc
+                For X = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+                    oFonc1(X) = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(X).NomProc
                 Next X
                 Array.Sort(oFonc1)
 
@@ -2113,7 +2113,7 @@ Public Class ClasseEDITEUR
                     mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                     mToolLV.SelectionStart = mText.SelectionStart
                     For X = 0 To oFonc1.Length - 1
-                        oDefFonc1(X) = CONFIG.GENERAL.mProcs(oFonc1(X)).Symbole
+                        oDefFonc1(X) = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(oFonc1(X)).Symbole
                         mToolLV.Items.Add(oFonc1(X))
                         mToolLV.SmallImageList.Images.Add(MySymbole.GetBitmap(oDefFonc1(X), True, New RectangleF(0, 0, 16, 16)))
 
@@ -2141,14 +2141,14 @@ Public Class ClasseEDITEUR
             Dim sName As String
             Dim Monkvp As KeyValuePair(Of String, Config.Configuration.MySubRoutine)
 
-            For Each Monkvp In CONFIG.EDITEUR.FoncMacros
+            For Each Monkvp In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                 sName = "%" & Monkvp.Value.NomDeLaSubroutine
                 ' N is the first macro whose '%' name starts with the typed word.
                 If N = -1 And sName.StartsWith(LastWordMacro.ToUpper) Then N = CleTab
                 CleTab += 1
             Next
 
-            If Not (mToolLV.Visible And mToolLV.Items.Count = CONFIG.EDITEUR.FoncMacros.Count) Then
+            If Not (mToolLV.Visible And mToolLV.Items.Count = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.Count) Then
                 mToolLV.BeginUpdate()
 
                 mToolLV.SetBounds(IP3.X, IP3.Y, 150, 200)
@@ -2156,7 +2156,7 @@ Public Class ClasseEDITEUR
                 mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                 mToolLV.SelectionStart = mText.SelectionStart
 
-                For Each Monkvp In CONFIG.EDITEUR.FoncMacros
+                For Each Monkvp In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                     sName = "%" & Monkvp.Value.NomDeLaSubroutine
                     mToolLV.Items.Add(sName)
                     mToolLV.Items(mToolLV.Items.Count - 1).ImageIndex = 0
@@ -2181,7 +2181,7 @@ Public Class ClasseEDITEUR
             'ouverture du menu déroulant
             If DebMot = "" Then GoTo CacheListe
             ReDim oFonc1(0)
-            If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
                 RenvoiTabProc(ProcEnCours, oFonc1)
             End If
             ' A UBound of 0 means only the empty slot 0 exists: the procedure has no options.
@@ -2210,7 +2210,7 @@ Public Class ClasseEDITEUR
                 mToolLV.Items.Clear()
                 mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                 mToolLV.SelectionStart = mText.SelectionStart
-                Dim Pp As Config.MyProc = CONFIG.GENERAL.mProcs(ProcEnCours)
+                Dim Pp As Config.MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)
                 Dim OP As Config.MyOption
                 For X = 1 To UBound(oFonc1)
                     mToolLV.Items.Add(oFonc1(X))
@@ -2239,15 +2239,15 @@ Public Class ClasseEDITEUR
             Dim Opt As Config.MyOption
             Dim IL As New Generic.List(Of Bitmap)
             If ArgumentEnCours <> Nothing Then
-                If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
-                    If CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
                         RenvoiTabEnumTypeArguments(ProcEnCours, OptionEnCours, ArgumentEnCours, oFonc1)
                         RenvoiTabEnumTypeArgumentsImageListe(ProcEnCours, OptionEnCours, ArgumentEnCours, IL)
                     End If
                 End If
             Else
-                If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
-                    If CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
                         RenvoiTabArguments(ProcEnCours, OptionEnCours, oFonc1)
                     End If
                 End If
@@ -2270,7 +2270,7 @@ Public Class ClasseEDITEUR
             If oFonc1 Is Nothing Then GoTo CacheListe
             Array.Sort(oFonc1)
             N = -1
-            Opt = CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours)
+            Opt = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours)
             ReDim oDefFonc1(oFonc1.Length - 1)
 
             For X = 1 To UBound(oFonc1)

@@ -240,29 +240,29 @@ Public Class ClasseEDITEURNew
     End Sub
 
     Public Sub ReInitOptions()
-        ColTabProc = CONFIG.EDITEUR.TabProc
-        ColProcédure = CONFIG.EDITEUR.Procédure
-        ColMath = CONFIG.EDITEUR.Math
-        ColCode = CONFIG.EDITEUR.Code
-        ColOp = CONFIG.EDITEUR.OptionsProc
-        ColLogique = CONFIG.EDITEUR.Logique
-        ColOper = CONFIG.EDITEUR.Operateur
-        ColChaine = CONFIG.EDITEUR.Chaine
-        ColCommentaires = CONFIG.EDITEUR.Commentaires
-        ColMacro = CONFIG.EDITEUR.Macro
-        ColMacroFonc = CONFIG.EDITEUR.MacroFonc
-        ColNormale = CONFIG.EDITEUR.NORMALE
-        ColBackGround = CONFIG.EDITEUR.BackColor
-        mNumBack = CONFIG.EDITEUR.NumberBackColor
-        mNumSel = CONFIG.EDITEUR.NumberSelected
-        mNumNormal = CONFIG.EDITEUR.NumberNormal
-        mIsNumber = CONFIG.EDITEUR.IsNumber
+        ColTabProc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.TabProc
+        ColProcédure = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Procédure
+        ColMath = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Math
+        ColCode = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Code
+        ColOp = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.OptionsProc
+        ColLogique = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Logique
+        ColOper = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Operateur
+        ColChaine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Chaine
+        ColCommentaires = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Commentaires
+        ColMacro = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Macro
+        ColMacroFonc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.MacroFonc
+        ColNormale = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE
+        ColBackGround = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
+        mNumBack = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberBackColor
+        mNumSel = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberSelected
+        mNumNormal = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberNormal
+        mIsNumber = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.IsNumber
         ' In the constructor mText is still Nothing, so the Font setter raises. The Catch then
         ' only stores the font, and it is applied once RTF is set.
         Try
-            Font = CONFIG.EDITEUR.Font
+            Font = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         Catch ex As Exception
-            mFont = CONFIG.EDITEUR.Font
+            mFont = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         End Try
 
         ' The configuration is saved unless the caller already flagged it as saved through
@@ -709,8 +709,8 @@ Bloup:
                         ProcEnCours = WhichProc(St1.Trim())
                         Dim stPassage As String = RenvoiLigneEnCours(SelStart)
                         Dim stOpt As String = FirstMot(stPassage)
-                        If Not CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then Exit For
-                        Dim pr As MyProc = CONFIG.GENERAL.mProcs(ProcEnCours)
+                        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then Exit For
+                        Dim pr As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)
                         If pr.OptionExist(stOpt) Then
                             OptionEnCours = stOpt.ToUpper
                             ArgumentEnCours = vbNullString
@@ -827,7 +827,7 @@ Bloup:
             St = ReplaceFonc(St, MacroFonc(m).ToLower & "(", MacroFonc(m) & "(")
         Next
 
-        For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+        For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
             ' The search and replacement strings are the same. ReplaceFonc matches ignoring case,
             ' so any typed casing is rewritten to the configured name. The same trick is used for
             ' tab, matrix, proc and option names below.
@@ -896,7 +896,7 @@ Bloup:
 
         ElseIf WhereAreWe = "INPROC" Then
             St = ReplaceCase(St, "proc", "Proc", True)
-            Dim l As MyProcs = CONFIG.GENERAL.mProcs
+            Dim l As MyProcs = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs
             Dim pr As MyProc = Nothing
 
 
@@ -940,7 +940,7 @@ Bloup:
             St = ReplaceCase(St, "Wend", "Wend", True)
             St = ReplaceCase(St, "macvar", "MacVar", True)
 
-            For Each fm As Configuration.MyDefFONC In CONFIG.EDITEUR.FonctionsMatrix   ' remplacement des fonctions matrix
+            For Each fm As Configuration.MyDefFONC In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix   ' remplacement des fonctions matrix
                 St = ReplaceFonc(St, fm.NomDeLaFonction & "(", fm.NomDeLaFonction & "(")
             Next
 
@@ -1320,7 +1320,7 @@ Bloup:
     Public Sub RenvoiTabProc(ByVal Procedure As String, ByRef Temp() As String)
         ' Cette fonction permet de renvoyer un tableau de la procédure selectionnee afin de remplir la listview 
         Dim n As Integer
-        Dim sp As MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim sp As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
 
         ReDim Temp(sp.Count)
         For n = 1 To Temp.Length - 1
@@ -1333,7 +1333,7 @@ Bloup:
         ' Cette fonction permet de renvoyer un tableau des arguments de l'option afin de remplir la listview 
         Dim n As Integer
 
-        Dim sp As MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim sp As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim arf As MyOption = sp(Opt)
         If Not arf.Args Is Nothing Then
             ReDim Temp(arf.Args.Count)
@@ -1361,7 +1361,7 @@ Bloup:
         ' Cette fonction permet de renvoyer un tableau des valeurs de l'argument afin de remplir la listview 
         Dim n As Integer
 
-        Dim sp As MyProc = CONFIG.GENERAL.mProcs(Procedure)
+        Dim sp As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim arf As MyOption = sp(Opt)
         Dim art As MyArg = arf.Args(Arg)
 
@@ -1684,11 +1684,11 @@ Bloup:
         ' Only the second token of a PROC line shows a description, and only when that description
         ' is not empty.
         If FirstMot(TexteLigne).ToUpper <> "PROC" Then Return False
-        If Not CONFIG.GENERAL.mProcs.ProcExist(Mot) Then Return False
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(Mot) Then Return False
 
         Dim d() As String = TexteLigne.Split(" "c)
         If d.Length > 1 AndAlso d(1).ToUpper = Mot.ToUpper Then
-            Dim p As MyProc = CONFIG.GENERAL.mProcs(Mot.ToUpper)
+            Dim p As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Mot.ToUpper)
             If p.Description <> Nothing Then
                 mToolDesc.Proc = p
                 If Not mToolDesc.Visible Then
@@ -1705,8 +1705,8 @@ Bloup:
     Private Function onMacroSub(ByVal Mot As String) As Boolean
 
         ' Subroutines are keyed without the leading '%'.
-        If Not CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Exit Function
-        Dim mss As Configuration.MySubRoutine = CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Exit Function
+        Dim mss As Configuration.MySubRoutine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
         If mss.CorpsDeLaSubroutine <> vbNullString Then
             mToolDesc.MacroSub = mss
 
@@ -1741,8 +1741,8 @@ Bloup:
 
     Private Function onFonctionMatrix(ByVal Mot As String) As Boolean
         Dim dm As Configuration.MyDefFONC
-        If CONFIG.EDITEUR.FonctionsMatrix.NomExist(Mot) Then
-            dm = CONFIG.EDITEUR.FonctionsMatrix(Mot)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix.NomExist(Mot) Then
+            dm = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix(Mot)
         Else
             Return False
         End If
@@ -1766,10 +1766,10 @@ Bloup:
         Select Case e.KeyCode
             ' Les flèches font défiler la liste : on bloque le rafraîchissement du texte
             Case Keys.Up, Keys.Down, Keys.Left, Keys.Right
-                ' Painting is frozen while arrows move the completion list. KeyUp sends
-                ' WM_SETREDRAW 1 and refreshes; every freeze here depends on that release.
+                ' Painting is frozen while arrows move the completion list. KeyUp calls
+                ' ResumeLayout and refreshes; every freeze here depends on that release.
                 If mToolLV.Visible Then
-                    SendMessage(mText.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+                    mText.SuspendLayout()
                 End If
         End Select
     End Sub
@@ -1799,7 +1799,7 @@ Bloup:
                         CacheAide()
                         ArrowMoveOnly(mText.SelectionStart)
                     End If
-                    SendMessage(mText.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mText.ResumeLayout()
                     mText.Refresh()
 
                 Else
@@ -1844,7 +1844,7 @@ Bloup:
 
 
         Dim ttip As ToolTip = DirectCast(mText.Parent, EditeurControl).TTip
-        Dim Abr As Configuration.MyAbbreviations = CONFIG.EDITEUR.Abbreviations
+        Dim Abr As Configuration.MyAbbreviations = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         Select Case e.KeyCode
 
             Case Keys.Tab
@@ -1886,7 +1886,7 @@ Bloup:
     End Sub
 
     Public Sub IsAbbreviation()
-        Dim Abr As Configuration.MyAbbreviations = CONFIG.EDITEUR.Abbreviations
+        Dim Abr As Configuration.MyAbbreviations = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         Dim temp As String
 
         Dim ttip As ToolTip = DirectCast(mText.Parent, EditeurControl).TTip
@@ -1965,11 +1965,11 @@ Bloup:
                     ' Every "PROC" is removed, not just the first: "PROC SOR" becomes "SOR".
                     Dim proc As String = Trim(Replace(StUp, "PROC", ""))
                     Indice = -1
-                    s = New String(CONFIG.GENERAL.mProcs.Count - 1) {}
+                    s = New String(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1) {}
 
                     ' Remplissage du tableau
-                    For n = 0 To CONFIG.GENERAL.mProcs.Count - 1
-                        s(n) = CONFIG.GENERAL.mProcs(n).NomProc
+                    For n = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+                        s(n) = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(n).NomProc
                     Next
 
                     Array.Sort(s)
@@ -2027,7 +2027,7 @@ Bloup:
                 ElseIf Mid(LastWordMacro(), 1, 1) = "%" Then
                     Indice = -1
                     Dim n1 As Integer = 0
-                    For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+                    For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                         Dim kvp2 As String = "%" & kvp.Value.NomDeLaSubroutine
                         'Indice remplissage
                         If Indice = -1 And kvp2.StartsWith(LastWordMacro().ToUpper) Then Indice = n1
@@ -2035,7 +2035,7 @@ Bloup:
                     Next
 
 
-                    If (Not (mToolLV.Visible And mToolLV.Items.Count = CONFIG.EDITEUR.FoncMacros.Count)) Then
+                    If (Not (mToolLV.Visible And mToolLV.Items.Count = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.Count)) Then
 
                         mToolLV.BeginUpdate()
 
@@ -2046,7 +2046,7 @@ Bloup:
 
                         mToolLV.SelectionStart = mText.SelectionStart
 
-                        For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+                        For Each kvp As KeyValuePair(Of String, Configuration.MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
 
                             Dim kvp2 As String = "%" & kvp.Value.NomDeLaSubroutine
                             mToolLV.Items.Add(kvp2)
@@ -2077,7 +2077,7 @@ Bloup:
 
                     If StUp = "" Then GoTo Free
                     ReDim s(0)
-                    If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
                         RenvoiTabProc(ProcEnCours, s)
                     End If
 
@@ -2137,14 +2137,14 @@ Bloup:
 
                     ReDim s(0)
                     If ArgumentEnCours <> vbNullString Then
-                        If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
-                            If CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
+                        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+                            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
                                 RenvoiTabEnumTypeArguments(ProcEnCours, OptionEnCours, ArgumentEnCours, s)
                             End If
                         End If
                     Else
-                        If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
-                            If CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
+                        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) Then
+                            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)(OptionEnCours).IsAvecArguments Then
                                 RenvoiTabArguments(ProcEnCours, OptionEnCours, s)
                             End If
                         End If
@@ -2393,7 +2393,7 @@ Free:
 
         ' Cette fonction renvoie la liste des options de la procédure selectionnee
         Dim d As MyProc
-        d = CONFIG.GENERAL.mProcs(Procedure)
+        d = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         Dim Temp As String = ""
         Dim i As Integer
 
@@ -2474,7 +2474,7 @@ Free:
         ListeFoncMat = ""
         ListeFoncMat = "Fonctions Matricielles" & vbCrLf
 
-        For Each dfm As Configuration.MyDefFONC In CONFIG.EDITEUR.FonctionsMatrix
+        For Each dfm As Configuration.MyDefFONC In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             ListeFoncMat = ListeFoncMat & vbTab & dfm.NomDeLaFonction.ToUpper _
                 & "(" & dfm.ParametresDeLaFonction & ")" & " as " & dfm.TypeDeLaFonction _
                 & vbTab & " : " & dfm.DefinitionDeLaFonction & vbCrLf
@@ -2486,9 +2486,9 @@ Free:
         Dim i As Short
         ListeDesProc = ""
 
-        For i = 0 To CONFIG.GENERAL.mProcs.Count - 1
+        For i = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
 
-            ListeDesProc = ListeDesProc & vbTab & CONFIG.GENERAL.mProcs(i).NomProc & vbCrLf
+            ListeDesProc = ListeDesProc & vbTab & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(i).NomProc & vbCrLf
 
         Next
 

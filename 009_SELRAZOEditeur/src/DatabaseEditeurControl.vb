@@ -105,12 +105,9 @@ Public Class DatabaseEditeurControl
         Me.Parent.BringToFront()
     End Sub
     Private Sub PathEtFile(ByVal Chemin As String)
-        ' Chemin must contain a backslash. With none, LastIndexOf returns -1 and Substring(0, -1)
-        ' throws. For example, "C:\scripts\a.sql" gives index 10, the path "C:\scripts" and the
-        ' file "a.sql".
-        Dim result As String = CStr(Chemin.LastIndexOf("\"))
-        mFile = Chemin.Substring(CInt(CDbl(result) + 1))
-        mPath = Chemin.Substring(0, CInt(result))
+        ' For example, "C:\scripts\a.sql" gives the path "C:\scripts" and the file "a.sql".
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mPath = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
     Public Function Path() As String
         Path = mPath
@@ -126,9 +123,8 @@ Public Class DatabaseEditeurControl
     Public Sub SaveFile()
 
 
-        ' This needs a path set earlier by OuvrePGMSQL or SaveFile(Path). The backslash matches
-        ' the split done in PathEtFile.
-        RT.SaveFile(mPath & "\" & mFile, RichTextBoxStreamType.PlainText)
+        ' This needs a path set earlier by OuvrePGMSQL or SaveFile(Path).
+        RT.SaveFile(System.IO.Path.Combine(mPath, mFile), RichTextBoxStreamType.PlainText)
 
     End Sub
     Public Sub AjoutePGMText(ByVal StrCode As String)

@@ -220,12 +220,8 @@ Partial Public Class EditeurControl
     End Sub
 
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim Index As String
-        ' The path must contain a backslash; otherwise LastIndexOf returns -1 and Substring(0, -1)
-        ' throws.
-        Index = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(Index + 1)
-        mPath = Chemin.Substring(0, Index)
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mPath = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
     Public Function Path() As String
         Return mPath

@@ -121,13 +121,12 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
     End Sub
 
     ''' <summary>
-    ''' Expects a path with a backslash: the file is what follows the last one, the folder what
-    ''' precedes it. Example: C:\a\b.mat gives C:\a and b.mat.
+    ''' The file is the last part of the path, the folder what precedes it. Example: C:\a\b.mat
+    ''' gives C:\a and b.mat.
     ''' </summary>
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim pos As String = CStr(Chemin.LastIndexOf("\"))
-        mFile = Chemin.Substring(pos + 1)
-        mPath = Chemin.Substring(0, pos)
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mPath = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
 
     Function Path() As String
@@ -145,7 +144,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
 
     Sub SaveFile()
         ' Needs a folder and file already set by OuvrePGM or SaveFile(Path).
-        System.IO.File.WriteAllText(mPath & "\" & mFile, RT.Text)
+        System.IO.File.WriteAllText(System.IO.Path.Combine(mPath, mFile), RT.Text)
     End Sub
 
     Sub AjoutePGMText(ByVal StrCode As String)

@@ -48,7 +48,7 @@ Partial Public Class LogControl
     Private IsControlPressed As Boolean = False
     Private IsShiftPressed As Boolean = False
     Private IsOperationEnCours As Boolean = False
-    Private JConf As Configuration.Journal = CONFIG.JOURNAL
+    Private JConf As Configuration.Journal = Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL
     Private WithEvents mTimer As New Timer
     Private mLigneDeb As Integer = -1
     Private mLigneFin As Integer = -1
@@ -69,7 +69,7 @@ Partial Public Class LogControl
         If mLogSource Is Nothing Then
             ' The source is created once, from the main journal file, and reused on later
             ' calls.
-            mLogSource = New MyLog(CONFIG.JOURNAL.mFile)
+            mLogSource = New MyLog(Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile)
         End If
         ' The journal shown is a temporary copy, so this control never holds the source file
         ' open. Close deletes the copy on the next load because its name differs from the main
@@ -126,12 +126,8 @@ Partial Public Class LogControl
     '   Paramètre : Chemin  : STRING : Chemin complet
     '
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim Pos As Integer
-
-        ' Chemin must contain a backslash. With none, Pos is -1 and Substring(0, -1) throws.
-        Pos = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(Pos + 1)
-        mLib = Chemin.Substring(0, Pos)
+        mFile = Path.GetFileName(Chemin)
+        mLib = Path.GetDirectoryName(Chemin)
     End Sub
 
     '
@@ -150,7 +146,7 @@ Partial Public Class LogControl
                 mLog.Close()
                 ' Case-insensitive comparison with the main journal path. Only the temporary
                 ' copies are deleted here; the main journal stays on disk.
-                If mLog.Fichier.ToUpper <> CONFIG.JOURNAL.mFile.ToUpper Then 'JOURNAL doit être effacé par MaxSter
+                If mLog.Fichier.ToUpper <> Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile.ToUpper Then 'JOURNAL doit être effacé par MaxSter
                     mLog.EffaceFichier()
                 End If
             End If
@@ -187,8 +183,8 @@ Partial Public Class LogControl
             End If
             mBMP = New Bitmap(Me.Width, Me.Height)
             Dim g As Graphics = Graphics.FromImage(mBMP)
-            C1 = CONFIG.GENERAL.ToolWindowsC1
-            C2 = CONFIG.GENERAL.ToolWindowsC2
+            C1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            C2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             Dim Zone As New RectangleF(0, 0, Me.Width, Me.Height)
             Dim Degrade As New Drawing2D.LinearGradientBrush(Zone, C1, C2, Drawing2D.LinearGradientMode.Vertical)
             g.FillRectangle(Degrade, Zone)
@@ -367,12 +363,12 @@ Partial Public Class LogControl
     End Sub
     Public Sub EnregistrerSous()
         Dim sf As New Selrazo.Windows.Forms.Librairies.SaveFile
-        sf.InitialDirectory = CONFIG.GENERAL.mLibs.Item("JOURNAL")
+        sf.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("JOURNAL")
         sf.Filter = LANGMESSAGES.GetStringByNumber("Filtre.13")
         If sf.ShowDialog = DialogResult.OK Then
             ' This copies the main journal file, not the temporary copy being shown. An
             ' existing target is overwritten.
-            File.Copy(CONFIG.JOURNAL.mFile, sf.FileName, True)
+            File.Copy(Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile, sf.FileName, True)
             RaiseEvent Saved()
         End If
     End Sub

@@ -950,11 +950,11 @@ Friend Class MyDatabaseLigne
     Dim pt As New POINT
     ' Assigning Rtf below replaces the whole text and moves the view, so the scroll offset is
     ' read first and sent back at the end.
-    SendScrollPosMessage(RTOri.Handle, EM_GETSCROLLPOS, New System.IntPtr(0), pt)
+    Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
     ' Redraw is stopped only when the caller has not already stopped it. The same flag decides
     ' whether it is turned back on, so a caller that holds the lock keeps control of it.
     If Not IsAlreadyLocked Then
-      SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New System.IntPtr(0))
+      RTOri.SuspendLayout()
     End If
     NewRT.Rtf = RTOri.Rtf
     ' A "line" here is a ';'-separated statement. Each part adds its length plus 1 for the
@@ -975,9 +975,11 @@ Friend Class MyDatabaseLigne
     ' RTOri gets the caret position that NewRT holds after the insertion, with nothing selected.
     RTOri.SelectionStart = NewRT.SelectionStart
     RTOri.SelectionLength = 0
-    SendScrollPosMessage(RTOri.Handle, EM_SETSCROLLPOS, New System.IntPtr(0), pt)
+    RTOri.Select(PremierVisible, 0)
+    RTOri.ScrollToCaret()
+    RTOri.Select(NewRT.SelectionStart, 0)
     If Not IsAlreadyLocked Then
-      SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New System.IntPtr(0))
+      RTOri.ResumeLayout()
       RTOri.Refresh()
     End If
   End Sub

@@ -147,7 +147,7 @@ Friend Class MyDatabaseLignes
         Li = Texte.Split(";"c)
         ' Redraw is turned off while lines are replaced. Every path must send it back on and
         ' Refresh, or the editor stops painting.
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+        RTOri.SuspendLayout()
 
         For i = 0 To Li.Length - 1
             j = LastPos + 2
@@ -162,7 +162,7 @@ Friend Class MyDatabaseLignes
             ' the new lengths of earlier lines.
             Li(i) = P.RT.Text
         Next
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
 
@@ -187,7 +187,7 @@ Friend Class MyDatabaseLignes
         P.RT.Text = P.TexteLigne
         Me.Insert(Me.NumLigneEnCours, P)
         P = Me.Item(Me.NumLigneEnCours)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+        RTOri.SuspendLayout()
         ValideLigne(SelStart, P, True)
         Long2 = P.TexteLigne.Length
         ' Moves the caret by the change in length from formatting. Example: "for i" (5) becoming 6
@@ -199,7 +199,7 @@ Friend Class MyDatabaseLignes
             P2.RT.Text = P2.TexteLigne
             Me.FormatEtColorieLigne(SelStart, P2, True)
         End If
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
 
     End Sub
@@ -240,7 +240,7 @@ Friend Class MyDatabaseLignes
         Dim P As MyDatabaseLigne
         Li = Texte.Split(";"c)
         Me.NumLigneEnCours = Me.GetNumLigne(Li, SelStart)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+        RTOri.SuspendLayout()
         ' A single line is recolored only when the text and the model have the same number of
         ' lines. An empty model is rebuilt from the whole text.
         If CBool(Li.Length = Me.Dictionary.Count And Me.NumLigneEnCours >= 0 And Me.NumLigneEnCours < Me.Dictionary.Count) Then
@@ -258,7 +258,7 @@ Friend Class MyDatabaseLignes
                 Me.InitLignes(SelStart, Texte)
             End If
         End If
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
 
     End Sub
@@ -276,7 +276,7 @@ Friend Class MyDatabaseLignes
         ' from the stored lines.
         If Deb < 0 Or Deb > Me.Dictionary.Count - 1 Then Deb = 0
         If Fin > Me.Dictionary.Count - 1 Then Fin = Me.Dictionary.Count - 1
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+        RTOri.SuspendLayout()
         Li = RTOri.Text.Split(";"c)
         For i = Deb To Fin
             P = Me.Item(i)
@@ -284,7 +284,7 @@ Friend Class MyDatabaseLignes
             Me.NumLigneEnCours = i
             Me.FormatEtColorieLigne(selstart, P, True)
         Next
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
 

@@ -1363,12 +1363,12 @@ Friend Class MyLigne
 #Region "Test 1"
         ' The scroll position must be read before the content is replaced, because assigning Rtf
         ' below moves the view.
-        SendScrollPosMessage(RTOri.Handle, EM_GETSCROLLPOS, New IntPtr(0), Point)
+        Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
         'même avec lock le code s'affiche
         If Not IsAlreadyLocked Then
-            ' wParam 0 stops the control from repainting while its content is rebuilt, so the
+            ' Layout is suspended while the content is rebuilt, so the
             ' intermediate states never show.
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+            RTOri.SuspendLayout()
         End If
 
         ' The edit is done on an off-screen copy, so the editor's own selection is never moved
@@ -1393,12 +1393,14 @@ Friend Class MyLigne
         RTOri.SelectionLength = 0
 
         ' Restored only after the Rtf assignment, which would otherwise undo it.
-        SendScrollPosMessage(RTOri.Handle, EM_SETSCROLLPOS, New IntPtr(0), Point)
+        RTOri.Select(PremierVisible, 0)
+        RTOri.ScrollToCaret()
+        RTOri.Select(rtTemp.SelectionStart, 0)
 
         If Not IsAlreadyLocked Then
-            ' WM_SETREDRAW only re-enables drawing. Refresh forces the repaint of everything that
+            ' ResumeLayout does not repaint. Refresh forces the repaint of everything that
             ' changed while drawing was off.
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End If
 #End Region

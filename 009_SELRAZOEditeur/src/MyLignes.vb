@@ -118,9 +118,9 @@ Friend Class MyLignes
         '----
         '   On bloque le Redraw
         '----
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
-        ' The Finally turns painting back on even if formatting throws. Turning WM_SETREDRAW
-        ' back on does not repaint, so Refresh follows.
+        RTOri.SuspendLayout()
+        ' The Finally turns painting back on even if formatting throws. ResumeLayout
+        ' does not repaint, so Refresh follows.
         Try
             For i As Integer = 0 To Li.Length - 1
                 SelDeb = LastSelDeb + 2
@@ -140,7 +140,7 @@ Friend Class MyLignes
         Catch ex As Exception
             Throw ex
         Finally
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End Try
     End Sub
@@ -155,7 +155,7 @@ Friend Class MyLignes
         P.RT.Text = P.TexteLigne
         Insert(NumLigneEnCours, P)
         P = Item(NumLigneEnCours)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         ValideLigne(SelStart, P, True)
         L = P.TexteLigne.Length
         ' Keeps the caret after the same text when formatting changes the line's length. A
@@ -169,7 +169,7 @@ Friend Class MyLignes
                 FormatEtColorieLigne(SelStart, P1, True)
             End If
         End If
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
     Friend Sub SupprimeLigne(ByVal SelStart As Integer, ByVal Texte As String)
@@ -195,7 +195,7 @@ Friend Class MyLignes
         Dim Li() As String = Texte.Split(";")
         Dim P As MyLigne
         NumLigneEnCours = GetNumLigne(Li, SelStart)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         Try
 
 
@@ -219,7 +219,7 @@ Friend Class MyLignes
         Catch ex As Exception
             Throw ex
         Finally
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End Try
     End Sub
@@ -232,7 +232,7 @@ Friend Class MyLignes
         If Deb < 0 Or Deb > Dictionary.Count - 1 Then Deb = 0
 
         If Fin > Dictionary.Count - 1 Then Fin = Dictionary.Count - 1
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         Dim Li() As String = RTOri.Text.Split(";")
         Dim P As MyLigne, selstart As Integer
 
@@ -242,7 +242,7 @@ Friend Class MyLignes
             NumLigneEnCours = i
             FormatEtColorieLigne(selstart, P, True)
         Next
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
     Friend Sub FormatEtColorieLigne(ByVal selstart As Integer, ByRef P As MyLigne, ByVal IsAlreadyLocked As Boolean)
@@ -315,8 +315,8 @@ Friend Class MyLignes
                         P.ProcEnCours = WhichProc(Pr.TexteLigne.Trim)
                         St = Me.FirstMot(P.TexteLigne)
                         ' For an unknown procedure, OptionEnCours is left as it was.
-                        If CONFIG.GENERAL.mProcs.ProcExist(P.ProcEnCours) = False Then Exit Sub
-                        P1 = CONFIG.GENERAL.mProcs.Item(P.ProcEnCours)
+                        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(P.ProcEnCours) = False Then Exit Sub
+                        P1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Item(P.ProcEnCours)
                         If P1.OptionExist(St) Then P.OptionEnCours = St.ToUpper Else P.OptionEnCours = Nothing
                         Exit Sub
                     Case "TAB"

@@ -18,7 +18,7 @@ Public Class MyLog
     Private mNbRecup As Integer
     Private mNbObsPage As Integer
     Private mLignesLues As New MyStringArray
-    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
     Sub New()
         mNbRecup = 0
         mNbObsPage = 500
@@ -175,7 +175,7 @@ Public Class MyLog
         Dim FicTemp As String
         Dim myl As MyLog
 
-        FicTemp = Selrazo.Config.GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "log")
+        FicTemp = Selrazo.Config.GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "log")
         myl = New MyLog(FicTemp)
 
         ' Lines are requested in increasing order, so the paged reader goes through the file

@@ -25,7 +25,7 @@ Public Class MyMat
     Private mNbObsPage As Integer
     Private mLignesLues As New MyStringArray
     Public HasChange As Boolean = False
-    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
     ''' <summary>
     ''' PerReloaded : remplace "Reload" dans EditeurControl : Le parent connaitra le PerReloaded.FullText  et le comparera à son FullText
     ''' (par exemple dans le cas où Sruil1 veut contrôler les modifications  de Str1)

@@ -102,20 +102,20 @@ Friend Class MyMatLigne
     ''' </summary>
     Public Sub ReInitOptions()
 
-        ColTabProc = CONFIG.EDITEUR.TabProc
-        ColProcédure = CONFIG.EDITEUR.Procédure
-        ColMath = CONFIG.EDITEUR.Math
-        ColCode = CONFIG.EDITEUR.Code
-        ColOp = CONFIG.EDITEUR.OptionsProc
-        ColLogique = CONFIG.EDITEUR.Logique
-        ColOper = CONFIG.EDITEUR.Operateur
-        ColChaine = CONFIG.EDITEUR.Chaine
-        ColCommentaires = CONFIG.EDITEUR.Commentaires
-        ColMacro = CONFIG.EDITEUR.Macro
-        ColMacroFonc = CONFIG.EDITEUR.MacroFonc
-        ColNormale = CONFIG.EDITEUR.NORMALE
-        ColBackGround = CONFIG.EDITEUR.BackColor
-        mFont = CONFIG.EDITEUR.Font
+        ColTabProc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.TabProc
+        ColProcédure = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Procédure
+        ColMath = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Math
+        ColCode = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Code
+        ColOp = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.OptionsProc
+        ColLogique = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Logique
+        ColOper = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Operateur
+        ColChaine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Chaine
+        ColCommentaires = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Commentaires
+        ColMacro = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Macro
+        ColMacroFonc = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.MacroFonc
+        ColNormale = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE
+        ColBackGround = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
+        mFont = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
 
     End Sub
 
@@ -394,7 +394,7 @@ Friend Class MyMatLigne
 
         Dim Fin, Deb As Int32
 
-        For Each kvp As KeyValuePair(Of String, MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+        For Each kvp As KeyValuePair(Of String, MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
 
             Deb = 1
             Fin = InStr(1, Ligne, "%" & kvp.Value.NomDeLaSubroutine & "(")
@@ -439,8 +439,8 @@ Friend Class MyMatLigne
         ' Only the word upper-cased, so this matches only when NomProc is stored in upper
         ' case. An unknown name stays in the normal colour.
         If Temp.Length > 1 Then
-            For i = 0 To CONFIG.GENERAL.mProcs.Count - 1
-                If Temp(1).ToUpper = CONFIG.GENERAL.mProcs(i).NomProc Then
+            For i = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+                If Temp(1).ToUpper = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(i).NomProc Then
                     Call HighligthExpression(RT, Ligne, Temp(1), InQ, 2, 0, 0, True)
                     Exit For
                 End If
@@ -462,9 +462,9 @@ Friend Class MyMatLigne
         Dim Arg As MyArg
 
         If ProcEnCours = Nothing Then Exit Sub
-        If CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) = False Then Exit Sub
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(ProcEnCours) = False Then Exit Sub
 
-        Dim PR As MyProc = CONFIG.GENERAL.mProcs(ProcEnCours)
+        Dim PR As MyProc = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(ProcEnCours)
         For i = 0 To PR.Count - 1
             If PR(i).Nom.ToUpper = Temp(0).ToUpper Then
                 'On lui donne la couleur des options de proc 
@@ -760,7 +760,7 @@ Friend Class MyMatLigne
         Dim defF As Configuration.MyDefFONC
 
         '               'Coloration SYNTAXIQUE de la ligne
-        For Each defF In CONFIG.EDITEUR.FonctionsMatrix
+        For Each defF In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             Fin = InStr(1, LChaine(1), defF.NomDeLaFonction & "(")
             Deb = LChaine(0).Length + k     ' + 3
 
@@ -1514,7 +1514,7 @@ Friend Class MyMatLigne
 
         ' Name used as both search text and replacement, so each match found by
         ' StringIndexOfUp is written back with the configured spelling.
-        For Each kvp As KeyValuePair(Of String, MySubRoutine) In CONFIG.EDITEUR.FoncMacros
+        For Each kvp As KeyValuePair(Of String, MySubRoutine) In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
             Me.TexteLigne = ReplaceFonc(Me.TexteLigne, "%" & kvp.Value.NomDeLaSubroutine & "(", "%" & kvp.Value.NomDeLaSubroutine & "(")
         Next
 
@@ -1674,7 +1674,7 @@ Friend Class MyMatLigne
 
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "proc", "Proc", True)
 
-            Dim ProcS As MyProcs = CONFIG.GENERAL.mProcs
+            Dim ProcS As MyProcs = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs
             For i = 0 To ProcS.Count - 1
                 ' Any whole word equal to a proc name, ignoring case, is rewritten with the
                 ' stored NomProc casing.
@@ -1730,7 +1730,7 @@ Friend Class MyMatLigne
 
             'on gère les maj de fonction avec les fonctions de matrix 
             Dim defF As Configuration.MyDefFONC
-            For Each defF In CONFIG.EDITEUR.FonctionsMatrix
+            For Each defF In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
                 Me.TexteLigne = ReplaceFonc(Me.TexteLigne, defF.NomDeLaFonction & "(", defF.NomDeLaFonction & "(")
             Next
 

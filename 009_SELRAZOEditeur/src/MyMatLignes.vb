@@ -341,10 +341,10 @@ Friend Class MyMatLignes
                         li.ProcEnCours = WhichProc(OldLi.TexteLigne.Trim)
                         Option1 = FirstMot(li.TexteLigne)
                         ' For an unknown procedure, OptionEnCours keeps its previous value.
-                        If CONFIG.GENERAL.mProcs.ProcExist(li.ProcEnCours) = False Then
+                        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(li.ProcEnCours) = False Then
                             Exit For
                         End If
-                        ProcDef = CONFIG.GENERAL.mProcs(li.ProcEnCours)
+                        ProcDef = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(li.ProcEnCours)
                         If ProcDef.OptionExist(Option1) Then
                             li.OptionEnCours = Option1.ToUpper
                         Else
