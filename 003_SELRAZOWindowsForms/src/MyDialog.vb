@@ -57,7 +57,7 @@ Public Class MyDialog
                 ' These lists ignore Texte and IsMultiligne and return before the shared setup
                 ' below.
                 Dim listeCtl As MyListeControl = New MyListeControl
-                CONFIG.GENERAL.mProcs.onGetListeEnumProcedure(Nothing, plop, Liste, ListeImage)
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.onGetListeEnumProcedure(Nothing, plop, Liste, ListeImage)
                 Me.SuspendLayout()
                 listeCtl.Location = Location
                 listeCtl.ControlName = Nom

@@ -693,11 +693,11 @@ Public Class MyDockFormPanelCarteNew
         ' size. With a width of 1920, a 150-pixel tip and the cursor at 1850, Left becomes 1770.
         InfoTip.Left = Cursor.Position.X
         InfoTip.Top = Cursor.Position.Y + 20
-        If InfoTip.Left + InfoTip.Width > CONFIG.GENERAL.ScreenResolution.Width Then
-            InfoTip.Left = CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
+        If InfoTip.Left + InfoTip.Width > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width Then
+            InfoTip.Left = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
         End If
-        If InfoTip.Top + InfoTip.Height > CONFIG.GENERAL.ScreenResolution.Height Then
-            InfoTip.Top = CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
+        If InfoTip.Top + InfoTip.Height > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height Then
+            InfoTip.Top = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
         End If
         If Not InfoTip.Visible Then InfoTip.AffichageFlottant()
     End Sub

@@ -820,8 +820,8 @@ Public Class MyDockFormPanelNew
         InfoTip.Top = Cursor.Position.Y + 20
         ' Keeps the tip inside the configured screen size. It is placed 20 pixels below the
         ' cursor.
-        If InfoTip.Left + InfoTip.Width > CONFIG.GENERAL.ScreenResolution.Width Then InfoTip.Left = CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
-        If InfoTip.Top + InfoTip.Height > CONFIG.GENERAL.ScreenResolution.Height Then InfoTip.Top = CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
+        If InfoTip.Left + InfoTip.Width > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width Then InfoTip.Left = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
+        If InfoTip.Top + InfoTip.Height > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height Then InfoTip.Top = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
         If Not (InfoTip.Visible) Then
             InfoTip.AffichageFlottant()
         End If

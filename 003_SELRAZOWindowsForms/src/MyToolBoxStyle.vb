@@ -44,10 +44,10 @@ Public Class MyToolBoxStyle
 
         ' Colours and font come from the shared configuration, so every tool window gets the
         ' same look.
-        Me.BackColor = CONFIG.GENERAL.ToolWindowsC2
+        Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
 
-        Me.Font = CONFIG.GENERAL.ToolWindowsFont
-        Me.ForeColor = CONFIG.GENERAL.ToolWindowsCPolice
+        Me.Font = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont
+        Me.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
 
         Try
             LANGFORMS.SetLangue(Me, Me.GetType)
@@ -70,7 +70,7 @@ Public Class MyToolBoxStyle
                         ' style; for example, a 12 pt bold label stays 12 pt bold in the
                         ' configured family. A failure on one control is ignored so the rest
                         ' still get the font.
-                        c.Font = New Font(CONFIG.GENERAL.ToolWindowsFont.FontFamily, c.Font.Size, c.Font.Style)
+                        c.Font = New Font(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont.FontFamily, c.Font.Size, c.Font.Style)
                     End If
                 Catch ex As Exception
                 End Try

@@ -23,17 +23,17 @@ Public Class MyToolBoxStyleProg
                      ByVal e As System.EventArgs) _
                      Handles MyBase.Load
 
-        Me.BackColor = CONFIG.GENERAL.ToolWindowsC2
+        Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
 
-        Me.Font = CONFIG.GENERAL.ToolWindowsFont
-        Me.ForeColor = CONFIG.GENERAL.ToolWindowsCPolice
+        Me.Font = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont
+        Me.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
 
         ' Only direct children of PanelControls are restyled, so nested controls keep their
         ' own font and colour. A failure on one control is ignored.
         For Each c As Control In Me.PanelControls.Controls
             Try
-                c.Font = CONFIG.GENERAL.ToolWindowsFont
-                c.ForeColor = CONFIG.GENERAL.ToolWindowsCPolice
+                c.Font = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont
+                c.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
             Catch ex As Exception
             End Try
         Next

@@ -40,7 +40,7 @@ Public Class ToolBar
         Me.SetStyle(System.Windows.Forms.ControlStyles.AllPaintingInWmPaint Or System.Windows.Forms.ControlStyles.DoubleBuffer Or System.Windows.Forms.ControlStyles.UserPaint Or System.Windows.Forms.ControlStyles.ResizeRedraw, True)
 
         ' The config is read once here. Changing it later doesn't resize existing toolbars.
-        If CONFIG.GENERAL.ToolBarPetit Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolBarPetit Then
             mLargeurItem = 16
             mMargeItem = 0
         End If
@@ -355,7 +355,7 @@ Public Class ToolBar
 
         ' The gradient spans the clip rectangle, so a partial invalidation gets its own full
         ' gradient band.
-        Dim GradientBr As New Drawing2D.LinearGradientBrush(e.ClipRectangle, CONFIG.GENERAL.ToolWindowsC2, CONFIG.GENERAL.ToolWindowsC1, Drawing2D.LinearGradientMode.Vertical)
+        Dim GradientBr As New Drawing2D.LinearGradientBrush(e.ClipRectangle, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, Drawing2D.LinearGradientMode.Vertical)
         ' The bell shape puts ToolWindowsC1 at 70% of the height, fading back toward
         ' ToolWindowsC2 at both ends.
         GradientBr.SetSigmaBellShape(0.7F, 1.0F)
@@ -368,7 +368,7 @@ Public Class ToolBar
 
         ' One pixel smaller so the right and bottom border stay inside the control.
         Dim rrr = New Rectangle(0, 0, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
-        Dim Pen1 As Drawing.Pen = New Pen(CONFIG.GENERAL.ToolWindowsC1, 1)
+        Dim Pen1 As Drawing.Pen = New Pen(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, 1)
         Dim GP = GetRoundedRectPath(rrr, 6)
         e.Graphics.DrawPath(Pen1, GP)
 

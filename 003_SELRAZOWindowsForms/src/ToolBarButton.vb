@@ -261,9 +261,9 @@ Imports Selrazo.Config.Déclarations
         g.SmoothingMode = SmoothingMode.AntiAlias
         Dim Brush As LinearGradientBrush
         If mIsDown = True Then
-            Brush = New LinearGradientBrush(mR, CONFIG.GENERAL.ToolWindowsC2, CONFIG.GENERAL.ToolWindowsC1, LinearGradientMode.Vertical)
+            Brush = New LinearGradientBrush(mR, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, LinearGradientMode.Vertical)
         Else
-            Brush = New LinearGradientBrush(mR, CONFIG.GENERAL.ToolWindowsC1, CONFIG.GENERAL.ToolWindowsC2, LinearGradientMode.Vertical)
+            Brush = New LinearGradientBrush(mR, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, LinearGradientMode.Vertical)
         End If
         g.FillRegion(Brush, New Region(GetRoundedRectPath(mR, 6)))
         Brush.Dispose()
@@ -272,23 +272,23 @@ Imports Selrazo.Config.Déclarations
             ' Not pressed: a 1-pixel inner border inset by 1. For mR = 0,0,40,30 this gives
             ' 1,1,37,27.
             Rct = New Rectangle(mR.X + 1, mR.Y + 1, mR.Width - 3, mR.Height - 3)
-            Pen = New Pen(OpacityColor(CONFIG.GENERAL.ToolWindowsC2, 80), 1.0F)
+            Pen = New Pen(OpacityColor(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, 80), 1.0F)
             g.DrawPath(Pen, GetRoundedRectPath(Rct, 5))
             Pen.Dispose()
         Else
             Rct = New Rectangle(mR.X + 2, mR.Y + 2, mR.Width - 4, mR.Height - 4)
-            Pen = New Pen(OpacityColor(CONFIG.GENERAL.ToolWindowsC2, 80), 2.0F)
+            Pen = New Pen(OpacityColor(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, 80), 2.0F)
             g.DrawPath(Pen, GetRoundedRectPath(Rct, 5))
             Pen.Dispose()
         End If
         ' Width and height are reduced by 1 because a path traced on a rectangle of width w covers
         ' w+1 pixels. Without this the right and bottom edges would spill outside mR.
         Rct = New Rectangle(mR.X, mR.Y, mR.Width - 1, mR.Height - 1)
-        Pen = New Pen(CONFIG.GENERAL.ToolWindowsC1, 1.0F)
+        Pen = New Pen(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, 1.0F)
         g.DrawPath(Pen, GetRoundedRectPath(Rct, 5))
         Pen.Dispose()
         ' Compact mode draws only a 16x16 icon at offset 4 and no caption.
-        If CONFIG.GENERAL.ToolBarPetit = True Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolBarPetit = True Then
             If mImageIndex > -1 Then
                 Dim Bmp As New Bitmap(_oImageList.Images(mImageIndex), 16, 16)
                 g.DrawImage(Bmp, mR.X + 4, mR.Y + 4)
@@ -366,8 +366,8 @@ Imports Selrazo.Config.Déclarations
         TurnPath.Dispose()
         Brush.Dispose()
         Dim R As New Rectangle(Rct.X, Rct.Y, Rct.Width - 1, Rct.Height - 1)
-        g.DrawPath(New Pen(CONFIG.GENERAL.ToolWindowsC1, 1.0F), GetRoundedRectPath(R, 5))
-        If CONFIG.GENERAL.ToolBarPetit = True Then
+        g.DrawPath(New Pen(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, 1.0F), GetRoundedRectPath(R, 5))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolBarPetit = True Then
             If mImageIndex > -1 Then
                 Dim Bmp As New Bitmap(_oImageList.Images(mImageIndex), 16, 16)
                 g.DrawImage(Bmp, Rct.X + 4, Rct.Y + 4)

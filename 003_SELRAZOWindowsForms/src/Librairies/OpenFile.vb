@@ -45,7 +45,7 @@ Public Class OpenFile
 
     Public Sub New()
         InitializeComponent()
-        InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         ' Index 0 is the library icon used by every row in Liste.
         ImageList2.Images.Add(MySymbole.GetBitmap("Librairies", True, New RectangleF(0, 0, 16, 16)))
         ImageList2.Images.Add(MySymbole.GetBitmap("Databases", True, New RectangleF(0, 0, 16, 16)))
@@ -76,7 +76,7 @@ Public Class OpenFile
     Public WriteOnly Property InitialDirectory As String
         Set(value As String)
             If value <> "" Then
-                If CONFIG.GENERAL.mLibs.PathExist(value) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
                     mLibrairie = Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                 End If
             End If
@@ -105,15 +105,15 @@ Public Class OpenFile
     ''' </summary>
     Public Property InitialLibrairie As String
         Get
-            If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return mLibrairie
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return mLibrairie
             Return ""
         End Get
         Set(value As String)
             ' An empty or unknown value leaves the current library unchanged.
             If value <> "" Then
-                If CONFIG.GENERAL.mLibs.NomExist(value) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(value) Then
                     mLibrairie = value
-                ElseIf CONFIG.GENERAL.mLibs.PathExist(value) Then
+                ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
                     mLibrairie = Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                 End If
             End If
@@ -160,7 +160,7 @@ Public Class OpenFile
     Private Sub InitListe()
         Liste.Items.Clear()
 
-        For Each kvp As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
+        For Each kvp As KeyValuePair(Of String, String) In Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs
             Dim itm As String = kvp.Key
             Dim Item As New System.Windows.Forms.ListViewItem(itm)
             Liste.Items.Add(Item).ImageIndex = 0
@@ -174,8 +174,8 @@ Public Class OpenFile
         Librairie.Text = l
         mLibrairie = l
         ' An unknown name still shows in the text box, but the file list is not reloaded.
-        If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
-            DataPath.Text = CONFIG.GENERAL.mLibs(mLibrairie)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+            DataPath.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
             AfficherContenuDossier()
         End If
 
@@ -185,7 +185,7 @@ Public Class OpenFile
 
         ListFile.Items.Clear()
 
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Function
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Function
 
         Dim src = Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
         Dim d As New DirectoryInfo(src)
@@ -421,7 +421,7 @@ Public Class OpenFile
 
     Private Sub ListFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListFile.Click
         If IsLock Then Exit Sub
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
         Dim F As System.Windows.Forms.ListViewItem = ListFile.FocusedItem
         Nom.Text = F.Text
         IsLock = False
@@ -447,7 +447,7 @@ Public Class OpenFile
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         'Open
 
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
 
         ' In ModeDirectory no name is required, and mFileName keeps whatever value it last had.
         If Not ModeDirectory Then
@@ -461,7 +461,7 @@ Public Class OpenFile
             If Not File.Exists(mFileName) Then Exit Sub
         End If
 
-        CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
         Me.DialogResult = DialogResult.OK
     End Sub
 

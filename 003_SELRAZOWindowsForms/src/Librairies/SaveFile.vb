@@ -41,7 +41,7 @@ Namespace Librairies
             InitializeComponent()
 
             ' Add any initialization after the InitializeComponent() call.
-            Me.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            Me.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             ' Image 0 is the library symbol that InitListe assigns to every library entry.
             ImageList2.Images.Add(Symboles.MySymbole.GetBitmap("Librairies", True, New RectangleF(0, 0, 16, 16)))
             ImageList2.Images.Add(Symboles.MySymbole.GetBitmap("Databases", True, New RectangleF(0, 0, 16, 16)))
@@ -65,7 +65,7 @@ Namespace Librairies
             Me.Liste.Items.Clear()
             Dim Strg As String
             Dim Lit As ListViewItem
-            For Each Pair As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
+            For Each Pair As KeyValuePair(Of String, String) In Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs
                 Strg = Pair.Key
                 Lit = New ListViewItem(Strg)
                 Me.Liste.Items.Add(Lit).ImageIndex = 0
@@ -116,19 +116,19 @@ Namespace Librairies
             Set(ByVal value As String)
                 ' A path that is not a registered library is ignored, and the default library
                 ' stays selected.
-                If value <> "" AndAlso CONFIG.GENERAL.mLibs.PathExist(value) Then
-                    mLibrairie = CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
+                If value <> "" AndAlso Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
+                    mLibrairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                 End If
             End Set
         End Property
         Public ReadOnly Property LastVisitedDirectory() As String
             Get
-                Return CONFIG.GENERAL.mLibs.Item(mLibrairie)
+                Return Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(mLibrairie)
             End Get
         End Property
         Public Property InitialLibrairie() As String
             Get
-                If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
                     Return mLibrairie
                 Else
                     Return ""
@@ -138,10 +138,10 @@ Namespace Librairies
                 ' Accepts either a library name or a library path. Anything else, including "",
                 ' leaves the current library unchanged.
                 If value <> "" Then
-                    If CONFIG.GENERAL.mLibs.NomExist(value) Then
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(value) Then
                         mLibrairie = value
-                    ElseIf CONFIG.GENERAL.mLibs.PathExist(value) Then
-                        mLibrairie = CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
+                    ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
+                        mLibrairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                     End If
                 End If
             End Set
@@ -200,16 +200,16 @@ Namespace Librairies
             mLibrairie = l
             ' An unknown name still shows in the text box, but the path label and file list are
             ' not refreshed.
-            If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
-                Me.DataPath.Text = CONFIG.GENERAL.mLibs.Item(mLibrairie)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+                Me.DataPath.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(mLibrairie)
                 Me.AfficherContenuDossier()
             End If
         End Sub
         Private Function AfficherContenuDossier()
             Me.ListFile.Items.Clear()
-            If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return Nothing
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return Nothing
 
-            Dim Path As String = CONFIG.GENERAL.mLibs.Item(mLibrairie)
+            Dim Path As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(mLibrairie)
             Dim Dir As New DirectoryInfo(Path)
             Dim Fis() As FileInfo
             Try
@@ -397,7 +397,7 @@ Namespace Librairies
         End Sub
         Private Sub ListFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListFile.Click
             If IsLock Then Return
-            If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return
             Dim Lit As ListViewItem = Me.ListFile.FocusedItem
             ' A click copies the file name into the name box, so the entry can be saved under the
             ' same name.
@@ -426,7 +426,7 @@ Namespace Librairies
             Return Tab1(0)
         End Function
         Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-            If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return
             If Me.Nom.Text = "" Then Exit Sub
 
             Dim Tab() As String = Me.mFilter.Replace("*", "").Split("|")
@@ -487,11 +487,11 @@ Namespace Librairies
                     If LANGMESSAGES.GetOkCancel("Controls.17") = DialogResult.OK Then
                         ' The directory is stored before closing so the next dialog's constructor
                         ' can reselect this library through InitialDirectory.
-                        CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
                         Me.DialogResult = DialogResult.OK
                     End If
                 Else
-                    CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
                     Me.DialogResult = DialogResult.OK
                 End If
             Else
@@ -536,16 +536,16 @@ Namespace Librairies
                     Me.Button1_Click(Nothing, Nothing)
                 Case 1 ''REMOVE
                     If LANGMESSAGES.GetOkCancel("Controls.11", "DOSSIER", Me.Liste.FocusedItem.Text) = DialogResult.OK Then
-                        CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
                     End If
 
                 Case 2 'RENAME
                     Dim RT As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.12", "DOSSIER", Me.Liste.FocusedItem.Text), "Renommer une librairie")
                     If RT <> "" Then
-                        CONFIG.GENERAL.Libs.Rename(Me.Liste.FocusedItem.Text, RT)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Rename(Me.Liste.FocusedItem.Text, RT)
                         ' The list and view are updated only if the old name is gone and the new
                         ' one exists, that is, when the rename actually took effect.
-                        If Not CONFIG.GENERAL.Libs.NomExist(Me.Liste.FocusedItem.Text) AndAlso CONFIG.GENERAL.Libs.NomExist(RT) Then
+                        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(Me.Liste.FocusedItem.Text) AndAlso Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(RT) Then
                             Me.Liste.FocusedItem.Text = RT
                             IsLock = True
                             mRepEnCours = ""
