@@ -331,7 +331,7 @@ Public Class Explo_old2
                 ' tree is rebuilt last so it reads the new name.
                 If LANGMESSAGES.GetOkCancel(LANGMESSAGES.GetStringByNumber("Controls.7", "NEW", e.Label.ToUpper), "LIB", OldName) = DialogResult.OK Then
                     Déclarations.CONFIG.GENERAL.mLibs.Rename(OldName, e.Label.ToUpper)
-                    MyCONFIG.Save()
+                    Configuration.MyCONFIG.Save()
                     RaiseEvent RenameLibrairie(OldName, e.Label.ToUpper)
                     RefreshLibrairies()
                 Else

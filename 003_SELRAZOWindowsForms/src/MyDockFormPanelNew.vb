@@ -524,6 +524,33 @@ Public Class MyDockFormPanelNew
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Folded panel: the whole title strip is the button that opens it again, with the icon and the
+    ''' title.
+    ''' </summary>
+    Private Sub DrawButtonHorizontal(ByVal g As Graphics)
+        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, Panel3.Width, Panel3.Height)
+        g.DrawRectangle(SystemPens.ControlDark, 0, 0, Panel3.Width - 1, Panel3.Height - 1)
+        DrawButtonContenu(g, Panel3.Width, Panel3.Height)
+    End Sub
+    Private Sub DrawButtonContenu(ByVal g As Graphics, ByVal Longueur As Integer, ByVal Epaisseur As Integer)
+        If MySymbole.IsAssemblySymbol(mImageString) Then MySymbole.DrawMIS(g, mImageString, True, New RectangleF(4, 2, 16, 16))
+        Using SF As New StringFormat With {.LineAlignment = StringAlignment.Center}
+            g.DrawString(Text, Font, SystemBrushes.ActiveCaptionText, New RectangleF(24, 0, Longueur - 24, Epaisseur), SF)
+        End Using
+    End Sub
+    ''' <summary>
+    ''' Folded vertical panel: the same button, written down the strip.
+    ''' </summary>
+    Private Sub DrawButtonVertical(ByVal g As Graphics)
+        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, Panel3.Width, Panel3.Height)
+        g.DrawRectangle(SystemPens.ControlDark, 0, 0, Panel3.Width - 1, Panel3.Height - 1)
+        Dim Etat As Drawing2D.GraphicsState = g.Save()
+        g.TranslateTransform(Panel3.Width, 0)
+        g.RotateTransform(90)
+        DrawButtonContenu(g, Panel3.Height, Panel3.Width)
+        g.Restore(Etat)
+    End Sub
 #Region " Gestion de La croix symbolisant la fermeture"
     Private Sub DrawCroix(ByVal g As Graphics, ByVal R As RectangleF)
         ' Shrinks the 14 × 14 area to 8 × 8 for the glyph.

@@ -298,6 +298,37 @@ Partial Public Class MyDockPanel
         g.Restore(State)
     End Sub
 
+    ''' <summary>
+    ''' The pin: upright while the panel is pinned, on its side once unpinned (the panel then folds
+    ''' when the pointer leaves it), framed like the cross while the pointer is on it.
+    ''' </summary>
+    Private Sub DrawEpingle(ByVal g As Graphics, ByVal R As RectangleF)
+        Dim State As GraphicsState = g.Save
+        g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Height / 2)
+        Dim Pen As New Pen(SystemColors.ActiveCaptionText, 1)
+        If IsOnEpingle Then g.DrawRectangle(Pen, -R.Width / 2, -R.Height / 2, R.Width, R.Height)
+        If Not IsEpingle Then g.RotateTransform(90)
+        g.DrawRectangle(Pen, -0.2F * R.Width, -0.4F * R.Height, 0.4F * R.Width, 0.4F * R.Height)
+        g.DrawLine(Pen, -0.35F * R.Width, 0, 0.35F * R.Width, 0)
+        g.DrawLine(Pen, 0, 0, 0, 0.45F * R.Height)
+        Pen.Dispose()
+        g.Restore(State)
+    End Sub
+
+    ''' <summary>
+    ''' The arrows that narrow (pointing left, in R) and widen (pointing right, in the 10 px after R)
+    ''' the panel, in black while the pointer is on them.
+    ''' </summary>
+    Private Sub DrawTriangles(ByVal g As Graphics, ByVal R As RectangleF)
+        Dim Y As Single = R.Y + R.Height / 2
+        Using B As New SolidBrush(If(IsOnReduit, Color.Black, SystemColors.ActiveCaptionText))
+            g.FillPolygon(B, New PointF() {New PointF(R.Right - 2, Y - 4), New PointF(R.Right - 2, Y + 4), New PointF(R.X + 2, Y)})
+        End Using
+        Using B As New SolidBrush(If(IsOnAgrandit, Color.Black, SystemColors.ActiveCaptionText))
+            g.FillPolygon(B, New PointF() {New PointF(R.Right + 2, Y - 4), New PointF(R.Right + 2, Y + 4), New PointF(R.Right + R.Width - 2, Y)})
+        End Using
+    End Sub
+
     Private Sub DrawButton(ByVal g As Graphics)
 
         Dim State As GraphicsState = g.Save

@@ -451,14 +451,14 @@ Public Class MyFileInfoIndexValue
         Dim vF As New MyFileInfo
         T.Add(vF)
         TOrder = New MyOrderValueArray()
-        TOrder.Add(MyIndexValueFactory.SortOrder.Ascending)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
     Public Sub New(ByVal Fi As MyFileInfo, ByVal Order As MyOrderValueArray)
         MyBase.New()
         ' Fi is stored as it is, without a copy.
         T.Add(Fi)
         TOrder = New MyOrderValueArray()
-        TOrder.Add(MyIndexValueFactory.SortOrder.Ascending)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
     ''' <summary>
     ''' Retourne l'élément i
@@ -578,6 +578,17 @@ Public Class MyFileInfoIndexValueComparer
             mIsUnique = Value
         End Set
     End Property
+    ''' <summary>
+    ''' A file value holds one MyFileInfo: values are ordered by file name, ignoring case, in the
+    ''' order of that single component.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+        Dim Ix As IIndexValue = CType(x, IIndexValue), Iy As IIndexValue = CType(y, IIndexValue)
+        Return Ix.Order(0) * ObjectCompare.Compare(CType(Ix.Item(0), MyFileInfo).Name, CType(Iy.Item(0), MyFileInfo).Name)
+    End Function
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Return Compare(x, y)
+    End Function
 End Class
 ''' <summary>
 ''' Comparaison de MyFileInfo

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 
-Public Class MyRT
+Public Class MyRichT
     Inherits RichTextBox
 
     Dim P As New PictureBox

@@ -211,7 +211,7 @@ Public Class MyToolBoxStyle
 
         If Not myStream Is Nothing Then
             Dim myXPathDocument As New Xml.XPath.XPathDocument(myStream)
-            Dim myXMLLangueManager As New MyLangueManager(MyLangueManager.TypeLang.XMLForms)
+            Dim myXMLLangueManager As New MyLangueManager(MyLangueManager.TypeLang.Temp)
             myXMLLangueManager.SetXML(myXPathDocument)
 
             ' XPathDocument reads the whole stream in its constructor, so the stream can be

@@ -7,8 +7,8 @@ Imports Selrazo.Config
 ''' raises ItemClick on release.
 ''' </summary>
 <Serializable(), _
-DefaultProperty("Items"), _
-DefaultEvent("ItemClick"), _
+System.ComponentModel.DefaultProperty("Items"), _
+System.ComponentModel.DefaultEvent("ItemClick"), _
 ToolboxBitmap(GetType(XPGroup), "XPGroup.XPGroup.bmp")> _
 Public Class ToolBar
     Inherits System.Windows.Forms.ContainerControl

@@ -52,6 +52,36 @@ Imports Selrazo.Config.Déclarations
     <NonSerialized()> Private _TBar As ToolBar
     <NonSerialized()> Private _oImageList As ImageList
 
+    ''' <summary>
+    ''' An empty button: no icon, a black caption in Arial 7 under 16 px icons.
+    ''' </summary>
+    Sub New()
+        mText = ""
+        mCol = Color.Black
+        mImageIndex = -1
+        mF = New Font("Arial", 7, FontStyle.Regular)
+        mTaille = TailleImages.T16
+        mPosText = TextPosition.Bottom
+    End Sub
+    ''' <summary>
+    ''' Natural size of the button, kept in Size: the caption with the icon beside it or above it
+    ''' as PositionDuTexte says, 4 px of margin all round; 24 x 24 for the 16 px icon of compact
+    ''' toolbars.
+    ''' </summary>
+    Function MesureBouton(ByVal g As Graphics) As Size
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolBarPetit Then
+            mSize = New Size(24, 24)
+            Return mSize
+        End If
+        Dim T As SizeF = g.MeasureString(mText, mF)
+        Dim I As Integer = If(mImageIndex > -1, CInt(mTaille), 0)
+        If mPosText = TextPosition.Bottom Or mPosText = TextPosition.Top Then
+            mSize = New Size(CInt(Math.Max(T.Width, I)) + 8, CInt(T.Height) + I + 8)
+        Else
+            mSize = New Size(CInt(T.Width) + I + 8, CInt(Math.Max(T.Height, I)) + 8)
+        End If
+        Return mSize
+    End Function
     Sub New(ByVal Text As String, ByVal TextColor As Color, ByVal iIndex As Integer)
         Me.New()
         mText = Text

@@ -44,8 +44,8 @@ Partial Public Class ChangeDataPath
                         If IO.File.Exists(IO.Path.Combine(NewDataPath.Text, "Cynorel.Config.xml")) Then
                             Selrazo.Config.CONFIG.GENERAL.mAppRacine = NewDataPath.Text
                             Selrazo.Config.AppRacine = NewDataPath.Text
-                            MyCONFIG.Load()
-                            MyCONFIG.Save()
+                            Configuration.MyCONFIG.Load()
+                            Configuration.MyCONFIG.Save()
                             MyLicenceProvider.MyLicence.SetDataPath(NewDataPath.Text)
                             Return
                         End If
@@ -93,7 +93,7 @@ Partial Public Class ChangeDataPath
                     For Each de As DictionaryEntry In libs
                         Selrazo.Config.CONFIG.GENERAL.mLibs.Add(CStr(de.Key), CStr(de.Value))
                     Next
-                    MyCONFIG.Save()
+                    Configuration.MyCONFIG.Save()
                     MyLicenceProvider.MyLicence.SetDataPath(NewDataPath.Text)
                     Me.DialogResult = DialogResult.OK
                 End If

@@ -118,6 +118,10 @@ Namespace ToolStrip
     Public Class MyToolStripFenetre
         Inherits System.Windows.Forms.ToolStrip
 
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
         Function AddButton(ByVal f As IMyForm) As Object
             SetAutoSizeMode(AutoSizeMode.GrowOnly)
             Margin = New Padding(50, 0, 10, 0)
