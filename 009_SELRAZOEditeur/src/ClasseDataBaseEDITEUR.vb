@@ -597,7 +597,7 @@ Public Class ClasseDatabaseEDITEUR
 
         For Each dvNum In CType(TabFonctions, IDictionary)
             fNum = CType(dvNum.Value, MyTabFonc)
-            If fNum.TypeDeLaFonction = MyTabFonc.TypeDeFonction.NUMMER Then st = st & vbTab & fNum.NomDeLaFonctionUpper & "(" & fNum.ParametresDeLaFonction & ")" & " as " & fNum.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fNum.DefinitionDeLaFonction & vbCrLf
+            If fNum.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Numerique Then st = st & vbTab & fNum.NomDeLaFonctionUpper & "(" & fNum.ParametresDeLaFonction & ")" & " as " & fNum.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fNum.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -613,7 +613,7 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions Dates" & vbCrLf
         For Each dvTime In CType(TabFonctions, IDictionary)
             fTime = CType(dvTime.Value, MyTabFonc)
-            If fTime.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DATETIME Then st = st & vbTab & fTime.NomDeLaFonctionUpper & "(" & fTime.ParametresDeLaFonction & ")" & " as " & fTime.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fTime.DefinitionDeLaFonction & vbCrLf
+            If fTime.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DateHeure Then st = st & vbTab & fTime.NomDeLaFonctionUpper & "(" & fTime.ParametresDeLaFonction & ")" & " as " & fTime.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fTime.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -621,7 +621,7 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions Chaînes de caractères" & vbCrLf
         For Each dvChar In CType(TabFonctions, IDictionary)
             fChar = CType(dvChar.Value, MyTabFonc)
-            If fChar.TypeDeLaFonction = MyTabFonc.TypeDeFonction.CHAIN Then st = st & vbTab & fChar.NomDeLaFonctionUpper & "(" & fChar.ParametresDeLaFonction & ")" & " as " & fChar.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fChar.DefinitionDeLaFonction & vbCrLf
+            If fChar.TypeDeLaFonction = MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then st = st & vbTab & fChar.NomDeLaFonctionUpper & "(" & fChar.ParametresDeLaFonction & ")" & " as " & fChar.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fChar.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -629,14 +629,14 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions diverses" & vbCrLf
         For Each dvDiv In CType(TabFonctions, IDictionary)
             fDiv = CType(dvDiv.Value, MyTabFonc)
-            If fDiv.TypeDeLaFonction = MyTabFonc.TypeDeFonction.HIDDEN Then st = st & vbTab & fDiv.NomDeLaFonctionUpper & "(" & fDiv.ParametresDeLaFonction & ")" & " as " & fDiv.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fDiv.DefinitionDeLaFonction & vbCrLf
+            If fDiv.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Divers Then st = st & vbTab & fDiv.NomDeLaFonctionUpper & "(" & fDiv.ParametresDeLaFonction & ")" & " as " & fDiv.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fDiv.DefinitionDeLaFonction & vbCrLf
         Next
 
         Return st
     End Function
     Public Function ListeFoncMat() As String
         Dim st As String
-        Dim gfunc As MyDefFONC
+        Dim gfunc As Configuration.MyDefFONC
         st = st & "Fonctions Matricielles" & vbCrLf
         For Each gfunc In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             st = st & vbTab & gfunc.NomDeLaFonction.ToUpper & "(" & gfunc.ParametresDeLaFonction & ") as " & gfunc.TypeDeLaFonction & vbTab & " : " & gfunc.DefinitionDeLaFonction & vbCrLf
@@ -720,7 +720,7 @@ Public Class ClasseDatabaseEDITEUR
         Else
             ' Words without '%' are looked up only when the line's analysis places them inside a
             ' tabular function.
-            If TypePos = MyCodeFonctions.TypeWhereAreWe.FONCTIONTAB Then
+            If TypePos = MyCodeFonctions.TypeWhereAreWe.inTAB Then
                 FonctionTest = onFonctionTab(Mot)
             End If
         End If
@@ -737,7 +737,7 @@ Public Class ClasseDatabaseEDITEUR
         ' Macros are keyed without the leading '%'. A macro with an empty body gets no tooltip,
         ' and the function returns False.
         If Not Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
-        Dim Fonc As MySubRoutine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
+        Dim Fonc As Configuration.MySubRoutine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
         If Fonc.CorpsDeLaSubroutine <> Nothing Then
             mToolDesc.MacroSub = Fonc
             If mToolDesc.Visible = False Then
@@ -793,7 +793,7 @@ Public Class ClasseDatabaseEDITEUR
     End Sub
     Private Sub mText_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles mText.KeyUp
         Dim TT As ToolTip
-        Dim Abbr As MyAbbreviations
+        Dim Abbr As Configuration.MyAbbreviations
         Dim StelS As Integer
         ' Any key released with Ctrl down skips all the analysis below.
         If e.Control Then Exit Sub
@@ -891,7 +891,7 @@ Public Class ClasseDatabaseEDITEUR
     End Sub
 
     Public Sub IsAbbreviation()
-        Dim Abbr As MyAbbreviations
+        Dim Abbr As Configuration.MyAbbreviations
         Dim Abb As SortedDictionary(Of String, String)
         Dim CleAbb As KeyValuePair(Of String, String)
         Dim bl As Boolean
@@ -957,7 +957,7 @@ Public Class ClasseDatabaseEDITEUR
                 Dim ind As Integer = -1
                 j = 0
                 Dim GK As String
-                Dim MyF As KeyValuePair(Of String, MySubRoutine)
+                Dim MyF As KeyValuePair(Of String, Configuration.MySubRoutine)
                 For Each MyF In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                     GK = "%" & MyF.Value.NomDeLaSubroutine
                     ' ind is the position of the first macro whose "%name" starts with the
@@ -973,7 +973,7 @@ Public Class ClasseDatabaseEDITEUR
                     mToolLV.Items.Clear()
                     mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                     mToolLV.SelectionStart = mText.SelectionStart
-                    Dim MyF2 As KeyValuePair(Of String, MySubRoutine)
+                    Dim MyF2 As KeyValuePair(Of String, Configuration.MySubRoutine)
                     For Each MyF2 In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                         GK = "%" & MyF2.Value.NomDeLaSubroutine
                         mToolLV.Items.Add(GK)

@@ -1564,7 +1564,7 @@ Public Class ClasseEDITEUR
         Temp = "Fonctions Numériques" & ControlChars.NewLine
         For Each de As DictionaryEntry In TabFonctions
             Dim T As Config.MyTabFonc = de.Value
-            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Num Then
+            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Numerique Then
                 Temp = Temp & ControlChars.Tab & T.NomDeLaFonctionUpper & "(" & T.ParametresDeLaFonction & ") as " & T.ReturnTypeDeLaFonction & ControlChars.Tab & ControlChars.Tab & " : " & T.DefinitionDeLaFonction & ControlChars.NewLine
             End If
         Next
@@ -1573,7 +1573,7 @@ Public Class ClasseEDITEUR
         Temp = Temp & "Fonctions Statistiques" & ControlChars.NewLine
         For Each de As DictionaryEntry In TabFonctions
             Dim T As Config.MyTabFonc = de.Value
-            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Stat Then
+            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Statistique Then
                 Temp = Temp & ControlChars.Tab & T.NomDeLaFonctionUpper & "(" & T.ParametresDeLaFonction & ") as " & T.ReturnTypeDeLaFonction & ControlChars.Tab & ControlChars.Tab & " : " & T.DefinitionDeLaFonction & ControlChars.NewLine
             End If
         Next
@@ -1581,7 +1581,7 @@ Public Class ClasseEDITEUR
         Temp = Temp & "Fonctions Dates" & ControlChars.NewLine
         For Each de As DictionaryEntry In TabFonctions
             Dim T As Config.MyTabFonc = de.Value
-            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Dat Then
+            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.DateHeure Then
                 Temp = Temp & ControlChars.Tab & T.NomDeLaFonctionUpper & "(" & T.ParametresDeLaFonction & ") as " & T.ReturnTypeDeLaFonction & ControlChars.Tab & ControlChars.Tab & " : " & T.DefinitionDeLaFonction & ControlChars.NewLine
             End If
         Next
@@ -1589,7 +1589,7 @@ Public Class ClasseEDITEUR
         Temp = Temp & "Fonctions Chaînes de caractères" & ControlChars.NewLine
         For Each de As DictionaryEntry In TabFonctions
             Dim T As Config.MyTabFonc = de.Value
-            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Chn Then
+            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then
                 Temp = Temp & ControlChars.Tab & T.NomDeLaFonctionUpper & "(" & T.ParametresDeLaFonction & ") as " & T.ReturnTypeDeLaFonction & ControlChars.Tab & ControlChars.Tab & " : " & T.DefinitionDeLaFonction & ControlChars.NewLine
             End If
         Next
@@ -1597,7 +1597,7 @@ Public Class ClasseEDITEUR
         Temp = Temp & "Fonctions diverses" & ControlChars.NewLine
         For Each de As DictionaryEntry In TabFonctions
             Dim T As Config.MyTabFonc = de.Value
-            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Div Then
+            If T.TypeDeLaFonction = Config.MyTabFonc.TypeDeFonction.Divers Then
                 Temp = Temp & ControlChars.Tab & T.NomDeLaFonctionUpper & "(" & T.ParametresDeLaFonction & ") as " & T.ReturnTypeDeLaFonction & ControlChars.Tab & ControlChars.Tab & " : " & T.DefinitionDeLaFonction & ControlChars.NewLine
             End If
         Next
@@ -1709,11 +1709,11 @@ Public Class ClasseEDITEUR
         Else
             'CodeFonctions search
             Select Case Emplacement
-                Case Config.MyCodeFonctions.TypeWhereAreWe.Proc
+                Case Config.MyCodeFonctions.TypeWhereAreWe.inPROC
                     IsOnProc = onProcedure(txt, NoLigne, mot)
-                Case Config.MyCodeFonctions.TypeWhereAreWe.Tab
+                Case Config.MyCodeFonctions.TypeWhereAreWe.inTAB
                     IsOnProc = onFonctionTab(mot)
-                Case Config.MyCodeFonctions.TypeWhereAreWe.Matrix
+                Case Config.MyCodeFonctions.TypeWhereAreWe.inMATRIX
                     IsOnProc = onFonctionMatrix(mot)
             End Select
         End If

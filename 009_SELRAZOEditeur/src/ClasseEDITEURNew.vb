@@ -1657,15 +1657,15 @@ Bloup:
         If texte.Substring(0, 1) = "%" Then
             Trouve = onMacroSub(texte)
 
-        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.Rien Then
+        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.NoWhere Then
 
-        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.Proc Then
+        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.inPROC Then
             Trouve = onProcedure(Ligne, texte)
 
-        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.Tab Then
+        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.inTAB Then
             Trouve = onFonctionTab(texte)
 
-        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.Matrix Then
+        ElseIf Where = MyCodeFonctions.TypeWhereAreWe.inMATRIX Then
             Trouve = onFonctionMatrix(texte)
 
         End If
@@ -2416,7 +2416,7 @@ Free:
 
         For Each de As DictionaryEntry In TabFonctions
             Dim tabfonc As MyTabFonc = DirectCast(de.Value, MyTabFonc)
-            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Numérique Then _
+            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Numerique Then _
                 ListeFoncTab = ListeFoncTab & vbTab & tabfonc.NomDeLaFonctionUpper _
                                     & "(" & tabfonc.ParametresDeLaFonction & ")" &
                                     " as " & tabfonc.ReturnTypeDeLaFonction &
@@ -2438,7 +2438,7 @@ Free:
         ListeFoncTab = ListeFoncTab & "Fonctions Dates" & vbCrLf
         For Each de As DictionaryEntry In TabFonctions
             Dim tabfonc As MyTabFonc = DirectCast(de.Value, MyTabFonc)
-            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Date_Heure Then _
+            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DateHeure Then _
                 ListeFoncTab = ListeFoncTab & vbTab & tabfonc.NomDeLaFonctionUpper _
                                      & "(" & tabfonc.ParametresDeLaFonction & ")" &
                                      " as " & tabfonc.ReturnTypeDeLaFonction &
@@ -2449,7 +2449,7 @@ Free:
         ListeFoncTab = ListeFoncTab & "Fonctions Chaînes de caractères" & vbCrLf
         For Each de As DictionaryEntry In TabFonctions
             Dim tabfonc As MyTabFonc = DirectCast(de.Value, MyTabFonc)
-            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Chaine Then _
+            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then _
                 ListeFoncTab = ListeFoncTab & vbTab & tabfonc.NomDeLaFonctionUpper _
                                      & "(" & tabfonc.ParametresDeLaFonction & ")" &
                                      " as " & tabfonc.ReturnTypeDeLaFonction &
@@ -2460,7 +2460,7 @@ Free:
         ListeFoncTab = ListeFoncTab & "Fonctions diverses" & vbCrLf
         For Each de As DictionaryEntry In TabFonctions
             Dim tabfonc As MyTabFonc = DirectCast(de.Value, MyTabFonc)
-            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Liste_Fichiers Then _
+            If tabfonc.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Divers Then _
                 ListeFoncTab = ListeFoncTab & vbTab & tabfonc.NomDeLaFonctionUpper _
                                      & "(" & tabfonc.ParametresDeLaFonction & ")" &
                                      " as " & tabfonc.ReturnTypeDeLaFonction &

@@ -373,6 +373,30 @@ Partial Public Class LogControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' A left press selects the line under the pointer, or clears the selection below the last
+    ''' line, and starts mTimer, which extends the selection while the button is held.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        mPoint = e.Location
+        mPointEnCours = e.Location
+        Dim NumeroLigne As Integer = Math.Floor(e.Y / 15) + VS.Value
+        If NumeroLigne >= 1 And NumeroLigne <= mLog.N Then
+            mLigneDeb = NumeroLigne
+            mLigneFin = NumeroLigne
+        Else
+            mLigneDeb = -1
+            mLigneFin = -1
+        End If
+        ReDrawAll()
+        mTimer.Start()
+    End Sub
+
+    Private Sub Pold_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mPointEnCours = e.Location
+    End Sub
+
     Private Sub Pold_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Pold.MouseUp
         Dim mB As MouseButtons = e.Button
         Select Case mB

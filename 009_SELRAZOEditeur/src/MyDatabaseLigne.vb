@@ -58,7 +58,7 @@ Friend Class MyDatabaseLigne
   Friend SelFin As Integer
   Friend CommentLignePrecedente As Boolean
   Friend CommentLigneSuivante As Boolean
-  Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+  Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
   Friend ProcEnCours As String
   Friend OptionEnCours As String
   Friend NiveauFor As Integer
@@ -277,7 +277,7 @@ Friend Class MyDatabaseLigne
     Lang(16) = "NotIn"
     Lang(17) = "Not"
     '
-    WhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+    WhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
     ProcEnCours = ""
   End Sub
 
@@ -587,7 +587,7 @@ Friend Class MyDatabaseLigne
     Dim Ligne As String = Me.TexteLigne
     ' InQ must cover positions 1 to Len(Ligne), because every highlighter reads it at 1-based
     ' positions.
-    Selrazo.Config.InQuoteTab(Ligne, InQ, "'")
+    Selrazo.Config.MyEditeurFonctions.InQuoteTab(Ligne, InQ, "'")
     '
     GestionCOMMENTAIRE(Ligne)
     '
@@ -597,7 +597,7 @@ Friend Class MyDatabaseLigne
     '
     Dim Temp() As String = Ligne.Replace(Chr(10), "").Trim.Split(" "c)
     Select Case WhereAreWe
-      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
         GestionDATABASEGLOBAL(Ligne, Temp, InQ)
     End Select
   End Sub
@@ -737,7 +737,7 @@ Friend Class MyDatabaseLigne
     Dim Long1 As Integer
     Dim Long2 As Integer
     ' Attention : on perd les sauts de ligne de fonction trop longues
-    Tempostr = Selrazo.Config.ReplaceChaine(St, Chr(32) & vbLf, vbLf)
+    Tempostr = Selrazo.Config.MyEditeurFonctions.ReplaceChaine(St, Chr(32) & vbLf, vbLf)
     If Tempostr = Nothing Then
       Me.TexteLigne = ""
     End If
@@ -750,7 +750,7 @@ Friend Class MyDatabaseLigne
         If Long1 < i Then
           sb.Append(Space(i - Long1))
         End If
-        ValTemp = Selrazo.Config.NettoyeSyntaxe(Vals(k).Trim, True)
+        ValTemp = Selrazo.Config.MyEditeurFonctions.NettoyeSyntaxe(Vals(k).Trim, True)
         ' A trailing "= " added by the cleaning is removed unless the piece already ended with
         ' "= ".
         If ValTemp.EndsWith("= ") And (Not (Vals(k).EndsWith("= "))) Then
@@ -866,7 +866,7 @@ Friend Class MyDatabaseLigne
     Dim TabQ As System.Collections.ArrayList
     Dim StRet As New StringBuilder
     StRet.Append(St)
-    TabQ = Selrazo.Config.InQuoteArray(St, "'")
+    TabQ = Selrazo.Config.MyEditeurFonctions.InQuoteArray(St, "'")
     i = St.ToUpper.IndexOf(Fonc.ToUpper)
     Do While i >= 0
       If i > 0 Then
@@ -896,7 +896,7 @@ Friend Class MyDatabaseLigne
     Dim Ligne As String = Me.TexteLigne
     If Me.TexteLigne = "" Then Exit Sub
     For i = 0 To MacroLang.Length - 1
-      Ligne = Selrazo.Config.ReplaceChaineCase(Ligne _
+      Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne _
                                     , LCase(Me.MacroLang(i)) _
                                     , Me.MacroLang(i))
     Next
@@ -909,18 +909,18 @@ Friend Class MyDatabaseLigne
       Ligne = ReplaceFonc(Ligne, "%" & _SubR.Value.NomDeLaSubroutine & "(", "%" & _SubR.Value.NomDeLaSubroutine & "(")
     Next
     Select Case Me.WhereAreWe
-      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
         ' Only the first word is recased here, so an identifier containing these letters
         ' elsewhere in the line is left untouched.
         Ligne = ReplaceCase(Ligne, "database", "Database", True)
         Ligne = ReplaceCase(Ligne, "use", "Use", True)
-        Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, "where", "Where")
-        Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, "rename", "Rename")
+        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "where", "Where")
+        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "rename", "Rename")
         Ligne = ReplaceFonc(Ligne, "and", "And")
         Ligne = ReplaceFonc(Ligne, "or", "Or")
         Ligne = ReplaceFonc(Ligne, "in", "In")
         For i = 0 To Me.MotCleDatabase.Length - 1
-          Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
+          Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
         Next
         ' Puts spaces around every "*", then restores "(*)". Example: "a*b" becomes "a * b", and
         ' "count(*)" stays "count(*)".

@@ -359,9 +359,9 @@ Friend Class MyDatabaseLignes
                     End Select
                 End If
             Next
-            P.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.InSection
+            P.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.inDATABASE
         Else
-            P.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.None
+            P.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.NoWhere
             P.ProcEnCours = Nothing
             P.OptionEnCours = Nothing
         End If

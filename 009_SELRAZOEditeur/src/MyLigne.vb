@@ -48,7 +48,7 @@ Friend Class MyLigne
     ''' <summary>
     ''' Chooses which set of rules Colorier and FormatCase apply to this line.
     ''' </summary>
-    Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Rien
+    Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.NoWhere
     Friend ProcEnCours As String
     Friend OptionEnCours As String
     ''' <summary>
@@ -246,7 +246,7 @@ Friend Class MyLigne
         Lang(12) = "Select"
         Lang(13) = "Case"
         Lang(14) = "Reference"
-        WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Rien
+        WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.NoWhere
         ProcEnCours = ""
 
     End Sub
@@ -820,11 +820,11 @@ Friend Class MyLigne
         Dim Temp As String() = tmp.Split(" "c)
 
         Select Case WhereAreWe
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Proc : GestionPROCGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Tab : GestionTABGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Database : GestionDATABASEGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Matrix : GestionMATRIXGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Rien : GestionNOWHERE(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inPROC : GestionPROCGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inTAB : GestionTABGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE : GestionDATABASEGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inMATRIX : GestionMATRIXGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.NoWhere : GestionNOWHERE(Ligne, Temp, InQ)
         End Select
 
     End Sub
@@ -1155,7 +1155,7 @@ Friend Class MyLigne
 
         'On casse la seconde partie (On doit notamment choisir entre Tab et Rename, Keep, Drop,...), = et le nom de la Tab
         'à chaque ouverture de table
-        If WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Tab Then
+        If WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inTAB Then
             St = ReplaceCase(St, "tab", "Tab", True)
             St = ReplaceCase(St, "where", "Where")
             St = ReplaceCase(St, "rename", "Rename")
@@ -1219,7 +1219,7 @@ Friend Class MyLigne
                 St = ReplaceFonc(St, tf.NomDeLaFonction & "(", tf.NomDeLaFonction & "(")
             Next
             'Database
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Database Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE Then
             St = ReplaceCase(St, "database", "Database", True)
             St = ReplaceCase(St, "where", "Where")
             St = ReplaceCase(St, "rename", "Rename")
@@ -1276,7 +1276,7 @@ Friend Class MyLigne
             Next
 
             'PROC
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Proc Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inPROC Then
             St = ReplaceCase(St, "proc", "Proc", True)
 
             Dim P As MyProcs = Config.Déclarations.CONFIG.GENERAL.mProcs
@@ -1297,7 +1297,7 @@ Friend Class MyLigne
                 Next
             End If
             'Matrix
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Matrix Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inMATRIX Then
 
             St = ReplaceCase(St, "matrix", "Matrix", True)
             St = ReplaceCase(St, "tabinmat", "TabInMat", True)

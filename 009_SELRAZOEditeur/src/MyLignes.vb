@@ -311,7 +311,7 @@ Friend Class MyLignes
 
                 Select Case FirstMot.ToUpper
                     Case "PROC"
-                        P.WhereAreWe = TypeWhereAreWe.Procs
+                        P.WhereAreWe = TypeWhereAreWe.inPROC
                         P.ProcEnCours = WhichProc(Pr.TexteLigne.Trim)
                         St = Me.FirstMot(P.TexteLigne)
                         ' For an unknown procedure, OptionEnCours is left as it was.
@@ -320,22 +320,22 @@ Friend Class MyLignes
                         If P1.OptionExist(St) Then P.OptionEnCours = St.ToUpper Else P.OptionEnCours = Nothing
                         Exit Sub
                     Case "TAB"
-                        P.WhereAreWe = TypeWhereAreWe.Tab
+                        P.WhereAreWe = TypeWhereAreWe.inTAB
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "DATABASE"
-                        P.WhereAreWe = TypeWhereAreWe.DataBase
+                        P.WhereAreWe = TypeWhereAreWe.inDATABASE
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "MATRIX"
-                        P.WhereAreWe = TypeWhereAreWe.Matrix
+                        P.WhereAreWe = TypeWhereAreWe.inMATRIX
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "CLASSE"
-                        P.WhereAreWe = TypeWhereAreWe.Classe
+                        P.WhereAreWe = TypeWhereAreWe.inCLASSE
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
@@ -343,7 +343,7 @@ Friend Class MyLignes
                         ' If loops or conditions opened after the closing line are still open,
                         ' WhereAreWe keeps whatever value it already had.
                         If P.NiveauFor = 0 And P.NiveauIf = 0 Then
-                            P.WhereAreWe = TypeWhereAreWe.None : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
+                            P.WhereAreWe = TypeWhereAreWe.NoWhere : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
                         End If
                         Exit Sub
                     Case Else
@@ -372,7 +372,7 @@ Friend Class MyLignes
                 End Select
             Next
         Else
-            P.WhereAreWe = TypeWhereAreWe.None : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
+            P.WhereAreWe = TypeWhereAreWe.NoWhere : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
         End If
     End Sub
     Public Function FirstMot(ByVal St As String) As String

@@ -1051,22 +1051,22 @@ Friend Class MyMatLigne
         Temp = Ligne.Replace(vbNewLine, "").Trim.Split(" ")
         Select Case WhereAreWe
 
-            Case (MyCodeFonctions.TypeWhereAreWe.IsInProc)
+            Case (MyCodeFonctions.TypeWhereAreWe.inPROC)
 
                 'on gère la ligne de déclaration de proc
                 Call GestionPROCGLOBAL(RT, Ligne, Temp, InQ)
 
-            Case (MyCodeFonctions.TypeWhereAreWe.IsInTab)
+            Case (MyCodeFonctions.TypeWhereAreWe.inTAB)
 
                 Call GestionTABGLOBAL(RT, Ligne, Temp, InQ)
 
                 ' *** DATABASE *** DATABASE *** DATABASE *** 
-            Case (MyCodeFonctions.TypeWhereAreWe.IsInDatabase)
+            Case (MyCodeFonctions.TypeWhereAreWe.inDATABASE)
 
                 Call GestionDATABASEGLOBAL(RT, Ligne, Temp, InQ)
 
                 '*** *** *** *** *** *** *** *** *** *** *** *** 
-            Case (MyCodeFonctions.TypeWhereAreWe.IsInMatrix)
+            Case (MyCodeFonctions.TypeWhereAreWe.inMATRIX)
 
                 Call GestionMATRIXGLOBAL(RT, Ligne, Temp, InQ)
 
@@ -1490,6 +1490,13 @@ Friend Class MyMatLigne
     End Function
 
     ''' <summary>
+    ''' Position of Fonc in St from Debut on, without regard to case; -1 when absent.
+    ''' </summary>
+    Private Function StringIndexOfUp(ByVal St As String, ByVal Fonc As String, Optional ByVal Debut As Integer = 0) As Integer
+        Return St.ToUpper.IndexOf(Fonc.ToUpper, Debut)
+    End Function
+
+    ''' <summary>
     ''' Fixes keyword casing in TexteLigne, using the keyword set of the current WhereAreWe.
     ''' Macro words and macro functions are fixed in every block.
     ''' </summary>
@@ -1520,7 +1527,7 @@ Friend Class MyMatLigne
 
         '***************** POUR TAB 
         '*************** rename klkj (mettre la premiere lettre en majuscule puis tout le reste suit 
-        If Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.IsInTab Then
+        If Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.inTAB Then
 
             ' FirstWordOnly keywords are only recased when they are the first word of the
             ' line.
@@ -1602,7 +1609,7 @@ Friend Class MyMatLigne
             End While
 
             ' MODS DATABASE 
-        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.IsInDatabase Then
+        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.inDATABASE Then
 
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "database", "Database", True)
 
@@ -1670,7 +1677,7 @@ Friend Class MyMatLigne
                 Me.TexteLigne = ReplaceFonc(Me.TexteLigne, Tab.NomDeLaFonction & "(", Tab.NomDeLaFonction & "(")
             End While
 
-        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.IsInProc Then
+        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.inPROC Then
 
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "proc", "Proc", True)
 
@@ -1699,7 +1706,7 @@ Friend Class MyMatLigne
 
             End If
 
-        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.IsInMatrix Then
+        ElseIf Me.WhereAreWe = MyCodeFonctions.TypeWhereAreWe.inMATRIX Then
 
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "matrix", "Matrix", True)
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "tabinmat", "TabInMat", True)

@@ -337,7 +337,7 @@ Friend Class MyMatLignes
                 MotMaj = Mot.ToUpper
                 Select Case MotMaj
                     Case "PROC"
-                        li.WhereAreWe = TypeWhereAreWe.PROC
+                        li.WhereAreWe = TypeWhereAreWe.inPROC
                         li.ProcEnCours = WhichProc(OldLi.TexteLigne.Trim)
                         Option1 = FirstMot(li.TexteLigne)
                         ' For an unknown procedure, OptionEnCours keeps its previous value.
@@ -352,22 +352,22 @@ Friend Class MyMatLignes
                         End If
                         Exit For
                     Case "TAB"
-                        li.WhereAreWe = TypeWhereAreWe.TAB
+                        li.WhereAreWe = TypeWhereAreWe.inTAB
                         li.ProcEnCours = Nothing
                         li.OptionEnCours = Nothing
                         Exit For
                     Case "DATABASE"
-                        li.WhereAreWe = TypeWhereAreWe.DATABASE
+                        li.WhereAreWe = TypeWhereAreWe.inDATABASE
                         li.ProcEnCours = Nothing
                         li.OptionEnCours = Nothing
                         Exit For
                     Case "MATRIX"
-                        li.WhereAreWe = TypeWhereAreWe.MATRIX
+                        li.WhereAreWe = TypeWhereAreWe.inMATRIX
                         li.ProcEnCours = Nothing
                         li.OptionEnCours = Nothing
                         Exit For
                     Case "CLASSE"
-                        li.WhereAreWe = TypeWhereAreWe.CLASSE
+                        li.WhereAreWe = TypeWhereAreWe.inCLASSE
                         li.ProcEnCours = Nothing
                         li.OptionEnCours = Nothing
                         Exit For
@@ -375,7 +375,7 @@ Friend Class MyMatLignes
                         ' The context is cleared only when the FOR and IF counts between the
                         ' closer and this line net to zero. Otherwise the previous context stays.
                         If li.NiveauFor = 0 And li.NiveauIf = 0 Then
-                            li.WhereAreWe = TypeWhereAreWe.RIEN
+                            li.WhereAreWe = TypeWhereAreWe.NoWhere
                             li.ProcEnCours = Nothing
                             li.OptionEnCours = Nothing
                         End If
@@ -406,7 +406,7 @@ Friend Class MyMatLignes
                 End Select
             Next
         Else
-            li.WhereAreWe = TypeWhereAreWe.RIEN
+            li.WhereAreWe = TypeWhereAreWe.NoWhere
             li.ProcEnCours = Nothing
             li.OptionEnCours = Nothing
         End If
