@@ -437,14 +437,14 @@ Public Class ClasseDatabaseEDITEUR
     Public Sub Undo()
         mRedo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mUndo.Item(mUndo.Count - 1)
+        RemplaceSelectionRtf(mText, mUndo.Item(mUndo.Count - 1))
         mUndo.Remove(mUndo.Count - 1)
     End Sub
 
     Public Sub Redo()
         mUndo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mRedo.Item(mRedo.Count - 1)
+        RemplaceSelectionRtf(mText, mRedo.Item(mRedo.Count - 1))
         mRedo.Remove(mRedo.Count - 1)
     End Sub
     Public Sub Copy()

@@ -1434,7 +1434,7 @@ Bloup:
         mText.SelectAll()
         ' The last undo snapshot replaces all content. The caret read afterwards sits at the end
         ' of the restored text.
-        mText.SelectedRtf = mUndo(mUndo.Count - 1)
+        RemplaceSelectionRtf(mText, mUndo(mUndo.Count - 1))
         Dim SelStart As Integer = mText.SelectionStart
 
         Lignes.InitLignes(TexteBefore & mText.Text & TexteAfter)
@@ -1446,7 +1446,7 @@ Bloup:
     Public Sub Redo()
         mUndo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mRedo(mRedo.Count - 1)
+        RemplaceSelectionRtf(mText, mRedo(mRedo.Count - 1))
         Dim SelStart As Integer = mText.SelectionStart
 
         Lignes.InitLignes(TexteBefore & mText.Text & TexteAfter)

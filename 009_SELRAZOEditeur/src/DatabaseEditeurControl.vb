@@ -80,8 +80,9 @@ Public Class DatabaseEditeurControl
     End Function
     Public Sub OuvrePGMSQL(ByVal Path As String)
         Try
-            ' LoadFile without a stream type expects RTF and throws on plain text. The file is
-            ' then read as text and replaces the whole content.
+            ' LoadFile without a stream type expects RTF and throws on plain text (Mono's does not,
+            ' hence the test). The file is then read as text and replaces the whole content.
+            If Not System.IO.File.ReadAllText(Path).StartsWith("{\rtf") Then Throw New ArgumentException(Path)
             RT.LoadFile(Path)
         Catch ex As Exception
             Dim file As New System.IO.StreamReader(Path)

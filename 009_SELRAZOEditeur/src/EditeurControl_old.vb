@@ -97,7 +97,9 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
     Sub OuvrePGM(ByVal Path As String)
         Try
             ' LoadFile reads RTF; on failure the file is read as plain text, and a missing file
-            ' leaves the editor's path unchanged.
+            ' leaves the editor's path unchanged. Mono's LoadFile takes any text for RTF, so a
+            ' file that is not RTF fails here as it does under Windows.
+            If Not System.IO.File.ReadAllText(Path).StartsWith("{\rtf") Then Throw New ArgumentException(Path)
             RT.LoadFile(Path)
         Catch THE As Exception
             If System.IO.File.Exists(Path) Then

@@ -937,26 +937,24 @@ Friend Class MyDatabaseLigne
   End Sub
 
   ''' <summary>
-  ''' Replaces the statement under SelStart in RTOri with the whole content of RT, kept as RTF so
-  ''' the colours travel with it. The work is done on a scratch box so RTOri.Rtf is assigned only
-  ''' once, and the scroll position and caret are put back afterwards.
+  ''' Replaces the statement under SelStart in RTOri with the whole content of RT, colours
+  ''' included (MyRtfMono), and puts the scroll position and caret back afterwards.
   ''' </summary>
   Friend Sub RemplaceLigne(ByRef RTOri As System.Windows.Forms.RichTextBox, ByVal SelStart As Integer, ByVal IsAlreadyLocked As Boolean)
     Dim SelD As Integer
     Dim SelF As Integer
     Dim Li() As String
     Dim NumLig As Integer
-    Dim NewRT As New System.Windows.Forms.RichTextBox
+    Dim NewRT As System.Windows.Forms.RichTextBox = RTOri
     Dim pt As New POINT
-    ' Assigning Rtf below replaces the whole text and moves the view, so the scroll offset is
-    ' read first and sent back at the end.
+    ' Replacing the text below moves the view, so the first visible character is read first
+    ' and scrolled back to at the end.
     Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
     ' Redraw is stopped only when the caller has not already stopped it. The same flag decides
     ' whether it is turned back on, so a caller that holds the lock keeps control of it.
     If Not IsAlreadyLocked Then
       RTOri.SuspendLayout()
     End If
-    NewRT.Rtf = RTOri.Rtf
     ' A "line" here is a ';'-separated statement. Each part adds its length plus 1 for the
     ' separator. Example: "ab;cde;f" with SelStart 4 gives NumLig 1, SelD 3 and SelF 6, which is
     ' exactly "cde".
@@ -967,17 +965,15 @@ Friend Class MyDatabaseLigne
     ' Selection de toutle RT 
     RT.Select(0, RT.TextLength)
     NewRT.Select(SelD, SelF - SelD)
-    ' SelectedRtf reads only the selection, which is why RT was fully selected just above. This
-    ' overwrites the statement's text but leaves its ';' separators in place.
-    NewRT.SelectedRtf = RT.SelectedRtf
-    NewRT.SelectionLength = 0
-    RTOri.Rtf = NewRT.Rtf
+    ' This overwrites the statement's text but leaves its ';' separators in place.
+    RemplaceSelection(NewRT, RT, RT.Text.Length)
+    Dim Curseur As Integer = NewRT.SelectionStart
     ' RTOri gets the caret position that NewRT holds after the insertion, with nothing selected.
     RTOri.SelectionStart = NewRT.SelectionStart
     RTOri.SelectionLength = 0
     RTOri.Select(PremierVisible, 0)
     RTOri.ScrollToCaret()
-    RTOri.Select(NewRT.SelectionStart, 0)
+    RTOri.Select(Curseur, 0)
     If Not IsAlreadyLocked Then
       RTOri.ResumeLayout()
       RTOri.Refresh()

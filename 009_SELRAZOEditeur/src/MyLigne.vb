@@ -1355,14 +1355,14 @@ Friend Class MyLigne
     ''' </summary>
     Friend Sub RemplaceLigne(ByRef RTOri As RichTextBox, ByVal SelStart As Integer, ByVal IsAlreadyLocked As Boolean)
         Dim SelStartDebutLigne As Integer, SelStartFinLigne As Integer
-        Dim rtTemp As New RichTextBox
+        Dim rtTemp As RichTextBox = RTOri
         Dim Li As String()
         Dim NumLigne As Integer
         Dim Point As New POINT
 
 #Region "Test 1"
-        ' The scroll position must be read before the content is replaced, because assigning Rtf
-        ' below moves the view.
+        ' The first visible character must be read before the content is replaced, because
+        ' replacing it below moves the view.
         Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
         'même avec lock le code s'affiche
         If Not IsAlreadyLocked Then
@@ -1371,9 +1371,7 @@ Friend Class MyLigne
             RTOri.SuspendLayout()
         End If
 
-        ' The edit is done on an off-screen copy, so the editor's own selection is never moved
-        ' onto the replaced range.
-        rtTemp.Rtf = RTOri.Rtf
+        ' The edit is done in place by MyRtfMono, which Mono's RTF reading requires.
         ' Statements end with ';', so a line here is the text between two semicolons and may span
         ' several line breaks. The semicolons belong to no segment, which is why the helpers below
         ' count each one as one extra character.
@@ -1386,16 +1384,15 @@ Friend Class MyLigne
         ' RT must already hold this line's text as coloured by Colorier. All of it is taken.
         RT.Select(0, RT.TextLength)   'On prend la ligne dans sa version temporaire colorisée
         rtTemp.Select(SelStartDebutLigne, SelStartFinLigne - SelStartDebutLigne)  'Et on remplace dans le rtb temporaire...
-        rtTemp.SelectedRtf = RT.SelectedRtf
-        rtTemp.SelectionLength = 0
-        RTOri.Rtf = rtTemp.Rtf                            'On remet le rtb temporaire colorisé dans le rtb original
+        RemplaceSelection(rtTemp, RT, RT.Text.Length)
+        Dim Curseur As Integer = rtTemp.SelectionStart
         RTOri.SelectionStart = rtTemp.SelectionStart
         RTOri.SelectionLength = 0
 
-        ' Restored only after the Rtf assignment, which would otherwise undo it.
+        ' Restored only after the replacement, which would otherwise undo it.
         RTOri.Select(PremierVisible, 0)
         RTOri.ScrollToCaret()
-        RTOri.Select(rtTemp.SelectionStart, 0)
+        RTOri.Select(Curseur, 0)
 
         If Not IsAlreadyLocked Then
             ' ResumeLayout does not repaint. Refresh forces the repaint of everything that
