@@ -412,7 +412,7 @@ Public Class ClasseDatabaseEDITEUR
 #Region "SYSTEME D'EVENEMENTS"
 
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mText.TextChanged
         If IsChangePGMEDIT = True Then Exit Sub
         If mText.Text.Length > 2 AndAlso (mText.Lines.Length > 1 And mText.GetLineFromCharIndex(mText.SelectionStart) > 0) Then
             ' This runs only when the caret is at the start of a line (its line differs from that

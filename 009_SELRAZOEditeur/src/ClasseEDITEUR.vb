@@ -1372,7 +1372,7 @@ Public Class ClasseEDITEUR
 
     End Sub
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mText.TextChanged
         If IsChangePGMEDIT Then Exit Sub
         If Not IsActive Then Exit Sub
         If mText.Text.Length > 2 Then

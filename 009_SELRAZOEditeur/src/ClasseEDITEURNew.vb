@@ -1382,7 +1382,7 @@ Bloup:
 
 #Region "Evènements liés au textbox"
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mText.TextChanged
 
         ' Evènement perso lorsque l'on change de ligne
         If IsChangePGMEDIT Then Exit Sub
