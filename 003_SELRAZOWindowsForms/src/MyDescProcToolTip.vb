@@ -275,6 +275,9 @@ Public Class MyDescProcToolTip
             Dim cp As CreateParams = MyBase.CreateParams
             cp.ExStyle = cp.ExStyle Or WS_EX_NOACTIVATE Or WS_EX_TOOLWINDOW Or WS_EX_TOPMOST
             cp.Parent = MotherIntPtr
+            ' With no parent window the tip is a pop-up (WS_POPUP in place of WS_CHILD) placed in screen
+            ' coordinates; with one, a child of that window.
+            If cp.Parent = IntPtr.Zero Then cp.Style = cp.Style And Not &H40000000 Or &H80000000
             Return cp
         End Get
     End Property
@@ -297,8 +300,8 @@ Public Class MyDescProcToolTip
             Me.CreateControl()
         End If
         ' 1 is SW_SHOWNORMAL. The window is shown first and then reparented.
-        ShowWindow(Me.Handle, &H1)
-        SetParent(Me.Handle, MotherIntPtr)
+        Show()
+        Parent = Control.FromHandle(MotherIntPtr) : BringToFront()
     End Sub
 
 #End Region

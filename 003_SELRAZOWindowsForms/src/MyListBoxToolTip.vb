@@ -114,6 +114,9 @@ Public Class MyListBoxToolTip
             ' The creation parent and the SetParent target in affichageFlottant are both
             ' EditeurIntPtr, so change them together.
             cp.Parent = EditeurIntPtr
+            ' With no parent window the tip is a pop-up (WS_POPUP in place of WS_CHILD) placed in screen
+            ' coordinates; with one, a child of that window.
+            If cp.Parent = IntPtr.Zero Then cp.Style = cp.Style And Not &H40000000 Or &H80000000
             Return cp
         End Get
     End Property
@@ -136,8 +139,8 @@ Public Class MyListBoxToolTip
             Me.CreateControl()
         End If
         ' 1 is SW_SHOWNORMAL. The window is shown before it is reparented.
-        ShowWindow(Me.Handle, &H1)
-        SetParent(Me.Handle, EditeurIntPtr)
+        Show()
+        Parent = Control.FromHandle(EditeurIntPtr) : BringToFront()
     End Sub
 
 #End Region

@@ -20,8 +20,7 @@ Public Class MyListViewDoubleBuffer
     '-------------------------------------------------------------------------------
     '
     Public Sub SetDoubleBuffered()
-        ' wParam is the mask and lParam the value, so only the double-buffer bit changes.
-        SendMessage(Handle, LVM_SETEXTENDEDLISTVIEWSTYLE, LVS_EX_DOUBLEBUFFER, LVS_EX_DOUBLEBUFFER)
+        DoubleBuffered = True
     End Sub
     Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
         ' The extended style lives on the native window and is lost when the handle is recreated,

@@ -118,6 +118,9 @@ ByVal nCmdShow As Integer) As Integer
             ' stays above others, gets no taskbar button and does not take activation when shown.
             Params.ExStyle = Params.ExStyle Or &H8 Or &H80 Or &H8000000
             Params.Parent = Selrazo.Config.Déclarations.MotherIntPtr
+            ' With no parent window the tip is a pop-up (WS_POPUP in place of WS_CHILD) placed in screen
+            ' coordinates; with one, a child of that window.
+            If Params.Parent = IntPtr.Zero Then Params.Style = Params.Style And Not &H40000000 Or &H80000000
             Return Params
         End Get
     End Property
@@ -140,8 +143,8 @@ ByVal nCmdShow As Integer) As Integer
             Me.CreateControl()
         End If
         ' 1 is SW_SHOWNORMAL. The window is shown first, then re-parented under MotherIntPtr.
-        ShowWindow(Me.Handle, 1)
-        SetParent(Me.Handle, Selrazo.Config.Déclarations.MotherIntPtr)
+        Show()
+        Parent = Control.FromHandle(Selrazo.Config.Déclarations.MotherIntPtr) : BringToFront()
     End Sub
     Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(pe)

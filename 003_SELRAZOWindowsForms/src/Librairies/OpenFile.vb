@@ -231,16 +231,14 @@ Public Class OpenFile
                             indx += 1
                         Else
                             Try
-                                ' Concatenation names the file only if the library path ends with
-                                ' a separator.
-                                Dim ico As Icon = GetIcon(src & mFi.Name)
+                                Dim ico As Icon = GetIcon(IO.Path.Combine(src, mFi.Name))
                                 HashIconeIndex.Add(mFi.Extension, indx)
                                 HashIco.Add(mFi.Extension, ico)
                                 ImageList1.Images.Add(ico)
                                 indx += 1
                             Catch ex As Exception
 
-                                ' Icon.FromHandle throws when no icon handle came back. The
+                                ' ExtractAssociatedIcon throws when the file gives no icon. The
                                 ' placeholder still takes a slot so later indexes stay aligned.
                                 HashIconeIndex.Add(mFi.Extension, indx)
                                 ImageList1.Images.Add(mMissingBMP)
@@ -401,13 +399,7 @@ Public Class OpenFile
 
     Private Function GetIcon(ByVal Filename As String) As System.Drawing.Icon
 
-        Dim hImg As IntPtr
-        Dim shinfo As New SHFILEINFO()
-        ' Asks for a small icon; only shinfo.hIcon is used.
-        hImg = SHGetFileInfo(Filename, 0, shinfo, Marshal.SizeOf(shinfo), _
-            SHGFI_ICON Or SHGFI_SMALLICON)
-
-        Return System.Drawing.Icon.FromHandle(shinfo.hIcon)
+        Return System.Drawing.Icon.ExtractAssociatedIcon(Filename)
 
     End Function
 

@@ -249,7 +249,7 @@ Namespace Librairies
                                 Else
                                     Dim Ic As Icon
                                     Try
-                                        Ic = GetIcon(Path & MyFi.Name)
+                                        Ic = GetIcon(IO.Path.Combine(Path, MyFi.Name))
                                         Me.HashIconeIndex.Add(MyFi.Extension, I)
                                         Me.HashIco.Add(MyFi.Extension, Ic)
                                         Me.ImageList1.Images.Add(Ic)
@@ -374,13 +374,7 @@ Namespace Librairies
             Me.AfficherContenuDossier()
         End Sub
         Private Function GetIcon(ByVal Filename As String) As Icon
-            Dim Hld As IntPtr
-            Dim Fi As New SHFILEINFO
-            Hld = MyClass.SHGetFileInfo(Filename, 0, Fi,
-            Marshal.SizeOf(Fi), SHGFI_ICON Or SHGFI_SMALLICON)
-            ' Icon.FromHandle does not take ownership of hIcon; the returned Icon wraps the
-            ' shell's handle.
-            Return Icon.FromHandle(Fi.hIcon)
+            Return Icon.ExtractAssociatedIcon(Filename)
         End Function
 
         Private Sub FiltreItem_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FiltreItem.SelectedIndexChanged
