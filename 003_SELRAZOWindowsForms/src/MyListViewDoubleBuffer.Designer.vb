@@ -1,5 +1,5 @@
 Partial Class MyListViewDoubleBuffer
-    Inherits ListView
+    Inherits System.Windows.Forms.ListView
 
     ' Component overrides dispose to clean up the component list.
 

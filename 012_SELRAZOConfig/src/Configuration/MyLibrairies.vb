@@ -3,8 +3,8 @@ Imports System.Xml.Linq
 
 Namespace Configuration
     ''' <summary>
-    ''' Library name to folder map; names and paths are both stored upper-cased, so Item returns the
-    ''' path in upper case.
+    ''' Library name to folder map; names are stored upper-cased and paths as given, and both are
+    ''' compared ignoring case.
     ''' </summary>
     Public Class MyLibrairies
         Inherits SortedDictionary(Of String, String)
@@ -58,8 +58,8 @@ Namespace Configuration
                 Me.Remove(Name)
                 RaiseEvent RemoveLib(Name.ToUpper)
             End If
-            MyBase.Add(Name.ToUpper, Path.ToUpper)
-            RaiseEvent AddLib(Name.ToUpper, Path.ToUpper)
+            MyBase.Add(Name.ToUpper, Path)
+            RaiseEvent AddLib(Name.ToUpper, Path)
         End Sub
         ''' <summary>
         ''' Keeps the path; handlers see RemoveLib then AddLib. A NewName already present is

@@ -526,7 +526,7 @@ Public Class MySymbole
     ''' RF.Y shifts it. If loading fails, a blank bitmap is returned.
     ''' </summary>
     Shared Function GetBitmap(ByVal Fichier As String, ByVal IsAssembly As Boolean, ByVal RF As RectangleF) As Bitmap
-        Dim MyBMP As New Bitmap(RF.Width, RF.Height, System.Drawing.Imaging.PixelFormat.Format64bppPArgb)
+        Dim MyBMP As New Bitmap(RF.Width, RF.Height, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
         Dim Symbole As MySymbole = MySymbole.Open(Fichier, IsAssembly)
         If Symbole IsNot Nothing Then
             Dim G As Graphics = Graphics.FromImage(MyBMP)

@@ -1,0 +1,61 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Selrazo.Config
+Imports Xunit
+
+''' <summary>
+''' The controls of 003 that the jobs rest on. The library browser reads the shared configuration
+''' (Déclarations), so these tests run in the same collection as the other Config tests.
+''' </summary>
+<Collection("Config")>
+Public Class WindowsFormsTests
+
+    ''' <summary>
+    ''' A number box that reports whether a typed character goes into the text.
+    ''' </summary>
+    Private Class Saisie
+        Inherits Selrazo.Windows.Forms.TextBoxNumber
+        Public Function Tape(ByVal C As Char) As Boolean
+            Dim E As New KeyPressEventArgs(C)
+            OnKeyPress(E)
+            Return Not E.Handled
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub TextBoxNumberPrendChiffresSigneSeparateurEtEffacement()
+        Dim T As New Saisie
+        For Each C As Char In "0123456789-+,." & ChrW(8)
+            Assert.True(T.Tape(C), "refusé : " & C)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TextBoxNumberRefuseLettresEtSymboles()
+        Dim T As New Saisie
+        For Each C As Char In "aZé %/"
+            Assert.False(T.Tape(C), "accepté : " & C)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The open dialog lists the files of the chosen library that match its filter.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenFileListeLaLibrairieSelonLeFiltre()
+        Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoLib_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(D)
+        For Each F As String In {"Communes.selrazo", "Villes.csv", "Notes.txt"}
+            File.WriteAllText(Path.Combine(D, F), "x")
+        Next
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", D)
+        Using O As New Selrazo.Windows.Forms.Librairies.OpenFile
+            O.Filter = "Tables|*.selrazo|Textes|*.csv"
+            O.InitialLibrairie = "essai"
+            O.Show()
+            Dim L = CType(O.Controls.Find("ListFile", True)(0), Selrazo.Windows.Forms.ListView)
+            Dim Noms = (From I As ListViewItem In L.Items Select I.Text Order By Text).ToList
+            Assert.Equal({"Communes.selrazo", "Villes.csv"}, Noms)
+        End Using
+    End Sub
+End Class
