@@ -58,4 +58,20 @@ Public Class WindowsFormsTests
             Assert.Equal({"Communes.selrazo", "Villes.csv"}, Noms)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The DIALOG procedure's window gives back one %Let line an input, a number kept within its
+    ''' bounds.
+    ''' </summary>
+    <Fact>
+    Public Sub MyDialogRendUnLetParSaisie()
+        Using F As New Selrazo.Windows.Forms.MyDialog
+            F.AddControl(Selrazo.Windows.Forms.MyDialog.TypeControl.Texte, "VILLE", New Point(10, 0), 300, 40, "Lyon", "Ville", False)
+            Dim N = CType(F.AddControl(Selrazo.Windows.Forms.MyDialog.TypeControl.Numeric, "N", New Point(10, 45), 300, 40, "1", "Classes", False), Selrazo.Windows.Forms.MyNumericControl)
+            N.MaxValue = 10
+            N.ControlText = "12"
+            F.AddControl(Selrazo.Windows.Forms.MyDialog.TypeControl.YesNo, "OK", New Point(10, 90), 300, 40, "", "Continuer", False)
+            Assert.Equal("%Let VILLE = Lyon ;" & vbCrLf & "%Let N = 10 ;" & vbCrLf & "%Let OK = 1 ;" & vbCrLf, F.GetSyntaxe)
+        End Using
+    End Sub
 End Class

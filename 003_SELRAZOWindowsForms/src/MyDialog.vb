@@ -18,6 +18,8 @@ Public Class MyDialog
         ListeSchema
         ListeSchemaBord
         ListePuce
+        ''' <summary>No input: the type given to the DIALOG procedure names none of the above.</summary>
+        None
     End Enum
     ''' <summary>
     ''' Every type except multiline text ignores the Height argument and keeps the new control's own
