@@ -49,12 +49,12 @@ Public Class ClasseTable_old
     ''' "§" even when the three-argument constructor sets another mSepVar. Cell, CellSansClose
     ''' and RempliTab split and join with this value.
     ''' </summary>
-    Private mSepVarCrypt As String = FonctionsDivers.Crypt_old(mSepVar)
+    Private mSepVarCrypt As String = Parseur.Cryptage.Crypt_old(mSepVar)
     '-------- Variable de separateur de ligne dans l'enregistrement
     Private mSepLigne As String = Chr(252)
     '-------- Variables de separateur d'attributs des variables dans l'enregistrement
     Private mSepAttr As String = "!"
-    Private mSepAttrCrypt As String = FonctionsDivers.Crypt_old("!")
+    Private mSepAttrCrypt As String = Parseur.Cryptage.Crypt_old("!")
     '-------- Constante de longueur de ligne maxi
     Private Const mMaxLonL As Integer = 10000
     Private mNb_Lignes_Stockées As Integer
@@ -217,14 +217,14 @@ Public Class ClasseTable_old
         Call PlaceLigne(NumLigne)
 
         ' CChar keeps only the first character of the encrypted separator.
-        Ligne = mLignesLues(NumLigne - mLMin).Split(CChar(FonctionsDivers.Crypt_old(mSepVar)))
+        Ligne = mLignesLues(NumLigne - mLMin).Split(CChar(Parseur.Cryptage.Crypt_old(mSepVar)))
         Var = mVariables.Variable(NomCol)
 
         If (Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Numerique) Then
-            CellCol = FonctionsDivers.DeCrypt_old(Ligne(NumCol))
+            CellCol = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol))
 
         ElseIf Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
-            CellCol = FonctionsDivers.DeCrypt_old(Ligne(NumCol).Replace("'", ""))
+            CellCol = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol).Replace("'", ""))
 
         End If
 
@@ -348,11 +348,11 @@ Public Class ClasseTable_old
             If Ligne(NumCol - 1) = "" Then
                 Cell = "0"
             Else
-                Cell = FonctionsDivers.DeCrypt_old(Ligne(NumCol - 1))
+                Cell = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1))
             End If
 
         ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
-            Cell = FonctionsDivers.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
+            Cell = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
 
         Else
             Cell = ""
@@ -375,10 +375,10 @@ Public Class ClasseTable_old
         Ligne = mLignesLues(NumLigne - mLMin).Split(CChar(mSepVarCrypt))
 
         If Selrazo.Parseur.MyVariable.IsTypeNumeric(mVariables(NumCol - 1).mType) Then
-            Return FonctionsDivers.DeCrypt_old(Ligne(NumCol - 1))
+            Return Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1))
 
         ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
-            Return FonctionsDivers.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
+            Return Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
 
         Else
             Return ""
@@ -434,7 +434,7 @@ Public Class ClasseTable_old
                 If mNbRecup < mLMin Or mNbRecup > mLMax Then
                     Call PlaceLigne(mNbRecup)
                 End If
-                RecupLigne = Replace(FonctionsDivers.DeCrypt_old(mLignesLues(mNbRecup - mLMin)), "'", "")
+                RecupLigne = Replace(Parseur.Cryptage.DeCrypt_old(mLignesLues(mNbRecup - mLMin)), "'", "")
             End If
         Catch ex As Exception
         End Try
@@ -448,7 +448,7 @@ Public Class ClasseTable_old
                 If mNbRecup < mLMin Or mNbRecup > mLMax Then
                     Call PlaceLigne(mNbRecup)
                 End If
-                RecupLigne = Replace(FonctionsDivers.DeCrypt_old(mLignesLues(mNbRecup - mLMin)), "'", "")
+                RecupLigne = Replace(Parseur.Cryptage.DeCrypt_old(mLignesLues(mNbRecup - mLMin)), "'", "")
             End If
         Catch ex As Exception
         End Try
@@ -762,7 +762,7 @@ Public Class ClasseTable_old
         ' Header line: encrypted definitions, encrypted OLE Automation creation date, a blank
         ' user field and the encrypted page size, joined by mSepLigne. RecupPremiereLigne
         ' reads them back in this order.
-        FWrite.WriteLine(FonctionsDivers.Crypt_old(S) & mSepLigne & FonctionsDivers.Crypt_old(CStr(Now.ToOADate)) & mSepLigne & " " & mSepLigne & FonctionsDivers.Crypt_old(CStr(mNb_Obs_Par_Pages)))
+        FWrite.WriteLine(Parseur.Cryptage.Crypt_old(S) & mSepLigne & Parseur.Cryptage.Crypt_old(CStr(Now.ToOADate)) & mSepLigne & " " & mSepLigne & Parseur.Cryptage.Crypt_old(CStr(mNb_Obs_Par_Pages)))
         mChaineStock = New StringBuilder
 
         mNbRempli = 0
@@ -814,7 +814,7 @@ Public Class ClasseTable_old
                     Else
                         ' An empty character value is stored as two apostrophes so the cell is
                         ' not empty; readers remove the apostrophes and get "".
-                        ST = FonctionsDivers.Crypt_old("''")
+                        ST = Parseur.Cryptage.Crypt_old("''")
                     End If
                 ElseIf Selrazo.Parseur.MyVariable.IsTypeNumeric(V.mType) Then
 
@@ -824,14 +824,14 @@ Public Class ClasseTable_old
                         Else
                             ' Non-numeric values in numeric columns are stored as ",", the
                             ' missing-value mark that MinVar and MaxVar skip.
-                            ST = FonctionsDivers.Crypt_old(",")
+                            ST = Parseur.Cryptage.Crypt_old(",")
                         End If
 
                     Else
-                        If IsNumeric(FonctionsDivers.DeCrypt_old(V.ValeurCryptee)) Then
+                        If IsNumeric(Parseur.Cryptage.DeCrypt_old(V.ValeurCryptee)) Then
                             ST = V.ValeurCryptee
                         Else
-                            ST = FonctionsDivers.Crypt_old(",")
+                            ST = Parseur.Cryptage.Crypt_old(",")
                         End If
 
                     End If
@@ -884,7 +884,7 @@ Public Class ClasseTable_old
         V.ClearValeurs()
 
         For i = 0 To UBound(Tab)
-            V(i).ValeurCryptee = FonctionsDivers.Crypt_old(Tab(i))
+            V(i).ValeurCryptee = Parseur.Cryptage.Crypt_old(Tab(i))
         Next
         Call RempliTab(V)
 
@@ -919,12 +919,12 @@ Public Class ClasseTable_old
         If mNb_Lignes_Stockées = mNb_Obs_Par_Pages + 1 Then
             FWrite.WriteLine(mChaineStock.Remove(mChaineStock.Length - 1, 1))
             mChaineStock = New StringBuilder
-            mChaineStock.Append(FonctionsDivers.Crypt_old(St))
+            mChaineStock.Append(Parseur.Cryptage.Crypt_old(St))
             mChaineStock.Append(mSepLigne)
             mNb_Lignes_Stockées = 1
             RaiseEvent AffichePanel(0, "Ecriture de la ligne " & mNbRempli)
         Else
-            mChaineStock.Append(FonctionsDivers.Crypt_old(St))
+            mChaineStock.Append(Parseur.Cryptage.Crypt_old(St))
             mChaineStock.Append(mSepLigne)
         End If
 
@@ -963,11 +963,11 @@ Public Class ClasseTable_old
         ' Header fields: 0 definitions, 1 creation date as an OLE Automation date, 2 user, 3
         ' rows per page.
         S = Split(FRead.ReadLine, mSepLigne)
-        RecupPremiereLigne = FonctionsDivers.DeCrypt_old(S(0))
+        RecupPremiereLigne = Parseur.Cryptage.DeCrypt_old(S(0))
 
-        mDateFic = CDbl(FonctionsDivers.DeCrypt_old(S(1)))
-        mUser = FonctionsDivers.DeCrypt_old(S(2))
-        mNb_Obs_Par_Pages = CType(FonctionsDivers.DeCrypt_old(S(3)), Integer)
+        mDateFic = CDbl(Parseur.Cryptage.DeCrypt_old(S(1)))
+        mUser = Parseur.Cryptage.DeCrypt_old(S(2))
+        mNb_Obs_Par_Pages = CType(Parseur.Cryptage.DeCrypt_old(S(3)), Integer)
 
         Call CloseTable()
 

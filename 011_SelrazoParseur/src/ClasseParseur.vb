@@ -292,9 +292,9 @@ Public Class ClasseParseur
                 ' match wins.
                 If fc > 0 Then
                     sntA.T(ind) = fc
-                    ' Variable-type RAN* functions mark the formula for recomputation, so
+                    ' Statistical RAN* functions (random draws) mark the formula for recomputation, so
                     ' Calcule() recomputes it even when no variable is used.
-                    If TabFonctions(fc).TypeDeLaFonction = MyTabFonc.TypeDeFonction.Variable And TabFonctions(fc).NomDeLaFonction.ToUpper.StartsWith("RAN") Then
+                    If TabFonctions(fc).TypeDeLaFonction = MyTabFonc.TypeDeFonction.Statistique And TabFonctions(fc).NomDeLaFonction.ToUpper.StartsWith("RAN") Then
                         IsUseVariable = True
                     End If
                     ' Skips the rest of the name; Next adds the final 1.

@@ -305,7 +305,7 @@ Public Module FonctionsDivers
         End If
     End Function
 
-    Public Function Quartile(ByVal U() As Double, ByVal Pct) As Double 'Les données doivent être triées par ordre croissant
+    Public Function Quartile(ByVal U() As Double, ByVal Pct As Object) As Double 'Les données doivent être triées par ordre croissant
         Dim n, k As Long
         Dim Q As Double
         ' Data is read from index 1 to UBound, so U(0) is only returned when k is 0.
@@ -354,7 +354,7 @@ Public Module FonctionsDivers
     ''' BINOMIALE) give 0. For NORMALE and LOGNORMALE, P2 is the variance. EXPO uses P1 as rate,
     ''' while GAMMA and WEIBULL use it as shape with unit scale.
     ''' </summary>
-    Public Function FonctionsDensité(ByVal xi, ByVal Loi As NomLoiProba, ByVal P1, ByVal P2) As Double
+    Public Function FonctionsDensité(ByVal xi As Object, ByVal Loi As NomLoiProba, ByVal P1 As Object, ByVal P2 As Object) As Double
         FonctionsDensité = 0
         Select Case Loi.ToString()
             Case "UNIF" : If xi >= 0 And xi <= 1 Then FonctionsDensité = 1
@@ -377,7 +377,7 @@ Public Module FonctionsDivers
         End Select
     End Function
 
-    Public Function FonctionsDeRépart(ByVal xi, ByVal Loi As NomLoiProba, ByVal P1, ByVal P2) As Double
+    Public Function FonctionsDeRépart(ByVal xi As Object, ByVal Loi As NomLoiProba, ByVal P1 As Object, ByVal P2 As Object) As Double
         Select Case Loi.ToString()
             Case "UNIF" : If xi >= 0 And xi <= 1 Then Return xi
             Case "NORMALE" : Return 0
@@ -400,7 +400,7 @@ Public Module FonctionsDivers
     ''' Returns the x at which the lower probability reaches pi, found by integrating the density
     ''' from the right end downward. The density must be defined and finite over the range swept.
     ''' </summary>
-    Public Function ProbInv(ByVal Loi As NomLoiProba, ByVal pi, ByVal P1, ByVal P2, ByVal fin) As Object
+    Public Function ProbInv(ByVal Loi As NomLoiProba, ByVal pi As Object, ByVal P1 As Object, ByVal P2 As Object, ByVal fin As Object) As Object
         Dim TLim As Double = 100 'Valeur maximale de retour
         If Not IsNothing(fin) Then TLim = Int(fin)
         Dim S As Double = 0 'Somme des valeurs de la densité

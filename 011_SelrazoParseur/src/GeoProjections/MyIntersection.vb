@@ -542,7 +542,7 @@ Public Class MyTriPointIndexValue
     ''' Stores the caller's point itself, so later changes to that point show in the index. The
     ''' ArrayList overload stores a clone instead.
     ''' </summary>
-    Public Sub SetValues(ByVal RowID As Integer, ByVal Pt As MyTriPoint)
+    Public Overloads Sub SetValues(ByVal RowID As Integer, ByVal Pt As MyTriPoint)
         Row = RowID
         T(0) = Pt
     End Sub
@@ -621,7 +621,7 @@ Public Class MyRectangleFIndexValue
     ''' <summary>
     ''' Stores the caller's rectangle itself. The ArrayList overload stores a clone instead.
     ''' </summary>
-    Public Sub SetValues(ByVal RowID As Integer, ByVal R As MyRectangleF)
+    Public Overloads Sub SetValues(ByVal RowID As Integer, ByVal R As MyRectangleF)
         Row = RowID
         T(0) = R
     End Sub
@@ -705,6 +705,20 @@ Public Class MyTriPointIndexValueComparer
     End Property
 
 
+    ''' <summary>
+    ''' Orders by the stored point, then by row, so entries with the same point stay distinct.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+        Dim res As Integer = CompareUnique(x, y)
+        If res <> 0 Then Return res
+        Return RowCompare.Compare(DirectCast(x, IIndexValue).Row, DirectCast(y, IIndexValue).Row)
+    End Function
+    ''' <summary>
+    ''' Compares the stored point only, so a search finds every row that holds it.
+    ''' </summary>
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Return ObjectCompare.Compare(DirectCast(x, IIndexValue).T(0), DirectCast(y, IIndexValue).T(0))
+    End Function
 End Class
 Public Class MyRectangleFIndexValueComparer
 
@@ -723,5 +737,23 @@ Public Class MyRectangleFIndexValueComparer
     End Property
 
 
+    ''' <summary>
+    ''' Orders by the stored rectangle, then by row, so entries with the same rectangle stay distinct.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+        Dim res As Integer = CompareUnique(x, y)
+        If res <> 0 Then Return res
+        Return RowCompare.Compare(DirectCast(x, IIndexValue).Row, DirectCast(y, IIndexValue).Row)
+    End Function
+    ''' <summary>
+    ''' Compares the stored rectangle only, so a search finds every row that holds it.
+    ''' </summary>
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Dim Rx As MyRectangleF = DirectCast(x, IIndexValue).T(0)
+        Dim Ry As MyRectangleF = DirectCast(y, IIndexValue).T(0)
+        Dim res As Integer = ObjectCompare.Compare(Rx.TopLeft, Ry.TopLeft)
+        If res <> 0 Then Return res
+        Return ObjectCompare.Compare(Rx.BottomRight, Ry.BottomRight)
+    End Function
 End Class
 End Namespace

@@ -52,7 +52,7 @@ Namespace GeoProjections
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal ProjID As Short, ByVal PaysID As Short, ByVal Nom As String, ByVal TypeDeProjection As selrazo.Parseur.MyTypeDeProjection, DatumID As String)
+        Public Sub New(ByVal ProjID As Short, ByVal PaysID As Short, ByVal Nom As String, ByVal TypeDeProjection As MyTypeDeProjection, DatumID As String)
             MyBase.New(ProjID, PaysID, Nom, TypeDeProjection, DatumID)
             Libelle = "Transverse Mercator"
             ' These extents are overwritten by InitialiseParametres once AddParams runs.
@@ -60,7 +60,7 @@ Namespace GeoProjections
             Me.TranMerc_Delta_Northing = 40000000.0!
         End Sub
 
-        Public Sub New(ByVal ProjID As Short, ByVal PaysID As Short, ByVal Nom As String, ByVal TypeDeProjection As selrazo.Parseur.MyTypeDeProjection, Datum As IDatum)
+        Public Sub New(ByVal ProjID As Short, ByVal PaysID As Short, ByVal Nom As String, ByVal TypeDeProjection As MyTypeDeProjection, Datum As IDatum)
             MyBase.New(ProjID, PaysID, Nom, TypeDeProjection, Datum)
             Libelle = "Transverse Mercator"
 
@@ -152,11 +152,11 @@ Namespace GeoProjections
             Me.TranMerc_dp = 35 * Me.Datum.Ellipsoide.a * (Me.tn3 - Me.tn4 + 11 * Me.tn5 / 16) / 48
             Me.TranMerc_ep = 315 * Me.Datum.Ellipsoide.a * (Me.tn4 - Me.tn5) / 512
             ' LongLattoXY uses the coefficients set above, so these calls must stay after them.
-            Dim a As selrazo.Parseur.MyTriPoint
-            a = Me.LongLattoXY(New selrazo.Parseur.MyTriPoint(MAX_DELTA_LONG, MAX_LAT))
+            Dim a As MyTriPoint
+            a = Me.LongLattoXY(New MyTriPoint(MAX_DELTA_LONG, MAX_LAT))
             Me.TranMerc_Delta_Easting = a.X
             Me.TranMerc_Delta_Northing = a.Y
-            a = Me.LongLattoXY(New selrazo.Parseur.MyTriPoint(0, MAX_LAT))
+            a = Me.LongLattoXY(New MyTriPoint(0, MAX_LAT))
             Me.TranMerc_Delta_Easting = a.X
             Me.dummy_northing = a.Y
             ' An origin longitude above π is moved into the range -π to π. For example, 350°
@@ -176,7 +176,7 @@ Namespace GeoProjections
                 Case 0
                     Return MyAngle.GetStringDMSFromDegres(MyAngle.RadiansToDegres(Lambda0))
                 Case 1
-                    Return MyAngle.GetStringDMSFromDegres(selrazo.Parseur.MyAngle.RadiansToDegres(Me.Phi0))
+                    Return MyAngle.GetStringDMSFromDegres(MyAngle.RadiansToDegres(Me.Phi0))
                 Case 2
                     Return Format(Me.Scale, "0.000000")
                 Case 3
@@ -207,7 +207,7 @@ Namespace GeoProjections
         ''' Inverse projection. X is easting and Y is northing, in metres. The result holds
         ''' longitude in X and latitude in Y, both in radians, and Z is copied unchanged.
         ''' </summary>
-        Public Overrides Function XYtoLongLat(ByVal Coordonnees As selrazo.Parseur.MyTriPoint) As selrazo.Parseur.MyTriPoint
+        Public Overrides Function XYtoLongLat(ByVal Coordonnees As MyTriPoint) As MyTriPoint
             Dim Delta_Easting As Double
             Dim cosb As Double
             Dim dlam As Double
@@ -315,13 +315,13 @@ Namespace GeoProjections
                 Longitude = (Longitude + 2 * Math.PI)
             End If
 
-            Return New selrazo.Parseur.MyTriPoint(Longitude, Latitude, Coordonnees.Z)
+            Return New MyTriPoint(Longitude, Latitude, Coordonnees.Z)
         End Function
         ''' <summary>
         ''' Forward projection. X is longitude and Y is latitude, in radians. The result holds
         ''' easting in X and northing in Y, and Z is copied unchanged.
         ''' </summary>
-        Public Overrides Function LongLattoXY(ByVal LongLat As selrazo.Parseur.MyTriPoint) As selrazo.Parseur.MyTriPoint
+        Public Overrides Function LongLattoXY(ByVal LongLat As MyTriPoint) As MyTriPoint
             Dim dlam As Double
             Dim cos_lat As Double
             Dim cos2_lat As Double
@@ -414,7 +414,7 @@ Namespace GeoProjections
 
             Delta_Easting = (Me.FalseEasting + (dlam * t6) + (Math.Pow(dlam, 3) * t7) + (Math.Pow(dlam, 5) * t8) + (Math.Pow(dlam, 7) * t9))
 
-            Return New selrazo.Parseur.MyTriPoint(Delta_Easting, Delta_Northing, LongLat.Z)
+            Return New MyTriPoint(Delta_Easting, Delta_Northing, LongLat.Z)
         End Function
 
         ''' <summary>

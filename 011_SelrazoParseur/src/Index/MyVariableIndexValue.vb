@@ -91,6 +91,15 @@ Namespace Index
             Next
         End Sub
 
+        ''' <summary>
+        ''' Writes the row in the form SetBytes reads back: each value of T as its variable's bytes.
+        ''' </summary>
+        Public Overrides Sub WriteBytes(ByVal FWrite As System.IO.BinaryWriter)
+            For i As Integer = 0 To mVariables.Count - 1
+                FWrite.Write(MyVariable.GetBytes(CStr(T(i)), mVariables(i), mVariables(i).mType, EncodeOUT))
+            Next
+        End Sub
+
         Public Overrides Sub WriteHeader(ByVal FWrite As System.IO.BinaryWriter)
 
             Dim i As Integer, pos As Integer = 0

@@ -360,7 +360,7 @@ Namespace Base.Variables
             For I As Integer = 0 To Count - 1
                 TempArray(I) = Me(I).Nom
             Next
-            TriLongueurDecroissante(TempArray, TriTmp)
+            Parseur.Cryptage.TriLongueurDecroissante(TempArray, TriTmp)
             'Reconstitution au bon ordre
             Dim V As New MyVariables
             For I As Integer = 0 To Count - 1
@@ -370,42 +370,6 @@ Namespace Base.Variables
 
         End Function
 
-        ''' <summary>
-        ''' Insertion sort by decreasing length, which also reorders U in place. T(k) ends as the
-        ''' original position of the k-th entry. Swaps happen only for strictly longer names, so
-        ''' names of equal length keep their order. Example: {"A","ABC","AB"} gives U =
-        ''' {"ABC","AB","A"} and T = {1,2,0}.
-        ''' </summary>
-        Private Sub TriLongueurDecroissante(ByRef U() As String, ByRef T() As Integer)
-            ReDim T(UBound(U))
-            For I As Integer = 0 To UBound(U)
-                T(I) = I
-            Next
-            Dim J As Integer
-            For I As Integer = 1 To UBound(U)
-                J = I
-                Do While U(J).Length > U(J - 1).Length
-                    Dim S As String = U(J - 1)
-                    Dim K As Integer = T(J - 1)
-                    U(J - 1) = U(J)
-                    T(J - 1) = T(J)
-                    U(J) = S
-                    T(J) = K
-                    If J = 1 Then Exit Do
-                    J -= 1
-                Loop
-
-                If U(1).Length > U(0).Length Then
-                    Dim S As String = U(0)
-                    Dim K As Integer = T(0)
-                    U(0) = U(1)
-                    T(0) = T(1)
-                    U(1) = S
-                    T(1) = K
-                    J -= 1
-                End If
-            Next I
-        End Sub
 
         Public Sub ClearVarsSup()
             For I As Integer = 0 To Count - 1
