@@ -60,11 +60,11 @@ Public Class MyDatum
         Me.dx = dx
         Me.dy = dy
         Me.dz = dz
-        ' Rotations arrive in arc seconds and are divided by 3600 before MyANGLE.DMSToRadians. For
-        ' example, 0.5 seconds is passed on as 0.5 / 3600, about 0.000139.
-        Me.rx = MyANGLE.DMSToRadians(rx / 3600)
-        Me.ry = MyANGLE.DMSToRadians(ry / 3600)
-        Me.rz = MyANGLE.DMSToRadians(rz / 3600)
+        ' Rotations arrive in arc seconds: divided by 3600 they are degrees, then radians. For
+        ' example, 0.5 seconds is 0.5 / 3600, about 0.000139 degree.
+        Me.rx = MyANGLE.DegresToRadians(rx / 3600)
+        Me.ry = MyANGLE.DegresToRadians(ry / 3600)
+        Me.rz = MyANGLE.DegresToRadians(rz / 3600)
         ' Scale is stored exactly as given, with no unit conversion.
         Me.scale = scale
         Me.shiftGreenwitch = shiftGreenwitch
@@ -190,9 +190,9 @@ Public Class MyDatum
 #End Region
 
     Public Overrides Function ToString() As String
-        ' Semicolon-separated line, with rotations multiplied by 3600. Ellipsoide must be set,
+        ' Semicolon-separated line, with rotations back in arc seconds. Ellipsoide must be set,
         ' otherwise Ellipsoide.Nom throws. Numbers use the current culture's format.
-        Return Me.Nom & ";" & Me.Libelle & ";" & Me.Ellipsoide.Nom & ";" & Me.dx.ToString & ";" & Me.dy.ToString & ";" & Me.dz.ToString & ";" & (Me.rx * 3600).ToString & ";" & (Me.ry * 3600).ToString & ";" & (Me.rz * 3600).ToString & ";" & Me.scale.ToString & ";" & Me.shiftGreenwitch.ToString & "; ;" & Me.Remarque
+        Return Me.Nom & ";" & Me.Libelle & ";" & Me.Ellipsoide.Nom & ";" & Me.dx.ToString & ";" & Me.dy.ToString & ";" & Me.dz.ToString & ";" & (MyANGLE.RadiansToDegres(Me.rx) * 3600).ToString & ";" & (MyANGLE.RadiansToDegres(Me.ry) * 3600).ToString & ";" & (MyANGLE.RadiansToDegres(Me.rz) * 3600).ToString & ";" & Me.scale.ToString & ";" & Me.shiftGreenwitch.ToString & "; ;" & Me.Remarque
     End Function
 
     'Les 2 méthodes pour la sérialisation
@@ -299,8 +299,8 @@ Public Class MyDatums
 
     Public Sub SetCustomDatums()
         ' The custom file is optional; without it only built-in datums are loaded.
-        If System.IO.File.Exists(Selrazo.Config.Déclarations.AppRacine & "\CustomDatums.prj") = False Then Exit Sub
-        Dim File As System.IO.StreamReader = New System.IO.StreamReader(Selrazo.Config.Déclarations.AppRacine & "\CustomDatums.prj", System.Text.Encoding.GetEncoding("iso-8859-1"))
+        If System.IO.File.Exists(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomDatums.prj")) = False Then Exit Sub
+        Dim File As System.IO.StreamReader = New System.IO.StreamReader(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomDatums.prj"), System.Text.Encoding.GetEncoding("iso-8859-1"))
         Dim Contents As String = File.ReadToEnd
         File.Close()
         Dim I As Integer

@@ -21,7 +21,7 @@ Public Module Declarations
     Public Sub SaveCustomProjections()
         Dim Projs As MyProjections = Projections.GetCustomProjections
         Dim i As Integer
-        Dim FileName As String = AppRacine & "\CustomProjections.prj"
+        Dim FileName As String = System.IO.Path.Combine(AppRacine, "CustomProjections.prj")
         Dim FS As New FileStream(FileName, FileMode.Create)
         ' ISO-8859-1 turns characters outside Latin-1 into '?', so the file must be read back with
         ' the same encoding.
@@ -34,7 +34,7 @@ Public Module Declarations
     Public Sub SaveCustomDatums()
         Dim ListeDatum As MyDatums = Datums.GetCustomDatums
         Dim i As Integer
-        Dim FileName As String = AppRacine & "\CustomDatums.prj"
+        Dim FileName As String = System.IO.Path.Combine(AppRacine, "CustomDatums.prj")
         Dim FS As New FileStream(FileName, FileMode.Create)
         Dim Sw As New StreamWriter(FS, Encoding.GetEncoding("iso-8859-1"))
         For i = 0 To ListeDatum.Count - 1
@@ -45,7 +45,7 @@ Public Module Declarations
     Public Sub SaveCustomEllipses()
         Dim ListEllipses As MyEllipsoides = Ellipses.GetCustomEllipses
         Dim i As Integer
-        Dim FileName As String = AppRacine & "\CustomEllipses.prj"
+        Dim FileName As String = System.IO.Path.Combine(AppRacine, "CustomEllipses.prj")
         Dim FS As New FileStream(FileName, FileMode.Create)
         Dim Sw As New StreamWriter(FS, Encoding.GetEncoding("iso-8859-1"))
         For i = 0 To ListEllipses.Count - 1
@@ -55,7 +55,7 @@ Public Module Declarations
     End Sub
     Public Sub SaveCustomPays()
         Dim ListePays As MyPays = Pays.GetCustomPays
-        Dim FileName As String = AppRacine & "\CustomPays.prj"
+        Dim FileName As String = System.IO.Path.Combine(AppRacine, "CustomPays.prj")
         Dim FS As New FileStream(FileName, FileMode.Create)
         Dim Sw As New StreamWriter(FS, Encoding.GetEncoding("iso-8859-1"))
         ' Lines follow the dictionary's enumeration order, which need not be the order of

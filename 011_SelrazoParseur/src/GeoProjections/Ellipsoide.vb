@@ -127,8 +127,8 @@ Public Class MyEllipsoides
 
     Public Sub SetCustomEllipsoides()
         ' The custom file is optional; without it only built-in ellipsoids are loaded.
-        If System.IO.File.Exists(Selrazo.Config.Déclarations.AppRacine & "\CustomEllipses.prj") = False Then Exit Sub
-        Dim File As System.IO.StreamReader = New System.IO.StreamReader(Selrazo.Config.Déclarations.AppRacine & "\CustomEllipses.prj", System.Text.Encoding.GetEncoding("iso-8859-1"))
+        If System.IO.File.Exists(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomEllipses.prj")) = False Then Exit Sub
+        Dim File As System.IO.StreamReader = New System.IO.StreamReader(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomEllipses.prj"), System.Text.Encoding.GetEncoding("iso-8859-1"))
         Dim Contents As String = File.ReadToEnd
         File.Close()
         Dim I As Integer

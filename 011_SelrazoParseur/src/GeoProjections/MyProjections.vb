@@ -108,8 +108,8 @@ Namespace GeoProjections
         End Sub
 
         Public Sub SetCustomProjections()
-            If System.IO.File.Exists(Déclarations.AppRacine & "\CustomProjections.prj") Then
-                Dim sr As New System.IO.StreamReader(Déclarations.AppRacine & "\CustomProjections.prj", System.Text.Encoding.GetEncoding("iso-8859-1"))
+            If System.IO.File.Exists(System.IO.Path.Combine(Déclarations.AppRacine, "CustomProjections.prj")) Then
+                Dim sr As New System.IO.StreamReader(System.IO.Path.Combine(Déclarations.AppRacine, "CustomProjections.prj"), System.Text.Encoding.GetEncoding("iso-8859-1"))
                 Dim Datas As String = sr.ReadToEnd
                 sr.Close()
                 Dim Lignes() As String = Datas.Split(New Char() {ControlChars.Cr})
@@ -359,7 +359,7 @@ Namespace GeoProjections
         ''' detection.
         ''' </summary>
         Public Shared Function GetDefautProjection() As IProjection
-            Dim PathDefaultProj As String = Déclarations.AppRacine & "\DefaultProj.prj"
+            Dim PathDefaultProj As String = System.IO.Path.Combine(Déclarations.AppRacine, "DefaultProj.prj")
             Dim sr As System.IO.StreamReader
             If System.IO.File.Exists(PathDefaultProj) Then
                 sr = New System.IO.StreamReader(PathDefaultProj, System.Text.Encoding.GetEncoding("iso-8859-1"))
@@ -374,7 +374,7 @@ Namespace GeoProjections
 
         Public Shared Sub SaveAsDefautProjection(ByVal PR As IProjection)
             If PR IsNot Nothing Then
-                Dim PathDefaultProj As String = Déclarations.AppRacine & "\DefaultProj.prj"
+                Dim PathDefaultProj As String = System.IO.Path.Combine(Déclarations.AppRacine, "DefaultProj.prj")
                 ' FileMode.Create replaces any existing file. The encoding matches the one
                 ' GetDefautProjection uses to read it back.
                 Dim FS As New System.IO.FileStream(PathDefaultProj, System.IO.FileMode.Create)

@@ -103,8 +103,8 @@ Public Class MyPays
         Next
     End Sub
     Public Sub SetCustomPays()
-        If System.IO.File.Exists(Selrazo.Config.Déclarations.AppRacine & "\CustomPays.prj") = False Then Exit Sub
-        Dim File As System.IO.StreamReader = New System.IO.StreamReader(Selrazo.Config.Déclarations.AppRacine & "\CustomPays.prj", System.Text.Encoding.GetEncoding("iso-8859-1"))
+        If System.IO.File.Exists(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomPays.prj")) = False Then Exit Sub
+        Dim File As System.IO.StreamReader = New System.IO.StreamReader(System.IO.Path.Combine(Selrazo.Config.Déclarations.AppRacine, "CustomPays.prj"), System.Text.Encoding.GetEncoding("iso-8859-1"))
         Dim Contents As String = File.ReadToEnd
         File.Close()
         Dim I As Integer
