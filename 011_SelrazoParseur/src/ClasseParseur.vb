@@ -358,8 +358,11 @@ AfficheErreur:
             Return al
         End If
         ' Each argument is read with Nmbre, which takes one operand and stops at +, -, * or /.
+        ' Reading stops at the call's own ')', so in Substr(Upcase(NOM),2) the ',' after Upcase's
+        ' ')' goes to Substr.
+        Dim Fin As Integer = Search41(Me.sntA.P)
         al.Add(Me.Nmbre(Me.sntA.P))
-        Do While IsNextParam() = True
+        Do While Me.sntA.P < Fin AndAlso IsNextParam() = True
             al.Add(Me.Nmbre(Me.sntA.P + 1))
         Loop
         Return al
@@ -378,14 +381,15 @@ AfficheErreur:
         End If
         ' Arguments are converted to the forced type so that the If test's Contains, which
         ' compares with Equals, sees values of the same type.
+        Dim Fin As Integer = Search41(Me.sntA.P)
         If MyVariable.IsTypeNumeric(ForcedType) Then
             al.Add(CDbl(Me.Nmbre(Me.sntA.P)))
-            Do While IsNextParam() = True
+            Do While Me.sntA.P < Fin AndAlso IsNextParam() = True
                 al.Add(CDbl(Me.Nmbre(Me.sntA.P + 1)))
             Loop
         Else
             al.Add(CStr(Me.Nmbre(Me.sntA.P)))
-            Do While IsNextParam() = True
+            Do While Me.sntA.P < Fin AndAlso IsNextParam() = True
                 al.Add(CStr(Me.Nmbre(Me.sntA.P + 1)))
             Loop
         End If
@@ -1045,6 +1049,9 @@ AfficheErreur:
                     End If
                     i = Me.sntA.P
             End Select
+            ' After its arguments P rests on the call's closing ')'. Stepping past it lets *, / and ^
+            ' apply to the result, as after a parenthesised group: Sqrt(16)*2 gives 8, not 4.
+            If al.Count > 0 AndAlso Me.sntA.T(i) = 41 Then i += 1
         End If
         'Lire un débit
         If Me.sntA.T(i) >= 1000 Then

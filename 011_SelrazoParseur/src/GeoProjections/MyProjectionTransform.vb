@@ -86,7 +86,7 @@ Namespace GeoProjections
                         Coordonnees = ChangementGeodesique(Coordonnees)
                     ElseIf mProjDestination.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES Then
                         Coordonnees = DeENVersLongLat(Coordonnees)
-                        Coordonnees = DeLongLatVersXYZ(Coordonnees)
+                        Coordonnees = DeLongLatVersXYZ(Coordonnees, mProjSource.Datum.Ellipsoide)
                         Coordonnees = ChangementGeodesiqueXYZ(Coordonnees)
                     End If
                 ElseIf mProjSource.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
@@ -219,7 +219,9 @@ Namespace GeoProjections
         ''' </summary>
         Private Function ChangementGeodesique(Pt As MyTriPoint) As MyTriPoint
 
-            Pt = DeLongLatVersXYZ(Pt)
+            ' The point still lies on the source datum, even when DeENVersLongLat has already made
+            ' the destination active, so its cartesian form is taken on the source ellipsoid.
+            Pt = DeLongLatVersXYZ(Pt, mProjSource.Datum.Ellipsoide)
 
             ' Shift parameters are destination minus source. k is source scale over destination
             ' scale; a destination scale of 0 makes k infinite.
@@ -278,12 +280,13 @@ Namespace GeoProjections
 
         ''' <summary>
         ''' Input angles are read in the active projection's unit, and the input Z is passed as the
-        ''' height.
+        ''' height. The ellipsoid is the active projection's unless one is given.
         ''' </summary>
-        Private Function DeLongLatVersXYZ(LongLat As MyTriPoint) As MyTriPoint
+        Private Function DeLongLatVersXYZ(LongLat As MyTriPoint, Optional Ellipsoide As MyEllipsoide = Nothing) As MyTriPoint
             LongLat = MyANGLE.ConversionAnglesEntree(LongLat, GetActiveProjection.AngleUnite)
-            Dim _a As Double = GetActiveProjection.Datum.Ellipsoide.a
-            Dim e As Double = GetActiveProjection.Datum.Ellipsoide.e
+            If Ellipsoide Is Nothing Then Ellipsoide = GetActiveProjection.Datum.Ellipsoide
+            Dim _a As Double = Ellipsoide.a
+            Dim e As Double = Ellipsoide.e
             Dim X, Y, Z As Double
 
             MyALGO.ALG0009(LongLat.X, LongLat.Y, LongLat.Z, _a, e, X, Y, Z)
