@@ -156,7 +156,9 @@ Friend Class MyLignes
         Insert(NumLigneEnCours, P)
         P = Item(NumLigneEnCours)
         RTOri.SuspendLayout()
-        ValideLigne(SelStart, P, True)
+        ' ValideLigne expects the offset just after the line's ';', where the caret stands when
+        ' ';' was typed but not after Enter.
+        ValideLigne(GetSelStartFinLigne(Li, NumLigneEnCours) + 1, P, True)
         L = P.TexteLigne.Length
         ' Keeps the caret after the same text when formatting changes the line's length. A
         ' line growing from 5 to 7 characters moves the caret 2 to the right.

@@ -1,19 +1,29 @@
 ''' <summary>
 ''' Mono's RichTextBox reads the paragraph mark that ends every RTF it writes as one more line
 ''' break, and puts the text that follows an inner paragraph mark of an inserted RTF at the wrong
-''' place. The editors therefore put coloured text in place by copying the text, then each
-''' character's font and colour, into the selection; the caret ends after the copied text.
+''' place. The editors therefore put coloured text in place by copying the text, then the font and
+''' colour of each run of characters, into the selection; the caret ends after the copied text.
 ''' </summary>
 Friend Module MyRtfMono
     Friend Sub RemplaceSelection(ByVal Cible As RichTextBox, ByVal Source As RichTextBox, ByVal Longueur As Integer)
         Dim Debut As Integer = Cible.SelectionStart
         Cible.SelectedText = Source.Text.Substring(0, Longueur)
-        For k As Integer = 0 To Longueur - 1
+        ' Characters of one font and colour are given them in a single run.
+        Dim k As Integer = 0
+        While k < Longueur
             Source.Select(k, 1)
-            Cible.Select(Debut + k, 1)
-            Cible.SelectionFont = Source.SelectionFont
-            Cible.SelectionColor = Source.SelectionColor
-        Next
+            Dim Police As Font = Source.SelectionFont, Couleur As Color = Source.SelectionColor
+            Dim Fin As Integer = k + 1
+            Do While Fin < Longueur
+                Source.Select(Fin, 1)
+                If Source.SelectionColor <> Couleur OrElse Not Police.Equals(Source.SelectionFont) Then Exit Do
+                Fin += 1
+            Loop
+            Cible.Select(Debut + k, Fin - k)
+            Cible.SelectionFont = Police
+            Cible.SelectionColor = Couleur
+            k = Fin
+        End While
         Cible.Select(Debut + Longueur, 0)
     End Sub
 
