@@ -156,6 +156,9 @@ Public Class ClasseDatabaseEDITEUR
             Lignes.SetRTOri(mText)
             mText.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
             mText.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE.Couleur
+            ' The text takes the editor font, so coloured words and the rest share one line
+            ' height (Mono draws mixed heights apart).
+            mText.Font = mFont
         End Set
 
         Get

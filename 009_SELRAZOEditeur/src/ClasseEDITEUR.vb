@@ -405,6 +405,9 @@ Public Class ClasseEDITEUR
             Lignes.SetRTOri(mText)
             mText.BackColor = ColBackGround
             mText.ForeColor = ColNormale.Couleur
+            ' The text takes the editor font that the constructor could not give it, so coloured
+            ' words and the rest share one line height (Mono draws mixed heights apart).
+            mText.Font = mFont
         End Set
     End Property
 
