@@ -360,14 +360,14 @@ Public Class DatabaseEditeurControl
                     TempPosition = TempPosition - TempLength
                     RT.SelectionStart = TempPosition
                     RT.SelectionLength = 0
-                    RT.SelectedRtf = MyrRtfText
+                    RemplaceSelectionRtf(RT, MyrRtfText)
                 ElseIf TempPosition < TempStart Then
                     RT.SelectionStart = TempStart
                     RT.SelectionLength = TempLength
                     RT.SelectedText = ""
                     RT.SelectionStart = TempPosition
                     RT.SelectionLength = 0
-                    RT.SelectedRtf = MyrRtfText
+                    RemplaceSelectionRtf(RT, MyrRtfText)
                 End If
                 RT.Refresh()
 

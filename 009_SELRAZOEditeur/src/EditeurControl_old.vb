@@ -326,14 +326,14 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
                         Actual -= TempLength
                         RT.SelectionStart = Actual
                         RT.SelectionLength = 0
-                        RT.SelectedRtf = DataR
+                        RemplaceSelectionRtf(RT, DataR)
                     ElseIf Actual < TempStart Then
                         RT.SelectionStart = TempStart
                         RT.SelectionLength = TempLength
                         RT.SelectedText = ""
                         RT.SelectionStart = Actual
                         RT.SelectionLength = 0
-                        RT.SelectedRtf = DataR
+                        RemplaceSelectionRtf(RT, DataR)
                     End If
                     RT.Refresh()
                 End If
