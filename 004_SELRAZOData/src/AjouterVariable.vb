@@ -23,7 +23,7 @@ Public Class AjouterVariable
             .mFormat = F.Text
             .Label = Label.Text
             .Valeur = Defaut.Text
-            If .mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Texte Then
+            If .mType = Selrazo.Parseur.MyVariable.TypeDeVariable.C Then
                 ' CInt throws on an empty or non-numeric length, so call Valide first: it writes
                 ' "64" into an empty length box for Texte.
                 .Longueur = CInt(L.Text)
@@ -42,7 +42,7 @@ Public Class AjouterVariable
         Label.Text = V.Label
 
         ' The length box is left unchanged for non-Texte types.
-        If V.mType = MyVariable.TypeDeVariable.Texte Then
+        If V.mType = MyVariable.TypeDeVariable.C Then
             L.Text = V.Longueur.ToString
         End If
 
@@ -122,7 +122,7 @@ Public Class AjouterVariable
         If L.Text <> "" Then
             ChangeLongueur = True
         Else
-            If ChangeType = MyVariable.TypeDeVariable.Texte Then
+            If ChangeType = MyVariable.TypeDeVariable.C Then
                 ' Written back into the box so that GetVariable reads this default.
                 L.Text = "64"
                 ChangeLongueur = True

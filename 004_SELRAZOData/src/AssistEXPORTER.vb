@@ -80,7 +80,7 @@ Public Class AssistEXPORTER
         RaiseEvent Compile(Syntaxe, False, False)
         ' Success is judged only by the file existing once the Compile handlers have returned; the
         ' script's own result is not read.
-        If IO.File.Exists(Fonctions.RenvoiFichier(EXCELSauve1.Fichier, ".selrazo", False)) Then
+        If IO.File.Exists(Config.Fonctions.RenvoiFichier(EXCELSauve1.Fichier, ".selrazo", False)) Then
             LANGMESSAGES.GetAvertissement("Le fichier " & EXCELSauve1.Fichier & " a été créé avec succès")
         Else
             LANGMESSAGES.GetAvertissement("Echec lors de la création du fichier " & EXCELSauve1.Fichier & ". Consultez le journal d'exécution.")
@@ -116,7 +116,7 @@ Public Class AssistEXPORTER
 
         Output = Output.Replace("##NOM##", EXCELSauve1.Nom)
         Output = Output.Replace("##LIBRAIRIE##", EXCELSauve1.Librairie)
-        Output = Output.Replace("##TABLE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Fonctions.RenvoiFichier(MMTOuvre1.Fichier, ".selrazo", False)))
+        Output = Output.Replace("##TABLE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.RenvoiFichier(MMTOuvre1.Fichier, ".selrazo", False)))
         ' This writes back to EXCELSauve1.Ext, so building the script changes the control: an XLSX
         ' choice stays XLS afterwards, and the template only ever receives XLS.
         If EXCELSauve1.Ext.ToUpper() = "XLSX" Then

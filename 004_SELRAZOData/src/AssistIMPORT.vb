@@ -13,7 +13,7 @@ Public Class AssistIMPORT
 
     Private Sub AssistIMPORT_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Libr.Items.Clear()
-        For Each l As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
+        For Each l As KeyValuePair(Of String, String) In Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs
             Libr.Items.Add(l.Key)
         Next
     End Sub
@@ -124,7 +124,7 @@ Public Class AssistIMPORT
         ' Every ##...## marker is replaced, with "" when an option is unset, so no marker is left
         ' in the script.
         Entete = Entete.Replace("##SORTIE##", Libr.Text & "." & Nom.Text)
-        Entete = Entete.Replace("##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Fonctions.RenvoiFichier(FicSource.Text, ".selrazo", False)))
+        Entete = Entete.Replace("##SOURCE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.RenvoiFichier(FicSource.Text, ".selrazo", False)))
 
         Dim Sepvar As String = ""
         If Separateur = ";" Then

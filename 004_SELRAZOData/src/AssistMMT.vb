@@ -239,7 +239,7 @@ Partial Public Class AssistMMT
         If Not mVars Is Nothing Then
           Me.MMTLabels1.Variables = mVars
         Else
-          Dim M As New Selrazo.Parseur.MyTable
+          Dim M As New MyTable
           M.Fichier = Me.MMTOuvre1.Fichier
           Dim VS As Selrazo.Parseur.MyVariables = M.VariablesAttributs
           Me.MMTLabels1.Variables = VS
@@ -254,7 +254,7 @@ Partial Public Class AssistMMT
       If Not mVars Is Nothing Then
         Me.MMTFormats1.Variables = mVars
       Else
-        Dim M As New Selrazo.Parseur.MyTable
+        Dim M As New MyTable
         M.Fichier = Me.MMTOuvre1.Fichier
         Dim VS As Selrazo.Parseur.MyVariables = M.VariablesAttributs
         Me.MMTFormats1.Variables = VS
@@ -263,7 +263,7 @@ Partial Public Class AssistMMT
       If Not mVars Is Nothing Then
         Me.MMTLongueurs1.Variables = mVars
       Else
-        Dim M As New Selrazo.Parseur.MyTable
+        Dim M As New MyTable
         M.Fichier = Me.MMTOuvre1.Fichier
         Dim VS As Selrazo.Parseur.MyVariables = M.VariablesAttributs
         Me.MMTLongueurs1.Variables = VS
@@ -272,7 +272,7 @@ Partial Public Class AssistMMT
       If Not mVars Is Nothing Then
         Me.MMTRenomme1.Variables = mVars
       Else
-        Dim M As New Selrazo.Parseur.MyTable
+        Dim M As New MyTable
         M.Fichier = Me.MMTOuvre1.Fichier
         Dim VS As Selrazo.Parseur.MyVariables = M.VariablesAttributs
         Me.MMTRenomme1.Variables = VS

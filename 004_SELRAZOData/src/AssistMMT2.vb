@@ -102,9 +102,9 @@ Public Class AssistMMT2
     If rtn <> "" Then
       Rtn1 &= "Proc ATTRIBUTS2 ;" & vbNewLine
       If mMode = ModeAttributs.AucuneTableSansSortie Then
-        Rtn1 &= "  Table '" & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & "' ;" & vbNewLine
+        Rtn1 &= "  Table '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & "' ;" & vbNewLine
       Else
-        Rtn1 &= "  Table '" & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(MMTOuvre1.Fichier) & "' ;" & vbNewLine
+        Rtn1 &= "  Table '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(MMTOuvre1.Fichier) & "' ;" & vbNewLine
       End If
       ' TabOut is written only when a name is entered. An empty name keeps the result in the
       ' source table.
@@ -116,14 +116,14 @@ Public Class AssistMMT2
     Dim Rtn2 As String = MmtAjouter1.SyntaxeAvecCode
     If Rtn2 <> "" Then
       If mMode = ModeAttributs.AucuneTableSansSortie Then
-        Rtn1 &= "Tab " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
-        Rtn1 &= "  Ouvre " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
+        Rtn1 &= "Tab " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
+        Rtn1 &= "  Ouvre " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
       ElseIf rtn <> "" Then
         Rtn1 &= "Tab " & TableMMT1.Nom.Text & " ;" & vbNewLine
         Rtn1 &= "  Ouvre " & TableMMT1.Nom.Text & " ;" & vbNewLine
       Else
         Rtn1 &= "Tab " & TableMMT1.Nom.Text & " ;" & vbNewLine
-        Rtn1 &= "  Ouvre " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
+        Rtn1 &= "  Ouvre " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSource) & " ;" & vbNewLine
       End If
       Rtn1 &= Rtn2
       Rtn1 &= "Fintab ;" & vbNewLine

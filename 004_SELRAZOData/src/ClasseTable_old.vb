@@ -220,10 +220,10 @@ Public Class ClasseTable_old
         Ligne = mLignesLues(NumLigne - mLMin).Split(CChar(Parseur.Cryptage.Crypt_old(mSepVar)))
         Var = mVariables.Variable(NomCol)
 
-        If (Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Numerique) Then
+        If (Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Numeric) Then
             CellCol = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol))
 
-        ElseIf Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+        ElseIf Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then
             CellCol = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol).Replace("'", ""))
 
         End If
@@ -259,7 +259,7 @@ Public Class ClasseTable_old
                     Min = Val
 
                 Else
-                    If Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+                    If Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then
                         If Val < Min Then
                             Min = Val
                         End If
@@ -306,7 +306,7 @@ Public Class ClasseTable_old
                     Max = Format(Val)
 
                 Else
-                    If Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+                    If Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then
                         If Val > Max Then
                             Max = Val
                         End If
@@ -351,7 +351,7 @@ Public Class ClasseTable_old
                 Cell = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1))
             End If
 
-        ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+        ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then
             Cell = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
 
         Else
@@ -377,7 +377,7 @@ Public Class ClasseTable_old
         If Selrazo.Parseur.MyVariable.IsTypeNumeric(mVariables(NumCol - 1).mType) Then
             Return Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1))
 
-        ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+        ElseIf mVariables(NumCol - 1).mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then
             Return Parseur.Cryptage.DeCrypt_old(Ligne(NumCol - 1)).Replace("'", "")
 
         Else
@@ -808,7 +808,7 @@ Public Class ClasseTable_old
             V = mVariables(i)
 
             If V.IsKeep And Not V.IsDrop Then
-                If V.mType = Parseur.MyVariable_old.TypeDeVariable.Caractère Then
+                If V.mType = Parseur.MyVariable_old.TypeDeVariable.C Then
                     If V.ValeurCryptee <> "" Then
                         ST = V.ValeurCryptee
                     Else

@@ -429,7 +429,7 @@ Public Class Colonne
     ElseIf mIsRayonCercle Then
       MySymbole.DrawMIS(g, "Disques", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
 
-    ElseIf mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    ElseIf mVar.mType = MyVariable.TypeDeVariable.C Then
       MySymbole.DrawMIS(g, "Caractere", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
     Else
       MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
@@ -545,7 +545,7 @@ Public Class Colonne
       MySymbole.DrawMIS(g, "VariableAnalyse", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
     ElseIf mIsRayonCercle Then
       MySymbole.DrawMIS(g, "Disques", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
-    ElseIf mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    ElseIf mVar.mType = MyVariable.TypeDeVariable.C Then
       MySymbole.DrawMIS(g, "Caractere", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
     Else
       MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
@@ -802,7 +802,7 @@ Public Class Modif
 
         Case ModifTyp.ChangeLongueur
           If DT.Table.mVariables.VariableExiste(mNom) = True Then
-            If DT.Table.mVariables.Variable(mNom).mType = MyVariable.TypeDeVariable.Caractere Then
+            If DT.Table.mVariables.Variable(mNom).mType = MyVariable.TypeDeVariable.C Then
               St = "Alter Table " & DT.TableName & " Alter Column " & mNom & " Type " & "VARCHAR(" & Longueur.ToString & ") ;" & vbCrLf
             End If
           End If

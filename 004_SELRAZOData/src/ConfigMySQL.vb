@@ -19,8 +19,8 @@ Public Class ConfigMySQL
 
     Public Sub CreateFileMyINI()
         ' my_saved.ini is the template; my.ini is regenerated from it on every call.
-        Dim Fichier As String = CONFIG.GENERAL.mAppRacine & "\my_saved.ini"
-        Dim FichierTempo As String = CONFIG.GENERAL.mAppRacine & "\mysql\my.ini"
+        Dim Fichier As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\my_saved.ini"
+        Dim FichierTempo As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\my.ini"
         Dim Ligne As String
 
         FRead = New StreamReader(Fichier, System.Text.Encoding.GetEncoding("iso-8859-1"))
@@ -43,9 +43,9 @@ Public Class ConfigMySQL
                 If VSplit(0).ToUpper = "BASEDIR" Then
                     ' MySQL option files treat backslash as an escape, so slashes are used: root
                     ' C:\Selrazo gives basedir=C:/Selrazo/mysql/.
-                    Ligne = "basedir=" & CONFIG.GENERAL.mAppRacine.Replace("\", "/") & "/mysql/"
+                    Ligne = "basedir=" & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine.Replace("\", "/") & "/mysql/"
                 ElseIf VSplit(0).ToUpper = "DATADIR" Then
-                    Ligne = "datadir=" & CONFIG.GENERAL.mAppRacine.Replace("\", "/") & "/mysql/Data/"
+                    Ligne = "datadir=" & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine.Replace("\", "/") & "/mysql/Data/"
                 End If
                 FWrite.WriteLine(Ligne)
             End While
@@ -57,7 +57,7 @@ Public Class ConfigMySQL
 
     End Sub
     Public Sub CreateFileCMYSQL()
-        Dim Fichier As String = CONFIG.GENERAL.mAppRacine & "\mysql\bin\cmysql.bat"
+        Dim Fichier As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\bin\cmysql.bat"
 
         File.Delete(Fichier)
 
@@ -66,8 +66,8 @@ Public Class ConfigMySQL
 
         ' With root C:\Selrazo this writes C:\Selrazo\mysql\bin\mysqld
         ' --defaults-file="C:\Selrazo\mysql\\my.ini".
-        Dim Ligne As String = CONFIG.GENERAL.mAppRacine & "\mysql\bin\mysqld "
-        Ligne = Ligne & "--defaults-file=""" & CONFIG.GENERAL.mAppRacine & "\mysql\\my.ini"""
+        Dim Ligne As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\bin\mysqld "
+        Ligne = Ligne & "--defaults-file=""" & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\\my.ini"""
         FWrite.WriteLine(Ligne)
         FWrite.Close()
 
@@ -75,14 +75,14 @@ Public Class ConfigMySQL
     Public Sub DemarreMySQL()
 
         ' Without the server files this returns quietly and IsMySQLInstalled stays False.
-        If IO.Directory.Exists(CONFIG.GENERAL.mAppRacine & "\mysql\bin") = False Then Return
+        If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\bin") = False Then Return
 
         ' Both files must be written before the script runs.
         CreateFileMyINI()
         CreateFileCMYSQL()
 
         ' Shell does not wait, so the flag below is set without knowing the server started.
-        Shell(CONFIG.GENERAL.mAppRacine & "\mysql\bin\cmysql.bat", AppWinStyle.MinimizedFocus, False)
+        Shell(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine & "\mysql\bin\cmysql.bat", AppWinStyle.MinimizedFocus, False)
 
         IsMySQLInstalled = True
 

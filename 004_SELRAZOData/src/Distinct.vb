@@ -86,7 +86,7 @@ Partial Public Class ValeursDistinctDC : Inherits MyToolBoxStyle
         ' selection the result is an empty string.
         If Me.Liste.SelectedIndices.Count = 1 Then
             Ph = mVar.Nom & " = "
-            If mVar.mType = Parseur.MyVariable.TypeDeVariable.TEXTE Then
+            If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
                 ' Text values are wrapped in single quotes and other types are inserted as
                 ' they are, so one selected text value "abc" gives "Nom = 'abc'".
                 Ph = Ph + ("'" + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(0)) + "'")
@@ -97,7 +97,7 @@ Partial Public Class ValeursDistinctDC : Inherits MyToolBoxStyle
         ElseIf Me.Liste.SelectedIndices.Count > 1 Then
             Ph = mVar.Nom & " IN ("
             For i As Integer = 0 To Me.Liste.SelectedIndices.Count - 1
-                If mVar.mType = Parseur.MyVariable.TypeDeVariable.TEXTE Then
+                If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
                     Ph = Ph + ("'" + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(i)) + "'")
                 Else
                     Ph = Ph + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(i))

@@ -326,7 +326,7 @@ Partial Public Class DonneeControl
         Try
             RaiseEvent CompileSilent(Entete, True)
             ' This path must match the Nom and Lib given in the script header.
-            OuvreDonnees(CONFIG.GENERAL.Libs.Item("TEMP") + "\ImportCopierColler.SELRAZO")
+            OuvreDonnees(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Item("TEMP") + "\ImportCopierColler.SELRAZO")
         Catch ex As Exception
 
         End Try
@@ -456,8 +456,8 @@ Partial Public Class DonneeControl
                 mBMP = New Bitmap(Me.Width, Me.Height)
                 Dim g As Graphics = Graphics.FromImage(mBMP)
                 Dim C1, C2 As Color
-                C1 = CONFIG.GENERAL.ToolWindowsC1
-                C2 = CONFIG.GENERAL.ToolWindowsC2
+                C1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+                C2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
 
                 Dim Rectang As New RectangleF(0, 0, Me.Width, Me.Height)
                 Dim LGB As New LinearGradientBrush(Rectang, C1, C2, LinearGradientMode.Vertical)
@@ -725,7 +725,7 @@ Partial Public Class DonneeControl
                 DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.3.4"), Al1, Keys.None))
                 ' A string variable gets item 3.5 at index 5 and has items 6 and 8 disabled. Other
                 ' types get item 3.9 at index 5.
-                If Var.mType = MyVariable.TypeDeVariable.String Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.3.5"), Al1, Keys.None))
                     DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.3.6"), Al1, Keys.None))
                     DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems(DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Count - 1).Enabled = False
@@ -751,7 +751,7 @@ Partial Public Class DonneeControl
                 ElseIf IsCercle Then
                     DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.3.15"), Al1, Keys.None))
                     ' The radius item is disabled for a string variable.
-                    If Var.mType = MyVariable.TypeDeVariable.String Then
+                    If Var.mType = MyVariable.TypeDeVariable.C Then
                         DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems(DirectCast(Menu.Items(10), MyToolStripMenuItem).DropDownItems.Count - 1).Enabled = False
                     End If
                 End If
@@ -905,7 +905,7 @@ Partial Public Class DonneeControl
     Public Sub EnregistrerSous()
         Dim F As SaveFile = New SaveFile
 
-        F.InitialDirectory = CONFIG.GENERAL.mLibs("WORK")
+        F.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("WORK")
         F.Filter = "Table Cynorel (*.selrazo)|*.selrazo"
         F.IsValideNameCouche = True
         If F.ShowDialog = DialogResult.OK Then
@@ -1433,7 +1433,7 @@ Partial Public Class DonneeControl
             If mta.IsDataBaseTable And (MyVariable.IsTypeNumeric(Var.mType) Or (Not Partielle And CaseSensitive)) Then
                 Dim Clause As String
                 Clause = Var.Nom.ToUpper + "="
-                If Var.mType = MyVariable.TypeDeVariable.String Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     ' Single quotes are doubled for SQL, so l'eau becomes 'l''eau'. A non-numeric
                     ' value for a numeric variable is quoted as well.
                     Clause += "'" + Valeur.Replace("'", "''") + "'"
@@ -1613,7 +1613,7 @@ Partial Public Class DonneeControl
     ''' <remarks></remarks>
     Public Sub InsererLigne(ByVal i As Integer)
 
-        Dim Out As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim Out As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
         Dim T As MyTable
         Dim j, k As Integer
         Dim TabTemp() As String
@@ -1667,7 +1667,7 @@ Partial Public Class DonneeControl
     ''' <remarks></remarks>
     Public Sub SupprimerLigne(ByVal i As Integer)
 
-        Dim Out As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim Out As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
         Dim T As MyTable
         Dim j, k As Integer
         Dim TabTemp() As String
@@ -1709,7 +1709,7 @@ Partial Public Class DonneeControl
     ''' </summary>
     Public Sub SupprimerLigne(ByVal A As MyIJArray)
 
-        Dim Out As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim Out As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
         Dim T As MyTable
         Dim j, k As Integer
         Dim TabTemp() As String
@@ -2436,7 +2436,7 @@ Partial Public Class DonneeControl
         Else
             TEdit.SetBounds(C.Left, C.Top, Me.Width - C.Left, C.Height)
         End If
-        TEdit.Font = CONFIG.DONNEES.Font
+        TEdit.Font = Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font
 
         If MyVariable.IsTypeDate(C.Typ) Then
             If C.TextF <> "" Then

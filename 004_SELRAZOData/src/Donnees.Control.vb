@@ -214,8 +214,8 @@ Partial Public Class DonneeControlLight
             mBMP = New Bitmap(Me.Width, Me.Height)
             Dim G As Graphics = Graphics.FromImage(mBMP)
 
-            Dim C1 As Color = CONFIG.GENERAL.ToolWindowsC1
-            Dim C2 As Color = CONFIG.GENERAL.ToolWindowsC2
+            Dim C1 As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            Dim C2 As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             Dim R As New RectangleF(0, 0, Me.Width, Me.Height)
             Dim LGB As New System.Drawing.Drawing2D.LinearGradientBrush(R, C1, C2, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
             G.FillRectangle(LGB, R)
@@ -395,7 +395,7 @@ Partial Public Class DonneeControlLight
 
     Public Sub EnregistrerSous()
         Dim Dial As New Windows.Forms.Librairies.SaveFile
-        Dial.InitialDirectory = CONFIG.GENERAL.mLibs("WORK")
+        Dial.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("WORK")
         Dial.Filter = "Table Cynorel (*.selrazo)|*.selrazo"
         Dial.IsValideNameCouche = True
         If Dial.ShowDialog = DialogResult.OK AndAlso IsValidePathMSHorSELRAZO(Dial.FileName) Then
@@ -602,7 +602,7 @@ Partial Public Class DonneeControlLight
 
     Public Sub InsererLigne(ByVal i As Integer)
 
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -647,7 +647,7 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Public Sub SupprimerLigne(ByVal i As Integer)
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -684,7 +684,7 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Public Sub SupprimerLigne(ByVal A As MyIJArray)
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -1309,7 +1309,7 @@ Partial Public Class DonneeControlLight
         Else
             TEdit.SetBounds(C.Left, C.Top, Me.Width - C.Left, C.Height)
         End If
-        TEdit.Font = CONFIG.DONNEES.Font
+        TEdit.Font = Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font
         If MyVariable.IsTypeDate(C.Typ) Then
             ' Date cells show the formatted text when there is one.
             If C.TextF <> "" Then

@@ -30,7 +30,7 @@ Public Class EXCELOuvre
 
         Dim openfile As New Librairies.OpenFile
         With openfile
-            .InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            .InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             .Filter = "Classeur Excel (*.xls;*.xlsx)|*.xls;*.xlsx"
             If .ShowDialog() = DialogResult.OK Then
                 Base.Text = .FileName

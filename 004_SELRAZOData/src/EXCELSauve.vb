@@ -30,7 +30,7 @@ Public Class EXCELSauve
         xy.Filter = LANGMESSAGES.GetStringByNumber("Filtre.16")
         xy.Titre = "Choix du fichier contenant l'export"
         If xy.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            Base.Text = Fonctions.Get_Librairie_Dot_Nom_FromFile(xy.FileName)
+            Base.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(xy.FileName)
             'Ici on verrifie le nom
             If xy.NomFichier.IndexOf(".") > 0 Then
                 Nom = xy.NomFichier.Substring(0, xy.NomFichier.LastIndexOf("."))

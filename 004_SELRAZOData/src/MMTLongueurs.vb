@@ -90,7 +90,7 @@ Partial Public Class MMTLongueurs
             Item.SubItems.Add(mVars(i).Longueur.ToString)
 
             ' Only entries of type Variable are listed, and all others are skipped.
-            If mVars(i).mType = Parseur.MyVariable.TypeDeVariable.Variable Then
+            If mVars(i).mType = Parseur.MyVariable.TypeDeVariable.C Then
                 Me.ListVar.Items.Add(Item).ImageIndex = 1
             End If
 

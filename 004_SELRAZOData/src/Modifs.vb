@@ -275,7 +275,7 @@ Public Class Modifs
 		End If
 
 		NewTad = New MyTable
-		NewTad.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
+		NewTad.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
 		NewTad.InitTab(Vars)
 		' With identical encodings, rows are copied as raw records. Otherwise each row is decoded
 		' and re-encoded through the variables.
@@ -351,7 +351,7 @@ Public Class Modifs
 		Else
 			Vars = Ta.VariablesAttributs
 			T2 = New MyTable
-			T2.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
+			T2.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
 			T2.InitTab(Ta.GetHeader)
 			T2.mVariables = Vars.Clone
 			' Unmodified rows are copied raw only when input and output encodings match.
@@ -506,7 +506,7 @@ Public Class Modifs
 		Else
 			Vars = Ta.VariablesAttributs
 			T2 = New MyTable
-			T2.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
+			T2.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
 			T2.InitTab(Ta.GetHeader)
 			T2.mVariables = Vars.Clone
 			If Ta.EncodeIN.Equals(T2.EncodeOUT) Then

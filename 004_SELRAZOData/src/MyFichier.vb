@@ -167,7 +167,7 @@ Public Class MyFichier
 
         Dim FicCopieFic1 As System.IO.FileInfo = New System.IO.FileInfo(Fic1)
         ' The script reads these copies rather than the original files.
-        System.IO.File.Copy(FicCopieFic1.FullName, Fonctions.RenvoiFichier("TEMP._TEMPID", ".selrazo", False), True)
+        System.IO.File.Copy(FicCopieFic1.FullName, Config.Fonctions.RenvoiFichier("TEMP._TEMPID", ".selrazo", False), True)
 
         Code = Code & "Proc LIB ;" & vbCrLf
         Code = Code & "  Nom _TEMP1 ;" & vbCrLf
@@ -176,7 +176,7 @@ Public Class MyFichier
         Code = Code & vbCrLf
 
         Dim FicCopieFic2 As System.IO.FileInfo = New System.IO.FileInfo(Fic2)
-        System.IO.File.Copy(FicCopieFic2.FullName, Fonctions.RenvoiFichier("TEMP._TEMPCOPIEVALEURS", ".selrazo", False), True)
+        System.IO.File.Copy(FicCopieFic2.FullName, Config.Fonctions.RenvoiFichier("TEMP._TEMPCOPIEVALEURS", ".selrazo", False), True)
 
         Dim TaFic2 As MyTable
         Dim VariablesFic2 As String
@@ -246,9 +246,9 @@ Public Class MyFichier
         ' deleted.
         onCompile(Code, True, False)
 
-        System.IO.File.Delete(Fonctions.RenvoiFichier("TEMP._TEMPCOPIEVALEURS", ".selrazo", False))
-        System.IO.File.Delete(Fonctions.RenvoiFichier("TEMP._TEMPVALEUR", ".selrazo", False))
-        System.IO.File.Delete(Fonctions.RenvoiFichier("TEMP._TEMPID", ".selrazo", False))
+        System.IO.File.Delete(Config.Fonctions.RenvoiFichier("TEMP._TEMPCOPIEVALEURS", ".selrazo", False))
+        System.IO.File.Delete(Config.Fonctions.RenvoiFichier("TEMP._TEMPVALEUR", ".selrazo", False))
+        System.IO.File.Delete(Config.Fonctions.RenvoiFichier("TEMP._TEMPID", ".selrazo", False))
 
     End Sub
 

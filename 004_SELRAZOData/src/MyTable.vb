@@ -66,8 +66,8 @@ Public Class MyTable
     ''' <summary>
     ''' EncodeIN is the encoding read from the file, and EncodeOUT the one new files are written in.
     ''' </summary>
-    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
-    Public EncodeOUT As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeOUT As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
     Public DataBaseTable As Database.MyDatabaseTable
 #End Region
 
@@ -263,7 +263,7 @@ Public Class MyTable
                     If j = 1 Then
                         MinVar = S
                     Else
-                        If V.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+                        If V.mType = MyVariable.TypeDeVariable.C Then
                             If S < MinVar Then
                                 MinVar = S
                             End If
@@ -296,7 +296,7 @@ Public Class MyTable
                     If i = 1 Then
                         MaxVar = Format(S, "")
                     Else
-                        If V.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+                        If V.mType = MyVariable.TypeDeVariable.C Then
                             If S > MaxVar Then
                                 MaxVar = S
                             End If
@@ -537,7 +537,7 @@ Public Class MyTable
             Dim VLocal As MyVariable = KeepVars(d)
             Dim VInLigne As MyVariable = mVariables.Variable(VLocal.Nom)
             mDebIndex = 0
-            If VInLigne.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+            If VInLigne.mType = MyVariable.TypeDeVariable.C Then
                 'Si c'est une chaine alors on prend la longueur
                 Dim OctetsPerCar As Int16 = MyEncoding.GetNbOctetEncoding(EncodeIN)
                 If OctetsPerCar * VInLigne.Longueur > 127 Then
@@ -636,13 +636,13 @@ Public Class MyTable
 
             Dim nb As Short
             ' Same row sizes as SetVariablesHeader, so LongueurLigne matches what was written.
-            If MonAttribut.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+            If MonAttribut.mType = MyVariable.TypeDeVariable.C Then
                 nb = MyEncoding.GetNbOctetEncoding(EncodeIN)
                 iL += (nb * MonAttribut.Longueur) + 1
                 If nb * MonAttribut.Longueur > 127 Then
                     iL += 1
                 End If
-            ElseIf MonAttribut.mType = MyVariable.TypeDeVariable.SELRAZO_BOOLEAN Then
+            ElseIf MonAttribut.mType = MyVariable.TypeDeVariable.[Boolean] Then
                 iL += MonAttribut.Longueur
             Else
                 iL += MonAttribut.Longueur + 1
@@ -745,9 +745,9 @@ Public Class MyTable
         If VariablesAttributs.VariableExiste(Variable) Then
             Dim V As MyVariable = VariablesAttributs.Variable(Variable)
             If IsDataBaseTable() And (MyVariable.IsTypeNumeric(V.mType) Or ((Partielle = False) And (CaseSensitive = True))) _
-               And (V.mType <> MyVariable.TypeDeVariable.SELRAZO_CHAINE OrElse InStr(Valeur, "'") = 0) Then
+               And (V.mType <> MyVariable.TypeDeVariable.C OrElse InStr(Valeur, "'") = 0) Then
                 Dim wStr As String = V.Nom.ToUpper & "="
-                If V.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+                If V.mType = MyVariable.TypeDeVariable.C Then
                     wStr &= "'" & Valeur & "'"
                 Else
                     wStr &= Valeur
@@ -1014,7 +1014,7 @@ Public Class MyTable
     ''' rows are copied as raw bytes.
     ''' </summary>
     Public Function GetCopieTableToAdd() As MyTable
-        Dim TempFile As String = GetFreeFile(CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
+        Dim TempFile As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
         Dim TempTable As New MyTable
         TempTable.NouveauFichier = TempFile
         TempTable.EncodeOUT = EncodeIN
@@ -1032,7 +1032,7 @@ Public Class MyTable
     End Function
 
     Public Function GetCopieTable() As MyTable
-        Dim TempFile As String = GetFreeFile(CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
+        Dim TempFile As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
         Dim TempTable As New MyTable
         TempTable.NouveauFichier = TempFile
         TempTable.EncodeOUT = EncodeIN
@@ -1059,7 +1059,7 @@ Public Class MyTable
     ''' closed.
     ''' </summary>
     Public Sub UpdateRow(ByVal i As Integer, ByVal St() As String)
-        Dim TempFile As String = GetFreeFile(CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
+        Dim TempFile As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
         Dim NewTable As New MyTable
         NewTable.NouveauFichier = TempFile
         NewTable.EncodeOUT = EncodeIN
@@ -1091,7 +1091,7 @@ Public Class MyTable
     End Sub
 
     Public Sub DeleteRow(ByVal i As Integer)
-        Dim TempFile As String = GetFreeFile(CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
+        Dim TempFile As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_temp", "selrazo")
         Dim NewTable As New MyTable
         NewTable.NouveauFichier = TempFile
         NewTable.EncodeOUT = EncodeIN
@@ -1126,7 +1126,7 @@ Public Class MyTable
     ''' list, so cost grows with rows × entries.
     ''' </summary>
     Public Sub DeleteRows(ByVal Index As ArrayList)
-        Dim TempFile As String = GetFreeFile(CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
+        Dim TempFile As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
         Dim NewTable As New MyTable
         NewTable.NouveauFichier = TempFile
         NewTable.EncodeOUT = EncodeIN
@@ -1716,7 +1716,7 @@ Public Class MyTable
             ' exactly one prefix byte before each name, format and label.
             FWrite.Write(Mv.Nom)
             Dim nb As Int16 = MyEncoding.GetNbOctetEncoding(EncodeOUT) ' Recupère le nombre d'octet par caractére de l'encodage
-            If Mv.mType = TypeDeVariable.SELRAZO_CHAINE Then
+            If Mv.mType = TypeDeVariable.C Then
                 ' A string column of length 0 takes the character count of its current value. With
                 ' no value it stays 0 and takes a single byte per row.
                 If Mv.Longueur = 0 Then
@@ -1732,22 +1732,22 @@ Public Class MyTable
                 If (nb * Mv.Longueur) > 127 Then LObs += 1
             Else
                 Select Case Mv.mType
-                    Case MyVariable.TypeDeVariable.SELRAZO_CONTINU : Mv.Longueur = 16
-                    Case MyVariable.TypeDeVariable.SELRAZO_DATE_INVERSE_SECONDE, _
-                         MyVariable.TypeDeVariable.SELRAZO_RAISON, _
-                         MyVariable.TypeDeVariable.SELRAZO_HEURE_SECONDE, _
-                         MyVariable.TypeDeVariable.SELRAZO_HEURE_MINUTE, _
-                         MyVariable.TypeDeVariable.SELRAZO_HEURE_MINUTE_AM_PM : Mv.Longueur = 8
-                    Case MyVariable.TypeDeVariable.SELRAZO_DATE : Mv.Longueur = 4
-                    Case MyVariable.TypeDeVariable.SELRAZO_BOOLEAN : Mv.Longueur = 1
-                    Case MyVariable.TypeDeVariable.SELRAZO_NUMERIC16 : Mv.Longueur = 2
-                    Case MyVariable.TypeDeVariable.SELRAZO_AUTOINCREMENT : Mv.Longueur = 4
-                    Case MyVariable.TypeDeVariable.SELRAZO_NUMERIC32 : Mv.Longueur = 4
-                    Case MyVariable.TypeDeVariable.SELRAZO_NUMERIC64 : Mv.Longueur = 8
-                    Case MyVariable.TypeDeVariable.SELRAZO_VERSION : Mv.Longueur = 8
-                    Case MyVariable.TypeDeVariable.SELRAZO_DATE_HEURE : Mv.Longueur = 8
-                    Case MyVariable.TypeDeVariable.SELRAZO_OCTET : Mv.Longueur = 1
-                    Case MyVariable.TypeDeVariable.SELRAZO_CARACTERE : Mv.Longueur = 2
+                    Case MyVariable.TypeDeVariable.[Decimal] : Mv.Longueur = 16
+                    Case MyVariable.TypeDeVariable.SmallDatetime, _
+                         MyVariable.TypeDeVariable.Datetime, _
+                         MyVariable.TypeDeVariable.Time, _
+                         MyVariable.TypeDeVariable.Numeric, _
+                         MyVariable.TypeDeVariable.[Double] : Mv.Longueur = 8
+                    Case MyVariable.TypeDeVariable.[Single] : Mv.Longueur = 4
+                    Case MyVariable.TypeDeVariable.[Boolean] : Mv.Longueur = 1
+                    Case MyVariable.TypeDeVariable.Int16 : Mv.Longueur = 2
+                    Case MyVariable.TypeDeVariable.UInt16 : Mv.Longueur = 4
+                    Case MyVariable.TypeDeVariable.Int32 : Mv.Longueur = 4
+                    Case MyVariable.TypeDeVariable.UInt32 : Mv.Longueur = 8
+                    Case MyVariable.TypeDeVariable.Int64 : Mv.Longueur = 8
+                    Case MyVariable.TypeDeVariable.UInt64 : Mv.Longueur = 8
+                    Case MyVariable.TypeDeVariable.[Byte] : Mv.Longueur = 1
+                    Case MyVariable.TypeDeVariable.[SByte] : Mv.Longueur = 2
                 End Select
             End If
 
@@ -1755,9 +1755,9 @@ Public Class MyTable
             ' else Longueur + 1. Example with one byte per character: CHAINE 10 takes 11,
             ' NUMERIC32 takes 5, BOOLEAN takes 1, CHAINE 200 takes 202. This must match
             ' GetVariablesFromHeader, or rows are read at the wrong offsets.
-            If Mv.mType = TypeDeVariable.SELRAZO_CHAINE Then
+            If Mv.mType = TypeDeVariable.C Then
                 LObs += (nb * Mv.Longueur) + 1
-            ElseIf Mv.mType = TypeDeVariable.SELRAZO_BOOLEAN Then
+            ElseIf Mv.mType = TypeDeVariable.[Boolean] Then
                 LObs += Mv.Longueur
             Else
                 LObs += Mv.Longueur + 1
@@ -2008,7 +2008,7 @@ L1:
                 ' Fields beyond the known columns are ignored.
                 If j < Vars.Count Then
                     Dim v As MyVariable = Vars.Item(j)
-                    If v.mType = MyVariable.TypeDeVariable.SELRAZO_CHAINE Then
+                    If v.mType = MyVariable.TypeDeVariable.C Then
                         If v.Longueur < StSplit(j).Length Then
                             v.Longueur = (StSplit(j).Length)
                         End If
@@ -2046,8 +2046,8 @@ L1:
         'Convertie tous les 2 repertoires les tables .mmt en Table.selrazo et mets à jour tous les attributs
         Dim i As Int32
         ' Either argument may be a library name from the configuration, resolved to its folder.
-        If CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = CONFIG.GENERAL.mLibs.Item(Rep1)
-        If CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = CONFIG.GENERAL.mLibs.Item(Rep2)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(Rep1)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(Rep2)
         If System.IO.Directory.Exists(Rep1) Then
             If System.IO.Directory.Exists(Rep2) Then
                 Dim Fichiers() As String = System.IO.Directory.GetFiles(Rep1, "*.mmt")

@@ -219,7 +219,7 @@ Public Class MyTable_old
                 If i = 1 Then
                     Min = Celli
                 Else
-                    If V.mType = MyVariable.TypeDeVariable.Texte Then
+                    If V.mType = MyVariable.TypeDeVariable.C Then
                         If Celli < Min Then Min = Celli
                     Else
                         If CDbl(Celli) < CDbl(Min) Then Min = Celli
@@ -249,7 +249,7 @@ Public Class MyTable_old
                 If i = 1 Then
                     Max = Format(Celli)
                 Else
-                    If V.mType = MyVariable.TypeDeVariable.Texte Then
+                    If V.mType = MyVariable.TypeDeVariable.C Then
                         If Celli > Max Then Max = Celli
                     Else
                         If CDbl(Celli) > CDbl(Max) Then Max = Celli
@@ -518,7 +518,7 @@ Public Class MyTable_old
         Next
         'Creation ou récupération de la table temp
         Dim MMTTemp As New MyTable()
-        MMTTemp.Fichier = Fonctions.RenvoiFichier("TEMP._Rename", ".selrazo", False)
+        MMTTemp.Fichier = Config.Fonctions.RenvoiFichier("TEMP._Rename", ".selrazo", False)
         ' Only the header changes on a rename. The row layout stays the same, so rows are copied
         ' raw into the temp table.
         MMTTemp.InitTab(mVariables)
@@ -665,7 +665,7 @@ Public Class MyTable_old
             ' Only kept, non-dropped columns are written. They must match the columns InitTab put
             ' in the header, or rows lose their fixed width.
             If V.IsKeep And Not V.IsDrop Then
-                If V.mType = MyVariable.TypeDeVariable.Texte Then
+                If V.mType = MyVariable.TypeDeVariable.C Then
                     If V.Valeur = Nothing Then V.Valeur = ""
                     ' Text is cut to the column width or padded with spaces. Every cell then has
                     ' the same length prefix and the same width. RecupLigneTexte trims the padding
@@ -823,7 +823,7 @@ Public Class MyTable_old
             FWrite.Write(CType(V.Label.Length, Short))
             FWrite.Write(CType(1, Byte))
             FWrite.Write(V.Nom)
-            If V.mType = MyVariable.TypeDeVariable.Texte Then
+            If V.mType = MyVariable.TypeDeVariable.C Then
                 ' A text column with no width takes the length of its current value. Later rows
                 ' are cut to that width.
                 If V.Longueur = 0 Then
@@ -883,7 +883,7 @@ Public Class MyTable_old
         File.Delete(mFic)
     End Sub
     Public Sub SupprimerLigne(ByVal Index As ArrayList)
-        Dim F As String = Fonctions.GetFreeFile(Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
+        Dim F As String = Config.Fonctions.GetFreeFile(Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
         Dim MMT As New MyTable()
         MMT.NouveauFichier = F
         MMT.InitTab(VariablesAttributs)
@@ -902,7 +902,7 @@ Public Class MyTable_old
         Fichier = Fichier
     End Sub
     Public Sub SupprimerLigne(ByVal i As Integer)
-        Dim F As String = Fonctions.GetFreeFile(Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
+        Dim F As String = Config.Fonctions.GetFreeFile(Déclarations.CONFIG.GENERAL.mLibs.Item("TEMP"), "_SupprimeLigne", "selrazo")
         Dim MMT As New MyTable()
         MMT.NouveauFichier = F
         MMT.InitTab(VariablesAttributs)
@@ -1079,8 +1079,8 @@ plfin:
         If ((FichierMMT.ToUpper.EndsWith(".MMT") Or FichierMMT.ToUpper.EndsWith(".MIGCOULEUR")) = False) Then
             FichierMMT &= ".mmt"
         End If
-        FichierMMT = Fonctions.RenvoiFichier(FichierMMT, ".selrazo", False)
-        FichierSELRAZO = Fonctions.RenvoiFichier(FichierSELRAZO, ".selrazo", False)
+        FichierMMT = Config.Fonctions.RenvoiFichier(FichierMMT, ".selrazo", False)
+        FichierSELRAZO = Config.Fonctions.RenvoiFichier(FichierSELRAZO, ".selrazo", False)
         Dim MMT As New ClasseTable_old
         Try
             MMT.Fichier = FichierMMT
@@ -1113,7 +1113,7 @@ plfin:
                     ' Fields past the last column are ignored.
                     If j < MMTVars.Count Then
                         Dim V As MyVariable = MMTVars(j)
-                        If V.mType = MyVariable.TypeDeVariable.Texte AndAlso V.Longueur < pos(j).Length Then
+                        If V.mType = MyVariable.TypeDeVariable.C AndAlso V.Longueur < pos(j).Length Then
                             V.Longueur = pos(j).Length
                         End If
                     End If

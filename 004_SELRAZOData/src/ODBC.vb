@@ -240,7 +240,7 @@ Public Class ODBC
                         Else
                             VObs.Valeur = CStr(.GetValue(j))
                         End If
-                    ElseIf VObs.mType = TypeDeVariable.TYPEALPHABETIQUE Then
+                    ElseIf VObs.mType = TypeDeVariable.C Then
                         If .IsDBNull(j) Then
                             VObs.Valeur = ""
                         Else
@@ -344,7 +344,7 @@ Public Class ODBC
         Ta.Fichier = MMTPath
         Dim WaitingFilePath As String
         ' Every call reuses the same file in the TEMP folder and overwrites it.
-        WaitingFilePath = CONFIG.GENERAL.Libs.Item("TEMP") & "\Temp.xls"
+        WaitingFilePath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Item("TEMP") & "\Temp.xls"
 
         Try
             InitFicEXCELFromMMT(WaitingFilePath, Ta)
@@ -556,22 +556,22 @@ Public Class ODBC
     ''' TYPENUMRIQUE.
     ''' </summary>
     Public Function GetTypeVar(DBValue As Object) As MyVariable.TypeDeVariable
-        If TypeOf DBValue Is Boolean Then Return TypeDeVariable.TYPEBOOLEEN
-        If TypeOf DBValue Is Byte Then Return TypeDeVariable.TYPEBINAIRE
-        If TypeOf DBValue Is Date Then Return TypeDeVariable.TYPEDATEJJMMAAAA
-        If TypeOf DBValue Is DateTime Then Return TypeDeVariable.TYPEDATEHEUREJJMMAAAAHHMM
-        If TypeOf DBValue Is TimeSpan Then Return TypeDeVariable.TYPEHEUREHHMMSS
+        If TypeOf DBValue Is Boolean Then Return TypeDeVariable.[Boolean]
+        If TypeOf DBValue Is Byte Then Return TypeDeVariable.[Byte]
+        If TypeOf DBValue Is Date Then Return TypeDeVariable.Datetime
+        If TypeOf DBValue Is DateTime Then Return TypeDeVariable.Datetime
+        If TypeOf DBValue Is TimeSpan Then Return TypeDeVariable.Time
 
-        If TypeOf DBValue Is Double Or TypeOf DBValue Is [Decimal] Then Return TypeDeVariable.TYPENUMRIQUE
-        If TypeOf DBValue Is Short Or TypeOf DBValue Is Int16 Then Return TypeDeVariable.TYPEINTEGER2
-        If TypeOf DBValue Is Integer Or TypeOf DBValue Is Int32 Then Return TypeDeVariable.TYPEINTEGER4
-        If TypeOf DBValue Is Int64 Then Return TypeDeVariable.TYPEINTEGER8
-        If TypeOf DBValue Is [Single] Then Return TypeDeVariable.TYPEREAL
+        If TypeOf DBValue Is Double Or TypeOf DBValue Is [Decimal] Then Return TypeDeVariable.Numeric
+        If TypeOf DBValue Is Short Or TypeOf DBValue Is Int16 Then Return TypeDeVariable.Int16
+        If TypeOf DBValue Is Integer Or TypeOf DBValue Is Int32 Then Return TypeDeVariable.Int32
+        If TypeOf DBValue Is Int64 Then Return TypeDeVariable.Int64
+        If TypeOf DBValue Is [Single] Then Return TypeDeVariable.[Single]
 
-        If TypeOf DBValue Is Char Then Return TypeDeVariable.TYPEALPHABETIQUE
-        If TypeOf DBValue Is String Then Return TypeDeVariable.TYPEALPHABETIQUE
+        If TypeOf DBValue Is Char Then Return TypeDeVariable.C
+        If TypeOf DBValue Is String Then Return TypeDeVariable.C
 
-        Return TypeDeVariable.TYPENUMRIQUE
+        Return TypeDeVariable.Numeric
     End Function
 
     Private Function GetConnectionString() As String

@@ -28,12 +28,12 @@ Public Class TabSQL
     Next
 
     ' Valeurs par defaut
-    Serveur.Text = CONFIG.GENERAL.mSQLParms.Server
-    Base.Text = CONFIG.GENERAL.mSQLParms.Base
-    ID.Text = CONFIG.GENERAL.mSQLParms.User
-    PWD.Text = CONFIG.GENERAL.mSQLParms.Pwd
-    Pilote.Text = CONFIG.GENERAL.mSQLParms.Provider
-    ConnStr.Text = CONFIG.GENERAL.mSQLParms.ConnexionString
+    Serveur.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Server
+    Base.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Base
+    ID.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.User
+    PWD.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Pwd
+    Pilote.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Provider
+    ConnStr.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.ConnexionString
 
 
   End Sub

@@ -47,7 +47,7 @@ Public Class TableDrop
         ListVar.BeginUpdate()
         ListVar.Items.Clear()
         NomTab.Text = mFile.Substring(0, mFile.LastIndexOf("."))
-        NomLib.Text = CONFIG.GENERAL.Libs.Nom(mPath)
+        NomLib.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Nom(mPath)
         ' mTa.P is the variable count; mVariables is zero-based.
         For i = 1 To mTa.P
             mVar = mTa.mVariables(i - 1)
@@ -74,7 +74,7 @@ Public Class TableDrop
         mFile = Chemin.Substring(mpos + 1)
         mPath = Chemin.Substring(0, mpos)
         NomTab.Text = mFile.Substring(0, mFile.LastIndexOf("."))
-        NomLib.Text = CONFIG.GENERAL.Libs.Nom(mPath)
+        NomLib.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Nom(mPath)
         PathFileInChanged = False
     End Sub
 

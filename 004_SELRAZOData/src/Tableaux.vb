@@ -159,7 +159,7 @@ Public Class Tableaux
         Dim V As New MyVariable
         V.Nom = "Obs."
         V.mFormat = "#,##0"
-        V.mType = MyVariable.TypeDeVariable.tInteger
+        V.mType = MyVariable.TypeDeVariable.Int32
 
         Vvvv.Add(V)
 
@@ -228,7 +228,7 @@ Public Class Tableaux
         Dim V As New MyVariable
         V.Nom = "Obs."
         V.mFormat = "#,##0"
-        V.mType = MyVariable.TypeDeVariable.tInteger
+        V.mType = MyVariable.TypeDeVariable.Int32
 
         Vvvv.Add(V)
         mObsNext.InitColonnes(Vvvv, GetNumLignes(Ta), Ta.Obs, mP)
@@ -282,7 +282,7 @@ Public Class Tableaux
         Dim V As New MyVariable
         V.Nom = "Obs."
         V.mFormat = "#,##0"
-        V.mType = MyVariable.TypeDeVariable.tInteger
+        V.mType = MyVariable.TypeDeVariable.Int32
 
         Vvvv.Add(V)
         mObsPrevious.InitColonnes(Vvvv, GetNumLignes(Ta), Ta.Obs, mP)

@@ -106,26 +106,26 @@ Namespace Access
             Dim TypeCreated As Type = DBType
             Select Case TypeCreated.ToString
                 Case "System.Boolean"
-                    Return MyVariable.TypeDeVariable.BOOLEEN
+                    Return MyVariable.TypeDeVariable.[Boolean]
                 Case "System.String"
-                    Return MyVariable.TypeDeVariable.ALPHA
+                    Return MyVariable.TypeDeVariable.C
                 ' Every floating or decimal type maps to MONETAIRE.
                 Case "System.Decimal", "System.Double", "System.Single"
-                    Return MyVariable.TypeDeVariable.MONETAIRE
+                    Return MyVariable.TypeDeVariable.[Double]
                 Case "System.DateTime"
-                    Return MyVariable.TypeDeVariable.DATE_J_M_A
+                    Return MyVariable.TypeDeVariable.Datetime
                 Case "System.Time"
-                    Return MyVariable.TypeDeVariable.TIME_H_MI_S
+                    Return MyVariable.TypeDeVariable.Time
                 Case "System.[SByte]"
-                    Return MyVariable.TypeDeVariable.NUM_INTEGER
+                    Return MyVariable.TypeDeVariable.[SByte]
                 Case "System.Int16"
-                    Return MyVariable.TypeDeVariable.SHORT
+                    Return MyVariable.TypeDeVariable.Int16
                 Case "System.Int32"
-                    Return MyVariable.TypeDeVariable.INTEGER
+                    Return MyVariable.TypeDeVariable.Int32
                 Case "System.Int64"
-                    Return MyVariable.TypeDeVariable.LONG
+                    Return MyVariable.TypeDeVariable.Int64
                 Case Else
-                    Return MyVariable.TypeDeVariable.NON_DEFINI
+                    Return MyVariable.TypeDeVariable.NonDefini
             End Select
         End Function
         ''' <summary>
@@ -259,18 +259,18 @@ Namespace Access
                             newVariable.Valeur = Parseur.MyVariables.DefautNumeric
                         Else
                             Select Case newVariable.mType
-                                Case MyVariable.TypeDeVariable.DATE_J_M_A, MyVariable.TypeDeVariable.DATE_M_J_A
+                                Case MyVariable.TypeDeVariable.Datetime, MyVariable.TypeDeVariable.SmallDatetime
                                     ' Dates are stored as an OLE Automation serial number in text
                                     ' form. For example, midnight on day 1 of month 1 in 2000
                                     ' becomes "36526".
                                     newVariable.Valeur = DateTime.Parse(dr(icol).ToString).ToOADate.ToString
-                                Case MyVariable.TypeDeVariable.DATEHEURE
+                                Case MyVariable.TypeDeVariable.Time
                                     newVariable.Valeur = DateTime.Parse(dr(icol).ToString).ToOADate.ToString
                                 Case Else
                                     newVariable.Valeur = dr(icol).ToString
                             End Select
                         End If
-                    ElseIf newVariable.mType = MyVariable.TypeDeVariable.ALPHA Then
+                    ElseIf newVariable.mType = MyVariable.TypeDeVariable.C Then
                         If TypeOf dr(icol) Is DBNull Then
                             newVariable.Valeur = Parseur.MyVariables.DefautAlpha
                         Else

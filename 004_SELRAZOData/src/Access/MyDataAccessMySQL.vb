@@ -158,25 +158,25 @@ Namespace Access
 
 			Select Case mType
 				Case "System.Boolean"
-					Return MyVariable.TypeDeVariable.BOOLEEN
+					Return MyVariable.TypeDeVariable.[Boolean]
 				Case "System.String"
-					Return MyVariable.TypeDeVariable.ALPHA
+					Return MyVariable.TypeDeVariable.C
 				Case "System.Decimal", "System.Double", "System.Single"
-					Return MyVariable.TypeDeVariable.NUM_REAL
+					Return MyVariable.TypeDeVariable.[Double]
 				Case "System.DateTime"
-					Return MyVariable.TypeDeVariable.DATE
+					Return MyVariable.TypeDeVariable.Datetime
 				Case "System.Time"
-					Return MyVariable.TypeDeVariable.TIME
+					Return MyVariable.TypeDeVariable.Time
 				Case "System.[SByte]"
-					Return MyVariable.TypeDeVariable.NUM_BYTE
+					Return MyVariable.TypeDeVariable.[SByte]
 				Case "System.Int16"
-					Return MyVariable.TypeDeVariable.NUM_INT
+					Return MyVariable.TypeDeVariable.Int16
 				Case "System.Int32"
-					Return MyVariable.TypeDeVariable.NUM_DINT
+					Return MyVariable.TypeDeVariable.Int32
 				Case "System.Int64"
-					Return MyVariable.TypeDeVariable.NUM_LINT
+					Return MyVariable.TypeDeVariable.Int64
 				Case Else
-					Return MyVariable.TypeDeVariable.IND
+					Return MyVariable.TypeDeVariable.NonDefini
 			End Select
 
 		End Function
@@ -381,12 +381,12 @@ Namespace Access
 							mVariable.Valeur = ","
 						Else
 							Select Case mVariable.mType
-								Case MyVariable.TypeDeVariable.DATE, MyVariable.TypeDeVariable.DATE_MOIS_AN
+								Case MyVariable.TypeDeVariable.Datetime, MyVariable.TypeDeVariable.SmallDatetime
 									' Date values become OLE Automation numbers. For example,
 									' 1900-01-01 gives 2. The text form follows the current
 									' culture.
 									mVariable.Valeur = Date.Parse(dr(v).ToString).ToOADate().ToString
-								Case MyVariable.TypeDeVariable.TIME
+								Case MyVariable.TypeDeVariable.Time
 									mVariable.Valeur = Date.Parse(dr(v).ToString).ToOADate().ToString
 								Case Else
 									mVariable.Valeur = dr(v).ToString
@@ -395,7 +395,7 @@ Namespace Access
 					Else
 						' Non-numeric types other than ALPHA are not assigned, so they keep the
 						' value from the previous row.
-						If mVariable.mType = MyVariable.TypeDeVariable.ALPHA Then
+						If mVariable.mType = MyVariable.TypeDeVariable.C Then
 							If TypeOf dr(v) Is DBNull Then
 								mVariable.Valeur = ""
 							Else

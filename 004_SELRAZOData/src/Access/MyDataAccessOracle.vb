@@ -155,25 +155,25 @@ Public Class MyDataAccessOracle
         t = CType(DBType, Type)
         Select Case t.ToString
             Case "System.Boolean"
-                Return TypeDeVariable.VARLogique
+                Return TypeDeVariable.[Boolean]
             Case "System.String"
-                Return TypeDeVariable.VARCaractere
+                Return TypeDeVariable.C
             Case "System.Decimal", "System.Double", "System.Single"
-                Return TypeDeVariable.VARDouble
+                Return TypeDeVariable.[Double]
             Case "System.DateTime"
-                Return TypeDeVariable.VARDate
+                Return TypeDeVariable.Datetime
             Case "System.Time"
-                Return TypeDeVariable.VARIntervalle
+                Return TypeDeVariable.Time
             Case "System.[SByte]"
-                Return TypeDeVariable.VARByte
+                Return TypeDeVariable.[Byte]
             Case "System.Int16"
-                Return TypeDeVariable.VARInteger
+                Return TypeDeVariable.Int32
             Case "System.Int32"
-                Return TypeDeVariable.VARLong
+                Return TypeDeVariable.Int64
             Case "System.Int64"
-                Return TypeDeVariable.VARDecimal
+                Return TypeDeVariable.[Decimal]
             Case Else
-                Return TypeDeVariable.VARERREUR
+                Return TypeDeVariable.NonDefini
         End Select
     End Function
 
@@ -313,18 +313,18 @@ Public Class MyDataAccessOracle
                         v.Valeur = ","
                     Else
                         Select Case v.mType
-                            Case TypeDeVariable.VARDate, TypeDeVariable.VARTime
+                            Case TypeDeVariable.Datetime, TypeDeVariable.Time
                                 ' Dates are stored as OLE Automation serial numbers, for example
                                 ' 2000-01-01 00:00 becomes 36526. The ToString and Parse round
                                 ' trip uses the current culture.
                                 v.Valeur = DateTime.Parse(dr(i).ToString).ToOADate().ToString
-                            Case TypeDeVariable.VARIntervalle
+                            Case TypeDeVariable.Time
                                 v.Valeur = DateTime.Parse(dr(i).ToString).ToOADate().ToString
                             Case Else
                                 v.Valeur = dr(i).ToString
                         End Select
                     End If
-                ElseIf v.mType = TypeDeVariable.VARCaractere Then
+                ElseIf v.mType = TypeDeVariable.C Then
                     If TypeOf dr(i) Is DBNull Then
                         v.Valeur = ""
                     Else

@@ -157,25 +157,25 @@ Namespace Access
             Dim c As Type = DBType
             Select Case c.ToString
                 Case "System.Boolean"
-                    Return MyVariable.TypeDeVariable.mLogique
+                    Return MyVariable.TypeDeVariable.[Boolean]
                 Case "System.String"
-                    Return MyVariable.TypeDeVariable.mAlphanumerique
+                    Return MyVariable.TypeDeVariable.C
                 Case "System.Decimal", "System.Double", "System.Single"
-                    Return MyVariable.TypeDeVariable.mNumerique
+                    Return MyVariable.TypeDeVariable.Numeric
                 Case "System.DateTime"
-                    Return MyVariable.TypeDeVariable.mDate
+                    Return MyVariable.TypeDeVariable.Datetime
                 Case "System.Time"
-                    Return MyVariable.TypeDeVariable.mHeure
+                    Return MyVariable.TypeDeVariable.Time
                 Case "System.[SByte]"
-                    Return MyVariable.TypeDeVariable.mChar
+                    Return MyVariable.TypeDeVariable.C
                 Case "System.Int16"
-                    Return MyVariable.TypeDeVariable.mShort
+                    Return MyVariable.TypeDeVariable.Int16
                 Case "System.Int32"
-                    Return MyVariable.TypeDeVariable.mInteger
+                    Return MyVariable.TypeDeVariable.Int32
                 Case "System.Int64"
-                    Return MyVariable.TypeDeVariable.mLong
+                    Return MyVariable.TypeDeVariable.Int64
                 Case Else
-                    Return MyVariable.TypeDeVariable.Custom
+                    Return MyVariable.TypeDeVariable.NonDefini
             End Select
         End Function
 
@@ -358,17 +358,17 @@ Namespace Access
                             myVar.Valeur = ","
                         Else
                             Select Case myVar.mType
-                                Case MyVariable.TypeDeVariable.mDate, MyVariable.TypeDeVariable.mDateHeure
+                                Case MyVariable.TypeDeVariable.Datetime, MyVariable.TypeDeVariable.Datetime
                                     ' Dates are stored as OLE Automation day numbers, e.g. 1 Jan
                                     ' 2000 at noon becomes "36526.5".
                                     myVar.Valeur = Date.Parse(dr.Item(i).ToString).ToOADate.ToString
-                                Case MyVariable.TypeDeVariable.mHeure
+                                Case MyVariable.TypeDeVariable.Time
                                     myVar.Valeur = Date.Parse(dr.Item(i).ToString).ToOADate.ToString
                                 Case Else
                                     myVar.Valeur = dr.Item(i).ToString
                             End Select
                         End If
-                    ElseIf myVar.mType = MyVariable.TypeDeVariable.mAlphanumerique Then
+                    ElseIf myVar.mType = MyVariable.TypeDeVariable.C Then
 
                         If TypeOf dr.Item(i) Is DBNull Then
                             myVar.Valeur = ""

@@ -33,7 +33,7 @@ Partial Public Class ClasseProcDATABASE
         Dim TButil As New Hashtable
         ' The table file is copied to a temporary file before any change. Tb reads rows from this
         ' copy while the real file is rewritten, and SORTIE copies it back on failure.
-        Dim FichierCSV As String = Fonctions.GetFreeFile("TEMP", "_DBSaveUpdate", "selrazo")
+        Dim FichierCSV As String = Config.Fonctions.GetFreeFile("TEMP", "_DBSaveUpdate", "selrazo")
 
         IO.File.Copy(Table.Table.Fichier, FichierCSV, True)
 
@@ -49,7 +49,7 @@ Partial Public Class ClasseProcDATABASE
         ' SORTIE restores them all.
         For i = 0 To AL.Count - 1
             Dim Idx As Index.MyDatabaseIndex = CType(AL(i), Index.MyDatabaseIndex)
-            Dim FichierIDX As String = Fonctions.GetFreeFile("TEMP", "_DBSaveUpdate", "idx")
+            Dim FichierIDX As String = Config.Fonctions.GetFreeFile("TEMP", "_DBSaveUpdate", "idx")
             IO.File.Copy(Idx.FichierINDEX, FichierIDX, True)
             TButil.Add(Idx.KeyName, FichierIDX)
         Next
@@ -178,7 +178,7 @@ Partial Public Class ClasseProcDATABASE
 
                 Dim Vars As Parseur.MyVariables = CType(TabSelect.Table.mVariables.Clone, Parseur.MyVariables)
                 ' _N_ is added to a clone, so the table's own variable list is left unchanged.
-                Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.TYPE_ENTIER, "0", "N°Ligne")
+                Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.Int32, "0", "N°Ligne")
 
                 For j = 0 To Cols.Count - 1
 
@@ -294,7 +294,7 @@ Partial Public Class ClasseProcDATABASE
             'on modifie toutes les lignes a chaque fois.
 
             Dim Vars As Parseur.MyVariables = CType(Table.Table.mVariables.Clone, Parseur.MyVariables)
-            Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.TYPE_ENTIER, "0", "N°Ligne")
+            Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.Int32, "0", "N°Ligne")
             For j = 0 To Cols.Count - 1
                 'Join.. from table t1 on .. (t1.C = tx.D)
                 'update xxx set (a = t1.c + t1.d) where x = 1
@@ -393,7 +393,7 @@ Partial Public Class ClasseProcDATABASE
             'on modifie toutes les lignes répondant a la clause where.
 
             Dim Vars As Parseur.MyVariables = CType(Table.Table.mVariables.Clone, Parseur.MyVariables)
-            Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.TYPE_ENTIER, "0", "N°Ligne")
+            Vars.Add("_N_", Parseur.MyVariable.TypeDeVariable.Int32, "0", "N°Ligne")
             For j = 0 To Cols.Count - 1
                 'Join.. from table t1 on .. (t1.C = tx.D)
                 'update xxx set (a = t1.c + t1.d) where x = 1

@@ -51,8 +51,8 @@ Partial Public Class ClasseProcDATABASE
 
         ' The script writes its table to a fresh temporary file, so each call produces a new
         ' table.
-        Fichier = Fonctions.GetFreeFile("TEMP", "_Dual", ".selrazo")
-        Librairie = "Tab " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & ";"
+        Fichier = Config.Fonctions.GetFreeFile("TEMP", "_Dual", ".selrazo")
+        Librairie = "Tab " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & ";"
 
         '------------------------------------------------
         '    Proc de création de la table temporaire
@@ -552,7 +552,7 @@ Partial Public Class ClasseProcDATABASE
             End If
 
             ' This name is reserved for the grouped output and is used only when grouping runs.
-            ss2 = Fonctions.GetFreeFile("TEMP", "_SelectGroupBy", ".selrazo")
+            ss2 = Config.Fonctions.GetFreeFile("TEMP", "_SelectGroupBy", ".selrazo")
 
             '-------------------------------------------------------------------------------
             '    On enchaine les instructions proc groupby, trié ou autre...
@@ -562,7 +562,7 @@ Partial Public Class ClasseProcDATABASE
                 'Code de la Proc By
                 '------------------
 
-                StCode = "Proc GROUPBY;Table " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(R3.Table.Fichier) & ";"
+                StCode = "Proc GROUPBY;Table " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(R3.Table.Fichier) & ";"
 
                 If ListeVarsGroupBy <> "" Then
                     StCode = StCode & "Class " & GetWHEREFromAlias(HDT, ListeVarsGroupBy) & ";"
@@ -572,7 +572,7 @@ Partial Public Class ClasseProcDATABASE
                     StCode = StCode & "Stats " & GetWHEREFromAlias(HDT, StCode2) & ";"
                 End If
 
-                StCode = StCode & "TabOut " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(ss2) & ";Finproc;"
+                StCode = StCode & "TabOut " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(ss2) & ";Finproc;"
 
                 onCompile(StCode, True, True)
 
@@ -636,7 +636,7 @@ Partial Public Class ClasseProcDATABASE
 
                 ' The sort runs before the macro variables are set, so with ORDER BY the INTO
                 ' values come from the last row in sorted order.
-                StCodeEndSelect = "Proc TRI;Table " & Fonctions.Get_Librairie_Dot_Nom_FromFile(R3.Table.Fichier) & ";By " & GetWHEREFromAlias(HDT, StListeVarsOrderBy) & ";Finproc;"
+                StCodeEndSelect = "Proc TRI;Table " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(R3.Table.Fichier) & ";By " & GetWHEREFromAlias(HDT, StListeVarsOrderBy) & ";Finproc;"
 
                 onCompile(StCodeEndSelect, True, True)
 

@@ -27,7 +27,7 @@ Partial Public Class ClasseProcDATABASE
             N = 0
             If Listevars = "*" Then
                 If StWhere = "" Then
-                    Dim Add_Fichier As String = Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
+                    Dim Add_Fichier As String = Config.Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
                     IO.File.Copy(DT.Table.Fichier, Add_Fichier, True)
                     Dim Add_Table As New MyTable
                     Add_Table.Fichier = Add_Fichier
@@ -52,7 +52,7 @@ Partial Public Class ClasseProcDATABASE
 
                     'Création de la table résultat
                     Dim ENSEMBLERESULTAT As New MyTable
-                    ENSEMBLERESULTAT.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
+                    ENSEMBLERESULTAT.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
                     ENSEMBLERESULTAT.EncodeOUT = DB.Encoding
                     ENSEMBLERESULTAT.EncodeIN = DB.Encoding
 
@@ -208,9 +208,9 @@ Partial Public Class ClasseProcDATABASE
                     ' Script shape: "Tab <temp>; Ouvre <source>; <assignments> Fintab;".
                     ' Library-dot-name forms are used because the script refers to files, not to
                     ' alias names.
-                    Dim TMPTABFILE As String = Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
-                    RET = "Tab " & Fonctions.Get_Librairie_Dot_Nom_FromFile(TMPTABFILE) & ";" & vbCrLf
-                    RET = RET & "Ouvre " & Fonctions.Get_Librairie_Dot_Nom_FromFile(DT.Table.Fichier) & ";" & vbCrLf
+                    Dim TMPTABFILE As String = Config.Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
+                    RET = "Tab " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(TMPTABFILE) & ";" & vbCrLf
+                    RET = RET & "Ouvre " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(DT.Table.Fichier) & ";" & vbCrLf
                     RET = RET & TMPVAR
                     RET = RET & "Fintab;"
 
@@ -281,7 +281,7 @@ Partial Public Class ClasseProcDATABASE
                                 MyVariable.Nom = LASSEP(1).Trim
                             End If
                         End If
-                        MyVariable.mType = MyVariable.TypeDeVariable.ENTIER
+                        MyVariable.mType = MyVariable.TypeDeVariable.Int32
                         MyVariable.mFormat = "0"
                         MyVariable.Label = "N°Ligne"
                         MyVariables.Add(MyVariable)
@@ -297,7 +297,7 @@ Partial Public Class ClasseProcDATABASE
 
                 'On rempli une autre table tempo
                 Dim TMPTABLE As New MyTable
-                TMPTABLE.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
+                TMPTABLE.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Select", ".selrazo")
                 TMPTABLE.EncodeOUT = DB.Encoding
                 TMPTABLE.EncodeIN = DB.Encoding
 

@@ -130,7 +130,7 @@ Partial Public Class ClasseProcDATABASE
                                 LS = MyCodeFonctions.GetStringDansParentheses(F, F.IndexOf("("))
                                 If IsNumeric(LS) Then Longeur = CInt(LS)
                             End If
-                            TV = MyVariable.TypeDeVariable.TYPE_CHAINE
+                            TV = MyVariable.TypeDeVariable.C
                             V1.mType = TV
                             V1.Longueur = Longeur
                         Else
@@ -211,7 +211,7 @@ Partial Public Class ClasseProcDATABASE
                                 LS = MyCodeFonctions.GetStringDansParentheses(Temp(6), Temp(6).IndexOf("("))
                                 If IsNumeric(LS) Then Longeur = CInt(LS)
                             End If
-                            TV = MyVariable.TypeDeVariable.TYPE_CHAINE
+                            TV = MyVariable.TypeDeVariable.C
                             V1.mType = TV
                             V1.Longueur = Longeur
                         Else

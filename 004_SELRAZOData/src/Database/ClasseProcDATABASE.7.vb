@@ -152,7 +152,7 @@ Partial Public Class ClasseProcDATABASE
                                     lg = CInt(S)
                                 End If
                             End If
-                            TV = Parseur.MyVariable.TypeDeVariable.String
+                            TV = Parseur.MyVariable.TypeDeVariable.C
                             V.Add(Temp(0).ToUpper, TV, "", "", lg)
                         Else
                             TV = Parseur.MyVariable.GetTypeVariable(Temp(1))
@@ -367,7 +367,7 @@ Partial Public Class ClasseProcDATABASE
             If FichDump.StartsWith("'") And FichDump.EndsWith("'") Then
                 FichDump = FichDump.Substring(1, FichDump.Length - 2)
             End If
-            Dim FichierS As String = Fonctions.RenvoiFichier(FichDump, ".sql", False)
+            Dim FichierS As String = Config.Fonctions.RenvoiFichier(FichDump, ".sql", False)
             Dim FS As New IO.FileStream(FichierS, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.ReadWrite, 4096)
             Dim FR As New IO.BinaryWriter(FS, DBB.Encoding)
             ' The dump starts with the code page as a 4-byte integer in machine byte order,

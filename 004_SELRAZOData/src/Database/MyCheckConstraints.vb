@@ -72,7 +72,7 @@ Namespace Database
             MyBase.Dictionary.Add(ID, P)
         End Sub
 
-        Public Sub Add(ByVal Parent As MyDatabase, ByVal KeyName As String, ByVal Table_ID As Integer, ByVal CheckConstraint As String)
+        Public Shadows Sub Add(ByVal Parent As MyDatabase, ByVal KeyName As String, ByVal Table_ID As Integer, ByVal CheckConstraint As String)
             If (Not Me.Dictionary.Contains(KeyName) AndAlso IsValideDefautValue(Table_ID, CheckConstraint)) Then
                 Dim myTCheckConstraint As MyCheckConstraint = New MyCheckConstraint(Parent, GetFreeID(), KeyName, Table_ID, CheckConstraint)
                 Dictionary.Add(KeyName, myTCheckConstraint)
@@ -288,10 +288,10 @@ Namespace Database
         Public Shared Function GetStructure() As MyVariables
             Dim Vs As MyVariables = New MyVariables
 
-            Vs.Add("ID", MyVariable.TypeDeVariable.TYPE_ENTIER, "0", "")
-            Vs.Add("KEY_NAME", MyVariable.TypeDeVariable.TYPE_TEXTE, "", "", 256)
-            Vs.Add("TABLE_ID", MyVariable.TypeDeVariable.TYPE_ENTIER, "0", "")
-            Vs.Add("CHECK_CONSTRAINT", MyVariable.TypeDeVariable.TYPE_TEXTE, "", "", 512)
+            Vs.Add("ID", MyVariable.TypeDeVariable.Int32, "0", "")
+            Vs.Add("KEY_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+            Vs.Add("TABLE_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+            Vs.Add("CHECK_CONSTRAINT", MyVariable.TypeDeVariable.C, "", "", 512)
 
             Return Vs
         End Function

@@ -394,7 +394,7 @@ Namespace Database
                 If IsNewTable Then
                     If Vars IsNot Nothing Then
                         If Vars.Count > 0 Then
-                            Dim ot As New Selrazo.Parseur.MyTable
+                            Dim ot As New MyTable
                             ot.EncodeIN = Encoding
                             ot.NouveauFichier = IO.Path.Combine(MPath, TableName & ".selrazo")
                             ot.InitTab(Vars)
@@ -407,7 +407,7 @@ Namespace Database
                     End If
                 Else
                     If IO.File.Exists(IO.Path.Combine(Path, TableName & ".selrazo")) Then
-                        Dim ot As New Selrazo.Parseur.MyTable
+                        Dim ot As New MyTable
                         ot.Fichier = (IO.Path.Combine(MPath, TableName & ".selrazo"))
                         If ot.VariablesAttributs IsNot Nothing Then
                             If ot.VariablesAttributs.Count <> 0 Then
@@ -425,7 +425,7 @@ Namespace Database
         ''' nothing is saved, so the table exists only in memory. The last argument marks it as
         ''' temporary, and that flag is what ClearTemporaryTables looks for.
         ''' </summary>
-        Public Sub AttacheTableTemporaire(ByVal T As Selrazo.Parseur.MyTable, ByVal TempName As String)
+        Public Sub AttacheTableTemporaire(ByVal T As MyTable, ByVal TempName As String)
             Dim oT2 As MyDatabaseTable
             Dim ID As Integer = GetFreeID()
             oT2 = New MyDatabaseTable(Me, ID, T, TempName, True)
@@ -434,7 +434,7 @@ Namespace Database
         ''' <summary>
         ''' Same as above, but the table is not marked temporary, so ClearTemporaryTables leaves it.
         ''' </summary>
-        Public Sub AttacheTablePourTraitementTemporaire ( ByVal T As Selrazo.Parseur.MyTable, ByVal TableName As String)
+        Public Sub AttacheTablePourTraitementTemporaire ( ByVal T As MyTable, ByVal TableName As String)
 			Dim oT2 As MyDatabaseTable
             Dim ID As Integer = GetFreeID()
             oT2 = New MyDatabaseTable(Me, ID, T, TableName, False)
@@ -797,8 +797,8 @@ Namespace Database
 			' The column order matches the reading in OpenDatabaseTables, where index 0 is the ID
 			' and index 1 is the name.
 			Dim S As New MyVariables
-			S.Add("TABLE_ID", MyVariable.TypeDeVariable.Int, "0" , "")
-            S.Add("TABLE_NAME", MyVariable.TypeDeVariable.Varchar, "", "", 256)
+			S.Add("TABLE_ID", MyVariable.TypeDeVariable.Int32, "0" , "")
+            S.Add("TABLE_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
             Return S
         End Function
         Public Sub Rename(ByVal Newname As String)
@@ -872,7 +872,7 @@ Namespace Database
             End While
             Return -1
         End Function
-        Public Function ExecuteQueury (ByVal sql As String) As Selrazo.Parseur.MyTable
+        Public Function ExecuteQueury (ByVal sql As String) As MyTable
             Return Nothing
         End Function
         Public Sub ExecuteNonQueury(ByVal sql as String)

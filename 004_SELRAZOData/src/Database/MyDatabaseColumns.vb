@@ -211,20 +211,20 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
                 COLUMN_LABEL = ""
                 If Ts.Length > 8 Then COLUMN_LABEL = Ts(8)
 
-                Dim TypeVar As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.texte
+                Dim TypeVar As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.C
                 Try
                     ' "N" and "C" are short codes. Any other text is parsed as an enum name
                     ' ignoring case, and text that cannot be parsed falls back to texte.
                     If COLUMN_TYPE = "N" Then
-                        TypeVar = MyVariable.TypeDeVariable.numeric
+                        TypeVar = MyVariable.TypeDeVariable.Numeric
                     ElseIf COLUMN_TYPE = "C" Then
-                        TypeVar = MyVariable.TypeDeVariable.chaine
+                        TypeVar = MyVariable.TypeDeVariable.C
                     Else
                         TypeVar = CType([Enum].Parse(GetType(MyVariable.TypeDeVariable), COLUMN_TYPE, True), MyVariable.TypeDeVariable)
                     End If
 
                 Catch ex As Exception
-                    TypeVar = MyVariable.TypeDeVariable.texte
+                    TypeVar = MyVariable.TypeDeVariable.C
                 End Try
 
                 ' A line becomes a table column when TABLE_ID is a number other than -1. Otherwise
@@ -439,15 +439,15 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
     Shared Function GetStructure() As MyVariables
         Dim Vars As New MyVariables
 
-        Vars.Add("COLUMN_ID", MyVariable.TypeDeVariable.integer, "0", "")
-        Vars.Add("TABLE_ID", MyVariable.TypeDeVariable.integer, "0", "")
-        Vars.Add("ORDINAL_POSITION", MyVariable.TypeDeVariable.integer, "0", "")
-        Vars.Add("COLUMN_NAME", MyVariable.TypeDeVariable.chaine, "", "", 256)
-        Vars.Add("COLUMN_TYPE", MyVariable.TypeDeVariable.chaine, "", "", 20)
-        Vars.Add("VUE_ID", MyVariable.TypeDeVariable.integer, "0", "")
-        Vars.Add("COLUMN_LENGTH", MyVariable.TypeDeVariable.integer, "0", "")
-        Vars.Add("COLUMN_FORMAT", MyVariable.TypeDeVariable.chaine, "", "", 20)
-        Vars.Add("COLUMN_LABEL", MyVariable.TypeDeVariable.chaine, "", "", 256)
+        Vars.Add("COLUMN_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        Vars.Add("TABLE_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        Vars.Add("ORDINAL_POSITION", MyVariable.TypeDeVariable.Int32, "0", "")
+        Vars.Add("COLUMN_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+        Vars.Add("COLUMN_TYPE", MyVariable.TypeDeVariable.C, "", "", 20)
+        Vars.Add("VUE_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        Vars.Add("COLUMN_LENGTH", MyVariable.TypeDeVariable.Int32, "0", "")
+        Vars.Add("COLUMN_FORMAT", MyVariable.TypeDeVariable.C, "", "", 20)
+        Vars.Add("COLUMN_LABEL", MyVariable.TypeDeVariable.C, "", "", 256)
 
         Return Vars
     End Function

@@ -198,10 +198,10 @@ Namespace Database
 
         Shared Function GetStructure() As MyVariables
             Dim VS As New MyVariables
-            VS.Add("REQ_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-            VS.Add("REQ_NAME", MyVariable.TypeDeVariable.String, "", "", 256)
-            VS.Add("TABLE_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-            VS.Add("SQL", MyVariable.TypeDeVariable.String, "", "", 1024)
+            VS.Add("REQ_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+            VS.Add("REQ_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+            VS.Add("TABLE_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+            VS.Add("SQL", MyVariable.TypeDeVariable.C, "", "", 1024)
             Return VS
         End Function
 

@@ -245,9 +245,9 @@ Public Class MyDatabaseVues
         ' Structure de la table de systeme des vues
         Dim Variables As New MyVariables
 
-        Variables.Add("REQ_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-        Variables.Add("REQ_NAME", MyVariable.TypeDeVariable.Texte, "", "", 256)
-        Variables.Add("SQL", MyVariable.TypeDeVariable.Texte, "", "", 4096)
+        Variables.Add("REQ_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+        Variables.Add("REQ_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+        Variables.Add("SQL", MyVariable.TypeDeVariable.C, "", "", 4096)
 
         Return Variables
     End Function

@@ -101,7 +101,7 @@ Namespace Database
 
         Public Sub New()
             ' The register lives in the directory of the SOURCES library.
-            mPath = CONFIG.GENERAL.mLibs.Item("SOURCES")
+            mPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("SOURCES")
             '-> charge la liste des databases définies dans le fichier de config
             Open()
         End Sub
@@ -144,8 +144,8 @@ Namespace Database
             Dim ID As Integer = GetFreeID()
             ' The library name is stored upper-cased, and the configuration is saved only when the
             ' name is new.
-            If Not CONFIG.GENERAL.mLibs.NomExist(DB_Name) Then
-                CONFIG.GENERAL.mLibs.Add(DB_Name.ToUpper, Path)
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(DB_Name) Then
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Add(DB_Name.ToUpper, Path)
                 Selrazo.Config.Configuration.MyCONFIG.Save()
             End If
             If MyDatabase.IsDatabase(Path) = True Then
@@ -238,8 +238,8 @@ Namespace Database
             ' Names are compared without case, so a rename that only changes case is refused,
             ' because NewName then matches the database itself.
             If DatabaseExiste(NewName) Then Exit Sub
-            If CONFIG.GENERAL.mLibs.NomExist(OldName) Then
-                CONFIG.GENERAL.mLibs.Rename(OldName.ToUpper, NewName.ToUpper)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(OldName) Then
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Rename(OldName.ToUpper, NewName.ToUpper)
             End If
             Dim myDB As MyDatabase
             myDB = Me.Item(OldName)
@@ -433,10 +433,10 @@ Namespace Database
             ' The column order must match Values(0..3) in SaveSystemFile and t(0..3) in
             ' OpenSystemFile.
             Dim Tab As New MyVariables
-            Tab.Add("DATABASE_ID", TypeDeVariable.DeNombre, "0", "")
-            Tab.Add("DATABASE_NAME", TypeDeVariable.DeTexte, "", "Nom de la base", 256)
-            Tab.Add("DATABASE_PATH", TypeDeVariable.DeTexte, "", "Chemin de la base", 512)
-            Tab.Add("DATABASE_CODEPAGE", TypeDeVariable.DeNombre, "", "Code Page de l'encodage")
+            Tab.Add("DATABASE_ID", TypeDeVariable.Numeric, "0", "")
+            Tab.Add("DATABASE_NAME", TypeDeVariable.C, "", "Nom de la base", 256)
+            Tab.Add("DATABASE_PATH", TypeDeVariable.C, "", "Chemin de la base", 512)
+            Tab.Add("DATABASE_CODEPAGE", TypeDeVariable.Numeric, "", "Code Page de l'encodage")
             Return Tab
         End Function
 
@@ -444,7 +444,7 @@ Namespace Database
             Dim MT As New MyTable
             ' The rows go to a temporary file that is copied over the register only after it has
             ' been written completely. A failure leaves the previous register file in place.
-            MT.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Databases", ".selrazo")
+            MT.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Databases", ".selrazo")
             Dim Tab As MyVariables = GetStructure()
             MT.InitTab(Tab)
             Dim Values As String()

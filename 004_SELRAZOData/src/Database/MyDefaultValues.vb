@@ -262,11 +262,11 @@ Public Class MyDefaultValues
         ' Structure de la table de systeme des valeurs par défaut
         Dim Variables As New MyVariables
 
-        Variables.Add("ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-        Variables.Add("KEY_NAME", MyVariable.TypeDeVariable.Texte, "", "", 256)
-        Variables.Add("TABLE_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-        Variables.Add("COLUMN_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-        Variables.Add("DEFAULT_VALUE", MyVariable.TypeDeVariable.Texte, "", "", 512)
+        Variables.Add("ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+        Variables.Add("KEY_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+        Variables.Add("TABLE_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+        Variables.Add("COLUMN_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+        Variables.Add("DEFAULT_VALUE", MyVariable.TypeDeVariable.C, "", "", 512)
 
         Return Variables
     End Function

@@ -290,7 +290,7 @@ Public Class MyForeignKeys
     ''' </summary>
     Public Sub SaveSystemFile() 'Enregistre le fichier foreign
         Dim TemTable As New MyTable
-        TemTable.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Foreign", ".selrazo")
+        TemTable.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Foreign", ".selrazo")
         Dim StrucP As MyVariables = GetStructure
         TemTable.InitTab(StrucP)
         Try
@@ -330,7 +330,7 @@ Public Class MyForeignKeys
         Dim M As New MyVariables
 
         M.Add("ID", MyVariable.TypeDeVariable.Numeric, "0", "")
-        M.Add("KEY_NAME", MyVariable.TypeDeVariable.Alphanumeric, "", "", 256)
+        M.Add("KEY_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
         M.Add("TABLE_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
         M.Add("COLUMN_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
         M.Add("TABLE_ID_REF", MyVariable.TypeDeVariable.Numeric, "0", "")

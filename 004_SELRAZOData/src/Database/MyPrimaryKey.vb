@@ -321,9 +321,9 @@ Namespace Database
         Public Shared Function GetStructure() As Parseur.MyVariables
             Dim vars As New Parseur.MyVariables
             '/*Définition de la structure logique de la table système PRIMARY.*/
-            vars.Add("KEY_NAME", Parseur.MyVariable.TypeDeVariable.Chaine, "", "", 256)
-            vars.Add("TABLE_ID", Parseur.MyVariable.TypeDeVariable.Entier, "0", "")
-            vars.Add("COLUMN_ID", Parseur.MyVariable.TypeDeVariable.Entier, "0", "")
+            vars.Add("KEY_NAME", Parseur.MyVariable.TypeDeVariable.C, "", "", 256)
+            vars.Add("TABLE_ID", Parseur.MyVariable.TypeDeVariable.Int32, "0", "")
+            vars.Add("COLUMN_ID", Parseur.MyVariable.TypeDeVariable.Int32, "0", "")
             Return vars
         End Function
 

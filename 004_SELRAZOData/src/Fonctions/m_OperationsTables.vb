@@ -698,7 +698,7 @@ Public Module m_OperationsTables
             Var.mType = MyVariable.GetTypeVariable(Typ)
             Var.mFormat = Forma
             ' Only Alpha columns get a length, Lon, which is 256 by default.
-            If Var.mType = MyVariable.TypeDeVariable.Alpha Then Var.Longueur = Lon
+            If Var.mType = MyVariable.TypeDeVariable.C Then Var.Longueur = Lon
             VarAttribut.Add(Var)
         Next i
         Ta.InitTab(VarAttribut)

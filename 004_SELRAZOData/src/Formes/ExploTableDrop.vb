@@ -377,7 +377,7 @@ Public Class ExploTableDrop
                 ' Columns with no matching variable in the table's variable list get no node.
                 If var IsNot Nothing Then
                     Select Case var.mType
-                        Case MyVariable.TypeDeVariable.chaine
+                        Case MyVariable.TypeDeVariable.C
                             ColType = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
                             ColType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -495,7 +495,7 @@ Public Class ExploTableDrop
                                 ColName = DBC.ColumnName
                                 If var IsNot Nothing Then
                                     Select Case var.mType
-                                        Case MyVariable.TypeDeVariable.chaine
+                                        Case MyVariable.TypeDeVariable.C
                                             ColType = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
                                             ColType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -598,7 +598,7 @@ Public Class ExploTableDrop
                 ColName = DBC.ColumnName
                 If var IsNot Nothing Then
                     Select Case var.mType
-                        Case MyVariable.TypeDeVariable.chaine
+                        Case MyVariable.TypeDeVariable.C
                             ColType = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
                             ColType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -633,7 +633,7 @@ Public Class ExploTableDrop
                                 ColName = DBC.ColumnName
                                 If var IsNot Nothing Then
                                     Select Case var.mType
-                                        Case MyVariable.TypeDeVariable.chaine
+                                        Case MyVariable.TypeDeVariable.C
                                             ColType = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
                                             ColType = MyTreeNode.DatabaseType.ColumnNumeric

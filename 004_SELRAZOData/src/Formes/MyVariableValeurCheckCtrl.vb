@@ -38,7 +38,7 @@ Public Class MyVariableValeurCheckCtrl
          ImgVarType.ImageString = "Identifiants"
       Else
          btnCheck.CheckOnClick = True
-         If mVar.mType = Parseur.MyVariable.TypeDeVariable.tString Then
+         If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
             ImgVarType.Image = My.Resources.Text
          Else
             ImgVarType.ImageString = "Numerique"
@@ -96,7 +96,7 @@ Public Class MyVariableValeurCheckCtrl
       VNom.Width = W
    End Sub
    Private Sub VValue_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-      If mVar.mType = Parseur.MyVariable.TypeDeVariable.tString Then
+      If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
          ' Text is cut to the variable's length. With Longueur 5, "ABCDEFG" becomes "ABCDE".
          If VValue.Text.Length > mVar.Longueur Then
             VValue.Text = VValue.Text.Substring(0, mVar.Longueur)
@@ -140,7 +140,7 @@ Public Class MyVariableValeurCheckCtrl
       End If
 
 
-      If mVar.mType = Parseur.MyVariable.TypeDeVariable.tString Then
+      If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
          If VValue.Text.Length > mVar.Longueur Then
             VValue.Text = VValue.Text.Substring(0, mVar.Longueur)
          End If
@@ -154,7 +154,7 @@ Public Class MyVariableValeurCheckCtrl
 
       ElseIf e.KeyCode = Keys.Enter Then
          'Si on appuie sur la touche retour on peut passer en multiligne
-         If mVar.mType = Parseur.MyVariable.TypeDeVariable.tString AndAlso Not VValue.Multiline Then
+         If mVar.mType = Parseur.MyVariable.TypeDeVariable.C AndAlso Not VValue.Multiline Then
             VValue.Multiline = True
             Me.Height = 2 * Me.Height
          End If

@@ -73,7 +73,7 @@ Partial Public Class MyVariableValeurCtrl
     VNom.Width = W
   End Sub
   Private Sub VValue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VValue.TextChanged
-    If mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    If mVar.mType = MyVariable.TypeDeVariable.C Then
       If VValue.Text.Length > mVar.Longueur Then
         ' Setting Text raises TextChanged again; the second pass finds the length within Longueur
         ' and stops.
@@ -113,7 +113,7 @@ Partial Public Class MyVariableValeurCtrl
         Exit Sub
       End If
     End If
-    If mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    If mVar.mType = MyVariable.TypeDeVariable.C Then
       If VValue.Text.Length > mVar.Longueur Then
         VValue.Text = VValue.Text.Substring(0, mVar.Longueur)
       End If
@@ -122,7 +122,7 @@ Partial Public Class MyVariableValeurCtrl
   Private Sub VValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles VValue.KeyDown
     If e.KeyCode = Keys.Escape Then VValue.Text = mValueOrigine
     If e.KeyCode = Keys.Enter Then
-      If mVar.mType = MyVariable.TypeDeVariable.Caractere AndAlso VValue.Multiline = False Then
+      If mVar.mType = MyVariable.TypeDeVariable.C AndAlso VValue.Multiline = False Then
         VValue.Multiline = True
         VValue.ScrollBars = ScrollBars.Both
         Me.Height = 2 * Me.Height
@@ -141,7 +141,7 @@ Partial Public Class MyVariableValeurCtrl
       ' row gives 16.
       MySymbole.DrawMIS(g, "Identifiants", True, New RectangleF(2, CInt((Me.Height - 16) / 2), 16, 16))
     Else
-      If mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+      If mVar.mType = MyVariable.TypeDeVariable.C Then
         MySymbole.DrawMIS(g, "Caractere", True, New RectangleF(2, CInt((Me.Height - 16) / 2), 16, 16))
       Else
         MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(2, CInt((Me.Height - 16) / 2), 16, 16))

@@ -36,7 +36,7 @@ Public Class MyVariablesLongCtrl
          ' so the rows end up in the same order as mVars.
          For i As Integer = mVars.Count - 1 To 0 Step -1
             Dim myVar As Selrazo.Parseur.MyVariable = mVars.Item(i)
-            If myVar.mType = TypeDeVariable.tString Then
+            If myVar.mType = TypeDeVariable.C Then
                Dim VarC As New MyVariableLongCtrl(myVar)
                AddHandler VarC.WidthNomChange, AddressOf WidthNomChange
                VarC.Dock = DockStyle.Top
@@ -61,7 +61,7 @@ Public Class MyVariablesLongCtrl
       For i As Integer = 0 To mVars.Count - 1
          Dim myVar As Selrazo.Parseur.MyVariable = mVars.Item(i)
          ' Only text variables have rows, the same filter used when they were built.
-         If myVar.mType = TypeDeVariable.tString Then
+         If myVar.mType = TypeDeVariable.C Then
             Dim myCtrl As MyVariableLongCtrl = GetControlByNameVar(myVar.Nom)
             If myCtrl IsNot Sender Then
                myCtrl.SetWidthNom(Width)

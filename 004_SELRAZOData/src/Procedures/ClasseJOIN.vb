@@ -10,7 +10,7 @@ Public Class ClasseJOIN
 #Region "Déclaration variable"
 
   Private Gcl(2) As GereClasses
-  Private TableSortie As Donnees.MyTable
+  Private TableSortie As MyTable
 
   Private Vars As New MyVariables
   Private FS As IO.FileStream
@@ -46,7 +46,7 @@ Public Class ClasseJOIN
       Return ""
     End Get
     Set(ByVal Value As String)
-      Gcl(1).Ta = New Donnees.MyTable
+      Gcl(1).Ta = New MyTable
 
       Gcl(1).Ta.Fichier = RenvoiFichier(Value, ".selrazo", False)
       ' NbObsPages keeps the value from whichever table was set last.
@@ -88,7 +88,7 @@ Public Class ClasseJOIN
       Return ""
     End Get
     Set(ByVal Value As String)
-      Gcl(2).Ta = New Donnees.MyTable
+      Gcl(2).Ta = New MyTable
 
       Gcl(2).Ta.Fichier = RenvoiFichier(Value, ".selrazo", False)
       NbObsPages = Gcl(2).Ta.NbObsPage
@@ -236,19 +236,19 @@ Public Class ClasseJOIN
 
     ' The two flags are always the last two output columns. GetLigne and JointureSansBy write them
     ' through UBound - 1 and UBound.
-    Vars.Add("_IN1", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 1")
-    Vars.Add("_IN2", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 2")
+    Vars.Add("_IN1", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 1")
+    Vars.Add("_IN2", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 2")
 
     ReDim Preserve Cls_Typ(UBound(Cls_Typ) + 2)
-    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.nombre
-    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.nombre
+    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.Numeric
+    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.Numeric
     NbV = NbV + 2
 
     ' The output is rebuilt from scratch, and File.Delete does not fail when the file is absent.
     ' The key and sort checks in CreationDesClasses run before this, so those errors leave an
     ' existing output file as it was.
     IO.File.Delete(FicOut)
-    TableSortie = New Donnees.MyTable()
+    TableSortie = New MyTable()
     TableSortie.NouveauFichier = FicOut
   End Sub 'InitTableAvecBy
 
@@ -280,15 +280,15 @@ Public Class ClasseJOIN
       Loop
       NbV = NbV + i - 1
     End If
-    Vars.Add("_IN1", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 1")
-    Vars.Add("_IN2", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 2")
+    Vars.Add("_IN1", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 1")
+    Vars.Add("_IN2", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 2")
 
     ReDim Preserve Cls_Typ(UBound(Cls_Typ) + 2)
-    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.nombre
-    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.nombre
+    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.Numeric
+    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.Numeric
     NbV = NbV + 2
     IO.File.Delete(FicOut)
-    TableSortie = New Donnees.MyTable()
+    TableSortie = New MyTable()
     TableSortie.NouveauFichier = FicOut
   End Sub 'InitTableSansBy
 
@@ -1295,7 +1295,7 @@ Public Class ClasseJOIN
     Public Cls_Label() As String
     Public Cls_Long() As Integer
 
-    Public Ta As Donnees.MyTable
+    Public Ta As MyTable
     Public Sub New()
       Fcl = New MyFSs
       MyCl = New MyClasses

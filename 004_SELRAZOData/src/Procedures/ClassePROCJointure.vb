@@ -44,13 +44,13 @@ Public Class ClassePROCJointure
             Tab2 = P.Item("TABLE2").Texte
 
             ' Both tables are checked before BY. A missing table throws with its resolved path.
-            Fic_Selrazo = Fonctions.RenvoiFichier(P.Item("TABLE1").Texte, _
+            Fic_Selrazo = Config.Fonctions.RenvoiFichier(P.Item("TABLE1").Texte, _
                                 ".selrazo", False)
             If System.IO.File.Exists(Fic_Selrazo) = False Then
                 Throw New Exception("La table " & Fic_Selrazo & " n'existe pas")
             End If
 
-            Fic_Selrazo = Fonctions.RenvoiFichier(P.Item("TABLE2").Texte, _
+            Fic_Selrazo = Config.Fonctions.RenvoiFichier(P.Item("TABLE2").Texte, _
                                 ".selrazo", False)
             If System.IO.File.Exists(Fic_Selrazo) = False Then
                 Throw New Exception("La table " & Fic_Selrazo & " n'existe pas")
@@ -63,7 +63,7 @@ Public Class ClassePROCJointure
             KeepOrder = P.Item("KEEPORDER").IsInit
             ' When FondCarteExist is True for TABLE1, the original order is kept even without
             ' KEEPORDER.
-            If Fonctions.FondCarteExist(P.Item("TABLE1").Texte) = True Then
+            If Config.Fonctions.FondCarteExist(P.Item("TABLE1").Texte) = True Then
                 KeepOrder = True
             End If
             DejaTriees = P.Item("DEJATRIEES").IsInit
@@ -116,7 +116,7 @@ Public Class ClassePROCJointure
     Private Sub TestExistenceVariablesBy(ByVal T1 As String, ByVal T2 As String)
         Dim VarRes As String
         Dim Ta As New MyTable
-        Ta.Fichier = Fonctions.RenvoiFichier(T1, ".selrazo", False)
+        Ta.Fichier = Config.Fonctions.RenvoiFichier(T1, ".selrazo", False)
         ' VarRes receives the BY variables missing from the table. An empty value means all of
         ' them are present.
         Ta.IsVarInTab(VarBy, VarRes)
@@ -125,7 +125,7 @@ Public Class ClassePROCJointure
         If VarRes <> "" Then Throw New Exception("Les variables " & VarRes & " ne sont pas dans la table " & Ta.Fichier)
 
         Dim Tb As New MyTable
-        Tb.Fichier = Fonctions.RenvoiFichier(T2, ".selrazo", False)
+        Tb.Fichier = Config.Fonctions.RenvoiFichier(T2, ".selrazo", False)
         Tb.IsVarInTab(VarBy, VarRes)
         Tb.CloseTable()
 
@@ -159,10 +159,10 @@ Public Class ClassePROCJointure
         str = str.Replace("##DEJATRIEES##", sDejaTriees)
 
         str = str.Replace("##BYVARS##", VarBy)
-        str = str.Replace("##TABLE1##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Fonctions.RenvoiFichier(Tab1, ".selrazo", False)))
-        str = str.Replace("##TABLE2##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Fonctions.RenvoiFichier(Tab2, ".selrazo", False)))
+        str = str.Replace("##TABLE1##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.RenvoiFichier(Tab1, ".selrazo", False)))
+        str = str.Replace("##TABLE2##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.RenvoiFichier(Tab2, ".selrazo", False)))
         ' The output uses the library-dot-name without an extension, unlike the two inputs.
-        str = str.Replace("##OUTPUT##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fonctions.RenvoiFichier(TabOut, ".selrazo", False)))
+        str = str.Replace("##OUTPUT##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Config.Fonctions.RenvoiFichier(TabOut, ".selrazo", False)))
         str = str.Replace("##BYVARS##", VarBy)
 
         str = str.Replace("##TYPEJOIN##", mType.ToString)

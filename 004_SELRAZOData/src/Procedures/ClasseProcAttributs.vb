@@ -293,7 +293,7 @@ Public Class ClasseProcAttributs
                 ' LONGUEUR is applied only when the resulting type is Alphanumeric, defaulting to
                 ' 64, and FORMAT only when it is numeric; otherwise those arguments are ignored
                 ' without a warning.
-                If Op.Args("LONGUEUR").IsInit And v2.mType = MyVariable.TypeDeVariable.Alphanumeric Then
+                If Op.Args("LONGUEUR").IsInit And v2.mType = MyVariable.TypeDeVariable.C Then
                     v2.Longueur = Op.Args("LONGUEUR").GetInteger(64)
                     If Not v1.Longueur = v2.Longueur Then IsDifferent = True
                 End If
@@ -346,7 +346,7 @@ Public Class ClasseProcAttributs
             End Try
         End If
 
-        If Op.Args("LONGUEUR").IsInit And v1.mType = MyVariable.TypeDeVariable.Alphanumeric Then
+        If Op.Args("LONGUEUR").IsInit And v1.mType = MyVariable.TypeDeVariable.C Then
             v1.Longueur = Op.Args("LONGUEUR").GetInteger(64)
         End If
 
@@ -516,7 +516,7 @@ Public Class ClasseProcAttributs
 
         ' The length is accepted only if the variable is Alphanumeric as read from the table; a
         ' type change requested earlier in the run is held in ADest and does not count here.
-        If Op.Args("LONGUEUR").IsInit And v1.mType = MyVariable.TypeDeVariable.Alphanumeric Then
+        If Op.Args("LONGUEUR").IsInit And v1.mType = MyVariable.TypeDeVariable.C Then
             v2.Longueur = Op.Args("LONGUEUR").GetString("")
             If Not Me.AOri.ContainsName(v1.Nom) Then
                 Me.AOri.Add(v1.Clone)

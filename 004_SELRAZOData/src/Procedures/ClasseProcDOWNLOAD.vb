@@ -72,7 +72,7 @@ Public Class ClasseProcDOWNLOAD
             Dim url As String = P.Item("URL").GetString("")
             ' The output path goes through the same resolver used for tables, with ".selrazo" as the
             ' extension argument.
-            Dim OutputFile As String = Fonctions.RenvoiFichier( _
+            Dim OutputFile As String = Config.Fonctions.RenvoiFichier( _
                             P.Item("FICOUT").GetString(""), _
                            ".selrazo", False)
 
@@ -80,12 +80,12 @@ Public Class ClasseProcDOWNLOAD
             ' not restored afterwards. Any sub-option that is left out keeps its current value.
             If P.Item("PROXY").IsInit Then
                 'Configuration du proxy
-                CONFIG.GENERAL.mInternet.ProxyAddress = P.Item("PROXY").Args.Item("ADRESSE").GetString(CONFIG.GENERAL.mInternet.ProxyAddress)
-                CONFIG.GENERAL.mInternet.User = P.Item("PROXY").Args.Item("USER").GetString(CONFIG.GENERAL.mInternet.User)
-                CONFIG.GENERAL.mInternet.PassWord = P.Item("PROXY").Args.Item("PASSWORD").GetString(CONFIG.GENERAL.mInternet.PassWord)
-                Dim PortProxy As String = P.Item("PROXY").Args.Item("PORT").GetString(CStr(CONFIG.GENERAL.mInternet.Port))
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = P.Item("PROXY").Args.Item("ADRESSE").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress)
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User = P.Item("PROXY").Args.Item("USER").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User)
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord = P.Item("PROXY").Args.Item("PASSWORD").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord)
+                Dim PortProxy As String = P.Item("PROXY").Args.Item("PORT").GetString(CStr(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.Port))
                 ' A non-numeric PORT is ignored and the previous port is kept.
-                If IsNumeric(PortProxy) Then CONFIG.GENERAL.mInternet.Port = CInt(PortProxy)
+                If IsNumeric(PortProxy) Then Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.Port = CInt(PortProxy)
             End If
 
             'Lancement du téléchargement

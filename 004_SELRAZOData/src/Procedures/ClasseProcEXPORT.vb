@@ -93,10 +93,10 @@ Public Class ClasseProcEXPORT
         ' TABLE and FICHIER are required. Without them, only a syntax error is logged.
         If P.Item("TABLE").IsInit And P.Item("FICHIER").IsInit Then
             'Test de présence de la table
-            Dim FichierTable As String = Fonctions.RenvoiFichier(P.Item("TABLE").GetString(""), _
+            Dim FichierTable As String = Config.Fonctions.RenvoiFichier(P.Item("TABLE").GetString(""), _
                                 ".selrazo", False)
             'Si Trié
-            tmpFile = Fonctions.GetFreeFile("TEMP", "_tempexport", ".selrazo")
+            tmpFile = Config.Fonctions.GetFreeFile("TEMP", "_tempexport", ".selrazo")
             Dim aTrier As Boolean = P.Item("BY").IsInit
             If System.IO.File.Exists(FichierTable) Then
                 ' The source table is checked before copying, so a missing table throws before any
@@ -110,7 +110,7 @@ Public Class ClasseProcEXPORT
                 If aTrier Then
                     by = P.Item("BY").GetString("")
                     If Ta.VariablesAttributs.VariableExiste(by) Then
-                        Dim Ta_Dot_Nom As String = Fonctions.Get_Librairie_Dot_Nom_FromFile(tmpFile)
+                        Dim Ta_Dot_Nom As String = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(tmpFile)
 
                         ' The sort is run as generated script code through Compile, silent and
                         ' forced. With BY "ID", the code is "Proc TRI; Table <lib.name>; By ID;
@@ -162,9 +162,9 @@ Public Class ClasseProcEXPORT
             Dim fic As String = ""
 
             If Libraire_Fichier = "" Then
-                fic = Fonctions.RenvoiFichier(NOM_FICHIER, ext.ToLower, False)
+                fic = Config.Fonctions.RenvoiFichier(NOM_FICHIER, ext.ToLower, False)
             Else
-                fic = Fonctions.RenvoiFichier(Libraire_Fichier & "." & NOM_FICHIER, ext.ToLower, False)
+                fic = Config.Fonctions.RenvoiFichier(Libraire_Fichier & "." & NOM_FICHIER, ext.ToLower, False)
             End If
 
             onInfoLog("NOTE:" & vbTab & "EXPORTATION VERS LE FICHIER :" & fic)

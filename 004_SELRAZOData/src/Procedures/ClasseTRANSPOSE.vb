@@ -107,7 +107,7 @@ Public Class ClasseTRANSPOSE
             Next
         End If
         'la rajouter dans le numéro de variable
-        Vars.Add("_NOM_", Parseur.MyVariable.TypeDeVariable.Text, "", "Nom de la variable transposée", 256)
+        Vars.Add("_NOM_", Parseur.MyVariable.TypeDeVariable.C, "", "Nom de la variable transposée", 256)
         NbVarOut += 1
         'ensuite on ouvre la table de sortie ! si le fichier existe je l'efface
         IO.File.Delete(FicOut)

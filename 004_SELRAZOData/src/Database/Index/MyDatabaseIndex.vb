@@ -47,8 +47,8 @@ Public Class MyDatabaseIndex
     Dim mNbRecup As Integer
     Dim mNbRempli As Integer
     Public mVariables As New MyVariables
-    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
-    Public EncodeOUT As System.Text.Encoding = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeIN As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
+    Public EncodeOUT As System.Text.Encoding = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
 
     Private mComparer As MyIndexValueComparer
     ''' <summary>
@@ -86,7 +86,7 @@ Public Class MyDatabaseIndex
                 End If
             Next
             If Not Me.IsUnique Then
-                mVariables.Add("_N_", MyVariable.TypeDeVariable.Numérique, "0", "")
+                mVariables.Add("_N_", MyVariable.TypeDeVariable.Int64, "0", "")
             End If
         End If
         SetLongueurLigne()
@@ -190,7 +190,7 @@ Public Class MyDatabaseIndex
                     End If
                 Next
                 If Not Me.IsUnique Then
-                    Me.mVariables.Add("_N_", MyVariable.TypeDeVariable.Numérique, "0", "")
+                    Me.mVariables.Add("_N_", MyVariable.TypeDeVariable.Int64, "0", "")
                 End If
             End If
         End If
@@ -276,7 +276,7 @@ Public Class MyDatabaseIndex
                 End If
             Next
             If Not Me.IsUnique Then
-                Me.mVariables.Add("_N_", MyVariable.TypeDeVariable.Numérique, "0", "")
+                Me.mVariables.Add("_N_", MyVariable.TypeDeVariable.Int64, "0", "")
             End If
         End If
     End Sub
@@ -754,11 +754,11 @@ Public Class MyDatabaseIndex
 
             ' These width rules are the same as in SetLongueurLigne and SetHeader. All three must
             ' agree, or key values are read at the wrong offsets.
-            If VAR.mType = MyVariable.TypeDeVariable.Alpha Then
+            If VAR.mType = MyVariable.TypeDeVariable.C Then
                 Dim NbOc As Short = MyEncoding.GetNbOctetEncoding(Me.EncodeIN)
                 POs += NbOc * VAR.Longueur + 1
                 If NbOc * VAR.Longueur > 127 Then POs += 1
-            ElseIf VAR.mType = MyVariable.TypeDeVariable.bytes Then
+            ElseIf VAR.mType = MyVariable.TypeDeVariable.[Boolean] Then
                 POs += VAR.Longueur
             Else
                 POs += VAR.Longueur + 1
@@ -784,11 +784,11 @@ Public Class MyDatabaseIndex
 
         For i = 0 To mVariables.Count - 1
             Dim VAR As MyVariable = mVariables.Item(i)
-            If VAR.mType = MyVariable.TypeDeVariable.Alpha Then
+            If VAR.mType = MyVariable.TypeDeVariable.C Then
                 Dim NbOc As Short = MyEncoding.GetNbOctetEncoding(Me.EncodeIN)
                 L += NbOc * VAR.Longueur + 1
                 If NbOc * VAR.Longueur > 127 Then L += 1
-            ElseIf VAR.mType = MyVariable.TypeDeVariable.bytes Then
+            ElseIf VAR.mType = MyVariable.TypeDeVariable.[Boolean] Then
                 L += VAR.Longueur
             Else
                 L += VAR.Longueur + 1
@@ -1047,7 +1047,7 @@ Public Class MyDatabaseIndex
             FWrite.Write(V.Nom)
             Dim NbOct As Short = MyEncoding.GetNbOctetEncoding(Me.EncodeOUT)
 
-            If V.mType = MyVariable.TypeDeVariable.Alpha Then
+            If V.mType = MyVariable.TypeDeVariable.C Then
                 If V.Longueur = 0 Then
                     If V.Valeur <> Nothing Then
                         V.Longueur = V.Valeur.Length
@@ -1060,36 +1060,36 @@ Public Class MyDatabaseIndex
             Else
                 ' Every other type gets a fixed width, overwriting Longueur.
                 Select Case V.mType
-                    Case MyVariable.TypeDeVariable.Bigint
+                    Case MyVariable.TypeDeVariable.[Decimal]
                         V.Longueur = 16
-                    Case MyVariable.TypeDeVariable.logique, MyVariable.TypeDeVariable.entier, MyVariable.TypeDeVariable.longint, MyVariable.TypeDeVariable.simple, MyVariable.TypeDeVariable.reel
+                    Case MyVariable.TypeDeVariable.SmallDatetime, MyVariable.TypeDeVariable.Datetime, MyVariable.TypeDeVariable.Time, MyVariable.TypeDeVariable.Numeric, MyVariable.TypeDeVariable.[Double]
                         V.Longueur = 8
-                    Case MyVariable.TypeDeVariable.smallint
+                    Case MyVariable.TypeDeVariable.[Single]
                         V.Longueur = 4
-                    Case MyVariable.TypeDeVariable.bytes
+                    Case MyVariable.TypeDeVariable.[Boolean]
                         V.Longueur = 1
-                    Case MyVariable.TypeDeVariable.currency
+                    Case MyVariable.TypeDeVariable.Int16
                         V.Longueur = 2
-                    Case MyVariable.TypeDeVariable.date
+                    Case MyVariable.TypeDeVariable.UInt16
                         V.Longueur = 4
-                    Case MyVariable.TypeDeVariable.time
+                    Case MyVariable.TypeDeVariable.Int32
                         V.Longueur = 4
-                    Case MyVariable.TypeDeVariable.decimal
+                    Case MyVariable.TypeDeVariable.UInt32
                         V.Longueur = 8
-                    Case MyVariable.TypeDeVariable.numérique
+                    Case MyVariable.TypeDeVariable.Int64
                         V.Longueur = 8
-                    Case MyVariable.TypeDeVariable.datetime
+                    Case MyVariable.TypeDeVariable.UInt64
                         V.Longueur = 8
-                    Case MyVariable.TypeDeVariable.Ansi
+                    Case MyVariable.TypeDeVariable.[Byte]
                         V.Longueur = 1
-                    Case MyVariable.TypeDeVariable.texte
+                    Case MyVariable.TypeDeVariable.[SByte]
                         V.Longueur = 2
                 End Select
             End If
 
-            If V.mType = MyVariable.TypeDeVariable.Alpha Then
+            If V.mType = MyVariable.TypeDeVariable.C Then
                 Position += NbOct * V.Longueur + 1
-            ElseIf V.mType = MyVariable.TypeDeVariable.bytes Then
+            ElseIf V.mType = MyVariable.TypeDeVariable.[Boolean] Then
                 Position += V.Longueur
             Else
                 Position += V.Longueur + 1

@@ -272,7 +272,7 @@ Public Class MyDatabaseIndexs
     Public Sub SaveSystemFile()
         Dim Table As New MyTable
 
-        Table.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Index", ".selrazo")
+        Table.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Index", ".selrazo")
         Dim Variables As MyVariables = GetStructure()
         Table.InitTab(Variables)
 
@@ -323,12 +323,12 @@ Public Class MyDatabaseIndexs
     ''' </summary>
     Public Shared Function GetStructure() As MyVariables
         Dim results As New MyVariables
-        results.Add("ID", MyVariable.TypeDeVariable.ENTIER, "0", "")
-        results.Add("KEY_NAME", MyVariable.TypeDeVariable.CHAINE, "", "", 256)
-        results.Add("TABLE_ID", MyVariable.TypeDeVariable.ENTIER, "0", "")
-        results.Add("COLUMN_ID", MyVariable.TypeDeVariable.ENTIER, "0", "")
-        results.Add("ORDER", MyVariable.TypeDeVariable.OCTET, "0", "")
-        results.Add("UNIQUE", MyVariable.TypeDeVariable.BOOLEEN, "0", "")
+        results.Add("ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        results.Add("KEY_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+        results.Add("TABLE_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        results.Add("COLUMN_ID", MyVariable.TypeDeVariable.Int32, "0", "")
+        results.Add("ORDER", MyVariable.TypeDeVariable.[Byte], "0", "")
+        results.Add("UNIQUE", MyVariable.TypeDeVariable.[Boolean], "0", "")
 
         Return results
     End Function

@@ -186,7 +186,7 @@ Namespace Database.Index
             If Not IsUnique Then
                 T.Add(CStr(-1))
                 TOrder.Add(MyIndexValue.SortOrder.Asc)
-                TType.Add(MyVariable.TypeDeVariable.TYPE_ENTIER_LONG)
+                TType.Add(MyVariable.TypeDeVariable.Int64)
             End If
         End Sub
 
@@ -210,7 +210,7 @@ Namespace Database.Index
             If Not IsUnique Then
                 T.Add(Row.ToString)
                 TOrder.Add(MyIndexValue.SortOrder.Asc)
-                TType.Add(MyVariable.TypeDeVariable.TYPE_ENTIER_LONG)
+                TType.Add(MyVariable.TypeDeVariable.Int64)
             End If
         End Sub
 
@@ -222,11 +222,11 @@ Namespace Database.Index
             Row = _N_
             T.Add(_N_.ToString)
             TOrder.Add(MyIndexValue.SortOrder.Asc)
-            TType.Add(MyVariable.TypeDeVariable.TYPE_ENTIER)
+            TType.Add(MyVariable.TypeDeVariable.Int32)
             If Not IsUnique Then
                 T.Add(_N_.ToString)
                 TOrder.Add(MyIndexValue.SortOrder.Asc)
-                TType.Add(MyVariable.TypeDeVariable.TYPE_ENTIER_LONG)
+                TType.Add(MyVariable.TypeDeVariable.Int64)
             End If
         End Sub
 

@@ -169,7 +169,7 @@ Partial Public Class CreateStructure
             Dim Table1 As New MyTable
             ' Rows are written to a temporary file first, and that file then replaces the table
             ' file.
-            Table1.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
+            Table1.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_TempModif", "selrazo")
             Dim Indices As New MyRowIDArray
 
             ' Panel1.Controls order is display order, because Up and Down move children with
@@ -221,7 +221,7 @@ Partial Public Class CreateStructure
         Me.SuspendLayout()
         Dim NouvelleVariable As New MyVariable
         NouvelleVariable.Nom = Vars.GetFreeName("VAR")
-        NouvelleVariable.mType = MyVariable.TypeDeVariable.Texte
+        NouvelleVariable.mType = MyVariable.TypeDeVariable.C
         NouvelleVariable.Longueur = 64
         Vars.Add(NouvelleVariable)
 

@@ -210,8 +210,8 @@ Public Class DatabaseDonneeControl
                 Dim gr As Graphics = Graphics.FromImage(mBMP)
                 Dim DeepColor As Color
                 Dim LightColor As Color
-                DeepColor = CONFIG.GENERAL.ToolWindowsC1
-                LightColor = CONFIG.GENERAL.ToolWindowsC2
+                DeepColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+                LightColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
                 Dim BrushRect As RectangleF = New RectangleF(0, 0, CInt(Me.Width), CInt(Me.Height))
                 Dim br As New LinearGradientBrush(BrushRect, DeepColor, LightColor, LinearGradientMode.Vertical)
                 gr.FillRectangle(br, BrushRect)
@@ -545,7 +545,7 @@ Public Class DatabaseDonneeControl
             If mta.IsDataBaseTable And ((MyVariable.IsTypeNumeric(Var.mType)) Or (Not Partielle And CaseSensitive)) Then
                 Dim strWhere As String
                 strWhere = Var.Nom.ToUpper & "="
-                If Var.mType = MyVariable.TypeDeVariable.Caractere Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     ' Quotes are doubled so the value stays a single SQL literal: l'eau becomes
                     ' 'l''eau'.
                     strWhere += "'" & Replace(Valeur, "'", "''") & "'"
@@ -584,7 +584,7 @@ Public Class DatabaseDonneeControl
             If mta.IsDataBaseTable And ((MyVariable.IsTypeNumeric(Var.mType)) Or (Not Partielle And CaseSensitive)) Then
                 Dim strWhere As String
                 strWhere = Var.Nom.ToUpper & "="
-                If Var.mType = MyVariable.TypeDeVariable.Caractere Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     strWhere += "'" & Replace(Valeur, "'", "''") & "'"
                 ElseIf IsNumeric(Valeur) Then
                     strWhere += Valeur

@@ -556,7 +556,7 @@ Namespace Formes.Database
             Return Nothing
         End Function
 
-        Public Function RechercheTout(ByVal Variable As String, ByVal Valeur As String, ByVal CaseSensitive As Boolean, ByVal Partielle As Boolean) As Index.MyRowIDArray Implements IDonneesControl.RechercheTout
+        Public Function RechercheTout(ByVal Variable As String, ByVal Valeur As String, ByVal CaseSensitive As Boolean, ByVal Partielle As Boolean) As MyRowIDArray Implements IDonneesControl.RechercheTout
             Return Nothing
         End Function
 

@@ -342,7 +342,7 @@ Public Class DatabaseExplo
                 If Not ProvV Is Nothing Then
                     'Lecture du type
                     Select Case ProvV.mType
-                        Case MyVariable.TypeDeVariable.Categorie
+                        Case MyVariable.TypeDeVariable.C
                             ProvType = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
                             ProvType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -537,7 +537,7 @@ Public Class DatabaseExplo
                                 If Not ProvV Is Nothing Then
                                     'Lecture du type
                                     Select Case ProvV.mType
-                                        Case MyVariable.TypeDeVariable.Categorie
+                                        Case MyVariable.TypeDeVariable.C
                                             ProvType = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
                                             ProvType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -662,7 +662,7 @@ Public Class DatabaseExplo
                 If Not ProvV Is Nothing Then
                     'Lecture du type
                     Select Case ProvV.mType
-                        Case MyVariable.TypeDeVariable.Categorie
+                        Case MyVariable.TypeDeVariable.C
                             ProvType = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
                             ProvType = MyTreeNode.DatabaseType.ColumnNumeric
@@ -724,7 +724,7 @@ Public Class DatabaseExplo
                                 If Not ProvV Is Nothing Then
                                     'Lecture du type
                                     Select Case ProvV.mType
-                                        Case MyVariable.TypeDeVariable.Categorie
+                                        Case MyVariable.TypeDeVariable.C
                                             ProvType = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
                                             ProvType = MyTreeNode.DatabaseType.ColumnNumeric

@@ -162,7 +162,7 @@ Public Class DatabaseVariableCheckCtrl
 
         If mVar IsNot Nothing Then
             ' Any type other than Caractere gets the numeric icon.
-            If mVar.mType = Parseur.MyVariable.TypeDeVariable.Caractere Then
+            If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
                 Selrazo.Config.Symboles.MySymbole.DrawMIS(e.Graphics, "Caractere", True, R)
             Else
                 Selrazo.Config.Symboles.MySymbole.DrawMIS(e.Graphics, "Numerique", True, R)

@@ -31,7 +31,7 @@ Public Class DatabaseVariableCtrl
         Dim s As String
         For Each s In [Enum].GetNames(GetType(MyVariable.TypeDeVariable))
             ' Date is left out of the list.
-            If s <> MyVariable.TypeDeVariable.Date.ToString Then
+            If s <> MyVariable.TypeDeVariable.Datetime.ToString Then
                 VType.Items.Add(s)
             End If
         Next
@@ -46,7 +46,7 @@ Public Class DatabaseVariableCtrl
 
             ' Only one of the two fields is visible: character types show the length, the others
             ' show the format.
-            If Var.mType = TypeDeVariable.Caractere Then
+            If Var.mType = TypeDeVariable.C Then
                 VFormat.Visible = False
             Else
                 VLongueur.Visible = False
@@ -151,7 +151,7 @@ Public Class DatabaseVariableCtrl
             VFormat.Visible = False
             ' Painting also changes state: any type that is neither date nor numeric is stored as
             ' Caractere and switches the row to the length field.
-            Var.mType = TypeDeVariable.Caractere
+            Var.mType = TypeDeVariable.C
             Selrazo.Config.Symboles.MySymbole.DrawMIS(e.Graphics, "Caractere", True, New RectangleF(4, 4, 16, 16))
         End If
 

@@ -71,7 +71,7 @@ Namespace Formes.Database
                 ' Spaces become underscores before validation, and the text box is updated so the
                 ' saved name matches, e.g. "ma vue" becomes "ma_vue".
                 NomCle.Text = NomCle.Text.Replace(" ", "_")
-                If Fonctions.IsValidNomVariableMMT(NomCle.Text) = False Then
+                If Config.Fonctions.IsValidNomVariableMMT(NomCle.Text) = False Then
                     MsgBox("Vous devez indiquer un nom de vue valide (sans espace et caractères spéciaux)", MsgBoxStyle.Information, "Vue")
                     Return False
                 End If

@@ -60,7 +60,7 @@ Partial Public Class ListeTables
             If mDB IsNot Nothing Then
                 Enc = mDB.Encoding
             Else
-                Enc = System.Text.Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
+                Enc = System.Text.Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
             End If
 
             ' When the name matches a list item, setting Text selects that item.

@@ -112,7 +112,7 @@ Public Class DonneesImportCSV
         tmp.LongueurScan = 1000
         tmp.SepVar = ";"
         tmp.IsNameInFic = True
-        tmp.FichierSortie = Fonctions.GetFreeFile("TEMP", "_ImportCSV", "selrazo")
+        tmp.FichierSortie = Config.Fonctions.GetFreeFile("TEMP", "_ImportCSV", "selrazo")
 
         ' Exceptions from the import are ignored here. A failed import is detected only by its
         ' output file being missing.
@@ -235,7 +235,7 @@ Public Class DonneesImportCSV
         If FicSave.ShowDialog = DialogResult.OK Then
             ' The output is stored in library-dot-name form, without its extension. The text box
             ' is disabled, so this is the only way to fill it.
-            FichierSELRAZO.Text = Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FicSave.FileName)
+            FichierSELRAZO.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FicSave.FileName)
         End If
 
     End Sub
@@ -269,7 +269,7 @@ Public Class DonneesImportCSV
         If IsValide() = False Then Return
 
         ' The temporary table is copied over any existing file at the chosen output path.
-        mFicSELRAZOSaved = Fonctions.RenvoiFichier(FichierSELRAZO.Text, ".selrazo", False)
+        mFicSELRAZOSaved = Config.Fonctions.RenvoiFichier(FichierSELRAZO.Text, ".selrazo", False)
         IO.File.Copy(mFicSELRAZO, mFicSELRAZOSaved, True)
         LANGMESSAGES.GetAvertissement("Data.32", "FICHIER", FichierSELRAZO.Text)
 
@@ -309,7 +309,7 @@ Public Class DonneesImportCSV
         sr.Close()
 
         retour = retour.Replace("##SORTIE##", FichierSELRAZO.Text)
-        retour = retour.Replace("##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(mFicCSV))
+        retour = retour.Replace("##SOURCE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(mFicCSV))
         Dim msepvar As String = "  SeparateurVar = 'COMMA'"
         retour = retour.Replace("##SEPVAR##", msepvar)
         Dim mvars As String = "  NomsDansFichier"

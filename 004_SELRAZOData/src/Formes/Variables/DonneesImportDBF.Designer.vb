@@ -21,7 +21,7 @@ Partial Class DonneesImportDBF
     Friend WithEvents Syntaxe As Selrazo.Windows.Forms.Button
     Friend WithEvents Genere As System.Windows.Forms.CheckBox
     Friend WithEvents PanelDBF As System.Windows.Forms.Panel
-    Friend WithEvents DDBF As Selrazo.Data.Formes.Variables.DonneeControl
+    Friend WithEvents DDBF As Selrazo.Data.DonneeControl
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents Label1 As System.Windows.Forms.Label

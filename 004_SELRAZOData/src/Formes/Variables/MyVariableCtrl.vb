@@ -44,9 +44,9 @@ Public Class MyVariableCtrl
         ' Rebuilds the list from the enum and replaces the designer's items. Type B is never
         ' offered.
         For Each s As String In [Enum].GetNames(GetType(MyVariable.TypeDeVariable))
-            If s <> MyVariable.TypeDeVariable.B.ToString Then VType.Items.Add(s)
+            If s <> MyVariable.TypeDeVariable.NonDefini.ToString Then VType.Items.Add(s)
         Next
-        VType.Text = MyVariable.TypeDeVariable.N.ToString
+        VType.Text = MyVariable.TypeDeVariable.Numeric.ToString
         If Var IsNot Nothing Then
             VNom.Text = Var.Nom
             VType.Text = Var.mType.ToString

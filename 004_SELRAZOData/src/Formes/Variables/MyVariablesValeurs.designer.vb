@@ -19,7 +19,7 @@ Namespace Formes.Variables
     'Do not modify it using the code editor.
     Friend WithEvents Button2 As Selrazo.Windows.Forms.Button
     Friend WithEvents Appliquer As Selrazo.Windows.Forms.Button
-    Friend WithEvents Panel1 As Selrazo.Data.Formes.Variables.MyLigneCtrl
+    Friend WithEvents Panel1 As Selrazo.Data.Formes.MyLigneCtrl
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
@@ -27,7 +27,7 @@ Namespace Formes.Variables
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MyVariablesValeurs))
         Me.Button2 = New Selrazo.Windows.Forms.Button(Me.components)
         Me.Appliquer = New Selrazo.Windows.Forms.Button(Me.components)
-        Me.Panel1 = New Selrazo.Data.Formes.Variables.MyLigneCtrl()
+        Me.Panel1 = New Selrazo.Data.Formes.MyLigneCtrl()
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.PanelControls.SuspendLayout()
         Me.SuspendLayout()

@@ -82,7 +82,7 @@ Public Class StructureTable
         Me.SuspendLayout()
         Dim Var As New Selrazo.Parseur.MyVariable
         Var.Nom = Vars.GetFreeName("VAR")
-        Var.mType = Parseur.MyVariable.TypeDeVariable.Caractere
+        Var.mType = Parseur.MyVariable.TypeDeVariable.C
         Var.Longueur = 64
         Vars.Add(Var)
         Dim Ctrl As New MyVariableCtrl(Var, Vars)
