@@ -426,6 +426,59 @@ Partial Public Class Cellule
         End If
     End Function
 
+    ''' <summary>
+    ''' Rebuilds the cached bitmap: the row gradient (even and odd rows differ), the border and the
+    ''' formatted text, aligned as FormatText decided. A cell with no size keeps no bitmap.
+    ''' </summary>
+    Public Sub ReDraw()
+        If mBMP IsNot Nothing Then mBMP.Dispose()
+        mBMP = Nothing
+        If mWidth <= 0 Or mHeight <= 0 Then Exit Sub
+        mBMP = New Bitmap(mWidth, mHeight)
+        Using g As Graphics = Graphics.FromImage(mBMP)
+            Dessine(g, New Rectangle(0, 0, mWidth, mHeight), False)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The selected cell itself: reversed gradient, selection border and text colour.
+    ''' </summary>
+    Public Sub DrawSelected(ByVal g As Graphics)
+        If IsDrawable() Then Dessine(g, mRect, True)
+    End Sub
+
+    ''' <summary>
+    ''' A cell of the selected row or column: veiled with the selection border colour.
+    ''' </summary>
+    Public Sub DrawSelectedLigne(ByVal g As Graphics)
+        If Not IsDrawable() Then Exit Sub
+        Using B As New SolidBrush(Color.FromArgb(60, mBordSel))
+            g.FillRectangle(B, mRect)
+        End Using
+    End Sub
+
+    Public Sub DrawSelectedColonne(ByVal g As Graphics)
+        DrawSelectedLigne(g)
+    End Sub
+
+    Private Sub Dessine(ByVal g As Graphics, ByVal R As Rectangle, ByVal Sel As Boolean)
+        Dim C1 As Color = If(mNumLigne Mod 2 = 0, mDegrade11, mDegrade21)
+        Dim C2 As Color = If(mNumLigne Mod 2 = 0, mDegrade12, mDegrade22)
+        If Sel Then
+            Dim C As Color = C1 : C1 = C2 : C2 = C
+        End If
+        Using B As New Drawing2D.LinearGradientBrush(R, C1, C2, Drawing2D.LinearGradientMode.Vertical)
+            g.FillRectangle(B, R)
+        End Using
+        Using P As New Pen(If(Sel, mBordSel, mBord), If(Sel, 2, 1))
+            g.DrawRectangle(P, R.X, R.Y, R.Width - 1, R.Height - 1)
+        End Using
+        If mF Is Nothing Then Exit Sub
+        Using F As New StringFormat With {.Alignment = mAlign, .LineAlignment = StringAlignment.Center}, T As New SolidBrush(If(Sel, mTextColorSel, mTextColor))
+            g.DrawString(mTextF, mF, T, New RectangleF(R.X + 3, R.Y, R.Width - 6, R.Height), F)
+        End Using
+    End Sub
+
 #Region "IDisposable Support"
 
     Public Sub Dispose() Implements IDisposable.Dispose

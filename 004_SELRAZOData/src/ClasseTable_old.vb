@@ -220,7 +220,7 @@ Public Class ClasseTable_old
         Ligne = mLignesLues(NumLigne - mLMin).Split(CChar(Parseur.Cryptage.Crypt_old(mSepVar)))
         Var = mVariables.Variable(NomCol)
 
-        If (Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.Numeric) Then
+        If (Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.N) Then
             CellCol = Parseur.Cryptage.DeCrypt_old(Ligne(NumCol))
 
         ElseIf Var.mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.C Then

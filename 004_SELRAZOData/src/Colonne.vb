@@ -113,7 +113,7 @@ Public Class Colonne
       mCells = Value
     End Set
   End Property
-  Default Public ReadOnly Property Cell(ByVal NumLigne As Integer) As Cellule
+  Default Public ReadOnly Property Item(ByVal NumLigne As Integer) As Cellule
     Get
       Return mCells(NumLigne)
     End Get
@@ -434,6 +434,25 @@ Public Class Colonne
     Else
       MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
     End If
+  End Sub
+
+  ''' <summary>
+  ''' Rebuilds the header bitmap (title, gradient, border and icon) at the header's size.
+  ''' </summary>
+  Public Sub ReDraw()
+    If mBMP IsNot Nothing Then mBMP.Dispose()
+    mBMP = Nothing
+    If mRect.Width <= 0 Or mRect.Height <= 0 Then Exit Sub
+    mBMP = New Bitmap(mRect.Width + 1, mRect.Height + 2)
+    Using g As Graphics = Graphics.FromImage(mBMP)
+      DrawTitre(g)
+    End Using
+  End Sub
+
+  Public Sub Draw(ByVal g As Graphics)
+    If Not IsDrawable() Then Exit Sub
+    If mBMP Is Nothing Then ReDraw()
+    If mBMP IsNot Nothing Then g.DrawImageUnscaled(mBMP, mRect.X, mRect.Y)
   End Sub
 
   Public Sub DrawSelected(ByVal g As Graphics)

@@ -82,14 +82,14 @@ Public Class Colonnes
 
 
     <System.ComponentModel.Browsable(False)> _
-    Default Public ReadOnly Property Colonne(ByVal Nom As String) As Colonne
+    Default Public ReadOnly Property Item(ByVal Nom As String) As Colonne
         Get
             Return GetColonne(Nom)
         End Get
     End Property
 
     <System.ComponentModel.Browsable(False)> _
-    Default Public ReadOnly Property Colonne(ByVal Index As Integer) As Colonne
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As Colonne
         Get
             Return List(Index)
         End Get
@@ -275,12 +275,12 @@ Public Class Colonnes
     Sub SetHauteurTitreOBS(ByVal Hauteur As Integer)
         ' This only applies in observation mode, and only column 0 is resized.
         If mIsObs Then
-            Dim CT As Colonne = Colonne(0)
+            Dim CT As Colonne = Item(0)
             mHeightHeader = Hauteur
             CT.Height = mHeightHeader
             CT.cells.TopCells = mHeightHeader
-            CT.cells.WidthCell = Colonne(0).Width
-            CT.cells.LeftCell = Colonne(0).Left
+            CT.cells.WidthCell = Item(0).Width
+            CT.cells.LeftCell = Item(0).Left
             For k = 0 To CT.cells.Count - 1
                 If mHeightLignes.Count > 0 Then
                     CT.cells.item(mNumLignes(k)).Height = mHeightLignes.Item(k)
@@ -295,7 +295,7 @@ Public Class Colonnes
             ' The list is kept by reference, so the caller and this table share it. A later
             ' InitLargeurCellules clears it.
             mHeightLignes = ArrayLignes
-            Dim CT As Colonne = Colonne(0)
+            Dim CT As Colonne = Item(0)
             For k = 0 To CT.cells.Count - 1
                 If mHeightLignes.Count > 0 Then
                     CT.cells.item(mNumLignes(k)).Height = mHeightLignes.Item(k)
@@ -331,13 +331,13 @@ Public Class Colonnes
             ' width must stay within 32767.
             ledeb = C0.Left + C0.Width
             For I = 0 To mVars.Count - 1
-                Colonne(I).Left = Colonne(I).Left - ledeb + mOffSet
-                Colonne(I).cells.LeftCell = Colonne(I).Left
+                Item(I).Left = Item(I).Left - ledeb + mOffSet
+                Item(I).cells.LeftCell = Item(I).Left
             Next
         Else
             For I = 0 To mVars.Count - 1
-                Colonne(I).Left = Colonne(I).Left + mOffSet
-                Colonne(I).cells.LeftCell = Colonne(I).Left
+                Item(I).Left = Item(I).Left + mOffSet
+                Item(I).cells.LeftCell = Item(I).Left
             Next
         End If
     End Sub
@@ -349,7 +349,7 @@ Public Class Colonnes
             ' The name match ignores case. Decale shifts the returned index. With no match, the
             ' result is Nothing.
             If mVars.Item(J).Nom.ToUpper = Nom.ToUpper Then
-                Return Me.Colonne(J + Decale)
+                Return Me.Item(J + Decale)
             End If
         Next
     End Function

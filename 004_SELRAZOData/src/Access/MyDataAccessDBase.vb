@@ -256,7 +256,7 @@ Namespace Access
                     If Parseur.MyVariable.IsTypeNumeric(newVariable.mType) Then
                         If TypeOf dr(icol) Is DBNull Then
                             ' A null numeric value takes the shared default, not zero.
-                            newVariable.Valeur = Parseur.MyVariables.DefautNumeric
+                            newVariable.Valeur = ","
                         Else
                             Select Case newVariable.mType
                                 Case MyVariable.TypeDeVariable.Datetime, MyVariable.TypeDeVariable.SmallDatetime
@@ -272,7 +272,7 @@ Namespace Access
                         End If
                     ElseIf newVariable.mType = MyVariable.TypeDeVariable.C Then
                         If TypeOf dr(icol) Is DBNull Then
-                            newVariable.Valeur = Parseur.MyVariables.DefautAlpha
+                            newVariable.Valeur = ""
                         Else
                             newVariable.Valeur = dr(icol).ToString
                         End If

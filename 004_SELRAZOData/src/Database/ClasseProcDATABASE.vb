@@ -233,7 +233,7 @@ Namespace Database
                 St = TabSt(1).ToUpper
 
                 If Declarations.DataBases.DatabaseExiste(St) Then
-                    DB = Declarations.DataBases.Database(St)
+                    DB = Declarations.DataBases(St)
                 Else
                     Throw New InvalidCastException("ERREUR:" & vbTab & "La base de données " & St & " n'existe pas.")
                 End If
@@ -257,7 +257,7 @@ Namespace Database
                 St_BaseName = TabSt(1).ToUpper
 
                 If Declarations.Databases.DatabaseExiste(St_BaseName) Then
-                    DB = Declarations.Databases.Database(St_BaseName)
+                    DB = Declarations.Databases(St_BaseName)
 
                     ' UseDatabase is raised only after DB points to the new database, so handlers
                     ' see the new one.
@@ -417,11 +417,11 @@ Namespace Database
                         ' This local DB is the source database. Me.DB is the database receiving
                         ' the copy.
                         Dim DB As MyDatabase
-                        DB = Declarations.Databases.Database(SourcE)
+                        DB = Declarations.Databases(SourcE)
                         Dim DT As MyDatabaseTable
                         If DB.TableExiste(St_TableName) Then
                             If Not Me.DB.TableExiste(St_TableName) Then
-                                DT = DB.Table(St_TableName)
+                                DT = DB(St_TableName)
                                 'Copie l'ancien au nouveau nom de table
                                 System.IO.File.Copy(DT.Table.Fichier, Me.DB.Path & System.IO.Path.DirectorySeparatorChar & St_TableName & ".selrazo", True)
                                 'puis on créé la table cynorel pour l'ajouter dans la base courante
@@ -546,7 +546,7 @@ Namespace Database
             End If
             Dim DT As MyDatabaseTable
             If DB.TableExiste(St_TableName) Then
-                DT = DB.Table(St_TableName)
+                DT = DB(St_TableName)
                 ' "VALUES (" needs exactly one space before the parenthesis. If neither this form
                 ' nor SELECT appears, no row is inserted and nothing is logged.
                 If St.ToUpper.IndexOf("VALUES (") > 0 Then

@@ -377,7 +377,7 @@ Namespace Database
                     End If
                 End If
 				Dictionary.Add(ID,T)
-				if T IsNot Nothing AndAlso T.Table IS NOT nOthing Then mColumns.AddColumnsTable(ID, T.Table.VariablesAttributs, Save)
+				if T IsNot Nothing AndAlso T.Table IsNot Nothing Then mColumns.AddColumnsTable(ID, T.Table.VariablesAttributs, Save)
 				' After registration, every table is converted to the database encoding. Because
 				' of this, all tables in the folder share one encoding.
 				if T IsNot Nothing AndAlso Not T.Table.EncodeIN .Equals(Encoding) Then T.ChangeEncoding(Encoding)

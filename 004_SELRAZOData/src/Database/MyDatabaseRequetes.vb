@@ -300,17 +300,17 @@ Namespace Database
                 V = VS.Item(i)
                 If V.Valeur = Nothing Then V.Valeur = ""
                 If V.Valeur.StartsWith("(") Then
-                    SQL = ReplaceChaineCase(SQL, "= &", "=&")
-                    SQL = ReplaceChaineCase(SQL, "=&" & VS.Item(i).Nom, " in " & VS.Item(i).Valeur)
+                    SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "= &", "=&")
+                    SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "=&" & VS.Item(i).Nom, " in " & VS.Item(i).Valeur)
                     SQL = NettoyeCode(SQL)
                 Else
                     If MyVariable.IsTypeNumeric(V.mType) Then
-                        SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
+                        SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
                     Else
                         If Not VS.Item(i).Valeur.StartsWith("'") Then
-                            SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, "'" & VS.Item(i).Valeur & "'")
+                            SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, "'" & VS.Item(i).Valeur & "'")
                         Else
-                            SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
+                            SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
                         End If
                     End If
                 End If

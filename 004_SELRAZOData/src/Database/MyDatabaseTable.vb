@@ -1242,7 +1242,7 @@ Public Class MyDatabaseTable
         If mTa IsNot Nothing AndAlso kvp IsNot Nothing Then
             For u As Integer = 0 To kvp.ColumnIDs.Count - 1
                 ' Key column IDs are 1-based. A column that cannot be found is skipped.
-                v = mTa.VariablesAttributs(kvp.ColumnIDs(u) - 1)
+                v = mTa.VariablesAttributs.Item(kvp.ColumnIDs(u) - 1)
 
                 If v IsNot Nothing Then
                     VARS.Add(v)
@@ -1282,7 +1282,7 @@ Public Class MyDatabaseTable
             Fk = kvp.Value
             If Fk.TableID = ID Then
                 For u As Integer = 0 To Fk.ColumnIDs.Count - 1
-                    v = mTa.VariablesAttributs(Fk.ColumnIDs(u) - 1)
+                    v = mTa.VariablesAttributs.Item(Fk.ColumnIDs(u) - 1)
                     If v IsNot Nothing Then
                         ' A column used by several foreign keys is listed only once.
                         If Not VARS.VariableExiste(v.Nom) Then
@@ -1302,7 +1302,7 @@ Public Class MyDatabaseTable
 
         If FK IsNot Nothing AndAlso FK.TableID = ID Then
             For u As Integer = 0 To FK.ColumnIDs.Count - 1
-                v = mTa.VariablesAttributs(FK.ColumnIDs(u) - 1)
+                v = mTa.VariablesAttributs.Item(FK.ColumnIDs(u) - 1)
                 If v IsNot Nothing Then
                     If Not VARS.VariableExiste(v.Nom) Then
                         VARS.Add(v)

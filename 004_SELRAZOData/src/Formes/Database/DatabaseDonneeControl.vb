@@ -843,6 +843,29 @@ Public Class DatabaseDonneeControl
     ''' <summary>
     ''' The hit test uses mPoint, so it must hold the position of the last mouse press.
     ''' </summary>
+    ''' <summary>
+    ''' Keeps the click position for the double-click and keyboard handlers, selects the column or
+    ''' the cell under it (Ctrl adds the cell to the selection) and opens the menu on a right click.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mPoint = e.Location
+        Pold.Focus()
+        If mTabs Is Nothing Then Return
+        mTabs.mCols.IsOnObject(e.X, e.Y)
+        If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then mSelectedIJCells.Clear()
+        For Each Col As Colonne In mTabs.mCols
+            If Col.IsSelected Then
+                mSelectedCol = Col
+                RaiseEvent SelectedColonne(Col.Nom)
+            ElseIf Col.SelectedCell IsNot Nothing Then
+                mSelectedCol = Col
+                mSelectedIJCells.Add(New MyIJ(Col.SelectedCell))
+            End If
+        Next
+        If e.Button = MouseButtons.Right Then ContexteMenu()
+        Pold.Invalidate()
+    End Sub
+
     Private Sub Pold_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Pold.DoubleClick
         If mTabs Is Nothing Then Exit Sub
         mTabs.mObs.IsOnObject(mPoint.X, mPoint.Y)

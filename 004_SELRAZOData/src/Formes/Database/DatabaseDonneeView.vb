@@ -383,6 +383,38 @@ Namespace Formes.Database
 
 #Region "Gestion Mouse pour le VarID"
 
+        ''' <summary>
+        ''' A press on the grid starts moving the panel (see Pold_MouseMove); a right click opens its
+        ''' menu. Releasing on the cross closes the panel.
+        ''' </summary>
+        Private Sub Pold_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            mPoint = e.Location
+            If e.Button = MouseButtons.Right Then ContexteMenu()
+        End Sub
+
+        Private Sub Pold_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            mPoint = Point.Empty
+            If IsOnCroix Then Close()
+        End Sub
+
+        ''' <summary>
+        ''' Dragging the panel's own edge resizes it by the mouse offset from mPointBas.
+        ''' </summary>
+        Private Sub DatabaseDonneeView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            mPointBas = e.Location
+        End Sub
+
+        Private Sub DatabaseDonneeView_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            If e.Button = MouseButtons.Left AndAlso (mPointBas.X > 0 Or mPointBas.Y > 0) Then
+                Size = New Size(Math.Max(50, Width + e.X - mPointBas.X), Math.Max(50, Height + e.Y - mPointBas.Y))
+                mPointBas = e.Location
+            End If
+        End Sub
+
+        Private Sub DatabaseDonneeView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            mPointBas = Point.Empty
+        End Sub
+
         Private Sub Pold_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Pold.MouseMove
             IsOnCroix = False
             ' The hit area starts at the glyph's x but is 16 by 16 from y = 2, so it encloses the
