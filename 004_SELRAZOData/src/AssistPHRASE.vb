@@ -33,31 +33,31 @@ Public Class AssistPHRASE : Inherits Windows.Forms.MyToolBoxStyle
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabFonctions
             Dim MF As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eNumérique Then
+            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Numerique Then
                 FNum.Items.Add(MF.NomDeLaFonctionUpper)
             End If
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabFonctions
             Dim MF As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eDates Then
+            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DateHeure Then
                 FDat.Items.Add(MF.NomDeLaFonctionUpper)
             End If
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabFonctions
             Dim MF As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eCaractères Then
+            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then
                 FStr.Items.Add(MF.NomDeLaFonctionUpper)
             End If
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabFonctions
             Dim MF As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eStatistiques Then
+            If MF.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Statistique Then
                 FStat.Items.Add(MF.NomDeLaFonctionUpper)
             End If
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabLogiques
             Dim MP As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MP.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eLogiqueArithmétique Then
+            If MP.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Operateur Then
                 FOp.Items.Add(MP.NomDeLaFonctionUpper)
                 ' Only the first operator found sets the initial text, and it uses
                 ' NomDeLaFonction, not the upper-case form used for the items.
@@ -66,7 +66,7 @@ Public Class AssistPHRASE : Inherits Windows.Forms.MyToolBoxStyle
         Next
         For Each En As DictionaryEntry In Selrazo.Config.Déclarations.TabLogiques
             Dim MI As MyTabFonc = CType(En.Value, MyTabFonc)
-            If MI.TypeDeLaFonction = MyTabFonc.TypeDeFonction.eLogiqueLogique Then
+            If MI.TypeDeLaFonction = MyTabFonc.TypeDeFonction.OperateurLogique Then
                 FOpLogi.Items.Add(MI.NomDeLaFonctionUpper)
                 If FOpLogi.Text = "" Then FOpLogi.Text = MI.NomDeLaFonction
             End If

@@ -375,18 +375,18 @@ Public Module FonctionsDivers
 #End Region
 
     ''' <summary>
-    ''' Values are read from Ta(1) upward and Ta(0) takes no part, so Ta needs at least two
-    ''' elements. Comparisons are late-bound on the runtime types.
+    ''' The largest (Max) or smallest (Min) of the values given, compared late-bound on their
+    ''' runtime types.
     ''' </summary>
-    Public Function Max(ByVal Ta() As Object) As Object
+    Public Function Max(ByVal ParamArray Ta() As Object) As Object
         Dim i As Integer
         Dim y As Object
-        y = Ta(1)
-        i = 2
+        y = Ta(0)
+        i = 1
         ' If a comparison throws, for instance between mismatched types, the largest value found
         ' so far is returned.
         Try
-            For i = 2 To UBound(Ta)
+            For i = 1 To UBound(Ta)
                 If Ta(i) > y Then y = Ta(i)
             Next
         Catch ex As Exception
@@ -394,14 +394,14 @@ Public Module FonctionsDivers
         End Try
         Return y
     End Function
-    Public Function Min(ByVal Ta() As Object) As Object
+    Public Function Min(ByVal ParamArray Ta() As Object) As Object
         Dim i As Integer
         Dim y As Object
-        y = Ta(1)
-        i = 2
+        y = Ta(0)
+        i = 1
         ' If a comparison throws, the smallest value found so far is returned.
         Try
-            For i = 2 To UBound(Ta)
+            For i = 1 To UBound(Ta)
                 If Ta(i) < y Then y = Ta(i)
             Next
         Catch ex As Exception

@@ -75,8 +75,8 @@ Partial Public Class MMTLongueurs
 
         ' A width of 296 leaves 286, which is split 3/5 and 2/5 into 171.6 and 114.4 and stored as
         ' 172 and 114.
-        Me.ListVar.Columns.Add(Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Variables"), (Me.ListVar.Width - 10) * 3 / 5, HorizontalAlignment.Left)
-        Me.ListVar.Columns.Add(Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.VariablesLongueurs"), (Me.ListVar.Width - 10) * 2 / 5, HorizontalAlignment.Left)
+        Me.ListVar.Columns.Add(Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Variables"), CInt((Me.ListVar.Width - 10) * 3 / 5), HorizontalAlignment.Left)
+        Me.ListVar.Columns.Add(Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.VariablesLongueurs"), CInt((Me.ListVar.Width - 10) * 2 / 5), HorizontalAlignment.Left)
 
         For i = 0 To mVars.Count - 1
             NomVariable = mVars.Item(i).Nom

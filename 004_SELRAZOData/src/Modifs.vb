@@ -223,7 +223,7 @@ Public Class Modifs
 	Public Function GetDatabaseSyntaxe(ByVal DT As MyDatabaseTable) As String
 		Dim M As Modif
 		For Each M In Me.List
-			GetDatabaseSyntaxe &= M.Script(DT)
+			GetDatabaseSyntaxe &= M.PhraseDatabase(DT)
 		Next M
 	End Function
 	'---------------------------------------------------------------------------------------

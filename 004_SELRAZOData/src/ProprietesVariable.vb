@@ -39,9 +39,9 @@ Public Class ProprietesVariable
 
     Private Sub ProprietesVariable_Load(ByVal sender As Object, ByVal e2 As System.EventArgs) Handles MyBase.Load
         Vtype.Items.Clear()
-        For Each SaisieVar As String In System.Enum.GetNames(GetType(TypeDeVariable))
+        For Each SaisieVar As String In System.Enum.GetNames(GetType(MyVariable.TypeDeVariable))
             ' NOTYPE is left out so it can never be chosen.
-            If SaisieVar = NOTYPE.ToString Then Continue For
+            If SaisieVar = MyVariable.TypeDeVariable.NonDefini.ToString Then Continue For
             Vtype.Items.Add(SaisieVar)
         Next
         Vtype.Text = "Numeric"

@@ -31,13 +31,13 @@ Public Class TabCreeVar : Inherits System.Windows.Forms.UserControl
         Next
         For Each Entry In Selrazo.Config.Déclarations.TabFonctions
             I = CType(Entry.Value, MyTabFonc)
-            If I.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DATE_ Then
+            If I.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DateHeure Then
                 FDat.Items.Add(I.NomDeLaFonctionUpper)
             End If
         Next
         For Each Entry In Selrazo.Config.Déclarations.TabFonctions
             I = CType(Entry.Value, MyTabFonc)
-            If I.TypeDeLaFonction = MyTabFonc.TypeDeFonction.CHAINE Then
+            If I.TypeDeLaFonction = MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then
                 FStr.Items.Add(I.NomDeLaFonctionUpper)
             End If
         Next

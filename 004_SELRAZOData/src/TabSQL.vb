@@ -236,7 +236,7 @@ Public Class TabSQL
           ListVar.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Type"), 50, HorizontalAlignment.Left)
           ListVar.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Format"), 200, HorizontalAlignment.Left)
           For Cur As Int16 = 0 To dt.VariablesAttributs.Count - 1
-            Dim Att As Selrazo.Parseur.MyVariable = dt.VariablesAttributs(Cur)
+            Dim Att As Selrazo.Parseur.MyVariable = dt.VariablesAttributs.Item(Cur)
             Item = New ListViewItem(Att.Nom)
             Item.SubItems.Add(Att.Longueur.ToString())
             Item.SubItems.Add(Att.mType.ToString())

@@ -854,7 +854,7 @@ Public Class ExploTableDrop
     End Sub
 
     Private Sub Splitter1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Splitter1.MouseUp
-        If Splitter1.Orientation = MySplitterHorizontal.Oriente.Vertical Then
+        If Splitter1.Orientation = MySplitterHorizontal.Oriente.Haut Then
             ListView1.Visible = True
 
             TreeView1.Dock = DockStyle.Top
@@ -1114,7 +1114,7 @@ Public Class ExploTableDrop
         If Parent.FullPath.StartsWith("Bureau\Mes documents") Then
             ' Substring(20) keeps the "\" that follows "Bureau\Mes documents", so sub-folders are
             ' appended to REP_DOCUMENTS with their separator.
-            S = Selrazo.Config.Déclarations.CONFIG.GENERAL.REP_DOCUMENTS & Parent.FullPath.Substring(20)
+            S = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & Parent.FullPath.Substring(20)
 
         ElseIf Parent.FullPath.StartsWith("Bases de données") Then
             If Parent.FullPath = "Bases de données" Then
@@ -1565,32 +1565,32 @@ Public Class ExploTableDrop
     Private Sub ListView1_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView1.ColumnClick
         Select Case e.Column
             Case 0
-                If mTri = MyFileInfos.SortType.Nom Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Ascendant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Descendant
+                If mTri = MyFileInfos.SortType.Noms Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Ascendant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
-                mTri = MyFileInfos.SortType.Nom
+                mTri = MyFileInfos.SortType.Noms
             Case 1
-                If mTri = MyFileInfos.SortType.Taille Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Ascendant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Descendant
+                If mTri = MyFileInfos.SortType.Tailles Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Ascendant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
-                mTri = MyFileInfos.SortType.Taille
+                mTri = MyFileInfos.SortType.Tailles
             Case 2
-                If mTri = MyFileInfos.SortType.Type Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Ascendant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Descendant
+                If mTri = MyFileInfos.SortType.Extensions Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Ascendant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
-                mTri = MyFileInfos.SortType.Type
+                mTri = MyFileInfos.SortType.Extensions
         End Select
         AfficherContenuDossier(DeterminerCheminDossier(TreeView1.SelectedNode))
     End Sub

@@ -81,7 +81,7 @@ Partial Class MyVariableValeurCheckCtrl
       '
       'btnCheck
       '
-      Me.btnCheck.ButtonType = Selrazo.Windows.Forms.ToolStrip.ButtonType.CheckBox
+      Me.btnCheck.ButtonType = Selrazo.Windows.Forms.ToolStrip.ButtonType.Check
       Me.btnCheck.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
       Me.btnCheck.Image = CType(resources.GetObject("btnCheck.Image"), System.Drawing.Image)
       Me.btnCheck.ImageTransparentColor = System.Drawing.Color.Magenta

@@ -122,7 +122,7 @@ Public Class MyVariablesLabelCtrl
         Dim sCtrl As Control
         For Each sCtrl In Panel1.Controls
             If TypeOf sCtrl Is MyVariableLabelCtrl Then
-                If CType(sCtrl, MyVariableLabelCtrl).HasChange() Then
+                If CType(sCtrl, MyVariableLabelCtrl).HasChange Then
                     ' The edited label goes on a clone, so mVar keeps its loaded label.
                     Dim var As Parseur.MyVariable = CType(sCtrl, MyVariableLabelCtrl).mVar.Clone
                     var.Label = CType(sCtrl, MyVariableLabelCtrl).VLabel.Text
@@ -193,7 +193,7 @@ Public Class MyVariablesLabelCtrl
 
 #Region "Splitter1"
     Private Sub Splitter_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Splitter.MouseDown
-        If e.Button = Windows.Forms.MouseButtons.Left Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             DeplacementSplitterDebut(e.X, e.Y)
         End If
     End Sub
@@ -208,13 +208,13 @@ Public Class MyVariablesLabelCtrl
 
     Private Sub Splitter_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Splitter.MouseMove
         ' Only a drag with the left button held resizes the columns.
-        If e.Button = Windows.Forms.MouseButtons.Left Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             DeplacementSplitterEnCours(e.X, e.Y)
         End If
     End Sub
 
     Private Sub Splitter_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Splitter.MouseUp
-        If e.Button = Windows.Forms.MouseButtons.Left Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             DeplacementSplitterFin(e.X, e.Y)
         End If
     End Sub

@@ -1028,7 +1028,7 @@ Public Class ClasseJOIN
       For j = 0 To ListeVariablesCLASSE.Length - 1
         ' get_IndiceVar is 1-based, so a missing variable gives -1 here. TIndCL holds 0-based
         ' positions into the row array.
-        Gcl(i).TIndCL(j) = Gcl(i).Ta.get_IndiceVar(ListeVariablesCLASSE(j)) - 1
+        Gcl(i).TIndCL(j) = Gcl(i).Ta.IndiceVar(ListeVariablesCLASSE(j)) - 1
         If Gcl(i).TIndCL(j) = -1 Then 'la variable n'est pas dans la table : erreur
           Throw New InvalidCastException("ERREUR:" & vbTab & "La variable " & ListeVariablesCLASSE(j) &
                                 " n'est pas dans la table " & Gcl(i).Ta.Fichier &
@@ -1206,7 +1206,7 @@ Public Class ClasseJOIN
     ReDim Gcl(1).TIndVa(0), Gcl(2).TIndVa(0)
 
     For i = 1 To Gcl(1).Ta.P
-      Var = UCase(Gcl(1).Ta.get_NomVar(i))
+      Var = UCase(Gcl(1).Ta.NomVar(i))
       OK = True
       If Not IsNothing(ListeVariablesCLASSE) Then
         For j = 0 To ListeVariablesCLASSE.Length - 1
@@ -1220,13 +1220,13 @@ Public Class ClasseJOIN
         ReDim Preserve Gcl(1).TIndVa(UBound(Gcl(1).LVar) + 1), Gcl(2).TIndVa(UBound(Gcl(2).LVar) + 1)
         Gcl(1).LVar(UBound(Gcl(1).LVar)) = Var
         ' Table 2's entries at these indices stay empty until the loop below fills them.
-        Gcl(1).TIndVa(UBound(Gcl(1).LVar)) = Gcl(1).Ta.get_IndiceVar(Var) - 1
+        Gcl(1).TIndVa(UBound(Gcl(1).LVar)) = Gcl(1).Ta.IndiceVar(Var) - 1
       End If
     Next i
     'Pour Table2
     Dim L As Integer = 1
     For i = 1 To Gcl(2).Ta.P
-      Var = UCase(Gcl(2).Ta.get_NomVar(i))
+      Var = UCase(Gcl(2).Ta.NomVar(i))
       OK = True
       If Not IsNothing(ListeVariablesCLASSE) Then
         For j = 0 To ListeVariablesCLASSE.Length - 1
@@ -1237,7 +1237,7 @@ Public Class ClasseJOIN
       End If
       ' The comparison runs against all of table 1's variables, keys included.
       For j = 1 To Gcl(1).Ta.P
-        If UCase(Gcl(1).Ta.get_NomVar(j)) = Var Then
+        If UCase(Gcl(1).Ta.NomVar(j)) = Var Then
           OK = False : Exit For
         End If
       Next j
@@ -1248,7 +1248,7 @@ Public Class ClasseJOIN
           ReDim Preserve Gcl(1).TIndVa(L), Gcl(2).TIndVa(L)
         End If
         Gcl(2).LVar(L) = Var
-        Gcl(2).TIndVa(L) = Gcl(2).Ta.get_IndiceVar(Var) - 1
+        Gcl(2).TIndVa(L) = Gcl(2).Ta.IndiceVar(Var) - 1
         L = L + 1
       End If
     Next i

@@ -75,20 +75,20 @@ Namespace Procedures
             ' Type 0 writes X, Y and Z; type 1 writes LAMBDA and PHI; type 2 writes EST and NORD.
             Select Case Proj.mProjDestination.TypeCoord
                 Case 0
-                    If Not NVar.VariableExiste("X") Then NVar.Add("X", , "0.0", "Coordonnées X")
-                    If Not NVar.VariableExiste("Y") Then NVar.Add("Y", , "0.000", "Coordonnées Y")
-                    If Not NVar.VariableExiste("Z") Then NVar.Add("Z", , "0.0", "Coordonnées Z")
+                    If Not NVar.VariableExiste("X") Then NVar.Add("X", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Coordonnées X")
+                    If Not NVar.VariableExiste("Y") Then NVar.Add("Y", Parseur.MyVariable.TypeDeVariable.Numeric, "0.000", "Coordonnées Y")
+                    If Not NVar.VariableExiste("Z") Then NVar.Add("Z", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Coordonnées Z")
                     iX1 = NVar.IndiceVariable("X")
                     iY1 = NVar.IndiceVariable("Y")
                     iZ1 = NVar.IndiceVariable("Z")
                 Case 1
-                    If Not NVar.VariableExiste("LAMBDA") Then NVar.Add("LAMBDA", , "0.000", "Longitude")
-                    If Not NVar.VariableExiste("PHI") Then NVar.Add("PHI", , "0.000", "Latitude")
+                    If Not NVar.VariableExiste("LAMBDA") Then NVar.Add("LAMBDA", Parseur.MyVariable.TypeDeVariable.Numeric, "0.000", "Longitude")
+                    If Not NVar.VariableExiste("PHI") Then NVar.Add("PHI", Parseur.MyVariable.TypeDeVariable.Numeric, "0.000", "Latitude")
                     iX1 = NVar.IndiceVariable("LAMBDA")
                     iY1 = NVar.IndiceVariable("PHI")
                 Case 2
-                    If Not NVar.VariableExiste("EST") Then NVar.Add("EST", , "0.0", "Coordonnées Est projetées")
-                    If Not NVar.VariableExiste("NORD") Then NVar.Add("NORD", , "0.0", "Coordonnées Nord Projetées")
+                    If Not NVar.VariableExiste("EST") Then NVar.Add("EST", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Coordonnées Est projetées")
+                    If Not NVar.VariableExiste("NORD") Then NVar.Add("NORD", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Coordonnées Nord Projetées")
                     iX1 = NVar.IndiceVariable("EST")
                     iY1 = NVar.IndiceVariable("NORD")
             End Select
@@ -118,7 +118,7 @@ Namespace Procedures
                         L(iY1) = Coord.Y.ToString
                     End If
                     NVar.SetValues(L)
-                    TaOUT.RempliTab((NVar))
+                    TaOUT.RempliTab(NVar, False)
                 Catch ex As Exception
 
                 End Try
@@ -157,7 +157,7 @@ Namespace Procedures
             Dim Proj1, Proj2 As GeoProjections.IProjection
             Proj1 = Nothing
             Proj2 = Nothing
-            Dim UniteAngulaire As GeoProjections.IProjection.UniteAngle = GeoProjections.IProjection.UniteAngle.DEGRE
+            Dim UniteAngulaire As GeoProjections.IProjection.UniteAngle = GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
 
             Dim SysCoordSource As GeoProjections.IProjection.TypeCoordonnees = GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             Dim SysCoordDestination As GeoProjections.IProjection.TypeCoordonnees = GeoProjections.IProjection.TypeCoordonnees.PROJECTION_EST_NORD
@@ -207,7 +207,7 @@ Namespace Procedures
                 Catch ex As Exception
                     onInfoLog("ATTENTION:" & vbTab & mP.Item("UNITEANGULAIRE").Texte.ToUpper & " n'est pas un argument correct pour l'option UNITEANGULAIRE.")
                     onInfoLog("ATTENTION:" & vbTab & "DEGRES sera utilisée par défaut.")
-                    UniteAngulaire = GeoProjections.IProjection.UniteAngle.DEGRE
+                    UniteAngulaire = GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                 End Try
             End If
 

@@ -69,10 +69,8 @@ Public Class MyTableUITypeEditor
 
         Dim NewBitmap As Bitmap
 
-        With MySymbole
-            NewBitmap = .GetBitmap("TableAttributs", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(NewBitmap, 0, 0)
-        End With
+        NewBitmap = Selrazo.Config.Symboles.MySymbole.GetBitmap("TableAttributs", True, New RectangleF(0, 0, 16, 16))
+        e.Graphics.DrawImage(NewBitmap, 0, 0)
 
     End Sub
 

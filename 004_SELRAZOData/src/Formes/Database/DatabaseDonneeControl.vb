@@ -697,6 +697,33 @@ Public Class DatabaseDonneeControl
         Return ListeUnique
     End Function
 
+    ''' <summary>
+    ''' Writes the pending values of the active row through the database table, which checks the
+    ''' keys, defaults and constraints. False when it refuses them; the changes then stay pending.
+    ''' </summary>
+    Public Function AppliquerModifications() As Boolean
+        If mModif.Count = 0 Or ActiveRow < 1 Or ActiveRow > mta.N Then Return True
+        Dim Ligne() As String = mta.RecupLigneTexte(ActiveRow)
+        For Each M As Modif In mModif
+            If M.TypeDeModif = Modif.ModifTyp.ChangeValeur AndAlso M.mNumLigne = ActiveRow Then Ligne(mta.IndiceVar(M.mNom) - 1) = M.mValue
+        Next
+        If Not mDTTable.UpdateRow(ActiveRow, Ligne, GetListeColonnesChanged()) Then Return False
+        ClearModifications()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Adds an empty row, which takes the defaults of the database table, and shows it.
+    ''' </summary>
+    Public Sub AddRow()
+        Dim R(mta.mVariables.Count - 1) As String
+        If mDTTable.AddRow(R) Then OuvreDonnees(mDTTable)
+    End Sub
+
+    Public Sub DeleteRow(ByVal i As Integer)
+        If mDTTable.DeleteRow(i) Then OuvreDonnees(mDTTable)
+    End Sub
+
     Public Function GetListeColonnesChanged() As MyRowIDArray
         Return mModif.GetListeColonnesChanged(mta, ActiveRow)
     End Function

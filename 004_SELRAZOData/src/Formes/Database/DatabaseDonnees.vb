@@ -7,6 +7,12 @@ Public Class DatabaseDonnees
 
     Private mDTTable As MyDatabaseTable
 
+    Public Sub New(ByVal DT As MyDatabaseTable, ByVal Nom As String)
+        InitializeComponent()
+        mDTTable = DT
+        Me.Text = Nom
+    End Sub
+
 
     Private Sub DonneesSelection_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 

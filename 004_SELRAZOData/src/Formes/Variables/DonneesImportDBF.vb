@@ -37,7 +37,7 @@ Public Class DonneesImportDBF : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     End Sub
 #Region "Initialisation des fonctions de contrôles des données"
     Private Sub InitialiseDC()
-        Me.DDBF = New Selrazo.Data.Formes.Variables.DonneeControl
+        Me.DDBF = New Selrazo.Data.DonneeControl
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.Panel3 = New System.Windows.Forms.Panel
