@@ -58,7 +58,7 @@ Friend Class MyDatabaseLigne
   Friend SelFin As Integer
   Friend CommentLignePrecedente As Boolean
   Friend CommentLigneSuivante As Boolean
-  Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+  Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
   Friend ProcEnCours As String
   Friend OptionEnCours As String
   Friend NiveauFor As Integer
@@ -277,7 +277,7 @@ Friend Class MyDatabaseLigne
     Lang(16) = "NotIn"
     Lang(17) = "Not"
     '
-    WhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+    WhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
     ProcEnCours = ""
   End Sub
 
@@ -587,7 +587,7 @@ Friend Class MyDatabaseLigne
     Dim Ligne As String = Me.TexteLigne
     ' InQ must cover positions 1 to Len(Ligne), because every highlighter reads it at 1-based
     ' positions.
-    Selrazo.Config.InQuoteTab(Ligne, InQ, "'")
+    Selrazo.Config.MyEditeurFonctions.InQuoteTab(Ligne, InQ, "'")
     '
     GestionCOMMENTAIRE(Ligne)
     '
@@ -597,7 +597,7 @@ Friend Class MyDatabaseLigne
     '
     Dim Temp() As String = Ligne.Replace(Chr(10), "").Trim.Split(" "c)
     Select Case WhereAreWe
-      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
         GestionDATABASEGLOBAL(Ligne, Temp, InQ)
     End Select
   End Sub
@@ -737,7 +737,7 @@ Friend Class MyDatabaseLigne
     Dim Long1 As Integer
     Dim Long2 As Integer
     ' Attention : on perd les sauts de ligne de fonction trop longues
-    Tempostr = Selrazo.Config.ReplaceChaine(St, Chr(32) & vbLf, vbLf)
+    Tempostr = Selrazo.Config.MyEditeurFonctions.ReplaceChaine(St, Chr(32) & vbLf, vbLf)
     If Tempostr = Nothing Then
       Me.TexteLigne = ""
     End If
@@ -750,7 +750,7 @@ Friend Class MyDatabaseLigne
         If Long1 < i Then
           sb.Append(Space(i - Long1))
         End If
-        ValTemp = Selrazo.Config.NettoyeSyntaxe(Vals(k).Trim, True)
+        ValTemp = Selrazo.Config.MyEditeurFonctions.NettoyeSyntaxe(Vals(k).Trim, True)
         ' A trailing "= " added by the cleaning is removed unless the piece already ended with
         ' "= ".
         If ValTemp.EndsWith("= ") And (Not (Vals(k).EndsWith("= "))) Then
@@ -866,7 +866,7 @@ Friend Class MyDatabaseLigne
     Dim TabQ As System.Collections.ArrayList
     Dim StRet As New StringBuilder
     StRet.Append(St)
-    TabQ = Selrazo.Config.InQuoteArray(St, "'")
+    TabQ = Selrazo.Config.MyEditeurFonctions.InQuoteArray(St, "'")
     i = St.ToUpper.IndexOf(Fonc.ToUpper)
     Do While i >= 0
       If i > 0 Then
@@ -896,7 +896,7 @@ Friend Class MyDatabaseLigne
     Dim Ligne As String = Me.TexteLigne
     If Me.TexteLigne = "" Then Exit Sub
     For i = 0 To MacroLang.Length - 1
-      Ligne = Selrazo.Config.ReplaceChaineCase(Ligne _
+      Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne _
                                     , LCase(Me.MacroLang(i)) _
                                     , Me.MacroLang(i))
     Next
@@ -909,18 +909,18 @@ Friend Class MyDatabaseLigne
       Ligne = ReplaceFonc(Ligne, "%" & _SubR.Value.NomDeLaSubroutine & "(", "%" & _SubR.Value.NomDeLaSubroutine & "(")
     Next
     Select Case Me.WhereAreWe
-      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Init
+      Case Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE
         ' Only the first word is recased here, so an identifier containing these letters
         ' elsewhere in the line is left untouched.
         Ligne = ReplaceCase(Ligne, "database", "Database", True)
         Ligne = ReplaceCase(Ligne, "use", "Use", True)
-        Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, "where", "Where")
-        Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, "rename", "Rename")
+        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "where", "Where")
+        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "rename", "Rename")
         Ligne = ReplaceFonc(Ligne, "and", "And")
         Ligne = ReplaceFonc(Ligne, "or", "Or")
         Ligne = ReplaceFonc(Ligne, "in", "In")
         For i = 0 To Me.MotCleDatabase.Length - 1
-          Ligne = Selrazo.Config.ReplaceChaineCase(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
+          Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
         Next
         ' Puts spaces around every "*", then restores "(*)". Example: "a*b" becomes "a * b", and
         ' "count(*)" stays "count(*)".
@@ -937,26 +937,24 @@ Friend Class MyDatabaseLigne
   End Sub
 
   ''' <summary>
-  ''' Replaces the statement under SelStart in RTOri with the whole content of RT, kept as RTF so
-  ''' the colours travel with it. The work is done on a scratch box so RTOri.Rtf is assigned only
-  ''' once, and the scroll position and caret are put back afterwards.
+  ''' Replaces the statement under SelStart in RTOri with the whole content of RT, colours
+  ''' included (MyRtfMono), and puts the scroll position and caret back afterwards.
   ''' </summary>
   Friend Sub RemplaceLigne(ByRef RTOri As System.Windows.Forms.RichTextBox, ByVal SelStart As Integer, ByVal IsAlreadyLocked As Boolean)
     Dim SelD As Integer
     Dim SelF As Integer
     Dim Li() As String
     Dim NumLig As Integer
-    Dim NewRT As New System.Windows.Forms.RichTextBox
+    Dim NewRT As System.Windows.Forms.RichTextBox = RTOri
     Dim pt As New POINT
-    ' Assigning Rtf below replaces the whole text and moves the view, so the scroll offset is
-    ' read first and sent back at the end.
-    SendScrollPosMessage(RTOri.Handle, EM_GETSCROLLPOS, New System.IntPtr(0), pt)
+    ' Replacing the text below moves the view, so the first visible character is read first
+    ' and scrolled back to at the end.
+    Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
     ' Redraw is stopped only when the caller has not already stopped it. The same flag decides
     ' whether it is turned back on, so a caller that holds the lock keeps control of it.
     If Not IsAlreadyLocked Then
-      SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New System.IntPtr(0))
+      RTOri.SuspendLayout()
     End If
-    NewRT.Rtf = RTOri.Rtf
     ' A "line" here is a ';'-separated statement. Each part adds its length plus 1 for the
     ' separator. Example: "ab;cde;f" with SelStart 4 gives NumLig 1, SelD 3 and SelF 6, which is
     ' exactly "cde".
@@ -967,17 +965,17 @@ Friend Class MyDatabaseLigne
     ' Selection de toutle RT 
     RT.Select(0, RT.TextLength)
     NewRT.Select(SelD, SelF - SelD)
-    ' SelectedRtf reads only the selection, which is why RT was fully selected just above. This
-    ' overwrites the statement's text but leaves its ';' separators in place.
-    NewRT.SelectedRtf = RT.SelectedRtf
-    NewRT.SelectionLength = 0
-    RTOri.Rtf = NewRT.Rtf
+    ' This overwrites the statement's text but leaves its ';' separators in place.
+    RemplaceSelection(NewRT, RT, RT.Text.Length)
+    Dim Curseur As Integer = NewRT.SelectionStart
     ' RTOri gets the caret position that NewRT holds after the insertion, with nothing selected.
     RTOri.SelectionStart = NewRT.SelectionStart
     RTOri.SelectionLength = 0
-    SendScrollPosMessage(RTOri.Handle, EM_SETSCROLLPOS, New System.IntPtr(0), pt)
+    RTOri.Select(PremierVisible, 0)
+    RTOri.ScrollToCaret()
+    RTOri.Select(Curseur, 0)
     If Not IsAlreadyLocked Then
-      SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New System.IntPtr(0))
+      RTOri.ResumeLayout()
       RTOri.Refresh()
     End If
   End Sub
