@@ -118,9 +118,9 @@ Friend Class MyLignes
         '----
         '   On bloque le Redraw
         '----
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
-        ' The Finally turns painting back on even if formatting throws. Turning WM_SETREDRAW
-        ' back on does not repaint, so Refresh follows.
+        RTOri.SuspendLayout()
+        ' The Finally turns painting back on even if formatting throws. ResumeLayout
+        ' does not repaint, so Refresh follows.
         Try
             For i As Integer = 0 To Li.Length - 1
                 SelDeb = LastSelDeb + 2
@@ -140,7 +140,7 @@ Friend Class MyLignes
         Catch ex As Exception
             Throw ex
         Finally
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End Try
     End Sub
@@ -155,7 +155,7 @@ Friend Class MyLignes
         P.RT.Text = P.TexteLigne
         Insert(NumLigneEnCours, P)
         P = Item(NumLigneEnCours)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         ValideLigne(SelStart, P, True)
         L = P.TexteLigne.Length
         ' Keeps the caret after the same text when formatting changes the line's length. A
@@ -169,7 +169,7 @@ Friend Class MyLignes
                 FormatEtColorieLigne(SelStart, P1, True)
             End If
         End If
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
     Friend Sub SupprimeLigne(ByVal SelStart As Integer, ByVal Texte As String)
@@ -195,7 +195,7 @@ Friend Class MyLignes
         Dim Li() As String = Texte.Split(";")
         Dim P As MyLigne
         NumLigneEnCours = GetNumLigne(Li, SelStart)
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         Try
 
 
@@ -219,7 +219,7 @@ Friend Class MyLignes
         Catch ex As Exception
             Throw ex
         Finally
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End Try
     End Sub
@@ -232,7 +232,7 @@ Friend Class MyLignes
         If Deb < 0 Or Deb > Dictionary.Count - 1 Then Deb = 0
 
         If Fin > Dictionary.Count - 1 Then Fin = Dictionary.Count - 1
-        SendMessage(RTOri.Handle, WM_SETREDRAW, False, New IntPtr(0))
+        RTOri.SuspendLayout()
         Dim Li() As String = RTOri.Text.Split(";")
         Dim P As MyLigne, selstart As Integer
 
@@ -242,7 +242,7 @@ Friend Class MyLignes
             NumLigneEnCours = i
             FormatEtColorieLigne(selstart, P, True)
         Next
-        SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        RTOri.ResumeLayout()
         RTOri.Refresh()
     End Sub
     Friend Sub FormatEtColorieLigne(ByVal selstart As Integer, ByRef P As MyLigne, ByVal IsAlreadyLocked As Boolean)
@@ -311,31 +311,31 @@ Friend Class MyLignes
 
                 Select Case FirstMot.ToUpper
                     Case "PROC"
-                        P.WhereAreWe = TypeWhereAreWe.Procs
+                        P.WhereAreWe = TypeWhereAreWe.inPROC
                         P.ProcEnCours = WhichProc(Pr.TexteLigne.Trim)
                         St = Me.FirstMot(P.TexteLigne)
                         ' For an unknown procedure, OptionEnCours is left as it was.
-                        If CONFIG.GENERAL.mProcs.ProcExist(P.ProcEnCours) = False Then Exit Sub
-                        P1 = CONFIG.GENERAL.mProcs.Item(P.ProcEnCours)
+                        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.ProcExist(P.ProcEnCours) = False Then Exit Sub
+                        P1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Item(P.ProcEnCours)
                         If P1.OptionExist(St) Then P.OptionEnCours = St.ToUpper Else P.OptionEnCours = Nothing
                         Exit Sub
                     Case "TAB"
-                        P.WhereAreWe = TypeWhereAreWe.Tab
+                        P.WhereAreWe = TypeWhereAreWe.inTAB
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "DATABASE"
-                        P.WhereAreWe = TypeWhereAreWe.DataBase
+                        P.WhereAreWe = TypeWhereAreWe.inDATABASE
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "MATRIX"
-                        P.WhereAreWe = TypeWhereAreWe.Matrix
+                        P.WhereAreWe = TypeWhereAreWe.inMATRIX
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
                     Case "CLASSE"
-                        P.WhereAreWe = TypeWhereAreWe.Classe
+                        P.WhereAreWe = TypeWhereAreWe.inCLASSE
                         P.ProcEnCours = Nothing
                         P.OptionEnCours = Nothing
                         Exit Sub
@@ -343,7 +343,7 @@ Friend Class MyLignes
                         ' If loops or conditions opened after the closing line are still open,
                         ' WhereAreWe keeps whatever value it already had.
                         If P.NiveauFor = 0 And P.NiveauIf = 0 Then
-                            P.WhereAreWe = TypeWhereAreWe.None : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
+                            P.WhereAreWe = TypeWhereAreWe.NoWhere : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
                         End If
                         Exit Sub
                     Case Else
@@ -372,7 +372,7 @@ Friend Class MyLignes
                 End Select
             Next
         Else
-            P.WhereAreWe = TypeWhereAreWe.None : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
+            P.WhereAreWe = TypeWhereAreWe.NoWhere : P.ProcEnCours = Nothing : P.OptionEnCours = Nothing
         End If
     End Sub
     Public Function FirstMot(ByVal St As String) As String

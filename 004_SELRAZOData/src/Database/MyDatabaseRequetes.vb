@@ -198,10 +198,10 @@ Namespace Database
 
         Shared Function GetStructure() As MyVariables
             Dim VS As New MyVariables
-            VS.Add("REQ_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-            VS.Add("REQ_NAME", MyVariable.TypeDeVariable.String, "", "", 256)
-            VS.Add("TABLE_ID", MyVariable.TypeDeVariable.Numerique, "0", "")
-            VS.Add("SQL", MyVariable.TypeDeVariable.String, "", "", 1024)
+            VS.Add("REQ_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+            VS.Add("REQ_NAME", MyVariable.TypeDeVariable.C, "", "", 256)
+            VS.Add("TABLE_ID", MyVariable.TypeDeVariable.Numeric, "0", "")
+            VS.Add("SQL", MyVariable.TypeDeVariable.C, "", "", 1024)
             Return VS
         End Function
 
@@ -300,17 +300,17 @@ Namespace Database
                 V = VS.Item(i)
                 If V.Valeur = Nothing Then V.Valeur = ""
                 If V.Valeur.StartsWith("(") Then
-                    SQL = ReplaceChaineCase(SQL, "= &", "=&")
-                    SQL = ReplaceChaineCase(SQL, "=&" & VS.Item(i).Nom, " in " & VS.Item(i).Valeur)
+                    SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "= &", "=&")
+                    SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "=&" & VS.Item(i).Nom, " in " & VS.Item(i).Valeur)
                     SQL = NettoyeCode(SQL)
                 Else
                     If MyVariable.IsTypeNumeric(V.mType) Then
-                        SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
+                        SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
                     Else
                         If Not VS.Item(i).Valeur.StartsWith("'") Then
-                            SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, "'" & VS.Item(i).Valeur & "'")
+                            SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, "'" & VS.Item(i).Valeur & "'")
                         Else
-                            SQL = ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
+                            SQL = MyEditeurFonctions.ReplaceChaineCase(SQL, "&" & VS.Item(i).Nom, VS.Item(i).Valeur)
                         End If
                     End If
                 End If
