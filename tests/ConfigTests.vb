@@ -31,7 +31,7 @@ Public Class ConfigTests
         Assert.True(File.Exists(Path.Combine(D, "Cynorel.Config.xml")))
         Assert.True(Directory.Exists(Path.Combine(D, "DonneesSources")))
         Dim Sources As String = C.GENERAL.mLibs("SOURCES")
-        Assert.Equal(Path.Combine(D, "DonneesSources").ToUpper, Sources)
+        Assert.Equal(Path.Combine(D, "DonneesSources"), Sources)
 
         C.GENERAL.Server = "serveur"
         MyCONFIG.Save()
