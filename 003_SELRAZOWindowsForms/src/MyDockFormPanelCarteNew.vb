@@ -358,19 +358,10 @@ Public Class MyDockFormPanelCarteNew
     End Sub
 
     ''' <summary>
-    ''' Folded panel: the whole title strip is the button that opens it again, with the icon and the
-    ''' title.
+    ''' Folded panel: the title strip is the button that opens it again.
     ''' </summary>
     Private Sub DrawButtonHorizontal(ByVal g As Graphics)
-        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, Panel3.Width, Panel3.Height)
-        g.DrawRectangle(SystemPens.ControlDark, 0, 0, Panel3.Width - 1, Panel3.Height - 1)
-        DrawButtonContenu(g, Panel3.Width, Panel3.Height)
-    End Sub
-    Private Sub DrawButtonContenu(ByVal g As Graphics, ByVal Longueur As Integer, ByVal Epaisseur As Integer)
-        If Selrazo.Config.Symboles.MySymbole.IsAssemblySymbol(mImageString) Then Selrazo.Config.Symboles.MySymbole.DrawMIS(g, mImageString, True, New RectangleF(4, 2, 16, 16))
-        Using SF As New StringFormat With {.LineAlignment = StringAlignment.Center}
-            g.DrawString(Text, Font, SystemBrushes.ActiveCaptionText, New RectangleF(24, 0, Longueur - 24, Epaisseur), SF)
-        End Using
+        MyDockFormPanelNew.DrawButton(g, Panel3, mImageString, Text, Font, False)
     End Sub
     Private Sub DrawCroix(ByVal g As Graphics, ByVal R As RectangleF)
         ' RectangleF is a structure passed ByVal, so Inflate changes only this copy, never the

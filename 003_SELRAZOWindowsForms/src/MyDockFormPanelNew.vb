@@ -525,31 +525,30 @@ Public Class MyDockFormPanelNew
 #End Region
 
     ''' <summary>
-    ''' Folded panel: the whole title strip is the button that opens it again, with the icon and the
-    ''' title.
+    ''' Folded panel: the whole title strip P is the button that opens it again, with the icon and
+    ''' the title written along the strip (down it when Vertical).
     ''' </summary>
-    Private Sub DrawButtonHorizontal(ByVal g As Graphics)
-        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, Panel3.Width, Panel3.Height)
-        g.DrawRectangle(SystemPens.ControlDark, 0, 0, Panel3.Width - 1, Panel3.Height - 1)
-        DrawButtonContenu(g, Panel3.Width, Panel3.Height)
-    End Sub
-    Private Sub DrawButtonContenu(ByVal g As Graphics, ByVal Longueur As Integer, ByVal Epaisseur As Integer)
-        If MySymbole.IsAssemblySymbol(mImageString) Then MySymbole.DrawMIS(g, mImageString, True, New RectangleF(4, 2, 16, 16))
-        Using SF As New StringFormat With {.LineAlignment = StringAlignment.Center}
-            g.DrawString(Text, Font, SystemBrushes.ActiveCaptionText, New RectangleF(24, 0, Longueur - 24, Epaisseur), SF)
-        End Using
-    End Sub
-    ''' <summary>
-    ''' Folded vertical panel: the same button, written down the strip.
-    ''' </summary>
-    Private Sub DrawButtonVertical(ByVal g As Graphics)
-        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, Panel3.Width, Panel3.Height)
-        g.DrawRectangle(SystemPens.ControlDark, 0, 0, Panel3.Width - 1, Panel3.Height - 1)
+    Friend Shared Sub DrawButton(ByVal g As Graphics, ByVal P As Control, ByVal ImageString As String, ByVal Texte As String, ByVal F As Font, ByVal Vertical As Boolean)
+        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, P.Width, P.Height)
+        g.DrawRectangle(SystemPens.ControlDark, 0, 0, P.Width - 1, P.Height - 1)
         Dim Etat As Drawing2D.GraphicsState = g.Save()
-        g.TranslateTransform(Panel3.Width, 0)
-        g.RotateTransform(90)
-        DrawButtonContenu(g, Panel3.Height, Panel3.Width)
+        Dim R As New RectangleF(24, 0, P.Width - 24, P.Height)
+        If Vertical Then
+            g.TranslateTransform(P.Width, 0)
+            g.RotateTransform(90)
+            R = New RectangleF(24, 0, P.Height - 24, P.Width)
+        End If
+        If MySymbole.IsAssemblySymbol(ImageString) Then MySymbole.DrawMIS(g, ImageString, True, New RectangleF(4, 2, 16, 16))
+        Using SF As New StringFormat With {.LineAlignment = StringAlignment.Center}
+            g.DrawString(Texte, F, SystemBrushes.ActiveCaptionText, R, SF)
+        End Using
         g.Restore(Etat)
+    End Sub
+    Private Sub DrawButtonHorizontal(ByVal g As Graphics)
+        DrawButton(g, Panel3, mImageString, Text, Font, False)
+    End Sub
+    Private Sub DrawButtonVertical(ByVal g As Graphics)
+        DrawButton(g, Panel3, mImageString, Text, Font, True)
     End Sub
 #Region " Gestion de La croix symbolisant la fermeture"
     Private Sub DrawCroix(ByVal g As Graphics, ByVal R As RectangleF)
