@@ -9,7 +9,7 @@ Public Class MyCompress
 
     Public Shared Sub UnZip(ByVal zipFilename As String, ByVal extractDir As String)
         ' Uses Windows Shell to UnZip a file
-        Dim sc As Object = CreateObject("Shell.Application")
+        Dim sc As Object = New Global.Shell.Application
         ' Create extraction directory
         Directory.CreateDirectory(extractDir)
         Dim msExtractTo As Object = sc.NameSpace(extractDir)

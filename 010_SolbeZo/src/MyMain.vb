@@ -19,7 +19,7 @@ Public Class MyMain
 
         ' ------- ' 
         Dim di As New System.IO.DirectoryInfo(Application.StartupPath)
-        DataPath = di.Parent.FullName & "\"
+        DataPath = di.Parent.FullName & Path.DirectorySeparatorChar
 
         MajPath = Path.Combine(DataPath, "Maj")
         ExtractPath = Path.Combine(MajPath, "Extract")

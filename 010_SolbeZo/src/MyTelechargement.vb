@@ -10,8 +10,7 @@ Public Class MyTelechargement
     End Function
 
     Public Shared Function IsConnected() As Boolean
-        Dim Desc As Integer
-        Return InternetGetConnectedState(Desc, 0) <> 0
+        Return NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
     End Function
 
     Public Shared Sub HitUrl(ByVal url As String)
