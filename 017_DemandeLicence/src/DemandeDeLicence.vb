@@ -1,7 +1,7 @@
 Imports System.Resources
 Imports System.Reflection
 Imports System.IO
-Imports MyLicenceProvider
+Imports DemandeLicence.MyLicenceProvider
 
 Public Class DemandeDeLicence
     Inherits System.Windows.Forms.Form

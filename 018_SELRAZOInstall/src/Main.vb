@@ -20,6 +20,13 @@ Public Class Main
     Public Shared ExtractPath As String = Application.StartupPath & "\Extract\"
     Public Shared InstallPath As String = Application.StartupPath & "\"
 
+    ''' <summary>
+    ''' Start of the installer.
+    ''' </summary>
+    Public Shared Sub Main()
+        Install()
+    End Sub
+
     Public Shared Sub Install()
         Dim ChoixChemins As New Chemins
         ChoixChemins.ShowDialog()

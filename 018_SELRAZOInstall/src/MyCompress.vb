@@ -77,7 +77,7 @@ Public Class MyCompress
         If Not baseDir.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
             baseDir = baseDir & Path.DirectorySeparatorChar
         End If
-        Dim target As String = Path.GetFullPath(extractDir & "\" & entryName)
+        Dim target As String = Path.GetFullPath(Path.Combine(extractDir, entryName))
         ' The second test lets through an entry that resolves to extractDir itself.
         If Not target.StartsWith(baseDir, System.StringComparison.OrdinalIgnoreCase) _
             AndAlso Not String.Equals(target & Path.DirectorySeparatorChar, baseDir, System.StringComparison.OrdinalIgnoreCase) Then

@@ -19,9 +19,7 @@ Public Class MyTelechargement
 
     Public Shared Function IsConnected() As Boolean
         ' renvoie True si une connexion est disponible, sinon false.
-        Dim src As Integer
-        ' A nonzero result from InternetGetConnectedState means a connection is available.
-        Return Not InternetGetConnectedState(src, 0) = 0
+        Return NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
     End Function
     ''' <summary>
     ''' Throws WebException when no connection is detected. Any error from the request itself is
@@ -137,7 +135,7 @@ Public Class MyTelechargement
 
     End Function
     Public Shared Function CheckWritePermission(ByVal Path As String) As Boolean
-        Dim fp = New FileIOPermission(FileIOPermissionAccess.Write, Path)
+        Dim fp = New FileIOPermission(FileIOPermissionAccess.Write, System.IO.Path.GetFullPath(Path))
         Try
             fp.Demand()
         Catch exErreur As SecurityException

@@ -65,13 +65,8 @@ Public Class InternetShortcut
         Dim ret As Integer
         Dim Path As String
 
-        Path = Space(260)
-        ' The buffer holds 260 characters, and VBByRefStr lets the API write into it; any nonzero
-        ' result returns an empty string.
-        ret = GetPath(0, SpecialPath, 0, 0, Path)
-        If ret <> 0 Then
-            Return ""
-        End If
+        ' The CSIDL values of PathTo are those of Environment.SpecialFolder.
+        Path = Environment.GetFolderPath(CType(SpecialPath, Environment.SpecialFolder))
 
         ' Cut at the first null, since the rest of the padded buffer is not part of the path.
         ret = InStr(Path, Chr(0), CompareMethod.Binary)
