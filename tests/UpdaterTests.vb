@@ -53,7 +53,7 @@ Public Class UpdaterTests
         End Using
         File.WriteAllText(Path.Combine(Programme, "LisezMoi.txt"), "10.0.9")
 
-        SolbeZo.MyMain.Start(New SolbeZo.MiseAJour)
+        SolbeZo.MyMain.Start(SolbeZo.MyMain.Fenetre())
         SolbeZo.MyMain.DataPath = Programme & Path.DirectorySeparatorChar
         SolbeZo.MyMain.MajPath = Path.Combine(Programme, "Maj")
         SolbeZo.MyMain.ExtractPath = Path.Combine(SolbeZo.MyMain.MajPath, "Extract")

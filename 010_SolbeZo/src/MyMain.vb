@@ -13,6 +13,28 @@ Public Class MyMain
     Public Shared MajPath As String = ""
     Public Shared ExtractPath As String = ""
 
+    ''' <summary>
+    ''' The update window (from SELRAZO.Config) raises its steps; the updater runs them.
+    ''' </summary>
+    Public Shared Function Fenetre() As MiseAJour
+        Dim F As New MiseAJour
+        AddHandler F.Demarrage, AddressOf Demarrage
+        AddHandler F.Lancement, AddressOf Main
+        AddHandler F.Interruption, AddressOf Interruption
+        Return F
+    End Function
+
+    Private Shared Sub Demarrage(ByVal F As MiseAJour)
+        Start(F)
+        If Not IsOK Then
+            Close()
+        End If
+    End Sub
+
+    Private Shared Sub Interruption()
+        IsOK = False
+    End Sub
+
     Public Shared Sub Start(ByVal F As MiseAJour)
 
         DialogMAJ = F

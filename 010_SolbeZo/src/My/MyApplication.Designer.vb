@@ -17,7 +17,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.SolbeZo.MiseAJour
+            Me.MainForm = Global.SolbeZo.MyMain.Fenetre()
         End Sub
     End Class
 End Namespace
