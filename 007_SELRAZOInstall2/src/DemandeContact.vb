@@ -12,7 +12,7 @@ Public Class DemandeContact
                 System.Diagnostics.Process.Start(largs)
                 Me.DialogResult = Windows.Forms.DialogResult.OK
             Catch ex As System.Exception
-                MsgBox(LANGMESSAGES.GetStringByNumber("Install.7"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, LANGMESSAGES.GetStringByNumber("Avertissement"))
+                MsgBox(Main.LANGMESSAGES.GetStringByNumber("Install.7"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Main.LANGMESSAGES.GetStringByNumber("Avertissement"))
             End Try
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
         End If
@@ -105,7 +105,7 @@ Public Class DemandeContact
             Dim fo As New Formulaire(strLargs)
             fo.ShowDialog()
         Else
-            MsgBox(LANGMESSAGES.GetStringByNumber("Install.8"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, LANGMESSAGES.GetStringByNumber("Avertissement"))
+            MsgBox(Main.LANGMESSAGES.GetStringByNumber("Install.8"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Main.LANGMESSAGES.GetStringByNumber("Avertissement"))
         End If
     End Sub
 End Class

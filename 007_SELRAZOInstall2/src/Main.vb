@@ -82,9 +82,13 @@ Public Class Main
             Dim lProcesses() As Process
             lProcesses = Process.GetProcesses
             For i As Integer = 0 To lProcesses.Count - 1
+                Try
                 If lProcesses(i).ProcessName.StartsWith("Cynorel.") Or lProcesses(i).ProcessName = "Cynorel" Or lProcesses(i).ProcessName.StartsWith("Cynorel10.") Or lProcesses(i).ProcessName = "Cynorel10" Then
                     lProcesses(i).Kill()
                 End If
+                Catch ex As InvalidOperationException
+                    ' Under Mono the name is read from the process itself, which may have ended since the list was taken.
+                End Try
             Next
         End If
 

@@ -1,6 +1,6 @@
 Public Class MyCompress
     Public Shared Sub UnZip(ByVal zipFilename As String, ByVal extractDir As String)
-        Dim ShellInterface = Activator.CreateInstance(Type.GetTypeFromProgID("Shell.Application"))
+        Dim ShellInterface = Activator.CreateInstance(GetType(Global.Shell.Application))
         ' Shell.NameSpace needs an existing folder, so the target is created before it is opened.
         System.IO.Directory.CreateDirectory(extractDir)
         Dim extractedFileLocation = ShellInterface.NameSpace(extractDir)

@@ -53,7 +53,7 @@ Partial Public Class MyToolBoxStyle
     ''' </summary>
     Private Sub ExportXMLControls(ByVal list As List(Of Control))
         Dim LibraryPath As String = Application.StartupPath
-        LibraryPath = System.IO.Path.Combine(LibraryPath, "xml")
+        LibraryPath = System.IO.Path.Combine(LibraryPath, "XML")
 
         Main.MakeLibrary(LibraryPath)
 

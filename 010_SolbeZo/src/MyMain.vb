@@ -108,9 +108,13 @@ Public Class MyMain
         If IsOK = True Then
             Dim prcs() As Process = Process.GetProcesses
             For i As Integer = 0 To prcs.Count - 1
+                Try
                 If prcs(i).ProcessName.StartsWith("Cynorel.") = True Or prcs(i).ProcessName = "Cynorel" = True Or prcs(i).ProcessName.StartsWith("Cynorel10.") = True Or prcs(i).ProcessName = "Cynorel10" = True Then
                     prcs(i).Kill()
                 End If
+                Catch ex As InvalidOperationException
+                    ' Under Mono the name is read from the process itself, which may have ended since the list was taken.
+                End Try
             Next
         End If
 

@@ -224,7 +224,7 @@ Public Class MyLicenceProvider
 
             Return Util
         End Function
-        Friend Shared Function GetMajorVersion() As String
+        Public Shared Function GetMajorVersion() As String
             Dim Version As String
             Dim VersionSplit As String()
 

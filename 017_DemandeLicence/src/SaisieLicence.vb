@@ -191,11 +191,12 @@ Public Class SaisieLicence
     ''' Runs on every close path, including Quitter and the close during Load.
     ''' </summary>
     Private Sub SaisieLicence_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
+        ' The message shows first: the banner still paints with mBitmap while it is open.
+        MsgBox(MyLicenceProvider.MyLicence.GetInfoLicence(), MsgBoxStyle.Information, "Licence")
+
         If (mBitmap IsNot Nothing) Then
             mBitmap.Dispose()
         End If
-
-        MsgBox(MyLicenceProvider.MyLicence.GetInfoLicence(), MsgBoxStyle.Information, "Licence")
     End Sub
 
     Private Sub DrawLogo(ByVal g As Graphics)

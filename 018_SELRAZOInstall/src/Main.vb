@@ -51,9 +51,13 @@ Public Class Main
             Dim Procs() As Process = Process.GetProcesses
             For i As Integer = 0 To Procs.Count - 1
                 ' si la version de cynorel déjà installée solution propre mais ...
+                Try
                 If Procs(i).ProcessName.StartsWith("Cynorel.") = True Or Procs(i).ProcessName = "Cynorel" Or Procs(i).ProcessName.StartsWith("Cynorel10.") = True Or Procs(i).ProcessName = "Cynorel10" Then
                     Procs(i).Kill()
                 End If
+                Catch ex As InvalidOperationException
+                    ' Under Mono the name is read from the process itself, which may have ended since the list was taken.
+                End Try
             Next
 
         End If
