@@ -1,49 +1,105 @@
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
+Imports Microsoft.Win32
 Imports Xunit
 
-' SolbeZo ends with Application.Exit and starts Cynorel.exe: its tests run alone.
-<CollectionDefinition("Updater", DisableParallelization:=True)>
-Public Class UpdaterCollection
+' The updater and the installers stop Cynorel processes, write the licence key of the user and end with
+' Application.Exit: their tests run one at a time.
+<CollectionDefinition("Cynorel", DisableParallelization:=True)>
+Public Class CynorelCollection
 End Class
 
-<Collection("Updater")>
-Public Class UpdaterTests
+''' <summary>
+''' The stand-in update and statistics server on a free port of this machine, serving a folder of its own;
+''' the programs' host names reach it through a proxy setting.
+''' </summary>
+Public Class ServeurLocal
     Implements IDisposable
 
-    Private ReadOnly Site As String = Path.Combine(Path.GetTempPath(), "site-" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly Programme As String = Path.Combine(Path.GetTempPath(), "cynorel-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Site As String = Path.Combine(Path.GetTempPath(), "site-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly ProxyAvant As IWebProxy = WebRequest.DefaultWebProxy
     Private ReadOnly Serveur As UpdateServer.UpdateServer
 
     Public Sub New()
         Directory.CreateDirectory(Site)
-        Directory.CreateDirectory(Programme)
-        ' The installed Cynorel.exe: any exe of this build carries version 10.0.9; the stand-in server's exits at once.
-        File.Copy(GetType(UpdateServer.UpdateServer).Assembly.Location, Path.Combine(Programme, "Cynorel.exe"))
         Dim Libre As New Sockets.TcpListener(IPAddress.Loopback, 0)
         Libre.Start()
         Dim Port As Integer = CType(Libre.LocalEndpoint, IPEndPoint).Port
         Libre.Stop()
         Serveur = New UpdateServer.UpdateServer(Site, Port)
         Serveur.Start()
-        ' The update host names reach the stand-in through a proxy setting that points at this machine.
         WebRequest.DefaultWebProxy = New WebProxy("localhost", Port)
-        SolbeZo.MyMain.IsOK = True
     End Sub
+
+    Public Function Requetes() As String
+        Return File.ReadAllText(Path.Combine(Site, "hits.log"))
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         WebRequest.DefaultWebProxy = ProxyAvant
         Serveur.Stop()
         Directory.Delete(Site, True)
+    End Sub
+End Class
+
+''' <summary>
+''' Puts HKCU\Software\Cynorel (licence, install paths) back as it was before the test.
+''' </summary>
+Public Class CleCynorel
+    Implements IDisposable
+
+    Private ReadOnly Valeurs As New List(Of Tuple(Of String, String, Object))
+
+    Public Sub New()
+        Lire("Software\Cynorel")
+    End Sub
+
+    Private Sub Lire(ByVal Chemin As String)
+        Using Cle As RegistryKey = Registry.CurrentUser.OpenSubKey(Chemin)
+            If Cle Is Nothing Then Return
+            For Each Nom As String In Cle.GetValueNames()
+                Valeurs.Add(Tuple.Create(Chemin, Nom, Cle.GetValue(Nom)))
+            Next
+            For Each SousCle As String In Cle.GetSubKeyNames()
+                Lire(Chemin & "\" & SousCle)
+            Next
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Cynorel", False)
+        For Each Valeur In Valeurs
+            Using Cle As RegistryKey = Registry.CurrentUser.CreateSubKey(Valeur.Item1)
+                Cle.SetValue(Valeur.Item2, Valeur.Item3)
+            End Using
+        Next
+    End Sub
+End Class
+
+<Collection("Cynorel")>
+Public Class UpdaterTests
+    Implements IDisposable
+
+    Private ReadOnly Serveur As New ServeurLocal
+    Private ReadOnly Programme As String = Path.Combine(Path.GetTempPath(), "cynorel-" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Programme)
+        ' The installed Cynorel.exe: any exe of this build carries version 10.0.9; the stand-in server's exits at once.
+        File.Copy(GetType(UpdateServer.UpdateServer).Assembly.Location, Path.Combine(Programme, "Cynorel.exe"))
+        SolbeZo.MyMain.IsOK = True
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Serveur.Dispose()
         Directory.Delete(Programme, True)
     End Sub
 
     <Fact>
     Public Sub NewerVersionIsDownloadedUnzippedAndCopiedOverTheProgram()
-        File.WriteAllText(Path.Combine(Site, "version.txt"), "10.0.10" & vbCrLf)
-        Using Zip As ZipArchive = ZipFile.Open(Path.Combine(Site, "Majx86.zip"), ZipArchiveMode.Create)
+        File.WriteAllText(Path.Combine(Serveur.Site, "version.txt"), "10.0.10" & vbCrLf)
+        Using Zip As ZipArchive = ZipFile.Open(Path.Combine(Serveur.Site, "Majx86.zip"), ZipArchiveMode.Create)
             Using W As New StreamWriter(Zip.CreateEntry("LisezMoi.txt").Open())
                 W.Write("10.0.10")
             End Using
@@ -62,12 +118,13 @@ Public Class UpdaterTests
         Assert.Equal("10.0.10", File.ReadAllText(Path.Combine(Programme, "LisezMoi.txt")))
         Assert.Equal("aide", File.ReadAllText(Path.Combine(Programme, "Aide", "Aide.txt")))
         Assert.False(File.Exists(Path.Combine(SolbeZo.MyMain.MajPath, "Maj.zip")))
-        Assert.Contains("/php/Update.php?var=MiseAJour&Utilisateur=&Version=10.0.9&architecture=x86", File.ReadAllText(Path.Combine(Site, "hits.log")))
+        Assert.Contains("/php/Update.php?var=MiseAJour&Utilisateur=", Serveur.Requetes())
+        Assert.Contains("&Version=10.0.9&architecture=x86", Serveur.Requetes())
     End Sub
 
     <Fact>
     Public Sub SameVersionOffersNoUpdate()
-        File.WriteAllText(Path.Combine(Site, "version.txt"), "10.0.9" & vbCrLf)
+        File.WriteAllText(Path.Combine(Serveur.Site, "version.txt"), "10.0.9" & vbCrLf)
         Assert.False(SolbeZo.MyTelechargement.CheckVersion("http://www.updates.example/fichiers/install/", Programme, Programme))
         Assert.Equal("10.0.9", File.ReadAllLines(Path.Combine(Programme, "version_new.txt"))(0))
     End Sub

@@ -1,0 +1,80 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports Microsoft.Win32
+Imports Xunit
+
+<Collection("Cynorel")>
+Public Class InstallTests
+    Implements IDisposable
+
+    Private ReadOnly Serveur As New ServeurLocal
+    Private ReadOnly Cle As New CleCynorel
+    Private ReadOnly Racine As String = Path.Combine(Path.GetTempPath(), "install-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Installeur As String = Path.Combine(Racine, "Installeur")
+    Private ReadOnly Programme As String = Path.Combine(Racine, "Programme")
+    Private ReadOnly Donnees As String = Path.Combine(Racine, "Donnees")
+
+    Public Sub New()
+        Directory.CreateDirectory(Installeur)
+        Directory.CreateDirectory(Programme)
+        Directory.CreateDirectory(Donnees)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Cle.Dispose()
+        Serveur.Dispose()
+        Directory.Delete(Racine, True)
+    End Sub
+
+    Private Shared Function CheminsEnregistres() As String
+        Using Licence As RegistryKey = Registry.CurrentUser.OpenSubKey(SELRAZO.Install.MyTelechargement.GetCheminCleLicence())
+            Return CStr(Licence.GetValue("PGMPath")) & "|" & CStr(Licence.GetValue("DataPath"))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub InstallPutsThePayloadBesideTheInstallerIntoTheChosenFolders()
+        Using Zip As ZipArchive = ZipFile.Open(Path.Combine(Installeur, "Cynorel.zip"), ZipArchiveMode.Create)
+            For Each Nom As String In {"Cynorel.exe", "Aide/aide.txt", "Donnees/Cartes/exemple.mic"}
+                Using W As New StreamWriter(Zip.CreateEntry(Nom).Open())
+                    W.Write(Nom)
+                End Using
+            Next
+        End Using
+        SELRAZO.Install.Main.InstallPath = Installeur & Path.DirectorySeparatorChar
+        SELRAZO.Install.Main.ExtractPath = Path.Combine(Installeur, "Extract") & Path.DirectorySeparatorChar
+        SELRAZO.Install.Main.IsOK = True
+
+        Assert.True(SELRAZO.Install.Main.LanceInstall(New SELRAZO.Install.Chemins, Programme, Donnees))
+
+        Assert.Equal("Aide/aide.txt", File.ReadAllText(Path.Combine(Programme, "Aide", "aide.txt")))
+        Assert.True(File.Exists(Path.Combine(Programme, "Cynorel.exe")))
+        Assert.True(File.Exists(Path.Combine(Programme, "selrazo.ico")))
+        Assert.Equal("Donnees/Cartes/exemple.mic", File.ReadAllText(Path.Combine(Donnees, "Cartes", "exemple.mic")))
+        Assert.False(Directory.Exists(Path.Combine(Programme, "Donnees")))
+        Assert.False(Directory.Exists(Path.Combine(Installeur, "Extract")))
+        Assert.Equal(Programme & "|" & Donnees, CheminsEnregistres())
+        Assert.True(File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Cynorel", "Cynorel.lnk")))
+        Assert.Contains("/php/stats.php?var=Installation&Utilisateur=", Serveur.Requetes())
+    End Sub
+
+    <Fact>
+    Public Sub Install2UnpacksItsOwnPayloadAndWritesTheConfiguration()
+        SELRAZO.Install2.Main.InstallPath = Installeur
+        SELRAZO.Install2.Main.Culture = "en-US"
+        SELRAZO.Install2.Main.IsOK = True
+
+        Assert.True(SELRAZO.Install2.Main.LanceInstall(New SELRAZO.Install2.Chemins, Programme, Donnees))
+
+        Assert.True(File.Exists(Path.Combine(Programme, "msh.ico")))
+        Assert.False(Directory.Exists(Path.Combine(Programme, "Donnees")))
+        Assert.False(File.Exists(Path.Combine(Installeur, "Cynorel.zip")))
+        Dim Config As String = File.ReadAllText(Path.Combine(Donnees, "Cynorel.Config.xml"))
+        Assert.Contains("<Librairie Nom=""CARTES"">" & Path.Combine(Donnees, "Cartes") & "</Librairie>", Config)
+        Assert.Contains("<Culture>en-US</Culture>", Config)
+        Assert.True(File.Exists(Path.Combine(Donnees, "Config", "Printers.xml")))
+        Assert.Equal(Programme & "|" & Donnees, CheminsEnregistres())
+        Assert.Contains("/php/stats.php?var=Installation&Utilisateur=", Serveur.Requetes())
+    End Sub
+
+End Class
