@@ -18,6 +18,8 @@ Public Class MyDialog
         ListeSchema
         ListeSchemaBord
         ListePuce
+        ''' <summary>No input: the type given to the DIALOG procedure names none of the above.</summary>
+        None
     End Enum
     ''' <summary>
     ''' Every type except multiline text ignores the Height argument and keeps the new control's own
@@ -57,7 +59,7 @@ Public Class MyDialog
                 ' These lists ignore Texte and IsMultiligne and return before the shared setup
                 ' below.
                 Dim listeCtl As MyListeControl = New MyListeControl
-                CONFIG.GENERAL.mProcs.onGetListeEnumProcedure(Nothing, plop, Liste, ListeImage)
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.onGetListeEnumProcedure(Nothing, plop, Liste, ListeImage)
                 Me.SuspendLayout()
                 listeCtl.Location = Location
                 listeCtl.ControlName = Nom

@@ -45,7 +45,7 @@ Public Class OpenFile
 
     Public Sub New()
         InitializeComponent()
-        InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         ' Index 0 is the library icon used by every row in Liste.
         ImageList2.Images.Add(MySymbole.GetBitmap("Librairies", True, New RectangleF(0, 0, 16, 16)))
         ImageList2.Images.Add(MySymbole.GetBitmap("Databases", True, New RectangleF(0, 0, 16, 16)))
@@ -76,7 +76,7 @@ Public Class OpenFile
     Public WriteOnly Property InitialDirectory As String
         Set(value As String)
             If value <> "" Then
-                If CONFIG.GENERAL.mLibs.PathExist(value) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
                     mLibrairie = Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                 End If
             End If
@@ -105,15 +105,15 @@ Public Class OpenFile
     ''' </summary>
     Public Property InitialLibrairie As String
         Get
-            If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return mLibrairie
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Return mLibrairie
             Return ""
         End Get
         Set(value As String)
             ' An empty or unknown value leaves the current library unchanged.
             If value <> "" Then
-                If CONFIG.GENERAL.mLibs.NomExist(value) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(value) Then
                     mLibrairie = value
-                ElseIf CONFIG.GENERAL.mLibs.PathExist(value) Then
+                ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(value) Then
                     mLibrairie = Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(value)
                 End If
             End If
@@ -160,7 +160,7 @@ Public Class OpenFile
     Private Sub InitListe()
         Liste.Items.Clear()
 
-        For Each kvp As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
+        For Each kvp As KeyValuePair(Of String, String) In Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs
             Dim itm As String = kvp.Key
             Dim Item As New System.Windows.Forms.ListViewItem(itm)
             Liste.Items.Add(Item).ImageIndex = 0
@@ -174,8 +174,8 @@ Public Class OpenFile
         Librairie.Text = l
         mLibrairie = l
         ' An unknown name still shows in the text box, but the file list is not reloaded.
-        If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
-            DataPath.Text = CONFIG.GENERAL.mLibs(mLibrairie)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+            DataPath.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
             AfficherContenuDossier()
         End If
 
@@ -185,7 +185,7 @@ Public Class OpenFile
 
         ListFile.Items.Clear()
 
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Function
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Function
 
         Dim src = Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
         Dim d As New DirectoryInfo(src)
@@ -231,16 +231,14 @@ Public Class OpenFile
                             indx += 1
                         Else
                             Try
-                                ' Concatenation names the file only if the library path ends with
-                                ' a separator.
-                                Dim ico As Icon = GetIcon(src & mFi.Name)
+                                Dim ico As Icon = GetIcon(IO.Path.Combine(src, mFi.Name))
                                 HashIconeIndex.Add(mFi.Extension, indx)
                                 HashIco.Add(mFi.Extension, ico)
                                 ImageList1.Images.Add(ico)
                                 indx += 1
                             Catch ex As Exception
 
-                                ' Icon.FromHandle throws when no icon handle came back. The
+                                ' ExtractAssociatedIcon throws when the file gives no icon. The
                                 ' placeholder still takes a slot so later indexes stay aligned.
                                 HashIconeIndex.Add(mFi.Extension, indx)
                                 ImageList1.Images.Add(mMissingBMP)
@@ -401,13 +399,7 @@ Public Class OpenFile
 
     Private Function GetIcon(ByVal Filename As String) As System.Drawing.Icon
 
-        Dim hImg As IntPtr
-        Dim shinfo As New SHFILEINFO()
-        ' Asks for a small icon; only shinfo.hIcon is used.
-        hImg = SHGetFileInfo(Filename, 0, shinfo, Marshal.SizeOf(shinfo), _
-            SHGFI_ICON Or SHGFI_SMALLICON)
-
-        Return System.Drawing.Icon.FromHandle(shinfo.hIcon)
+        Return System.Drawing.Icon.ExtractAssociatedIcon(Filename)
 
     End Function
 
@@ -421,7 +413,7 @@ Public Class OpenFile
 
     Private Sub ListFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListFile.Click
         If IsLock Then Exit Sub
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
         Dim F As System.Windows.Forms.ListViewItem = ListFile.FocusedItem
         Nom.Text = F.Text
         IsLock = False
@@ -447,7 +439,7 @@ Public Class OpenFile
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         'Open
 
-        If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then Exit Sub
 
         ' In ModeDirectory no name is required, and mFileName keeps whatever value it last had.
         If Not ModeDirectory Then
@@ -461,7 +453,7 @@ Public Class OpenFile
             If Not File.Exists(mFileName) Then Exit Sub
         End If
 
-        CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Path.GetDirectoryName(mFileName)
         Me.DialogResult = DialogResult.OK
     End Sub
 
