@@ -13,13 +13,35 @@ Public Class MyMain
     Public Shared MajPath As String = ""
     Public Shared ExtractPath As String = ""
 
+    ''' <summary>
+    ''' The update window (from SELRAZO.Config) raises its steps; the updater runs them.
+    ''' </summary>
+    Public Shared Function Fenetre() As MiseAJour
+        Dim F As New MiseAJour
+        AddHandler F.Demarrage, AddressOf Demarrage
+        AddHandler F.Lancement, AddressOf Main
+        AddHandler F.Interruption, AddressOf Interruption
+        Return F
+    End Function
+
+    Private Shared Sub Demarrage(ByVal F As MiseAJour)
+        Start(F)
+        If Not IsOK Then
+            Close()
+        End If
+    End Sub
+
+    Private Shared Sub Interruption()
+        IsOK = False
+    End Sub
+
     Public Shared Sub Start(ByVal F As MiseAJour)
 
         DialogMAJ = F
 
         ' ------- ' 
         Dim di As New System.IO.DirectoryInfo(Application.StartupPath)
-        DataPath = di.Parent.FullName & "\"
+        DataPath = di.Parent.FullName & Path.DirectorySeparatorChar
 
         MajPath = Path.Combine(DataPath, "Maj")
         ExtractPath = Path.Combine(MajPath, "Extract")
@@ -86,9 +108,13 @@ Public Class MyMain
         If IsOK = True Then
             Dim prcs() As Process = Process.GetProcesses
             For i As Integer = 0 To prcs.Count - 1
+                Try
                 If prcs(i).ProcessName.StartsWith("Cynorel.") = True Or prcs(i).ProcessName = "Cynorel" = True Or prcs(i).ProcessName.StartsWith("Cynorel10.") = True Or prcs(i).ProcessName = "Cynorel10" = True Then
                     prcs(i).Kill()
                 End If
+                Catch ex As InvalidOperationException
+                    ' Under Mono the name is read from the process itself, which may have ended since the list was taken.
+                End Try
             Next
         End If
 

@@ -210,8 +210,8 @@ Public Class DatabaseDonneeControl
                 Dim gr As Graphics = Graphics.FromImage(mBMP)
                 Dim DeepColor As Color
                 Dim LightColor As Color
-                DeepColor = CONFIG.GENERAL.ToolWindowsC1
-                LightColor = CONFIG.GENERAL.ToolWindowsC2
+                DeepColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+                LightColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
                 Dim BrushRect As RectangleF = New RectangleF(0, 0, CInt(Me.Width), CInt(Me.Height))
                 Dim br As New LinearGradientBrush(BrushRect, DeepColor, LightColor, LinearGradientMode.Vertical)
                 gr.FillRectangle(br, BrushRect)
@@ -545,7 +545,7 @@ Public Class DatabaseDonneeControl
             If mta.IsDataBaseTable And ((MyVariable.IsTypeNumeric(Var.mType)) Or (Not Partielle And CaseSensitive)) Then
                 Dim strWhere As String
                 strWhere = Var.Nom.ToUpper & "="
-                If Var.mType = MyVariable.TypeDeVariable.Caractere Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     ' Quotes are doubled so the value stays a single SQL literal: l'eau becomes
                     ' 'l''eau'.
                     strWhere += "'" & Replace(Valeur, "'", "''") & "'"
@@ -584,7 +584,7 @@ Public Class DatabaseDonneeControl
             If mta.IsDataBaseTable And ((MyVariable.IsTypeNumeric(Var.mType)) Or (Not Partielle And CaseSensitive)) Then
                 Dim strWhere As String
                 strWhere = Var.Nom.ToUpper & "="
-                If Var.mType = MyVariable.TypeDeVariable.Caractere Then
+                If Var.mType = MyVariable.TypeDeVariable.C Then
                     strWhere += "'" & Replace(Valeur, "'", "''") & "'"
                 ElseIf IsNumeric(Valeur) Then
                     strWhere += Valeur
@@ -696,6 +696,33 @@ Public Class DatabaseDonneeControl
         Next
         Return ListeUnique
     End Function
+
+    ''' <summary>
+    ''' Writes the pending values of the active row through the database table, which checks the
+    ''' keys, defaults and constraints. False when it refuses them; the changes then stay pending.
+    ''' </summary>
+    Public Function AppliquerModifications() As Boolean
+        If mModif.Count = 0 Or ActiveRow < 1 Or ActiveRow > mta.N Then Return True
+        Dim Ligne() As String = mta.RecupLigneTexte(ActiveRow)
+        For Each M As Modif In mModif
+            If M.TypeDeModif = Modif.ModifTyp.ChangeValeur AndAlso M.mNumLigne = ActiveRow Then Ligne(mta.IndiceVar(M.mNom) - 1) = M.mValue
+        Next
+        If Not mDTTable.UpdateRow(ActiveRow, Ligne, GetListeColonnesChanged()) Then Return False
+        ClearModifications()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Adds an empty row, which takes the defaults of the database table, and shows it.
+    ''' </summary>
+    Public Sub AddRow()
+        Dim R(mta.mVariables.Count - 1) As String
+        If mDTTable.AddRow(R) Then OuvreDonnees(mDTTable)
+    End Sub
+
+    Public Sub DeleteRow(ByVal i As Integer)
+        If mDTTable.DeleteRow(i) Then OuvreDonnees(mDTTable)
+    End Sub
 
     Public Function GetListeColonnesChanged() As MyRowIDArray
         Return mModif.GetListeColonnesChanged(mta, ActiveRow)
@@ -843,6 +870,29 @@ Public Class DatabaseDonneeControl
     ''' <summary>
     ''' The hit test uses mPoint, so it must hold the position of the last mouse press.
     ''' </summary>
+    ''' <summary>
+    ''' Keeps the click position for the double-click and keyboard handlers, selects the column or
+    ''' the cell under it (Ctrl adds the cell to the selection) and opens the menu on a right click.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mPoint = e.Location
+        Pold.Focus()
+        If mTabs Is Nothing Then Return
+        mTabs.mCols.IsOnObject(e.X, e.Y)
+        If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then mSelectedIJCells.Clear()
+        For Each Col As Colonne In mTabs.mCols
+            If Col.IsSelected Then
+                mSelectedCol = Col
+                RaiseEvent SelectedColonne(Col.Nom)
+            ElseIf Col.SelectedCell IsNot Nothing Then
+                mSelectedCol = Col
+                mSelectedIJCells.Add(New MyIJ(Col.SelectedCell))
+            End If
+        Next
+        If e.Button = MouseButtons.Right Then ContexteMenu()
+        Pold.Invalidate()
+    End Sub
+
     Private Sub Pold_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Pold.DoubleClick
         If mTabs Is Nothing Then Exit Sub
         mTabs.mObs.IsOnObject(mPoint.X, mPoint.Y)
