@@ -357,6 +357,12 @@ Public Class MyDockFormPanelCarteNew
         Brushfore.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Folded panel: the title strip is the button that opens it again.
+    ''' </summary>
+    Private Sub DrawButtonHorizontal(ByVal g As Graphics)
+        MyDockFormPanelNew.DrawButton(g, Panel3, mImageString, Text, Font, False)
+    End Sub
     Private Sub DrawCroix(ByVal g As Graphics, ByVal R As RectangleF)
         ' RectangleF is a structure passed ByVal, so Inflate changes only this copy, never the
         ' caller's rectangle. Here 14x14 shrinks to 8x8; the other icons use -2 and shrink to
@@ -693,11 +699,11 @@ Public Class MyDockFormPanelCarteNew
         ' size. With a width of 1920, a 150-pixel tip and the cursor at 1850, Left becomes 1770.
         InfoTip.Left = Cursor.Position.X
         InfoTip.Top = Cursor.Position.Y + 20
-        If InfoTip.Left + InfoTip.Width > CONFIG.GENERAL.ScreenResolution.Width Then
-            InfoTip.Left = CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
+        If InfoTip.Left + InfoTip.Width > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width Then
+            InfoTip.Left = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
         End If
-        If InfoTip.Top + InfoTip.Height > CONFIG.GENERAL.ScreenResolution.Height Then
-            InfoTip.Top = CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
+        If InfoTip.Top + InfoTip.Height > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height Then
+            InfoTip.Top = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
         End If
         If Not InfoTip.Visible Then InfoTip.AffichageFlottant()
     End Sub

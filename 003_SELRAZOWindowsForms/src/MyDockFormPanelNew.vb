@@ -524,6 +524,32 @@ Public Class MyDockFormPanelNew
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Folded panel: the whole title strip P is the button that opens it again, with the icon and
+    ''' the title written along the strip (down it when Vertical).
+    ''' </summary>
+    Friend Shared Sub DrawButton(ByVal g As Graphics, ByVal P As Control, ByVal ImageString As String, ByVal Texte As String, ByVal F As Font, ByVal Vertical As Boolean)
+        g.FillRectangle(SystemBrushes.ActiveCaption, 0, 0, P.Width, P.Height)
+        g.DrawRectangle(SystemPens.ControlDark, 0, 0, P.Width - 1, P.Height - 1)
+        Dim Etat As Drawing2D.GraphicsState = g.Save()
+        Dim R As New RectangleF(24, 0, P.Width - 24, P.Height)
+        If Vertical Then
+            g.TranslateTransform(P.Width, 0)
+            g.RotateTransform(90)
+            R = New RectangleF(24, 0, P.Height - 24, P.Width)
+        End If
+        If MySymbole.IsAssemblySymbol(ImageString) Then MySymbole.DrawMIS(g, ImageString, True, New RectangleF(4, 2, 16, 16))
+        Using SF As New StringFormat With {.LineAlignment = StringAlignment.Center}
+            g.DrawString(Texte, F, SystemBrushes.ActiveCaptionText, R, SF)
+        End Using
+        g.Restore(Etat)
+    End Sub
+    Private Sub DrawButtonHorizontal(ByVal g As Graphics)
+        DrawButton(g, Panel3, mImageString, Text, Font, False)
+    End Sub
+    Private Sub DrawButtonVertical(ByVal g As Graphics)
+        DrawButton(g, Panel3, mImageString, Text, Font, True)
+    End Sub
 #Region " Gestion de La croix symbolisant la fermeture"
     Private Sub DrawCroix(ByVal g As Graphics, ByVal R As RectangleF)
         ' Shrinks the 14 × 14 area to 8 × 8 for the glyph.
@@ -820,8 +846,8 @@ Public Class MyDockFormPanelNew
         InfoTip.Top = Cursor.Position.Y + 20
         ' Keeps the tip inside the configured screen size. It is placed 20 pixels below the
         ' cursor.
-        If InfoTip.Left + InfoTip.Width > CONFIG.GENERAL.ScreenResolution.Width Then InfoTip.Left = CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
-        If InfoTip.Top + InfoTip.Height > CONFIG.GENERAL.ScreenResolution.Height Then InfoTip.Top = CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
+        If InfoTip.Left + InfoTip.Width > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width Then InfoTip.Left = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Width - InfoTip.Width
+        If InfoTip.Top + InfoTip.Height > Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height Then InfoTip.Top = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ScreenResolution.Height - InfoTip.Height
         If Not (InfoTip.Visible) Then
             InfoTip.AffichageFlottant()
         End If

@@ -48,7 +48,7 @@ Friend Class MyLigne
     ''' <summary>
     ''' Chooses which set of rules Colorier and FormatCase apply to this line.
     ''' </summary>
-    Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.Rien
+    Friend WhereAreWe As Selrazo.Config.MyCodeFonctions.TypeWhereAreWe = Selrazo.Config.MyCodeFonctions.TypeWhereAreWe.NoWhere
     Friend ProcEnCours As String
     Friend OptionEnCours As String
     ''' <summary>
@@ -246,7 +246,7 @@ Friend Class MyLigne
         Lang(12) = "Select"
         Lang(13) = "Case"
         Lang(14) = "Reference"
-        WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Rien
+        WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.NoWhere
         ProcEnCours = ""
 
     End Sub
@@ -820,11 +820,11 @@ Friend Class MyLigne
         Dim Temp As String() = tmp.Split(" "c)
 
         Select Case WhereAreWe
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Proc : GestionPROCGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Tab : GestionTABGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Database : GestionDATABASEGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Matrix : GestionMATRIXGLOBAL(Ligne, Temp, InQ)
-            Case Config.MyCodeFonctions.TypeWhereAreWe.Rien : GestionNOWHERE(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inPROC : GestionPROCGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inTAB : GestionTABGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE : GestionDATABASEGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.inMATRIX : GestionMATRIXGLOBAL(Ligne, Temp, InQ)
+            Case Config.MyCodeFonctions.TypeWhereAreWe.NoWhere : GestionNOWHERE(Ligne, Temp, InQ)
         End Select
 
     End Sub
@@ -1155,7 +1155,7 @@ Friend Class MyLigne
 
         'On casse la seconde partie (On doit notamment choisir entre Tab et Rename, Keep, Drop,...), = et le nom de la Tab
         'à chaque ouverture de table
-        If WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Tab Then
+        If WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inTAB Then
             St = ReplaceCase(St, "tab", "Tab", True)
             St = ReplaceCase(St, "where", "Where")
             St = ReplaceCase(St, "rename", "Rename")
@@ -1219,7 +1219,7 @@ Friend Class MyLigne
                 St = ReplaceFonc(St, tf.NomDeLaFonction & "(", tf.NomDeLaFonction & "(")
             Next
             'Database
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Database Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inDATABASE Then
             St = ReplaceCase(St, "database", "Database", True)
             St = ReplaceCase(St, "where", "Where")
             St = ReplaceCase(St, "rename", "Rename")
@@ -1276,7 +1276,7 @@ Friend Class MyLigne
             Next
 
             'PROC
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Proc Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inPROC Then
             St = ReplaceCase(St, "proc", "Proc", True)
 
             Dim P As MyProcs = Config.Déclarations.CONFIG.GENERAL.mProcs
@@ -1297,7 +1297,7 @@ Friend Class MyLigne
                 Next
             End If
             'Matrix
-        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.Matrix Then
+        ElseIf WhereAreWe = Config.MyCodeFonctions.TypeWhereAreWe.inMATRIX Then
 
             St = ReplaceCase(St, "matrix", "Matrix", True)
             St = ReplaceCase(St, "tabinmat", "TabInMat", True)
@@ -1355,25 +1355,23 @@ Friend Class MyLigne
     ''' </summary>
     Friend Sub RemplaceLigne(ByRef RTOri As RichTextBox, ByVal SelStart As Integer, ByVal IsAlreadyLocked As Boolean)
         Dim SelStartDebutLigne As Integer, SelStartFinLigne As Integer
-        Dim rtTemp As New RichTextBox
+        Dim rtTemp As RichTextBox = RTOri
         Dim Li As String()
         Dim NumLigne As Integer
         Dim Point As New POINT
 
 #Region "Test 1"
-        ' The scroll position must be read before the content is replaced, because assigning Rtf
-        ' below moves the view.
-        SendScrollPosMessage(RTOri.Handle, EM_GETSCROLLPOS, New IntPtr(0), Point)
+        ' The first visible character must be read before the content is replaced, because
+        ' replacing it below moves the view.
+        Dim PremierVisible As Integer = RTOri.GetCharIndexFromPosition(New Drawing.Point(0, 0))
         'même avec lock le code s'affiche
         If Not IsAlreadyLocked Then
-            ' wParam 0 stops the control from repainting while its content is rebuilt, so the
+            ' Layout is suspended while the content is rebuilt, so the
             ' intermediate states never show.
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+            RTOri.SuspendLayout()
         End If
 
-        ' The edit is done on an off-screen copy, so the editor's own selection is never moved
-        ' onto the replaced range.
-        rtTemp.Rtf = RTOri.Rtf
+        ' The edit is done in place by MyRtfMono, which Mono's RTF reading requires.
         ' Statements end with ';', so a line here is the text between two semicolons and may span
         ' several line breaks. The semicolons belong to no segment, which is why the helpers below
         ' count each one as one extra character.
@@ -1386,19 +1384,20 @@ Friend Class MyLigne
         ' RT must already hold this line's text as coloured by Colorier. All of it is taken.
         RT.Select(0, RT.TextLength)   'On prend la ligne dans sa version temporaire colorisée
         rtTemp.Select(SelStartDebutLigne, SelStartFinLigne - SelStartDebutLigne)  'Et on remplace dans le rtb temporaire...
-        rtTemp.SelectedRtf = RT.SelectedRtf
-        rtTemp.SelectionLength = 0
-        RTOri.Rtf = rtTemp.Rtf                            'On remet le rtb temporaire colorisé dans le rtb original
+        RemplaceSelection(rtTemp, RT, RT.Text.Length)
+        Dim Curseur As Integer = rtTemp.SelectionStart
         RTOri.SelectionStart = rtTemp.SelectionStart
         RTOri.SelectionLength = 0
 
-        ' Restored only after the Rtf assignment, which would otherwise undo it.
-        SendScrollPosMessage(RTOri.Handle, EM_SETSCROLLPOS, New IntPtr(0), Point)
+        ' Restored only after the replacement, which would otherwise undo it.
+        RTOri.Select(PremierVisible, 0)
+        RTOri.ScrollToCaret()
+        RTOri.Select(Curseur, 0)
 
         If Not IsAlreadyLocked Then
-            ' WM_SETREDRAW only re-enables drawing. Refresh forces the repaint of everything that
+            ' ResumeLayout does not repaint. Refresh forces the repaint of everything that
             ' changed while drawing was off.
-            SendMessage(RTOri.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+            RTOri.ResumeLayout()
             RTOri.Refresh()
         End If
 #End Region
