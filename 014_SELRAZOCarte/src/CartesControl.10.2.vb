@@ -31,7 +31,7 @@ Partial Public Class CartesControl
 #Region "Cercles, Villes, Caroyages, Regressions spatiales"
     Private Sub EnregistrerReseauxSous(ByVal Rs As Couches.Reseaux.MyReseaux)
         Dim SF As New SELRAZO.Windows.Forms.Librairies.SaveFile
-        SF.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        SF.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         SF.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
         SF.IsValideNameCouche = True
 
@@ -68,12 +68,12 @@ Partial Public Class CartesControl
 
                     ' The field width is the longest origin name found in the first loop, so no
                     ' node name is cut.
-                    VS.Add(VS.GetFreeName("ORIGINE"), TypeDeVariable.TEXTE, "", "Noeud d'origine de l'arc", MaxNOri)
-                    VS.Add(VS.GetFreeName("DESTINATION"), TypeDeVariable.TEXTE, "", "Noeud de destination de l'arc", MaxNDest)
+                    VS.Add(VS.GetFreeName("ORIGINE"), TypeDeVariable.C, "", "Noeud d'origine de l'arc", MaxNOri)
+                    VS.Add(VS.GetFreeName("DESTINATION"), TypeDeVariable.C, "", "Noeud de destination de l'arc", MaxNDest)
                     If Not mCarte.mProjection Is Nothing Then
-                        VS.Add(VS.GetFreeName("DISTANCE"), TypeDeVariable.REEL, "0.0", "Distance entre les points en " & mCarte.mProjection.Unite.ToString)
+                        VS.Add(VS.GetFreeName("DISTANCE"), TypeDeVariable.Numeric, "0.0", "Distance entre les points en " & mCarte.mProjection.Unite.ToString)
                     Else
-                        VS.Add(VS.GetFreeName("DISTANCE"), TypeDeVariable.REEL, "0.0", "Distance entre les points")
+                        VS.Add(VS.GetFreeName("DISTANCE"), TypeDeVariable.Numeric, "0.0", "Distance entre les points")
                     End If
 
 

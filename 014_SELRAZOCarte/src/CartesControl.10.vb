@@ -457,7 +457,7 @@ Partial Public Class CartesControl
 
                 ' The 10x10 marker is drawn after the disc so it stays on top.
                 Dim RectPuce As Rectangle = New Rectangle(r.X - 5, r.Y - 5, 10, 10)
-                Dim Puce As New MyPuce(CONFIG.CARTE.SurvolPuce)
+                Dim Puce As New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
                 Puce.DrawPuce(g, RectPuce)
 
             Next
@@ -629,7 +629,7 @@ Partial Public Class CartesControl
 
         If c Is Nothing Then Exit Sub
 
-        Dim Back = New MyBackground(CONFIG.CARTE.SurvolBack)
+        Dim Back = New MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBack)
 
         ' Drawing happens in map coordinates through the map transform. The border is widened by
         ' this ratio so it keeps its screen width, and the widening is undone at the end.
@@ -663,7 +663,7 @@ Partial Public Class CartesControl
                     it.ToReseau.Draw(g, Back.Bord)
                 Case Fonctions.TypeDeParent.Point
 
-                    Dim mPuce As MyPuce = New MyPuce(CONFIG.CARTE.SurvolPuce)
+                    Dim mPuce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
 
                     ' The marker bounds are scaled by the same ratio so the marker keeps its
                     ' screen size under the map transform.

@@ -226,14 +226,14 @@ Partial Public Class CartesControl
     ByVal IDIndex As Integer, ByVal oTa As MyTable)
         ' The rewritten table is built in a free temporary file and then copied over the
         ' original.
-        Dim F As String = GetFreeFile(CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo")
+        Dim F As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo")
         Dim oTs As New MyTable
         oTs.NouveauFichier = F
         Dim mVars As MyVariables = oTa.VariablesAttributs
         ' The column is only added when absent. Running again recomputes it and overwrites the
         ' existing values in place.
         If mVars.IsNouvelleVariable(NomVar) Then
-            mVars.Add(NomVar, MyVariable.TypeDeVariable.R, "# ##0", Label)
+            mVars.Add(NomVar, MyVariable.TypeDeVariable.Numeric, "# ##0", Label)
         End If
         Dim idI As Integer = mVars.IndiceVariable(NomVar)
         oTs.InitTab(mVars)
@@ -265,19 +265,19 @@ Partial Public Class CartesControl
         IO.File.Delete(F)
     End Sub
     Private Sub AjouteVariableDeniveles(ByVal di As Hashtable, ByVal IDIndex As Integer, ByVal oTa As MyTable)
-        Dim F As String = GetFreeFile(CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo")
+        Dim F As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo")
         Dim oTs As New MyTable, ns As String
         oTs.NouveauFichier = F
         Dim mVars As MyVariables = oTa.VariablesAttributs
         ns = "DENIVELE_PLUS"
         If mVars.IsNouvelleVariable(ns) Then
-            mVars.Add(ns, MyVariable.TypeDeVariable.R, "# ##0", "Dénivelé +")
+            mVars.Add(ns, MyVariable.TypeDeVariable.Numeric, "# ##0", "Dénivelé +")
         End If
         ' The two positions are taken in turn because ns is reused for the second name.
         Dim idI As Integer = mVars.IndiceVariable(ns)
         ns = "DENIVELE_MOINS"
         If mVars.IsNouvelleVariable(ns) Then
-            mVars.Add(ns, MyVariable.TypeDeVariable.R, "# ##0", "Dénivelé -")
+            mVars.Add(ns, MyVariable.TypeDeVariable.Numeric, "# ##0", "Dénivelé -")
         End If
         Dim idI2 As Integer = mVars.IndiceVariable(ns)
         oTs.InitTab(mVars)

@@ -45,77 +45,77 @@ Partial Public Class CartesControl
     ''' </summary>
     Function SaveParametresParDefaut()
         If mCarte Is Nothing Then Exit Function
-        CONFIG.CARTE.CadreHeight = Me.Height
-        CONFIG.CARTE.CadreWidth = Me.Width
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight = Me.Height
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth = Me.Width
         Dim InitialRect As MyRectangleF = mCarte.Bounds
-        CONFIG.CARTE.CarteLeft = CInt(InitialRect.Left)
-        CONFIG.CARTE.CarteTop = CInt(InitialRect.Top)
-        CONFIG.CARTE.CarteWidth = CInt(InitialRect.Width)
-        CONFIG.CARTE.CarteHeight = CInt(InitialRect.Height)
-        CONFIG.CARTE.IGNAligne = mCarte.OrientationBandeau
-        CONFIG.CARTE.IGNIsOK = mCarte.IsBandeauIGN
-        CONFIG.CARTE.IGNColor = mCarte.CouleurBandeauIGN
-        CONFIG.CARTE.IGNTexte = mCarte.TexteBandeauIGN
-        CONFIG.CARTE.IGNPolice = mCarte.PoliceBandeauIGN
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft = CInt(InitialRect.Left)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop = CInt(InitialRect.Top)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth = CInt(InitialRect.Width)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight = CInt(InitialRect.Height)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IGNAligne = mCarte.OrientationBandeau
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IGNIsOK = mCarte.IsBandeauIGN
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IGNColor = mCarte.CouleurBandeauIGN
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IGNTexte = mCarte.TexteBandeauIGN
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IGNPolice = mCarte.PoliceBandeauIGN
 
-        CONFIG.CARTE.mAPTEXTManquant = mCarte.mInterval.TEXTManquant
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.mAPTEXTManquant = mCarte.mInterval.TEXTManquant
 
-        CONFIG.CARTE.ECHEpaisseur = mCarte.mEchelle.Epaisseur
-        CONFIG.CARTE.ECHIsAffiche = mCarte.mEchelle.IsAffiche
-        CONFIG.CARTE.ECHPosX = mCarte.mEchelle.Center.X
-        CONFIG.CARTE.ECHPosY = mCarte.mEchelle.Center.Y
-        CONFIG.CARTE.ECHUnite = mCarte.mEchelle.Unit.ToString
-        CONFIG.CARTE.ECHVFinal = mCarte.mEchelle.VFinal
-        CONFIG.CARTE.ECHVFormat = mCarte.mEchelle.VFormat
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHEpaisseur = mCarte.mEchelle.Epaisseur
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHIsAffiche = mCarte.mEchelle.IsAffiche
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHPosX = mCarte.mEchelle.Center.X
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHPosY = mCarte.mEchelle.Center.Y
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHUnite = mCarte.mEchelle.Unit.ToString
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHVFinal = mCarte.mEchelle.VFinal
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ECHVFormat = mCarte.mEchelle.VFormat
 
         If Not mCarte.mInterval Is Nothing AndAlso mCarte.mInterval.Count > 0 Then
             Dim Lgds As MyLegends = mCarte.mInterval.mLegends
             ' The first legend supplies the macro texts, so intervals with an empty legend
             ' list would fail here.
             Dim _leg As MyLegend = Lgds.Item(0)
-            CONFIG.CARTE.LegIsGraphVisible = mCarte.mInterval.mGraphLegend.IsAffiche
-            CONFIG.CARTE.LegOrientation = Lgds.Orientation
-            CONFIG.CARTE.LegMacroTexte = _leg.MacroTexte
-            CONFIG.CARTE.LegFirstMacroTexte = _leg.FirstMacroTexte
-            CONFIG.CARTE.LegLastMacroTexte = _leg.LastMacroTexte
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegIsGraphVisible = mCarte.mInterval.mGraphLegend.IsAffiche
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegOrientation = Lgds.Orientation
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte = _leg.MacroTexte
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte = _leg.FirstMacroTexte
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte = _leg.LastMacroTexte
 
             ' Converts the legend graph centre to its top-left corner: a centre X of 300 and a
             ' width of 200 give Left 200.
-            CONFIG.CARTE.LegGraphLeft = CInt(mCarte.mInterval.mGraphLegend.CenterGraph.X - mCarte.mInterval.mGraphLegend.SizeGraph.Width / 2)
-            CONFIG.CARTE.LegGraphTop = CInt(mCarte.mInterval.mGraphLegend.CenterGraph.Y - mCarte.mInterval.mGraphLegend.SizeGraph.Height / 2)
-            CONFIG.CARTE.LegGraphWidth = mCarte.mInterval.mGraphLegend.SizeGraph.Width
-            CONFIG.CARTE.LegGraphHeight = mCarte.mInterval.mGraphLegend.SizeGraph.Height
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphLeft = CInt(mCarte.mInterval.mGraphLegend.CenterGraph.X - mCarte.mInterval.mGraphLegend.SizeGraph.Width / 2)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphTop = CInt(mCarte.mInterval.mGraphLegend.CenterGraph.Y - mCarte.mInterval.mGraphLegend.SizeGraph.Height / 2)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphWidth = mCarte.mInterval.mGraphLegend.SizeGraph.Width
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphHeight = mCarte.mInterval.mGraphLegend.SizeGraph.Height
         End If
 
         If mCarte.mRapportStat.Count > 0 Then
             ' Only the first statistical report's layout and graph parameters are saved.
             Dim RAP As MyRapportStatistique = mCarte.mRapportStat.Item(0)
-            CONFIG.CARTE.RappPosition = RAP.Position
-            CONFIG.CARTE.RappSize = RAP.Size
-            CONFIG.CARTE.RappIsRepart = RAP.IsRepart
-            CONFIG.CARTE.RappIsHisto = RAP.IsHisto
-            CONFIG.CARTE.RappIsMoustache = RAP.IsMoustache
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappPosition = RAP.Position
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappSize = RAP.Size
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsRepart = RAP.IsRepart
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsHisto = RAP.IsHisto
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsMoustache = RAP.IsMoustache
 
-            CONFIG.CARTE.GRF = RAP.mGraphs.mParams.F
-            CONFIG.CARTE.GRCouleurPolice = RAP.mGraphs.mParams.CouleurPolice
-            CONFIG.CARTE.GRFormatValeur = RAP.mGraphs.mParams.FormatValeur
-            CONFIG.CARTE.GRIsBordCadre = RAP.mGraphs.mParams.IsBordCadre
-            CONFIG.CARTE.GRIsText = RAP.mGraphs.mParams.IsText
-            CONFIG.CARTE.GRIsVerticaleBox = RAP.mGraphs.mParams.IsVerticaleBox
-            CONFIG.CARTE.GRIsDensite = RAP.mGraphs.mParams.IsDensite
-            CONFIG.CARTE.GRLoi = RAP.mGraphs.mParams.Loi
-            CONFIG.CARTE.GRParamLoi1 = RAP.mGraphs.mParams.ParamLoi1
-            CONFIG.CARTE.GRParamLoi2 = RAP.mGraphs.mParams.ParamLoi2
-            CONFIG.CARTE.GRNbClasses = RAP.mGraphs.mParams.NbClasses
-            CONFIG.CARTE.GRCouleurTransparent = RAP.mGraphs.mParams.CouleurTransparent
-            CONFIG.CARTE.GRIsCouleurTransparent = RAP.mGraphs.mParams.IsCouleurTransparent
-            CONFIG.CARTE.GRListeHRef = RAP.mGraphs.mParams.ListeHRef
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRF = RAP.mGraphs.mParams.F
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRCouleurPolice = RAP.mGraphs.mParams.CouleurPolice
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRFormatValeur = RAP.mGraphs.mParams.FormatValeur
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsBordCadre = RAP.mGraphs.mParams.IsBordCadre
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsText = RAP.mGraphs.mParams.IsText
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsVerticaleBox = RAP.mGraphs.mParams.IsVerticaleBox
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsDensite = RAP.mGraphs.mParams.IsDensite
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRLoi = RAP.mGraphs.mParams.Loi
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRParamLoi1 = RAP.mGraphs.mParams.ParamLoi1
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRParamLoi2 = RAP.mGraphs.mParams.ParamLoi2
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRNbClasses = RAP.mGraphs.mParams.NbClasses
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRCouleurTransparent = RAP.mGraphs.mParams.CouleurTransparent
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsCouleurTransparent = RAP.mGraphs.mParams.IsCouleurTransparent
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRListeHRef = RAP.mGraphs.mParams.ListeHRef
         End If
 
         If mCarte.mTitre2.Count > 0 Then
             Dim Titre2 As MyTitre2 = mCarte.mTitre2.Item(0)
             ' An empty title name keeps the previously stored default title.
-            If Titre2.mT.Nom <> "" Then CONFIG.CARTE.TexteTitre = Titre2.mT.Nom
+            If Titre2.mT.Nom <> "" Then Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.TexteTitre = Titre2.mT.Nom
         End If
 
         If mCarte.mFlux.Count > 0 Then
@@ -123,34 +123,34 @@ Partial Public Class CartesControl
             ' after it.
             For Each de As DictionaryEntry In mCarte.mFlux
                 Dim F As MyFlux = de.Value
-                CONFIG.CARTE.SchemaCouleurDefautFlux = F.mSchemaCouleur
-                CONFIG.CARTE.FLUXCouleur = F.mBack.Back.Col1
-                CONFIG.CARTE.FLUXLargeurMax = CInt(F.mBack.Bord.DWidth1)
-                CONFIG.CARTE.FLUXLargeurMin = CInt(F.mBack.Bord.DWidth2)
-                CONFIG.CARTE.FLUXEndCap = F.EndCap
-                CONFIG.CARTE.FLUXStartCap = F.StartCap
-                CONFIG.CARTE.FLUXTypeDeLigne = F.TypeDeLigne
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefautFlux = F.mSchemaCouleur
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXCouleur = F.mBack.Back.Col1
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXLargeurMax = CInt(F.mBack.Bord.DWidth1)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXLargeurMin = CInt(F.mBack.Bord.DWidth2)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXEndCap = F.EndCap
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXStartCap = F.StartCap
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXTypeDeLigne = F.TypeDeLigne
                 Exit For
             Next
         End If
-        CONFIG.CARTE.FLegOrientation = mCarte.mFlux.mLegend.Orientation
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLegOrientation = mCarte.mFlux.mLegend.Orientation
         ' Stores the legend offset as a fraction of the map size, rounded to a whole number by
         ' CInt. X=100, legend X=-300 and width 200 give 2. A zero map width or height makes
         ' the division infinite or NaN, and CInt then throws. This runs even with no flux.
-        CONFIG.CARTE.FLegX = CInt((InitialRect.X - mCarte.mFlux.mLegend.mLeg.mPosition.X) / InitialRect.Width)
-        CONFIG.CARTE.FLegY = CInt((InitialRect.Y - mCarte.mFlux.mLegend.mLeg.mPosition.Y) / InitialRect.Height)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLegX = CInt((InitialRect.X - mCarte.mFlux.mLegend.mLeg.mPosition.X) / InitialRect.Width)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLegY = CInt((InitialRect.Y - mCarte.mFlux.mLegend.mLeg.mPosition.Y) / InitialRect.Height)
 
         If mCarte.mReseaux.Count > 0 Then
             ' As with flux, only the first network's colour scheme becomes the default.
             For Each de As DictionaryEntry In mCarte.mReseaux
                 Dim R As MyReseaux = de.Value
-                CONFIG.CARTE.SchemaCouleurDefautReseaux = R.mSchemaCouleur
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefautReseaux = R.mSchemaCouleur
                 Exit For
             Next
         End If
 
         ' None of the values set above are persisted until this call.
-        CONFIG.Save()
+        Global.SELRAZO.Config.Déclarations.CONFIG.Save()
     End Function
 
     ''' <summary>
@@ -449,7 +449,7 @@ Partial Public Class CartesControl
                     BackColor.Bord.DrawDisque(g, B)
                 End If
                 Dim Rect As New Rectangle(ptP.X - 5, ptP.Y - 5, 10, 10)
-                Dim _Puce As New MyPuce(CONFIG.CARTE.SurvolPuce)
+                Dim _Puce As New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
                 _Puce.DrawPuce(g, Rect)
             Next
         End If

@@ -59,7 +59,7 @@ Partial Public Class CartesControl
             ' An mSelectedIndice of -1 means no item is under the mouse.
             If mSelectedIndice <> -1 And type = TypeDeParent.Carte Then
 
-                Dim Back As MyPathBackground = New MyPathBackground(CONFIG.CARTE.SurvolBack)
+                Dim Back As MyPathBackground = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBack)
 
                 Dim f As Single = mCarte.GetTransformRapportTrait()
                 Back.Bord.Inflate(f)
@@ -95,7 +95,7 @@ Partial Public Class CartesControl
             ElseIf mSelectedIndice <> -1 And type = TypeDeParent.Polygone Then
 
 
-                Dim Back As MyPathBackground = New MyPathBackground(CONFIG.CARTE.SurvolBack)
+                Dim Back As MyPathBackground = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBack)
 
                 Dim f As Single = mCarte.GetTransformRapportTrait()
                 Back.Bord.Inflate(f)
@@ -120,7 +120,7 @@ Partial Public Class CartesControl
 
             ElseIf mSelectedIndice <> -1 And type = TypeDeParent.Point Then
 
-                Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SurvolPuce)
+                Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
 
                 Dim f As Single = mCarte.GetTransformRapportTrait()
 
@@ -147,7 +147,7 @@ Partial Public Class CartesControl
 
             ElseIf mSelectedIndice <> -1 And type = TypeDeParent.Reseau Then
 
-                Dim Bord As MyBordReseau = New MyBordReseau(CONFIG.CARTE.SurvolBord)
+                Dim Bord As MyBordReseau = New MyBordReseau(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBord)
 
                 Dim gs As GraphicsState = g.Save
 
@@ -187,7 +187,7 @@ Partial Public Class CartesControl
 
                 ' This replaces onCercle's own background, and the replacement stays after
                 ' drawing.
-                onCercle.mBack = New MyPathBackground(CONFIG.CARTE.SurvolBack)
+                onCercle.mBack = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBack)
 
 
                 Dim gs As GraphicsState = g.Save
@@ -245,7 +245,7 @@ Partial Public Class CartesControl
 
                 If mSelectedIDs.Count > 0 Then
 
-                    Dim Back As MyPathBackground = New MyPathBackground(CONFIG.CARTE.SelectionBack)
+                    Dim Back As MyPathBackground = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionBack)
 
                     Dim f As Single = mCarte.GetTransformRapportTrait()
                     Back.Bord.Inflate(f)
@@ -287,7 +287,7 @@ Partial Public Class CartesControl
 
                 If mSelectedIDs.Count > 0 Then
 
-                    Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SelectionPuce)
+                    Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
                     Dim f As Single = mCarte.GetTransformRapportTrait()
 
@@ -322,7 +322,7 @@ Partial Public Class CartesControl
 
                     g.Transform = mCarte.GetTransformMatrix()
 
-                    Dim Back As MyPathBackground = New MyPathBackground(CONFIG.CARTE.SelectionBack)
+                    Dim Back As MyPathBackground = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionBack)
 
                     Dim Polys As MyPolygones = GetIAttributableSelected()
 
@@ -353,7 +353,7 @@ Partial Public Class CartesControl
 
                     g.Transform = mCarte.GetTransformMatrix()
 
-                    Dim Bord As MyBordReseau = New MyBordReseau(CONFIG.CARTE.SelectionBord)
+                    Dim Bord As MyBordReseau = New MyBordReseau(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionBord)
 
                     Dim Resos As MyReseaux = GetIAttributableSelected()
 
@@ -379,7 +379,7 @@ Partial Public Class CartesControl
 
                 If mSelectedIDs.Count > 0 Then
 
-                    Dim Back As MyPathBackground = New MyPathBackground(CONFIG.CARTE.SelectionBack)
+                    Dim Back As MyPathBackground = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionBack)
 
                     Dim gs As GraphicsState = g.Save
 
@@ -449,7 +449,7 @@ Partial Public Class CartesControl
         If mSelReseau IsNot Nothing Then
 
             ' This replaces mSelReseau's own Trait, and the new one stays after drawing.
-            mSelReseau.Trait = New MyBordReseau(CONFIG.CARTE.SelectionBord)
+            mSelReseau.Trait = New MyBordReseau(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionBord)
 
             Dim gs As GraphicsState = g.Save
 
@@ -626,7 +626,7 @@ Partial Public Class CartesControl
     Private Sub DrawSelectedChemin(ByVal g As Graphics)
 
 
-        Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SelectionPuce)
+        Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
         If mSelPointsChemin.Count > 0 Then
 
@@ -652,7 +652,7 @@ Partial Public Class CartesControl
 
     Private Sub DrawSelectedPointsDecoupe(ByVal g As Graphics)
 
-        Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SelectionPuce)
+        Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
         If mSelPoints.Count > 0 Then
 
@@ -728,7 +728,7 @@ Partial Public Class CartesControl
 
         If mSelSommets.Count > 0 Then
 
-            Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SelectionPuce)
+            Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
             For c As Integer = 0 To mSelSommets.Count - 1
                 ' mSelSommets are used as control coordinates as they stand, with no conversion,
@@ -744,7 +744,7 @@ Partial Public Class CartesControl
 
         If mSelSommetsDest.Count > 0 Then
 
-            Dim puce As MyPuce = New MyPuce(CONFIG.CARTE.SelectionPuce)
+            Dim puce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
             For c As Integer = 0 To mSelSommetsDest.Count - 1
                 ' Destination vertices use the same 8 by 8 disc as the source vertices.

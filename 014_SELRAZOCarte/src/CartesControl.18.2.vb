@@ -130,7 +130,7 @@ Partial Class CartesControl
                 Dim R As MyRapportStatistique = mCarte.GetRapport(pt.X, pt.Y)
                 If R IsNot Nothing Then
                     Dim SaveF As New Windows.Forms.Librairies.SaveFile
-                    SaveF.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+                    SaveF.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
                     SaveF.Filter = LANG.GetString("CarteControl.Message87")
                     Dim ret As DialogResult = SaveF.ShowDialog()
                     ' If the save dialog is cancelled, nothing is written.

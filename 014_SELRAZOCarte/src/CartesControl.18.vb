@@ -366,14 +366,14 @@ Partial Public Class CartesControl
             ' The Item(n) indexes used below follow this Add order. Inserting a column shifts
             ' every later index.
             Dim lVars As New MyVariables
-            lVars.Add("INDEX", MyVariable.TypeDeVariable.LONG, "", "")
+            lVars.Add("INDEX", MyVariable.TypeDeVariable.Int64, "", "")
             lVars.Add("X", MyVariable.TypeDeVariable.DOUBLE, "", "")
             lVars.Add("Y", MyVariable.TypeDeVariable.DOUBLE, "", "")
             lVars.Add("IDZONE", MyVariable.TypeDeVariable.DOUBLE, "", "")
-            lVars.Add("INDEXOBJET", MyVariable.TypeDeVariable.LONG, "", "")
-            lVars.Add("INDEXZONE", MyVariable.TypeDeVariable.LONG, "", "")
-            lVars.Add("TYPEPARENT", MyVariable.TypeDeVariable.STRING, "", "", 20)
-            lVars.Add("NOMCOUCHE", MyVariable.TypeDeVariable.STRING, "", "", 256)
+            lVars.Add("INDEXOBJET", MyVariable.TypeDeVariable.Int64, "", "")
+            lVars.Add("INDEXZONE", MyVariable.TypeDeVariable.Int64, "", "")
+            lVars.Add("TYPEPARENT", MyVariable.TypeDeVariable.C, "", "", 20)
+            lVars.Add("NOMCOUCHE", MyVariable.TypeDeVariable.C, "", "", 256)
 
             tsortieCoord.InitTab(lVars)
             ' TYPEPARENT and NOMCOUCHE are the same for every row, so they are set once before the

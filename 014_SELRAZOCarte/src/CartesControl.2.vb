@@ -241,25 +241,25 @@ Partial Public Class CartesControl
     ''' missing base map file, falls back to the manual open menu.
     ''' </summary>
     Public Sub LoadCarteDefaut()
-        If CONFIG.CARTE.IsFond Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsFond Then
             'Chargement du fond de carte par défaut
-            Dim tmp As String = CONFIG.CARTE.GetDefautFondDeCarte()
+            Dim tmp As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetDefautFondDeCarte()
             If File.Exists(tmp) Then
                 OuvreMSH(tmp, "", True)
             Else
                 'Chargement manuel
                 MyMenuManager.MenuOuvreMSH()
             End If
-        ElseIf CONFIG.CARTE.IsRaster Then
+        ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsRaster Then
             'Ouverture du raster par défaut
-            Dim [Long] As Double = CONFIG.CARTE.Lon1
-            Dim Lat As Double = CONFIG.CARTE.Lat1
+            Dim [Long] As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1
+            Dim Lat As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1
             ' CInt rounds halves to the nearest even value, so 12.5 becomes 12 and 13.5 becomes
             ' 14.
-            Dim z As Integer = CInt(CONFIG.CARTE.zLevel)
+            Dim z As Integer = CInt(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.zLevel)
             ' The match ignores case. If OpenRaster names no TileTypeEnum member, Enum.Parse
             ' throws ArgumentException, and no map is opened.
-            Dim OpenStreet As MyOpenStreetMap.TileTypeEnum = CType([Enum].Parse(GetType(MyOpenStreetMap.TileTypeEnum), CONFIG.CARTE.OpenRaster, True), MyOpenStreetMap.TileTypeEnum)
+            Dim OpenStreet As MyOpenStreetMap.TileTypeEnum = CType([Enum].Parse(GetType(MyOpenStreetMap.TileTypeEnum), Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster, True), MyOpenStreetMap.TileTypeEnum)
             OuvreOpenStreetMap(z, [Long], Lat, OpenStreet, True)
         Else
             'Chargement manuel

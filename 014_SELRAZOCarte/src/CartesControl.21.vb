@@ -243,7 +243,7 @@ Partial Public Class CartesControl
             ' An existing variable with the same name is reused, so running the analysis again
             ' for the same group overwrites that column instead of adding a new one.
             If varDistance.IsNouvelleVariable(NomVar) Then
-                varDistance.Add(NomVar, MyVariable.TypeDeVariable.Numérique, "# ##0", LabelVar)
+                varDistance.Add(NomVar, MyVariable.TypeDeVariable.Numeric, "# ##0", LabelVar)
             End If
             NoVarDist = varDistance.IndiceVariable(NomVar)
 

@@ -153,8 +153,8 @@ Partial Public Class CartesControl
         V.Add("IDZONE", MyVariable.TypeDeVariable.Decimal, "", "")
         V.Add("INDEXOBJET", MyVariable.TypeDeVariable.Numeric, "", "")
         V.Add("INDEXZONE", MyVariable.TypeDeVariable.Numeric, "", "")
-        V.Add("TYPEPARENT", MyVariable.TypeDeVariable.Texte, "", "", 20)
-        V.Add("NOMCOUCHE", MyVariable.TypeDeVariable.Texte, "", "", 256)
+        V.Add("TYPEPARENT", MyVariable.TypeDeVariable.C, "", "", 20)
+        V.Add("NOMCOUCHE", MyVariable.TypeDeVariable.C, "", "", 256)
         MT.InitTab(V)
 
         ' The layer type and name are the same for every row, so they are set once before the
@@ -602,7 +602,7 @@ Partial Public Class CartesControl
         Next
 
         V = IA.TableSELRAZO.VariablesAttributs
-        V.Add(VarName, MyVariable.TypeDeVariable.Texte, "", "", len)
+        V.Add(VarName, MyVariable.TypeDeVariable.C, "", "", len)
         IndexVariable = V.IndiceVariable(VarName)
 
         MT = New MyTable

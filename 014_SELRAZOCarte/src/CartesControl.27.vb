@@ -361,7 +361,7 @@ Partial Public Class CartesControl
             Dim mDist As New MyTable
             mDist.NouveauFichier = FichierDist
             Dim _vDist As MyVariables = mCarte.TaSELRAZO.VariablesAttributs
-            _vDist.Add(_vDist.GetValideVarName(NomVar.ToUpper), MyVariable.TypeDeVariable.reel, "0.0", LabelVar)
+            _vDist.Add(_vDist.GetValideVarName(NomVar.ToUpper), MyVariable.TypeDeVariable.Numeric, "0.0", LabelVar)
             mDist.InitTab(_vDist)
 
             'copier la table 

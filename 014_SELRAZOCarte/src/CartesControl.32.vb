@@ -434,8 +434,8 @@ Partial Public Class CartesControl
             ' before the command and deleted after it. This lets the replayed script name the file
             ' as LIB.name. For communes.shp in an unregistered folder, the command reads Fichier =
             ' _TEMP1.communes.shp.
-            If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-                [LIB] = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+                [LIB] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
             Else
                 AjouteLib = True
                 [LIB] = "_TEMP1"
@@ -461,7 +461,7 @@ Partial Public Class CartesControl
 
             ' The text is always built, but it is shown only when script generation is enabled in
             ' the configuration.
-            If CONFIG.CARTE.IsGenereCodePGM Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
                 onAffichePGM(Str)
             End If
         End If
@@ -476,8 +476,8 @@ Partial Public Class CartesControl
         AjouteLib = False
 
         Dim [LIB] As String
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            [LIB] = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            [LIB] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             AjouteLib = True
             [LIB] = "_TEMP1"
@@ -506,7 +506,7 @@ Partial Public Class CartesControl
             Str = Str & "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -528,7 +528,7 @@ Partial Public Class CartesControl
             Str = Str & "  SetVarAnalyse Var = " & Nomvar & " ;" & vbCrLf
             Str = Str & "Finproc ;" & vbCrLf
 
-            If CONFIG.CARTE.IsGenereCodePGM Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
                 onAffichePGM(Str)
             End If
         End If
@@ -555,7 +555,7 @@ Partial Public Class CartesControl
 
             Str = Str & "Finproc ;" & vbCrLf
 
-            If CONFIG.CARTE.IsGenereCodePGM Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
                 onAffichePGM(Str)
             End If
         End If
@@ -573,7 +573,7 @@ Partial Public Class CartesControl
             Str = Str & "  SetEtiquettes Var = " & Nomvar & " ;" & vbCrLf
             Str = Str & "Finproc ;" & vbCrLf
 
-            If CONFIG.CARTE.IsGenereCodePGM Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
                 onAffichePGM(Str)
             End If
         End If
@@ -591,7 +591,7 @@ Partial Public Class CartesControl
             Str = Str & "  SetID Var = " & Nomvar & " ;" & vbCrLf
             Str = Str & "Finproc ;" & vbCrLf
 
-            If CONFIG.CARTE.IsGenereCodePGM Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
                 onAffichePGM(Str)
             End If
         End If
@@ -607,8 +607,8 @@ Partial Public Class CartesControl
         AjouteLib = False
 
         Dim [LIB] As String
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            [LIB] = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            [LIB] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             AjouteLib = True
             [LIB] = "_TEMP1"
@@ -638,7 +638,7 @@ Partial Public Class CartesControl
             Str = Str & "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
 
@@ -654,8 +654,8 @@ Partial Public Class CartesControl
         AjouteLib = False
 
         Dim [LIB] As String
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            [LIB] = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            [LIB] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             AjouteLib = True
             [LIB] = "_TEMP1"
@@ -684,7 +684,7 @@ Partial Public Class CartesControl
             Str = Str & "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
 
@@ -704,7 +704,7 @@ Partial Public Class CartesControl
 
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -724,7 +724,7 @@ Partial Public Class CartesControl
                 Str = Str & "  Legende " & TP.ToString & " = " & Nomcouche & " Left = " & x.ToString & " Top = " & y.ToString & " ;" & vbCrLf
         End Select
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -750,7 +750,7 @@ Partial Public Class CartesControl
         End If
 
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -764,7 +764,7 @@ Partial Public Class CartesControl
         Str = Str & "  TailleCadre Width = " & x.ToString & " Height = " & y.ToString & " ;" & vbCrLf
 
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -783,7 +783,7 @@ Partial Public Class CartesControl
             Str = Str & " ;" & vbCrLf
         End If
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
     End Sub
@@ -803,7 +803,7 @@ Partial Public Class CartesControl
         End Select
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
 
@@ -828,7 +828,7 @@ Partial Public Class CartesControl
         End If
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(Str)
         End If
 

@@ -55,8 +55,8 @@ Partial Public Class CartesControl
         ' A folder already registered in mLibs is referenced by its library name. Any other
         ' folder gets a temporary library _TEMP1 that points at it for the length of this
         ' script.
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            NomLib = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            NomLib = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             ISTEMP = True
             NomLib = "_TEMP1"
@@ -87,7 +87,7 @@ Partial Public Class CartesControl
             code &= "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -101,8 +101,8 @@ Partial Public Class CartesControl
         Dim f As New System.IO.FileInfo(Fichier)
         Dim ISTEMP As Boolean = False
         Dim NomLib As String
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            NomLib = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            NomLib = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             ISTEMP = True
             NomLib = "_TEMP1"
@@ -125,7 +125,7 @@ Partial Public Class CartesControl
             code &= "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -154,7 +154,7 @@ Partial Public Class CartesControl
 
         code &= "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -176,7 +176,7 @@ Partial Public Class CartesControl
 
         code &= "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub

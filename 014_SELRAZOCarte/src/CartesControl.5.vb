@@ -417,7 +417,7 @@ Partial Public Class CartesControl
                     ' GetFreeName keeps each added column name unique, so repeated SUCCESSEUR
                     ' columns do not collide.
                     For i As Integer = 1 To MaxSuccesseur
-                        mVA.Add(mVA.GetFreeName("SUCCESSEUR"), Parseur.MyVariable.TypeDeVariable.Entier, "", "Identifiant du successeur du point", MaxNbSuccesseurs)
+                        mVA.Add(mVA.GetFreeName("SUCCESSEUR"), Parseur.MyVariable.TypeDeVariable.Int32, "", "Identifiant du successeur du point", MaxNbSuccesseurs)
                     Next
                     Dim SelrazoT As New MyTable
                     ' The widened rows go to a separate temporary table because the original table

@@ -141,8 +141,8 @@ Partial Public Class CartesControl
         ' below start from there.
         mCarte.ReplaceALOrigineSansRedraw()
 
-        Me.Width = CONFIG.CARTE.CadreWidth
-        Me.Height = CONFIG.CARTE.CadreHeight
+        Me.Width = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth
+        Me.Height = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight
         ' The rectangle is built from Width and Height read back after they are assigned.
         mCarte.CadreDessin = New Rectangle(0, 0, Width, Height)
 
@@ -152,8 +152,8 @@ Partial Public Class CartesControl
         ' 2000×1000 and an area of 800×600, RapportX is 2.5 and RapportY is 1.67. Rapport
         ' becomes 1/2.5 = 0.4, so the larger overflow sets the scale and the map fits inside
         ' the area.
-        Dim RapportX As Double = mCarte.Bounds.Width / CONFIG.CARTE.CarteWidth
-        Dim RapportY As Double = mCarte.Bounds.Height / CONFIG.CARTE.CarteHeight
+        Dim RapportX As Double = mCarte.Bounds.Width / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth
+        Dim RapportY As Double = mCarte.Bounds.Height / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight
 
         Dim Rapport As Double
 
@@ -165,11 +165,11 @@ Partial Public Class CartesControl
 
         mCarte.ChangeRapportSansRedraw(Rapport, False, False)
 
-        mCarte.TranslateSansRedraw(CONFIG.CARTE.CarteLeft, CONFIG.CARTE.CarteTop)
+        mCarte.TranslateSansRedraw(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop)
 
         ' Bounds is read again after the rescale, so the map is shifted by half the unused
         ' width and height of the configured area.
-        mCarte.TranslateSansRedraw((CONFIG.CARTE.CarteWidth - mCarte.Bounds.Width) / 2, (CONFIG.CARTE.CarteHeight - mCarte.Bounds.Height) / 2)
+        mCarte.TranslateSansRedraw((Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth - mCarte.Bounds.Width) / 2, (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight - mCarte.Bounds.Height) / 2)
 
     End Sub
 
@@ -178,13 +178,13 @@ Partial Public Class CartesControl
         Dim f As New FolderBrowserDialog()
 
 
-        f.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        f.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
 
         If f.ShowDialog() = DialogResult.OK Then
 
             OuvreRepertoireRasterVierge(f.SelectedPath)
 
-            CONFIG.GENERAL.LastDirectoryVisited = f.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = f.SelectedPath
 
             ' The last folder is saved only after a confirmed selection.
             ClasseCONFIG.Save()
@@ -563,7 +563,7 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then Exit Sub
 
         Dim d As New Windows.Forms.Librairies.OpenFile()
-        d.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        d.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         d.Filter = "Fichier DEM (*.dem)|*.dem"
 
         If d.ShowDialog() = DialogResult.OK Then

@@ -140,10 +140,10 @@ Partial Public Class CartesControl
                     Dim VarsO As MyVariables = CpVO.VariablesAttributs
                     ' GetFreeName gives each new column a name that does not clash with columns
                     ' the saved table already has.
-                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.Chaine, "", "Noeud d'origine de la route", LngMaxOri)
-                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.Chaine, "", "Noeud de destination de la route", LngMaxDest)
-                    VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points en Km")
-                    VarsO.Add(VarsO.GetFreeName("TEMPS"), MyVariable.TypeDeVariable.Reel, "0.0", "Temps de parcours en mn")
+                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.C, "", "Noeud d'origine de la route", LngMaxOri)
+                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.C, "", "Noeud de destination de la route", LngMaxDest)
+                    VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points en Km")
+                    VarsO.Add(VarsO.GetFreeName("TEMPS"), MyVariable.TypeDeVariable.Numeric, "0.0", "Temps de parcours en mn")
 
                     Dim CpV As New MyTable
                     ' The extended table is written to a free temporary file and then copied over
@@ -270,14 +270,14 @@ Partial Public Class CartesControl
                     CpVO.Fichier = FicOut & ".selrazo"
 
                     Dim VarsO As MyVariables = CpVO.VariablesAttributs
-                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.Chaine, "", "Noeud d'origine de l'arc", LngMaxOri)
-                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.Chaine, "", "Noeud de destination de l'arc", LngMaxDest)
+                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.C, "", "Noeud d'origine de l'arc", LngMaxOri)
+                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.C, "", "Noeud de destination de l'arc", LngMaxDest)
                     ' The distance unit is named in the description only when the map has a
                     ' projection.
                     If mCarte.Projection IsNot Nothing Then
-                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points en " & mCarte.Projection.Unite.ToString)
+                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points en " & mCarte.Projection.Unite.ToString)
                     Else
-                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points")
+                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points")
                     End If
 
                     Dim CpV As New MyTable

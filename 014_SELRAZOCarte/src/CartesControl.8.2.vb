@@ -175,7 +175,7 @@ Partial Public Class CartesControl
                        ' maxsuccL wide. If no point has successors, nbsucc is 0 and no column is
                        ' added.
                        For vID = 1 To nbsucc
-                           vars.Add(vars.GetFreeName("SUCCESSEUR"), MyVariable.TypeDeVariable.Numérique, "", "Identifiant du successeur du point", maxsuccL)
+                           vars.Add(vars.GetFreeName("SUCCESSEUR"), MyVariable.TypeDeVariable.Numeric, "", "Identifiant du successeur du point", maxsuccL)
                        Next
                        Dim mTable As New MyTable
                        mTable.NouveauFichier = GetFreeFile("TEMP", "Points", "selrazo")

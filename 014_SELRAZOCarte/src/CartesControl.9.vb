@@ -223,7 +223,7 @@ Partial Public Class CartesControl
 
         Dim V As MyVariables = oTa.VariablesAttributs
         If V.IsNouvelleVariable(NomVar) Then
-            V.Add(NomVar, Selrazo.Parseur.MyVariable.TypeDeVariable.REELSIMPLE, "# ##0", Label)
+            V.Add(NomVar, Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric, "# ##0", Label)
         End If
         Dim indVar As Integer = V.IndiceVariable(NomVar)
 
@@ -276,13 +276,13 @@ Partial Public Class CartesControl
         Dim V As MyVariables = oTa.VariablesAttributs
         NomVarP = "DENIVELE_PLUS"
         If V.IsNouvelleVariable(NomVarP) Then
-            V.Add(NomVarP, Selrazo.Parseur.MyVariable.TypeDeVariable.REELSIMPLE, "# ##0", "Dénivelé +")
+            V.Add(NomVarP, Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric, "# ##0", "Dénivelé +")
         End If
         Dim indVarP As Integer = V.IndiceVariable(NomVarP)
 
         NomVarM = "DENIVELE_MOINS"
         If V.IsNouvelleVariable(NomVarM) Then
-            V.Add(NomVarM, Selrazo.Parseur.MyVariable.TypeDeVariable.REELSIMPLE, "# ##0", "Dénivelé -")
+            V.Add(NomVarM, Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric, "# ##0", "Dénivelé -")
         End If
         Dim indVarM As Integer = V.IndiceVariable(NomVarM)
 

@@ -25,7 +25,7 @@ Partial Public Class MyLinks
 	''' configuration at the time the control is first shown.
 	''' </summary>
 	Private Sub MyLinks_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		BackColor = CONFIG.GENERAL.ToolWindowsC1
+		BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
 	End Sub
 
 	Public Sub Init(ByVal CC As CartesControl)

@@ -151,7 +151,7 @@ Partial Public Class MyVariableCheckCtrl
         End If
 
         If Not mVar Is Nothing Then
-            If mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+            If mVar.mType = MyVariable.TypeDeVariable.C Then
                 MySymbole.DrawMIS(e.Graphics, "Caractere", True, rc)
             Else
                 MySymbole.DrawMIS(e.Graphics, "Numerique", True, rc)

@@ -330,7 +330,7 @@ Namespace Base
                 mIsMissing = True
             End If
 
-        ElseIf oParent.Vars(oParent.mValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.Character Then
+        ElseIf oParent.Vars(oParent.mValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.C Then
             'Cas caractéres
             Ch = oParent.TaSELRAZO.Cell(IndexPostionDansFichier, oParent.mValeurIndex + 1)
             If Ch <> Nothing Then

@@ -30,7 +30,7 @@ Partial Public Class MyCarte
 
 
     Public Sub New()
-        Back = New Utilities.Dessin.MyBackground(CONFIG.CARTE.DefautZone)
+        Back = New Utilities.Dessin.MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautZone)
     End Sub
     Public ReadOnly Property GetParentCarte() As MyCartes
         Get

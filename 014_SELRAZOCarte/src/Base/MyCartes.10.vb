@@ -140,10 +140,10 @@ Namespace Base
 
                                 Dim BMP As New Bitmap(rectEmpty.Width, rectEmpty.Height, PixelFormat.Format32bppArgb)
                                 onProgressInfoText("Dessin des étiquettes :" & Etiquette.ID & " " & i.ToString)
-                                BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                                BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                                 ' Export mode is on only while this tile is drawn, and it is
                                 ' switched off before saving.
-                                CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
+                                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
                                 Dim G As Graphics = Graphics.FromImage(BMP)
                                 ' This shift makes the tile draw in full-map coordinates. With a
                                 ' tile at X = 1000, map point (1000, 0) lands on bitmap pixel (0,
@@ -162,7 +162,7 @@ Namespace Base
                                 DrawEtiquettes(G, Etiquette.ID, myBounds.ToRectangleF)
 
                                 G.Dispose()
-                                CONFIG.CARTE.ModeExport = False
+                                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                                 SaveCalque(BMP, ID, i - 1)
                                 BMP.Dispose()
 
@@ -231,8 +231,8 @@ Namespace Base
 
                     Dim BMP As New Bitmap(rectEmpty.Width, rectEmpty.Height, PixelFormat.Format32bppArgb)
                     onProgressInfoText("Dessin des étiquettes :" & Etiquette.ID & " " & nImages.ToString)
-                    BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
+                    BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
                     Dim G As Graphics = Graphics.FromImage(BMP)
                     G.TranslateTransform(-rectEmpty.X, -rectEmpty.Y)
                     'Je créé le calque d'étiquette (pas d'anti-aliasing)
@@ -244,7 +244,7 @@ Namespace Base
                     DrawEtiquettes(G, Etiquette.ID, myBounds.ToRectangleF)
 
                     G.Dispose()
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     SaveCalque(BMP, IDE, nImages - 1)
                     BMP.Dispose()
 
@@ -318,8 +318,8 @@ Namespace Base
 
                             Dim BMP As New Bitmap(rectEmpty.Width, rectEmpty.Height, PixelFormat.Format32bppArgb)
                             onProgressInfoText("Dessin des étiquettes :" & Etiquette.ID & " " & i.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
                             Dim G As Graphics = Graphics.FromImage(BMP)
                             G.TranslateTransform(-rectEmpty.X, -rectEmpty.Y)
                             'Je créé le calque d'étiquette (pas d'anti-aliasing)
@@ -331,7 +331,7 @@ Namespace Base
                             DrawEtiquettes(G, Etiquette.ID, myBounds.ToRectangleF)
 
                             G.Dispose()
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             SaveCalque(BMP, Identifiant, i - 1)
                             BMP.Dispose()
 
@@ -517,9 +517,9 @@ Namespace Base
 
                         onProgressInfoText("Dessin de l'intérieur des zones " & i.ToString)
 
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
-                        CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
 
                         Dim G As Graphics = Graphics.FromImage(BMP)
                         G.TranslateTransform(-rectEmpty.X, -rectEmpty.Y)
@@ -750,9 +750,9 @@ Namespace Base
 
                         onProgressInfoText("Dessin du groupe d'objets :" & ID & " " & i.ToString)
 
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
-                        CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True 'on crèe l'image calque
 
                         Dim G As Graphics = Graphics.FromImage(BMP)
                         G.TranslateTransform(-rectEmpty.X, -rectEmpty.Y)

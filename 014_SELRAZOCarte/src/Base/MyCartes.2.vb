@@ -42,8 +42,8 @@ Namespace Base
                 ' NomFicTableSELRAZO plus ".selrazo". A hit in the library updates
                 ' PathTableSELRAZO.
                 If LibTableSELRAZO <> Nothing Then
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
-                        Dim Repertoire As String = CONFIG.GENERAL.mLibs(LibTableSELRAZO)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
+                        Dim Repertoire As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(LibTableSELRAZO)
                         If System.IO.File.Exists(System.IO.Path.Combine(Repertoire, NomFicTableSELRAZO & ".selrazo")) Then
                             PathTableSELRAZO = System.IO.Path.Combine(Repertoire, NomFicTableSELRAZO & ".selrazo")
                             TableSELRAZO.Fichier = PathTableSELRAZO

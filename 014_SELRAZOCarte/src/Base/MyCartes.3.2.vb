@@ -220,7 +220,7 @@ Partial Public Class MyCartes
 
             ' A locked map never prompts; it only records the library and name if the directory is
             ' already declared.
-            If Not CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) And Not IsLock Then
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) And Not IsLock Then
                 rep = MsgBox("" & PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")) _
                  & " n'est pas déclaré en tant que librairie." & vbCrLf & _
                 "Si la librairie est déclarée, votre carte pourra alors être ouverte d'un autre environnement" & vbCrLf & _
@@ -237,8 +237,8 @@ Partial Public Class MyCartes
             ' Checked again because the user may have just declared the library in the dialog
             ' above; only a declared library lets the map be reopened by library name from another
             ' machine.
-            If CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
-                LibTaSELRAZO = CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
+                LibTaSELRAZO = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
                 NomFicTaSELRAZO = PathTaSELRAZO.Substring(PathTaSELRAZO.LastIndexOf("\") + 1)
                 NomFicTaSELRAZO = NomFicTaSELRAZO.Substring(0, NomFicTaSELRAZO.LastIndexOf("."))
                 ' Directory is everything before the last backslash and the base name runs up to
@@ -264,8 +264,8 @@ Partial Public Class MyCartes
         Else
 
             If LibTaSELRAZO <> Nothing Then
-                If CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
-                    pp = CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
+                    pp = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
                     If IO.File.Exists(pp & "\" & NomFicTaSELRAZO & ".selrazo") Then
                         PathTaSELRAZO = pp & "\" & NomFicTaSELRAZO & ".selrazo"
                         TaSELRAZO.Fichier = PathTaSELRAZO
@@ -430,7 +430,7 @@ Partial Public Class MyCartes
             If IDIndex <> i Then
                 j = i
                 SetValeurIndex(j)
-                If VB.Item(j).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractere Then
+                If VB.Item(j).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                     ValueType = TypeValeur.Categorielle
                     mInterval = New MyIntervals
                 Else
@@ -513,7 +513,7 @@ Partial Public Class MyCartes
                 End If
                 ' Only the chosen value column decides numeric or categorical.
                 If valindex = i Then
-                    If VB.Item(CInt(valindex)).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractere Then
+                    If VB.Item(CInt(valindex)).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                         ValueType = TypeValeur.Categorielle
                         mInterval = New MyIntervals
                     Else
@@ -567,7 +567,7 @@ Partial Public Class MyCartes
         ' silently.
         If Not File.Exists(Path) Then
             'Recherche dans la premiere librairie
-            Path = CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
+            Path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
             If Not File.Exists(Path) Then Exit Sub
         End If
         SetOpenXML(Path, False)
@@ -575,7 +575,7 @@ Partial Public Class MyCartes
     Public Sub OuvreStyleCARTE(ByVal Path As String, ByVal Redessine As Boolean)
         If Not File.Exists(Path) Then
             'Recherche dans la premiere librairie
-            Path = CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
+            Path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
             If Not File.Exists(Path) Then Exit Sub
         End If
         SetOpenStyleXML(Path)
@@ -590,7 +590,7 @@ Partial Public Class MyCartes
         ' An existing file is overwritten at the given path; a new name is resolved through the
         ' libraries with type "MIC".
         If Not File.Exists(Path) Then
-            Path = CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
+            Path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetFullPath(Path, "MIC")
 
         End If
         SaveXML(Path)
@@ -599,7 +599,7 @@ Partial Public Class MyCartes
     Public Sub EnregistreImage(ByVal Path As String, ByVal F As ImageFormat)
         If Not File.Exists(Path) Then
             ' Library resolution uses the format name, e.g. "Png", as the file type.
-            Path = CONFIG.GENERAL.mLibs.GetFullPath(Path, F.ToString)
+            Path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetFullPath(Path, F.ToString)
         End If
         Dim b As Bitmap = GetBitmap()
         b.Save(Path, F)
@@ -607,7 +607,7 @@ Partial Public Class MyCartes
     End Sub
     Public Sub EnregistreSVG(ByVal Path As String)
         If Not File.Exists(Path) Then
-            Path = CONFIG.GENERAL.mLibs.GetFullPath(Path, "SVG")
+            Path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetFullPath(Path, "SVG")
         End If
         Dim istreamwriter As New StreamWriter(Path)
         ' Only the SVG header, the optional banner and the closing tag are written.

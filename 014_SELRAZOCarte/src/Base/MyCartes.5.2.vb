@@ -665,9 +665,9 @@ Namespace Base
                     ' to the configured defaults.
                     If VOld IsNot Nothing Then
                         If VOld.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.DateTime Then
-                            Me.mInterval.mLegends.FirstMacroTexte = CONFIG.CARTE.LegFirstMacroTexte
-                            Me.mInterval.mLegends.MacroTexte = CONFIG.CARTE.LegMacroTexte
-                            Me.mInterval.mLegends.LastMacroTexte = CONFIG.CARTE.LegLastMacroTexte
+                            Me.mInterval.mLegends.FirstMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+                            Me.mInterval.mLegends.MacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+                            Me.mInterval.mLegends.LastMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
                             Me.mInterval.mLegends.ChangeProprietesItems()
                         End If
                     End If

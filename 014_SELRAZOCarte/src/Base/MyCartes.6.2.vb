@@ -384,7 +384,7 @@ Partial Public Class MyCartes
         If mVar IsNot Nothing Then
             ' Character variables cannot be split into classes. The user must first discretise
             ' with a numeric variable.
-            If mVar.mType = Parseur.MyVariable.TypeDeVariable.Caractere Then
+            If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
                 MsgBox(msgEx, MsgBoxStyle.Exclamation, "Avertissement")
                 Exit Function
             End If

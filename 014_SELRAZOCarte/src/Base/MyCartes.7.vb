@@ -159,9 +159,9 @@ Namespace Base
                         Dim imginter As New Bitmap(mBounds.Width, mBounds.Height)
                         onProgressInfoText("Dessin de l'intérieur des zones " & Index.ToString)
 
-                        imginter.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        imginter.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                         ' Sets the global export flag for each tile. This method never resets it.
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim G As Graphics = Graphics.FromImage(imginter)
 
                         G.Clear(Color.Transparent)
@@ -364,8 +364,8 @@ Namespace Base
 
                         onProgressInfoText("Dessin des symboles des zones " & Index.ToString)
 
-                        imginter.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        imginter.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(imginter)
 
                         ' Only a translation is set, so DrawSymbole receives screen pixel
@@ -515,9 +515,9 @@ Namespace Base
 
                         onProgressInfoText("Dessin des contours " & Index.ToString)
 
-                        imginter.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        imginter.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(imginter)
 
                         g.Clear(Color.Transparent)
@@ -666,9 +666,9 @@ Namespace Base
 
                         onProgressInfoText("Dessin de l'intérieur des zones " & Index.ToString)
 
-                        imginter.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        imginter.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim G As Graphics = Graphics.FromImage(imginter)
 
                         G.TranslateTransform(-mBounds.X, -mBounds.Y)

@@ -301,10 +301,10 @@ Partial Public Class MyCartes
             mBoundsImage = MyBMPCalques.GetBoundsImage(i, mWidth, mHeight)
             onProgressInfoText("Dessin de l'image finalisée " & i.ToString & "/" & mNbImages.ToString)
             bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             ' ModeExport is on only while this tile is being drawn and is switched off before the
             ' save.
-            CONFIG.CARTE.ModeExport = True
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             gg = Graphics.FromImage(bmp)
             ' Shifts drawing so that map coordinates land inside this tile. For example, a tile at
             ' (1024, 0) draws map point (1100, 10) at (76, 10).
@@ -312,7 +312,7 @@ Partial Public Class MyCartes
             gg.Clear(Color.Transparent)
             DrawCALQUES(gg, i)
             gg.Dispose()
-            CONFIG.CARTE.ModeExport = False
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
             bmp.Save(BMPFinal.Fichier(i - 1))
             BMPFinal.IsFile(i - 1) = True
             bmp.Dispose()
@@ -350,14 +350,14 @@ Partial Public Class MyCartes
         mBoundsImage = MyBMPCalques.GetBoundsImage(nImages, mWidth, mHeight)
         onProgressInfoText("Dessin de l'image finalisée " & nImages.ToString & "/" & mNbImages.ToString)
         bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-        bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-        CONFIG.CARTE.ModeExport = True
+        bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
         gg = Graphics.FromImage(bmp)
         gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
         gg.Clear(Color.Transparent)
         DrawCALQUES(gg, nImages)
         gg.Dispose()
-        CONFIG.CARTE.ModeExport = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
         bmp.Save(BMPFinal.Fichier(nImages - 1))
         BMPFinal.IsFile(nImages - 1) = True
         bmp.Dispose()
@@ -382,8 +382,8 @@ Partial Public Class MyCartes
             onPerformStep()
             mBoundsImage = MyBMPCalques.GetBoundsImage(i, mWidth, mHeight)
             bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             gg = Graphics.FromImage(bmp)
             gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
             gg.Clear(Color.Transparent)
@@ -392,7 +392,7 @@ Partial Public Class MyCartes
             gg.SetClip(mReg, Drawing2D.CombineMode.Intersect)
             DrawCALQUES(gg, i)
             gg.Dispose()
-            CONFIG.CARTE.ModeExport = False
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
             bmp.Save(BMPFinal.Fichier(i - 1))
             BMPFinal.IsFile(i - 1) = True
             bmp.Dispose()
@@ -496,8 +496,8 @@ Partial Public Class MyCartes
                 If mEvite = False Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des fiches " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
@@ -510,7 +510,7 @@ Partial Public Class MyCartes
                         mFiches(ii).IsInListe = True
                         mFiches(ii).Draw(gg, True)
                     Next
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -588,14 +588,14 @@ Partial Public Class MyCartes
                 If Not mEvite Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des globes " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
                     '######### Mode Cadre #########
                     gg.SetClip(mBackGround.GetRoundedRectPath)
-                    CONFIG.CARTE.ModeExport = True
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     ' Any exception while drawing is swallowed, and the tile is still saved with
                     ' whatever was drawn before it.
                     Try
@@ -604,7 +604,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -649,8 +649,8 @@ Partial Public Class MyCartes
 
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des méridiens " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
@@ -667,7 +667,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -712,14 +712,14 @@ Partial Public Class MyCartes
                 If Not mEvite Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des parallèles " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
                     '######### Mode Cadre #########
                     gg.SetClip(mBackGround.GetRoundedRectPath)
-                    CONFIG.CARTE.ModeExport = True
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Try
                         mParalleles.mMinLatitude = mMeridiens.Min
                         mParalleles.mMaxLatitude = mMeridiens.Max
@@ -728,7 +728,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -807,8 +807,8 @@ Partial Public Class MyCartes
             If mEvite = False Then
                 bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                 onProgressInfoText("Dessin du cadre et de l'arrière plan " & k.ToString)
-                bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = True
+                bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 gg = Graphics.FromImage(bmp)
                 gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                 gg.Clear(Color.Transparent)

@@ -249,8 +249,8 @@ Partial Public Class MyCartes
                onProgressInfoText("Dessin du groupe d'objets :" & Cle & " " & i.ToString)
                ' The bitmap resolution follows CONFIG.CARTE.ImageResolution, so sizes that depend
                ' on DPI match the configured output.
-               BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-               CONFIG.CARTE.ModeExport = True
+               BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+               Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                G = Drawing.Graphics.FromImage(BMP)
 
                G.TranslateTransform(-BMPBounds.X, -BMPBounds.Y)
@@ -332,8 +332,8 @@ Partial Public Class MyCartes
 
             onProgressInfoText("Dessin du graphique :" & Cle & " " & i.ToString)
 
-            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             G = Drawing.Graphics.FromImage(BMP)
 
             ' The tile rectangle is given in map coordinates, so shifting by its origin lets Draw
@@ -416,8 +416,8 @@ Partial Public Class MyCartes
 
             onProgressInfoText("Dessin du tableau :" & Cle & " " & i.ToString)
 
-            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             G = Drawing.Graphics.FromImage(BMP)
 
             G.TranslateTransform(-BMPBounds.X, -BMPBounds.Y)
@@ -492,8 +492,8 @@ Partial Public Class MyCartes
 
                onProgressInfoText("Dessin du rapport :" & Cle & " " & i.ToString)
 
-               BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-               CONFIG.CARTE.ModeExport = True
+               BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+               Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                G = Drawing.Graphics.FromImage(BMP)
 
                G.TranslateTransform(-BMPBounds.X, -BMPBounds.Y)
@@ -588,8 +588,8 @@ Partial Public Class MyCartes
 
                   onProgressInfoText("Dessin des icônes " & Cle & " " & j.ToString)
 
-                  BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                  CONFIG.CARTE.ModeExport = True
+                  BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                  Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                   G = Drawing.Graphics.FromImage(BMP)
 
                   G.TranslateTransform(-BMPBounds.X, -BMPBounds.Y)
@@ -743,8 +743,8 @@ Partial Public Class MyCartes
 
             onProgressInfoText("Dessin des légendes des icônes " & j.ToString)
 
-            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             G = Drawing.Graphics.FromImage(BMP)
 
             G.TranslateTransform(-BMPBounds.X, -BMPBounds.Y)
@@ -808,8 +808,8 @@ Partial Public Class MyCartes
 
             onProgressInfoText("Dessin du bandeau " & i.ToString)
 
-            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
 
             Dim G As Drawing.Graphics = Drawing.Graphics.FromImage(BMP)
 
@@ -821,7 +821,7 @@ Partial Public Class MyCartes
             G.Dispose()
 
             ' Export mode is set back to False after the banner is drawn.
-            CONFIG.CARTE.ModeExport = False
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
 
             SaveCalque(BMP, Cle, i - 1)
 

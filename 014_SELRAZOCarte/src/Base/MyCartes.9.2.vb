@@ -226,10 +226,10 @@ Namespace Base
                     If Not SkipDraw Then
                         Dim Bmp As New Bitmap(mRect.Width, mRect.Height)
                         onProgressInfoText("Dessin des contours " & i.ToString)
-                        Bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        Bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                         ' The global export flag is set before each tile is drawn, and these
                         ' methods leave it set.
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As System.Drawing.Graphics = Graphics.FromImage(Bmp)
                         ' Shifts full-map pixel coordinates so that this tile's top-left corner
                         ' becomes the bitmap origin.
@@ -356,8 +356,8 @@ Namespace Base
                     If Not SkipDraw Then
                         Dim Bmp As New Bitmap(mRect.Width, mRect.Height)
                         onProgressInfoText("Dessin de l'intérieur des zones " & i.ToString)
-                        Bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        Bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As System.Drawing.Graphics = Graphics.FromImage(Bmp)
 
 
@@ -522,8 +522,8 @@ Namespace Base
                     If Not SkipDraw Then
                         Dim Bmp As New Bitmap(mRect.Width, mRect.Height)
                         onProgressInfoText("Dessin des symboles des zones " & i.ToString)
-                        Bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        Bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As System.Drawing.Graphics = Graphics.FromImage(Bmp)
                         g.TranslateTransform(0 - mRect.X, 0 - mRect.Y)
 
@@ -612,8 +612,8 @@ Namespace Base
                     If Not SkipDraw Then
                         Dim Bmp As New Bitmap(mRect.Width, mRect.Height)
                         onProgressInfoText("Dessin des contours " & i.ToString)
-                        Bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        Bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As System.Drawing.Graphics = Graphics.FromImage(Bmp)
                         Dim m As Drawing2D.Matrix = Me.GetTransformMatrix
                         m.Translate(0 - mRect.X, 0 - mRect.Y, MatrixOrder.Append)

@@ -600,7 +600,7 @@ NextV:
                 ' The value table's ID is renamed to IDFic1 so both tables share the By column.
                 ' For a text ID, the length is set first to the length of IDFic2.
                 If IDFic1.ToUpper <> IDFic2.ToUpper Then
-                    If MyIDVAL.mType = MyVariable.TypeDeVariable.Texte Then
+                    If MyIDVAL.mType = MyVariable.TypeDeVariable.C Then
                         Syntaxe &= "  Length " & IDFic1 & " = " & MyIDVAL.Longueur.ToString & " ;" & vbCrLf
                     End If
                     Syntaxe &= "  " & IDFic1 & " = " & IDFic2 & " ;" & vbCrLf

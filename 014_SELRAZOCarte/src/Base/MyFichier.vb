@@ -665,7 +665,7 @@ Public Class MyFichier
             ' The key on the value copy is renamed to IDFic1 so both tables join by the same name.
             ' For a string key, the length is set first to match IDFic2.
             If IDFic1.ToUpper <> IDFic2.ToUpper Then
-                If V2.mType = Parseur.MyVariable.TypeDeVariable.CHAINE Then
+                If V2.mType = Parseur.MyVariable.TypeDeVariable.C Then
                     S += "  Length " + IDFic1 + " = " + V2.Longueur.ToString + " ;" + vbCrLf
                 End If
                 S += "  " + IDFic1 + " = " + IDFic2 + " ;" + vbCrLf

@@ -645,10 +645,10 @@ Public Class MyIntersection
         VAr = CType(IA1.Variables.Item(IA1.IDIndex).Clone, MyVariable)
         VAr.Nom = VAr.Nom
         Vs.Add(VAr)
-        Vs.Add("DISTANCE", TypeDeVariable.Reel, "0.00", "")
-        Vs.Add("TEMPS", TypeDeVariable.Reel, "0.00", "")
-        Vs.Add("DISTANCE_STR", TypeDeVariable.Texte, "", "", 100)
-        Vs.Add("TEMPS_STR", TypeDeVariable.Texte, "", "", 100)
+        Vs.Add("DISTANCE", TypeDeVariable.Numeric, "0.00", "")
+        Vs.Add("TEMPS", TypeDeVariable.Numeric, "0.00", "")
+        Vs.Add("DISTANCE_STR", TypeDeVariable.C, "", "", 100)
+        Vs.Add("TEMPS_STR", TypeDeVariable.C, "", "", 100)
 
         NouveauTab = New MyTable
 
@@ -732,10 +732,10 @@ Public Class MyIntersection
         VAr2.Nom &= "_DEST"
         Vs.Add(VAr2)
 
-        Vs.Add("DISTANCE", TypeDeVariable.Reel, "0.00", "")
-        Vs.Add("TEMPS", TypeDeVariable.Reel, "0.00", "")
-        Vs.Add("DISTANCE_STR", TypeDeVariable.Texte, "", "", 100)
-        Vs.Add("TEMPS_STR", TypeDeVariable.Texte, "", "", 100)
+        Vs.Add("DISTANCE", TypeDeVariable.Numeric, "0.00", "")
+        Vs.Add("TEMPS", TypeDeVariable.Numeric, "0.00", "")
+        Vs.Add("DISTANCE_STR", TypeDeVariable.C, "", "", 100)
+        Vs.Add("TEMPS_STR", TypeDeVariable.C, "", "", 100)
 
         NouveauTab = New MyTable
 
@@ -837,7 +837,7 @@ Public Class MyIntersection
         If VAr2.Nom = VAr1.Nom Then VAr2.Nom &= "_2"
         Vs.Add(VAr2)
 
-        Vs.Add("DISTANCE", TypeDeVariable.Reel, "0.00", "")
+        Vs.Add("DISTANCE", TypeDeVariable.Numeric, "0.00", "")
 
         NouveauTab = New MyTable
         NouveauTab.NouveauFichier = Fichier

@@ -504,10 +504,10 @@ Namespace Base
             LVs.Add(vp)
             ' These columns must stay in this order to match the LVs(1) to LVs(4) indexes filled
             ' below. LVs(0) is the copied identifier column.
-            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numerique, "0.00", "")
-            LVs.Add("TEMPS", MyVariable.TypeDeVariable.Numerique, "0.00", "")
-            LVs.Add("DISTANCE_STR", MyVariable.TypeDeVariable.Text, "", "", 100)
-            LVs.Add("TEMPS_STR", MyVariable.TypeDeVariable.Text, "", "", 100)
+            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
+            LVs.Add("TEMPS", MyVariable.TypeDeVariable.Numeric, "0.00", "")
+            LVs.Add("DISTANCE_STR", MyVariable.TypeDeVariable.C, "", "", 100)
+            LVs.Add("TEMPS_STR", MyVariable.TypeDeVariable.C, "", "", 100)
 
             Tab = New MyTable
             Tab.NouveauFichier = Fichier
@@ -564,10 +564,10 @@ Namespace Base
             vp2 = IA1.Variables(IA1.IDIndex).Clone
             vp2.Nom = vp2.Nom & "_DEST"
             LVs.Add(vp2)
-            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numerique, "0.00", "")
-            LVs.Add("TEMPS", MyVariable.TypeDeVariable.Numerique, "0.00", "")
-            LVs.Add("DISTANCE_STR", MyVariable.TypeDeVariable.Text, "", "", 100)
-            LVs.Add("TEMPS_STR", MyVariable.TypeDeVariable.Text, "", "", 100)
+            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
+            LVs.Add("TEMPS", MyVariable.TypeDeVariable.Numeric, "0.00", "")
+            LVs.Add("DISTANCE_STR", MyVariable.TypeDeVariable.C, "", "", 100)
+            LVs.Add("TEMPS_STR", MyVariable.TypeDeVariable.C, "", "", 100)
 
 
             Tab = New MyTable
@@ -636,7 +636,7 @@ Namespace Base
                 vp2.Nom = vp2.Nom & "_2"
             End If
             LVs.Add(vp2)
-            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numerique, "0.00", "")
+            LVs.Add("DISTANCE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
 
             Tab = New MyTable
             Tab.NouveauFichier = Fichier

@@ -6,7 +6,7 @@ Public Class UndoFile
 
 	Public Sub New()
 		' The path is chosen once, when the object is built, inside the configured TEMP folder.
-		mPath = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "TEMP_Carte", "xml")
+		mPath = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "TEMP_Carte", "xml")
 	End Sub
 
 	ReadOnly Property Path() As String

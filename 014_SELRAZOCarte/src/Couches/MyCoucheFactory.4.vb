@@ -537,7 +537,7 @@ Namespace Couches
                         ' Switching from a text variable to a numeric one brings back the
                         ' configured interval macros, replacing the category ones set by
                         ' AppliquerCategoriesSansRedraw.
-                        If mVarAvant.mType = Parseur.MyVariable.TypeDeVariable.Texte Then
+                        If mVarAvant.mType = Parseur.MyVariable.TypeDeVariable.C Then
                             mInterval.mLegends.FirstMacroTexte = Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
                             mInterval.mLegends.MacroTexte = Config.Déclarations.CONFIG.CARTE.LegMacroTexte
                             mInterval.mLegends.LastMacroTexte = Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte

@@ -53,7 +53,7 @@ Partial Public MustInherit Class MyCoucheFactory
         If myVar Is Nothing Then Exit Function
         ' String variables cannot be split into quartile classes, so the user is warned and
         ' nothing changes.
-        If myVar.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Donnes_chaine Then
+        If myVar.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.C Then
             'Interdis Données categorie
             LANGMESSAGES.GetAvertissement("Carte.178")
             Return Nothing
@@ -371,7 +371,7 @@ Partial Public MustInherit Class MyCoucheFactory
                 Me.OpenPTSItems()
                 Me.OpenPaths()
             End If
-        ElseIf Me.Variables.Variable(NomVar).mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Donnes_chaine Then
+        ElseIf Me.Variables.Variable(NomVar).mType = Selrazo.Parseur.MyVariable.TypeDeVariable.C Then
             Me.SetCategorieVar(NomVar, Redessine, IsMessage)
         End If
     End Sub
@@ -682,7 +682,7 @@ Partial Public MustInherit Class MyCoucheFactory
 
 
         fV = Me.TableSELRAZO.VariablesAttributs
-        fV.Add(VarName, Selrazo.Parseur.MyVariable.TypeDeVariable.Donnes_chaine, "", "", MaxLen)
+        fV.Add(VarName, Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", MaxLen)
         ipos = fV.IndiceVariable(VarName)
 
         Dim Fichier As String

@@ -602,7 +602,7 @@ Namespace Couches
 
             ' An unknown folder triggers an offer to register it as a library; the check is
             ' repeated below because the user may decline or cancel.
-            If Not CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
                 If LANGMESSAGES.GetOuiNon("Carte.118", "PATH", IO.Path.GetDirectoryName(PathTableSELRAZO)) = System.Windows.Forms.DialogResult.Yes Then
                     With New Formes.Configuration.Library(IO.Path.GetDirectoryName(PathTableSELRAZO))
                         .ShowDialog()
@@ -610,8 +610,8 @@ Namespace Couches
                 End If
             End If
 
-            If CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
-                LibTableSELRAZO = CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(PathTableSELRAZO))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
+                LibTableSELRAZO = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(PathTableSELRAZO))
                 NomFicTableSELRAZO = System.IO.Path.GetFileNameWithoutExtension(PathTableSELRAZO)
                 ' The source shape file sits beside the table with the same base name:
                 ' "dir\communes.selrazo" gives "communes" and "dir\communes.msh".
@@ -630,8 +630,8 @@ Namespace Couches
             Else
                 If LibTableSELRAZO <> Nothing Then
 
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
-                        Dim Chemin As String = CONFIG.GENERAL.mLibs.Item(LibTableSELRAZO)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
+                        Dim Chemin As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(LibTableSELRAZO)
                         ' The library lookup only finds the table under the ".selrazo" extension.
                         If System.IO.File.Exists(System.IO.Path.Combine(Chemin, NomFicTableSELRAZO & ".selrazo")) Then
                             PathTableSELRAZO = System.IO.Path.Combine(Chemin, NomFicTableSELRAZO & ".selrazo")

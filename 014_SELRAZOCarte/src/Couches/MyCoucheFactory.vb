@@ -31,9 +31,9 @@ Namespace Couches
             IDIndex = -1
             ValeurIndex = -1
             ValueType = Fonctions.TypeValeur.Numerique
-            SchemaDeCouleurs = CONFIG.CARTE.SchemaCouleurDefaut
-            SchemaDePuces = CONFIG.CARTE.SchemaPuceDefaut
-            SchemaDeBordures = CONFIG.CARTE.SchemaBordureDefaut
+            SchemaDeCouleurs = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefaut
+            SchemaDePuces = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaPuceDefaut
+            SchemaDeBordures = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaBordureDefaut
             SchemaDeFleches = "Defaut"
             TypeDeSchema = Base.Divers.TypeDeSchemaEnum.Couleurs
             Graphs = New Diagrammes.MyGraphs
@@ -313,10 +313,10 @@ Namespace Couches
                 Dim CarteImage As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                 Carte.onProgressInfoText("Dessin des étiquettes :" & myEti.ID & " " & nImages.ToString)
 
-                CarteImage.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                CarteImage.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 ' Export mode is switched on just for this tile's drawing and switched off right
                 ' after.
-                CONFIG.CARTE.ModeExport = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim g As Graphics = Graphics.FromImage(CarteImage)
                 ' Shifts map pixel coordinates into the tile. A tile at X=512 draws a map point at
                 ' x=600 at x=88 in the bitmap.
@@ -329,7 +329,7 @@ Namespace Couches
                 Dim RealBounds As MyRectangleF = Carte.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                 DrawEtiquettes(g, myEti.ID, RealBounds.ToRectangleF, BoundsImage)
                 g.Dispose()
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                 Carte.SaveCalque(CarteImage, IDCurImage, nImages - 1)
                 CarteImage.Dispose()
             End If
@@ -422,8 +422,8 @@ Namespace Couches
                             Dim CarteImage As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                             Carte.onProgressInfoText("Dessin des étiquettes :" & myEti.ID & " " & i.ToString)
 
-                            CarteImage.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            CarteImage.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(CarteImage)
                             ' Same shift as the single-tile overload. Map pixel coordinates minus
                             ' the tile origin give bitmap coordinates.
@@ -432,7 +432,7 @@ Namespace Couches
                             Dim RealBounds As MyRectangleF = Carte.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                             DrawEtiquettes(g, myEti.ID, RealBounds.ToRectangleF, BoundsImage)
                             g.Dispose()
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             Carte.SaveCalque(CarteImage, EtiquetteID, i - 1)
                             CarteImage.Dispose()
                         End If

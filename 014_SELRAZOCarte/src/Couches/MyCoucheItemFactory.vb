@@ -519,7 +519,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
                     mIsMissing = True
                 End Try
             End If
-        ElseIf oParent.Variables(oParent.ValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.Texte Then
+        ElseIf oParent.Variables(oParent.ValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.C Then
             s = oParent.TableSELRAZO.Cell(IndexPostionDansFichier, oParent.ValeurIndex + 1)
             If s <> Nothing Then
                 Try

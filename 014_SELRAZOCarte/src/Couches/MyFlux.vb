@@ -992,21 +992,21 @@ Namespace Couches
                         LongMAXIDFLUX = Flu.Identifiant.Length
                     End If
                 Next
-                Vs.Add("IDFLUX", Parseur.MyVariable.TypeDeVariable.Texte, "", "", LongMAXIDFLUX)
+                Vs.Add("IDFLUX", Parseur.MyVariable.TypeDeVariable.C, "", "", LongMAXIDFLUX)
                 For i As Integer = 0 To Me.Count - 1
                     Dim Flu As MyFlu = Me(i)
                     If Flu.IDOri.Length > LongMAXIDFLUX Then
                         LongMAXIDFLUX = Flu.IDOri.Length
                     End If
                 Next
-                Vs.Add("IDORI", Parseur.MyVariable.TypeDeVariable.Texte, "", "", LongMAXIDFLUX)
+                Vs.Add("IDORI", Parseur.MyVariable.TypeDeVariable.C, "", "", LongMAXIDFLUX)
                 For i As Integer = 0 To Me.Count - 1
                     Dim Flu As MyFlu = Me(i)
                     If Flu.IDDest.Length > LongMAXIDFLUX Then
                         LongMAXIDFLUX = Flu.IDDest.Length
                     End If
                 Next
-                Vs.Add("IDDEST", Parseur.MyVariable.TypeDeVariable.Texte, "", "", LongMAXIDFLUX)
+                Vs.Add("IDDEST", Parseur.MyVariable.TypeDeVariable.C, "", "", LongMAXIDFLUX)
                 TMP1.InitTab(Vs)
                 ' The rebuilt table always puts the flow id, origin and destination in columns 0,
                 ' 1 and 2. The layer's indexes are reset to match before the rows are written.

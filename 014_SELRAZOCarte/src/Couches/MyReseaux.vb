@@ -825,8 +825,8 @@ Fin:
                 If lDest < R.mNoeudDest.Length Then lDest = R.mNoeudDest.Length
             Next
             Dim TV As MyVariables = Me.TableSELRAZO.VariablesAttributs
-            TV.Add(TV.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.Texte, "", "Noeud d'origine du réseau", lOri)
-            TV.Add(TV.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.Texte, "", "Noeud de destination du réseau", lDest)
+            TV.Add(TV.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.C, "", "Noeud d'origine du réseau", lOri)
+            TV.Add(TV.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.C, "", "Noeud de destination du réseau", lDest)
             ' The two new columns are appended last, so their indexes are the last two.
             mNoeudOriIndex = TV.Count - 2
             mNoeudDestIndex = TV.Count - 1
@@ -1278,8 +1278,8 @@ Fin:
                 If Not IsContinue Then
                     Dim objBitmap As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                     oC.onProgressInfoText("Dessin du réseau :" & NomX & " " & i.ToString)
-                    objBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    objBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Dim myGraphics As Graphics = Graphics.FromImage(objBitmap)
                     myGraphics.Clear(Color.Transparent)
                     If Not oC.TranslateDeplacement Is Nothing Then
@@ -1418,8 +1418,8 @@ Fin:
                 If Not IsContinue Then
                     Dim objBitmap As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                     oC.onProgressInfoText("Dessin du rapport statistique des réseaux :" & Nom & " " & i.ToString)
-                    objBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    objBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Dim myGraphics As Graphics = Graphics.FromImage(objBitmap)
                     myGraphics.TranslateTransform(-BoundsImage.X, -BoundsImage.Y)
                     myGraphics.Clear(Color.Transparent)

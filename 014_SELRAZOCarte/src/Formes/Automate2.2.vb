@@ -40,7 +40,7 @@ Public Class Automate2
         If Not mCs Is Nothing AndAlso Not mCs.Vars Is Nothing Then
             ListeVariables()
         End If
-        Rep.Text = CONFIG.GENERAL.Libs.Chemin("CARTES")
+        Rep.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Chemin("CARTES")
         ' No class list exists yet, so Appliquer and the tick and untick buttons stay inactive
         ' until a variable is chosen.
         IsApplique = False
@@ -388,7 +388,7 @@ Public Class Automate2
 
                     ' A library name typed in the folder box is turned into its path. Any other
                     ' text is used as a folder path as it stands.
-                    If CONFIG.GENERAL.mLibs.NomExist(Rep) Then Rep = CONFIG.GENERAL.mLibs.Chemin(Rep)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep) Then Rep = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(Rep)
 
                     Info.Text = Nothing
                     If bmp.Checked Then
@@ -507,7 +507,7 @@ Public Class Automate2
 #Region "Click bouton Parcourir"
 
     Private Sub Button4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button4.Click
-        FD.SelectedPath = CONFIG.GENERAL.Libs.Chemin("CARTES")
+        FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Chemin("CARTES")
         Dim DR As DialogResult = FD.ShowDialog
         If FD.SelectedPath <> "" And DR = DialogResult.OK Then
             Rep.Text = FD.SelectedPath

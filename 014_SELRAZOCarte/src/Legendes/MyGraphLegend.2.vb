@@ -364,7 +364,7 @@ Namespace Legendes
                 Val = New ArrayList
                 For i = 0 To Its.Count - 1
                     With Its(i)
-                        If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.CategorieHierarchique Then
+                        If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
                             Cat.Add(.Categorie)
                         Else
                             Cat.Add(.Stat.Q1)
@@ -397,11 +397,11 @@ Namespace Legendes
                 MyRad.mSchema = New MySchemaCouleurs(Its.mSchemaCouleur)
                 MyRad.mSeries.Clear()
                 MyRad.mR = Mr
-                MyRad.GridValues = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Reel, "0", "", Bounds)
+                MyRad.GridValues = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Numeric, "0", "", Bounds)
                 MyRad.Coord1 = New PointF(Mr, Mr)
                 MyRad.IsPoint = True
                 MyRad.mSeries.mX = New MySerie("X", Its.mLegends.Var.mType, Its.mLegends.Var.mFormat, "", Cat)
-                MyRad.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.FreeReel, "0", "", Val))
+                MyRad.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.Numeric, "0", "", Val))
                 MyRad.PoliceValeurs = Its.mLegends.mLeg.mT.GetMyTexte
                 MyRad.PoliceValeurs.Back.Bord.IsBord = False
                 MyRad.PoliceValeurs.Back.Back.IsBack = False
@@ -473,7 +473,7 @@ Namespace Legendes
                 ' Counts 10, 30 and 60 give slices 0-36, 36-144 and 144-360 degrees.
                 For i = 0 To Its.Count - 1
                     With Its(i)
-                        If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.CategorieHierarchique Then
+                        If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
                             Cat.Add(.Categorie)
                             Ang1.Add(Mn / (Mx) * 360)
                             Mn += .Stat.N
@@ -498,13 +498,13 @@ Namespace Legendes
                 MySlc.mSeries.Clear()
                 MySlc.mR = 4
                 MySlc.Coord1 = New PointF(5, 5)
-                If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.CategorieHierarchique Then
-                    MySlc.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.CategorieHierarchique, "", "", Cat)
+                If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
+                    MySlc.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.C, "", "", Cat)
                 Else
-                    MySlc.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.FreeReel, "0", "", Cat)
+                    MySlc.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Cat)
                 End If
-                MySlc.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.FreeReel, "0", "", Ang1))
-                MySlc.mSeries.mSeries.Add(New MySerie("A2", MyVariable.TypeDeVariable.FreeReel, "0", "", Ang2))
+                MySlc.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.Numeric, "0", "", Ang1))
+                MySlc.mSeries.mSeries.Add(New MySerie("A2", MyVariable.TypeDeVariable.Numeric, "0", "", Ang2))
                 MySlc.PoliceValeurs = Its.mLegends.mLeg.mT.GetMyTexte
                 MySlc.PoliceValeurs.Back.Bord.IsBord = False
                 MySlc.PoliceValeurs.Back.Back.IsBack = False
@@ -654,9 +654,9 @@ Namespace Legendes
                         MyBar.Bord.IsBord = False
                         MyBar.IsSchema = False
                         MyBar.mSeries.Clear()
-                        MyBar.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.FreeReel, "0", "", Bound)
-                        MyBar.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.FreeReel, "0.0 %", "", BackColors))
-                        MyBar.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.FreeReel, "0", "", Categories)
+                        MyBar.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Bound)
+                        MyBar.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0.0 %", "", BackColors))
+                        MyBar.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Numeric, "0", "", Categories)
 
                         Me.MyGr.AddItem(MyBar)
                     End If
@@ -671,7 +671,7 @@ Namespace Legendes
                 If Not Its.mLegends.Var Is Nothing Then
                     MyLab.mSeries.mX = New MySerie("X", Its.mLegends.Var.mType, Its.mLegends.Var.mFormat, "", Valeurs)
                 Else
-                    MyLab.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.FreeReel, "0.0", "", Valeurs)
+                    MyLab.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0.0", "", Valeurs)
                 End If
                 MyLab.PoliceValeurs = Its.mLegends.mLeg.mT.GetMyTexte
                 MyLab.PoliceValeurs.Back.Bord.IsBord = False
@@ -886,8 +886,8 @@ Namespace Legendes
                 mX += Pas
             Next
             MySpl.mSeries.Clear()
-            MySpl.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.FreeReel, "0", "", xs)
-            MySpl.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.FreeReel, "0", "", Ys))
+            MySpl.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", xs)
+            MySpl.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Ys))
             MyGr.AddItem(MySpl)
         End Sub
 

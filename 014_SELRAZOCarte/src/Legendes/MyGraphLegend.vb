@@ -183,7 +183,7 @@ Public Class MyGraphLegend : Implements ICloneable
             Me.MyGr.ReDraw()
 
             Me.mBMPGraph = Me.MyGr.GetBitmap(Me.SizeGraph.Width, Me.SizeGraph.Height)
-            Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             Return True
 
@@ -415,7 +415,7 @@ Public Class MyGraphLegend : Implements ICloneable
                 With Its.Item(i)
                     ' Text variables label each spoke with its category; other variables use the
                     ' class Q1.
-                    If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.TXT Then
+                    If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
                         TabR.Add(.Categorie)
                     Else
                         TabR.Add(.Stat.Q1)
@@ -442,12 +442,12 @@ Public Class MyGraphLegend : Implements ICloneable
             Rad.mSchema = New Schemas.MySchemaCouleur(Its.mSchemaCouleur)
             Rad.mSeries.Clear()
             Rad.mR = Ty
-            Rad.GridValues = New MySerie("BOUNDS", MyVariable.TypeDeVariable.REELSIMPLE, "0", "", TabW)
+            Rad.GridValues = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Numeric, "0", "", TabW)
             Rad.Coord1 = New PointF(Ty, Ty)
             Rad.IsPoint = True
 
             Rad.mSeries.mX = New MySerie("X", Its.mLegends.Var.mType, Its.mLegends.Var.mFormat, "", TabR)
-            Rad.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TabY))
+            Rad.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.Int64, "0", "", TabY))
             Rad.PoliceValeurs = Its.mLegends.mLeg.mT
             Rad.PoliceValeurs.Back.Bord.IsBord = False
             Rad.PoliceValeurs.Back.Interieur.IsBack = False
@@ -461,7 +461,7 @@ Public Class MyGraphLegend : Implements ICloneable
         Me.MyGr.ReDraw()
 
         Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-        Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
     End Sub
 
@@ -539,7 +539,7 @@ Public Class MyGraphLegend : Implements ICloneable
             For i = 0 To Its.Count - 1
 
                 With Its.Item(i)
-                    If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.TXT Then
+                    If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
                         TabY.Add(.Categorie)
                         ' For text variables each slice runs from the running total to the new
                         ' total, in degrees. With counts 10, 30 and 60 the slices span 0-36,
@@ -569,14 +569,14 @@ Public Class MyGraphLegend : Implements ICloneable
             Sly.mSeries.Clear()
             Sly.mR = 4
             Sly.Coord1 = New PointF(5, 5)
-            If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.TXT Then
-                Sly.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.TXT, "", "", TabY)
+            If Its.mLegends.Var.mType = MyVariable.TypeDeVariable.C Then
+                Sly.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.C, "", "", TabY)
             Else
-                Sly.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TabY)
+                Sly.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Int64, "0", "", TabY)
             End If
 
-            Sly.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TabX))
-            Sly.mSeries.mSeries.Add(New MySerie("A2", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TabB))
+            Sly.mSeries.mSeries.Add(New MySerie("A1", MyVariable.TypeDeVariable.Int64, "0", "", TabX))
+            Sly.mSeries.mSeries.Add(New MySerie("A2", MyVariable.TypeDeVariable.Int64, "0", "", TabB))
 
             Sly.PoliceValeurs = Its.mLegends.mLeg.mT
             Sly.PoliceValeurs.Back.Bord.IsBord = False
@@ -590,7 +590,7 @@ Public Class MyGraphLegend : Implements ICloneable
         Me.MyGr.ReDraw()
 
         Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-        Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
 
     End Sub
@@ -666,7 +666,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
                 Me.MyGr.ReDraw()
                 Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-                Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 Exit Sub
             End If
 
@@ -749,9 +749,9 @@ Public Class MyGraphLegend : Implements ICloneable
                         Barre.IsSchema = False
 
                         Barre.mSeries.Clear()
-                        Barre.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", T1)
-                        Barre.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.ENTIERLONG, "0.0 %", "", T2))
-                        Barre.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", t3)
+                        Barre.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Int64, "0", "", T1)
+                        Barre.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Int64, "0.0 %", "", T2))
+                        Barre.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Int64, "0", "", t3)
 
                         Me.MyGr.AddItem(Barre)
                     End If
@@ -767,7 +767,7 @@ Public Class MyGraphLegend : Implements ICloneable
             If Not Its.mLegends.Var Is Nothing Then
                 Li.mSeries.mX = New MySerie("X", Its.mLegends.Var.mType, Its.mLegends.Var.mFormat, "", TabY)
             Else
-                Li.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.ENTIERLONG, "0.0", "", TabY)
+                Li.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Int64, "0.0", "", TabY)
             End If
             Li.PoliceValeurs = Its.mLegends.mLeg.mT
             Li.PoliceValeurs.Back.Bord.IsBord = False
@@ -798,7 +798,7 @@ Public Class MyGraphLegend : Implements ICloneable
         Me.MyGr.ReDraw()
 
         Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-        Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
     End Sub
 
@@ -862,7 +862,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
                 Me.MyGr.ReDraw()
                 Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-                Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 Exit Sub
 
             End If
@@ -909,7 +909,7 @@ Public Class MyGraphLegend : Implements ICloneable
         Me.MyGr.ReDraw()
 
         Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, Me.MyGr.BMP_HEIGHT)
-        Me.mBMPGraph.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Me.mBMPGraph.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
     End Sub
 
     Private Function GetNbDecimales(ByVal Nb As Double) As Integer
@@ -1014,8 +1014,8 @@ Public Class MyGraphLegend : Implements ICloneable
 
         Deriv.mSeries.Clear()
 
-        Deriv.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TX)
-        Deriv.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.ENTIERLONG, "0", "", TY))
+        Deriv.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Int64, "0", "", TX)
+        Deriv.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Int64, "0", "", TY))
 
         MyGr.AddItem(Deriv)
 

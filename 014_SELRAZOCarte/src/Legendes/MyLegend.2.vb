@@ -29,7 +29,7 @@ Namespace Legendes
         ''' Global keeps this name from resolving to the enclosing MyLegend class. This object holds
         ''' the font, margins and symbol size shared by every layout.
         ''' </summary>
-        Public mLeg As New Global.SELRAZO.Graph.MyLegend(CONFIG.CARTE.Legende)
+        Public mLeg As New Global.SELRAZO.Graph.MyLegend(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Legende)
         Public mReseau As MyReseau
         Public mFlu As MyFlu
         Public mPoly As MyPolygone
@@ -38,7 +38,7 @@ Namespace Legendes
         ''' </summary>
         Public mPoint As MyVille
         Public mCercle As MyCercle
-        Public BackManquant As New MyPathBackground(CONFIG.CARTE.BackMissing)
+        Public BackManquant As New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackMissing)
 
         ''' <summary>
         ''' Kept out of serialization.
@@ -136,7 +136,7 @@ Namespace Legendes
             Dim St As String = GetTexte(IsFirst, IsLast)
             ' Switches to the export font only while the path is built. It is switched back to the
             ' drawing font below, and both calls must stay paired.
-            mLeg.mT.F = CONFIG.CARTE.GetFontExport(mLeg.mT.F)
+            mLeg.mT.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(mLeg.mT.F)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
             ' The text is drawn as a path so BackTexte fills the glyphs and Bord outlines them.
@@ -145,7 +145,7 @@ Namespace Legendes
             mLeg.mT.BackTexte.Back.Draw(g, GP)
             mLeg.mT.BackTexte.Bord.Draw(g, GP, True)
             GP.Dispose()
-            mLeg.mT.F = CONFIG.CARTE.GetFontDessin(mLeg.mT.F)
+            mLeg.mT.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(mLeg.mT.F)
             stF.Dispose()
             g.TranslateTransform(-PositionRelative.X, -PositionRelative.Y)
         End Sub

@@ -17,19 +17,19 @@ Public Class MyLegend
     Implements ICloneable, IDisposable
     Public oParent As MyLegends
     Public mType As MyLegends.TypeDeLegende = MyLegends.TypeDeLegende.Classes
-    Public mLeg As New Graph.MyLegend(CONFIG.CARTE.Legende)
+    Public mLeg As New Graph.MyLegend(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Legende)
     Public Stat As New MyStat
     Public mCoucheItem As MyCoucheItemFactory
     Public mIcone As MyIcone
     Public mGraph As MyGraphItemFactory
     Public IsManquant As Boolean = False
-    Public BackManquant As MyBackground = New MyBackground(CONFIG.CARTE.BackMissing)
+    Public BackManquant As MyBackground = New MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackMissing)
     Public FlecheManquant As MyFleche = New MyFleche(True)
-    Public ManquantTexte As String = CONFIG.CARTE.mAPTEXTManquant
+    Public ManquantTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.mAPTEXTManquant
     Public LabelValeur As String
-    Public MacroTexte As String = CONFIG.CARTE.LegMacroTexte
-    Public FirstMacroTexte As String = CONFIG.CARTE.LegFirstMacroTexte
-    Public LastMacroTexte As String = CONFIG.CARTE.LegLastMacroTexte
+    Public MacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+    Public FirstMacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+    Public LastMacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
     Public IsTextePerso As Boolean = False
     Public TextePerso As String = ""
     Public TexteOrigine As String = ""
@@ -142,7 +142,7 @@ Public Class MyLegend
         ' The export font is used only to build the text path and is swapped back to the drawing
         ' font after drawing. If the swap back runs before AddString, the path is built with the
         ' drawing font.
-        mLeg.mT.F = CONFIG.CARTE.GetFontExport(mLeg.mT.F)
+        mLeg.mT.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(mLeg.mT.F)
         ' These rendering settings stay on g after this method returns.
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
@@ -151,7 +151,7 @@ Public Class MyLegend
         mLeg.mT.BackTexte.Interieur.Draw(g, _P)
         mLeg.mT.BackTexte.Bord.Draw(g, _P, True)
         _P.Dispose()
-        mLeg.mT.F = CONFIG.CARTE.GetFontDessin(mLeg.mT.F)
+        mLeg.mT.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(mLeg.mT.F)
         t.Dispose()
 
         g.TranslateTransform(-PositionRelative.X, -PositionRelative.Y)

@@ -33,16 +33,16 @@ Namespace Legendes
         ''' Orientation, style, texts and gradient length start from CONFIG.CARTE when the object is
         ''' created.
         ''' </summary>
-        Public Orientation As TypeOrientationLegende = CONFIG.CARTE.LegOrientation
-        Public mLeg As SELRAZO.Graph.MyLegend = New SELRAZO.Graph.MyLegend(CONFIG.CARTE.Legende)
-        Public MacroTexte As String = CONFIG.CARTE.LegMacroTexte
-        Public FirstMacroTexte As String = CONFIG.CARTE.LegFirstMacroTexte
-        Public LastMacroTexte As String = CONFIG.CARTE.LegLastMacroTexte
+        Public Orientation As TypeOrientationLegende = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegOrientation
+        Public mLeg As SELRAZO.Graph.MyLegend = New SELRAZO.Graph.MyLegend(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Legende)
+        Public MacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+        Public FirstMacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+        Public LastMacroTexte As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
         ''' <summary>
         ''' Length of the gradient in the two continuous layouts. Draw stores it into Size.Width or
         ''' Size.Height.
         ''' </summary>
-        Public HauteurDegrade As Integer = CONFIG.CARTE.LegHauteurDegrade
+        Public HauteurDegrade As Integer = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegHauteurDegrade
         Public Size As Size = New Size
         Public Stat As MyStat = New MyStat
         ''' <summary>

@@ -185,7 +185,7 @@ Namespace MenuCarte
             ' single file goes through the File.Exists guard in the string overload.
             Dim brOpen As OpenFile = New OpenFile
             brOpen.MultiSelect = True
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre3")
             ' An OK result with an empty name opens nothing and leaves the remembered folder
             ' unchanged.
@@ -199,7 +199,7 @@ Namespace MenuCarte
                 ' C:\Cartes\france.msh it stores C:\Cartes. The folder is stored only after the
                 ' layers have been opened, so an exception while opening leaves the previous
                 ' folder in place.
-                CONFIG.GENERAL.LastDirectoryVisited = brOpen.FileName.Substring(0, brOpen.FileName.LastIndexOf("\"))
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = brOpen.FileName.Substring(0, brOpen.FileName.LastIndexOf("\"))
             End If
             brOpen.MultiSelect = False
         End Sub
@@ -221,7 +221,7 @@ Namespace MenuCarte
         ''' </summary>
         Public Shared Sub MenuAjouteMSH()
             Dim brOpen As OpenFile = New OpenFile
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre3")
 
             If brOpen.ShowDialog = Windows.Forms.DialogResult.OK AndAlso brOpen.FileName <> "" Then
@@ -241,7 +241,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSaveMSH()
             Dim brSave As SaveFile = New SaveFile
 
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = LANG.GetString("Filtre1")
             brSave.IsValideNameCouche = True
 
@@ -254,7 +254,7 @@ Namespace MenuCarte
         Public Shared Sub MenuOuvreMMT()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre2")
             res = brOpen.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
@@ -268,7 +268,7 @@ Namespace MenuCarte
             If IO.File.Exists(Path) Then
                 Dim brSave As SaveFile = New SaveFile
 
-                brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+                brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
                 brSave.Filter = LANG.GetString("Filtre1")
                 brSave.IsValideNameCouche = True
 
@@ -289,7 +289,7 @@ Namespace MenuCarte
             Dim MsgSup As String
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre3")
             res = brOpen.ShowDialog
             MsgSup = brOpen.FileName
@@ -315,7 +315,7 @@ Namespace MenuCarte
         Public Shared Sub MenuOuvreValeursFonctionMMT()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre2")
             res = brOpen.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
@@ -339,7 +339,7 @@ Namespace MenuCarte
         Public Shared Sub MenuOuvreCARTE()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre4")
             res = brOpen.ShowDialog
             If brOpen.FileName <> "" And res = Windows.Forms.DialogResult.OK Then
@@ -360,7 +360,7 @@ Namespace MenuCarte
         Public Shared Sub MenuOuvreStyleCARTE()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre4")
             res = brOpen.ShowDialog
             If brOpen.FileName <> "" And res = Windows.Forms.DialogResult.OK Then
@@ -389,7 +389,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverFondDeCarteSELRAZO()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             ' The background is saved with ExportXY and the Filtre2 filter, not with the layer
             ' filter used by the MSH saves.
             brSave.Filter = LANG.GetString("Filtre2")
@@ -408,7 +408,7 @@ Namespace MenuCarte
             Dim res As Windows.Forms.DialogResult
             ' Starts in the configured IMAGES library folder rather than the last visited one, and
             ' does not update LastDirectoryVisited afterwards.
-            brOpen.InitialDirectory = CONFIG.GENERAL.Libs.Chemin("IMAGES")
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Chemin("IMAGES")
             brOpen.Filter = LANG.GetString("Filtre12")
             res = brOpen.ShowDialog
             If brOpen.FileName <> "" And res = Windows.Forms.DialogResult.OK Then
@@ -479,7 +479,7 @@ Namespace MenuCarte
         Public Shared Sub AssistantImportExcelDirect()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = "Fichier Excel (*.xls)|*.xls|Fichier Excel (*.xlsx)|*.xlsx"
             res = brOpen.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
@@ -1310,7 +1310,7 @@ Namespace MenuCarte
         Public Shared Sub MenuAjouterObjetsMMT()
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre2")
             res = brOpen.ShowDialog
             If brOpen.FileName <> "" And res = Windows.Forms.DialogResult.OK Then
@@ -1331,7 +1331,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverObjetsMMT()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = LANG.GetString("Filtre2")
             res = brSave.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
@@ -1346,7 +1346,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverReseauxMSH()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = "Prefixe des fichiers|*"
             brSave.IsValideNameCouche = True
             res = brSave.ShowDialog
@@ -1358,7 +1358,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverPolygonesMSH()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = LANG.GetString("Filtre1")
             brSave.IsValideNameCouche = True
             res = brSave.ShowDialog
@@ -1370,7 +1370,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverCerclesMSH()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = LANG.GetString("Filtre1")
             brSave.IsValideNameCouche = True
             res = brSave.ShowDialog
@@ -1387,7 +1387,7 @@ Namespace MenuCarte
         Public Shared Sub MenuAjouterVillesMMT(ByVal Direct As Boolean)
             Dim brOpen As OpenFile = New OpenFile
             Dim res As Windows.Forms.DialogResult
-            brOpen.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brOpen.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brOpen.Filter = LANG.GetString("Filtre2")
             res = brOpen.ShowDialog
             If brOpen.FileName <> "" And res = Windows.Forms.DialogResult.OK Then
@@ -1405,7 +1405,7 @@ Namespace MenuCarte
         Public Shared Sub MenuSauverVillesMSH()
             Dim brSave As SaveFile = New SaveFile
             Dim res As Windows.Forms.DialogResult
-            brSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            brSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             brSave.Filter = LANG.GetString("Filtre1")
             brSave.IsValideNameCouche = True
             res = brSave.ShowDialog

@@ -45,7 +45,7 @@ Namespace Procedures
             ' the name exists in CONFIG.GENERAL.mLibs.
             FicAI = Fonctions.RenvoiFichier(FicAI, ".selrazo", False)
 
-            If CONFIG.GENERAL.mLibs.NomExist(RepMSH) Then RepMSH = CONFIG.GENERAL.mLibs(RepMSH)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(RepMSH) Then RepMSH = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(RepMSH)
 
             Try
                 ' The reader is built only for its constructor's work. Any exception is logged and
@@ -57,8 +57,8 @@ Namespace Procedures
         End Sub
 
         Public Sub MigrerRepertoire(ByVal Rep1 As String, ByVal Rep2 As String)
-            If CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = CONFIG.GENERAL.mLibs(Rep1)
-            If CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = CONFIG.GENERAL.mLibs(Rep2)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep1)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep2)
 
             If Directory.Exists(Rep1) Then
                 If Directory.Exists(Rep2) Then

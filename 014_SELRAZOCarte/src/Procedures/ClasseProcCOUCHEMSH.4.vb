@@ -45,8 +45,8 @@ Partial Public Class ClasseProcCOUCHEMSH
         ' each call falls back to it. Both are saved to the configuration and kept for later
         ' sessions.
         If Op.Args("APPID").IsInit Or Op.Args("APPCODE").IsInit Then
-            CONFIG.CARTE.HereApiID = Op.Args("APPID").GetString(CONFIG.CARTE.HereApiID)
-            CONFIG.CARTE.HereApiCode = Op.Args("APPCODE").GetString(CONFIG.CARTE.HereApiCode)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID = Op.Args("APPID").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode = Op.Args("APPCODE").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode)
             MyCONFIG.Save()
         End If
 

@@ -626,12 +626,12 @@ Namespace Procedures
             End If
 
             If Op.Args("TYPE").IsInit = True Then
-                v.mType = MyVariable.GetTypeVariable(Op.Args("TYPE").GetString(MyVariable.TypeDeVariable.MyDouble.ToString))
+                v.mType = MyVariable.GetTypeVariable(Op.Args("TYPE").GetString(MyVariable.TypeDeVariable.[Double].ToString))
             Else
-                v.mType = MyVariable.TypeDeVariable.MyDouble
+                v.mType = MyVariable.TypeDeVariable.[Double]
             End If
 
-            If v.mType = MyVariable.TypeDeVariable.MyString Then
+            If v.mType = MyVariable.TypeDeVariable.C Then
                 ' The length applies only to string variables and is 64 when LONGUEUR is absent.
                 v.Longueur = Op.Args("LONGUEUR").GetInteger(64)
             End If

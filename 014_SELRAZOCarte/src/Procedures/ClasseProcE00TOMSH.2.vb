@@ -62,12 +62,12 @@ Public Class ClasseProcE00TOMSH
 
         ' A registered library name is replaced by its path. Anything else is used as a literal
         ' directory.
-        If CONFIG.GENERAL.mLibs.NomExist(Rep1) Then
-            Rep1 = CONFIG.GENERAL.mLibs.Chemin(Rep1)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) Then
+            Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(Rep1)
         End If
 
-        If CONFIG.GENERAL.mLibs.NomExist(Rep2) Then
-            Rep2 = CONFIG.GENERAL.mLibs.Chemin(Rep2)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) Then
+            Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(Rep2)
         End If
 
         If Directory.Exists(Rep1) Then

@@ -60,8 +60,8 @@ Namespace Procedures
             Dim fi As IO.FileInfo
 
             ' A library name is replaced by its path. Anything else is used as a path.
-            If CONFIG.GENERAL.mLibs.NomExist(Rep1) = True Then Rep1 = CONFIG.GENERAL.mLibs.Chemin(Rep1)
-            If CONFIG.GENERAL.mLibs.NomExist(Rep2) = True Then Rep2 = CONFIG.GENERAL.mLibs.Chemin(Rep2)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) = True Then Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(Rep1)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) = True Then Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(Rep2)
 
             If IO.Directory.Exists(Rep1) = True Then
                 If IO.Directory.Exists(Rep2) = True Then

@@ -61,8 +61,8 @@ Public Class ClasseProcMIFTOMSH
     Sub MigrerRepertoire(ByVal Rep1 As String, ByVal Rep2 As String)
         ' Names registered in the library list are replaced by their path; any other value is used
         ' as a literal path.
-        If CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = CONFIG.GENERAL.mLibs(Rep1)
-        If CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = CONFIG.GENERAL.mLibs(Rep2)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep1)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep2)
         If Directory.Exists(Rep1) Then
             If Directory.Exists(Rep2) Then
                 ' Only the top directory is scanned; subfolders are not searched.

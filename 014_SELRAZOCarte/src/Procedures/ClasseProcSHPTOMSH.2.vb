@@ -107,8 +107,8 @@ Public Class ClasseProcSHPTOMSH
 
     Public Sub MigrerRepertoire(ByVal Rep1 As String, ByVal Rep2 As String)
 
-        If CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = CONFIG.GENERAL.mLibs(Rep1)
-        If CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = CONFIG.GENERAL.mLibs(Rep2)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep1) Then Rep1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep1)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Rep2) Then Rep2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(Rep2)
 
         If IO.Directory.Exists(Rep1) Then
             If IO.Directory.Exists(Rep2) Then

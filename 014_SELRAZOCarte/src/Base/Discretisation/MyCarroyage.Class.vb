@@ -263,7 +263,7 @@ Public Class MyCarroyage
             End If
 
             Dim bm As New Bitmap(Oc.mWidth, Oc.mHeight)
-            bm.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            bm.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             Oc.onProgressInfoText("Dessin du carroyage")
             Oc.onPerformStep()

@@ -48,8 +48,8 @@ Namespace Base.Divers
     ''' the two tool window colours.
     ''' </summary>
     Sub New()
-        mBack.Back.Col1 = CONFIG.GENERAL.ToolWindowsC1
-        mBack.Back.Col2 = CONFIG.GENERAL.ToolWindowsC2
+        mBack.Back.Col1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+        mBack.Back.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
         mBack.Back.IsBack = True
         mBack.Back.IsDegrade = True
         mBack.Back.BackDegrade = IBack.TypeDegrade.DegradeV

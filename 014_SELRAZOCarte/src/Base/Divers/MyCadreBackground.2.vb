@@ -24,8 +24,8 @@ Namespace Base.Divers
 
     Public Oc As ICarte
     Public mBord As New MyBordReseau("Defaut")
-    Public mBack As New MyBackPathInterieur(CONFIG.CARTE.BackArrierePlan)
-    Public BackCadre As New MyBackPathInterieur(CONFIG.CARTE.BackCadre)
+    Public mBack As New MyBackPathInterieur(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackArrierePlan)
+    Public BackCadre As New MyBackPathInterieur(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackCadre)
     Public Is3DEffect As Boolean = False
     ''' <summary>
     ''' EpEffect is the shadow depth in pixels and OpaciteEffect a percentage, both used by
@@ -166,7 +166,7 @@ Namespace Base.Divers
         End If
 
         Dim b As New Bitmap(Oc.GetWidth, Oc.GetHeight)
-        b.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        b.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim Gb As Graphics = Graphics.FromImage(b), s As New SolidBrush(Me.ColEffect)
         Gb.Clear(Color.Transparent)
         Gb.FillRegion(s, R)

@@ -432,7 +432,7 @@ Namespace Base.Divers
                         bm.SetResolution(Déclarations.CONFIG.CARTE.ImageResolution, Déclarations.CONFIG.CARTE.ImageResolution)
                         ' ModeExport is set only while a tile is being drawn and is reset before
                         ' the tile is saved.
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim gr As Graphics = Graphics.FromImage(bm)
                         ' The shift makes map coordinates land inside this tile's bitmap.
                         gr.TranslateTransform(0 - b.X, 0 - b.Y)
@@ -577,7 +577,7 @@ Namespace Base.Divers
                     Dim bm As New Bitmap(b.Width, b.Height)
                     oC.onProgressInfoText("Dessin des ancres: " & j.ToString)
                     bm.SetResolution(Déclarations.CONFIG.CARTE.ImageResolution, Déclarations.CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Dim gr As Graphics = Graphics.FromImage(bm)
                     gr.TranslateTransform(0 - b.X, 0 - b.Y)
                     gr.Clear(Color.Transparent)

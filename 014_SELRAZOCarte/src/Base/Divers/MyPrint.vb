@@ -44,11 +44,11 @@ Public Class MyPrint
     ''' </summary>
     Public Sub New(ByVal PaperSize As Printing.PaperSize, ByVal PrinterResolution As Printing.PrinterResolution)
         Initialize()
-        PDoc.PrinterSettings.PrinterName = CONFIG.GENERAL.mPrinters.DefaultPrinter
+        PDoc.PrinterSettings.PrinterName = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mPrinters.DefaultPrinter
         PDoc.DefaultPageSettings.PaperSize = PaperSize
         PDoc.DefaultPageSettings.PrinterResolution = PrinterResolution
-        PDoc.DefaultPageSettings.Landscape = CONFIG.GENERAL.Printers.IsLandscape
-        IsPage = CONFIG.GENERAL.Printers.IsPage
+        PDoc.DefaultPageSettings.Landscape = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.IsLandscape
+        IsPage = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.IsPage
     End Sub
     ''' <summary>
     ''' Saved settings are loaded, synced against PDoc and saved again. If the saved default printer
@@ -58,12 +58,12 @@ Public Class MyPrint
     Public Sub New()
         Initialize()
         MyCONFIG.LoadPrinters()
-        CONFIG.GENERAL.Printers.LoadPrinters(PDoc)
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.LoadPrinters(PDoc)
         MyCONFIG.SavePrinters()
         For Each nom As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
-            If nom = CONFIG.GENERAL.Printers.DefaultPrinter Then
+            If nom = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.DefaultPrinter Then
                 PDoc.PrinterSettings.PrinterName = nom
-                Dim Imprimante As MyPrinter = CONFIG.GENERAL.Printers(nom)
+                Dim Imprimante As MyPrinter = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers(nom)
                 Dim Papier As Printing.PaperSize
                 For i As Integer = 0 To PDoc.PrinterSettings.PaperSizes.Count - 1
                     Papier = PDoc.PrinterSettings.PaperSizes(i)
@@ -84,8 +84,8 @@ Public Class MyPrint
                 Next
             End If
         Next
-        PDoc.DefaultPageSettings.Landscape = CONFIG.GENERAL.Printers.IsLandscape
-        IsPage = CONFIG.GENERAL.Printers.IsPage
+        PDoc.DefaultPageSettings.Landscape = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.IsLandscape
+        IsPage = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Printers.IsPage
         MyCONFIG.SavePrinters()
     End Sub
 
@@ -394,7 +394,7 @@ Public Class MyPrint
         ' Every call also stores the result as the default and writes the configuration.
         PDoc.PrinterSettings = P.PDoc.PrinterSettings.Clone
         PDoc.DefaultPageSettings = P.PDoc.DefaultPageSettings.Clone
-        CONFIG.GENERAL.mPrinters.SetDefault(PDoc, IsPage)
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mPrinters.SetDefault(PDoc, IsPage)
         MyCONFIG.Save()
 
     End Sub

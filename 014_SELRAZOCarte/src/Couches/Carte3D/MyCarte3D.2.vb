@@ -134,8 +134,8 @@ Namespace Couches.Carte3D
                     Dim R As System.Drawing.Rectangle = Divers.MyBMPCalques.GetBoundsImage(iimage, oC.mWidth, oC.mHeight)
                     Dim bmp As New Bitmap(R.Width, R.Height)
                     oC.onProgressInfoText("Dessin de la représentation 3D " & iimage.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     ' Shift so Draw works in whole-map coordinates while writing only into this
                     ' tile.

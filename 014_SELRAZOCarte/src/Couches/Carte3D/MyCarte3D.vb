@@ -135,8 +135,8 @@ Namespace Couches.Carte3D
                 Dim bmp As Bitmap
                 bmp = New Bitmap(R.Width, R.Height)
                 oC.onProgressInfoText(GCM("Dessin de la représentation 3D " & i.ToString))
-                bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = True
+                bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim g As Graphics = Graphics.FromImage(bmp)
 
                 ' Shift by the tile origin so the tile gets its own part of the full drawing.

@@ -320,7 +320,7 @@ Namespace Couches.Cercles
                     mIsMissing = True
                 End Try
             End If
-        ElseIf oP.Vars(oP.mValeurIndex).mType = MyVariable.TypeDeVariable.Chaine Then
+        ElseIf oP.Vars(oP.mValeurIndex).mType = MyVariable.TypeDeVariable.C Then
             Dim a As String = oP.TaSELRAZO.Cell(IndexPostionDansFichier, oP.mValeurIndex + 1)
             If a = Nothing Then
                 mIsMissing = True

@@ -1302,7 +1302,7 @@ Namespace Couches.Cercles
                     If Not AV Is Nothing Then
                         ' Leaving an alphanumeric variable restores the configured legend texts,
                         ' since categorical classification sets the macro text to "&categorie".
-                        If AV.mType = Parseur.MyVariable.TypeDeVariable.Alphanumerique Then
+                        If AV.mType = Parseur.MyVariable.TypeDeVariable.C Then
                             Me.mInterval.mLegends.FirstMacroTexte = Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
                             Me.mInterval.mLegends.MacroTexte = Config.Déclarations.CONFIG.CARTE.LegMacroTexte
                             Me.mInterval.mLegends.LastMacroTexte = Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
@@ -1641,7 +1641,7 @@ Namespace Couches.Cercles
                 If Var Is Nothing Then Exit Function
 
                 ' Only alphanumeric variables are refused; any other type is discretised.
-                If Var.mType = Parseur.MyVariable.TypeDeVariable.Alphanumerique Then
+                If Var.mType = Parseur.MyVariable.TypeDeVariable.C Then
                     MsgBox(Message2, MsgBoxStyle.Exclamation, "Avertissement")
                     Exit Function
                 Else
@@ -2346,7 +2346,7 @@ Namespace Couches.Cercles
                     End If
 
 
-                ElseIf Me.Vars.Variable(NomVar).mType = Parseur.MyVariable.TypeDeVariable.Alphanumerique Then
+                ElseIf Me.Vars.Variable(NomVar).mType = Parseur.MyVariable.TypeDeVariable.C Then
                     ' A text variable is handed over to categorical classification.
                     Me.SetCategorieVar(NomVar, Redessine, IsMessage)
                 End If

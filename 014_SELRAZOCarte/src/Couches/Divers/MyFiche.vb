@@ -429,9 +429,9 @@ Namespace Couches.Divers
             Dim Fic As String
             Dim F As MyFiche
             Dim S As String
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If Directory.Exists(CONFIG.GENERAL.mLibs.Item("COULEURS")) Then
-                    DI = New DirectoryInfo(CONFIG.GENERAL.mLibs.Item("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("COULEURS")) Then
+                    DI = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item("COULEURS"))
                     FI = DI.GetFiles("*.xml")
                     If FI.Length > 0 Then
                         For Each F1 In FI

@@ -481,7 +481,7 @@ Namespace Couches.Flux
                             mIsMissing = True
                         End Try
                     End If
-                ElseIf oFs.Vars(oFs.mValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.TYPE_TEXTE Then
+                ElseIf oFs.Vars(oFs.mValeurIndex).mType = Parseur.MyVariable.TypeDeVariable.C Then
                     Dim s As String = oFs.TaSELRAZO.Cell(IndexPostionDansFichier, oFs.mValeurIndex + 1)
                     If s <> Nothing Then
                         Try

@@ -576,10 +576,10 @@ Partial Public Class MyFlux
                 If pp IsNot Nothing Then
                     ' Categories set the legend text to "&categorie". When moving from a text
                     ' variable to a numeric one, the configured numeric legend texts are put back.
-                    If pp.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Texte Then
-                        mInterval.mLegends.FirstMacroTexte = CONFIG.CARTE.LegFirstMacroTexte
-                        mInterval.mLegends.MacroTexte = CONFIG.CARTE.LegMacroTexte
-                        mInterval.mLegends.LastMacroTexte = CONFIG.CARTE.LegLastMacroTexte
+                    If pp.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
+                        mInterval.mLegends.FirstMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+                        mInterval.mLegends.MacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+                        mInterval.mLegends.LastMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
                         mInterval.mLegends.ChangeProprietesItems()
                     End If
                 End If

@@ -623,7 +623,7 @@ Namespace Couches.Flux
                         If .ID.Length > LargeurChampID Then LargeurChampID = .ID.Length
                     End With
                 Next I
-                Vars.Add("IDFLUX", MyVariable.TypeDeVariable.Texte, "", "", LargeurChampID)
+                Vars.Add("IDFLUX", MyVariable.TypeDeVariable.C, "", "", LargeurChampID)
                 ' LargeurChampID is not reset between columns, so each width is the running
                 ' maximum. With longest ID 4, IDORI 2 and IDDEST 6, the widths come out 4, 4 and
                 ' 6.
@@ -632,13 +632,13 @@ Namespace Couches.Flux
                         If .IDOri.Length > LargeurChampID Then LargeurChampID = .IDOri.Length
                     End With
                 Next I
-                Vars.Add("IDORI", MyVariable.TypeDeVariable.Texte, "", "", LargeurChampID)
+                Vars.Add("IDORI", MyVariable.TypeDeVariable.C, "", "", LargeurChampID)
                 For I = 0 To Me.Count - 1
                     With Me.Item(I)
                         If .IDDest.Length > LargeurChampID Then LargeurChampID = .IDDest.Length
                     End With
                 Next I
-                Vars.Add("IDDEST", MyVariable.TypeDeVariable.Texte, "", "", LargeurChampID)
+                Vars.Add("IDDEST", MyVariable.TypeDeVariable.C, "", "", LargeurChampID)
                 mTa.InitTab(Vars)
                 ' The new table always holds exactly these three columns, so the index shortcuts
                 ' are reset to match it.

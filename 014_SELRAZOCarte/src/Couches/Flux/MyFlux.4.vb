@@ -55,8 +55,8 @@ Namespace Couches.Flux
                 ' VB compares a string with Nothing as an empty string, so an empty LibTaSELRAZO also
                 ' falls through to the plain-path messages.
                 If LibTaSELRAZO <> Nothing Then
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
-                        Dim PathLibTaSELRAZO As String = CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
+                        Dim PathLibTaSELRAZO As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
                         If System.IO.File.Exists(PathLibTaSELRAZO & "\" & NomFicTaSELRAZO & ".selrazo") Then
                             PathTaSELRAZO = PathLibTaSELRAZO & "\" & NomFicTaSELRAZO & ".selrazo"
                             TaSELRAZO = New MyTable
@@ -122,7 +122,7 @@ Namespace Couches.Flux
         Friend Sub SaveAs(ByVal NomGR As String, ByVal ParentCarte As MyCartes, ByVal IsOpenPTS As Boolean, ByVal IsReInitialise As Boolean) Implements ICoucheMSH.SaveAs
             Dim sf As New SaveFile
             sf.NomFichier = NomGR
-            sf.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            sf.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             sf.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
             sf.IsValideNameCouche = True
             If sf.ShowDialog = DialogResult.OK Then

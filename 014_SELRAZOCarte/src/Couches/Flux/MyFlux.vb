@@ -96,9 +96,9 @@ Namespace Couches.Flux
 
 #Region "Discretisation Branches"
     Public mInterval As New MyIntervals
-    Public mSchemaCouleur As String = CONFIG.CARTE.SchemaCouleurDefautFlux
-    Public mSchemaPuce As String = CONFIG.CARTE.SchemaPuceDefaut
-    Public mSchemaBordure As String = CONFIG.CARTE.SchemaBordureDefaut
+    Public mSchemaCouleur As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefautFlux
+    Public mSchemaPuce As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaPuceDefaut
+    Public mSchemaBordure As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaBordureDefaut
     Public mTypeDeSchema As TypeDeSchemaEnum = TypeDeSchemaEnum.Couleurs
 #End Region
 
@@ -120,11 +120,11 @@ Namespace Couches.Flux
     Public Tension As Single = 0.5
     Public VitesseRetrecissement As Integer = 3
     Public DashStyle As System.Drawing.Drawing2D.DashStyle = Drawing2D.DashStyle.Solid
-    Public StartCap As System.Drawing.Drawing2D.LineCap = CONFIG.CARTE.FLUXStartCap
-    Public EndCap As System.Drawing.Drawing2D.LineCap = CONFIG.CARTE.FLUXEndCap
+    Public StartCap As System.Drawing.Drawing2D.LineCap = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXStartCap
+    Public EndCap As System.Drawing.Drawing2D.LineCap = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXEndCap
     Public DashCap As System.Drawing.Drawing2D.DashCap = Drawing2D.DashCap.Round
     Public LineJoin As System.Drawing.Drawing2D.LineJoin = Drawing2D.LineJoin.Round
-    Public TypeDeLigne As MyFlu.TypeLigneEnum = CONFIG.CARTE.FLUXTypeDeLigne
+    Public TypeDeLigne As MyFlu.TypeLigneEnum = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXTypeDeLigne
 #End Region
 
 #Region "Liens Vers Vecteurs"
@@ -186,10 +186,10 @@ Namespace Couches.Flux
     ''' takes the maximum width and DWidth2 the minimum.
     ''' </summary>
     Public Sub New()
-        mBack.Back.Col1 = CONFIG.CARTE.FLUXCouleur
-        mBack.Back.Col2 = CONFIG.CARTE.FLUXCouleur
-        mBack.Bord.DWidth1 = CONFIG.CARTE.FLUXLargeurMax
-        mBack.Bord.DWidth2 = CONFIG.CARTE.FLUXLargeurMin
+        mBack.Back.Col1 = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXCouleur
+        mBack.Back.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXCouleur
+        mBack.Bord.DWidth1 = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXLargeurMax
+        mBack.Bord.DWidth2 = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FLUXLargeurMin
         mBack.Bord.Espace1 = 30
         mBack.Bord.Espace2 = 30
         mBack.Bord.EspaceDot = 15

@@ -136,7 +136,7 @@ Partial Public Class MyFlux
                 If vari Is Nothing Then
                     Exit Function
                 End If
-                If vari.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractère Then
+                If vari.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                     MsgBox(VariableAmbigues, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Avertissement")
                     Exit Function
                 End If
@@ -882,7 +882,7 @@ Partial Public Class MyFlux
                 mInterval.IsSymbole = False
                 Me.OuvreSchemaBordure(Me.mSchemaBordure, Redessine, False)
             End If
-        ElseIf Vars.Variable(NomVar).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractère Then
+        ElseIf Vars.Variable(NomVar).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
             Me.SetCategorieVar(NomVar, Redessine, IsMessage)
 
         End If

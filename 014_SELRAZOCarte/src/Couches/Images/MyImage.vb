@@ -302,7 +302,7 @@ Namespace Couches.Images
             Dim ext = FullPath.Substring(FullPath.LastIndexOf(".") + 1)
             Dim Sav As New MyWin.SaveFile()
 
-            Sav.InitialDirectory = CONFIG.GENERAL.Libs("IMAGES")
+            Sav.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs("IMAGES")
             Sav.Filter = "Fichier Image (*." & ext & ")|*." & ext
 
             If Sav.ShowDialog = DialogResult.OK Then

@@ -458,10 +458,10 @@ Namespace Couches.Isochrones
             Dim IPoly As Base.Divers.IAttributable = Me.mPolys
             Dim Vars As Parseur.MyVariables = IPoly.TableSELRAZO.VariablesAttributs
             With Vars
-                .Add("NIVEAU", Parseur.MyVariable.TypeDeVariable.Num, "", "", 2)
+                .Add("NIVEAU", Parseur.MyVariable.TypeDeVariable.Numeric, "", "", 2)
                 If Me.IsVitesse Then unite = "0 mn" Else unite = "0 Km"
-                .Add("MINI", Parseur.MyVariable.TypeDeVariable.Chaine, unite, "")
-                .Add("MAXI", Parseur.MyVariable.TypeDeVariable.Chaine, unite, "")
+                .Add("MINI", Parseur.MyVariable.TypeDeVariable.C, unite, "")
+                .Add("MAXI", Parseur.MyVariable.TypeDeVariable.C, unite, "")
                 Dim I1 As Integer = .IndiceVariable("NIVEAU")
                 Dim I2 As Integer = .IndiceVariable("MINI")
                 Dim I3 As Integer = .IndiceVariable("MAXI")

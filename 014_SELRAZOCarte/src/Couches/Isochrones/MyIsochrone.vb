@@ -389,9 +389,9 @@ Namespace Couches.Isochrones
         Dim mVarCat As MyVariables = CType(mCoucheOri.TableSELRAZO.VariablesAttributs.Clone, MyVariables)
         Dim IndexExistVar As Int32 = mVarCat.Count
 
-        If Not mVarCat.VariableExiste("NIVEAU") Then mVarCat.Add("NIVEAU", MyVariable.TypeDeVariable.Entier, "0", "")
-        If Not mVarCat.VariableExiste("MINI") Then mVarCat.Add("MINI", MyVariable.TypeDeVariable.Distance, "0 mn", "")
-        If Not mVarCat.VariableExiste("MAXI") Then mVarCat.Add("MAXI", MyVariable.TypeDeVariable.Distance, "0 mn", "")
+        If Not mVarCat.VariableExiste("NIVEAU") Then mVarCat.Add("NIVEAU", MyVariable.TypeDeVariable.Int32, "0", "")
+        If Not mVarCat.VariableExiste("MINI") Then mVarCat.Add("MINI", MyVariable.TypeDeVariable.Numeric, "0 mn", "")
+        If Not mVarCat.VariableExiste("MAXI") Then mVarCat.Add("MAXI", MyVariable.TypeDeVariable.Numeric, "0 mn", "")
         Dim IndexMaxVar As Int32 = mVarCat.Count
         Dim DeltaIndexVar As Int32 = IndexMaxVar - IndexExistVar
 
@@ -542,9 +542,9 @@ Namespace Couches.Isochrones
             T1.NouveauFichier = VarCat1
             mVarCat = CType(mPolysCible.TableSELRAZO.VariablesAttributs.Clone, MyVariables)
             IndexExistVar = mVarCat.Count
-            If Not mVarCat.VariableExiste("NIVEAU") Then mVarCat.Add("NIVEAU", MyVariable.TypeDeVariable.Entier, "0", "")
-            If Not mVarCat.VariableExiste("MINI") Then mVarCat.Add("MINI", MyVariable.TypeDeVariable.Distance, "0 mn", "")
-            If Not mVarCat.VariableExiste("MAXI") Then mVarCat.Add("MAXI", MyVariable.TypeDeVariable.Distance, "0 mn", "")
+            If Not mVarCat.VariableExiste("NIVEAU") Then mVarCat.Add("NIVEAU", MyVariable.TypeDeVariable.Int32, "0", "")
+            If Not mVarCat.VariableExiste("MINI") Then mVarCat.Add("MINI", MyVariable.TypeDeVariable.Numeric, "0 mn", "")
+            If Not mVarCat.VariableExiste("MAXI") Then mVarCat.Add("MAXI", MyVariable.TypeDeVariable.Numeric, "0 mn", "")
             IndexMaxVar = mVarCat.Count
             DeltaIndexVar = IndexMaxVar - IndexExistVar
             T1.InitTab(mVarCat)
@@ -630,7 +630,7 @@ Namespace Couches.Isochrones
             T.NouveauFichier = tmp
             Dim V As MyVariables = Oc.TableSELRAZO.VariablesAttributs
             If V.IsNouvelleVariable(Nom) Then
-                V.Add(Nom, MyVariable.TypeDeVariable.Numerique, "# ##0", Alias1)
+                V.Add(Nom, MyVariable.TypeDeVariable.Numeric, "# ##0", Alias1)
             End If
             Dim Index As Int32 = V.IndiceVariable(Nom)
             T.InitTab(V)
@@ -900,7 +900,7 @@ Namespace Couches.Isochrones
         With CType(Me.mPolys, MyCoucheFactory)
             Dim mVar As MyVariables = CType(.TableSELRAZO.VariablesAttributs, MyVariables)
 
-            mVar.Add("NIVEAU", MyVariable.TypeDeVariable.Categorielle, "", "", 2)
+            mVar.Add("NIVEAU", MyVariable.TypeDeVariable.C, "", "", 2)
             If Me.IsVitesse Then
                 ' MINI and MAXI are in minutes when a speed is used and in kilometres otherwise.
                 mMaxi = "0 mn"
@@ -908,8 +908,8 @@ Namespace Couches.Isochrones
                 mMaxi = "0 Km"
             End If
 
-            mVar.Add("MINI", MyVariable.TypeDeVariable.Distance, mMaxi, "")
-            mVar.Add("MAXI", MyVariable.TypeDeVariable.Distance, mMaxi, "")
+            mVar.Add("MINI", MyVariable.TypeDeVariable.Numeric, mMaxi, "")
+            mVar.Add("MAXI", MyVariable.TypeDeVariable.Numeric, mMaxi, "")
 
             Dim iNiv As Int32 = mVar.IndiceVariable("NIVEAU")
             Dim iMini As Int32 = mVar.IndiceVariable("MINI")

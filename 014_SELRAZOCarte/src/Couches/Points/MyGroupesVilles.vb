@@ -312,7 +312,7 @@ Public Class MyGroupesVilles
             If Not myGroup Is Nothing Then
                 Dim myfoSave As New Windows.Forms.Librairies.SaveFile
 
-                myfoSave.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+                myfoSave.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
                 myfoSave.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
                 myfoSave.IsValideNameCouche = True
                 If myfoSave.ShowDialog = System.Windows.Forms.DialogResult.OK Then

@@ -426,7 +426,7 @@ Namespace Couches.Points
                     End Try
                 End If
 
-            ElseIf oVs.Vars.Item(oVs.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Categoriel Then
+            ElseIf oVs.Vars.Item(oVs.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                 Dim lTmp As String = oVs.TaSELRAZO.Cell(IndexPostionDansFichier, oVs.mValeurIndex + 1)
                 If lTmp <> Nothing Then
                     Try
@@ -690,10 +690,10 @@ Namespace Couches.Points
                 If Etiq.Texte <> "" Then
                     ' The label is drawn with the export font, and the display font is restored
                     ' right after.
-                    Etiq.F = CONFIG.CARTE.GetFontExport(Etiq.F)
+                    Etiq.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(Etiq.F)
                     Etiq.EpObjet = Puce.mPuce.Bounds.Width
                     Etiq.Draw(g, Pt.X, Pt.Y)
-                    Etiq.F = CONFIG.CARTE.GetFontDessin(Etiq.F)
+                    Etiq.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(Etiq.F)
                 End If
             End If
 

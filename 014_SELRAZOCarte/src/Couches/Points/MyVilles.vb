@@ -47,8 +47,8 @@ Namespace Couches.Points
         Public mValeurIndex As Integer = -1
         Public mValueType As TypeValeur = TypeValeur.Numerique
         Public mInterval As New MyIntervals
-        Public mSchemaCouleur As String = CONFIG.CARTE.SchemaCouleurDefaut
-        Public mSchemaPuce As String = CONFIG.CARTE.SchemaPuceDefaut
+        Public mSchemaCouleur As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefaut
+        Public mSchemaPuce As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaPuceDefaut
         Public mTypeDeSchema As TypeDeSchemaEnum = TypeDeSchemaEnum.Puces
         Public PathTaSELRAZO As String
         Public LibTaSELRAZO As String
@@ -1174,7 +1174,7 @@ Namespace Couches.Points
                 If Parseur.MyVariable.IsTypeNumeric(Ai.mType) Then
                     ValueType = TypeValeur.Numerique
                     If BI IsNot Nothing Then
-                        If BI.mType = Parseur.MyVariable.TypeDeVariable.Alpha Then
+                        If BI.mType = Parseur.MyVariable.TypeDeVariable.C Then
                             mInterval.mLegends.FirstMacroTexte = Déclarations.CONFIG.CARTE.LegFirstMacroTexte
                             mInterval.mLegends.MacroTexte = Déclarations.CONFIG.CARTE.LegMacroTexte
                             mInterval.mLegends.LastMacroTexte = Déclarations.CONFIG.CARTE.LegLastMacroTexte
@@ -1493,7 +1493,7 @@ Namespace Couches.Points
                 Dim Var As Base.Variables.MyVariable = Dc.Variables(Dc.ValeurIndex)
                 If Var Is Nothing Then
                 Else
-                    If Var.mType = Parseur.MyVariable.TypeDeVariable.Alpha Then
+                    If Var.mType = Parseur.MyVariable.TypeDeVariable.C Then
                         MsgBox(Message_jeu_de_valeur_categoriel_du_groupe_de_point, MsgBoxStyle.Exclamation, "Avertissement")
                     Else
                         Dim DD As New NbClasses(oC.mP, Dc.Intervals, Dc.GetVecteurValeur, Dc.ShemaDeCouleurs, Dc.ShemaDePuces, Dc.TypeDeSchema)
@@ -2187,7 +2187,7 @@ Namespace Couches.Points
             ' PathTaSELRAZO must contain a backslash; the part before the last one is the library
             ' folder. "D:\lib\villes.selrazo" gives folder "D:\lib", name "villes" and shape file
             ' "D:\lib\villes.msh".
-            If CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) = False Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) = False Then
                 If MsgBox(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")) & " n'est pas déclaré en tant que librairie." & vbNewLine & _
                   "Si la librairie est déclarée, votre carte pourra alors être ouverte d'un autre environnement" & vbNewLine & _
                   "avec le même nom de librairie, mais pas obligatoirement le même chemin." & vbNewLine & _
@@ -2196,8 +2196,8 @@ Namespace Couches.Points
                     mc.ShowDialog()
                 End If
             End If
-            If CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
-                LibTaSELRAZO = CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
+                LibTaSELRAZO = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
                 NomFicTaSELRAZO = PathTaSELRAZO.Substring(PathTaSELRAZO.LastIndexOf("\") + 1)
                 NomFicTaSELRAZO = NomFicTaSELRAZO.Substring(0, NomFicTaSELRAZO.LastIndexOf("."))
                 FichierSourceMSH = PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")) & "\" & NomFicTaSELRAZO & ".msh"
@@ -2215,8 +2215,8 @@ Namespace Couches.Points
                 TaSELRAZO.Fichier = PathTaSELRAZO
             Else
                 If LibTaSELRAZO <> Nothing Then
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
-                        Dim Pth As String = CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
+                        Dim Pth As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
                         If IO.File.Exists(Pth & "\" & NomFicTaSELRAZO & ".selrazo") Then
                             PathTaSELRAZO = Pth & "\" & NomFicTaSELRAZO & ".selrazo"
                             TaSELRAZO = New MyTable
@@ -2272,7 +2272,7 @@ Namespace Couches.Points
         Friend Sub SaveAs(ByVal NomGR As String, ByVal ParentCarte As MyCartes, ByVal IsOpenPTS As Boolean, ByVal IsReInitialise As Boolean) Implements ICoucheMSH.SaveAs
             Dim SP As New SELRAZO.Windows.Forms.Librairies.SaveFile
             SP.NomFichier = NomGR
-            SP.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            SP.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             SP.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
             SP.IsValideNameCouche = True
             If SP.ShowDialog = DialogResult.OK Then
@@ -2351,7 +2351,7 @@ Namespace Couches.Points
                     MsgBox(ex.Message, MsgBoxStyle.Information, "Avertissement")
                     Exit Sub
                 End Try
-                CONFIG.GENERAL.LastDirectoryVisited = SP.FileName.Substring(0, SP.FileName.LastIndexOf("\"))
+                Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = SP.FileName.Substring(0, SP.FileName.LastIndexOf("\"))
             End If
         End Sub
         Friend Sub SauverMSH(ByVal Path As String) Implements IAttributable.SauverMSH
@@ -2631,10 +2631,10 @@ Namespace Couches.Points
                     If mSS = False Then
                         Dim BMP As New Bitmap(BV.Width, BV.Height)
                         oC.onProgressInfoText("Dessin du groupe de points: " & GRMaj & " " & I.ToString)
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                         ' ModeExport is a global flag. It is set while one tile is drawn and
                         ' cleared before the tile is saved.
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(BMP)
                         Dim MATX As System.Drawing.Drawing2D.Matrix = oC.GetTransformMatrix
                         MATX.Translate(CSng(-BV.X), CSng(-BV.Y), MatrixOrder.Append)
@@ -2695,7 +2695,7 @@ Namespace Couches.Points
                             End If
 
                         End If
-                        CONFIG.CARTE.ModeExport = False
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         g.Dispose()
                         oC.SaveCalque(BMP, N, I - 1)
                         BMP.Dispose()
@@ -2735,8 +2735,8 @@ Namespace Couches.Points
                 If Not LQE.ContainsKey(ID) Then LQE.Add(ID, Ldm) Else LQE(ID) = Ldm
                 Dim BMP As New Bitmap(BV.Width, BV.Height)
                 oC.onProgressInfoText("Dessin des étiquettes :" & Eti.ID & " " & nImages.ToString)
-                BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = True
+                BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim g As Graphics = Graphics.FromImage(BMP)
                 g.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                 g.Clear(Color.Transparent)
@@ -2744,7 +2744,7 @@ Namespace Couches.Points
                 Dim RealScreenBounds As MyRectangleF = oC.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                 DrawEtiquettes(g, Eti.ID, RealScreenBounds.ToRectangleF)
                 g.Dispose()
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                 oC.SaveCalque(BMP, Ch, nImages - 1)
                 BMP.Dispose()
             End If
@@ -2789,8 +2789,8 @@ Namespace Couches.Points
                         If SS = False Then
                             Dim BMP As New Bitmap(BV.Width, BV.Height)
                             oC.onProgressInfoText("Dessin des étiquettes :" & Eti.ID & " " & I.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             g.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                             g.Clear(Color.Transparent)
@@ -2798,7 +2798,7 @@ Namespace Couches.Points
                             Dim RealScreenBounds As MyRectangleF = oC.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                             DrawEtiquettes(g, Eti.ID, RealScreenBounds.ToRectangleF)
                             g.Dispose()
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             oC.SaveCalque(BMP, Ch, I - 1)
                             BMP.Dispose()
                         End If
@@ -2863,8 +2863,8 @@ Namespace Couches.Points
                                 If SS = False Then
                                     Dim BMP As New Bitmap(BV.Width, BV.Height)
                                     oC.onProgressInfoText("Dessin des étiquettes :" & Eti.ID & " " & I.ToString)
-                                    BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                                    CONFIG.CARTE.ModeExport = True
+                                    BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                                     Dim g As Graphics = Graphics.FromImage(BMP)
                                     g.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                                     g.Clear(Color.Transparent)
@@ -2878,7 +2878,7 @@ Namespace Couches.Points
                                     End If
                                     Dim RealScreenBounds As MyRectangleF = oC.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                                     DrawEtiquettes(g, Eti.ID, RealScreenBounds.ToRectangleF)
-                                    CONFIG.CARTE.ModeExport = False
+                                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                                     g.Dispose()
                                     oC.SaveCalque(BMP, Ch, I - 1)
                                     BMP.Dispose()
@@ -2927,8 +2927,8 @@ Namespace Couches.Points
                         If mSS = False Then
                             Dim BMP As New Bitmap(BV.Width, BV.Height)
                             oC.onProgressInfoText("Dessin des icônes du groupe de points: " & GRMaj & " " & I.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             g.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                             g.Clear(Color.Transparent)
@@ -2940,7 +2940,7 @@ Namespace Couches.Points
                                 g.SetClip(oC.mBackGround.GetRoundedRectPath)
                             End If
                             DrawIcones(g)
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             g.Dispose()
                             oC.SaveCalque(BMP, Ch, I - 1)
                             BMP.Dispose()
@@ -3002,8 +3002,8 @@ Namespace Couches.Points
                         If mSS = False Then
                             Dim BMP As New Bitmap(BV.Width, BV.Height)
                             oC.onProgressInfoText("Dessin des diagrammes du groupe de points: " & GRMaj & " " & I.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             Dim MATX As System.Drawing.Drawing2D.Matrix = oC.GetTransformMatrix
                             MATX.Translate(CSng(-BV.X), CSng(-BV.Y), MatrixOrder.Append)
@@ -3019,7 +3019,7 @@ Namespace Couches.Points
                                 End If
                                 mGraphs.DrawVilles(g, LDM2)
                             End If
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             g.Dispose()
                             oC.SaveCalque(BMP, Ch, I - 1)
                             BMP.Dispose()
@@ -3176,8 +3176,8 @@ Namespace Couches.Points
                     If Not SS Then
                         Dim BMP As New Bitmap(BV.Width, BV.Height)
                         oC.onProgressInfoText("Dessin du rapport statistique des points :" & GrMaj & " " & N.ToString)
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim G As Graphics = Graphics.FromImage(BMP)
                         G.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                         G.Clear(Color.Transparent)
@@ -3186,7 +3186,7 @@ Namespace Couches.Points
                             Ch = R.ID.ToUpper
                             If IsDrawableZoom() Then R.Draw(G)
                         Next
-                        CONFIG.CARTE.ModeExport = False
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         G.Dispose()
                         oC.SaveCalque(BMP, "RAPPORT STAT DES POINTS".ToUpper, N - 1)
                         BMP.Dispose()

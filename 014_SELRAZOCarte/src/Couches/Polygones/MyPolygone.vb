@@ -578,7 +578,7 @@ Namespace Couches.Polygones
                 mValeur = 0
                 mIsMissing = True
             End If
-        ElseIf oP.Vars(oP.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Texte Then
+        ElseIf oP.Vars(oP.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
             Dim St As String = oP.TaSELRAZO.Cell(IndexPostionDansFichier, oP.mValeurIndex + 1)
             If Not St = Nothing Then
                 Try

@@ -1086,7 +1086,7 @@ Namespace Couches.Polygones
                     If VarP IsNot Nothing Then
                         ' Leaving a categorical variable restores the configured legend texts,
                         ' which AppliquerCategoriesSansRedraw replaces with "&categorie".
-                        If VarP.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Categorielle Then
+                        If VarP.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                             mInterval.mLegends.FirstMacroTexte = Déclarations.CONFIG.CARTE.LegFirstMacroTexte
                             mInterval.mLegends.MacroTexte = Déclarations.CONFIG.CARTE.LegMacroTexte
                             mInterval.mLegends.LastMacroTexte = Déclarations.CONFIG.CARTE.LegLastMacroTexte
@@ -1401,7 +1401,7 @@ Namespace Couches.Polygones
             Else
                 Dim C As MyVariable = Disc.Variables.Item(Disc.ValeurIndex)
                 If C Is Nothing Then Return False
-                If C.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Categorielle Then
+                If C.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                     MsgBox(Msg2, MsgBoxStyle.Exclamation, "Avertissement")
                 Else
                     Dim Form As New NbClasses(oC.mP, Disc.Intervals, Disc.GetVecteurValeur(), _

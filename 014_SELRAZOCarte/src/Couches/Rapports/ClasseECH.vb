@@ -564,10 +564,10 @@ Namespace Couches.Rapports
             Ba.Width = Pas
             Ba.IsSchema = False
             Ba.mSeries.Clear()
-            Ba.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", Y)
-            Ba.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0.0 %", "", z))
+            Ba.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Y)
+            Ba.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0.0 %", "", z))
             If GrParams.IsText Then
-                Ba.mSeries.mLabel = New MySerie("LABEL", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0.0 %", "", x)
+                Ba.mSeries.mLabel = New MySerie("LABEL", Parseur.MyVariable.TypeDeVariable.[Double], "0.0 %", "", x)
             End If
             MyGr.AddItem(Ba)
         Else
@@ -586,11 +586,11 @@ Namespace Couches.Rapports
                 Bar.Groupe = i
                 Bar.mIsSchema = False
                 Bar.mSeries.Clear()
-                Bar.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", W)
-                Bar.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0.0 %", "", B))
-                Bar.mSeries.mBounds = New MySerie("BOUNDS", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", T)
+                Bar.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", W)
+                Bar.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0.0 %", "", B))
+                Bar.mSeries.mBounds = New MySerie("BOUNDS", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", T)
                 If GrParams.IsText Then
-                    Bar.mSeries.mLabel = New MySerie("LABEL", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0.0 %", "", V)
+                    Bar.mSeries.mLabel = New MySerie("LABEL", Parseur.MyVariable.TypeDeVariable.[Double], "0.0 %", "", V)
                 End If
 
                 MyGr.AddItem(Bar)
@@ -602,7 +602,7 @@ Namespace Couches.Rapports
 
         ' The bitmap is taken before MyGr is disposed.
         Bm = MyGr.getBitmap(MyGr.BMP_WIDTH, MyGr.BMP_HEIGHT)
-        Bm.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Bm.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         MyGr.Dispose()
         Return Bm
     End Function
@@ -668,16 +668,16 @@ Namespace Couches.Rapports
         Next
         L.mSeries.mX.Clear()
 
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", xl)
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", xl)
 
         L.mSeries.mSeries.Clear()
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", yl))
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", yl))
         MyGr.AddItem(L)
 
         TraitementReferencesVerticales(MyGr, GrParams)
         MyGr.ReDraw()
         Bm = MyGr.getBitmap(MyGr.BMP_WIDTH, MyGr.BMP_HEIGHT)
-        Bm.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Bm.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         MyGr.Dispose()
         Return Bm
 
@@ -738,9 +738,9 @@ Namespace Couches.Rapports
             Y.Add(q(3) - q(1))
         End If
         Bar.mSeries.Clear()
-        Bar.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        Bar.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
-        Bar.mSeries.mBounds = New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", Y)
+        Bar.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        Bar.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
+        Bar.mSeries.mBounds = New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Y)
 
         MyGr.AddItem(Bar)
         ''Ligne du milieu
@@ -762,9 +762,9 @@ Namespace Couches.Rapports
             z.Add(0.4)
         End If
         L.mSeries.Clear()
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
 
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
         ''Ligne du haut
@@ -786,9 +786,9 @@ Namespace Couches.Rapports
             X.Add(q(3) + 1.5 * (q(3) - q(1)))
         End If
         L.mSeries.Clear()
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
 
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
         ''Ligne du bas
@@ -808,8 +808,8 @@ Namespace Couches.Rapports
             X.Add(q(1) - 1.5 * (q(3) - q(1)))
         End If
         L.mSeries.Clear()
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
         ''Ligne du dessus segment
@@ -830,8 +830,8 @@ Namespace Couches.Rapports
 
         End If
         L.mSeries.Clear()
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
         ''ligne du bas segment
@@ -851,8 +851,8 @@ Namespace Couches.Rapports
             X.Add(q(1) - 1.5 * (q(3) - q(1)))
         End If
         L.mSeries.Clear()
-        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        L.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
         Po = New MyPoint
@@ -889,8 +889,8 @@ Namespace Couches.Rapports
         Po.Puce.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Losange
 
         Po.mSeries.Clear()
-        Po.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        Po.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", z))
+        Po.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        Po.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
         MyGr.AddItem(Po)
         If GrParams.IsText Then
             If GrParams.IsVerticaleBox = True Then
@@ -913,7 +913,7 @@ Namespace Couches.Rapports
         End If
         MyGr.ReDraw()
         Bm = MyGr.getBitmap(MyGr.BMP_WIDTH, MyGr.BMP_HEIGHT)
-        Bm.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        Bm.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         MyGr.Dispose()
         Return Bm
 
@@ -964,8 +964,8 @@ Namespace Couches.Rapports
             End If
         Next
         Sp.mSeries.Clear()
-        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", Y))
+        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Y))
         MyGr.AddItem(Sp)
     End Sub
 
@@ -1000,8 +1000,8 @@ Namespace Couches.Rapports
             Limite = Limite + Pas
         Next
         Sp.mSeries.Clear()
-        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", Y))
+        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Y))
         MyGr.AddItem(Sp)
 
     End Sub
@@ -1032,8 +1032,8 @@ Namespace Couches.Rapports
             Limite = Limite + Pas
         Next
         Sp.mSeries.Clear()
-        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", X)
-        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.VTYPEDOUBLE, "0", "", Y))
+        Sp.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
+        Sp.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Y))
         MyGr.AddItem(Sp)
 
     End Sub

@@ -47,28 +47,28 @@ Namespace Couches.Rapports
             Implements ICloneable
             Implements ISerializable
 
-            Public F As Font = CONFIG.CARTE.GRF
-            Public CouleurPolice As Color = CONFIG.CARTE.GRCouleurPolice
-            Public FormatValeur As String = CONFIG.CARTE.GRFormatValeur
+            Public F As Font = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRF
+            Public CouleurPolice As Color = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRCouleurPolice
+            Public FormatValeur As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRFormatValeur
 
-            Public Barres As String = CONFIG.GRAPH.Barres
+            Public Barres As String = Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Barres
             Public Cadre As String = "Defaut"
             Public SplineLoi As String = "Defaut"
             Public Trait As String = "Defaut"
             Public Axe As String = "Defaut"
             Public HRef As String = "Defaut"
-            Public IsBordCadre As Boolean = CONFIG.CARTE.GRIsBordCadre
-            Public IsText As Boolean = CONFIG.CARTE.GRIsText
-            Public IsVerticaleBox As Boolean = CONFIG.CARTE.GRIsVerticaleBox
-            Public IsDensite As Boolean = CONFIG.CARTE.GRIsDensite
-            Public Loi As NomLoiProba = CONFIG.CARTE.GRLoi
-            Public ParamLoi1 As Double = CONFIG.CARTE.GRParamLoi1
-            Public ParamLoi2 As Double = CONFIG.CARTE.GRParamLoi2
-            Public NbClasses As Integer = CONFIG.CARTE.GRNbClasses
-            Public CouleurTransparent As Color = CONFIG.CARTE.GRCouleurTransparent
-            Public IsCouleurTransparent As Boolean = CONFIG.CARTE.GRIsCouleurTransparent
+            Public IsBordCadre As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsBordCadre
+            Public IsText As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsText
+            Public IsVerticaleBox As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsVerticaleBox
+            Public IsDensite As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsDensite
+            Public Loi As NomLoiProba = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRLoi
+            Public ParamLoi1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRParamLoi1
+            Public ParamLoi2 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRParamLoi2
+            Public NbClasses As Integer = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRNbClasses
+            Public CouleurTransparent As Color = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRCouleurTransparent
+            Public IsCouleurTransparent As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRIsCouleurTransparent
 
-            Public ListeHRef As String = CONFIG.CARTE.GRListeHRef
+            Public ListeHRef As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GRListeHRef
             Public Sub New()
                 MyBase.New()
 

@@ -32,14 +32,14 @@ Namespace Couches.Rapports
         ''' <summary>
         ''' Position, size and the graph switches start from the CONFIG map defaults.
         ''' </summary>
-        Public Position As Point = CONFIG.CARTE.RappPosition
-        Public Size As Size = CONFIG.CARTE.RappSize
-        Public IsRepart As Boolean = CONFIG.CARTE.RappIsRepart
-        Public IsHisto As Boolean = CONFIG.CARTE.RappIsHisto
-        Public IsMoustache As Boolean = CONFIG.CARTE.RappIsMoustache
+        Public Position As Point = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappPosition
+        Public Size As Size = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappSize
+        Public IsRepart As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsRepart
+        Public IsHisto As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsHisto
+        Public IsMoustache As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsMoustache
         Public Fichier As String ' lien de la table
         Public Stat As New MyStat
-        Public mBackground As New MyBackground(CONFIG.CARTE.BackRapport)
+        Public mBackground As New MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackRapport)
         ''' <summary>
         ''' This stays -1 until SetStat finds a numeric column, and it then indexes each row read
         ''' from the table.
@@ -334,7 +334,7 @@ Namespace Couches.Rapports
                 Dim ValV As Object = St(iV)
                 Dim F As MyVariable = V.Variable(FiltreVar)
                 Dim ValF As Object
-                If F.mType = MyVariable.TypeDeVariable.Chaine Then
+                If F.mType = MyVariable.TypeDeVariable.C Then
                     ValF = FiltreValue
                 Else
                     If FiltreOp.ToUpper <> "IN" Then
@@ -370,7 +370,7 @@ Namespace Couches.Rapports
                         ' The list is split on commas before dots are turned into commas, so
                         ' decimals in an IN list are written with dots: "1.5,2" gives 1.5 and 2.
                         Dim St2() As String = FiltreValue.Split(",")
-                        If F.mType = MyVariable.TypeDeVariable.Chaine Then
+                        If F.mType = MyVariable.TypeDeVariable.C Then
                             ' Text values must match exactly. A space after a comma stays in the
                             ' element, so "a, b" matches "a" and " b".
                             For I As Integer = 0 To St2.Length - 1
@@ -448,7 +448,7 @@ Namespace Couches.Rapports
                 Dim ValV As Object = St(iV)
                 Dim F As MyVariable = Vs.Variable(FiltreVar)
                 Dim ValF As Object
-                If F.mType = MyVariable.TypeDeVariable.Chaine Then
+                If F.mType = MyVariable.TypeDeVariable.C Then
                     ValF = FiltreValue
                 Else
                     If FiltreOp.ToUpper <> "IN" Then
@@ -476,7 +476,7 @@ Namespace Couches.Rapports
                         If ValV <> ValF Then Return True
                     Case "IN"
                         Dim St2() As String = FiltreValue.Split(",")
-                        If F.mType = MyVariable.TypeDeVariable.Chaine Then
+                        If F.mType = MyVariable.TypeDeVariable.C Then
                             For I As Integer = 0 To St2.Length - 1
                                 ValF = St2(I)
                                 If ValV = ValF Then Return True

@@ -860,7 +860,7 @@ Namespace Couches.Reseaux
                                 Valeur = 0
                                 IsValeur = False
                             End If
-                        ElseIf Rs.Vars.Item(IndexDistance).mType = MyVariable.TypeDeVariable.TEXTE Then
+                        ElseIf Rs.Vars.Item(IndexDistance).mType = MyVariable.TypeDeVariable.C Then
                             Valeur = 0
                             IsValeur = False
                             Exit Sub

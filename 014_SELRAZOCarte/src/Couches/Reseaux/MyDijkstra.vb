@@ -486,7 +486,7 @@ Partial Public Class MyDijkstra
                             Valeur = 0
                             IsValeur = False
                         End If
-                    ElseIf Rs.Variables(IndexDistance).mType = MyVariable.TypeDeVariable.DATE_HEURE Then
+                    ElseIf Rs.Variables(IndexDistance).mType = MyVariable.TypeDeVariable.Datetime Then
                         Valeur = 0
                         IsValeur = False
                     End If

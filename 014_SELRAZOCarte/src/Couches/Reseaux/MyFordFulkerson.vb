@@ -307,7 +307,7 @@ Partial Public Class MyFordFulkerson
                     Me.CapaciteAversB = 0.0
                     Me.IsInfiniAversB = False
                 End If
-            ElseIf Rs.Variables(IndexFlot).mType = MyVariable.TypeDeVariable.Formule Then
+            ElseIf Rs.Variables(IndexFlot).mType = MyVariable.TypeDeVariable.C Then
                 Me.CapaciteAversB = 0.0
                 Me.IsInfiniAversB = False
                 Exit Sub
@@ -335,7 +335,7 @@ Partial Public Class MyFordFulkerson
                     Me.CapaciteBversA = 0.0
                     Me.IsInfiniBversA = False
                 End If
-            ElseIf Rs.Variables(IndexFlot).mType = MyVariable.TypeDeVariable.Formule Then
+            ElseIf Rs.Variables(IndexFlot).mType = MyVariable.TypeDeVariable.C Then
                 Me.CapaciteBversA = 0.0
                 Me.IsInfiniBversA = False
                 Exit Sub
@@ -968,8 +968,8 @@ Partial Public Class MyFordFulkerson
             TT.NouveauFichier = Selrazo.Config.Fonctions.GetFreeFile("TEMP", "TempFlots", "selrazo")
 
             Dim Var As MyVariables = oRs.TableSELRAZO.VariablesAttributs()
-            Var.Add(Var.GetFreeName("FLOT_A_VERS_B"), MyVariable.TypeDeVariable.Numerique, V1.mFormat, "Flot maximum de A vers B")
-            Var.Add(Var.GetFreeName("FLOT_B_VERS_A"), MyVariable.TypeDeVariable.Numerique, V2.mFormat, "Flot maximum de B vers A")
+            Var.Add(Var.GetFreeName("FLOT_A_VERS_B"), MyVariable.TypeDeVariable.Numeric, V1.mFormat, "Flot maximum de A vers B")
+            Var.Add(Var.GetFreeName("FLOT_B_VERS_A"), MyVariable.TypeDeVariable.Numeric, V2.mFormat, "Flot maximum de B vers A")
             TT.InitTab(Var)
             For I As Integer = 0 To oRs.Count - 1
                 Dim R As MyReseau = oRs(I)

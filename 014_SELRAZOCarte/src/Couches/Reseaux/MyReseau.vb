@@ -281,7 +281,7 @@ Namespace Couches.Reseaux
                         mValeur = 0
                         mIsMissing = True
                     End If
-                ElseIf oRs.Vars.Item(oRs.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.TexteCommeNumerique Then
+                ElseIf oRs.Vars.Item(oRs.mValeurIndex).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                     Dim Stcategorie As String = oRs.TaSELRAZO.Cell(IndexPostionDansFichier, oRs.mValeurIndex + 1)
                     If Stcategorie <> vbNullString Then
                         Try
@@ -958,7 +958,7 @@ Namespace Couches.Reseaux
                 If (Etiquette.Texte <> "") Then
                     ' The export font is used only while drawing. The call to GetFontDessin below
                     ' must stay paired with this one.
-                    Etiquette.F = CONFIG.CARTE.GetFontExport(Etiquette.F)
+                    Etiquette.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(Etiquette.F)
                     Etiquette.EpObjet = 0
                     If (Etiquette.PosText = Dessin.MyTexte.TypePositionTexte.Automatique) Then
                         Etiquette.Draw(g, mGP)
@@ -976,7 +976,7 @@ Namespace Couches.Reseaux
                         End If
                         Etiquette.Draw(g, CInt(PosTextInPTP.X), CInt(PosTextInPTP.Y))
                     End If
-                    Etiquette.F = CONFIG.CARTE.GetFontDessin(Etiquette.F)
+                    Etiquette.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(Etiquette.F)
                 End If
             End If
         End Sub
@@ -1051,7 +1051,7 @@ Namespace Couches.Reseaux
             EtiquetteB.Texte = mNoeudDest
             If EtiquetteA.Texte <> "" Then
                 EtiquetteA.IsAffiche = True
-                EtiquetteA.F = CONFIG.CARTE.GetFontExport(EtiquetteA.F)
+                EtiquetteA.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(EtiquetteA.F)
                 EtiquetteA.EpObjet = 0
                 ' In the Dijkstra window the origin name is moved up by half its label height and
                 ' the destination name down by half, so labels that share a node do not sit on top
@@ -1061,19 +1061,19 @@ Namespace Couches.Reseaux
                 Else
                     EtiquetteA.Draw(g, CInt(PtA.X), CInt(PtA.Y))
                 End If
-                EtiquetteA.F = CONFIG.CARTE.GetFontDessin(EtiquetteA.F)
+                EtiquetteA.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(EtiquetteA.F)
             End If
 
             If EtiquetteB.Texte <> "" Then
                 EtiquetteB.IsAffiche = True
-                EtiquetteB.F = CONFIG.CARTE.GetFontExport(EtiquetteB.F)
+                EtiquetteB.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(EtiquetteB.F)
                 EtiquetteB.EpObjet = 0
                 If oRs.IsModeFenetreDijkstra Then
                     EtiquetteB.Draw(g, CInt(PtB.X), CInt(PtB.Y + EtiquetteB.mREtiquette.Height / 2))
                 Else
                     EtiquetteB.Draw(g, CInt(PtB.X), CInt(PtB.Y))
                 End If
-                EtiquetteB.F = CONFIG.CARTE.GetFontDessin(EtiquetteB.F)
+                EtiquetteB.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(EtiquetteB.F)
             End If
         End Sub
         Public Sub DrawFlotsFordFulkerson(g As Graphics, ReelBounds As MyRectangleF)
@@ -1240,24 +1240,24 @@ Namespace Couches.Reseaux
             If EtiquetteA.Texte <> "" Then
                 EtiquetteA.IsAffiche = True
 
-                EtiquetteA.F = CONFIG.CARTE.GetFontExport(EtiquetteA.F)
+                EtiquetteA.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(EtiquetteA.F)
                 EtiquetteA.EpObjet = 0
                 If oRs.IsModeFenetreFordFulkerson Then
                     EtiquetteA.Draw(g, CInt(R3.X), CInt(R3.Y - EtiquetteA.mREtiquette.Height / 2))
 
                 End If
-                EtiquetteA.F = CONFIG.CARTE.GetFontDessin(EtiquetteA.F)
+                EtiquetteA.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(EtiquetteA.F)
             End If
             If EtiquetteB.Texte <> "" Then
                 EtiquetteB.IsAffiche = True
-                EtiquetteB.F = CONFIG.CARTE.GetFontExport(EtiquetteB.F)
+                EtiquetteB.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(EtiquetteB.F)
                 EtiquetteB.EpObjet = 0
                 If oRs.IsModeFenetreFordFulkerson Then
                     EtiquetteB.Draw(g, CInt(R3.X), CInt(R3.Y + EtiquetteB.mREtiquette.Height / 2))
                 Else
                     EtiquetteB.Draw(g, CInt(R3.X), CInt(R3.Y))
                 End If
-                EtiquetteB.F = CONFIG.CARTE.GetFontDessin(EtiquetteB.F)
+                EtiquetteB.F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(EtiquetteB.F)
             End If
         End Sub
 

@@ -53,9 +53,9 @@ Namespace Couches.Reseaux
         Public mNoeudDestIndex As Integer = -1
         Public mValueType As Fonctions.TypeValeur = Fonctions.TypeValeur.Numerique
         Public mInterval As New MyIntervals
-        Public mSchemaBordure As String = CONFIG.CARTE.SchemaBordureDefaut
-        Public mSchemaCouleur As String = CONFIG.CARTE.SchemaCouleurDefaut
-        Public mSchemaPuce As String = CONFIG.CARTE.SchemaPuceDefaut
+        Public mSchemaBordure As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaBordureDefaut
+        Public mSchemaCouleur As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaCouleurDefaut
+        Public mSchemaPuce As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SchemaPuceDefaut
         Public mTypeDeSchema As TypeDeSchemaEnum = TypeDeSchemaEnum.Bordures
         Public mRapportStat As MyRapportStatistiques = New MyRapportStatistiques
         'Trait des réseaux
@@ -1106,10 +1106,10 @@ Namespace Couches.Reseaux
                 If SELRAZO.Parseur.MyVariable.IsTypeNumeric(n.mType) Then
                     ValueType = Fonctions.TypeValeur.Numerique
                     If Not nOld Is Nothing Then
-                        If nOld.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Character Then
-                            mInterval.mLegends.FirstMacroTexte = CONFIG.CARTE.LegFirstMacroTexte
-                            mInterval.mLegends.MacroTexte = CONFIG.CARTE.LegMacroTexte
-                            mInterval.mLegends.LastMacroTexte = CONFIG.CARTE.LegLastMacroTexte
+                        If nOld.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
+                            mInterval.mLegends.FirstMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+                            mInterval.mLegends.MacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+                            mInterval.mLegends.LastMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
                             mInterval.mLegends.ChangeProprietesItems()
                         End If
                     End If
@@ -1376,7 +1376,7 @@ Namespace Couches.Reseaux
             End If
             Dim Vr As MyVariable = Dn.Variables(Dn.ValeurIndex)
             If Vr Is Nothing Then Exit Function
-            If Vr.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Character Then
+            If Vr.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                 MsgBox("Le jeu de valeurs servant à l'analyse est de type catégoriel, par conséquent," & vbCrLf & "il est impossible d'effectuer une discrétisation en classes. Pour pouvoir afficher les classes liées" & vbCrLf & "à votre variable, vous devez changer de variable d'analyse avec une variable numérique, produire une discrétisation," & vbCrLf & "puis resélectionner votre variable catégoriel comme variable d'analyse.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Avertissement")
                 Exit Function
             End If
@@ -2401,8 +2401,8 @@ Namespace Couches.Reseaux
             Next
             Dim Vars As SELRAZO.Parseur.MyVariables
             Vars = TaSELRAZO.VariablesAttributs
-            Vars.Add(Vars.GetFreeName("ORIGINE"), SELRAZO.Parseur.MyVariable.TypeDeVariable.Character, "", "Noeud d'origine du réseau", sta)
-            Vars.Add(Vars.GetFreeName("DESTINATION"), SELRAZO.Parseur.MyVariable.TypeDeVariable.Character, "", "Noeud de destination du réseau", stb)
+            Vars.Add(Vars.GetFreeName("ORIGINE"), SELRAZO.Parseur.MyVariable.TypeDeVariable.C, "", "Noeud d'origine du réseau", sta)
+            Vars.Add(Vars.GetFreeName("DESTINATION"), SELRAZO.Parseur.MyVariable.TypeDeVariable.C, "", "Noeud de destination du réseau", stb)
             mNoeudOriIndex = Vars.Count - 2
             mNoeudDestIndex = Vars.Count - 1
             nTmig.InitTab(Vars)
@@ -2539,7 +2539,7 @@ Namespace Couches.Reseaux
         Friend Sub SetLibrairieEtNom() Implements ICoucheMSH.SetLibrairieEtNom
             If PathTaSELRAZO = Nothing Then Exit Sub
             'Librairie
-            If Not CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
                 If MsgBox(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")) & " n'est pas déclaré en tant que librairie." & vbCrLf & _
                           "Si la librairie est déclarée, votre carte pourra alors être ouverte d'un autre environnement" & vbCrLf & _
                           "avec le même nom de librairie, mais pas obligatoirement le même chemin." & vbCrLf & _
@@ -2549,9 +2549,9 @@ Namespace Couches.Reseaux
                 End If
             End If
 
-            If CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\"))) Then
                 'Lib
-                LibTaSELRAZO = CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
+                LibTaSELRAZO = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(PathTaSELRAZO.Substring(0, PathTaSELRAZO.LastIndexOf("\")))
                 'Nom
                 NomFicTaSELRAZO = PathTaSELRAZO.Substring(PathTaSELRAZO.LastIndexOf("\") + 1)
                 NomFicTaSELRAZO = NomFicTaSELRAZO.Substring(0, NomFicTaSELRAZO.LastIndexOf("."))
@@ -2583,9 +2583,9 @@ Namespace Couches.Reseaux
                     End If
                 Else
                     'T2 Succes, librairie
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTaSELRAZO) Then
                         'T4a Succes, nom librairie
-                        Dim PathLib As String = CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
+                        Dim PathLib As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin(LibTaSELRAZO)
                         If System.IO.File.Exists(PathLib & "\" & NomFicTaSELRAZO & ".selrazo") Then
                             'T5a Succes nom lib
                             PathTaSELRAZO = PathLib & "\" & NomFicTaSELRAZO & ".selrazo"
@@ -2632,7 +2632,7 @@ Namespace Couches.Reseaux
         Friend Sub SaveAs(ByVal NomGR As String, ByVal ParentCarte As MyCartes, ByVal IsOpenPTS As Boolean, ByVal IsReInitialise As Boolean) Implements ICoucheMSH.SaveAs
             Dim Si As New SaveFile
             Si.NomFichier = NomGR
-            Si.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            Si.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             Si.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
             Si.IsValideNameCouche = True
             If Si.ShowDialog = DialogResult.OK Then
@@ -2956,9 +2956,9 @@ Namespace Couches.Reseaux
                     If Not IsOut Then
                         Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                         oC.onProgressInfoText("Dessin du réseau :" & NomCouche & " " & Ni.ToString)
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                         ' ModeExport is a global switch read while drawing into tiles.
-                        CONFIG.CARTE.ModeExport = True
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(BMP)
                         Dim MT As Matrix = oC.GetTransformMatrix()
                         MT.Translate(-BoundsImage.X, -BoundsImage.Y, MatrixOrder.Append)
@@ -3065,13 +3065,13 @@ Namespace Couches.Reseaux
                         If Not IsOut Then
                             Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                             oC.onProgressInfoText("Dessin des diagrammes du groupe de réseaux: " & NomCouche & " " & i.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             Dim MT As Matrix = oC.GetTransformMatrix()
                             MT.Translate(-BoundsImage.X, -BoundsImage.Y, MatrixOrder.Append)
                             g.Transform = MT
-                            CONFIG.CARTE.ModeExport = True
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             g.Clear(Color.Transparent)
 
                             'MODIFICATION POUR LES ZONES AVEC DES DIAGRAMMES
@@ -3086,7 +3086,7 @@ Namespace Couches.Reseaux
                             If IsDrawableZoom() Then
                                 mGraphs.DrawReseaux(g, NavCells)
                             End If
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             g.Dispose()
                             oC.SaveCalque(BMP, NomCalque, i - 1)
                             BMP.Dispose()
@@ -3155,8 +3155,8 @@ Namespace Couches.Reseaux
                 End If
                 Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                 oC.onProgressInfoText("Dessin des étiquettes :" & Et.ID & " " & nImages.ToString)
-                BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = True
+                BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim g As Graphics = Graphics.FromImage(BMP)
                 g.TranslateTransform(-BoundsImage.X, -BoundsImage.Y)
                 g.Clear(Color.Transparent)
@@ -3165,7 +3165,7 @@ Namespace Couches.Reseaux
 
                 DrawEtiquettes(g, Et.ID, RelBoundsImage.ToRectangleF)
                 g.Dispose()
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                 oC.SaveCalque(BMP, Nom, nImages - 1)
                 BMP.Dispose()
             End If
@@ -3225,8 +3225,8 @@ Namespace Couches.Reseaux
                         If Not IsOut Then
                             Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                             oC.onProgressInfoText("Dessin des étiquettes :" & Et.ID & " " & i.ToString)
-                            BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                            CONFIG.CARTE.ModeExport = True
+                            BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             g.TranslateTransform(-BoundsImage.X, -BoundsImage.Y)
                             g.Clear(Color.Transparent)
@@ -3234,7 +3234,7 @@ Namespace Couches.Reseaux
                             Dim RelBoundsImage As MyRectangleF = oC.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                             DrawEtiquettes(g, Et.ID, RelBoundsImage.ToRectangleF)
                             g.Dispose()
-                            CONFIG.CARTE.ModeExport = False
+                            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                             oC.SaveCalque(BMP, Nom, i - 1)
                             BMP.Dispose()
                         End If
@@ -3305,11 +3305,11 @@ Namespace Couches.Reseaux
                                 If Not IsOut Then
                                     Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                                     oC.onProgressInfoText("Dessin des étiquettes :" & Et.ID & " " & i.ToString)
-                                    BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                                    CONFIG.CARTE.ModeExport = True
+                                    BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                                     Dim g As Graphics = Graphics.FromImage(BMP)
                                     g.TranslateTransform(-BoundsImage.X, -BoundsImage.Y)
-                                    CONFIG.CARTE.ModeExport = True
+                                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                                     g.Clear(Color.Transparent)
 
                                     g.SetClip(oC.mBackGround.GetRoundedRectPath)
@@ -3324,7 +3324,7 @@ Namespace Couches.Reseaux
                                     Dim RelBoundsImage As MyRectangleF = oC.GetReelBoundsFromPTPBox(g.VisibleClipBounds)
                                     DrawEtiquettes(g, Et.ID, RelBoundsImage.ToRectangleF)
                                     g.Dispose()
-                                    CONFIG.CARTE.ModeExport = False
+                                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                                     g.Dispose()
                                     oC.SaveCalque(BMP, Nom, i - 1)
                                     BMP.Dispose()
@@ -3481,8 +3481,8 @@ Namespace Couches.Reseaux
                     If Not IsOut Then
                         Dim BMP As New Bitmap(BoundsImage.Width, BoundsImage.Height)
                         oC.onProgressInfoText("Dessin du rapport statistique des réseaux :" & NomCouche & " " & i.ToString)
-                        BMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        BMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(BMP)
                         g.TranslateTransform(-BoundsImage.X, -BoundsImage.Y)
                         g.Clear(Color.Transparent)

@@ -164,7 +164,7 @@ Namespace Couches.Traces
                     Dim frm As New EditeurActionPersonnalisee("")
                     frm.ShowDialog()
                 Case 65
-                    Dim F As String = CONFIG.JOURNAL.mFile
+                    Dim F As String = Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile
                     ' The journal is shown only if its file exists. Otherwise the click does
                     ' nothing.
                     If IO.File.Exists(F) Then
@@ -253,13 +253,13 @@ Namespace Couches.Traces
             ' set True here.
             If IsOpenDefaut AndAlso Not restorelayout Then
                 'V 3.1.0 
-                Dim Lon1 As Double = CONFIG.CARTE.Lon1
-                Dim Lon2 As Double = CONFIG.CARTE.Lon2
-                Dim Lat1 As Double = CONFIG.CARTE.Lat1
-                Dim Lat2 As Double = CONFIG.CARTE.Lat2
+                Dim Lon1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1
+                Dim Lon2 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon2
+                Dim Lat1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1
+                Dim Lat2 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat2
                 ' Parsing ignores case, but a name that is empty or not a member of TileTypeEnum
                 ' throws ArgumentException.
-                Dim OSMOpen As MyOpenStreetMap.TileTypeEnum = System.Enum.Parse(GetType(MyOpenStreetMap.TileTypeEnum), CONFIG.CARTE.OpenRaster, True)
+                Dim OSMOpen As MyOpenStreetMap.TileTypeEnum = System.Enum.Parse(GetType(MyOpenStreetMap.TileTypeEnum), Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster, True)
                 OuvreOpenStreetMap(Lon1, Lat1, Lon2, Lat2, OSMOpen, True)
             End If
 
@@ -582,7 +582,7 @@ Namespace Couches.Traces
 
         Public Sub SaveTrace(ByVal Tr As MyTraceGPS) Implements ICarteControl.SaveTrace
             Dim f As New SaveFile
-            f.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            f.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             f.Filter = "Trace Cynorel (*.mgp)|*.mgp|Trace GPX (*.gpx)|*.gpx"
             If f.ShowDialog() = DialogResult.OK Then
                 ' The extension decides the format, compared case-insensitively. A name ending in
@@ -599,7 +599,7 @@ Namespace Couches.Traces
         End Sub
         Public Sub SaveTraces() Implements ICarteControl.SaveTraces
             Dim f As New SaveFile
-            f.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            f.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             f.Filter = "Trace Cynorel (*.mgp)|*.mgp|Trace GPX (*.gpx)|*.gpx"
             If f.ShowDialog() = DialogResult.OK Then
                 ' Same rule as for a single trace: a name that matches neither extension saves
@@ -621,7 +621,7 @@ Namespace Couches.Traces
         End Sub
         Public Sub OuvreGPX(ByVal Redraw As Boolean) Implements ICarteControl.OuvreGPX
             Dim f As New OpenFile
-            f.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            f.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             f.Filter = "Trace Cynorel (*.mgp)|*.mgp|Trace GPX (*.gpx)|*.gpx|Trace Garmin (*.tcx)|*.tcx" & _
                                         "|Trace Fitlog (*.fitlog)|*.fitlog"
             If f.ShowDialog() = DialogResult.OK Then

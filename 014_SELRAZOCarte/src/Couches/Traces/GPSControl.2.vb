@@ -159,7 +159,7 @@ Partial Public Class GPSControl
                 Fenetre.ShowDialog()
             Case 65
                 ' When the journal file does not exist, no window opens and no message is shown.
-                Dim f = CONFIG.JOURNAL.mFile
+                Dim f = Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile
                 If System.IO.File.Exists(f) Then
                     Dim mjournal As New MyJournal(f)
                     mjournal.ShowDialog()
@@ -226,14 +226,14 @@ Partial Public Class GPSControl
         IsModule = Not IsOpenDefaut
         Dim IsTemp As Boolean = False
         If IsOpenDefaut AndAlso Not IsTemp Then
-            Dim x1 As Double = CONFIG.CARTE.Lon1
-            Dim y1 As Double = CONFIG.CARTE.Lat1
+            Dim x1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1
+            Dim y1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1
             Dim z As Integer
             Dim bType As MyOpenStreetMap.TileTypeEnum
-            z = CONFIG.CARTE.zLevel
+            z = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.zLevel
             ' The name match ignores case. A value that names no TileTypeEnum member makes
             ' Enum.Parse throw, and the default map is not opened.
-            bType = [Enum].Parse(GetType(MyOpenStreetMap.TileTypeEnum), CONFIG.CARTE.OpenRaster, True)
+            bType = [Enum].Parse(GetType(MyOpenStreetMap.TileTypeEnum), Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster, True)
             Me.OuvreOpenStreetMap(z, x1, y1, bType, True)
         End If
         RecuperationCurseurs()

@@ -69,7 +69,7 @@ Namespace Couches.Traces
             Dim oldtrait As String = mSelectedTrace.mTrait
             Dim oldIsSchema As Boolean = mSelectedTrace.mIsSchema
             mSelectedTrace.mIsSchema = False
-            mSelectedTrace.mTrait = CONFIG.CARTE.SurvolBord
+            mSelectedTrace.mTrait = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolBord
             ' The trace's own line style and schema flag are swapped for the hover border only for
             ' this one draw, then put back, so the stored trace keeps its settings. The graphics
             ' state is saved first because the map transform must not carry over to the handles

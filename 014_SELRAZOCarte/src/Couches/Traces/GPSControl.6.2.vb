@@ -336,10 +336,10 @@ Partial Public Class GPSControl
 
         ' Min/Max keep Lat1 <= Lat2 and Lon1 <= Lon2 whichever corner converts to the larger
         ' value. For example, corner latitudes 45.2 and 44.8 give Lat1 = 44.8 and Lat2 = 45.2.
-        CONFIG.CARTE.Lat1 = Math.Min(db1.Y, db2.Y)
-        CONFIG.CARTE.Lat2 = Math.Max(db1.Y, db2.Y)
-        CONFIG.CARTE.Lon1 = Math.Min(db1.X, db2.X)
-        CONFIG.CARTE.Lon2 = Math.Max(db1.X, db2.X)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1 = Math.Min(db1.Y, db2.Y)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat2 = Math.Max(db1.Y, db2.Y)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1 = Math.Min(db1.X, db2.X)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon2 = Math.Max(db1.X, db2.X)
         ' The settings are written on every zoom change and every hand move.
         ClasseCONFIG.Save()
     End Sub

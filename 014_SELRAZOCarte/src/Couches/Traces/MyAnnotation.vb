@@ -429,8 +429,8 @@ Namespace Couches.Traces
                         Dim bmp As New Bitmap(rc_image.Width, rc_image.Height)
                         oP.oParent.oC.onProgressInfoText("Dessin des annotations de la trace :" & NomTrace & " " & nImage.ToString)
 
-                        bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                        CONFIG.CARTE.ModeExport = True
+                        bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                         Dim g As Graphics = Graphics.FromImage(bmp)
 
                         ' Drawing uses full-map coordinates. The shift puts each tile's area at

@@ -806,11 +806,11 @@ Namespace Couches.Traces
             Dim hRapport As Double
             Dim vRapport As Double
             Dim Rapport As Double
-            FW = CONFIG.CARTE.CadreWidth
-            FH = CONFIG.CARTE.CadreHeight
+            FW = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth
+            FH = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight
 
-            hRapport = nBounds.Width / CONFIG.CARTE.CarteWidth
-            vRapport = nBounds.Height / CONFIG.CARTE.CarteHeight
+            hRapport = nBounds.Width / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth
+            vRapport = nBounds.Height / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight
             If hRapport > 1 Or vRapport > 1 Then
                 Rapport = 1 / Math.Max(hRapport, vRapport)
             Else
@@ -818,7 +818,7 @@ Namespace Couches.Traces
             End If
             ' X and Y are 0 here, so only the size changes before centring.
             nBounds = New MyRectangleF(nBounds.X * Rapport, nBounds.Y * Rapport, nBounds.Width * Rapport, nBounds.Height * Rapport)
-            nBounds = New MyRectangleF(CONFIG.CARTE.CarteLeft + (CONFIG.CARTE.CarteWidth - nBounds.Width) / 2, CONFIG.CARTE.CarteTop + (CONFIG.CARTE.CarteHeight - nBounds.Height) / 2, nBounds.Width, nBounds.Height)
+            nBounds = New MyRectangleF(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft + (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth - nBounds.Width) / 2, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop + (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight - nBounds.Height) / 2, nBounds.Width, nBounds.Height)
 
             Return nBounds
         End Function
@@ -1494,7 +1494,7 @@ Namespace Couches.Traces
 
             GetBitmapContour = New Bitmap(Width, Height)
 
-            GetBitmapContour.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmapContour.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             vidage = Graphics.FromImage(GetBitmapContour)
 
             vidage.Clear(Color.Transparent)
@@ -1504,7 +1504,7 @@ Namespace Couches.Traces
 
                 rect1 = MyBMPCalques.GetBoundsImage(i, Width, Height)
 
-                CONFIG.CARTE.ModeExport = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim G As Drawing2D.GraphicsState = vidage.Save()
 
                 Dim Mz As New Drawing2D.Matrix
@@ -1523,7 +1523,7 @@ Namespace Couches.Traces
                 vidage.Transform = GetTransformMatrix(New MyRectangleF(0, 0, Width, Height))
                 vidage.Transform.Translate(-rect1.X, -rect1.Y, Drawing2D.MatrixOrder.Append)
                 vidage.Restore(G)
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
 
             Next
 
@@ -1546,7 +1546,7 @@ Namespace Couches.Traces
                 GetBitmap = New Bitmap(Me.mWidth, Me.mHeight, Imaging.PixelFormat.Format24bppRgb)
             End If
 
-            GetBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             g = Graphics.FromImage(GetBitmap)
 
@@ -1646,7 +1646,7 @@ Namespace Couches.Traces
 
             GetBitmap = New Bitmap(Rect1.Width, Rect1.Height, Imaging.PixelFormat.Format24bppRgb)
 
-            GetBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             g = Graphics.FromImage(GetBitmap)
             ' Shifting puts the tile's map coordinates at the bitmap origin, so the watermark
@@ -1899,11 +1899,11 @@ Namespace Couches.Traces
 
 
                 bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
-                bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
                 ' ModeExport is a shared flag read by the drawing code. It is on only while this
                 ' tile is drawn.
-                CONFIG.CARTE.ModeExport = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
 
                 Dim Im As Graphics = Drawing.Graphics.FromImage(bitmap)
 
@@ -1915,7 +1915,7 @@ Namespace Couches.Traces
                 Im.Dispose()
 
 
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
 
                 bitmap.Save(Me.BMPFinal.Fichier(i - 1))
 
@@ -1956,15 +1956,15 @@ Namespace Couches.Traces
 
             bmp = New Bitmap(TailleDalle.Width, TailleDalle.Height)
 
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = (True)
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
 
             g = Drawing.Graphics.FromImage(bmp)
             g.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
             g.Clear(Color.Transparent)
             Me.DrawCALQUES(g, nImages)
             g.Dispose()
-            CONFIG.CARTE.ModeExport = (False)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (False)
 
             bmp.Save(Me.BMPFinal.Fichier(nImages - 1))
 
@@ -1995,15 +1995,15 @@ Namespace Couches.Traces
                 TailleDalle = MyBMPCalques.GetBoundsImage(i, Me.mWidth, Me.mHeight)
 
                 bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
-                bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = (True)
+                bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
                 Dim Im As Graphics = Drawing.Graphics.FromImage(bitmap)
                 Im.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
                 Im.Clear(Color.Transparent)
                 Im.SetClip(mReg, Drawing2D.CombineMode.Intersect)
                 Me.DrawCALQUES(Im, i)
                 Im.Dispose()
-                CONFIG.CARTE.ModeExport = (False)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (False)
                 bitmap.Save(Me.BMPFinal.Fichier(i - 1))
                 Me.BMPFinal.IsFile(i - 1) = True
                 bitmap.Dispose()
@@ -2106,8 +2106,8 @@ Namespace Couches.Traces
                     bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
 
                     Me.onProgressInfoText("Dessin du cadre et de l'arrière plan " & c.ToString)
-                    bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     bg = Drawing.Graphics.FromImage(bitmap)
 
                     bg.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
@@ -2212,8 +2212,8 @@ Namespace Couches.Traces
 
                     Me.onProgressInfoText("Dessin du tableau :" & Txt & " " & i.ToString)
 
-                    BitTableau.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = (True)
+                    BitTableau.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
                     Dim g As Graphics = Drawing.Graphics.FromImage(BitTableau)
                     g.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
                     g.Clear(Color.Transparent)

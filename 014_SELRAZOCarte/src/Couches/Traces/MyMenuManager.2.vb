@@ -113,7 +113,7 @@ Namespace Couches.Traces
         Public Shared Sub MenuOuvreCARTE()
             ' Starts in the last visited folder. A cancelled dialog opens nothing.
             Dim OFD As New OpenFile
-            OFD.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+            OFD.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
             OFD.Filter = LANG.GetString("Filtre4")
             If OFD.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 MenuOuvreCARTE(OFD.FileName)

@@ -29,10 +29,10 @@ Namespace Couches.Traces
                     Heures(i) = mT1
                 End If
             Next
-            Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Metre, "0.0 m", "", Altitudes)
+            Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", Altitudes)
             ' The time series is named HEURE here; Count and the row methods use TEMPS.
-            Dim mSerieH As New MySerie("HEURE", TypeDeVariable.Date, "HH:mm", "", Heures)
-            Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Entier, "0", "", Frequences)
+            Dim mSerieH As New MySerie("HEURE", TypeDeVariable.Datetime, "HH:mm", "", Heures)
+            Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", Frequences)
             mSeries.Add(mSerieA)
             mSeries.Add(mSerieH)
             mSeries.Add(mSerieF)
@@ -129,9 +129,9 @@ Namespace Couches.Traces
         ''' </summary>
         Public Sub AddRow(ByVal Altitude As Double, ByVal Time As Double, ByVal Freq As Integer)
             If mIsInit = False Then
-                Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Metre, "0.0 m", "", New ArrayList)
-                Dim mSerieT As New MySerie("TEMPS", TypeDeVariable.Date, "HH:mm", "", New ArrayList)
-                Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Entier, "0", "", New ArrayList)
+                Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", New ArrayList)
+                Dim mSerieT As New MySerie("TEMPS", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
+                Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", New ArrayList)
                 mSeries.Add(mSerieA)
                 mSeries.Add(mSerieT)
                 mSeries.Add(mSerieF)
@@ -176,9 +176,9 @@ Namespace Couches.Traces
 
         Public Sub InsertRow(ByVal Index As Integer, ByVal Altitude As Double, ByVal Time As Double, ByVal Freq As Integer)
             If mIsInit = False Then
-                Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Metre, "0.0 m", "", New ArrayList)
-                Dim mSerieH As New MySerie("TEMPS", TypeDeVariable.Date, "HH:mm", "", New ArrayList)
-                Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Entier, "0", "", New ArrayList)
+                Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", New ArrayList)
+                Dim mSerieH As New MySerie("TEMPS", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
+                Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", New ArrayList)
                 mSeries.Add(mSerieA)
                 mSeries.Add(mSerieH)
                 mSeries.Add(mSerieF)

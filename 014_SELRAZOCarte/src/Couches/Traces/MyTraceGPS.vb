@@ -102,7 +102,7 @@ Namespace Couches.Traces
                 sert.Nom = VAR_TEMPS
                 sert.Label = "Temps" & vbCrLf & "parcours"
                 sert.Format = "HH:mm:ss"
-                sert.Type = Parseur.MyVariable.TypeDeVariable.DATEETHEURE
+                sert.Type = Parseur.MyVariable.TypeDeVariable.Datetime
                 mAttributeSeries.mSeries.Add(sert)
                 Dim dprec As Date = Date.Now
                 For i As Integer = 0 To serd.Count - 1
@@ -179,7 +179,7 @@ Namespace Couches.Traces
                 sert.Nom = VAR_TEMPS
                 sert.Label = "Temps" & vbCrLf & "parcours"
                 sert.Format = "HH:mm:ss"
-                sert.Type = Parseur.MyVariable.TypeDeVariable.DATEETHEURE
+                sert.Type = Parseur.MyVariable.TypeDeVariable.Datetime
                 mAttributeSeries.mSeries.Add(sert)
                 Dim dprec As Date = Date.Now
                 For i As Integer = 0 To serd.Count - 1
@@ -232,7 +232,7 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_VITESSE) Then
                 Dim sert As New Utilities.MySerie
                 sert.Nom = VAR_VITESSE
-                sert.Type = TypeDeVariable.REEL
+                sert.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(sert)
             End If
             Dim ser As MySerie = mAttributeSeries.mSeries(VAR_VITESSE)
@@ -242,7 +242,7 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_TEMPS) Then
                 Dim sert As New Utilities.MySerie
                 sert.Nom = VAR_TEMPS
-                sert.Type = TypeDeVariable.DATEETHEURE
+                sert.Type = TypeDeVariable.Datetime
                 mAttributeSeries.mSeries.Add(sert)
             End If
             Dim sert2 As MySerie = mAttributeSeries.mSeries(VAR_TEMPS)
@@ -254,13 +254,13 @@ Namespace Couches.Traces
             Dim tabv As New ArrayList
             For i As Integer = 0 To mOp.Count - 1
                 Dim v As Double = GetVitesse(i)
-                ser.Add(New Utilities.MyValue(v.ToString, TypeDeVariable.REEL))
+                ser.Add(New Utilities.MyValue(v.ToString, TypeDeVariable.Numeric))
                 Dim hprec = mAttributeSeries.Heure(i)
                 Dim ttot = hprec.Subtract(hdeb)
                 ' The elapsed TimeSpan is stored as a DateTime of the same ticks, so the HH:mm:ss
                 ' format shows it as a duration: 1 h 5 min after the start shows as 01:05:00.
                 Dim date2 As New DateTime(ttot.Ticks)
-                sert2.Add(New Utilities.MyValue(date2.ToString, Parseur.MyVariable.TypeDeVariable.DATEETHEURE))
+                sert2.Add(New Utilities.MyValue(date2.ToString, Parseur.MyVariable.TypeDeVariable.Datetime))
             Next
             Me.mGraphs.ItemNormal(VAR_TEMPS, VAR_VITESSE).SetReelsBounds()
         End Sub
@@ -277,14 +277,14 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_DISTANCE) Then
                 Dim serd2 As New Utilities.MySerie
                 serd2.Nom = VAR_DISTANCE
-                serd2.Type = TypeDeVariable.REEL
+                serd2.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(serd2)
             End If
             Dim sert As MySerie = Nothing
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_PENTE) Then
                 sert = New Utilities.MySerie
                 sert.Nom = VAR_PENTE
-                sert.Type = TypeDeVariable.REEL
+                sert.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(sert)
                 sert.Format = "0.00"
             End If
@@ -292,7 +292,7 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_ALTITUDE_LISSEE) Then
                 sera = New MySerie
                 sera.Nom = VAR_ALTITUDE_LISSEE
-                sera.Type = TypeDeVariable.REEL
+                sera.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(sera)
                 sera.Format = "0.0"
             End If
@@ -309,23 +309,23 @@ Namespace Couches.Traces
             distottot = 0
             ' Distance is cumulative from 0 at the first point, so the series holds one value per
             ' point. The distance between any two points is the difference of their values.
-            serd.Add(New Utilities.MyValue("0", TypeDeVariable.REEL))
+            serd.Add(New Utilities.MyValue("0", TypeDeVariable.Numeric))
             For i As Integer = 1 To mOp.Count - 1
                 Dim op1 As MyTriPoint = mOp(i - 1)
                 Dim op2 As MyTriPoint = mOp(i)
                 Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
-                serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.REEL))
+                serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next
             ' The slope at the first point is fixed at 0.
-            sert.Add(New Utilities.MyValue("0", TypeDeVariable.REEL))
+            sert.Add(New Utilities.MyValue("0", TypeDeVariable.Numeric))
             For i As Integer = 1 To mOp.Count - 1
                 Dim p As Double = GetPente(i)
-                sert.Add(New Utilities.MyValue(p.ToString, TypeDeVariable.REEL))
+                sert.Add(New Utilities.MyValue(p.ToString, TypeDeVariable.Numeric))
             Next
             For i As Integer = 0 To mOp.Count - 1
                 Dim k = GetAltitudeLissee(i)
-                sera.Add(New Utilities.MyValue(k.ToString, TypeDeVariable.REEL))
+                sera.Add(New Utilities.MyValue(k.ToString, TypeDeVariable.Numeric))
             Next
             ' ALTITUDE is only read here, never created, so it must already exist.
             Dim sera2 As MySerie = mAttributeSeries.mSeries(VAR_ALTITUDE)
@@ -350,14 +350,14 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_DISTANCE) Then
                 Dim serd2 As New Utilities.MySerie
                 serd2.Nom = VAR_DISTANCE
-                serd2.Type = TypeDeVariable.REEL
+                serd2.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(serd2)
             End If
             Dim sert As MySerie = Nothing
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_PENTE) Then
                 sert = New Utilities.MySerie
                 sert.Nom = VAR_PENTE
-                sert.Type = TypeDeVariable.REEL
+                sert.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(sert)
                 sert.Format = "0.00"
             End If
@@ -365,7 +365,7 @@ Namespace Couches.Traces
             If Not mAttributeSeries.mSeries.ContainsKey(VAR_ALTITUDE_LISSEE) Then
                 sera = New MySerie
                 sera.Nom = VAR_ALTITUDE_LISSEE
-                sera.Type = TypeDeVariable.REEL
+                sera.Type = TypeDeVariable.Numeric
                 mAttributeSeries.mSeries.Add(sera)
                 sera.Format = "0.0"
             End If
@@ -380,22 +380,22 @@ Namespace Couches.Traces
             sert.Clear()
             sera.Clear()
             distottot = 0
-            serd.Add(New Utilities.MyValue("0", TypeDeVariable.REEL))
+            serd.Add(New Utilities.MyValue("0", TypeDeVariable.Numeric))
             For i As Integer = 1 To Pts.Count - 1
                 Dim op1 As MyTriPoint = Pts(i - 1)
                 Dim op2 As MyTriPoint = Pts(i)
                 Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
-                serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.REEL))
+                serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next
-            sert.Add(New Utilities.MyValue("0", TypeDeVariable.REEL))
+            sert.Add(New Utilities.MyValue("0", TypeDeVariable.Numeric))
             For i As Integer = 1 To Pts.Count - 1
                 Dim p As Double = GetPente(Pts, i)
-                sert.Add(New Utilities.MyValue(p.ToString, TypeDeVariable.REEL))
+                sert.Add(New Utilities.MyValue(p.ToString, TypeDeVariable.Numeric))
             Next
             For i As Integer = 0 To mOp.Count - 1
                 Dim k = GetAltitudeLissee(Pts, i)
-                sera.Add(New Utilities.MyValue(k.ToString, TypeDeVariable.REEL))
+                sera.Add(New Utilities.MyValue(k.ToString, TypeDeVariable.Numeric))
             Next
             Dim sera2 As MySerie = mAttributeSeries.mSeries(VAR_ALTITUDE)
             sera2.Label = "Altitude" & vbCrLf & "(en m)"
@@ -986,11 +986,11 @@ Namespace Couches.Traces
                 tpei.Add(GetIntervalleDenivelePositif(td(i), tv(i)))
                 tpene.Add(GetIntervalleDeniveleNegatif(td(i), tv(i)))
             Next
-            sv = New MySerie(VAR_VITESSE, TypeDeVariable.REEL, "0.0", "Vitesse", tvt)
-            Dim stvc As New MySerie("VITESSE_CUMUL", TypeDeVariable.REEL, "0.0", "Vitesse" & vbCrLf & "cumulée", tvtc)
-            Dim stpe As New MySerie("DENIVELE", TypeDeVariable.REEL, "0", "Dénivelé", tpe)
-            Dim stpei As New MySerie("DENIVELE_POSITIF", TypeDeVariable.REEL, "0", "Dénivelé" & vbCrLf & "positif", tpei)
-            Dim stpee As MySerie = New MySerie("DENIVELE_NEGATIF", TypeDeVariable.REEL, "0", "Dénivelé" & vbCrLf & "négatif", tpene)
+            sv = New MySerie(VAR_VITESSE, TypeDeVariable.Numeric, "0.0", "Vitesse", tvt)
+            Dim stvc As New MySerie("VITESSE_CUMUL", TypeDeVariable.Numeric, "0.0", "Vitesse" & vbCrLf & "cumulée", tvtc)
+            Dim stpe As New MySerie("DENIVELE", TypeDeVariable.Numeric, "0", "Dénivelé", tpe)
+            Dim stpei As New MySerie("DENIVELE_POSITIF", TypeDeVariable.Numeric, "0", "Dénivelé" & vbCrLf & "positif", tpei)
+            Dim stpee As MySerie = New MySerie("DENIVELE_NEGATIF", TypeDeVariable.Numeric, "0", "Dénivelé" & vbCrLf & "négatif", tpene)
             S.Add(sv)
             S.Add(stvc)
             S.Add(stpe)

@@ -329,7 +329,7 @@ Partial Public Class MyAItoMSH
         TabShapeSELRAZO.NouveauFichier = mRep & "\" & AICouche.LayerName & ".selrazo"
 
         Dim V As New MyVariables
-        V.Add("ID", MyVariable.TypeDeVariable.Text, "", "", AICouche.LongueurID)
+        V.Add("ID", MyVariable.TypeDeVariable.C, "", "", AICouche.LongueurID)
         TabShapeSELRAZO.InitTab(V)
 
         'DEBUT DE L'ANALYSE

@@ -126,7 +126,7 @@ Public Class MyAItoMSH
         TabShapeSELRAZO.NouveauFichier = mRep & "\" & AICouche.LayerName & ".selrazo"
 
         Dim Vars7 As New MyVariables
-        Vars7.Add("ID", MyVariable.TypeDeVariable.Texte, "", "", AICouche.LongueurID)
+        Vars7.Add("ID", MyVariable.TypeDeVariable.C, "", "", AICouche.LongueurID)
         TabShapeSELRAZO.InitTab(Vars7)
 
         ' Reads the first line here, because every later read happens inside the loop or inside a

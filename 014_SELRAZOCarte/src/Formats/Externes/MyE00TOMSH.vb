@@ -11,7 +11,7 @@ Namespace Formats.Externes
     Public Class MyE00TOMSH
         Public Class VarInfo
             Public Params As ArrayList
-            Public mType As TypeDeVariable = TypeDeVariable.Numerique
+            Public mType As TypeDeVariable = TypeDeVariable.Numeric
             Public Longueur As Integer = 0
             Public Precision As PrecisionEnum = PrecisionEnum.Simples
             Public IsDouble As Boolean = False
@@ -65,17 +65,17 @@ Namespace Formats.Externes
                 ' Code 60 is always flagged as double.
                 Select Case St2
                     Case "20"
-                        Me.mType = MyVariable.TypeDeVariable.Texte
+                        Me.mType = MyVariable.TypeDeVariable.C
                         Longueur = CInt(St1)
                     Case "30"
-                        Me.mType = MyVariable.TypeDeVariable.Numerique
+                        Me.mType = MyVariable.TypeDeVariable.Numeric
                         Me.Longueur = CInt(St1)
                     Case "50"
-                        Me.mType = MyVariable.TypeDeVariable.Numerique
+                        Me.mType = MyVariable.TypeDeVariable.Numeric
                         Me.Longueur = 11
                     Case "60"
                         Me.IsDouble = True
-                        Me.mType = MyVariable.TypeDeVariable.Numerique
+                        Me.mType = MyVariable.TypeDeVariable.Numeric
                         ' A declared width of 4 takes 14 characters. Any other width takes the
                         ' fourth token plus 6, so a value of 18 gives 24 characters.
                         If St1 = "4" Then
@@ -642,7 +642,7 @@ Namespace Formats.Externes
                 ' double and "0" otherwise.
                 For i As Integer = 1 To Tab.GetNbVars
                     VarInfo = CType(Tab.Vars(i - 1), VarInfo)
-                    If VarInfo.mType = TypeDeVariable.Texte Then
+                    If VarInfo.mType = TypeDeVariable.C Then
                         Vars.Add(Vars.GetValideVarName(VarInfo.GetNameVar), VarInfo.mType, "", "", VarInfo.Longueur)
                     Else
                         If VarInfo.IsDouble Then
@@ -768,7 +768,7 @@ Namespace Formats.Externes
                 TableSELRAZO = New MyTable
                 TableSELRAZO.NouveauFichier = Me.RacineMSH + ".selrazo"
                 Vars = New MyVariables
-                Vars.Add("ID", TypeDeVariable.Entier, "0", "Identifiant des polygônes")
+                Vars.Add("ID", TypeDeVariable.Int32, "0", "Identifiant des polygônes")
                 TableSELRAZO.InitTab(Vars)
             Else
                 TableExistant = True

@@ -138,7 +138,7 @@ Partial Public Class MyMIFtoMSH
 
           For i As Integer = 0 To Vars.Count - 1
             If i < SplitSt.Length Then
-              If Vars(i).mType = MyVariable.TypeDeVariable.Numerique Then
+              If Vars(i).mType = MyVariable.TypeDeVariable.Numeric Then
                 Vars(i).Valeur = SplitSt(i)
               Else
                 Vars(i).Valeur = SplitSt(i)

@@ -68,7 +68,7 @@ Partial Public Class MyMSHtoSHP
 
             Tbl.Fichier = String.Concat(RacineMSH, ".selrazo")
 
-            Dim tempdbf As String = String.Concat(CONFIG.GENERAL.mLibs("TEMP"), "\tempdbf.dbf")
+            Dim tempdbf As String = String.Concat(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "\tempdbf.dbf")
 
             'MODIF 2008 06 06
             D.CreateDBF(tempdbf, Tbl)

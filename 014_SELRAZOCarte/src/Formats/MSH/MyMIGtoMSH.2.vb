@@ -212,7 +212,7 @@ Partial Public Class MyMIGtoMSH
         FSMSX = New FileStream(mRep & mName & "_" & Déclarations.CONFIG.General.Version.ToString & ".msx", FileMode.Create, FileAccess.Write)
         TaSELRAZO.NouveauFichier = mRep & mName & "_" & Déclarations.CONFIG.General.Version.ToString & ".selrazo"
         ' Record writers fill Vars(0), so ID must be the first variable.
-        Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des polygônes", 64)
+        Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
 
         FWMSH = New BinaryWriter(FSMSH)
         FWMSX = New BinaryWriter(FSMSX)
@@ -1028,7 +1028,7 @@ Partial Public Class MyMIGtoMSH
         ' is False).
         If Cs.TaSELRAZO Is Nothing Then
             Vars.Clear()
-            Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des polygônes", 64)
+            Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
             IsSelrazo = True
         Else
             ' Copying a file onto itself throws, so the copy is skipped when source and target are
@@ -1061,15 +1061,15 @@ Partial Public Class MyMIGtoMSH
             Vars.Clear()
             Select Case Shape
                 Case ShapesEnum.Polygon
-                    Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des polygônes", 64)
+                    Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
                 Case ShapesEnum.PolyLine, ShapesEnum.PolyLine3D
-                    Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des réseaux", 64)
+                    Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des réseaux", 64)
                 Case ShapesEnum.Point
-                    Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des points", 64)
+                    Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des points", 64)
                 Case ShapesEnum.Flux
-                    Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des Flux", 64)
+                    Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des Flux", 64)
                 Case ShapesEnum.Cercle
-                    Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des cercles", 64)
+                    Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des cercles", 64)
             End Select
 
         End If
@@ -1134,7 +1134,7 @@ Partial Public Class MyMIGtoMSH
         PosItem = 100
         If IsSelrazo Then
             Vars.Clear()
-            Vars.Add("ID", MyVariable.TypeDeVariable.Texte_, "", "Identifiant des polygônes", 64)
+            Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
         End If
         SetNameEtPath(Path)
 

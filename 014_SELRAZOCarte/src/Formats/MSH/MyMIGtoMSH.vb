@@ -283,7 +283,7 @@ Namespace Formats.MSH
             Me.TableSELRAZO.NouveauFichier = IO.Path.Combine(mRep, Me.mName) & "_" & Config.Déclarations.CONFIG.GENERAL.Version.ToString & ".selrazo"
             ' Vars is not cleared first. The record writers set Vars.Item(0), so ID receives
             ' identifiers only if it is the first variable.
-            Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des polygônes", 64)
+            Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
 
             Me.FWMSH = New BinaryWriter(Me.FSMSH)
             Me.FWMSX = New BinaryWriter(Me.FSMSX)
@@ -1156,7 +1156,7 @@ Namespace Formats.MSH
             Dim IsSelrazo As Boolean = True
             If (Cs.TableSELRAZO Is Nothing) Then
                 Me.Vars.Clear()
-                Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des polygônes", 64)
+                Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
                 IsSelrazo = True
             Else
                 ' The copy is skipped when source and target are the same file (compared
@@ -1195,11 +1195,11 @@ Namespace Formats.MSH
             If (IsSelrazo) Then
                 Me.Vars.Clear()
                 Select Case Me.Shape
-                    Case ShapesEnum.Polygon : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des polygônes", 64)
-                    Case ShapesEnum.PolyLine, ShapesEnum.PolyLine3D : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des réseaux", 64)
-                    Case ShapesEnum.Point : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des points", 64)
-                    Case ShapesEnum.Flux : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des Flux", 64)
-                    Case ShapesEnum.Cercle : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des cercles", 64)
+                    Case ShapesEnum.Polygon : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
+                    Case ShapesEnum.PolyLine, ShapesEnum.PolyLine3D : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des réseaux", 64)
+                    Case ShapesEnum.Point : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des points", 64)
+                    Case ShapesEnum.Flux : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des Flux", 64)
+                    Case ShapesEnum.Cercle : Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des cercles", 64)
                 End Select
             End If
 
@@ -1268,7 +1268,7 @@ Namespace Formats.MSH
 
             If (IsSelrazo) Then
                 Me.Vars.Clear()
-                Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.Caractère, "", "Identifiant des polygônes", 64)
+                Me.Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
             End If
             SetNameEtPath(Path)
             Dim TaPolygones As New Carte.Base.MyCartes

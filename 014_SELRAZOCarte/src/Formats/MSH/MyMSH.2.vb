@@ -263,7 +263,7 @@ Public Class MyMSH
                 Me.Cs.PathTaSELRAZO = Me.TabShapeSELRAZO.Fichier
             End If
             Me.Cs.mProjection = Me.mProjection
-            Me.Cs.mBack = New MyPathBackground(CONFIG.CARTE.DefautZone)
+            Me.Cs.mBack = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautZone)
             Me.Cs.FichierSourceMSH = Me.mRep + Me.mName + ".msh"
             Me.Cs.OpenPTS()
             Me.IsNewCarte = True
@@ -376,7 +376,7 @@ Public Class MyMSH
 
         If Not Me.IsNewCarte Then
             If ((Me.Shape = ShapesEnum.PolyLine) Or (Me.Shape = ShapesEnum.PolyLine3D)) AndAlso Me.Cs.mReseaux.CleExiste(Me.GRReseaux) Then
-                Me.Cs.mReseaux(Me.GRReseaux).Trait = New MyBordReseau(CONFIG.CARTE.DefautBord)
+                Me.Cs.mReseaux(Me.GRReseaux).Trait = New MyBordReseau(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautBord)
                 Me.Cs.mReseaux(Me.GRReseaux).ChangeProprietesItems()
                 Me.Cs.mReseaux.SetParentCarte(Me.Cs)
                 Me.Cs.mReseaux(Me.GRReseaux).mIs3D = Me.Shape = ShapesEnum.PolyLine3D
@@ -397,13 +397,13 @@ Public Class MyMSH
             End If
 
             If Me.Shape = ShapesEnum.Cercle AndAlso Me.Cs.mCercles.CleExiste(Me.GRCercles) Then
-                Me.Cs.mCercles(Me.GRCercles).mBack = New MyPathBackground(CONFIG.CARTE.DefautPolygone)
+                Me.Cs.mCercles(Me.GRCercles).mBack = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPolygone)
                 Me.Cs.mCercles(Me.GRCercles).ChangeProprietesItems()
                 Me.Cs.mCercles.SetParentCarte(Me.Cs)
                 IA = Cs.mCercles(Me.GRCercles)
             End If
             If Me.Shape = ShapesEnum.Polygon AndAlso Me.Cs.mPolygones.CleExiste(Me.GRPolys) Then
-                Me.Cs.mPolygones(Me.GRPolys).mBack = New MyPathBackground(CONFIG.CARTE.DefautPolygone)
+                Me.Cs.mPolygones(Me.GRPolys).mBack = New MyPathBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPolygone)
                 Me.Cs.mPolygones(Me.GRPolys).ChangeProprietesItems()
                 Me.Cs.mPolygones.SetParentCarte(Me.Cs)
                 Me.Cs.mPolygones(Me.GRPolys).OpenPTS()
@@ -413,7 +413,7 @@ Public Class MyMSH
 
             If (Me.Shape = ShapesEnum.Point) Or (Me.Shape = ShapesEnum.Point3D) Then
                 If Me.Cs.mVilles.CleExiste(Me.GRPoints) Then
-                    Me.Cs.mVilles(Me.GRPoints).Puce.mPuce = New MyPuce(CONFIG.CARTE.DefautPuce)
+                    Me.Cs.mVilles(Me.GRPoints).Puce.mPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPuce)
                     Me.Cs.mVilles(Me.GRPoints).ChangeProprietesItems()
                     Me.Cs.mVilles.SetParentCarte(Me.Cs)
                     Me.Cs.mVilles(Me.GRPoints).mIs3D = (Me.Shape = ShapesEnum.Point3D)
@@ -1581,10 +1581,10 @@ Public Class MyMSH
         FichTabSelrazo.NouveauFichier = SavePath
 
         Dim Vars As New MyVariables
-        Vars.Add("ID", MyVariable.TypeDeVariable.Texte, "", "Identifiant", 64)
-        Vars.Add("X", MyVariable.TypeDeVariable.Numerique, "0.00", "X")
-        Vars.Add("Y", MyVariable.TypeDeVariable.Numerique, "0.00", "Y")
-        Vars.Add("IDZONE", MyVariable.TypeDeVariable.Numerique, "0.00", "IDZONE", 64)
+        Vars.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant", 64)
+        Vars.Add("X", MyVariable.TypeDeVariable.Numeric, "0.00", "X")
+        Vars.Add("Y", MyVariable.TypeDeVariable.Numeric, "0.00", "Y")
+        Vars.Add("IDZONE", MyVariable.TypeDeVariable.Numeric, "0.00", "IDZONE", 64)
         FichTabSelrazo.InitTab(Vars)
 
         Select Case IA.TypeParent

@@ -269,7 +269,7 @@ Partial Public Class MyMSH
             End If
 
             Cs.Projection = mProjection
-            Cs.Back = New Selrazo.Utilities.Dessin.MyBackground(CONFIG.CARTE.DefautZone)
+            Cs.Back = New Selrazo.Utilities.Dessin.MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautZone)
             Cs.FichierSourceMSH = IO.Path.Combine(mRep, String.Concat(mName, ".msh"))
             Cs.OpenPTS() ' on ouvre le ptsmig avant le posage des points sinon dans certain cas la carte est périmée
 
@@ -365,7 +365,7 @@ Partial Public Class MyMSH
 
                 ' Reseaux
                 If Shape = ShapesEnum.PolyLine Or Shape = ShapesEnum.PolyLine3D Then
-                    Cs.mListeCouches(GRCouche).Bord = New MyBord(CONFIG.CARTE.DefautBord)
+                    Cs.mListeCouches(GRCouche).Bord = New MyBord(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautBord)
                     Cs.mListeCouches(GRCouche).ToReseaux.mIs3D = (Shape = ShapesEnum.PolyLine3D)
                 End If
 
@@ -377,13 +377,13 @@ Partial Public Class MyMSH
 
                 ' Villes
                 If Shape = ShapesEnum.Point Or Shape = ShapesEnum.Point3D Then
-                    Cs.mListeCouches(GRCouche).Puce.mPuce = New Selrazo.Utilities.Dessin.MyPuce(CONFIG.CARTE.DefautPuce)
+                    Cs.mListeCouches(GRCouche).Puce.mPuce = New Selrazo.Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPuce)
                     Cs.mListeCouches(GRCouche).ToVilles.mIs3D = (Shape = ShapesEnum.Point3D)
                 End If
 
                 ' Polygones
                 If Shape = ShapesEnum.Polygon Or Shape = ShapesEnum.Cercle Then
-                    Cs.mListeCouches(GRCouche).Back = New MyBackground(CONFIG.CARTE.DefautPolygone)
+                    Cs.mListeCouches(GRCouche).Back = New MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPolygone)
                 End If
 
                 Cs.mListeCouches(GRCouche).ChangeProprietesItems()
@@ -1829,10 +1829,10 @@ Partial Public Class MyMSH
         Dim M As New MyTable
         M.NouveauFichier = SavePath
         Dim V As New MyVariables
-        V.Add("ID", MyVariable.TypeDeVariable.Texte, "", "Identifiant", 64)
-        V.Add("X", MyVariable.TypeDeVariable.Numerique, "0.00", "X")
-        V.Add("Y", MyVariable.TypeDeVariable.Numerique, "0.00", "Y")
-        V.Add("IDZONE", MyVariable.TypeDeVariable.Numerique, "0.00", "IDZONE", 64)
+        V.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant", 64)
+        V.Add("X", MyVariable.TypeDeVariable.Numeric, "0.00", "X")
+        V.Add("Y", MyVariable.TypeDeVariable.Numeric, "0.00", "Y")
+        V.Add("IDZONE", MyVariable.TypeDeVariable.Numeric, "0.00", "IDZONE", 64)
 
         M.InitTab(V)
 

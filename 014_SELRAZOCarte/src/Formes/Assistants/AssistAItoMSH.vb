@@ -15,12 +15,12 @@ Public Class AssistAItoMSH
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        FD.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         If FD.ShowDialog = Windows.Forms.DialogResult.OK Then
             RDest.Text = FD.SelectedPath
             ' Only a confirmed choice updates the remembered folder. Cancelling leaves both it and
             ' RDest unchanged.
-            CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
         End If
     End Sub
 

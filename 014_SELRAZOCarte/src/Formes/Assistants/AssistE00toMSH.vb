@@ -30,18 +30,18 @@ Public Class AssistE00toMSH
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ' The dialog opens at the last folder visited, and a confirmed choice is stored back.
-        FD.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         If FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             RSource.Text = FD.SelectedPath
-            CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
         End If
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        FD.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         If FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             RDest.Text = FD.SelectedPath
-            CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = FD.SelectedPath
         End If
     End Sub
 

@@ -50,18 +50,18 @@ Public Class AssistMIFTOMSH
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ' Both folder pickers start from, and update, the same last-visited directory.
-        Me.FD.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        Me.FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         If Me.FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Me.RSource.Text = Me.FD.SelectedPath
-            CONFIG.GENERAL.LastDirectoryVisited = Me.FD.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Me.FD.SelectedPath
         End If
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Me.FD.SelectedPath = CONFIG.GENERAL.LastDirectoryVisited
+        Me.FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         If Me.FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Me.RDest.Text = Me.FD.SelectedPath
-            CONFIG.GENERAL.LastDirectoryVisited = Me.FD.SelectedPath
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = Me.FD.SelectedPath
         End If
     End Sub
 

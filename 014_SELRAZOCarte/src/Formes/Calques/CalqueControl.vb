@@ -32,7 +32,7 @@ Namespace Formes.Calques
         End Sub
 
         Private Sub CalqueControl_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-            Me.BackColor = CONFIG.GENERAL.ToolWindowsC1
+            Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
         End Sub
 
         ''' <summary>

@@ -17,7 +17,7 @@ Namespace Formes.Calques
         Private ActionIndex As Short
         Private oAction As ILinkAction
         Private T As String = ""
-        Private F As Font = CONFIG.DONNEES.Font
+        Private F As Font = Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font
         Private C As Color = Color.Black
 
         Public Sub New()

@@ -54,7 +54,7 @@ Public Class MMTChangeValeur
                 If Not vvar Is Nothing Then
                     mVar = vvar
                     Me.MyListe.SetSelectedVariable(vvar)
-                    If vvar.mType = MyVariable.TypeDeVariable.VSTRING Then
+                    If vvar.mType = MyVariable.TypeDeVariable.C Then
                         Me.Button1.Visible = True
                         Me.Button2.Visible = True
                         Me.Tri.Visible = True

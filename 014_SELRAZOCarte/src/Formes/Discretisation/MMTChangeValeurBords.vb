@@ -46,7 +46,7 @@ Public Class MMTChangeValeurBords
                     MyListe.SetSelectedVariable(TheVar)
                     ' A categorical variable shows the legend sort and text buttons. A numeric one
                     ' keeps only the sort type.
-                    If TheVar.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Categorielle Then
+                    If TheVar.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.C Then
                         Button1.Visible = True
                         Button2.Visible = True
                         Tri.Visible = True

@@ -60,7 +60,7 @@ Public Class MMTChangeValeurFlux
                     MyListe.SetSelectedVariable(Var)
                     ' For a non-numeric variable the sort choice stays visible, but the sort and
                     ' custom-text buttons are hidden.
-                    If Var.mType = MyVariable.TypeDeVariable.Numerique Then
+                    If Var.mType = MyVariable.TypeDeVariable.Numeric Then
                         Button1.Visible = True
                         Button2.Visible = True
                         Tri.Visible = True

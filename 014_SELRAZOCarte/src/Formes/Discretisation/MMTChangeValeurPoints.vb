@@ -42,7 +42,7 @@ Public Class MMTChangeValeurPoints
           MyListe.SetSelectedVariable(v)
           ' A text variable shows the legend sort and legend text buttons; other types hide them
           ' but keep the sort choice. With no current variable, all four are hidden.
-          If v.mType = MyVariable.TypeDeVariable.TypeString Then
+          If v.mType = MyVariable.TypeDeVariable.C Then
             Me.Button1.Visible = True
             Me.Button2.Visible = True
             Tri.Visible = True

@@ -19,40 +19,40 @@ Public Class ConfigOPTIONS
             If Fond.Text.ToUpper.EndsWith(".MSH") Then
                 Fond.Text = Fond.Text.Substring(0, Fond.Text.Length - 4)
             End If
-            CONFIG.CARTE.FondCarteDefaut = Fond.Text
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FondCarteDefaut = Fond.Text
         End If
-        CONFIG.CARTE.IsGenereCodePGM = IsSyntaxe.Checked
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM = IsSyntaxe.Checked
         'Init de la configuration
-        CONFIG.CARTE.CadreWidth = X.Value
-        CONFIG.CARTE.CadreHeight = Y.Value
-        CONFIG.CARTE.ImageResolution = Reso.Value
-        CONFIG.CARTE.CarteLeft = CX.Value
-        CONFIG.CARTE.CarteTop = CY.Value
-        CONFIG.CARTE.CarteWidth = CW.Value
-        CONFIG.CARTE.CarteHeight = CH.Value
-        CONFIG.GENERAL.ToolWindowsC1 = Me.P1.BackColor
-        CONFIG.GENERAL.ToolWindowsC2 = P2.BackColor
-        CONFIG.GENERAL.ToolWindowsCPolice = PPolice.BackColor
-        CONFIG.GENERAL.ToolWindowsFont = Police.Font
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth = X.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight = Y.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution = Reso.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft = CX.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop = CY.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth = CW.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight = CH.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1 = Me.P1.BackColor
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2 = P2.BackColor
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice = PPolice.BackColor
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont = Police.Font
         Dim Code As Encoding
         Try
             ' CodePage is the label filled by the encoding picker or the name list. If its text is
             ' not a valid code page, EncodageSELRAZO keeps its previous value.
             Dim e1 As Integer = CInt(CodePage.Text)
             Code = Encoding.GetEncoding(e1)
-            CONFIG.GENERAL.EncodageSELRAZO = e1
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO = e1
         Catch ex As Exception
 
         End Try
-        CONFIG.CARTE.IsFond = IsFond.Checked
-        CONFIG.CARTE.IsRaster = IsRaster.Checked
-        CONFIG.CARTE.OpenRaster = TileType.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsFond = IsFond.Checked
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsRaster = IsRaster.Checked
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster = TileType.Text
         Dim zz As String = ZoomLevel.Text
         ' If the zoom text is not a number, TryParse writes 0 into zLevel rather than keeping the
         ' old level.
-        Integer.TryParse(zz, CONFIG.CARTE.zLevel)
-        CONFIG.CARTE.Lon1 = Lon1.Value
-        CONFIG.CARTE.Lat1 = Lat1.Value
+        Integer.TryParse(zz, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.zLevel)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1 = Lon1.Value
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1 = Lat1.Value
 
         MyCONFIG.Save()
     End Sub
@@ -66,53 +66,53 @@ Public Class ConfigOPTIONS
         Encodage.Items.Add("Unicode")
         Encodage.Items.Add("ASCII")
         'Paramétrage
-        Adresse.Text = CONFIG.GENERAL.mInternet.ProxyAddress
-        User.Text = CONFIG.GENERAL.mInternet.User
-        Pwd.Text = CONFIG.GENERAL.mInternet.PassWord
+        Adresse.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress
+        User.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User
+        Pwd.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord
         'encodage
         Dim Code As Encoding
         Try
-            Code = Encoding.GetEncoding(CONFIG.GENERAL.EncodageSELRAZO)
-            CodePage.Text = CONFIG.GENERAL.EncodageSELRAZO.ToString
+            Code = Encoding.GetEncoding(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
+            CodePage.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO.ToString
             InfoEncode.Text = Code.EncodingName & " / " & Code.HeaderName
         Catch ex As Exception
             ' An unknown stored code page is replaced by 1252 in the configuration.
             Encodage.Text = "1252"
-            CONFIG.GENERAL.EncodageSELRAZO = 1252
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO = 1252
         End Try
-        IsSyntaxe.Checked = CONFIG.CARTE.IsGenereCodePGM
-        Fond.Text = CONFIG.CARTE.FondCarteDefaut
+        IsSyntaxe.Checked = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM
+        Fond.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.FondCarteDefaut
         'Init de la configuration
         Try
             ' A stored value outside a control's Minimum–Maximum throws. The remaining assignments
             ' in this block are then skipped, and those controls keep their designer defaults.
-            X.Value = CONFIG.CARTE.CadreWidth
-            Y.Value = CONFIG.CARTE.CadreHeight
-            CX.Value = CONFIG.CARTE.CarteLeft
-            CY.Value = CONFIG.CARTE.CarteTop
-            CW.Value = CONFIG.CARTE.CarteWidth
-            CH.Value = CONFIG.CARTE.CarteHeight
+            X.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth
+            Y.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight
+            CX.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft
+            CY.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop
+            CW.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth
+            CH.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight
         Catch ex As Exception
 
         End Try
         ' The stored resolution must lie within 30–500. This assignment is not guarded, so a value
         ' outside that range throws out of Load.
-        Reso.Value = CONFIG.CARTE.ImageResolution
-        P1.BackColor = CONFIG.GENERAL.ToolWindowsC1
-        P2.BackColor = CONFIG.GENERAL.ToolWindowsC2
-        PPolice.BackColor = CONFIG.GENERAL.ToolWindowsCPolice
-        Police.Font = CONFIG.GENERAL.ToolWindowsFont
+        Reso.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution
+        P1.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+        P2.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
+        PPolice.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+        Police.Font = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont
         TileType.Items.Clear()
         For Each k As String In [Enum].GetNames(GetType(MyOpenStreetMap.TileTypeEnum))
             TileType.Items.Add(k)
         Next
-        TileType.Text = CONFIG.CARTE.OpenRaster
-        ZoomLevel.Text = CONFIG.CARTE.zLevel.ToString
+        TileType.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster
+        ZoomLevel.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.zLevel.ToString
         ' The stored longitude must lie within ±180 and the latitude within ±90.
-        Lon1.Value = CONFIG.CARTE.Lon1
-        Lat1.Value = CONFIG.CARTE.Lat1
-        IsFond.Checked = CONFIG.CARTE.IsFond
-        IsRaster.Checked = CONFIG.CARTE.IsRaster
+        Lon1.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1
+        Lat1.Value = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1
+        IsFond.Checked = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsFond
+        IsRaster.Checked = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsRaster
     End Sub
 
     ''' <summary>
@@ -204,9 +204,9 @@ Public Class ConfigOPTIONS
     ''' an address that was typed but never tested is not kept.
     ''' </summary>
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
-        CONFIG.GENERAL.mInternet.ProxyAddress = Adresse.Text
-        CONFIG.GENERAL.mInternet.User = User.Text
-        CONFIG.GENERAL.mInternet.PassWord = Pwd.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = Adresse.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User = User.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord = Pwd.Text
         MyTelechargement.TestConnexionInternet(True)
     End Sub
 End Class

@@ -142,8 +142,8 @@ Public Class ExportImage
     Public WriteOnly Property InitialDirectory() As String
         Set(ByVal Value As String)
             If Value <> "" Then
-                If CONFIG.GENERAL.mLibs.PathExist(Value) Then
-                    mLibrairie = CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(Value)
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Value) Then
+                    mLibrairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(Value)
                 End If
             End If
         End Set
@@ -151,13 +151,13 @@ Public Class ExportImage
 
     Public ReadOnly Property LastVisitedDirectory() As String
         Get
-            Return CONFIG.GENERAL.mLibs(mLibrairie)
+            Return Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
         End Get
     End Property
 
     Public Property InitialLibrairie() As String
         Get
-            If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
                 Return mLibrairie
             Else
                 Return ""
@@ -167,10 +167,10 @@ Public Class ExportImage
             ' Accepts either a library name or a path inside a library. Anything else leaves the
             ' current library in place.
             If Value <> "" Then
-                If CONFIG.GENERAL.mLibs.NomExist(Value) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Value) Then
                     mLibrairie = Value
-                ElseIf CONFIG.GENERAL.mLibs.PathExist(Value) Then
-                    mLibrairie = CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(Value)
+                ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Value) Then
+                    mLibrairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(Value)
                 End If
             End If
         End Set
@@ -227,19 +227,19 @@ Public Class ExportImage
     Private Sub SetLibrairie(ByVal l As String)
         Me.Librairie.Text = l
         mLibrairie = l
-        If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
-            Me.DataPath.Text = CONFIG.GENERAL.mLibs(mLibrairie)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+            Me.DataPath.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
             AfficherContenuDossier()
         End If
     End Sub
     Private Function AfficherContenuDossier() As Object
         Dim FIs() As IO.FileInfo
         ListFile.Items.Clear()
-        If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) = False Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) = False Then
             Exit Function
         End If
 
-        Dim strPath As String = CONFIG.GENERAL.mLibs(mLibrairie)
+        Dim strPath As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(mLibrairie)
         Dim RepCourant As New System.IO.DirectoryInfo(strPath)
 
         Try
@@ -445,7 +445,7 @@ Public Class ExportImage
     End Sub
     Private Sub ListFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListFile.Click
         If IsLock Then Exit Sub
-        If CONFIG.GENERAL.mLibs.NomExist(mLibrairie) = False Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) = False Then
             Exit Sub
         End If
         Dim itm As ListViewItem = ListFile.FocusedItem
@@ -466,7 +466,7 @@ Public Class ExportImage
         Me.Liste.Items.Clear()
         ' Rebuilding the list is followed by SetLibrairie, which redisplays the current library's
         ' files, for instance after the library manager closes.
-        For Each l As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
+        For Each l As KeyValuePair(Of String, String) In Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs
             Dim mName As String = l.Key
             Dim mViewItem As New System.Windows.Forms.ListViewItem(mName)
             Liste.Items.Add(mViewItem).ImageIndex = 0
@@ -509,13 +509,13 @@ Public Class ExportImage
                 Button3_Click(Nothing, Nothing)
             Case 1 ' Supprimer
                 If MsgBox("Voulez vous réellement supprimer cette librairie :" & ControlChars.CrLf & Me.Liste.FocusedItem.Text, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                    CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
                 End If
             Case 2 ' Renommer
                 Dim NN As String = InputBox("Entrez un nouveau nom de librairie à la place de " & Me.Liste.FocusedItem.Text, "Renommer une librairie", "")
                 If NN <> "" Then
-                    CONFIG.GENERAL.Libs.Rename(Me.Liste.FocusedItem.Text, NN)
-                    If Not CONFIG.GENERAL.Libs.NomExist(Me.Liste.FocusedItem.Text) AndAlso CONFIG.GENERAL.Libs.NomExist(NN) Then
+                    Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Rename(Me.Liste.FocusedItem.Text, NN)
+                    If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(Me.Liste.FocusedItem.Text) AndAlso Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(NN) Then
                         Me.Liste.FocusedItem.Text = NN
 
                         Me.IsLock = True
@@ -619,7 +619,7 @@ Public Class ExportImage
         Dim mExtension As String = Me.GetActiveExtension()
 
         If IsValid() Then
-            If Not CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(mLibrairie) Then
                 Exit Sub
             End If
             If Me.Nom.Text = "" Then Exit Sub
@@ -643,7 +643,7 @@ Public Class ExportImage
         End If
         If ReadyToSave Then
             ' Recorded before exporting, so it is kept even if the export is then refused.
-            CONFIG.GENERAL.LastDirectoryVisited = IO.Path.GetDirectoryName(mFileName)
+            Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = IO.Path.GetDirectoryName(mFileName)
             If Exporter(mFileName, mCarte, CInt(Me.X.Text), CInt(Me.Y.Text), Me.IsTransparent.Checked) Then
                 If mFileName.ToLower.EndsWith(mExtension.ToLower) Then
                     mCarte.Picture.onSaveMIC(mFileName)

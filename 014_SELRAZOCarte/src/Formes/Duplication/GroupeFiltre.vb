@@ -122,7 +122,7 @@ Partial Public Class GroupeFiltre
     Public Function FiltreOK(ByVal Valeur As String, ByVal T As SELRAZO.Parseur.MyVariable.TypeDeVariable) As Boolean
         Dim V As Object, Vf As Object
         ' Text variables compare as strings, so with ">" the value "10" counts as less than "9".
-        If T = SELRAZO.Parseur.MyVariable.TypeDeVariable._Texte Then
+        If T = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
             V = Valeur
             Vf = Me.Value.Text
         Else

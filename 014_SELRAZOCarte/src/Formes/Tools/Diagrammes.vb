@@ -86,7 +86,7 @@ Public Class Diagrammes
     ''' Visibility is written and saved at once, before listeners hear of the change.
     ''' </summary>
     Private Sub Diagrammes_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
-        CONFIG.CARTE.ToolDiagrammesVisible = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible = False
         MyConfig.Save()
         ToolWindowFactory.onVisibilityChanged(False, ToolWindowEnum.Diagramme)
         CarteControl.Focus()
@@ -148,7 +148,7 @@ Public Class Diagrammes
     ''' </summary>
     Public Overrides Sub onMoveEnd()
         If IsLock Then Exit Sub
-        CONFIG.CARTE.ToolDiagrammesLocation = Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesLocation = Location
         MyConfig.Save()
     End Sub
 End Class

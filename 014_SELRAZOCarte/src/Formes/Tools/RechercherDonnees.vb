@@ -164,8 +164,8 @@ Namespace Formes.Tools
 #End Region
 #Region "On Closing"
 		Private Sub RechercheDonnees_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-			CONFIG.CARTE.ToolRechercheDonneesLocation = Location
-			CONFIG.CARTE.ToolRechercheDonneesVisible = False
+			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation = Location
+			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible = False
 			MyCONFIG.Save()
 			onVisibilityChanged(False, ToolWindowEnum.RechercheDonnees)
 			DToolsRechercheDonnees = Nothing
@@ -174,7 +174,7 @@ Namespace Formes.Tools
 		Public Overrides Sub onMoveEnd()
 			' Locked until the window has loaded.
 			If IsLock Then Exit Sub
-			CONFIG.CARTE.ToolRechercheDonneesLocation = Location
+			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation = Location
 			MyCONFIG.Save()
 		End Sub
 #End Region

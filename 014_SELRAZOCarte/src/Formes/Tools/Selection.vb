@@ -188,7 +188,7 @@ Public Class Selection
     Public Overrides Sub onMoveEnd()
         ' Each finished move writes the location and saves the whole configuration.
         If IsLock Then Return
-        CONFIG.CARTE.ToolSelectionLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionLocation = Me.Location
 
         Configuration.MyCONFIG.Save()
     End Sub
@@ -196,7 +196,7 @@ Public Class Selection
     Private Sub Selection_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing always stores the window as hidden, then tells listeners and hands focus back to
         ' the map.
-        CONFIG.CARTE.ToolSelectionVisible = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible = False
         Configuration.MyCONFIG.Save()
         onVisibilityChanged(False, ToolWindowEnum.Selection)
         CarteControl.Focus()

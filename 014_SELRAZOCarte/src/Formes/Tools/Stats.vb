@@ -226,8 +226,8 @@ Public Class Stats
         MyBase.OnFormClosing(e)
         If e.CloseReason = CloseReason.WindowsShutDown Then Exit Sub
         e.Cancel = True
-        CONFIG.CARTE.ToolStatsLocation = Me.Location
-        CONFIG.CARTE.ToolStatsVisible = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible = False
         MyCONFIG.Save()
         Me.Visible = False
         ToolWindowFactory.onVisibilityChanged(False, ToolWindowEnum.Stats)
@@ -239,7 +239,7 @@ Public Class Stats
 		' The position is saved only once IsLock is cleared, which Load does after filling the
 		' list.
 		If IsLock Then Exit Sub
-		CONFIG.CARTE.ToolStatsLocation = Me.Location
+		Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsLocation = Me.Location
 		MyCONFIG.Save()
 	End Sub
 #End Region

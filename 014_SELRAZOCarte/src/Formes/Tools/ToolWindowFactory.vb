@@ -94,14 +94,14 @@ Public Class ToolWindowFactory
     Public Shared Sub LoadTools(ByVal CC As CartesControl)
         ' Stats and Donnees are not reopened here. The search palette opens only if the selected
         ' layer factory has a table.
-        If CONFIG.CARTE.ToolSelectionVisible Then AfficherToolsSelection(CC)
-        If CONFIG.CARTE.ToolDiagrammesVisible Then AfficherToolsDiagrammes(CC)
-        If CONFIG.CARTE.ToolZoomVisible Then AfficherToolsZoom(CC)
-        If CONFIG.CARTE.ToolDistanceVisible Then AfficherToolsDistance(CC)
-        If CONFIG.CARTE.ToolCalquesVisible Then AfficherToolsCalques(CC)
-        If CONFIG.CARTE.ToolDonneesPanelVisible Then AfficherToolsDonneesPanel(CC)
-        If CONFIG.CARTE.ToolRechercheDonneesVisible Then AfficherToolsRechercheDonnees(CC, CC.GetCoucheFactorySelected, False, True)
-        If CONFIG.CARTE.ToolDonneesEditeurLigneVisible Then AfficherToolsDonneesEditeurLigne(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible Then AfficherToolsSelection(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible Then AfficherToolsDiagrammes(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible Then AfficherToolsZoom(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceVisible Then AfficherToolsDistance(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesVisible Then AfficherToolsCalques(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelVisible Then AfficherToolsDonneesPanel(CC)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible Then AfficherToolsRechercheDonnees(CC, CC.GetCoucheFactorySelected, False, True)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible Then AfficherToolsDonneesEditeurLigne(CC)
         For Each Band As MySymboleButtonBand In CC.mSymbolesButtonBandXml
             AfficherToolsXML(CC, Band)
         Next
@@ -115,49 +115,49 @@ Public Class ToolWindowFactory
         ' Palettes that were never created stay Nothing; this only re-targets and re-shows
         ' existing ones. Visibility comes from the config flags, not from the current state.
         If DToolsSelection IsNot Nothing Then
-            DToolsSelection.Visible = CONFIG.CARTE.ToolSelectionVisible
+            DToolsSelection.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible
             DToolsSelection.CarteControl = CC
         End If
         If DToolsDiagrammes IsNot Nothing Then
-            DToolsDiagrammes.Visible = CONFIG.CARTE.ToolDiagrammesVisible
+            DToolsDiagrammes.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible
             DToolsDiagrammes.CarteControl = CC
         End If
         If DToolsZoom IsNot Nothing Then
-            DToolsZoom.Visible = CONFIG.CARTE.ToolZoomVisible
+            DToolsZoom.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible
             DToolsZoom.CarteControl = CC
         End If
         If DToolsDistance IsNot Nothing Then
-            DToolsDistance.Visible = CONFIG.CARTE.ToolDistanceVisible
+            DToolsDistance.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceVisible
             DToolsDistance.CarteControl = CC
         End If
         If DToolsStats IsNot Nothing Then
-            DToolsStats.Visible = CONFIG.CARTE.ToolStatsVisible
+            DToolsStats.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible
             DToolsStats.CarteControl = CC
         End If
         If DToolsCalques IsNot Nothing Then
-            DToolsCalques.Visible = CONFIG.CARTE.ToolCalquesVisible
+            DToolsCalques.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesVisible
             DToolsCalques.CarteControl = CC
         End If
         If DToolsDonnees IsNot Nothing Then
-            DToolsDonnees.Visible = CONFIG.CARTE.ToolDonneesVisible
+            DToolsDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible
             DToolsDonnees.CarteControl = CC
         End If
         If DToolsDonneesPanel IsNot Nothing Then
             ' Only a CartesControl drives the data panel. For any other ICarteControl the panel is
             ' hidden and keeps its previous map.
             If TypeOf CC Is CartesControl Then
-                DToolsDonneesPanel.Visible = CONFIG.CARTE.ToolDonneesPanelVisible
+                DToolsDonneesPanel.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelVisible
                 DToolsDonneesPanel.CarteControl = CC
             Else
                 DToolsDonneesPanel.Visible = False
             End If
         End If
         If DToolsRechercheDonnees IsNot Nothing Then
-            DToolsRechercheDonnees.Visible = CONFIG.CARTE.ToolRechercheDonneesVisible
+            DToolsRechercheDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible
             DToolsRechercheDonnees.CarteControl = CC
         End If
         If DToolsDonneesEditeurLigne IsNot Nothing Then
-            DToolsDonneesEditeurLigne.Visible = CONFIG.CARTE.ToolDonneesEditeurLigneVisible
+            DToolsDonneesEditeurLigne.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible
             DToolsDonneesEditeurLigne.CarteControl = CC
         End If
 
@@ -337,29 +337,29 @@ Public Class ToolWindowFactory
         Dim s As Size = f.Size
         Select Case Key
             Case ToolWindowEnum.Calques
-                l = CONFIG.CARTE.ToolCalquesLocation.Location
-                s = CONFIG.CARTE.ToolCalquesLocation.Size
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesLocation.Location
+                s = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesLocation.Size
             Case ToolWindowEnum.Diagramme
-                l = CONFIG.CARTE.ToolDiagrammesLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesLocation
             Case ToolWindowEnum.Distance
-                l = CONFIG.CARTE.ToolDistanceLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceLocation
             Case ToolWindowEnum.Donnees
-                l = CONFIG.CARTE.ToolDonneesLocation.Location
-                s = CONFIG.CARTE.ToolDonneesLocation.Size
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation.Location
+                s = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation.Size
             Case ToolWindowEnum.DonneesPanel
-                l = CONFIG.CARTE.ToolDonneesPanelLocation.Location
-                s = CONFIG.CARTE.ToolDonneesPanelLocation.Size
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelLocation.Location
+                s = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelLocation.Size
             Case ToolWindowEnum.EditeurLigne
-                l = CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Location
-                s = CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Size
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Location
+                s = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Size
             Case ToolWindowEnum.RechercheDonnees
-                l = CONFIG.CARTE.ToolRechercheDonneesLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation
             Case ToolWindowEnum.Selection
-                l = CONFIG.CARTE.ToolSelectionLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionLocation
             Case ToolWindowEnum.Stats
-                l = CONFIG.CARTE.ToolStatsLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsLocation
             Case ToolWindowEnum.Zoom
-                l = CONFIG.CARTE.ToolZoomLocation
+                l = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation
         End Select
 
         ' The saved rectangle must fit inside one screen's working area. Otherwise it is clamped
@@ -374,35 +374,35 @@ Public Class ToolWindowFactory
         ' marked visible. A later LoadTools reopens it there. Size is never written here.
         Select Case Key
             Case ToolWindowEnum.Calques
-                CONFIG.CARTE.ToolCalquesLocation.Location = f.Location
-                CONFIG.CARTE.ToolCalquesVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesLocation.Location = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesVisible = True
             Case ToolWindowEnum.Diagramme
-                CONFIG.CARTE.ToolDiagrammesLocation = f.Location
-                CONFIG.CARTE.ToolDiagrammesVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible = True
             Case ToolWindowEnum.Distance
-                CONFIG.CARTE.ToolDistanceLocation = f.Location
-                CONFIG.CARTE.ToolDistanceVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceVisible = True
             Case ToolWindowEnum.Donnees
-                CONFIG.CARTE.ToolDonneesLocation.Location = f.Location
-                CONFIG.CARTE.ToolDonneesVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation.Location = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible = True
             Case ToolWindowEnum.DonneesPanel
-                CONFIG.CARTE.ToolDonneesPanelLocation.Location = f.Location
-                CONFIG.CARTE.ToolDonneesPanelVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelLocation.Location = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelVisible = True
             Case ToolWindowEnum.EditeurLigne
-                CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Location = f.Location
-                CONFIG.CARTE.ToolDonneesEditeurLigneVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneLocation.Location = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible = True
             Case ToolWindowEnum.RechercheDonnees
-                CONFIG.CARTE.ToolRechercheDonneesLocation = f.Location
-                CONFIG.CARTE.ToolRechercheDonneesVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible = True
             Case ToolWindowEnum.Selection
-                CONFIG.CARTE.ToolSelectionLocation = f.Location
-                CONFIG.CARTE.ToolSelectionVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible = True
             Case ToolWindowEnum.Stats
-                CONFIG.CARTE.ToolStatsLocation = f.Location
-                CONFIG.CARTE.ToolStatsVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible = True
             Case ToolWindowEnum.Zoom
-                CONFIG.CARTE.ToolZoomLocation = f.Location
-                CONFIG.CARTE.ToolZoomVisible = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = f.Location
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible = True
         End Select
         MyCONFIG.Save()
         ' IsPositionned gates onMoveEnd in WndProc. Moves that happen before the first
@@ -545,8 +545,8 @@ Public Class ToolWindowFactory
             DToolsDonnees.Show()
             ' Location and size are set after Show; SetLocation then re-applies the saved
             ' location.
-            DToolsDonnees.Location = CONFIG.CARTE.ToolDonneesLocation.Location
-            DToolsDonnees.Size = CONFIG.CARTE.ToolDonneesLocation.Size
+            DToolsDonnees.Location = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation.Location
+            DToolsDonnees.Size = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation.Size
         Else
             If Not DToolsDonnees.Visible Then
                 DToolsDonnees.CarteControl = CC
@@ -571,7 +571,7 @@ Public Class ToolWindowFactory
             ' method exits before SetLocation, so a modal search neither saves its position nor
             ' raises VisibilityChanged here.
             If Modal Then
-                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
+                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
                 DToolsRechercheDonnees.ShowDialog()
                 DToolsRechercheDonnees = Nothing
                 Exit Sub
@@ -579,13 +579,13 @@ Public Class ToolWindowFactory
                 ' Location is applied after Show. With the default StartPosition, a Location set
                 ' before the first Show is replaced by the system's default placement.
                 DToolsRechercheDonnees.Show()
-                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
+                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
             End If
         Else
             If Not DToolsRechercheDonnees.Visible Then
                 DToolsRechercheDonnees.CarteControl = CC
                 DToolsRechercheDonnees.Visible = True
-                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
+                DToolsRechercheDonnees.Location = GetEnsureLocationInForm(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation, DToolsRechercheDonnees.Size, CC.AppliForm)
             End If
         End If
         If Not IsOnScreen(DToolsRechercheDonnees.Location, DToolsRechercheDonnees.Size) Then

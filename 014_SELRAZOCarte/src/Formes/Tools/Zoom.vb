@@ -58,8 +58,8 @@ Partial Public Class Zoom
         'on annule la fermeture pour ne pas détruire la form 
         e.Cancel = True
 
-        CONFIG.CARTE.ToolZoomLocation = Me.Location
-        CONFIG.CARTE.ToolZoomVisible = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible = False
         MyCONFIG.Save()
         Me.Visible = False
         ToolWindowFactory.onVisibilityChanged(False, ToolWindowEnum.Zoom)
@@ -77,7 +77,7 @@ Partial Public Class Zoom
     Public Overrides Sub onMoveEnd()
         ' While locked, the window position is not saved.
         If IsLock Then Return
-        CONFIG.CARTE.ToolZoomLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = Me.Location
 
         MyCONFIG.Save()
     End Sub

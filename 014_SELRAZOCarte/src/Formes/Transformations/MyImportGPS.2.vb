@@ -91,12 +91,12 @@ Public Class MyImportGPS
 
         Dim VarTa As MyVariable = VarsTA.Variable(Longitude.Text)
         ' Only the Themes type is rejected; any other column type is read as a number.
-        If VarTa.mType = MyVariable.TypeDeVariable.Themes Then
+        If VarTa.mType = MyVariable.TypeDeVariable.C Then
             MsgBox("Les variables longitude et latitude doivent être de type numérique.", MsgBoxStyle.Exclamation, "Avertissement")
             Exit Sub
         End If
         VarTa = VarsTA.Variable(Latitude.Text)
-        If VarTa.mType = MyVariable.TypeDeVariable.Themes Then
+        If VarTa.mType = MyVariable.TypeDeVariable.C Then
             MsgBox("Les variables longitude et latitude doivent être de type numérique.", MsgBoxStyle.Exclamation, "Avertissement")
             Exit Sub
         End If
@@ -217,12 +217,12 @@ Public Class MyImportGPS
         End If
 
         Dim VarTa As MyVariable = VarsTA.Variable(Longitude.Text)
-        If VarTa.mType = MyVariable.TypeDeVariable.Themes Then
+        If VarTa.mType = MyVariable.TypeDeVariable.C Then
             MsgBox("Les variables longitude et latitude doivent être de type numérique.", MsgBoxStyle.Exclamation, "Avertissement")
             Exit Sub
         End If
         VarTa = VarsTA.Variable(Latitude.Text)
-        If VarTa.mType = MyVariable.TypeDeVariable.Themes Then
+        If VarTa.mType = MyVariable.TypeDeVariable.C Then
             MsgBox("Les variables longitude et latitude doivent être de type numérique.", MsgBoxStyle.Exclamation, "Avertissement")
             Exit Sub
         End If

@@ -92,12 +92,12 @@ Partial Public Class MyImportGPS
         Dim V1 As Parseur.MyVariable = V.Variable(Longitude.Text)
         ' Longitude and latitude must be stored columns; a formula column stops the import with a
         ' warning.
-        If V1.mType = Parseur.MyVariable.TypeDeVariable.Formule Then
+        If V1.mType = Parseur.MyVariable.TypeDeVariable.C Then
             Déclarations.LANGMESSAGES.GetAvertissement("Carte.147")
             Exit Sub
         End If
         V1 = V.Variable(Latitude.Text)
-        If V1.mType = Parseur.MyVariable.TypeDeVariable.Formule Then
+        If V1.mType = Parseur.MyVariable.TypeDeVariable.C Then
             Déclarations.LANGMESSAGES.GetAvertissement("Carte.147")
             Exit Sub
         End If
@@ -208,12 +208,12 @@ Partial Public Class MyImportGPS
         End If
 
         Dim V1 As Parseur.MyVariable = V.Variable(Longitude.Text)
-        If V1.mType = Parseur.MyVariable.TypeDeVariable.Formule Then
+        If V1.mType = Parseur.MyVariable.TypeDeVariable.C Then
             Déclarations.LANGMESSAGES.GetAvertissement("Carte.147")
             Exit Sub
         End If
         V1 = V.Variable(Latitude.Text)
-        If V1.mType = Parseur.MyVariable.TypeDeVariable.Formule Then
+        If V1.mType = Parseur.MyVariable.TypeDeVariable.C Then
             Déclarations.LANGMESSAGES.GetAvertissement("Carte.147")
             Exit Sub
         End If

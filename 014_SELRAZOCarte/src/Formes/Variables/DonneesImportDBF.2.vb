@@ -273,7 +273,7 @@ Public Class DonneesImportDBF
 
     Private Function OuvreFichier() As Boolean
         Dim FD As New OpenFile
-        FD.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        FD.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
 
         FD.Filter = "Fichier DBase (*.dbf)|*.dbf"
         If FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then

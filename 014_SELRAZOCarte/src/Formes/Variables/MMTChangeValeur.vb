@@ -48,7 +48,7 @@ Public Class MMTChangeValeur
                     MyListe.SetSelectedVariable(v)
                     ' Sorting stays visible for every type. The legend sort and text buttons show
                     ' only for Num here.
-                    If v.mType = MyVariable.TypeDeVariable.Num Then
+                    If v.mType = MyVariable.TypeDeVariable.Numeric Then
                         Button1.Visible = True
                         Button2.Visible = True
 

@@ -84,7 +84,7 @@ Public Class MMTChoixIDVars
             ' Only numeric and Texte variables get a row; any other type is left out of the list.
             If Selrazo.Parseur.MyVariable.IsTypeNumeric(Vars.Item(i).mType) Then
                 Me.ListVar.Items.Add(vItem).ImageIndex = 0
-            ElseIf Vars.Item(i).mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Texte Then
+            ElseIf Vars.Item(i).mType = Selrazo.Parseur.MyVariable.TypeDeVariable.C Then
                 Me.ListVar.Items.Add(vItem).ImageIndex = 1
             End If
         Next

@@ -289,7 +289,7 @@ Public Class DessinCercles
 
     Friend Sub OuvreCerclesMSH()
         Dim FDialog As New SELRAZO.Windows.Forms.Librairies.OpenFile
-        FDialog.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        FDialog.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         FDialog.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
         If FDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             mCC.AjouteMSH(FDialog.FileName, "", True)

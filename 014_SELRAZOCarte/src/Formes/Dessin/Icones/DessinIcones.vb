@@ -452,7 +452,7 @@ Namespace Formes.Dessin.Icones
         ''' </summary>
         Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
             Dim DIALOG As New SELRAZO.Windows.Forms.Librairies.OpenFile
-            DIALOG.InitialDirectory = CONFIG.GENERAL.Libs("IMAGES")
+            DIALOG.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs("IMAGES")
             DIALOG.Filter = "Fichier Image (*.bmp;*.jpg;*.gif;*.tif;*.tiff;*.png;*.ico)|*.bmp;*.jpg;*.gif;*.tif;*.tiff;*.png;*.ico"
             Dim result As DialogResult
             result = DIALOG.ShowDialog()

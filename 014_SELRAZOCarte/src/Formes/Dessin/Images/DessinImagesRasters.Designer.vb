@@ -23,7 +23,7 @@ Partial Class DessinImagesRasters
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources = New System.Resources.ResourceManager(GetType(DessinImagesRasters))
-        Me.P = New Selrazo.Carte.Formes.Dessin.Images.MyRasterControl
+        Me.P = New Selrazo.Carte.MyRasterControl
         Me.Button5 = New Selrazo.Windows.Forms.Button(Me.components)
         Me.Button4 = New Selrazo.Windows.Forms.Button(Me.components)
         Me.Button3 = New Selrazo.Windows.Forms.Button(Me.components)
@@ -611,7 +611,7 @@ Partial Class DessinImagesRasters
     Friend WithEvents CDCol As System.Windows.Forms.ColorDialog
     Friend WithEvents PTrans As System.Windows.Forms.PictureBox
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents P As Selrazo.Carte.Formes.Dessin.Images.MyRasterControl
+    Friend WithEvents P As Selrazo.Carte.MyRasterControl
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
     Friend WithEvents CoordSource As System.Windows.Forms.Label

@@ -16,11 +16,11 @@ Partial Public Class DessinImagesRasters
     ''' and drawn in that order.
     ''' </summary>
     Private mPts As ArrayList
-    Private mPtsRef As Plus.GeoProjections.MyTriPointArray
+    Private mPtsRef As Parseur.GeoProjections.MyTriPointArray
     Private mRaster As Selrazo.Carte.Couches.Rasters.MyRaster
     Private PtEnCours As PointF
-    Private PtRefEnCours As Plus.GeoProjections.MyTriPoint
-    Public mPr As Plus.GeoProjections.IProjection
+    Private PtRefEnCours As Parseur.GeoProjections.MyTriPoint
+    Public mPr As Parseur.GeoProjections.IProjection
 
 
     Private SrcRect As Rectangle
@@ -76,11 +76,11 @@ Partial Public Class DessinImagesRasters
         Me.IsHandled = False
     End Sub
 
-    Friend Property Projection() As Plus.GeoProjections.IProjection
+    Friend Property Projection() As Parseur.GeoProjections.IProjection
         Get
             Return Me.mPr
         End Get
-        Set(ByVal Value As Plus.GeoProjections.IProjection)
+        Set(ByVal Value As Parseur.GeoProjections.IProjection)
             Me.mPr = Value
             ' The labels and checkbox follow the projection. Nothing shows "Aucune" and clears the
             ' check.
@@ -172,7 +172,7 @@ Partial Public Class DessinImagesRasters
     Private Sub PCarte_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If mImage Is Nothing Then Exit Sub
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
-            Dim Pt As Plus.GeoProjections.MyTriPoint = Me.mCC.Carte.GetReelCoordonneesFromPTPBox(e.X, e.Y)
+            Dim Pt As Parseur.GeoProjections.MyTriPoint = Me.mCC.Carte.GetReelCoordonneesFromPTPBox(e.X, e.Y)
             Me.PtRefEnCours = Pt
             ' Lock stops the TextChanged handler from re-parsing the text written below and
             ' overwriting PtRefEnCours.
@@ -184,15 +184,15 @@ Partial Public Class DessinImagesRasters
                 YDest.Text = Format(Pt.Y, "# ### ###.0")
             Else
                 If Me.IsLongLat.Checked Then
-                    Dim pr As Plus.GeoProjections.IProjection = mCC.Carte.Projection
-                    Dim prd As Plus.GeoProjections.IProjection = Plus.GeoProjections.Declarations.Projections.ProjByID(1000)
+                    Dim pr As Parseur.GeoProjections.IProjection = mCC.Carte.Projection
+                    Dim prd As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
                     ' The target projection is switched to degrees before transforming, so the
                     ' boxes show longitude and latitude rather than the map's own coordinates.
-                    prd.TypeCoord = Plus.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
-                    Dim Pt2 As Plus.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
+                    prd.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
+                    Dim Pt2 As Parseur.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
                     XDest.Text = Pt2.X.ToString
                     YDest.Text = Pt2.Y.ToString
-                ElseIf mCC.Carte.Projection.TypeCoord = Plus.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre Then
+                ElseIf mCC.Carte.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre Then
                     XDest.Text = Pt.X.ToString
                     YDest.Text = Pt.Y.ToString
                 Else
@@ -281,17 +281,17 @@ Partial Public Class DessinImagesRasters
     End Function
 
     Private Function GetLigne(ByVal i As Integer) As String
-        Dim Pt1 As Plus.GeoProjections.MyTriPoint = mPtsRef(i)
+        Dim Pt1 As Parseur.GeoProjections.MyTriPoint = mPtsRef(i)
         Dim Pt2 As PointF = mPts(i)
         If Me.IsProj And Not mPr Is Nothing Then
             If Not Me.mCC.Carte.Projection Is Nothing Then
                 ' The map point is converted out of the map's unit, then transformed into the
                 ' chosen projection. If the transform throws, Pt1 keeps the converted but
                 ' untransformed value.
-                Pt1 = Plus.GeoProjections.MyDISTANCE.ConversionDistancesSortie(Pt1, Me.mCC.Carte.Projection.Unite)
-                Dim pt As New Plus.GeoProjections.MyProjectionTransform
-                Dim CoordSource As Plus.GeoProjections.IProjection = Me.mCC.Carte.Projection
-                Dim CoordDestination As Plus.GeoProjections.IProjection = mPr
+                Pt1 = Parseur.GeoProjections.MyDISTANCE.ConversionDistancesSortie(Pt1, Me.mCC.Carte.Projection.Unite)
+                Dim pt As New Parseur.GeoProjections.MyProjectionTransform
+                Dim CoordSource As Parseur.GeoProjections.IProjection = Me.mCC.Carte.Projection
+                Dim CoordDestination As Parseur.GeoProjections.IProjection = mPr
                 pt.ProjectionSource = CoordSource
                 pt.ProjectionDestination = CoordDestination
                 Try
@@ -327,20 +327,20 @@ Partial Public Class DessinImagesRasters
             Dim y As Double = YDest.Text.Replace(".", ",")
             If Me.IsLongLat.Checked Then
                 If mCC.Carte.Projection Is Nothing Then
-                    Me.PtRefEnCours = New Plus.GeoProjections.MyTriPoint(x, y)
+                    Me.PtRefEnCours = New Parseur.GeoProjections.MyTriPoint(x, y)
                 Else
                     Dim Pt2 As New PointF(x, y)
-                    Dim Pt As New Plus.GeoProjections.MyTriPoint(Pt2)
-                    Dim pr As Plus.GeoProjections.IProjection = Plus.GeoProjections.Declarations.Projections.ProjByID(1000)
-                    pr.TypeCoord = Plus.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
-                    Dim prd As Plus.GeoProjections.IProjection = mCC.Carte.Projection
-                    Dim Ptd As Plus.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
+                    Dim Pt As New Parseur.GeoProjections.MyTriPoint(Pt2)
+                    Dim pr As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
+                    pr.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
+                    Dim prd As Parseur.GeoProjections.IProjection = mCC.Carte.Projection
+                    Dim Ptd As Parseur.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
                     ' A transformed point with a zero coordinate is not kept, and the previous
                     ' reference point stays.
                     If Ptd.X <> 0 And Ptd.Y <> 0 Then Me.PtRefEnCours = Ptd
                 End If
             Else
-                Me.PtRefEnCours = New Plus.GeoProjections.MyTriPoint(x, y)
+                Me.PtRefEnCours = New Parseur.GeoProjections.MyTriPoint(x, y)
             End If
             Me.mCC.Picture.Invalidate()
         End If
@@ -401,12 +401,12 @@ Partial Public Class DessinImagesRasters
         Me.TopMost = True
     End Sub
 
-    Private Function GetTransformedPoints(ByVal A As Plus.GeoProjections.MyTriPointArray) As Plus.GeoProjections.MyTriPointArray
-        Dim B As New Plus.GeoProjections.MyTriPointArray
+    Private Function GetTransformedPoints(ByVal A As Parseur.GeoProjections.MyTriPointArray) As Parseur.GeoProjections.MyTriPointArray
+        Dim B As New Parseur.GeoProjections.MyTriPointArray
         For i As Integer = 0 To A.Count - 1
-            Dim Pt As Plus.GeoProjections.MyTriPoint = A.Item(i)
-            Dim Source As New Plus.GeoProjections.MyTriPoint(Pt.X, Pt.Y)
-            Dim pt1 As New Plus.GeoProjections.MyProjectionTransform
+            Dim Pt As Parseur.GeoProjections.MyTriPoint = A.Item(i)
+            Dim Source As New Parseur.GeoProjections.MyTriPoint(Pt.X, Pt.Y)
+            Dim pt1 As New Parseur.GeoProjections.MyProjectionTransform
             pt1.ProjectionSource = Me.mPr
             pt1.ProjectionDestination = Me.mCC.Carte.Projection
             Try
@@ -513,11 +513,11 @@ Partial Public Class DessinImagesRasters
     Private Function GetLigne(ByVal i As Integer, ByVal Pt1 As PointF, ByVal Pt2 As PointF) As String
         If Me.IsProj And Not mPr Is Nothing Then
             If Not Me.mCC.Carte.Projection Is Nothing Then
-                Dim Pt As New Plus.GeoProjections.MyTriPoint(Pt1.X, Pt1.Y)
-                Pt = Plus.GeoProjections.MyDISTANCE.ConversionDistancesSortie(Pt, Me.mCC.Carte.Projection.Unite)
-                Dim pt1t As New Plus.GeoProjections.MyProjectionTransform
-                Dim CoordSource As Plus.GeoProjections.IProjection = Me.mCC.Carte.Projection
-                Dim CoordDestination As Plus.GeoProjections.IProjection = Me.mPr
+                Dim Pt As New Parseur.GeoProjections.MyTriPoint(Pt1.X, Pt1.Y)
+                Pt = Parseur.GeoProjections.MyDISTANCE.ConversionDistancesSortie(Pt, Me.mCC.Carte.Projection.Unite)
+                Dim pt1t As New Parseur.GeoProjections.MyProjectionTransform
+                Dim CoordSource As Parseur.GeoProjections.IProjection = Me.mCC.Carte.Projection
+                Dim CoordDestination As Parseur.GeoProjections.IProjection = Me.mPr
                 pt1t.ProjectionSource = CoordSource
                 pt1t.ProjectionDestination = CoordDestination
                 Try
@@ -544,7 +544,7 @@ Partial Public Class DessinImagesRasters
         Dim yMin1 As Double
         Dim yMin2 As Double
 
-        Dim PtRef As Plus.GeoProjections.MyTriPoint
+        Dim PtRef As Parseur.GeoProjections.MyTriPoint
         Dim BoxReel As RectangleF
         Dim boxpix As RectangleF
         'on fais le découpage de l'image :
@@ -597,7 +597,7 @@ Partial Public Class DessinImagesRasters
                 yMin1 = PtRef.Y
                 yMax1 = PtRef.Y
                 For i = 1 To mPtsRef.Count - 1
-                    PtRef = CType(mPts(i), Plus.GeoProjections.MyTriPoint)
+                    PtRef = CType(mPts(i), Parseur.GeoProjections.MyTriPoint)
 
                     If PtRef.X < xMin1 Then xMin1 = PtRef.X
                     If PtRef.X > xMax1 Then xMax1 = PtRef.X
@@ -625,7 +625,7 @@ Partial Public Class DessinImagesRasters
         Dim yMin1 As Double
         Dim yMin2 As Double
 
-        Dim PtRef As Plus.GeoProjections.MyTriPoint
+        Dim PtRef As Parseur.GeoProjections.MyTriPoint
         Dim BoxReel As RectangleF
         Dim boxpix As RectangleF
         'on fais le découpage de l'image :

@@ -153,7 +153,7 @@ SK:
         End If
 
         Dim Nom As String = NomVar.Text
-        Vs_.Add(Nom, MyVariable.TypeDeVariable.Reel, "0.0", "Comptage de points de la couche " & Vs.NomCouche)
+        Vs_.Add(Nom, MyVariable.TypeDeVariable.Numeric, "0.0", "Comptage de points de la couche " & Vs.NomCouche)
         MTT.InitTab(Vs_)
 
         'Entregistrement du nouveau fichier

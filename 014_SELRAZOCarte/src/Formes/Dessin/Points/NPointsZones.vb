@@ -208,7 +208,7 @@ Public Class NPointsZones
             NomVar.Text = vars.GetFreeName(NomVar.Text)
         End If
         Nom = NomVar.Text
-        vars.Add(Nom, MyVariable.TypeDeVariable.Inconnue, "0.0", "Comptage de points de la couche " & Vs.NomCouche)
+        vars.Add(Nom, MyVariable.TypeDeVariable.Numeric, "0.0", "Comptage de points de la couche " & Vs.NomCouche)
         MyTable.InitTab(vars)
 
         Dim LigneTable() As String

@@ -76,7 +76,7 @@ Public Class PotentielPoints
         VAdd.Nom = IASource.TableSELRAZO.VariablesAttributs.GetValideVarName("_POTENTIEL_")
         VAdd.Label = "Variable de potentiel " & VAdd.Nom
         NomVar.Text = VAdd.Nom & ", '" & VAdd.Label & "'"
-        VAdd.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.NUMERIQUE
+        VAdd.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric
         VAdd.mFormat = "0.0"
 
         SyntPoids.Text = "1"
@@ -120,7 +120,7 @@ Public Class PotentielPoints
         Dim V As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
         Dim VT As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
         ' "_D_" is appended last so that it lines up with the distance slot added to each row.
-        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
 
         ' A numerator is required only in weighting mode. An empty numerator passes here and means
         ' counting.
@@ -164,7 +164,7 @@ Public Class PotentielPoints
         Next
         Dim VT As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
         Dim VT2 As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
-        VT2.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        VT2.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
         Dim SyntP As String = Synt.Text
         Dim SyntPP As String = SyntPoids.Text
         If SyntPoids.Text = "" Then SyntPP = "1"
@@ -346,7 +346,7 @@ Public Class PotentielPoints
         If IA Is Nothing Then Exit Sub
         If IA.TableSELRAZO Is Nothing Then Exit Sub
         Dim V As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
-        V.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        V.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
         Dim As1 As New Data.AssistPHRASE(V)
         If As1.ShowDialog = DialogResult.OK Then
             Synt.Text = As1.GetSyntaxe
@@ -357,7 +357,7 @@ Public Class PotentielPoints
         If IA Is Nothing Then Exit Sub
         If IA.TableSELRAZO Is Nothing Then Exit Sub
         Dim V As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
-        V.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        V.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
         Dim As1 As New Data.AssistPHRASE(V)
         If As1.ShowDialog = DialogResult.OK Then
             SyntPoids.Text = As1.GetSyntaxe
@@ -547,7 +547,7 @@ Public Class PotentielPoints
         If Not IsValide() Then Exit Sub
         Dim V As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
         Dim VT As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
-        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
         ' The test evaluation starts from the first interaction row, with the distance slot set to
         ' 1. The user can then override the values of the variables the formula uses.
         Dim lg = IA.TableSELRAZO.RecupLigneTexte(1)
@@ -581,7 +581,7 @@ Public Class PotentielPoints
         If Not IsValide() Then Exit Sub
         Dim V As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
         Dim VT As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
-        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.REEL, "0.0", "Distance")
+        VT.Add("_D_", Parseur.MyVariable.TypeDeVariable.Numeric, "0.0", "Distance")
         Dim lg = IA.TableSELRAZO.RecupLigneTexte(1)
         ReDim Preserve lg(lg.Length)
         lg(lg.Length - 1) = 1

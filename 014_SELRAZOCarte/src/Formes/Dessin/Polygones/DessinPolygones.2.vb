@@ -271,7 +271,7 @@ Partial Public Class DessinPolygones
     End Sub
     Friend Sub OuvrePolysMSH()
         Dim O As New SELRAZO.Windows.Forms.Librairies.OpenFile
-        O.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        O.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         O.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
         Dim R As System.Windows.Forms.DialogResult = O.ShowDialog()
         If R = System.Windows.Forms.DialogResult.OK Then

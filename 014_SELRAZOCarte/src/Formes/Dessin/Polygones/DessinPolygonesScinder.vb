@@ -301,7 +301,7 @@ Public Class DessinPolygonesScinder
 
         Dim MT As New Selrazo.Data.MyTable
         MT.Fichier = Pref & ".selrazo"
-        Dim Name As String = Fonctions.GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim Name As String = Fonctions.GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
         Dim MTW As New Selrazo.Data.MyTable
         MTW.NouveauFichier = Name
         Dim Vars As MyVariables = MT.VariablesAttributs

@@ -184,7 +184,7 @@ Partial Public Class DessinPolygonesScinderZones
 
         Dim txt As Data.MyTable = New Data.MyTable() 'Texte original 
         txt.Fichier = Pref & ".selrazo"
-        Dim filename As String = GetFreeFile(CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo") 'Texte=>Modifs temp
+        Dim filename As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("TEMP"), "_temp", "selrazo") 'Texte=>Modifs temp
         Dim txtM As Data.MyTable = New Data.MyTable()
         txtM.NouveauFichier = filename
         Dim v As Parseur.MyVariables = txt.VariablesAttributs
@@ -230,7 +230,7 @@ Partial Public Class DessinPolygonesScinderZones
 
     Friend Function EnregistrerPolysGroupeSous(ByVal Ps As Couches.Polygones.MyPolygones) As String
         Dim s As Windows.Forms.Librairies.SaveFile = New Windows.Forms.Librairies.SaveFile
-        s.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        s.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         s.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
         s.IsValideNameCouche = True
         Dim result As DialogResult = s.ShowDialog()
@@ -320,7 +320,7 @@ Partial Public Class DessinPolygonesScinderZones
 
     Friend Function EnregistrerCartesSous() As String
         Dim s As Windows.Forms.Librairies.SaveFile = New Windows.Forms.Librairies.SaveFile
-        s.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+        s.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         s.Filter = "Fichier de formes Cynorel (*.msh)|*.msh"
         s.IsValideNameCouche = True
         Dim result As DialogResult = s.ShowDialog()

@@ -13,9 +13,9 @@ Public Class MyOpenStreetMapInit
         InitializeComponent()
 
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
-        Me.Adresse.Text = CONFIG.GENERAL.mInternet.ProxyAddress
-        Me.User.Text = CONFIG.GENERAL.mInternet.User
-        Me.Pwd.Text = CONFIG.GENERAL.mInternet.PassWord
+        Me.Adresse.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress
+        Me.User.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User
+        Me.Pwd.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord
         Me.TileType.Items.Clear()
         For Each i As String In System.Enum.GetNames(GetType(TileTypeEnum))
             Me.TileType.Items.Add(i)
@@ -33,17 +33,17 @@ Public Class MyOpenStreetMapInit
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As System.EventArgs) Handles Button1.Click
-        CONFIG.GENERAL.mInternet.ProxyAddress = Me.Adresse.Text
-        CONFIG.GENERAL.mInternet.User = Me.User.Text
-        CONFIG.GENERAL.mInternet.PassWord = Me.Pwd.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = Me.Adresse.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User = Me.User.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord = Me.Pwd.Text
 
         Dim typeFond As TileTypeEnum = TileTypeEnum.OpenStreetMap
         Dim res = System.Enum.TryParse(Of TileTypeEnum)(Me.TileType.Text, typeFond)
         ' An empty key never overwrites the stored MapQuest key, so this dialog cannot clear it.
         If Me.ApiKey.Text <> "" And (typeFond = TileTypeEnum.MapQuestRoads Or
                                      typeFond = TileTypeEnum.MapQuestSatellite) Then
-            If CONFIG.CARTE.MapQuestApiKey <> Me.ApiKey.Text Then
-                CONFIG.CARTE.MapQuestApiKey = Me.ApiKey.Text
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey <> Me.ApiKey.Text Then
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey = Me.ApiKey.Text
                 Configuration.MyCONFIG.Save()
             End If
         End If
@@ -54,9 +54,9 @@ Public Class MyOpenStreetMapInit
                                      typeFond = TileTypeEnum.HereTerrain) Then
             ' A change to either value rewrites both. The code is saved even when empty, as long
             ' as the key is not.
-            If CONFIG.CARTE.HereApiID <> Me.ApiKey.Text Or CONFIG.CARTE.HereApiCode <> Me.ApiCode.Text Then
-                CONFIG.CARTE.HereApiID = Me.ApiKey.Text
-                CONFIG.CARTE.HereApiCode = Me.ApiCode.Text
+            If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID <> Me.ApiKey.Text Or Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode <> Me.ApiCode.Text Then
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID = Me.ApiKey.Text
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode = Me.ApiCode.Text
                 Configuration.MyCONFIG.Save()
             End If
         End If
@@ -81,9 +81,9 @@ Public Class MyOpenStreetMapInit
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As System.EventArgs) Handles Button2.Click
-        CONFIG.GENERAL.mInternet.ProxyAddress = Me.Adresse.Text
-        CONFIG.GENERAL.mInternet.User = Me.User.Text
-        CONFIG.GENERAL.mInternet.PassWord = Me.Pwd.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = Me.Adresse.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.User = Me.User.Text
+        Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mInternet.PassWord = Me.Pwd.Text
         ' The settings are saved only if the test succeeds. On failure, CONFIG still holds the
         ' typed values until the application exits.
         If MyTelechargement.TestConnexionInternet(True) Then
@@ -102,14 +102,14 @@ Public Class MyOpenStreetMapInit
         Select Case typeFond
             Case TileTypeEnum.MapQuestRoads, TileTypeEnum.MapQuestSatellite
                 ' Switching provider reloads the stored values and drops any unsaved edits.
-                ApiKey.Text = CONFIG.CARTE.MapQuestApiKey
+                ApiKey.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey
                 LabelKey.Visible = True
                 ApiKey.Visible = True
                 ApiCode.Text = ""
 
             Case TileTypeEnum.HereHybride, TileTypeEnum.HereRoads, TileTypeEnum.HereSatellite, TileTypeEnum.HereTerrain
-                ApiKey.Text = CONFIG.CARTE.HereApiID
-                ApiCode.Text = CONFIG.CARTE.HereApiCode
+                ApiKey.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID
+                ApiCode.Text = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode
                 LabelKey.Visible = True
                 ApiKey.Visible = True
                 LabelCode.Visible = True

@@ -24,7 +24,7 @@ Public Class ProjectionsControl
     End Sub
 
     Sub ProjectionsControl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.BackColor = CONFIG.GENERAL.ToolWindowsC1
+        Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
     End Sub
 
     Public Sub SetCarteControl(ByVal CC As ICarteControl)
@@ -236,7 +236,7 @@ Public Class ProjectionsControl
 
     Private Sub ProjectionsControl_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Re-applied on every paint, so a changed ToolWindowsC1 shows at the next repaint.
-        Me.BackColor = CONFIG.GENERAL.ToolWindowsC1
+        Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
     End Sub
 End Class
 End Namespace

@@ -41,7 +41,7 @@ Partial Public Class TraceInfoControl
     End Sub
 
     Public Sub ProjectionsControl_Load(ByVal sender As Object, ByVal e As System.EventArgs)
-        BackColor = CONFIG.GENERAL.ToolWindowsC1
+        BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
     End Sub
 
     Public Sub SetCarteControl(ByVal CC As ICarteControl)
