@@ -214,8 +214,8 @@ Partial Public Class DonneeControlLight
             mBMP = New Bitmap(Me.Width, Me.Height)
             Dim G As Graphics = Graphics.FromImage(mBMP)
 
-            Dim C1 As Color = CONFIG.GENERAL.ToolWindowsC1
-            Dim C2 As Color = CONFIG.GENERAL.ToolWindowsC2
+            Dim C1 As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            Dim C2 As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             Dim R As New RectangleF(0, 0, Me.Width, Me.Height)
             Dim LGB As New System.Drawing.Drawing2D.LinearGradientBrush(R, C1, C2, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
             G.FillRectangle(LGB, R)
@@ -395,7 +395,7 @@ Partial Public Class DonneeControlLight
 
     Public Sub EnregistrerSous()
         Dim Dial As New Windows.Forms.Librairies.SaveFile
-        Dial.InitialDirectory = CONFIG.GENERAL.mLibs("WORK")
+        Dial.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("WORK")
         Dial.Filter = "Table Cynorel (*.selrazo)|*.selrazo"
         Dial.IsValideNameCouche = True
         If Dial.ShowDialog = DialogResult.OK AndAlso IsValidePathMSHorSELRAZO(Dial.FileName) Then
@@ -602,7 +602,7 @@ Partial Public Class DonneeControlLight
 
     Public Sub InsererLigne(ByVal i As Integer)
 
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -647,7 +647,7 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Public Sub SupprimerLigne(ByVal i As Integer)
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -684,7 +684,7 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Public Sub SupprimerLigne(ByVal A As MyIJArray)
-        Dim tmp As String = GetFreeFile(CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
+        Dim tmp As String = GetFreeFile(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "_temp", "selrazo")
 
         Dim m As New MyTable
         m.NouveauFichier = tmp
@@ -827,6 +827,29 @@ Partial Public Class DonneeControlLight
 
     Private Sub HS_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs) Handles HS.Scroll
 
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the click position for the double-click and keyboard handlers, selects the column or
+    ''' the cell under it (Ctrl adds the cell to the selection) and opens the menu on a right click.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mPoint = e.Location
+        Pold.Focus()
+        If mTabs Is Nothing Then Return
+        mTabs.mCols.IsOnObject(e.X, e.Y)
+        If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then mSelectedIJCells.Clear()
+        For Each Col As Colonne In mTabs.mCols
+            If Col.IsSelected Then
+                mSelectedCol = Col
+                RaiseEvent SelectedColonne(Col.Nom)
+            ElseIf Col.SelectedCell IsNot Nothing Then
+                mSelectedCol = Col
+                mSelectedIJCells.Add(New MyIJ(Col.SelectedCell))
+            End If
+        Next
+        If e.Button = MouseButtons.Right Then ContexteMenu()
+        Pold.Invalidate()
     End Sub
 
     Private Sub Pold_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) _
@@ -1309,7 +1332,7 @@ Partial Public Class DonneeControlLight
         Else
             TEdit.SetBounds(C.Left, C.Top, Me.Width - C.Left, C.Height)
         End If
-        TEdit.Font = CONFIG.DONNEES.Font
+        TEdit.Font = Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font
         If MyVariable.IsTypeDate(C.Typ) Then
             ' Date cells show the formatted text when there is one.
             If C.TextF <> "" Then

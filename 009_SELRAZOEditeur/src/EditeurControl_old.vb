@@ -97,7 +97,9 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
     Sub OuvrePGM(ByVal Path As String)
         Try
             ' LoadFile reads RTF; on failure the file is read as plain text, and a missing file
-            ' leaves the editor's path unchanged.
+            ' leaves the editor's path unchanged. Mono's LoadFile takes any text for RTF, so a
+            ' file that is not RTF fails here as it does under Windows.
+            If Not System.IO.File.ReadAllText(Path).StartsWith("{\rtf") Then Throw New ArgumentException(Path)
             RT.LoadFile(Path)
         Catch THE As Exception
             If System.IO.File.Exists(Path) Then
@@ -121,13 +123,12 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
     End Sub
 
     ''' <summary>
-    ''' Expects a path with a backslash: the file is what follows the last one, the folder what
-    ''' precedes it. Example: C:\a\b.mat gives C:\a and b.mat.
+    ''' The file is the last part of the path, the folder what precedes it. Example: C:\a\b.mat
+    ''' gives C:\a and b.mat.
     ''' </summary>
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim pos As String = CStr(Chemin.LastIndexOf("\"))
-        mFile = Chemin.Substring(pos + 1)
-        mPath = Chemin.Substring(0, pos)
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mPath = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
 
     Function Path() As String
@@ -145,7 +146,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
 
     Sub SaveFile()
         ' Needs a folder and file already set by OuvrePGM or SaveFile(Path).
-        System.IO.File.WriteAllText(mPath & "\" & mFile, RT.Text)
+        System.IO.File.WriteAllText(System.IO.Path.Combine(mPath, mFile), RT.Text)
     End Sub
 
     Sub AjoutePGMText(ByVal StrCode As String)
