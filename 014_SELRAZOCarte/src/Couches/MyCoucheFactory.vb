@@ -658,5 +658,49 @@ Namespace Couches
 #End Region
 #End Region
 
+#Region "Membres de chaque type de couche"
+        ' Each layer type (zones, points, networks, circles, flows) and the map itself override these.
+        Public MustOverride Function HasBackgroundChanged(ByVal Ob As MyCoucheItemFactory) As Boolean
+        Public MustOverride Property Carte() As Base.MyCartes
+        Public MustOverride Property CarteControl() As CartesControl Implements Base.Divers.IAttributable.CarteControl
+        Public MustOverride Function GetPosition(ByVal Index As Integer) As MyTriPoint Implements Base.Divers.IAttributable.GetPosition
+        Public MustOverride Property CarteBounds() As MyRectangleF Implements Base.Divers.IEtiquettable.CarteBounds
+        Public MustOverride ReadOnly Property TypeParent() As Fonctions.TypeDeParent Implements Base.Divers.ILegendable.TypeParent
+        Public MustOverride Sub SetParentCarte(ByVal Cs As Base.MyCartes)
+        Public MustOverride Sub SetProprietesTo(ByRef R As MyCoucheItemFactory)
+        Public MustOverride Function SetProprietes() As Boolean
+        Public MustOverride Sub ReBuildSpatialIndex() Implements Base.Divers.IAttributable.ReBuildSpatialIndex
+        Public MustOverride Sub LoadAsyncSpatialIndex() Implements Base.Divers.IAttributable.LoadAsyncSpatialIndex
+        Public MustOverride Sub ReBuildSpatialIndex(ByVal Cs As Base.Divers.ICarte, ByVal VisibleReelBounds As MyRectangleF, ByVal IsAsync As Boolean) Implements Base.Divers.IAttributable.ReBuildSpatialIndex
+        Public MustOverride Sub GetTreeQuadIndex(ByVal Cs As Base.MyCartes)
+        Public MustOverride Sub OrienteClockWise() Implements Base.Divers.IAttributable.OrienteClockWise
+        Public MustOverride Function GetListeCalques() As Config.MyStringArray Implements Base.Divers.IAttributable.GetListeCalques
+        Public MustOverride Function GetCarteBounds() As MyRectangleF Implements Base.Divers.IAttributable.GetCarteBounds
+        Public MustOverride Function GetReelBounds() As MyRectangleF Implements Base.Divers.IAttributable.GetReelBounds
+        Public MustOverride Function SetZoomProprietes() As Boolean Implements Base.Divers.IAttributable.SetZoomProprietes
+        Public MustOverride Property ZoomLimiteSup() As Double Implements Base.Divers.IAttributable.ZoomLimiteSup
+        Public MustOverride Property ZoomLimiteInf() As Double Implements Base.Divers.IAttributable.ZoomLimiteInf
+        Public MustOverride Sub OpenPaths() Implements ICoucheMSH.OpenPaths
+        Public MustOverride Sub ClosePaths() Implements ICoucheMSH.ClosePaths
+        Public MustOverride Function SelectRegion(ByVal RFList As List(Of MyRectangleF), ByVal Inter As Fonctions.TypeIntersection) As MyRowIDArray Implements Base.Divers.IAttributable.SelectRegion
+        Public MustOverride Function RecreerTableSELRAZO(ByVal Path As String) As Boolean Implements ICoucheMSH.RecreerTableSELRAZO
+        Public MustOverride Sub SaveAs(ByVal NomGR As String, ByVal ParentCarte As Base.MyCartes, ByVal IsOpenPTS As Boolean, ByVal IsReInitialise As Boolean)
+        Public MustOverride Sub SauverMSH(ByVal Path As String) Implements Base.Divers.IAttributable.SauverMSH
+        Public MustOverride Sub SauverMSHSelection(ByVal Pref As String, ByVal ArrayIndexSelection As MyRowIDArray) Implements Base.Divers.IAttributable.SauverMSHSelection
+        Public MustOverride Sub RedrawIABase() Implements Base.Divers.IAttributable.RedrawIABase
+        Friend MustOverride Sub ReDrawIA(ByVal MovableOnly As Boolean) Implements Base.Divers.IAttributable.RedrawIA
+        Friend MustOverride Sub ReDrawIA() Implements Base.Divers.IAttributable.RedrawIA
+        Public MustOverride Function GetCalquesBase() As List(Of String)
+        Public MustOverride Function GetCalqueLegendeAnalyse() As String
+        Public MustOverride Function GetCalqueLegendeAnalyseHisto() As String
+        Public MustOverride Function GetCalqueLegendeDiagramme() As String
+        Public MustOverride Function GetCalqueLegendeDiagrammeGraph() As String
+        Public MustOverride Sub RedrawRapports() Implements Base.Divers.IRapportable.RedrawRapports
+        Public MustOverride Sub Draw(ByVal g As Graphics) Implements ICoucheMSH.Draw
+        Public MustOverride Sub Draw(ByVal g As Graphics, ByVal RealScreenBounds As RectangleF) Implements ICoucheMSH.Draw
+        Public MustOverride Function IsDrawableZoom() As Boolean
+        Public MustOverride Sub Dispose() Implements ICoucheMSH.Dispose
+#End Region
+
     End Class
 End Namespace
