@@ -638,11 +638,6 @@ Partial Public Class CartesControl
 
 #Region "Sélection de la trace pour connexion à la table et l'outil de profil"
 
-    Public ReadOnly Property SelectedTrace() As MyTraceGPS
-        Get
-            Return mSelectedTrace
-        End Get
-    End Property
 
 #End Region
 

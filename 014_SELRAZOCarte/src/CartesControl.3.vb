@@ -4,7 +4,10 @@ Imports System.Xml
 Partial Public Class CartesControl
     Inherits UserControl
 
-    Public WriteOnly Property SelectedTrace As Couches.Traces.MyTraceGPS
+    Public Property SelectedTrace As Couches.Traces.MyTraceGPS
+        Get
+            Return mSelectedTrace
+        End Get
         Set(ByVal value As Couches.Traces.MyTraceGPS)
             mSelectedTrace = value
             ' Raised on every set, even when the same trace is assigned again.

@@ -10,21 +10,9 @@ Imports Selrazo.Data
 Partial Public Class CartesControl
     Inherits System.Windows.Forms.UserControl
 
-    Private DVilles As Formes.Dessin.Points.DessinVilles
 
-    ''' <summary>
-    ''' These five lists are read together by index in SaveRoutes, so they must have the same count
-    ''' and the same order, one entry per route.
-    ''' </summary>
-    Friend mSelPointsCheminLonLat As List(Of MyTriPointArray)
-    Friend mListeTemps As List(Of Single)
-    Friend mListeDistance As List(Of Single)
-    Friend mListeNoeudOri As List(Of String)
-    Friend mListeNoeudDest As List(Of String)
 
-    Public Event CopieFicSansDecomp As CopieFicSansDecompEventHandler
 
-    Friend WithEvents mPanelDC As Selrazo.Windows.Forms.MyDockFormPanelCarteNew
 
     ''' <summary>
     ''' Opens the point-to-circle dialog modally for the selected point layer; any other layer type

@@ -96,11 +96,6 @@ Partial Public Class MyCartes
 
     End Function
 
-    Sub New()
-        MyBase.New()
-
-    End Sub
-
     Sub New(ByVal UID As String)
         MyBase.New(UID)
     End Sub

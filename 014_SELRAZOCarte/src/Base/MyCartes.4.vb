@@ -197,10 +197,6 @@ Namespace Base
             mLockTreeQuadAsync = False
         End Sub
 
-        Public Sub New()
-            MyBase.New()
-        End Sub
-
         Private mTranslateDeplacement As MyTriPoint
         Public Property TranslateDeplacement As MyTriPoint Implements ICarte.TranslateDeplacement
             Get

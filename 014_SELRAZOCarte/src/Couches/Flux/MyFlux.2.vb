@@ -37,21 +37,11 @@ Partial Public Class MyFlux
 
 #Region "Declarations Propriétés"
 
-    <NonSerialized()> <NonSerialisable()> Public TaSELRAZO As MyTable
-    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
 #End Region
 
 #Region "Propriétés"
 
-    Public Property NomCouche() As String
-        Get
-            Return mNom
-        End Get
-        Set(ByVal Value As String)
-            mNom = Value
-        End Set
-    End Property
 
     Public Property TypeParent() As Fonctions.TypeDeParent
         Get

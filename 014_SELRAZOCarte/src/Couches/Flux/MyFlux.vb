@@ -104,10 +104,6 @@ Namespace Couches.Flux
 
 #Region "Analyse"
     'Declarations des variables Analyse Flux
-    Public Enum TypeAnalyse
-        Proportionnelle = 1
-        Uniforme = 2
-    End Enum
     Public mTypeAnalyse As MyFlux.TypeAnalyse = MyFlux.TypeAnalyse.Proportionnelle
 #End Region
 
