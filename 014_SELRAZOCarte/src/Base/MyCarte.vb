@@ -634,5 +634,133 @@ Partial Public Class MyCarte
     Public Overrides Sub OpenPath()
 
     End Sub
+    <Serializable()> _
+    Public Class MyInfoBulle
+        Implements ICloneable, IDisposable
+        Public Affiche As Boolean = False
+        Public MacroTexte As String = ""
+        Public Align As StringAlignment = StringAlignment.Center
+        Public Texte As String
+        Public EpBord As Short = 1
+        Public ColBord As Color = Color.Gray
+        Public ColBack As Color = Color.LightGray
+        Public ColText As Color = Color.Black
+        Public F As New Font("Arial", 8, FontStyle.Regular)
+        Public Opacite As Short = 100
+        <NonSerialized()> Private T As New SELRAZO.Windows.Forms.MyPBoxToolTip
+        <NonSerialized()> Private WithEvents mTimer As Timer
+        Public Sub New()
+            T.Visible = False
+            mTimer = New Timer
+            mTimer.Interval = 100
+        End Sub
+        Public Sub ShowToolTip()
+            ' The tooltip opens 20 pixels below the cursor and is skipped while already visible.
+            If Not Affiche OrElse T.Visible Then Exit Sub
+            T.Left = Cursor.Position.X
+            T.Top = Cursor.Position.Y + 20
+            T.BorderColor = ColBord
+            T.Text = Texte
+            T.Font = F
+            T.TextColor = ColText
+            ' The timer hides the tooltip on its first tick, about 100 ms after it is shown.
+            mTimer.Enabled = True
+            T.AffichageFlottant()
+        End Sub
+
+        Public Sub CacheInfosBulle()
+            T.Visible = False
+        End Sub
+
+        Public Sub Draw(ByVal g As Graphics, ByVal Pt As Point, ByVal W As Short, ByVal H As Short)
+            If Not Affiche Then Exit Sub
+            Dim Sz As SizeF = g.MeasureString(Texte, Me.F)
+            Dim R As RectangleF
+            Dim Pt2 As Point = Pt
+            ' The box is centred on Pt, but clamped to the right edge W or the left edge 0. With W
+            ' = 200, a text width of 80 and Pt.X = 180: 180 + 40 > 200, so X becomes 120.
+            If Pt2.X + Sz.Width / 2 > W Then
+                Pt2.X = CInt(W - Sz.Width)
+            ElseIf Pt2.X - Sz.Width / 2 < 0 Then
+                Pt2.X = 0
+            Else
+                Pt2.X = CInt(Pt2.X - Sz.Width / 2)
+            End If
+            ' The box goes 30 pixels below the point, or above it when it would pass the bottom
+            ' edge H.
+            If Pt2.Y + Sz.Height + 30 > H Then
+                Pt2.Y = CInt(Pt2.Y - (Sz.Height + 30))
+            Else
+                Pt2.Y = Pt2.Y + 30
+            End If
+
+            R = New RectangleF(Pt2.X, Pt2.Y, CInt(Sz.Width) + 1, CInt(Sz.Height) + 1)
+
+            'Creation de l'ombre
+            Dim Rbg As New Rectangle(Pt2.X + 4, CInt(Pt2.Y + Sz.Height - 1), CInt(Sz.Width - 2), 8)
+            Dim R2bg As New Rectangle(CInt(Pt2.X + Sz.Width - 1), Pt2.Y + 4, 8, CInt(Sz.Height - 2))
+            Dim Rcbg As New Rectangle(CInt(Pt2.X + Sz.Width + 1), CInt(Pt2.Y + Sz.Height + 1), 6, 6)
+            Dim LGbg As New LinearGradientBrush(Rbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Vertical)
+            Dim L2Gbg As New LinearGradientBrush(R2bg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Horizontal)
+            Dim LCGbg As New LinearGradientBrush(Rcbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 10), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.ForwardDiagonal)
+            g.FillRectangle(LGbg, Rbg)
+            g.FillRectangle(L2Gbg, R2bg)
+            g.FillRectangle(LCGbg, Rcbg)
+
+            'Creation de l'interieur
+            g.FillRectangle(New SolidBrush(MyColor.OpacityColor(ColBack, Opacite)), R)
+
+            'Creation bord
+            g.DrawRectangle(New Pen(MyColor.OpacityColor(ColBord, Opacite), EpBord), Rectangle.Round(R))
+
+            'Creation du texte
+            Dim F As New StringFormat
+            F.Alignment = Align
+            F.LineAlignment = StringAlignment.Center
+            g.DrawString(Texte, Me.F, New SolidBrush(MyColor.OpacityColor(ColText, Opacite)), R, F)
+            F.Dispose()
+            LGbg.Dispose()
+            L2Gbg.Dispose()
+            LCGbg.Dispose()
+        End Sub
+
+        Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimer.Tick
+            mTimer.Enabled = False
+            CacheInfosBulle()
+        End Sub
+
+        Public Sub GetProprieteFrom(ByVal Bulle As MyInfoBulle)
+            Me.Affiche = Bulle.Affiche
+            Me.MacroTexte = Bulle.MacroTexte
+            Me.Texte = Bulle.Texte
+            Me.ColBord = Bulle.ColBord
+            Me.ColBack = Bulle.ColBack
+            Me.ColText = Bulle.ColText
+            ' The font is cloned so the two tooltips never share one Font object.
+            Me.F = CType(Bulle.F.Clone, Font)
+            Me.Align = Bulle.Align
+            Me.EpBord = Bulle.EpBord
+            Me.Opacite = Bulle.Opacite
+        End Sub
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Dim B As New MyInfoBulle
+            B.Affiche = Me.Affiche
+            B.MacroTexte = Me.MacroTexte
+            B.Texte = Me.Texte
+            B.ColBord = Me.ColBord
+            B.ColBack = Me.ColBack
+            B.ColText = Me.ColText
+            B.F = CType(Me.F.Clone, Font)
+            B.Align = Me.Align
+            B.EpBord = Me.EpBord
+            B.Opacite = Me.Opacite
+            Return B
+        End Function
+
+        Public Overloads Sub Dispose() Implements IDisposable.Dispose
+            T.Dispose()
+            mTimer.Dispose()
+        End Sub
+    End Class
 End Class
 End Namespace

@@ -17,7 +17,7 @@ Namespace Couches
     ''' </summary>
     Public Class MyFlux
         Inherits MyCoucheFactory
-        Implements Divers.ICalque
+        Implements Base.Divers.ICalque
 #Region "Déclarations"
 
         Public DashStyle As System.Drawing.Drawing2D.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
@@ -447,7 +447,7 @@ Namespace Couches
         ''' <summary>
         ''' The layer's interior is the arrow's interior, not Back's.
         ''' </summary>
-        Public Overrides Property BackInterieur() As MyInterieur Implements Divers.ICalque.BackInterieur
+        Public Overrides Property BackInterieur() As MyInterieur Implements Base.Divers.ICalque.BackInterieur
             Get
                 Return Fleche.Interieur
             End Get
@@ -457,7 +457,7 @@ Namespace Couches
         End Property
 
         Private oC As MyCartes
-        Public Overrides Property Carte() As MyCartes Implements Divers.ICalque.Carte
+        Public Overrides Property Carte() As MyCartes Implements Base.Divers.ICalque.Carte
             Get
                 Return oC
             End Get
@@ -466,7 +466,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides Property CarteControl() As CartesControl Implements Divers.ICalque.CarteControl
+        Public Overrides Property CarteControl() As CartesControl Implements Base.Divers.ICalque.CarteControl
             Get
                 If oC IsNot Nothing Then
                     Return oC.CarteControl
@@ -480,7 +480,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides ReadOnly Property IsOpenPTS() As Boolean Implements Divers.ICalque.IsOpenPTS
+        Public Overrides ReadOnly Property IsOpenPTS() As Boolean Implements Base.Divers.ICalque.IsOpenPTS
             Get
                 Return True
             End Get
@@ -489,7 +489,7 @@ Namespace Couches
         ''' <summary>
         ''' A flow's position is its origin point.
         ''' </summary>
-        Public Overrides Function GetPosition(Index As Integer) As GeoProjections.MyTriPoint Implements Divers.ICalque.GetPosition
+        Public Overrides Function GetPosition(Index As Integer) As GeoProjections.MyTriPoint Implements Base.Divers.ICalque.GetPosition
             Dim Flu As MyFlu = Item(Index)
             If Flu IsNot Nothing Then
                 Return Flu.GetPtOri
@@ -497,7 +497,7 @@ Namespace Couches
             Return Nothing
         End Function
 
-        Public Overrides Property CarteBounds As MyRectangleF Implements Divers.ICalque.CarteBounds
+        Public Overrides Property CarteBounds As MyRectangleF Implements Base.Divers.ICalque.CarteBounds
             Get
                 If Me.Carte IsNot Nothing Then
                     Return Me.Carte.Bounds
@@ -599,7 +599,7 @@ Namespace Couches
             Next
         End Sub
 
-        Public Overrides Function SelectRegion(RFList As System.Collections.Generic.List(Of MyRectangleF), Inter As Fonctions.TypeIntersection) As Config.Index.MyRowIDArray Implements Divers.ICalque.SelectRegion
+        Public Overrides Function SelectRegion(RFList As System.Collections.Generic.List(Of MyRectangleF), Inter As Fonctions.TypeIntersection) As Config.Index.MyRowIDArray Implements Base.Divers.ICalque.SelectRegion
             Dim ai As New Config.Index.MyRowIDArray
             Dim LstOb As List(Of IQuadObject)
             Dim R As New MyRectangleF
@@ -830,7 +830,7 @@ Namespace Couches
                    E.ParentObjet.TypeParent = Fonctions.TypeDeParent.Flux Then
                     E.ParentObjet = Me
                 End If
-                Dim Ob As Divers.IEtiquettable = E.ParentObjet
+                Dim Ob As Base.Divers.IEtiquettable = E.ParentObjet
                 If Ob Is Me Then
                     MSl.Add(E.ID)
                 End If
@@ -881,7 +881,7 @@ Namespace Couches
                 Return False
             End If
         End Function
-        Public Overrides Property ZoomLimiteSup As Double Implements Divers.ICalque.ZoomLimiteSup
+        Public Overrides Property ZoomLimiteSup As Double Implements Base.Divers.ICalque.ZoomLimiteSup
             Get
                 Return mZoomLimiteSup
             End Get
@@ -890,7 +890,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides Property ZoomLimiteInf As Double Implements Divers.ICalque.ZoomLimiteInf
+        Public Overrides Property ZoomLimiteInf As Double Implements Base.Divers.ICalque.ZoomLimiteInf
             Get
                 Return mZoomLimiteInf
             End Get

@@ -16,7 +16,7 @@ Namespace Couches
 
 Public Class MyListeCouches
     Inherits Generic.Dictionary(Of String, MyCoucheFactory)
-    Implements ICoucheGroupeMSH, Divers.ILegendable
+    Implements ICoucheGroupeMSH, Base.Divers.ILegendable
 
     Private oC As MyCartes
     Private mIsLegend As Boolean
@@ -190,7 +190,7 @@ Public Class MyListeCouches
     End Property
 
 
-    Public Property Legende() As MyLegends Implements Divers.ILegendable.Legende
+    Public Property Legende() As MyLegends Implements Base.Divers.ILegendable.Legende
         Get
             Return mLegend
         End Get
@@ -201,7 +201,7 @@ Public Class MyListeCouches
 
     ''' <summary>Nom Couche</summary>
     ''' <remarks>GET & SET</remarks>
-    Public Property LabelCouche() As String Implements Divers.ILegendable.LabelCouche
+    Public Property LabelCouche() As String Implements Base.Divers.ILegendable.LabelCouche
         Get
             Return mLabelCouche
         End Get
@@ -213,7 +213,7 @@ Public Class MyListeCouches
 
     ''' <summary>Nom de la couche</summary>
     ''' <remarks>GET & SET</remarks>
-    Public Property NomCouche() As String Implements Divers.ILegendable.NomCouche
+    Public Property NomCouche() As String Implements Base.Divers.ILegendable.NomCouche
         Get
             Return "COUCHES"
         End Get
@@ -224,7 +224,7 @@ Public Class MyListeCouches
 
     ''' <summary>Type de Parent de la couche</summary>
     ''' <remarks>GET</remarks>
-    Public ReadOnly Property TypeParent() As Fonctions.TypeDeParent Implements Divers.ILegendable.TypeParent
+    Public ReadOnly Property TypeParent() As Fonctions.TypeDeParent Implements Base.Divers.ILegendable.TypeParent
         Get
             Return Fonctions.TypeDeParent.Aucun
         End Get
@@ -370,7 +370,7 @@ Public Class MyListeCouches
         Next
     End Sub
 
-    Public Sub GetTreeQuadIndex(ByVal Cs As Divers.ICarte)
+    Public Sub GetTreeQuadIndex(ByVal Cs As Base.Divers.ICarte)
         Dim s As KeyValuePair(Of String, MyCoucheFactory)
         For Each s In Me
             s.Value.GetTreeQuadIndex(Cs)
@@ -582,7 +582,7 @@ Public Class MyListeCouches
         Return mLegend
     End Function
 
-    Friend Sub RedrawLegende() Implements Divers.ILegendable.RedrawLegende
+    Friend Sub RedrawLegende() Implements Base.Divers.ILegendable.RedrawLegende
         ' Without a parent map there is nowhere to draw, so nothing happens.
         If oC Is Nothing Then Exit Sub
 
@@ -610,7 +610,7 @@ Public Class MyListeCouches
 
     End Sub
 
-    Sub RedrawLegendeDiagrammes() Implements Divers.ILegendable.RedrawLegendeDiagrammes
+    Sub RedrawLegendeDiagrammes() Implements Base.Divers.ILegendable.RedrawLegendeDiagrammes
 
     End Sub
 

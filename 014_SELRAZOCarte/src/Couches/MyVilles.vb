@@ -338,7 +338,7 @@ Namespace Couches
             Me.IsTreeQuadLoading = False
             Me.TreeQuadIndex = TreeQuadIndexTempo
         End Sub
-        Public Overrides Sub ReBuildSpatialIndex(ByVal Cs As Divers.ICarte, ByVal VisibleReelBounds As Parseur.GeoProjections.MyRectangleF, ByVal IsAsync As Boolean)
+        Public Overrides Sub ReBuildSpatialIndex(ByVal Cs As Base.Divers.ICarte, ByVal VisibleReelBounds As Parseur.GeoProjections.MyRectangleF, ByVal IsAsync As Boolean)
             Me.SetParentCarte(Cs)
             ' Nothing is started while another build is already loading.
             If TreeQuadIndex Is Nothing Then
@@ -402,7 +402,7 @@ Namespace Couches
                     mEt.ParentObjet.TypeParent = Fonctions.TypeDeParent.Point Then
                         mEt.ParentObjet = Me
                     End If
-                    Dim p As Divers.IEtiquettable = mEt.ParentObjet
+                    Dim p As Base.Divers.IEtiquettable = mEt.ParentObjet
                     If p Is Me Then
                         mSA.Add(mEt.ID)
                     End If

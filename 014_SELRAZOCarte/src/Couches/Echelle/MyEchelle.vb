@@ -12,11 +12,11 @@ Namespace Couches.Echelle
     Partial Public Class MyEchelle
         Implements ICloneable
         Implements Runtime.Serialization.ISerializable
-        Implements Divers.IDockable
+        Implements Base.Divers.IDockable
         Public mCalque As String
-        Public mManager As Divers.MyDockManager
-        Public oC As Divers.ICarte
-        Public mAncre As Divers.AncreEnum
+        Public mManager As Base.Divers.MyDockManager
+        Public oC As Base.Divers.ICarte
+        Public mAncre As Base.Divers.AncreEnum
         Public mIsCadre As Boolean
         Dim mCadreDispo As Rectangle
 
@@ -326,21 +326,21 @@ Namespace Couches.Echelle
         ''' Anchor, text style and background are taken from the dock group's legend, overriding
         ''' this scale bar's own.
         ''' </summary>
-        Public Sub GetProprietesFromGroupe(ByVal g As Divers.MyDockManager) Implements Divers.IDockable.GetProprietesFromGroupe
+        Public Sub GetProprietesFromGroupe(ByVal g As Base.Divers.MyDockManager) Implements Base.Divers.IDockable.GetProprietesFromGroupe
             Me.mAncre = g.mAncre
             Me.mTexte = g.mLeg.mT.Clone
             Me.mBack = g.mLeg.mBack.Clone
         End Sub
 
-        Public Sub SetAncrage(ByVal A As Divers.AncreEnum) Implements Divers.IDockable.SetAncrage
+        Public Sub SetAncrage(ByVal A As Base.Divers.AncreEnum) Implements Base.Divers.IDockable.SetAncrage
             ' The current anchor must be read here, before it is overwritten with A below.
             Select Case Me.mAncre
-                Case Divers.AncreEnum.Haut, Divers.AncreEnum.Bas
-                    If Not (A = Divers.AncreEnum.Bas Or A = Divers.AncreEnum.Haut) Then
+                Case Base.Divers.AncreEnum.Haut, Base.Divers.AncreEnum.Bas
+                    If Not (A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut) Then
                         Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
                     End If
-                Case Divers.AncreEnum.Gauche, Divers.AncreEnum.Droite
-                    If Not (A = Divers.AncreEnum.Gauche Or A = Divers.AncreEnum.Droite) Then
+                Case Base.Divers.AncreEnum.Gauche, Base.Divers.AncreEnum.Droite
+                    If Not (A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite) Then
                         Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
                     End If
             End Select
@@ -352,7 +352,7 @@ Namespace Couches.Echelle
 #Region "Interface"
 
 
-        Public Property IsAffiche As Boolean Implements Divers.IDockable.IsAffiche
+        Public Property IsAffiche As Boolean Implements Base.Divers.IDockable.IsAffiche
             Get
                 Return mIsAffiche
             End Get
@@ -361,7 +361,7 @@ Namespace Couches.Echelle
             End Set
         End Property
 
-        Public Property IsCadre As Boolean Implements Divers.IDockable.IsCadre
+        Public Property IsCadre As Boolean Implements Base.Divers.IDockable.IsCadre
             Get
                 Return Me.mIsCadre
             End Get
@@ -370,15 +370,15 @@ Namespace Couches.Echelle
             End Set
         End Property
 
-        Public Property Carte As Divers.ICarte Implements Divers.IDockable.Carte
+        Public Property Carte As Base.Divers.ICarte Implements Base.Divers.IDockable.Carte
             Get
                 Return Me.oC
             End Get
-            Set(ByVal value As Divers.ICarte)
+            Set(ByVal value As Base.Divers.ICarte)
                 Me.oC = value
             End Set
         End Property
-        Public Property CadreDispo As System.Drawing.Rectangle Implements Divers.IDockable.CadreDispo
+        Public Property CadreDispo As System.Drawing.Rectangle Implements Base.Divers.IDockable.CadreDispo
             Get
                 Return mCadreDispo
             End Get
@@ -387,11 +387,11 @@ Namespace Couches.Echelle
             End Set
         End Property
 
-        Public Property DockManager As Divers.MyDockManager Implements Divers.IDockable.DockManager
+        Public Property DockManager As Base.Divers.MyDockManager Implements Base.Divers.IDockable.DockManager
             Get
                 Return Me.mManager
             End Get
-            Set(ByVal value As Divers.MyDockManager)
+            Set(ByVal value As Base.Divers.MyDockManager)
                 Me.mManager = value
             End Set
         End Property
@@ -400,7 +400,7 @@ Namespace Couches.Echelle
         ''' The getter always returns "ECHELLE"; the value given to the setter is never read back
         ''' here.
         ''' </summary>
-        Public Property Calque As String Implements Divers.IDockable.Calque
+        Public Property Calque As String Implements Base.Divers.IDockable.Calque
             Get
                 Return "ECHELLE"
             End Get
@@ -409,11 +409,11 @@ Namespace Couches.Echelle
             End Set
         End Property
 
-        Public Property Ancre As Divers.AncreEnum Implements Divers.IDockable.Ancre
+        Public Property Ancre As Base.Divers.AncreEnum Implements Base.Divers.IDockable.Ancre
             Get
                 Return Me.mAncre
             End Get
-            Set(ByVal value As Divers.AncreEnum)
+            Set(ByVal value As Base.Divers.AncreEnum)
                 Me.mAncre = value
             End Set
         End Property
@@ -421,7 +421,7 @@ Namespace Couches.Echelle
         ''' <summary>
         ''' Derived from Center and Size; assigning Bounds changes neither of them.
         ''' </summary>
-        Public Property Bounds As Rectangle Implements Divers.IDockable.Bounds
+        Public Property Bounds As Rectangle Implements Base.Divers.IDockable.Bounds
             Get
                 Return GetBounds()
             End Get

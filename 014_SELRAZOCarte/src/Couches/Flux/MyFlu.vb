@@ -1156,14 +1156,14 @@ Namespace Couches.Flux
             End Set
         End Property
 
-        Public Event BoundsChanged As System.EventHandler Implements Divers.IItemDiscretisable.BoundsChanged
+        Public Event BoundsChanged As System.EventHandler Implements Base.Divers.IItemDiscretisable.BoundsChanged
 #Region "IItemDiscretisable"
 
         ''' <summary>
         ''' Row is one less than IndexPostionDansFichier. Table columns elsewhere are passed as
         ''' index + 1.
         ''' </summary>
-        Public ReadOnly Property Row() As Integer Implements Divers.IItemDiscretisable.Row
+        Public ReadOnly Property Row() As Integer Implements Base.Divers.IItemDiscretisable.Row
             Get
                 Return IndexPostionDansFichier - 1
             End Get

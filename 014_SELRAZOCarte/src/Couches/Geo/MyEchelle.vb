@@ -440,7 +440,7 @@ Public Class MyEchelle
 
     End Function
 
-    Public Sub GetProprietesFromGroupe(ByVal g As Selrazo.Carte.Base.Divers.MyDockManager) Implements Divers.IDockable.GetProprietesFromGroupe
+    Public Sub GetProprietesFromGroupe(ByVal g As Selrazo.Carte.Base.Divers.MyDockManager) Implements Base.Divers.IDockable.GetProprietesFromGroupe
 
         mAncre = g.mAncre
 
@@ -450,18 +450,18 @@ Public Class MyEchelle
     End Sub
 
 
-    Public Sub SetAncrage(ByVal A As Selrazo.Carte.Base.Divers.AncreEnum) Implements Divers.IDockable.SetAncrage
+    Public Sub SetAncrage(ByVal A As Selrazo.Carte.Base.Divers.AncreEnum) Implements Base.Divers.IDockable.SetAncrage
 
         Select Case mAncre
-            Case Divers.AncreEnum.Haut, Divers.AncreEnum.Bas
+            Case Base.Divers.AncreEnum.Haut, Base.Divers.AncreEnum.Bas
 
-                If Not A = Divers.AncreEnum.Bas Or A = Divers.AncreEnum.Haut Then
+                If Not A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
                 End If
 
-            Case Divers.AncreEnum.Gauche, Divers.AncreEnum.Droite
+            Case Base.Divers.AncreEnum.Gauche, Base.Divers.AncreEnum.Droite
 
-                If Not A = Divers.AncreEnum.Gauche Or A = Divers.AncreEnum.Droite Then
+                If Not A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
                 End If
 
@@ -475,7 +475,7 @@ Public Class MyEchelle
 
     End Sub
 
-    Public Property IsAffiche() As Boolean Implements Divers.IDockable.IsAffiche
+    Public Property IsAffiche() As Boolean Implements Base.Divers.IDockable.IsAffiche
         Get
             Return mIsAffiche
         End Get
@@ -484,7 +484,7 @@ Public Class MyEchelle
         End Set
     End Property
 
-    Public Property IsCadre() As Boolean Implements Divers.IDockable.IsCadre
+    Public Property IsCadre() As Boolean Implements Base.Divers.IDockable.IsCadre
         Get
             Return mIsCadre
         End Get
@@ -493,16 +493,16 @@ Public Class MyEchelle
         End Set
     End Property
 
-    Public Property Carte() As Divers.ICarte Implements Divers.IDockable.Carte
+    Public Property Carte() As Base.Divers.ICarte Implements Base.Divers.IDockable.Carte
         Get
             Return oC
         End Get
-        Set(ByVal value As Divers.ICarte)
+        Set(ByVal value As Base.Divers.ICarte)
             oC = value
         End Set
     End Property
 
-    Public Property CadreDispo() As Rectangle Implements Divers.IDockable.CadreDispo
+    Public Property CadreDispo() As Rectangle Implements Base.Divers.IDockable.CadreDispo
         Get
             Return mCadreDispo
         End Get
@@ -511,16 +511,16 @@ Public Class MyEchelle
         End Set
     End Property
 
-    Public Property DockManager() As Divers.MyDockManager Implements Divers.IDockable.DockManager
+    Public Property DockManager() As Base.Divers.MyDockManager Implements Base.Divers.IDockable.DockManager
         Get
             Return mManager
         End Get
-        Set(ByVal value As Divers.MyDockManager)
+        Set(ByVal value As Base.Divers.MyDockManager)
             mManager = value
         End Set
     End Property
 
-    Public Property Calque() As String Implements Divers.IDockable.Calque
+    Public Property Calque() As String Implements Base.Divers.IDockable.Calque
         Get
             Return "ECHELLE"
         End Get
@@ -529,16 +529,16 @@ Public Class MyEchelle
         End Set
     End Property
 
-    Public Property Ancre() As Divers.AncreEnum Implements Divers.IDockable.Ancre
+    Public Property Ancre() As Base.Divers.AncreEnum Implements Base.Divers.IDockable.Ancre
         Get
             Return mAncre
         End Get
-        Set(ByVal value As Divers.AncreEnum)
+        Set(ByVal value As Base.Divers.AncreEnum)
             mAncre = value
         End Set
     End Property
 
-    Public Property Bounds() As System.Drawing.Rectangle Implements Divers.IDockable.Bounds
+    Public Property Bounds() As System.Drawing.Rectangle Implements Base.Divers.IDockable.Bounds
         Get
             Return GetBounds()
         End Get

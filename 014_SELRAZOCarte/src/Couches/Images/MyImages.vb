@@ -20,7 +20,7 @@ Namespace Couches.Images
         ''' The map reference is excluded from serialization and must be set again through
         ''' SetParentCarte.
         ''' </summary>
-        <NonSerialized()> <NonSerialisable()> Public oC As Divers.ICarte
+        <NonSerialized()> <NonSerialisable()> Public oC As Base.Divers.ICarte
 
         Public Sub New()
 

@@ -35,7 +35,7 @@ Namespace Couches.Rasters
         ''' Classe d'objet étant la classe propriétaire de l'objet
         ''' </summary>
         ''' <remarks></remarks>
-        Public oC As Divers.ICarte
+        Public oC As Base.Divers.ICarte
         ''' <summary>
         ''' Opacité du calque (en %)
         ''' </summary>
@@ -175,7 +175,7 @@ Namespace Couches.Rasters
             Return sb.ToString
         End Function
 
-        Public Sub SetParentCarte(ByVal Cs As Divers.ICarte)
+        Public Sub SetParentCarte(ByVal Cs As Base.Divers.ICarte)
             oC = Cs
         End Sub
         Friend Function GetLongLat(ByVal Coord As MyTriPoint) As MyTriPoint

@@ -17,7 +17,7 @@ Public Class MyTitre2
     Implements ICloneable, IDockable
 
     Public mCalque As String
-    Public mManager As Divers.MyDockManager
+    Public mManager As Base.Divers.MyDockManager
     Public oC As ICarte
     ''' <summary>
     ''' Ancrage du titre
@@ -238,7 +238,7 @@ Public Class MyTitre2
         Return st
 
     End Function
-    Public Sub GetProprietesFromGroupe(ByVal g As Divers.MyDockManager) Implements IDockable.GetProprietesFromGroupe
+    Public Sub GetProprietesFromGroupe(ByVal g As Base.Divers.MyDockManager) Implements IDockable.GetProprietesFromGroupe
         mAncre = g.mAncre
         ' The font and both backgrounds are taken as clones of the group legend's. The frame
         ' background comes from the legend itself rather than its text, and its border is always
@@ -309,11 +309,11 @@ Public Class MyTitre2
             mCadreDispo = value
         End Set
     End Property
-    Public Property DockManager() As Divers.MyDockManager Implements IDockable.DockManager
+    Public Property DockManager() As Base.Divers.MyDockManager Implements IDockable.DockManager
         Get
             Return mManager
         End Get
-        Set(ByVal value As Divers.MyDockManager)
+        Set(ByVal value As Base.Divers.MyDockManager)
             mManager = value
         End Set
     End Property

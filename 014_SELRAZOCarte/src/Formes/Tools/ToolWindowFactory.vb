@@ -111,7 +111,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Activer les ToolWindow pour la carte active
     ''' </summary>
-    Public Shared Sub ActivateTools(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub ActivateTools(ByVal CC As Base.Divers.ICarteControl)
         ' Palettes that were never created stay Nothing; this only re-targets and re-shows
         ' existing ones. Visibility comes from the config flags, not from the current state.
         If DToolsSelection IsNot Nothing Then
@@ -414,7 +414,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Active la ToolWindow des calques
     ''' </summary>
-    Public Shared Sub AfficherToolsCalques(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub AfficherToolsCalques(ByVal CC As Base.Divers.ICarteControl)
         ' Created on first call. When hidden it is shown again and re-targeted; when already
         ' visible the map is not reassigned. SetLocation always runs and re-snaps the window to
         ' its saved position.
@@ -432,7 +432,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Active la ToolWindow du panneau de données
     ''' </summary>
-    Public Shared Sub AfficherToolsDonneesPanel(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub AfficherToolsDonneesPanel(ByVal CC As Base.Divers.ICarteControl)
         If DToolsDonneesPanel Is Nothing Then
             DToolsDonneesPanel = New DonneesPanel(CC.AppliForm, CC)
             DToolsDonneesPanel.Show()
@@ -447,7 +447,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Active la ToolWindow d'édition de ligne
     ''' </summary>
-    Public Shared Sub AfficherToolsDonneesEditeurLigne(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub AfficherToolsDonneesEditeurLigne(ByVal CC As Base.Divers.ICarteControl)
         If DToolsDonneesEditeurLigne Is Nothing Then
             DToolsDonneesEditeurLigne = New DonneesEditeurLigne(CC.AppliForm, CC)
             DToolsDonneesEditeurLigne.Show()
@@ -462,7 +462,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Active la ToolWindow de zoom
     ''' </summary>
-    Public Shared Sub AfficherToolsZoom(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub AfficherToolsZoom(ByVal CC As Base.Divers.ICarteControl)
         If DToolsZoom Is Nothing Then
             DToolsZoom = New Zoom(CC.AppliForm, CC)
             ' Init runs both on creation and on each re-show from hidden.
@@ -481,7 +481,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Active la ToolWindow de distance
     ''' </summary>
-    Public Shared Sub AfficherToolsDistance(ByVal CC As Divers.ICarteControl)
+    Public Shared Sub AfficherToolsDistance(ByVal CC As Base.Divers.ICarteControl)
         If DToolsDistance Is Nothing Then
             DToolsDistance = New Distance(CC.AppliForm, CC)
             DToolsDistance.Show()
@@ -680,7 +680,7 @@ Public Class ToolWindowFactory
     ''' <summary>
     ''' Backs both ICarteControl and CarteControl, so setting either replaces the same map.
     ''' </summary>
-    Private mCC As Divers.ICarteControl
+    Private mCC As Base.Divers.ICarteControl
     Private mKey As ToolWindowEnum
     Private mForceActiveBar As Boolean = True
     Private mIsLock As Boolean = True
@@ -711,11 +711,11 @@ Public Class ToolWindowFactory
             mForceActiveBar = value
         End Set
     End Property
-    Public Property ICarteControl As Divers.ICarteControl
+    Public Property ICarteControl As Base.Divers.ICarteControl
         Get
             Return mCC
         End Get
-        Set(ByVal value As Divers.ICarteControl)
+        Set(ByVal value As Base.Divers.ICarteControl)
             mCC = value
         End Set
     End Property

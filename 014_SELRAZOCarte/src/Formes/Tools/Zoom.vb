@@ -16,7 +16,7 @@ Partial Public Class Zoom
     Dim mVignette As Bitmap
     Dim PBounds As MyRectangleF
 #Region "Public"
-    Public CsTransformed As Divers.ICarte
+    Public CsTransformed As Base.Divers.ICarte
 #End Region
     Dim Moving As Boolean = False
     Dim Zooming As Boolean = False
@@ -25,7 +25,7 @@ Partial Public Class Zoom
     Dim IsInit As Boolean = False
     Dim IsZoomEnCours As Boolean = False
 
-    Public Sub New(ByVal Appliform As Form, ByVal Cs As Divers.ICarteControl)
+    Public Sub New(ByVal Appliform As Form, ByVal Cs As Base.Divers.ICarteControl)
         MyBase.New()
 
         'Cet appel est requis par le Concepteur Windows Form.
