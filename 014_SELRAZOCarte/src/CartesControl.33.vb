@@ -312,14 +312,14 @@ Partial Public Class CartesControl
     ''' Mouse presses and releases reach the map handlers only when they land on a symbol band
     ''' item.
     ''' </summary>
-    Public Sub IBarreP_MouseDown(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseDown
+    Public Sub IBarreP_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseDown
         If Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
             Exit Sub
         End If
         P_MouseDown(sender, e)
     End Sub
 
-    Public Sub IBarreP_MouseMove(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseMove
+    Public Sub IBarreP_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseMove
         ' While a band is being modified, movement off an item is forwarded as well. Otherwise
         ' only movement over an item is forwarded.
         If mMode = ModificationMode.ModifieSymbolBand And Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
@@ -331,7 +331,7 @@ Partial Public Class CartesControl
         End If
 
     End Sub
-    Public Sub IBarreP_MouseUp(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseUp
+    Public Sub IBarreP_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseUp
         If Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
             Exit Sub
         End If

@@ -30,7 +30,7 @@ Partial Public Class MyCartes
     Private mP As CartesControl
 
     Private mCouchesInfoTableSELRAZO As MyCouchesInfoTableSELRAZO
-    Private mListeCouches As MyCouchesVecteurs
+    Private mListeCouches As MyListeCouches
     Private mRasters As MyGroupesRasters
     Private mDockManager As MyDockManager
     Private mEchelle As MyEchelle

@@ -201,7 +201,7 @@ Namespace Couches
 
         ''' <summary>Propose la boite de gestion des bordures si le calque est un ensemble.</summary>
         ''' <returns>True si la bordure a changé.</returns>
-        Public Function SetBordProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetBordProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Reseau, Fonctions.TypeDeParent.Cercle
                     ' Cloned before the dialog edits Bord in place, so the previous style can be
@@ -234,7 +234,7 @@ Namespace Couches
 
         ''' <summary>Ouvre la boite de gestion du background si le calque est un ensemble et seulement changer les éléments sélectionné.</summary>
         ''' <returns>True si la background a changé.</returns>
-        Public Function SetBackGroundProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetBackGroundProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Cercle
                     Dim VieilleCouleur As MyBackground = Back.Clone
@@ -298,7 +298,7 @@ Namespace Couches
 
         ''' <summary>Ouvre la boite de gestion du background si le calque est un ensemble et seulement changer les éléments sélectionné.</summary>
         ''' <returns>True si la background a changé.</returns>
-        Public Function SetInterieurProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetInterieurProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Cercle
                     Dim VieilleCouleur As MyBackground = Back.Clone
@@ -357,7 +357,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects sélectionné par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItems(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItems(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 ' Selected row ids are used directly as list positions; ids at or beyond Count are
@@ -376,7 +376,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects bordures par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsBordures(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsBordures(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 If mSelectedIDs(i) < Me.Count Then Me.Item(mSelectedIDs(i)).GetProprietesFromBord(Back.Bord)
@@ -393,7 +393,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects flèches par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsFleches(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsFleches(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 If mSelectedIDs(i) < Me.Count Then Me.Item(mSelectedIDs(i)).GetProprietesFromFleche(Fleche)
@@ -410,7 +410,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects intérieures par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsInterieur(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsInterieur(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer
 
             Select Case TypeParent

@@ -658,6 +658,12 @@ Namespace Couches
 #End Region
 #End Region
 
+        Public Enum TypeAnalyseEnum
+            Discretisation
+            Proportionnelle
+            Discret_et_Proportionnelle
+        End Enum
+
 #Region "Membres de chaque type de couche"
         ' Each layer type (zones, points, networks, circles, flows) and the map itself override these.
         Public MustOverride Function HasBackgroundChanged(ByVal Ob As MyCoucheItemFactory) As Boolean

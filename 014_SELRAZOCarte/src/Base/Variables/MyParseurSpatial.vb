@@ -29,7 +29,7 @@ Public Class MyParseurSpatial
 
 
     '----------------------------------------------------------------------------------
-    Public Sub New(ByVal Cs As Selrazo.Carte.MyCartes, ByVal IndexID As Integer)
+    Public Sub New(ByVal Cs As Selrazo.Carte.Base.MyCartes, ByVal IndexID As Integer)
         Me.Cs = Cs
         ' Text is passed to every GetValue call in Nmbre. It keeps its previous value when the
         ' layer or its table is Nothing.
@@ -38,21 +38,21 @@ Public Class MyParseurSpatial
         ' Exactly one of the four layer flags is set, matching the constructor used.
         IsCartes = True
     End Sub
-    Public Sub New(ByVal Cs As Selrazo.Carte.MyCartes, ByVal Ps As Selrazo.Carte.Couches.MyPolygones, ByVal IndexID As Integer)
+    Public Sub New(ByVal Cs As Selrazo.Carte.Base.MyCartes, ByVal Ps As Selrazo.Carte.Couches.MyPolygones, ByVal IndexID As Integer)
         Me.Cs = Cs
         Me.Ps = Ps
         If Not Ps Is Nothing Then If Not Ps.TableSELRAZO Is Nothing Then Text = Ps.TableSELRAZO.EncodeIN
         mIndexID = IndexID
         IsPolygones = True
     End Sub
-    Public Sub New(ByVal Cs As Selrazo.Carte.MyCartes, ByVal Rs As Selrazo.Carte.Couches.MyReseaux, ByVal IndexID As Integer)
+    Public Sub New(ByVal Cs As Selrazo.Carte.Base.MyCartes, ByVal Rs As Selrazo.Carte.Couches.MyReseaux, ByVal IndexID As Integer)
         Me.Cs = Cs
         Me.Rs = Rs
         If Not Rs Is Nothing Then If Not Rs.TableSELRAZO Is Nothing Then Text = Rs.TableSELRAZO.EncodeIN
         mIndexID = IndexID
         IsReseaux = True
     End Sub
-    Public Sub New(ByVal Cs As Selrazo.Carte.MyCartes, ByVal Vs As Selrazo.Carte.Couches.MyVilles, ByVal IndexID As Integer)
+    Public Sub New(ByVal Cs As Selrazo.Carte.Base.MyCartes, ByVal Vs As Selrazo.Carte.Couches.MyVilles, ByVal IndexID As Integer)
         Me.Cs = Cs
         Me.Vs = Vs
         If Not Vs Is Nothing Then If Not Vs.TableSELRAZO Is Nothing Then Text = Vs.TableSELRAZO.EncodeIN

@@ -252,14 +252,14 @@ Partial Public Class MyEncart
     Public mIsAffiche As Boolean
 
     Public mLibelle As String
-    Public Centre As MyTriPoint
+    Public Centre As Parseur.GeoProjections.MyTriPoint
 
     ''' <summary>
     ''' Magnification of the inset over the source area. A value above 1 enlarges, because the
     ''' source rectangle is ScreenBounds divided by this value.
     ''' </summary>
     Public mRapport As Double
-    Public ScreenBounds As MyRectangleF
+    Public ScreenBounds As Parseur.GeoProjections.MyRectangleF
 
     Public BackEncart As New MyBackground
 
@@ -284,7 +284,7 @@ Partial Public Class MyEncart
     ''' DrawBefore.
     ''' </summary>
     <NonSerialized(), NonSerialisable()> _
-    Public OrigineBounds As MyRectangleF
+    Public OrigineBounds As Parseur.GeoProjections.MyRectangleF
     <NonSerialized(), NonSerialisable()> _
     Public OrigineScreenBounds As Rectangle
 
@@ -296,7 +296,7 @@ Partial Public Class MyEncart
     <NonSerialized(), NonSerialisable()> _
     Private TranslateBack As PointF
 
-    Private TempBounds As MyRectangleF
+    Private TempBounds As Parseur.GeoProjections.MyRectangleF
 
     Public Property IsAffiche() As Boolean Implements IDockable.IsAffiche
         Get

@@ -750,10 +750,10 @@ Namespace Couches.Flux
                     If oFs.oC IsNot Nothing Then
                         TR = oFs.oC.GetTransformRapportTrait
                     End If
-                    If oFs.mTypeAnalyse = MyFlux.TypeAnalyse.Discretisation Then
+                    If oFs.mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discretisation Then
                         ' In plain discretisation the width never depends on the value.
                         Epaisseur = mBack.Bord.DWidth1
-                    ElseIf oFs.mTypeAnalyse = MyFlux.TypeAnalyse.Discret_et_Proportionnelle Then
+                    ElseIf oFs.mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discret_et_Proportionnelle Then
                         If Me.mIsMissing Then
                             Epaisseur = mBack.Bord.DWidth1
                         Else

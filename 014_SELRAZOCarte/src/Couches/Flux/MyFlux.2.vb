@@ -141,7 +141,7 @@ Partial Public Class MyFlux
         ' This runs after ChangeProprietesItems has overwritten every flow's style with the
         ' template. Re-running the analysis restores the interval or category colours. Swapping
         ' the two steps would leave every flow drawn with the plain template.
-        If mTypeAnalyse = TypeAnalyse.Discret_et_Proportionnelle Or mTypeAnalyse = TypeAnalyse.Discretisation Then RecreerAnalyse()
+        If mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discret_et_Proportionnelle Or mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discretisation Then RecreerAnalyse()
 
     End Sub
 

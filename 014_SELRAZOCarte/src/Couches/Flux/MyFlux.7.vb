@@ -30,11 +30,6 @@ Namespace Couches.Flux
 
 
 
-        Enum TypeAnalyse
-            Discretisation
-            Proportionnelle
-            Discret_et_Proportionnelle
-        End Enum
 
         ' Flux
 

@@ -104,7 +104,7 @@ Namespace Couches.Flux
 
 #Region "Analyse"
     'Declarations des variables Analyse Flux
-    Public mTypeAnalyse As MyFlux.TypeAnalyse = MyFlux.TypeAnalyse.Proportionnelle
+    Public mTypeAnalyse As MyCoucheFactory.TypeAnalyseEnum = MyCoucheFactory.TypeAnalyseEnum.Proportionnelle
 #End Region
 
 #Region "Remplissage"

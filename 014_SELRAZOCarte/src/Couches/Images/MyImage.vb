@@ -212,8 +212,8 @@ Namespace Couches.Images
             IsTransparent = Enc.IsTransparent
         End Sub
 
-        <ComponentModel.Category("Dimensions")> _
-        <ComponentModel.Description("Défini lors du redimensionnement de l'image si oui ou non les proportions sont gardées")> _
+        <System.ComponentModel.Category("Dimensions")> _
+        <System.ComponentModel.Description("Défini lors du redimensionnement de l'image si oui ou non les proportions sont gardées")> _
         Public Property ConserverLesProportions As Boolean
             Get
                 Return ConserveProportion
@@ -223,8 +223,8 @@ Namespace Couches.Images
             End Set
         End Property
 
-        <ComponentModel.Description("Coordonnée X de l'image")> _
-        <ComponentModel.Category("Dimensions")> _
+        <System.ComponentModel.Description("Coordonnée X de l'image")> _
+        <System.ComponentModel.Category("Dimensions")> _
         Public Property Left As Integer
             Get
                 Return X
@@ -234,8 +234,8 @@ Namespace Couches.Images
             End Set
         End Property
 
-        <ComponentModel.Description("Coordonnée Y de l'image")> _
-        <ComponentModel.Category("Dimensions")> _
+        <System.ComponentModel.Description("Coordonnée Y de l'image")> _
+        <System.ComponentModel.Category("Dimensions")> _
         Public Property Top As Integer
             Get
                 Return Y

@@ -25,7 +25,7 @@ Namespace Formes.Tools
             AddHandler Me.ResizeEnd, AddressOf DonneesEditeurLigne_ResizeEnd
         End Sub
 
-        Private mPanel As MyDockFormPanelNew
+        Private mPanel As Windows.Forms.MyDockFormPanelNew
         Private mED As MyLigneEditeurCtrl
 
         Private Sub DonneesEditeurLigne_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -1,7 +1,7 @@
 Namespace Formes.Tools
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class DonneesPanel
-    Inherits Selrazo.Carte.ToolWindowFactory
+    Inherits Selrazo.Carte.Formes.Tools.ToolWindowFactory
 
     'Form remplace la méthode Dispose pour nettoyer la liste des composants.
     <System.Diagnostics.DebuggerNonUserCode()> _
