@@ -201,7 +201,7 @@ Namespace Couches
 
         ''' <summary>Propose la boite de gestion des bordures si le calque est un ensemble.</summary>
         ''' <returns>True si la bordure a changé.</returns>
-        Public Function SetBordProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetBordProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Reseau, Fonctions.TypeDeParent.Cercle
                     ' Cloned before the dialog edits Bord in place, so the previous style can be
@@ -234,7 +234,7 @@ Namespace Couches
 
         ''' <summary>Ouvre la boite de gestion du background si le calque est un ensemble et seulement changer les éléments sélectionné.</summary>
         ''' <returns>True si la background a changé.</returns>
-        Public Function SetBackGroundProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetBackGroundProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Cercle
                     Dim VieilleCouleur As MyBackground = Back.Clone
@@ -298,7 +298,7 @@ Namespace Couches
 
         ''' <summary>Ouvre la boite de gestion du background si le calque est un ensemble et seulement changer les éléments sélectionné.</summary>
         ''' <returns>True si la background a changé.</returns>
-        Public Function SetInterieurProprietes(ByVal mSelectedIDs As MyRowIDArray) As Boolean
+        Public Function SetInterieurProprietes(ByVal mSelectedIDs As Config.Index.MyRowIDArray) As Boolean
             Select Case TypeParent
                 Case Fonctions.TypeDeParent.Carte, Fonctions.TypeDeParent.Polygone, Fonctions.TypeDeParent.Cercle
                     Dim VieilleCouleur As MyBackground = Back.Clone
@@ -357,7 +357,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects sélectionné par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItems(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItems(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 ' Selected row ids are used directly as list positions; ids at or beyond Count are
@@ -376,7 +376,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects bordures par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsBordures(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsBordures(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 If mSelectedIDs(i) < Me.Count Then Me.Item(mSelectedIDs(i)).GetProprietesFromBord(Back.Bord)
@@ -393,7 +393,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects flèches par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsFleches(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsFleches(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer = 0
             For i = 0 To mSelectedIDs.Count - 1
                 If mSelectedIDs(i) < Me.Count Then Me.Item(mSelectedIDs(i)).GetProprietesFromFleche(Fleche)
@@ -410,7 +410,7 @@ Namespace Couches
 
         ''' <summary>Change l'ensemble des propriétées des objects intérieures par rapport aux propriétés du calque.</summary>
         ''' <param name="mSelectedIDs">Liste des iDs d'items sélectionnés.</param>
-        Public Sub ChangeProprietesItemsInterieur(ByVal mSelectedIDs As MyRowIDArray)
+        Public Sub ChangeProprietesItemsInterieur(ByVal mSelectedIDs As Config.Index.MyRowIDArray)
             Dim i As Integer
 
             Select Case TypeParent
@@ -602,7 +602,7 @@ Namespace Couches
 
             ' An unknown folder triggers an offer to register it as a library; the check is
             ' repeated below because the user may decline or cancel.
-            If Not CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
                 If LANGMESSAGES.GetOuiNon("Carte.118", "PATH", IO.Path.GetDirectoryName(PathTableSELRAZO)) = System.Windows.Forms.DialogResult.Yes Then
                     With New Formes.Configuration.Library(IO.Path.GetDirectoryName(PathTableSELRAZO))
                         .ShowDialog()
@@ -610,8 +610,8 @@ Namespace Couches
                 End If
             End If
 
-            If CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
-                LibTableSELRAZO = CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(PathTableSELRAZO))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
+                LibTableSELRAZO = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(PathTableSELRAZO))
                 NomFicTableSELRAZO = System.IO.Path.GetFileNameWithoutExtension(PathTableSELRAZO)
                 ' The source shape file sits beside the table with the same base name:
                 ' "dir\communes.selrazo" gives "communes" and "dir\communes.msh".
@@ -630,8 +630,8 @@ Namespace Couches
             Else
                 If LibTableSELRAZO <> Nothing Then
 
-                    If CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
-                        Dim Chemin As String = CONFIG.GENERAL.mLibs.Item(LibTableSELRAZO)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(LibTableSELRAZO) Then
+                        Dim Chemin As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(LibTableSELRAZO)
                         ' The library lookup only finds the table under the ".selrazo" extension.
                         If System.IO.File.Exists(System.IO.Path.Combine(Chemin, NomFicTableSELRAZO & ".selrazo")) Then
                             PathTableSELRAZO = System.IO.Path.Combine(Chemin, NomFicTableSELRAZO & ".selrazo")
