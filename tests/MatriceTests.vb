@@ -2,6 +2,8 @@ Imports Selrazo.Matrice
 Imports Selrazo.Matrice.Fonctions
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class MatriceTests
     Private Shared Function Matrice(ByVal ParamArray Lignes()() As Double) As ClasseMatrice
         Dim M As New ClasseMatrice
