@@ -612,7 +612,7 @@ Public Module Fonctions
     ''' <summary>
     ''' Path may be a library name, and a trailing separator is removed before the lookup. Returns
     ''' Nothing if the folder is missing. Example: with RES.txt and RES1.txt present, Prefixe "RES"
-    ''' and Ext "txt" give "&lt;PATH&gt;\RES2.txt". The folder part of the result is uppercased.
+    ''' and Ext "txt" give "&lt;PATH&gt;\RES2.txt".
     ''' </summary>
     Public Function GetFreeFile(ByVal Path As String, ByVal Prefixe As String, ByVal Ext As String) As String
 
@@ -635,7 +635,7 @@ Public Module Fonctions
 
         ' The unnumbered Prefixe.Ext is returned only when no file matches Prefixe*.Ext. Otherwise
         ' numbering starts at 1.
-        If SC.Length = 0 Then Return System.IO.Path.Combine(Path.ToUpper, Prefixe & "." & Ext)
+        If SC.Length = 0 Then Return System.IO.Path.Combine(Path, Prefixe & "." & Ext)
 
         Dim I As Integer = 1
         Dim Vrai As Boolean
@@ -652,7 +652,7 @@ Public Module Fonctions
                 End If
             Next
 
-            If Vrai Then Return System.IO.Path.Combine(Path.ToUpper, Prefixe & I.ToString & "." & Ext)
+            If Vrai Then Return System.IO.Path.Combine(Path, Prefixe & I.ToString & "." & Ext)
             I += 1
         End While
 
