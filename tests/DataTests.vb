@@ -127,4 +127,91 @@ Public Class DataTests
         Tri.Execute()
         Assert.Equal({"Paris", "Lyon", "Brest"}, Lit(Fonctions.RenvoiFichier("WORK.TRIEE", ".selrazo", False)).Select(Function(L) L(0).Trim).ToArray)
     End Sub
+
+    Private Base As SELRAZO.Data.Database.MyDatabase
+    Private ReadOnly Codes As New List(Of String)
+
+    ''' <summary>
+    ''' The code a procedure hands back to the script language. PROC TRI (the ORDER BY of a SELECT)
+    ''' runs as 006 ProcTRI runs it: the table is copied to TEMP.Tri and sorted back in place.
+    ''' </summary>
+    Protected Sub Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
+        Codes.Add(Code)
+        Dim L() As String = Code.Split(";"c).Select(Function(x) x.Trim).ToArray
+        If L(0).ToUpper = "PROC TRI" Then
+            Dim Table As String = L(1).Substring(6)
+            File.Copy(Fonctions.RenvoiFichier(Table, ".selrazo", False), Fonctions.RenvoiFichier("TEMP.Tri", ".selrazo", False), True)
+            Dim Tri As New ClasseTRI
+            Tri.VarsBy = L(2).Substring(3)
+            Tri.Table = "TEMP.Tri"
+            Tri.TableDeSortie = Table
+            Tri.Execute()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Each statement of a DATABASE step goes alone to a new ClasseProcDATABASE, on the base the
+    ''' last USE chose, as 006 ExecuteDatabaseStr hands it on.
+    ''' </summary>
+    Private Sub Sql(ParamArray Instructions() As String)
+        For Each I As String In Instructions
+            Dim P As New SELRAZO.Data.Database.ClasseProcDATABASE
+            P.Database = Base
+            AddHandler P.InfoLog, AddressOf Journal.Add
+            AddHandler P.UseDatabase, Sub(B) Base = B
+            AddHandler P.Compile, AddressOf Compile
+            P.SetDatabase({I, ""})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Rows of the last SELECT, which the step shows through PROC AFFICHE.
+    ''' </summary>
+    Private Function Resultat() As List(Of String())
+        Dim Code As String = Codes.Last(Function(c) c.StartsWith("Proc AFFICHE"))
+        Return Lit(Fonctions.RenvoiFichier(Code.Split(";"c)(1).Substring(6), ".selrazo", False))
+    End Function
+
+    Private Sub NouvellesBases()
+        Declarations.DataBases = New SELRAZO.Data.Database.MyDatabases
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub BaseCreeeRemplieInterrogeeSauveeRestauree()
+        NouvellesBases()
+        Dim Dossier As String = Path.Combine(D, "Geo")
+        Directory.CreateDirectory(Dossier)
+        Sql("CREATE DATABASE GEO PATH '" & Dossier & "'", "USE GEO",
+            "CREATE TABLE VILLES (NOM VARCHAR(20), POP DOUBLE, DEP VARCHAR(3))",
+            "CREATE TABLE DEPS (DEP VARCHAR(3), REGION VARCHAR(20))",
+            "ALTER TABLE VILLES ADD INDEX IDX_NOM (NOM)",
+            "INSERT INTO VILLES (NOM,POP,DEP) VALUES ('Lyon',513.3,'69')",
+            "INSERT INTO VILLES (NOM,POP,DEP) VALUES ('Brest',139,'29')",
+            "INSERT INTO VILLES (NOM,POP,DEP) VALUES ('Paris',2133,'75')",
+            "INSERT INTO DEPS (DEP,REGION) VALUES ('69','Rhone-Alpes')",
+            "INSERT INTO DEPS (DEP,REGION) VALUES ('29','Bretagne')")
+        Assert.NotNull(Base)
+        Assert.True(File.Exists(Path.Combine(Dossier, "VILLES.selrazo")))
+
+        Sql("SELECT NOM, POP FROM VILLES WHERE POP > 200 ORDER BY POP")
+        Assert.Equal({"Lyon", "Paris"}, Resultat().Select(Function(L) L(0).Trim).ToArray)
+
+        Sql("SELECT V.NOM, D.REGION FROM VILLES AS V INNER JOIN DEPS AS D ON V.DEP = D.DEP ORDER BY V.NOM")
+        Assert.Equal({"Brest|Bretagne", "Lyon|Rhone-Alpes"}, Resultat().Select(Function(L) L(0).Trim & "|" & L(1).Trim).ToArray)
+
+        Sql("UPDATE VILLES SET POP = 140 WHERE NOM = 'Brest'", "DELETE FROM VILLES WHERE NOM = 'Paris'")
+        Sql("SELECT NOM, POP FROM VILLES ORDER BY NOM")
+        Assert.Equal({"Brest|140", "Lyon|513,3"}, Resultat().Select(Function(L) L(0).Trim & "|" & L(1).Trim).ToArray)
+
+        Sql("DUMP DATABASE GEO INTO 'WORK.geo' NODATABASE")
+        Assert.True(File.Exists(Fonctions.RenvoiFichier("WORK.geo", ".sql", False)))
+        Dim Dossier2 As String = Path.Combine(D, "Geo2")
+        Directory.CreateDirectory(Dossier2)
+        Sql("RESTORE DATABASE GEO2 PATH '" & Dossier2 & "' DUMP 'WORK.geo'", "USE GEO2", "SELECT NOM, POP FROM VILLES ORDER BY NOM")
+        Assert.Equal({"Brest|140", "Lyon|513,3"}, Resultat().Select(Function(L) L(0).Trim & "|" & L(1).Trim).ToArray)
+    End Sub
 End Class

@@ -1123,8 +1123,8 @@ Partial Public Class DonneeControl
                 System.IO.File.Delete(S)
             End If
         Else
-            Dim BloctestDeclaration As String = "Tab TEMP." + F.Name.Substring(0, F.Name.Length - 4) + " ;"
-            BloctestDeclaration += "  Ouvre TEMP." + F.Name.Substring(0, F.Name.Length - 4) + " ;"
+            Dim BloctestDeclaration As String = "Tab TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
+            BloctestDeclaration += "  Ouvre TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
             BloctestDeclaration += mModif.GetSyntaxe
             BloctestDeclaration += "Fintab ;"
             RaiseEvent CompileSilent(BloctestDeclaration, True)
@@ -1162,8 +1162,8 @@ Partial Public Class DonneeControl
                 Dim TEMP As String = GetFreeFile("TEMP", "_TempModif", ".selrazo")
                 RaiseEvent CopieFicSansDecomp(Me.Fichier, TEMP, "")
                 Dim F As New System.IO.FileInfo(TEMP)
-                Dim BloctestDeclaration As String = "Tab TEMP." + F.Name.Substring(0, F.Name.Length - 4) + " ;"
-                BloctestDeclaration += "  Ouvre TEMP." + F.Name.Substring(0, F.Name.Length - 4) + " ;"
+                Dim BloctestDeclaration As String = "Tab TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
+                BloctestDeclaration += "  Ouvre TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
                 BloctestDeclaration += mModif.GetSyntaxe
                 BloctestDeclaration += "Fintab ;"
                 RaiseEvent CompileSilent(BloctestDeclaration, True)

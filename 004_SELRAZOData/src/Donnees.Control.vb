@@ -508,8 +508,8 @@ Partial Public Class DonneeControlLight
 
         Else
 
-            Dim SCode As String = "Tab TEMP." & F.Name.Substring(0, F.Name.Length - 4) & " ;"
-            SCode = SCode & "  Ouvre TEMP." & F.Name.Substring(0, F.Name.Length - 4) & " ;"
+            Dim SCode As String = "Tab TEMP." & IO.Path.GetFileNameWithoutExtension(F.Name) & " ;"
+            SCode = SCode & "  Ouvre TEMP." & IO.Path.GetFileNameWithoutExtension(F.Name) & " ;"
             SCode = SCode & mModif.GetSyntaxe()
             SCode = SCode & "Fintab ;"
 
@@ -545,8 +545,8 @@ Partial Public Class DonneeControlLight
                 RaiseEvent CopieFicSansDecomp(Fichier, tmp, "")
                 Dim F As New IO.FileInfo(tmp)
 
-                SCode = "Tab TEMP." & F.Name.Substring(0, F.Name.Length - 4) & " ;"
-                SCode = SCode & "  Ouvre TEMP." & F.Name.Substring(0, F.Name.Length - 4) & " ;"
+                SCode = "Tab TEMP." & IO.Path.GetFileNameWithoutExtension(F.Name) & " ;"
+                SCode = SCode & "  Ouvre TEMP." & IO.Path.GetFileNameWithoutExtension(F.Name) & " ;"
                 SCode = SCode & mModif.GetSyntaxe()
                 SCode = SCode & "Fintab ;"
 

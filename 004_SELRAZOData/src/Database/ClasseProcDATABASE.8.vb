@@ -69,32 +69,12 @@ Namespace Database
 							If IsNumeric(fichierBase) Then
 								buffer = Integer.Parse(fichierBase)
 							End If
-							' Définir BinaryReader : renvoie un caractère et nécessite un encoding adapté car un caractère peut avoir une taille suppérieure à un octet;
-							'GESTION ENCODAGE ANSI ou UNICODE
-							Dim encoding As System.Text.Encoding = Selrazo.Config.MyEncoding.GetFileEncoding(dumpBase)
-							Dim FSReadFileEncoding As New IO.FileStream(dumpBase, System.IO.FileMode.Open)
-							Dim BRReadFileEncoding As New IO.BinaryReader(FSReadFileEncoding, encoding)
-							Dim nboct As Int16 = Selrazo.Config.MyEncoding.GetNbOctetEncoding(encoding)
-							' With an encoding of two or more bytes per character, one leading
-							' character is read and dropped before the four code-page characters.
-							If nboct >= 2 Then
-								BRReadFileEncoding.ReadChar()
-							End If
-							Dim caracterEncoding1 As Char = BRReadFileEncoding.ReadChar
-							Dim caracterEncoding2 As Char = BRReadFileEncoding.ReadChar
-							Dim caracterEncoding3 As Char = BRReadFileEncoding.ReadChar
-							Dim caracterEncoding4 As Char = BRReadFileEncoding.ReadChar
+							' The dump starts with its code page as 4 raw bytes (GestionDumpDataBase).
 							Dim myBytesTable(3) As Byte
-							myBytesTable(0) = Asc(caracterEncoding1)
-							myBytesTable(1) = Asc(caracterEncoding2)
-							myBytesTable(2) = Asc(caracterEncoding3)
-							myBytesTable(3) = Asc(caracterEncoding4)
-							' Each of the four characters after the skipped lead is narrowed to
-							' one byte and the bytes are read as a little-endian Int32 code-page
-							' number; for example bytes 1, 2, 0, 0 give 1 + 2 * 256 = 513.
+							Using FSReadFileEncoding As New IO.FileStream(dumpBase, System.IO.FileMode.Open)
+								FSReadFileEncoding.Read(myBytesTable, 0, 4)
+							End Using
 							Dim numEncoding As Integer = BitConverter.ToInt32(myBytesTable, 0)
-							brreadFileEncoding.Close()
-							fsReadFileEncoding.Close()
 
 
 							' GetEncoding throws for a number that is not a known code page;
@@ -110,14 +90,8 @@ Namespace Database
 							IsNotDump = False
 							Dim FS As New IO.FileStream(dumpBase, System.IO.FileMode.Open)
 							Dim BR As New IO.BinaryReader(FS, encodingDump)
-							' The file is reopened with the code page read from its header, and
-							' the header is skipped again in that encoding: 3 characters for the
-							' wide case, 2 otherwise.
-							If nboct >= 2 Then
-								BR.ReadChars(3)
-							Else
-								BR.ReadChars(2)
-							End If
+							' The file is reopened with the code page read from its header, after those 4 bytes.
+							FS.Seek(4, IO.SeekOrigin.Begin)
 
 							' This is the length in bytes, used only as an upper bound on
 							' characters; with a multi-byte encoding the stream ends first and the

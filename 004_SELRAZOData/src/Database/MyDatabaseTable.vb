@@ -1713,7 +1713,7 @@ Public Class MyDatabaseTable
                     End If
                 Next
             Else
-                Dim s As String = Fullpath.Substring(0, Fullpath.Length - 4)
+                Dim s As String = IO.Path.ChangeExtension(Fullpath, Nothing)
                 FQ = New IO.FileInfo(s & ".selrazo")
                 SyntQ = "Create SELRAZO " & TableName & " Length " & FQ.Length.ToString() & " ;"
                 FW.Write(SyntQ)
@@ -1746,7 +1746,7 @@ Public Class MyDatabaseTable
 
         ' The header carries both sizes. The .msh bytes follow it, then the .msx bytes.
         If HasMSH() Then
-            Dim s As String = Fullpath.Substring(0, Fullpath.Length - 4)
+            Dim s As String = IO.Path.ChangeExtension(Fullpath, Nothing)
             FQ = New IO.FileInfo(s & ".msh")
             FQBIN = New IO.FileInfo(s & ".msx")
             SyntQ = "Create MSH " & TableName & " Length " & FQ.Length.ToString() & " LengthMSX " & FQBIN.Length.ToString() & " ;"
@@ -1789,7 +1789,7 @@ Public Class MyDatabaseTable
     End Sub
 
     Public Function HasMSH() As Boolean
-        Dim s As String = Fullpath.Substring(0, Fullpath.Length - 4)
+        Dim s As String = IO.Path.ChangeExtension(Fullpath, Nothing)
         If IO.File.Exists(s & ".msh") Then
             Return True
         End If
@@ -1797,7 +1797,7 @@ Public Class MyDatabaseTable
     End Function
 
     Public Function HasMSX() As Boolean
-        Dim s As String = Fullpath.Substring(0, Fullpath.Length - 4)
+        Dim s As String = IO.Path.ChangeExtension(Fullpath, Nothing)
         If IO.File.Exists(s & ".msx") Then
             Return True
         End If
@@ -1810,7 +1810,7 @@ Public Class MyDatabaseTable
             Table.EffaceFichier()
         End If
         If HasMSH() Then
-            s = Fullpath.Substring(0, Fullpath.Length - 4)
+            s = IO.Path.ChangeExtension(Fullpath, Nothing)
             ' Errors while deleting the .msh or .msx file are ignored.
             Try
                 IO.File.Delete(s & ".msh")
@@ -1818,7 +1818,7 @@ Public Class MyDatabaseTable
             End Try
         End If
         If HasMSX() Then
-            s = Fullpath.Substring(0, Fullpath.Length - 4)
+            s = IO.Path.ChangeExtension(Fullpath, Nothing)
             Try
                 IO.File.Delete(s & ".msx")
             Catch ex As Exception
