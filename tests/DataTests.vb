@@ -214,4 +214,111 @@ Public Class DataTests
         Sql("RESTORE DATABASE GEO2 PATH '" & Dossier2 & "' DUMP 'WORK.geo'", "USE GEO2", "SELECT NOM, POP FROM VILLES ORDER BY NOM")
         Assert.Equal({"Brest|140", "Lyon|513,3"}, Resultat().Select(Function(L) L(0).Trim & "|" & L(1).Trim).ToArray)
     End Sub
+
+    ''' <summary>
+    ''' A script template of 004 filled as its wizard fills it (pairs of marker and value).
+    ''' </summary>
+    Protected Shared Function Modele(ByVal Nom As String, ParamArray Valeurs() As String) As String
+        Dim S As String
+        Using R As New StreamReader(GetType(MyTable).Assembly.GetManifestResourceStream("Selrazo.Data.PGM." & Nom & ".mat"))
+            S = R.ReadToEnd
+        End Using
+        For i As Integer = 0 To Valeurs.Length - 1 Step 2
+            S = S.Replace(Valeurs(i), Valeurs(i + 1))
+        Next
+        Return S
+    End Function
+
+    ''' <summary>
+    ''' One PROC block run as 006 ClasseLangage runs it: the code cleaned, cut at each ';', a clone of
+    ''' the procedure's option template given the option lines, then SetProcOptions.
+    ''' </summary>
+    Protected Sub Executer(ByVal Script As String)
+        Dim Code As String = MyCodeFonctions.ReplaceChaine(MyCodeFonctions.NettoyeCode(Script), ";", CStr(Chr(252)))
+        Dim T() As String = Code.Split(Chr(252)).Select(Function(x) x.Trim).ToArray
+        Dim Nom As String = T(0).Split(" "c)(1).ToUpper
+        Dim P As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs(Nom).Clone(), MyProc)
+        P.AddLignes(T, 1, UBound(T) - 2)
+        Select Case Nom
+            Case "IMPORT"
+                Dim C As New ClasseProcIMPORT
+                AddHandler C.InfoLog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "EXPORT"
+                Dim C As New ClasseProcEXPORT
+                AddHandler C.InfoLog, AddressOf Journal.Add
+                AddHandler C.Compile, AddressOf Compile
+                C.SetProcOptions(P)
+            Case "SQL"
+                Dim C As New ClasseProcSQL
+                AddHandler C.InfoLog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "ATTRIBUTS2"
+                Dim C As New ClasseProcAttributs2
+                AddHandler C.Infolog, AddressOf Journal.Add
+                AddHandler C.CopieFicSansDecomp, Sub(De, Vers, Keep) File.Copy(De, Vers, True)
+                C.SetProcOptions(P)
+        End Select
+    End Sub
+
+    Private Shared Function Textes(ByVal Lignes As List(Of String())) As String()
+        Return Lignes.Select(Function(L) String.Join("|", L.Select(Function(x) x.Trim))).ToArray
+    End Function
+
+    <Fact>
+    Public Sub ImportCsvCommeLAssistant()
+        Dim Csv As String = Fonctions.RenvoiFichier("WORK.villes", ".csv", False)
+        File.WriteAllText(Csv, "Nom;Pop" & vbCrLf & "Lyon;513,3" & vbCrLf & "Brest;139" & vbCrLf, Text.Encoding.GetEncoding("iso-8859-1"))
+        Executer(Modele("CreationTable", "##SORTIE##", "WORK.VILLES", "##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Csv),
+                        "##SEPVAR##", "  SeparateurVar = 'COMMA'", "##LVARS##", "  NomsDansFichier", "##LTYPES##", "", "##LSCAN##", " LongueurScan = 1000"))
+        Dim T As New MyTable
+        T.Fichier = Fonctions.RenvoiFichier("WORK.VILLES", ".selrazo", False)
+        Assert.Equal({"NOM", "POP"}, {T.VariablesAttributs()(0).Nom, T.VariablesAttributs()(1).Nom})
+        Assert.True(MyVariable.IsTypeNumeric(T.VariablesAttributs()(1).mType))
+        Assert.Equal({"Lyon|513,3", "Brest|139"}, Textes(Lit(T.Fichier)))
+    End Sub
+
+    <Fact>
+    Public Sub ExportCsvCommeLAssistant()
+        Villes()
+        Executer(Modele("ExportTable", "##NOM##", "villes", "##LIBRAIRIE##", "WORK", "##TABLE##", "WORK.VILLES", "##EXTENSION##", "CSV",
+                        "##SEPARATEUR##", "  Separateur = 'TAB'", "##HEADER##", "", "##KEEP##", "", "##BY##", ""))
+        Assert.Equal({"NOM" & vbTab & "POP", "Lyon" & vbTab & "513,3", "Brest" & vbTab & "139", "Paris" & vbTab & "2133"},
+                     File.ReadAllLines(Fonctions.RenvoiFichier("WORK.villes", ".csv", False)).Select(Function(L) L.Replace(" ", "")).ToArray)
+    End Sub
+
+    ''' <summary>
+    ''' BY sorts the exported copy through PROC TRI; KEEP and NOHEADER choose what is written.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportTrieSansEnteteNiVariablesOtees()
+        Villes()
+        Executer("Proc EXPORT; Table WORK.VILLES; Fichier Nom = 'tri' NoHeader; By POP; Keep NOM; Finproc;")
+        Assert.Equal({"Brest", "Lyon", "Paris"}, File.ReadAllLines(Fonctions.RenvoiFichier("WORK.tri", ".txt", False)).Select(Function(L) L.Trim).ToArray)
+        Assert.True(File.Exists(Fonctions.RenvoiFichier("WORK.VILLES", ".selrazo", False)))
+        Assert.Equal("Lyon", Lit(Fonctions.RenvoiFichier("WORK.VILLES", ".selrazo", False))(0)(0).Trim)
+    End Sub
+
+    <Fact>
+    Public Sub DbfExporteePuisImporteeCommeLAssistant()
+        Villes()
+        Executer("Proc EXPORT; Table WORK.VILLES; Fichier Nom = 'villes' Librairie = WORK Extension = DBF; Finproc;")
+        Dim Dbf As String = Fonctions.RenvoiFichier("WORK.villes", ".dbf", False)
+        Executer(Modele("ImportDBF", "##SORTIE##", "WORK.RELUE", "##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Dbf)))
+        Assert.Equal({"Lyon|513,3", "Brest|139", "Paris|2133"}, Textes(Lit(Fonctions.RenvoiFichier("WORK.RELUE", ".selrazo", False))))
+    End Sub
+
+    <Fact>
+    Public Sub XlsExporteePuisRelueParExcelDataReader()
+        Villes()
+        Executer("Proc EXPORT; Table WORK.VILLES; Fichier Nom = 'villes' Librairie = WORK Extension = XLS; Finproc;")
+        Dim Xls As String = Fonctions.RenvoiFichier("WORK.villes", ".xls", False)
+        Dim Feuille As String = SELRAZO.Data.Access.MyDataAccessExcel.AssistantImportExcel(Xls).Feuille
+        Executer(Modele("ImportExcel", "##SORTIE##", "WORK.RELUE", "##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Xls),
+                        "##NOMS##", "NomsDansPremiereLigne", "##FEUILLE##", "Feuille = '" & Feuille & "'"))
+        Dim T As New MyTable
+        T.Fichier = Fonctions.RenvoiFichier("WORK.RELUE", ".selrazo", False)
+        Assert.Equal("NOM", T.VariablesAttributs()(0).Nom)
+        Assert.Equal({"Lyon|513,3", "Brest|139", "Paris|2133"}, Textes(Lit(T.Fichier)))
+    End Sub
 End Class

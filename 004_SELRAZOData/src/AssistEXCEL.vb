@@ -187,7 +187,7 @@ Public Class AssistEXCEL
         Dim a As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
         ' The name must match the embedded resource exactly. A missing resource yields Nothing,
         ' and the StreamReader then throws.
-        Dim s As System.IO.Stream = a.GetManifestResourceStream("SELRAZO.Data.PGM.ImportExcel.mat")
+        Dim s As System.IO.Stream = a.GetManifestResourceStream("Selrazo.Data.PGM.ImportExcel.mat")
         Dim sr As New System.IO.StreamReader(s)
         GetSyntaxe += sr.ReadToEnd()
         sr.Close()

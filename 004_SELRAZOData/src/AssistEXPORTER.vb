@@ -129,7 +129,7 @@ Public Class AssistEXPORTER
         If EXCELSauve1.Ext.ToUpper() = "CSV" Then
             Sep &= "  Separateur = 'COMMA'"
         ElseIf EXCELSauve1.Ext.ToUpper() = "DAT" Then
-            Sep &= "  SeparateurVar = 'TAB'"
+            Sep &= "  Separateur = 'TAB'"
         ElseIf EXCELSauve1.Ext.ToUpper() = "XLS" Then
 
         Else

@@ -250,6 +250,8 @@ Public Class ClasseLangage
                 ProcPROJECTION(TabProc)
             ElseIf TabProc1(1) = "ATTRIBUTS" Then
                 ProcATTRIBUTS(TabProc)
+            ElseIf TabProc1(1) = "ATTRIBUTS2" Then
+                ProcATTRIBUTS2(TabProc)
             ElseIf TabProc1(1) = "MMTTOMIG" Then
                 ProcMMTTOMIG(TabProc)
             ElseIf TabProc1(1) = "SHPTOMSH" Then
@@ -1375,6 +1377,22 @@ Public Class ClasseLangage
         AddHandler Proc.Infolog, AddressOf onInfoLog
         AddHandler Proc.CopieFicSansDecomp, AddressOf CopieFicSansDecomp
         Dim Options As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("ATTRIBUTS").Clone(), MyProc)
+
+        Options.AddLignes(TabProc, 1, UBound(TabProc) - 2)
+        IsInProc = True
+        Try
+            Proc.SetProcOptions(Options)
+        Catch ex As Exception
+            onInfoLog(ex.Message)
+        End Try
+        IsInProc = False
+        Exit Sub
+    End Sub
+    Private Sub ProcATTRIBUTS2(ByVal TabProc() As String)
+        Dim Proc As New ClasseProcAttributs2
+        AddHandler Proc.Infolog, AddressOf onInfoLog
+        AddHandler Proc.CopieFicSansDecomp, AddressOf CopieFicSansDecomp
+        Dim Options As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("ATTRIBUTS2").Clone(), MyProc)
 
         Options.AddLignes(TabProc, 1, UBound(TabProc) - 2)
         IsInProc = True

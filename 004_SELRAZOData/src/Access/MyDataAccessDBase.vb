@@ -295,39 +295,42 @@ Namespace Access
 
         Public Sub CreateDBF(ByVal DBFPath As String, ByVal Ta As MyTable)
             Me.Base = DBFPath
-            ' The DBF table name is the file name without its path or its last extension.
-            Dim dbfName As String = DBFPath.Substring(DBFPath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
-            dbfName = dbfName.Substring(0, dbfName.LastIndexOf("."))
+            ' A dBASE III file as ParseDBF reads it: every numeric variable becomes an N(20,8)
+            ' field, every other one a C field of its Longueur (at most 254), names cut to 10.
             Dim Vars As Parseur.MyVariables = Ta.VariablesAttributs
-            ' Connexion is called only for its side effects. Its result is not checked before the
-            ' OLE DB connection is opened.
-            Me.Connexion()
-            Dim selectCommand As New OleDbConnection
-            selectCommand.ConnectionString = GetConnectionString()
-            selectCommand.Open()
-            Dim selectAdapter As OleDbCommand = selectCommand.CreateCommand
-            selectAdapter.CommandTimeout = 120
-            Try
-                'crée la table dans la base
-                selectAdapter.CommandText = GetDBFDefinitionTable(Ta, dbfName, Vars)
-                selectAdapter.ExecuteNonQuery()
-            Catch ex As Exception
-                Config.Déclarations.LANGMESSAGES.GetAvertissement(ex.Message)
-            End Try
-            ' Rows are numbered from 1 to Ta.N. A failing row produces a warning and is skipped,
-            ' and the loop continues with the next one.
-            For crt_l As Integer = 1 To Ta.N
-                Try
-                    'ajoute chaque ligne de la table 
-                    Dim AccessLine As String = GetDBFLigne(Ta, dbfName, Vars, crt_l)
-                    selectAdapter.CommandText = AccessLine
-                    selectAdapter.ExecuteNonQuery()
-                Catch ex As Exception
-                    Config.Déclarations.LANGMESSAGES.GetAvertissement(ex.Message)
-                End Try
+            Dim Enc As System.Text.Encoding = System.Text.Encoding.GetEncoding(1252)
+            Dim Lg(Vars.Count - 1) As Integer
+            Dim LgLigne As Integer = 1
+            For i As Integer = 0 To Vars.Count - 1
+                Lg(i) = If(Parseur.MyVariable.IsTypeNumeric(Vars(i).mType), 20, Math.Max(1, Math.Min(254, Vars(i).Longueur)))
+                LgLigne += Lg(i)
             Next
-            selectCommand.Close()
-            Me.CloseConnexion()
+            Using W As New BinaryWriter(File.Create(DBFPath))
+                W.Write(New Byte() {3, CByte(Now.Year Mod 100), CByte(Now.Month), CByte(Now.Day)})
+                W.Write(Ta.N) : W.Write(CShort(33 + 32 * Vars.Count)) : W.Write(CShort(LgLigne)) : W.Write(New Byte(19) {})
+                For i As Integer = 0 To Vars.Count - 1
+                    Dim Nom(10) As Byte
+                    Enc.GetBytes(Left(Vars(i).Nom, 10), 0, Math.Min(10, Vars(i).Nom.Length), Nom, 0)
+                    Dim Num As Boolean = Parseur.MyVariable.IsTypeNumeric(Vars(i).mType)
+                    W.Write(Nom) : W.Write(CByte(If(Num, 78, 67))) : W.Write(0) : W.Write(CByte(Lg(i))) : W.Write(CByte(If(Num, 8, 0))) : W.Write(New Byte(13) {})
+                Next
+                W.Write(CByte(&HD))
+                For r As Integer = 1 To Ta.N
+                    Dim L() As String = Ta.RecupLigneTexte(r)
+                    W.Write(CByte(32))
+                    For i As Integer = 0 To Vars.Count - 1
+                        Dim V As String = L(i)
+                        Dim d As Double
+                        If Parseur.MyVariable.IsTypeNumeric(Vars(i).mType) Then
+                            V = If(Double.TryParse(V, d), d.ToString("F8", Globalization.CultureInfo.InvariantCulture), "").PadLeft(Lg(i))
+                        End If
+                        W.Write(Enc.GetBytes(V.PadRight(Lg(i)).Substring(0, Lg(i))))
+                    Next
+                Next
+                W.Write(CByte(&H1A))
+            End Using
+            Ta.CloseTable()
+            onInfolog("NOTE:" & vbTab & Ta.N.ToString & " observations écrites dans " & DBFPath)
         End Sub
         Private Function GetDBFLigne(ByVal Ta As MyTable, ByVal DBFName As String, ByVal Vars As Parseur.MyVariables, ByVal Index As Integer) As String
             ' The column list follows Vars order, which must match the value order built below.

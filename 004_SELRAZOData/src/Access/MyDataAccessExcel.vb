@@ -41,7 +41,7 @@ Namespace Access
                             Dim Lignes As New List(Of Object())
                             While R.Read()
                                 Dim L(R.FieldCount - 1) As Object
-                                R.GetValues(L)
+                                For c As Integer = 0 To R.FieldCount - 1 : L(c) = R.GetValue(c) : Next
                                 Lignes.Add(L)
                             End While
                             dt = CreeTable(R.Name, Lignes, HeaderForExcel)

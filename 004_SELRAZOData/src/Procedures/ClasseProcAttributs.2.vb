@@ -9,7 +9,7 @@ Namespace Procedures
     ''' under that list into a new table. ArrayADD, ArraySUPPR and HashRename are never cleared, so
     ''' their entries accumulate if SetProcOptions runs again on the same instance.
     ''' </summary>
-    Public Class ClasseProcAttributs
+    Public Class ClasseProcAttributs2
 
         Private Class MyErreurException
             Inherits Exception
@@ -71,7 +71,7 @@ Namespace Procedures
 
             If P.OptionExistAndInit("TABLE", 1) Then
                 Tab1 = New MyTable
-                Tab1.Fichier = Fonctions.RenvoiFichier(P.Item("TABLE", 1).GetString(""))
+                Tab1.Fichier = Config.Fonctions.RenvoiFichier(P.Item("TABLE", 1).GetString(""))
                 ' A table with no observations is rejected with the same message as a missing one.
                 If Tab1.N = 0 Then
                     Throw New InvalidCastException("ERREUR:" & vbTab & "La table " & P.Item("TABLE", 1).GetString("") & " n'existe pas")
@@ -85,7 +85,7 @@ Namespace Procedures
             End If
 
             If P.OptionExistAndInit("TABOUT", 1) Then
-                FicOut = Fonctions.RenvoiFichier(P.Item("TABOUT", 1).GetString(""))
+                FicOut = Config.Fonctions.RenvoiFichier(P.Item("TABOUT", 1).GetString(""))
             Else
                 ' Without TABOUT the result replaces the input table.
                 FicOut = Tab1.Fichier
@@ -131,21 +131,21 @@ Namespace Procedures
                 KeepVars = KeepVars.TrimEnd()
                 ' The handler gets the source file, the TEMP._TempLabel target that Tabi reads
                 ' back below, and the space-separated names to keep.
-                RaiseEvent CopieFicSansDecomp(Fonctions.RenvoiFichier(Tab1.Fichier), Fonctions.RenvoiFichier("TEMP._TempLabel"), KeepVars)
+                RaiseEvent CopieFicSansDecomp(Config.Fonctions.RenvoiFichier(Tab1.Fichier), Config.Fonctions.RenvoiFichier("TEMP._TempLabel"), KeepVars)
             Else
                 ' An empty KeepVars is passed when nothing was deleted.
-                RaiseEvent CopieFicSansDecomp(Fonctions.RenvoiFichier(Tab1.Fichier), Fonctions.RenvoiFichier("TEMP._TempLabel"), "")
+                RaiseEvent CopieFicSansDecomp(Config.Fonctions.RenvoiFichier(Tab1.Fichier), Config.Fonctions.RenvoiFichier("TEMP._TempLabel"), "")
             End If
 
             Tab1.CloseTable()
             Dim Tabi As New MyTable
-            Tabi.Fichier = Fonctions.RenvoiFichier("TEMP._TempLabel")
+            Tabi.Fichier = Config.Fonctions.RenvoiFichier("TEMP._TempLabel")
             onInfoLog("")
 
             Dim Tab2 As New MyTable
             ' The result is built in a fresh temporary file because FicOut may be the input table
             ' itself when TABOUT is absent. The target is only overwritten by the copy below.
-            Tab2.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Attributs", "selrazo")
+            Tab2.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Attributs", "selrazo")
 
 
             If ArrayADD.Count = 0 Then
@@ -163,7 +163,7 @@ Namespace Procedures
 
             Tab2.CloseTable()
             Try
-                File.Copy(Tab2.Fichier, Fonctions.RenvoiFichier(FicOut), True)
+                File.Copy(Tab2.Fichier, Config.Fonctions.RenvoiFichier(FicOut), True)
             Catch ex As Exception
                 Throw New InvalidCastException("ERREUR:" & vbTab & "La copie du fichier temporaire dans le fichier " & FicOut & " a échouée" & vbCrLf &
                                                "ERREUR:" & vbTab & "Vous pouvez récupérer le résultat sous " & Tab2.Fichier)
@@ -186,7 +186,7 @@ Namespace Procedures
         ''' </summary>
         Private Function GetByteToAdd() As Byte()
             Dim tabOther As New MyTable
-            tabOther.NouveauFichier = Fonctions.GetFreeFile("TEMP", "_Attributs", "selrazo")
+            tabOther.NouveauFichier = Config.Fonctions.GetFreeFile("TEMP", "_Attributs", "selrazo")
             Dim Vars As New MyVariables
             For i As Integer = 0 To ArrayADD.Count - 1
                 Vars.Add(Me.Vars.Variable(CStr(ArrayADD(i))))
@@ -261,7 +261,7 @@ Namespace Procedures
 
             ' LONGUEUR applies only to string variables and FORMAT only to numeric ones; otherwise
             ' they are ignored.
-            If Op.Args("LONGUEUR").IsInit And V.mType = MyVariable.TypeDeVariable.Str Then V.Longueur = Op.Args("LONGUEUR").GetInteger(64)
+            If Op.Args("LONGUEUR").IsInit And V.mType = MyVariable.TypeDeVariable.C Then V.Longueur = Op.Args("LONGUEUR").GetInteger(64)
             If Op.Args("FORMAT").IsInit And MyVariable.IsTypeNumeric(V.mType) Then V.mFormat = Op.Args("FORMAT").GetString("")
             If Op.Args("LABEL").IsInit Then V.Label = Op.Args("LABEL").GetString("")
             If Op.Args("VALEURDEFAUT").IsInit Then V.Valeur = Op.Args("VALEURDEFAUT").GetString("")
@@ -339,7 +339,7 @@ Namespace Procedures
                 Throw (New MyErreurException("L'argument NOM est requis pour l'option LONGUEUR.", Op))
             End If
 
-            If Op.Args("LONGUEUR").IsInit And V.mType = MyVariable.TypeDeVariable.Str Then
+            If Op.Args("LONGUEUR").IsInit And V.mType = MyVariable.TypeDeVariable.C Then
                 V.mFormat = CStr(Op.Args("LONGUEUR").GetInteger(64))
             ElseIf MyVariable.IsTypeNumeric(V.mType) Then
                 onInfoLog("ATTENTION:" & vbTab & "la variable " & Op.Args("NOM").GetString("").ToUpper & " est numérique, il n'est pas necessaire d'y affecter de longueur.")
