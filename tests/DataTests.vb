@@ -133,7 +133,8 @@ Public Class DataTests
 
     ''' <summary>
     ''' The code a procedure hands back to the script language. PROC TRI (the ORDER BY of a SELECT)
-    ''' runs as 006 ProcTRI runs it: the table is copied to TEMP.Tri and sorted back in place.
+    ''' runs as 006 ProcTRI runs it: the table is copied to TEMP.Tri and sorted back in place; the
+    ''' PROC SQL of IMPORT TABLE as Executer runs it.
     ''' </summary>
     Protected Sub Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
         Codes.Add(Code)
@@ -146,6 +147,8 @@ Public Class DataTests
             Tri.Table = "TEMP.Tri"
             Tri.TableDeSortie = Table
             Tri.Execute()
+        ElseIf L(0).ToUpper = "PROC SQL" Then
+            Executer(Code)
         End If
     End Sub
 
@@ -320,5 +323,53 @@ Public Class DataTests
         T.Fichier = Fonctions.RenvoiFichier("WORK.RELUE", ".selrazo", False)
         Assert.Equal("NOM", T.VariablesAttributs()(0).Nom)
         Assert.Equal({"Lyon|513,3", "Brest|139", "Paris|2133"}, Textes(Lit(T.Fichier)))
+    End Sub
+
+    ''' <summary>
+    ''' The connection to the local MariaDB: tests/mariadb.env, which .ci/run also reads.
+    ''' </summary>
+    Private Shared Function MariaDB() As Dictionary(Of String, String)
+        Return File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mariadb.env")).Where(Function(L) L.Contains("=") And Not L.StartsWith("#")).
+            ToDictionary(Function(L) L.Substring(0, L.IndexOf("=")), Function(L) L.Substring(L.IndexOf("=") + 1))
+    End Function
+
+    <Fact>
+    Public Sub RequeteSqlSurMariaDBCommeLAssistantEtDansUneBase()
+        Dim M As Dictionary(Of String, String) = MariaDB()
+        Using Cn As New MySql.Data.MySqlClient.MySqlConnection("Server=" & M("SERVEUR") & ";Database=" & M("BASE") & ";Uid=" & M("UTILISATEUR") & ";Pwd=" & M("MOTDEPASSE"))
+            Cn.Open()
+            Dim Cmd As MySql.Data.MySqlClient.MySqlCommand = Cn.CreateCommand
+            Cmd.CommandText = "DROP TABLE IF EXISTS villes" : Cmd.ExecuteNonQuery()
+            Cmd.CommandText = "CREATE TABLE villes (nom VARCHAR(20), pop DOUBLE)" : Cmd.ExecuteNonQuery()
+            Cmd.CommandText = "INSERT INTO villes VALUES (@nom, @pop)"
+            For Each V As Object() In {New Object() {"Lyon", 513.3}, New Object() {"Brest", 139.0}, New Object() {"Paris", 2133.0}}
+                Cmd.Parameters.Clear()
+                Cmd.Parameters.AddWithValue("@nom", V(0))
+                Cmd.Parameters.AddWithValue("@pop", V(1))
+                Cmd.ExecuteNonQuery()
+            Next
+        End Using
+
+        Executer(Modele("SQL", "##SORTIE##", "WORK.MYSQL", "##PILOTE##", "MYSQL", "##HEADER##", "", "##BASE##", "Nom = '" & M("BASE") & "'",
+                        "##SERVEUR##", "Serveur = '" & M("SERVEUR") & "'", "##USER##", "Utilisateur = '" & M("UTILISATEUR") & "'", "##PWD##", "MotDePasse = '" & M("MOTDEPASSE") & "'",
+                        "##CONNEXION##", "", "##TABLE##", "", "##TEXTE##", "Texte = 'Select nom, pop From villes Where nom <> \'Brest\' Order By pop'"))
+        Dim T As New MyTable
+        T.Fichier = Fonctions.RenvoiFichier("WORK.MYSQL", ".selrazo", False)
+        Assert.Equal({"NOM", "POP"}, {T.VariablesAttributs()(0).Nom, T.VariablesAttributs()(1).Nom})
+        Assert.Equal({"Lyon|513,3", "Paris|2133"}, Textes(Lit(T.Fichier)))
+
+        ' IMPORT TABLE of a DATABASE step hands the same query to PROC SQL.
+        NouvellesBases()
+        Dim Dossier As String = Path.Combine(D, "Geo")
+        Directory.CreateDirectory(Dossier)
+        Sql("CREATE DATABASE GEO PATH '" & Dossier & "'", "USE GEO",
+            "IMPORT TABLE GRANDES SELECT nom FROM villes WHERE pop > 200 DRIVER MYSQL SERVER " & M("SERVEUR") & " BASE " & M("BASE") &
+            " USER '" & M("UTILISATEUR") & "' PASSWORD '" & M("MOTDEPASSE") & "'", "SELECT NOM FROM GRANDES ORDER BY NOM")
+        Assert.Equal({"Lyon", "Paris"}, Resultat().Select(Function(L) L(0).Trim).ToArray)
+
+        ' A refused connection stops the procedure with its message.
+        Dim Ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Executer("Proc SQL; CreateTable WORK.X; Pilote MYSQL; Serveur " & M("SERVEUR") &
+            "; Base " & M("BASE") & "; Utilisateur " & M("UTILISATEUR") & "; MotDePasse faux; Select *; From villes; Finproc;"))
+        Assert.Contains("connexion", Ex.Message)
     End Sub
 End Class

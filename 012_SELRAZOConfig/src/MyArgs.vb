@@ -72,10 +72,10 @@ Public Class MyArgs
                                 If Arg(1).StartsWith("'") Then
                                     ' A quoted value may hold "=", which the split above cut
                                     ' apart; the pieces are joined back with "=" until one ends
-                                    ' with a quote.
+                                    ' with a quote that no backslash escapes.
                                     If Arg.Length > 2 Then
                                         Dim K As Integer = 1
-                                        Do While Not Arg(1).EndsWith("'")
+                                        Do While Not Arg(1).EndsWith("'") Or Arg(1).EndsWith("\'")
                                             K += 1
                                             If K >= Arg.Length Then Exit Do
                                             Arg(1) = Arg(1) & "=" & Arg(K)
@@ -85,7 +85,7 @@ Public Class MyArgs
                                     ' appended until the closing quote. If the line ends first,
                                     ' Exit For ends the whole parse and this argument is not
                                     ' stored.
-                                    Do While Not Arg(1).EndsWith("'")
+                                    Do While Not Arg(1).EndsWith("'") Or Arg(1).EndsWith("\'")
                                         I = I + 1
                                         If I >= Args.Length Then Exit For
                                         Arg(1) = Arg(1) & " " & Args(I)
