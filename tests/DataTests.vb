@@ -372,4 +372,34 @@ Public Class DataTests
             "; Base " & M("BASE") & "; Utilisateur " & M("UTILISATEUR") & "; MotDePasse faux; Select *; From villes; Finproc;"))
         Assert.Contains("connexion", Ex.Message)
     End Sub
+
+    ''' <summary>
+    ''' The code the attribute wizards (AssistMMT, AssistMMT2) write: PROC ATTRIBUTS2.
+    ''' </summary>
+    <Fact>
+    Public Sub Attributs2CommeLAssistant()
+        Villes()
+        Executer("Proc ATTRIBUTS2 ;" & vbCrLf & "  Table 'WORK.VILLES' ;" & vbCrLf & "  TabOut 'WORK.VILLES2' ;" & vbCrLf &
+                 "  Label Nom = 'POP' Label = 'Habitants (milliers)' ;" & vbCrLf &
+                 "  Renommer AncienNom = 'NOM' NouveauNom = 'VILLE' ;" & vbCrLf &
+                 "  Ajouter Nom = 'PAYS' Type = C Longueur = 2 Label = 'Pays' ValeurDefaut = 'FR' ;" & vbCrLf & "Finproc ;")
+        Dim T As New MyTable
+        T.Fichier = Fonctions.RenvoiFichier("WORK.VILLES2", ".selrazo", False)
+        Dim V As MyVariables = T.VariablesAttributs()
+        Assert.Equal({"VILLE", "POP", "PAYS"}, {V(0).Nom, V(1).Nom, V(2).Nom})
+        Assert.Equal("Habitants (milliers)", V(1).Label)
+        Assert.Equal({"Lyon|513,3|FR", "Brest|139|FR", "Paris|2133|FR"}, Textes(Lit(T.Fichier)))
+    End Sub
+
+    ''' <summary>
+    ''' A file or table that is not there stops IMPORT and EXPORT with a message naming it.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportEtExportRefusentCeQuiManque()
+        Dim Ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Executer("Proc IMPORT; Table WORK.X; Fichier Nom = 'WORK.absent.csv'; Finproc;"))
+        Assert.Contains("absent.csv", Ex.Message)
+        Ex = Assert.ThrowsAny(Of Exception)(Sub() Executer("Proc EXPORT; Table WORK.ABSENTE; Fichier Nom = 'x'; Finproc;"))
+        Assert.Contains("ABSENTE", Ex.Message)
+        Assert.Throws(Of InvalidCastException)(Sub() Executer("Proc IMPORT; Table WORK.X; Feuille 1; Finproc;"))
+    End Sub
 End Class
