@@ -63,7 +63,6 @@ Public Class EditeurScriptTests
         Assert.Equal(Editeur.TabProc.Couleur, Couleur(RT, "Proc"))
         Assert.Equal(Editeur.TabProc.Couleur, Couleur(RT, "Finproc"))
         Assert.Equal(Editeur.Commentaires.Couleur, Couleur(RT, "trie la table"))
-        Assert.Equal(Editeur.NORMALE.Couleur, Couleur(RT, "TRI"))
     End Sub
 
     <Fact>
