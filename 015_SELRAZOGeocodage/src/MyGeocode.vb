@@ -238,10 +238,10 @@ Public Class MyGeocode
         IndiceAdresse = VariablesList.IndiceVariable(mADRESSE)
 
         If Not VariablesList.VariableExiste("LONGITUDE") Then
-            VariablesList.Add("LONGITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesList.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not VariablesList.VariableExiste("LATITUDE") Then
-            VariablesList.Add("LATITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesList.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         IndiceLongitude = VariablesList.IndiceVariable("LONGITUDE")
         IndiceLatitude = VariablesList.IndiceVariable("LATITUDE")
@@ -380,14 +380,14 @@ Public Class MyGeocode
         IndiceCommune = VariablesListNormal.IndiceVariable(mCOMMUNE)
         IndiceCP = VariablesListNormal.IndiceVariable(mCP)
         If Not VariablesListNormal.VariableExiste("LONGITUDE") Then
-            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not VariablesListNormal.VariableExiste("LATITUDE") Then
-            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
 
         If Not VariablesListNormal.VariableExiste("CODE_COMM") Then
-            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.C, "", "", 5)
         End If
         IndiceLongitude = VariablesListNormal.IndiceVariable("LONGITUDE")
         IndiceLatitude = VariablesListNormal.IndiceVariable("LATITUDE")
@@ -506,14 +506,14 @@ Public Class MyGeocode
         End Select
 
         If Not VariablesListNormal.VariableExiste("LONGITUDE") Then
-            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not VariablesListNormal.VariableExiste("LATITUDE") Then
-            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
 
         If Not VariablesListNormal.VariableExiste("CODE_COMM") Then
-            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.C, "", "", 5)
         End If
         IndiceLongitude = VariablesListNormal.IndiceVariable("LONGITUDE")
         IndiceLatitude = VariablesListNormal.IndiceVariable("LATITUDE")
@@ -978,14 +978,14 @@ Public Class MyGeocode
         NObs = TaNormal.N
 
         If Not VariablesListNormal.VariableExiste("LONGITUDE") Then
-            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not VariablesListNormal.VariableExiste("LATITUDE") Then
-            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
 
         If Not VariablesListNormal.VariableExiste("CODE_COMM") Then
-            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.C, "", "", 5)
         End If
         IndiceLongitude = VariablesListNormal.IndiceVariable("LONGITUDE")
         IndiceLatitude = VariablesListNormal.IndiceVariable("LATITUDE")
@@ -1134,14 +1134,14 @@ Public Class MyGeocode
         IndiceCommuneNormal = VariablesListNormal.IndiceVariable(mCOMMUNE)
 
         If Not VariablesListNormal.VariableExiste("LONGITUDE") Then
-            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not VariablesListNormal.VariableExiste("LATITUDE") Then
-            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Number, "0.00", "")
+            VariablesListNormal.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
 
         If Not VariablesListNormal.VariableExiste("CODE_COMM") Then
-            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.C, "", "", 5)
         End If
         IndiceLongitude = VariablesListNormal.IndiceVariable("LONGITUDE")
         IndiceLatitude = VariablesListNormal.IndiceVariable("LATITUDE")
@@ -1619,18 +1619,18 @@ Public Class MyGeocode
         If Not VariablesListNormal.VariableExiste("COMM_MAJ") Then
             ' COMM_MAJ is three characters wider than the source column. This fits one "st" to
             ' "saint" expansion, which turns 2 characters into 5.
-            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.Alph, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
+            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.C, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
         Else
             VariablesListNormal.Variable("COMM_MAJ").Longueur = VariablesListNormal.Variable(mCOMMUNE).Longueur + 3
         End If
 
         ' Force le CP en Alph
         If Not VariablesListNormal.VariableExiste("CP") Then
-            VariablesListNormal.Add("CP", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CP", MyVariable.TypeDeVariable.C, "", "", 5)
         Else
             ' An input column already named CP is retyped as 5-character text and its values
             ' replaced by the formatted mCP column. The same holds for DEPT and CODE_COMM.
-            VariablesListNormal.Variable("CP").mType = MyVariable.TypeDeVariable.Alph
+            VariablesListNormal.Variable("CP").mType = MyVariable.TypeDeVariable.C
             VariablesListNormal.Variable("CP").Longueur = 5
         End If
 
@@ -1707,16 +1707,16 @@ Public Class MyGeocode
         IndiceCommuneNormal = VariablesListNormal.IndiceVariable(mCOMMUNE)
         IndiceDEPTNormal = VariablesListNormal.IndiceVariable(mDEPT)
         If Not VariablesListNormal.VariableExiste("COMM_MAJ") Then
-            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.Alph, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
+            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.C, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
         Else
             VariablesListNormal.Variable("COMM_MAJ").Longueur = VariablesListNormal.Variable(mCOMMUNE).Longueur + 3
         End If
 
         If Not VariablesListNormal.VariableExiste("DEPT") Then
-            VariablesListNormal.Add("DEPT", MyVariable.TypeDeVariable.Alph, "", "", 2)
+            VariablesListNormal.Add("DEPT", MyVariable.TypeDeVariable.C, "", "", 2)
         Else
             ' Force le DEPT en Alph
-            VariablesListNormal.Variable("DEPT").mType = MyVariable.TypeDeVariable.Alph
+            VariablesListNormal.Variable("DEPT").mType = MyVariable.TypeDeVariable.C
             VariablesListNormal.Variable("DEPT").Longueur = 2
         End If
 
@@ -1788,7 +1788,7 @@ Public Class MyGeocode
         VariablesListNormal = TaNormal.VariablesAttributs
         IndiceCommuneNormal = VariablesListNormal.IndiceVariable(mCOMMUNE)
         If Not VariablesListNormal.VariableExiste("COMM_MAJ") Then
-            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.Alph, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
+            VariablesListNormal.Add("COMM_MAJ", MyVariable.TypeDeVariable.C, "", "", VariablesListNormal.Variable(mCOMMUNE).Longueur + 3)
         Else
             VariablesListNormal.Variable("COMM_MAJ").Longueur = VariablesListNormal.Variable(mCOMMUNE).Longueur + 3
         End If
@@ -1861,9 +1861,9 @@ Public Class MyGeocode
         VariablesListNormal = TaNormal.VariablesAttributs
         IndiceCodeCommuneNormal = VariablesListNormal.IndiceVariable(mCODECOMMUNE)
         If Not VariablesListNormal.VariableExiste("CODE_COMM") Then
-            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.Alph, "", "", 5)
+            VariablesListNormal.Add("CODE_COMM", MyVariable.TypeDeVariable.C, "", "", 5)
         Else
-            VariablesListNormal.Variable("CODE_COMM").mType = MyVariable.TypeDeVariable.Alph
+            VariablesListNormal.Variable("CODE_COMM").mType = MyVariable.TypeDeVariable.C
             VariablesListNormal.Variable("CODE_COMM").Longueur = 5
         End If
 

@@ -372,7 +372,7 @@ Public Class Geocodage
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         Dim T As New MyTable
         T.Fichier = Fonctions.RenvoiFichier("TEMP._GEOOUT", ".selrazo", False)
-        Dim F As New Donnees(T, "Données géocodées")
+        Dim F As New Selrazo.Data.Formes.Donnees(T, "Données géocodées")
         ' AppliForm is an Object, so Width is late-bound. The viewer is 100 px narrower than the
         ' host form when that form is wider than 400 px.
         If Not AppliForm Is Nothing Then
@@ -384,7 +384,7 @@ Public Class Geocodage
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim T As New MyTable
         T.Fichier = Fonctions.RenvoiFichier("TEMP._REJETS", ".selrazo", False)
-        Dim F As New Donnees(T, "Rejets")
+        Dim F As New Selrazo.Data.Formes.Donnees(T, "Rejets")
         If Not AppliForm Is Nothing Then
             If AppliForm.Width > 400 Then F.Width = AppliForm.Width - 100
         End If
@@ -393,7 +393,7 @@ Public Class Geocodage
 
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         ' The second pass requires access to the geocoding module.
-        If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.SansAcces Or Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.NSAcces Then
+        If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.Restreint Or Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.Expire Then
             Déclarations.LANGMESSAGES.GetAvertissement("Geocodage.2")
             Exit Sub
         End If

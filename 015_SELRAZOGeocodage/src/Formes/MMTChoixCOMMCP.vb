@@ -48,9 +48,9 @@ Public Class MMTChoixCOMMCP
                 MmtOuvre1.Left = (Me.Width - MmtOuvre1.Width) / 2
                 MmtOuvre1.Top = 0
                 If MmtOuvre1.IsFichierSELRAZO Then
-                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant_Cacher_Precedent
+                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
                 Else
-                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant_Precedent
+                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
                 End If
                 MmtOuvre1.Visible = True
                 MmtSelectCOMMCP.Visible = False
@@ -59,7 +59,7 @@ Public Class MMTChoixCOMMCP
                 Me.Height = MmtSelectCOMMCP.Height + MmtBoutons1.Height + 70
                 MmtSelectCOMMCP.Left = (Me.Width - MmtSelectCOMMCP.Width) / 2
                 MmtSelectCOMMCP.Top = 0
-                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Precedent_Fin
+                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinKO
                 MmtSelectCOMMCP.Visible = True
                 MmtOuvre1.Visible = False
         End Select
@@ -72,18 +72,18 @@ Public Class MMTChoixCOMMCP
     Private Sub NotOKForSuivant() Handles MmtOuvre1.NotOKForSuivant, MmtSelectCOMMCP.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant_Precedent
+                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Precedent_Fin
+                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinKO
         End Select
     End Sub
 
     Private Sub OKForSuivant() Handles MmtOuvre1.OKForSuivant, MmtSelectCOMMCP.OKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant_Cacher_Precedent
+                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant_Precedent_Fin
+                MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End Select
     End Sub
 

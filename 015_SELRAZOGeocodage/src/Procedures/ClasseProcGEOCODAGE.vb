@@ -51,10 +51,10 @@ Public Class ClasseProcGEOCODAGE
         onInfoLog("") : onInfoLog("")
         onInfoLog("NOTE:" & vbTab & "Début de la Proc GEOCODAGE, " & beg.ToLongDateString & " " & beg.ToLongTimeString)
         onInfoLog("")
-
+        ' Expire blocks the whole step. Restreint passes here and is limited later, row by
         ' Interdit blocks the whole step. AutoriseLimite passes here and is limited later, row by
         ' row.
-        If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.Interdit Then
+        If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.Expire Then
             onInfoLog("ERREUR:" & vbTab & "Votre version ne vous permet pas d'utiliser la Proc GEOCODAGE.")
             onInfoLog("ERREUR:" & vbTab & "Pour obtenir une licence, allez sur www.licences-logiciel.example .")
         ElseIf P("TABLE").IsInit And P("TYPE").IsInit And P("VARIABLES").IsInit Then
@@ -101,33 +101,33 @@ Public Class ClasseProcGEOCODAGE
                     ' A non-empty key that differs from the stored one is saved to the
                     ' configuration, so later runs without APP_KEY use it. An empty key, or one
                     ' equal to the stored one, is replaced by the stored key.
-                    If apiKey <> "" And CONFIG.CARTE.GoogleApiKey <> apiKey Then
-                        CONFIG.CARTE.GoogleApiKey = apiKey
-                        MyCONFIG.Save()
+                    If apiKey <> "" And Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GoogleApiKey <> apiKey Then
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GoogleApiKey = apiKey
+                        Configuration.MyCONFIG.Save()
                     Else
-                        apiKey = CONFIG.CARTE.GoogleApiKey
+                        apiKey = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GoogleApiKey
                     End If
                 End If
 
                 If mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.MAPQUEST Then
-                    If apiKey <> "" And CONFIG.CARTE.MapQuestApiKey <> apiKey Then
-                        CONFIG.CARTE.MapQuestApiKey = apiKey
-                        MyCONFIG.Save()
+                    If apiKey <> "" And Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey <> apiKey Then
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey = apiKey
+                        Configuration.MyCONFIG.Save()
                     Else
-                        apiKey = CONFIG.CARTE.MapQuestApiKey
+                        apiKey = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey
                     End If
                 End If
 
                 If mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.HERE Then
                     ' For HERE, the ID and code are saved together. If APP_KEY is empty, both
                     ' stored values are used, even when APP_CODE was given.
-                    If apiKey <> "" And (CONFIG.CARTE.HereApiID <> apiKey Or CONFIG.CARTE.HereApiCode <> apiCode) Then
-                        CONFIG.CARTE.HereApiID = apiKey
-                        CONFIG.CARTE.HereApiCode = apiCode
-                        MyCONFIG.Save()
+                    If apiKey <> "" And (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID <> apiKey Or Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode <> apiCode) Then
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID = apiKey
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode = apiCode
+                        Configuration.MyCONFIG.Save()
                     Else
-                        apiKey = CONFIG.CARTE.HereApiID
-                        apiCode = CONFIG.CARTE.HereApiCode
+                        apiKey = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID
+                        apiCode = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode
                     End If
                 End If
             End If
@@ -361,23 +361,23 @@ Public Class ClasseProcGEOCODAGE
         ' LONGITUDE, LATITUDE and _ columns, and they are overwritten. This must run before
         ' InitTab so both output tables get the columns, and before the index lookups below.
         If Not (Vars.VariableExiste("LONGITUDE")) Then
-            Vars.Add("LONGITUDE", MyVariable.TypeDeVariable.ModeNumerique, "0.00", "")
+            Vars.Add("LONGITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
         If Not (Vars.VariableExiste("LATITUDE")) Then
-            Vars.Add("LATITUDE", MyVariable.TypeDeVariable.ModeNumerique, "0.00", "")
+            Vars.Add("LATITUDE", MyVariable.TypeDeVariable.Numeric, "0.00", "")
         End If
 
         If Not (Vars.VariableExiste("_CP")) Then
-            Vars.Add("_CP", MyVariable.TypeDeVariable.ModeTexte, "", "Code Postal", 6)
+            Vars.Add("_CP", MyVariable.TypeDeVariable.C, "", "Code Postal", 6)
         End If
         If Not (Vars.VariableExiste("_VILLE")) Then
-            Vars.Add("_VILLE", MyVariable.TypeDeVariable.ModeTexte, "", "", 64)
+            Vars.Add("_VILLE", MyVariable.TypeDeVariable.C, "", "", 64)
         End If
         If Not (Vars.VariableExiste("_ADRESSE")) Then
-            Vars.Add("_ADRESSE", MyVariable.TypeDeVariable.ModeTexte, "", "", 100)
+            Vars.Add("_ADRESSE", MyVariable.TypeDeVariable.C, "", "", 100)
         End If
         If Not (Vars.VariableExiste("_PAYS")) Then
-            Vars.Add("_PAYS", MyVariable.TypeDeVariable.ModeTexte, "", "", 25)
+            Vars.Add("_PAYS", MyVariable.TypeDeVariable.C, "", "", 25)
         End If
 
         Dim i_Long As Integer = Vars.IndiceVariable("LONGITUDE")
@@ -471,7 +471,7 @@ Public Class ClasseProcGEOCODAGE
             RaiseEvent AffichePanel(1, "Ligne traitée " & i.ToString & "/" & TabIN.N.ToString & " ,Geocodées = " & Localized.ToString)
 
             'Arrete de passer les lignes SI vous n'avez pas l'autorisation d'utilisation complete de cette fonctionnalité
-            If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.AutoriseLimite Then
+            If Déclarations.AccesModuleGeocodage = Déclarations.TypeAcces.Restreint Then
                 ' VB "/" is floating division, and the test runs after the row is written.
                 ' Example: N=200 writes rows 1 to 11, since 10/200 = 0.05 is not above the limit
                 ' but 11/200 = 0.055 is. When N is 20 or less, the first row already passes 5%, so
