@@ -9,9 +9,7 @@ Public Class MyTelechargement
             CONFIG.GENERAL.mInternet.ProxyAddress = ""
         End If
         If CONFIG.GENERAL.mInternet.ProxyAddress.Length = 0 Then
-            Dim flag As Integer
-            Dim result As Boolean = InternetGetConnectedState(flag, 0) <> 0
-            Return result
+            Return System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
         End If
         Return TestConnexionInternet(False)
     End Function

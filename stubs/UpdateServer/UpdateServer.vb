@@ -2,6 +2,7 @@
 ' updates.example, www.stats.example, www.stats-carto.example): a local HTTP server that answers
 ' GET /fichiers/install/<file> with the file of that name from the folder it is given (version.txt,
 ' Majx86.zip, with Content-Length) and GET /php/<page>.php (Update.php, stats.php) with 200 "OK".
+' The web services of the geocoding part are answered by ServicesWeb.vb.
 ' Every request is written to the console and to hits.log in that folder.
 ' Usage: mono UpdateServer.exe <folder> [port, 80 by default]
 Imports System.IO
@@ -60,6 +61,8 @@ Public Class UpdateServer
             Dim Texte() As Byte = Text.Encoding.UTF8.GetBytes("OK")
             Reponse.ContentLength64 = Texte.Length
             Reponse.OutputStream.Write(Texte, 0, Texte.Length)
+        ElseIf ServicesWeb.Repond(Requete, Reponse) Then
+            ' a geocoding, routing, distance, isoline or elevation service (ServicesWeb.vb)
         ElseIf Nom <> "" AndAlso File.Exists(Fichier) Then
             Using Flux As FileStream = File.OpenRead(Fichier)
                 Reponse.ContentLength64 = Flux.Length

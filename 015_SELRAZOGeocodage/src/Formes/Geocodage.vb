@@ -111,17 +111,17 @@ Public Class Geocodage
         ' A folder that is not a declared library gets a temporary library _TEMP1, declared before
         ' the procedure and erased after it. Example: C:\data\clients.selrazo gives Chem C:\data
         ' and table _TEMP1.clients.
-        If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(F.MmtOuvre1.Fichier.Substring(0, F.MmtOuvre1.Fichier.LastIndexOf("\"))) Then
-            StrLibIn = "Proc LIB ;" & vbCrLf & "  Nom _TEMP1 ;" & vbCrLf & "  Chem " & F.MmtOuvre1.Fichier.Substring(0, F.MmtOuvre1.Fichier.LastIndexOf("\")) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
+        If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(F.MmtOuvre1.Fichier)) Then
+            StrLibIn = "Proc LIB ;" & vbCrLf & "  Nom _TEMP1 ;" & vbCrLf & "  Chem " & IO.Path.GetDirectoryName(F.MmtOuvre1.Fichier) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
             _Libelle = "_TEMP1"
             StrLibOut &= "Proc LIB ;" & vbCrLf & "  Nom _TEMP1 ;" & vbCrLf & "  Efface ;" & vbCrLf & "Finproc ;"
         Else
 
-            _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(F.MmtOuvre1.Fichier.Substring(0, F.MmtOuvre1.Fichier.LastIndexOf("\")))
+            _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(F.MmtOuvre1.Fichier))
         End If
 
-        ' The path must contain a backslash and the file name a dot, otherwise Substring throws.
-        _NomFichierTable = F.MmtOuvre1.Fichier.Substring(F.MmtOuvre1.Fichier.LastIndexOf("\") + 1)
+        ' The file name must contain a dot, otherwise Substring throws.
+        _NomFichierTable = IO.Path.GetFileName(F.MmtOuvre1.Fichier)
         _NomFichierTable = _NomFichierTable.Substring(0, _NomFichierTable.LastIndexOf("."))
 
         StrTable = vbTab & "Table Fichier='" & _Libelle & "." & _NomFichierTable & "' ;"
@@ -295,16 +295,16 @@ Public Class Geocodage
                 Dim _Libelle As String
                 Dim _NomFichierTable As String
 
-                If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(S.Substring(0, S.LastIndexOf("\"))) Then
-                    StrLibIn &= "Proc LIB ;" & vbCrLf & vbTab & "Nom _TEMP3 ;" & vbCrLf & vbTab & "Chem " & S.Substring(0, S.LastIndexOf("\")) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
+                If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(S)) Then
+                    StrLibIn &= "Proc LIB ;" & vbCrLf & vbTab & "Nom _TEMP3 ;" & vbCrLf & vbTab & "Chem " & IO.Path.GetDirectoryName(S) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
                     _Libelle = "_TEMP3"
                     StrLibOut &= "Proc LIB ;" & vbCrLf & vbTab & "Nom _TEMP3 ;" & vbCrLf & vbTab & "Efface ;" & vbCrLf & "Finproc ;"
                 Else
 
-                    _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(S.Substring(0, S.LastIndexOf("\")))
+                    _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(S))
                 End If
 
-                _NomFichierTable = S.Substring(S.LastIndexOf("\") + 1)
+                _NomFichierTable = IO.Path.GetFileName(S)
                 _NomFichierTable = _NomFichierTable.Substring(0, _NomFichierTable.LastIndexOf("."))
 
                 StrTabRejets = "Rejets='" & _Libelle & "." & _NomFichierTable & "'"
@@ -329,16 +329,16 @@ Public Class Geocodage
 
                 Dim _NomFichierTable As String
 
-                If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(FileOut.Substring(0, FileOut.LastIndexOf("\"))) Then
-                    StrLibIn &= "Proc LIB ;" & vbCrLf & "  Nom _TEMP2 ;" & vbCrLf & "  Chem " & FileOut.Substring(0, FileOut.LastIndexOf("\")) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
+                If Not Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(FileOut)) Then
+                    StrLibIn &= "Proc LIB ;" & vbCrLf & "  Nom _TEMP2 ;" & vbCrLf & "  Chem " & IO.Path.GetDirectoryName(FileOut) & " ;" & vbCrLf & "Finproc ;" & vbCrLf & vbCrLf
                     _Libelle = "_TEMP2"
                     StrLibOut &= "Proc LIB ;" & vbCrLf & "  Nom _TEMP2 ;" & vbCrLf & "  Efface ;" & vbCrLf & "Finproc ;"
                 Else
 
-                    _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(FileOut.Substring(0, FileOut.LastIndexOf("\")))
+                    _Libelle = Déclarations.CONFIG.GENERAL.mLibs.Nom(IO.Path.GetDirectoryName(FileOut))
                 End If
 
-                _NomFichierTable = FileOut.Substring(FileOut.LastIndexOf("\") + 1)
+                _NomFichierTable = IO.Path.GetFileName(FileOut)
                 _NomFichierTable = _NomFichierTable.Substring(0, _NomFichierTable.LastIndexOf("."))
 
                 StrTabOut = "Geocode='" & _Libelle & "." & _NomFichierTable & "'"

@@ -1,0 +1,213 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Selrazo.Data
+Imports Selrazo.Geocodage
+Imports Selrazo.Geocodage.Procedures
+Imports Selrazo.Parseur
+Imports Xunit
+
+''' <summary>
+''' Geocoding in the TEMP library of a new data folder, in the fr-FR culture the program reads numbers in. The web
+''' services are answered by the stand-in server (ServeurLocal).
+''' </summary>
+<Collection("Cynorel")>
+Public Class GeocodageTests
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "geocodage-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Path.Combine(Dossier, "TEMP"))
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "TEMP"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Thread.CurrentThread.CurrentCulture = Culture
+        Directory.Delete(Dossier, True)
+    End Sub
+
+    ''' <summary>
+    ''' A table of text columns written with the program's table code.
+    ''' </summary>
+    Private Shared Sub Table(ByVal Nom As String, ByVal Colonnes() As String, ByVal ParamArray Lignes()() As String)
+        Dim Vars As New MyVariables
+        For Each C As String In Colonnes
+            Vars.Add(C, MyVariable.TypeDeVariable.C, "", "", 40)
+        Next
+        Dim T As New MyTable
+        T.NouveauFichier = Fonctions.RenvoiFichier(Nom, ".selrazo", False)
+        T.InitTab(Vars)
+        For Each L As String() In Lignes
+            Vars.SetValues(L)
+            T.RempliTab(Vars, False)
+        Next
+        T.RempliFin()
+        T.CloseTable()
+    End Sub
+
+    ''' <summary>
+    ''' The rows of a table, each as column name → value.
+    ''' </summary>
+    Private Shared Function Lignes(ByVal Nom As String) As List(Of Dictionary(Of String, String))
+        Dim T As New MyTable
+        T.Fichier = Fonctions.RenvoiFichier(Nom, ".selrazo", False)
+        Dim Vars As MyVariables = T.VariablesAttributs
+        Dim L As New List(Of Dictionary(Of String, String))
+        For i As Integer = 1 To T.N
+            Dim Champs() As String = T.RecupLigneTexte(i)
+            Dim D As New Dictionary(Of String, String)
+            For j As Integer = 0 To Vars.Count - 1
+                D(Vars.Item(j).Nom) = Champs(j)
+            Next
+            L.Add(D)
+        Next
+        T.CloseTable()
+        Return L
+    End Function
+
+    ''' <summary>
+    ''' The sorts that geocoding asks the script language for, run as its PROC TRI runs them (006 ClasseLangage.ProcTRI):
+    ''' the table is copied to TEMP.Tri and sorted back into its place. The TAB steps it also asks for only tidy up.
+    ''' </summary>
+    Private Shared Sub Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
+        If Not Code.StartsWith("Proc TRI") Then Return
+        Dim L() As String = Code.Split(";"c)
+        Dim Nom As String = L(1).Trim.Substring("Table ".Length)
+        File.Copy(Fonctions.RenvoiFichier(Nom, ".selrazo", False), Fonctions.RenvoiFichier("TEMP.Tri", ".selrazo", False), True)
+        Dim Tri As New Selrazo.Data.Procedures.ClasseTRI
+        Tri.Table = "TEMP.Tri"
+        Tri.VarsBy = L(2).Trim.Substring("By ".Length)
+        Tri.TableDeSortie = Nom
+        Tri.Execute()
+    End Sub
+
+    Private Shared Function ProcGeocodage(ByVal ParamArray Options() As String) As ClasseProcGEOCODAGE
+        Dim Proc As New ClasseProcGEOCODAGE
+        AddHandler Proc.Compile, AddressOf Compile
+        Dim P As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("GEOCODAGE").Clone(), MyProc)
+        P.AddLignes(Options)
+        Proc.SetProcOptions(P)
+        Return Proc
+    End Function
+
+    <Fact>
+    Public Sub ProcGeocodageGivesEachTownTheCoordinatesOfTheTownTable()
+        Table("TEMP.VILLES", {"VILLE", "CODE"}, {"Lyon", "69001"}, {"St-Étienne", "42000"}, {"Bordeaux", "33 000"}, {"Nulle-Part", "99999"})
+        ProcGeocodage("Table Fichier='TEMP.VILLES'", "Type Commune_et_CodePostal", "Variables Commune=VILLE CodePostal=CODE",
+                      "Sorties Geocode='TEMP.TROUVES' Rejets='TEMP.REJETES'")
+
+        ' Sorted by postcode then name, as the join scans them.
+        Dim Trouves = Lignes("TEMP.TROUVES")
+        Assert.Equal({"Bordeaux", "St-Étienne", "Lyon"}, Trouves.Select(Function(L) L("VILLE")))
+        Assert.Equal({"33063", "42218", "69123"}, Trouves.Select(Function(L) L("CODE_COMM")))
+        Assert.Equal(4.3872, CDbl(Trouves(1)("LONGITUDE")), 4)
+        Assert.Equal(45.4397, CDbl(Trouves(1)("LATITUDE")), 4)
+        Assert.Equal({"Nulle-Part"}, Lignes("TEMP.REJETES").Select(Function(L) L("VILLE")))
+    End Sub
+
+    <Fact>
+    Public Sub ProcGeocodageWithAnUnknownTypeStops()
+        Table("TEMP.VILLES", {"VILLE"}, {"Lyon"})
+        Dim Ex = Assert.Throws(Of InvalidCastException)(Sub() ProcGeocodage("Table Fichier='TEMP.VILLES'", "Type Canton", "Variables Commune=VILLE"))
+        Assert.Contains("CANTON de l'option TYPE n'existe pas", Ex.Message.ToUpper)
+    End Sub
+
+    ''' <summary>
+    ''' A postcode missing from the town table is rejected by the first pass; the second pass finds the town among
+    ''' those of its department, as the geocoding window runs it.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondPassFindsTheTownInItsDepartment()
+        Table("TEMP.ADRESSES", {"VILLE", "CODE"}, {"Paris", "75008"}, {"Nulle-Part", "99999"})
+        Dim G As New MyGeocode
+        AddHandler G.Compile, AddressOf Compile
+        G.SetProperties(Fonctions.RenvoiFichier("TEMP.ADRESSES", ".selrazo", False), MyGeocode.TypeJoin.CommuneCP,
+                        MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE, "", "", "VILLE", "CODE", "VILLE", "CODE", "", "", False)
+        Assert.True(G.ExecuteGeocodeFile(MyGeocode.TypePassage.Premier))
+        Assert.Equal(0, G.NbTrouves)
+        Assert.True(G.ExecuteGeocodeFile(MyGeocode.TypePassage.Deuxieme))
+
+        Dim Trouves = Lignes(MyGeocode.FICHIER_OUT2)
+        Assert.Equal({"Paris"}, Trouves.Select(Function(L) L("VILLE")))
+        Assert.Equal(2.3522, CDbl(Trouves(0)("LONGITUDE")), 4)
+        Assert.Equal({"Nulle-Part"}, Lignes(MyGeocode.FICHIER_REJETS).Select(Function(L) L("VILLE")))
+    End Sub
+
+    <Fact>
+    Public Sub ProcGeocodageFindsAnAddressThroughTheWebService()
+        Using Serveur As New ServeurLocal
+            Table("TEMP.CLIENTS", {"RUE", "CODE", "VILLE"}, {"12 rue de la République", "69001", "Lyon"})
+            ProcGeocodage("Table Fichier='TEMP.CLIENTS'", "Type Adresse", "Variables Commune=VILLE CodePostal=CODE Adresse=RUE",
+                          "Sorties Geocode='TEMP.CLIENTS_GEO'", "API Type=GOOGLE")
+
+            Dim Trouves = Lignes("TEMP.CLIENTS_GEO")
+            Assert.Equal(1, Trouves.Count)
+            Assert.Equal(4.8357, CDbl(Trouves(0)("LONGITUDE")), 4)
+            Assert.Equal(45.764, CDbl(Trouves(0)("LATITUDE")), 4)
+            Assert.Contains("/maps/api/geocode/xml?address=12+rue+la+republique,+69001,+LYON,+FR", Serveur.Requetes())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Eight points of a circle of radius 100, listed out of order: the shortest tour goes round the circle.
+    ''' </summary>
+    <Fact>
+    Public Sub TourSearchFindsTheShortestTour()
+        Dim Villes As New Tsp.Cities
+        Dim Ordre() As Integer = {0, 3, 6, 1, 4, 7, 2, 5}
+        For i As Integer = 0 To 7
+            Villes.Add(New Tsp.City(i, 100 * Math.Cos(Ordre(i) * Math.PI / 4), 100 * Math.Sin(Ordre(i) * Math.PI / 4)))
+        Next
+        Dim Recherche As New Tsp.Tsp
+        Recherche.maxGenerations = 20000
+        Villes.CalculateCityDistances(Recherche.numberOfCloseCities)
+        Dim Resultat As Tsp.TspEventArgs = Nothing
+        AddHandler Recherche.foundNewBestTour, Sub(s, e) Resultat = e
+        Recherche.Begin(Villes)
+
+        Assert.True(Resultat.Complete)
+        Assert.Equal(1600 * Math.Sin(Math.PI / 8), Resultat.BestTour.Fitness, 6)
+    End Sub
+
+    ''' <summary>
+    ''' The road distances of the tour window: a matrix from the routing service, fed to the tour search.
+    ''' </summary>
+    <Fact>
+    Public Sub RoadDistanceMatrixFeedsTheTourSearch()
+        Using Serveur As New ServeurLocal
+            Dim Points As New GeoProjections.MyTriPointArray
+            For Each P As Double() In {New Double() {2.3522, 48.8566}, New Double() {4.8357, 45.764}, New Double() {5.3698, 43.2965}, New Double() {-0.5792, 44.8378}}
+                Points.Add(New GeoProjections.MyTriPoint(P(0), P(1)))
+            Next
+            Dim M As MyNetRouteMatrixFactory = MyNetRouteMatrixFactory.GetInstance(MyNetRouteMatrixFactory.TypeGeocodeAPI.HERE)
+            M.ChercheMatrix(Points, Points)
+            Assert.True(M.IsOK)
+            Assert.Equal(12, M.DistanceMatrix.Count)
+            Assert.Equal(391.499, M.DistanceMatrix.GetDistanceMatrixResult(0, 1).Distance, 2)
+
+            Dim Villes As New Tsp.Cities
+            For i As Integer = 0 To 3
+                Villes.Add(New Tsp.City(i, Points(i)))
+            Next
+            Dim Recherche As New Tsp.Tsp
+            Recherche.maxGenerations = 1000
+            Villes.SetDistanceMatrix(M.DistanceMatrix, Recherche.numberOfCloseCities)
+            Dim Resultat As Tsp.TspEventArgs = Nothing
+            AddHandler Recherche.foundNewBestTour, Sub(s, e) Resultat = e
+            Recherche.Begin(Villes)
+            ' Paris, Lyon, Marseille, Bordeaux and back.
+            Dim D = Function(a As Integer, b As Integer) M.DistanceMatrix.GetDistanceMatrixResult(a, b).Distance
+            Assert.Equal(D(0, 1) + D(1, 2) + D(2, 3) + D(3, 0), Resultat.BestTour.Fitness, 2)
+        End Using
+    End Sub
+
+End Class
