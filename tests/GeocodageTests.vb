@@ -22,12 +22,14 @@ Public Class GeocodageTests
 
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
-        Directory.CreateDirectory(Path.Combine(Dossier, "TEMP"))
+        Directory.CreateDirectory(Dossier)
         Déclarations.AppRacine = Dossier
         Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
         MyCONFIG.Load()
         MyCONFIG.LoadProcedures()
-        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "TEMP"))
+        ' The Temp folder Load makes: a TEMP folder beside it would be the same one under MONO_IOMAP.
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "Temp"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -118,7 +120,7 @@ Public Class GeocodageTests
     Public Sub ProcGeocodageWithAnUnknownTypeStops()
         Table("TEMP.VILLES", {"VILLE"}, {"Lyon"})
         Dim Ex = Assert.Throws(Of InvalidCastException)(Sub() ProcGeocodage("Table Fichier='TEMP.VILLES'", "Type Canton", "Variables Commune=VILLE"))
-        Assert.Contains("CANTON de l'option TYPE n'existe pas", Ex.Message.ToUpper)
+        Assert.Contains("CANTON DE L'OPTION TYPE N'EXISTE PAS", Ex.Message.ToUpper)
     End Sub
 
     ''' <summary>
