@@ -55,8 +55,8 @@ Partial Public Class CartesControl
         ' A folder already registered in mLibs is referenced by its library name. Any other
         ' folder gets a temporary library _TEMP1 that points at it for the length of this
         ' script.
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            NomLib = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            NomLib = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             ISTEMP = True
             NomLib = "_TEMP1"
@@ -87,7 +87,7 @@ Partial Public Class CartesControl
             code &= "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -101,8 +101,8 @@ Partial Public Class CartesControl
         Dim f As New System.IO.FileInfo(Fichier)
         Dim ISTEMP As Boolean = False
         Dim NomLib As String
-        If CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
-            NomLib = CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(f.Directory.FullName) Then
+            NomLib = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(f.Directory.FullName)
         Else
             ISTEMP = True
             NomLib = "_TEMP1"
@@ -125,7 +125,7 @@ Partial Public Class CartesControl
             code &= "Finproc ;" & vbCrLf & vbCrLf
         End If
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -154,7 +154,7 @@ Partial Public Class CartesControl
 
         code &= "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -176,7 +176,7 @@ Partial Public Class CartesControl
 
         code &= "Finproc ;" & vbCrLf & vbCrLf
 
-        If CONFIG.CARTE.IsGenereCodePGM Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then
             onAffichePGM(code)
         End If
     End Sub
@@ -312,14 +312,14 @@ Partial Public Class CartesControl
     ''' Mouse presses and releases reach the map handlers only when they land on a symbol band
     ''' item.
     ''' </summary>
-    Public Sub IBarreP_MouseDown(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseDown
+    Public Sub IBarreP_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseDown
         If Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
             Exit Sub
         End If
         P_MouseDown(sender, e)
     End Sub
 
-    Public Sub IBarreP_MouseMove(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseMove
+    Public Sub IBarreP_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseMove
         ' While a band is being modified, movement off an item is forwarded as well. Otherwise
         ' only movement over an item is forwarded.
         If mMode = ModificationMode.ModifieSymbolBand And Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
@@ -331,7 +331,7 @@ Partial Public Class CartesControl
         End If
 
     End Sub
-    Public Sub IBarreP_MouseUp(ByVal sender As Object, ByVal e As Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseUp
+    Public Sub IBarreP_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements IBarreSymboleControl.P_MouseUp
         If Not mSymbolesButtonBandXml.IsOnItem(e.X, e.Y) Then
             Exit Sub
         End If
@@ -430,5 +430,8 @@ Partial Public Class CartesControl
     Public Delegate Sub SelectionActivateEventHandler()
     Public Delegate Sub SelectionDeActivateEventHandler()
     Public Delegate Sub ZoomChangedEventHandler()
+    Public Delegate Sub AfficheRegroupeEventHandler(ByVal Sender As ICarte, ByVal Panel As Short, ByVal Text As String, ByVal Mode As ModeDonneesPanel, ByVal NbZones As Integer)
+    Public Delegate Sub ChangeListeCouchesEventHandler()
+    Public Delegate Sub LibraryEventHandler()
 
 End Class

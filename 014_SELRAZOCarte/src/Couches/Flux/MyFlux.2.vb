@@ -37,21 +37,11 @@ Partial Public Class MyFlux
 
 #Region "Declarations Propriétés"
 
-    <NonSerialized()> <NonSerialisable()> Public TaSELRAZO As MyTable
-    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
 #End Region
 
 #Region "Propriétés"
 
-    Public Property NomCouche() As String
-        Get
-            Return mNom
-        End Get
-        Set(ByVal Value As String)
-            mNom = Value
-        End Set
-    End Property
 
     Public Property TypeParent() As Fonctions.TypeDeParent
         Get
@@ -151,7 +141,7 @@ Partial Public Class MyFlux
         ' This runs after ChangeProprietesItems has overwritten every flow's style with the
         ' template. Re-running the analysis restores the interval or category colours. Swapping
         ' the two steps would leave every flow drawn with the plain template.
-        If mTypeAnalyse = TypeAnalyse.Discret_et_Proportionnelle Or mTypeAnalyse = TypeAnalyse.Discretisation Then RecreerAnalyse()
+        If mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discret_et_Proportionnelle Or mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discretisation Then RecreerAnalyse()
 
     End Sub
 
@@ -576,10 +566,10 @@ Partial Public Class MyFlux
                 If pp IsNot Nothing Then
                     ' Categories set the legend text to "&categorie". When moving from a text
                     ' variable to a numeric one, the configured numeric legend texts are put back.
-                    If pp.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Texte Then
-                        mInterval.mLegends.FirstMacroTexte = CONFIG.CARTE.LegFirstMacroTexte
-                        mInterval.mLegends.MacroTexte = CONFIG.CARTE.LegMacroTexte
-                        mInterval.mLegends.LastMacroTexte = CONFIG.CARTE.LegLastMacroTexte
+                    If pp.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
+                        mInterval.mLegends.FirstMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegFirstMacroTexte
+                        mInterval.mLegends.MacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegMacroTexte
+                        mInterval.mLegends.LastMacroTexte = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegLastMacroTexte
                         mInterval.mLegends.ChangeProprietesItems()
                     End If
                 End If

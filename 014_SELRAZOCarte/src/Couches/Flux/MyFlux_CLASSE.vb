@@ -23,10 +23,6 @@ Partial Public Class MyFlux
 
     'Variables
 
-    <NonSerialized()> <SELRAZO.Carte.Base.NonSerialisable()> _
-    Public TaSELRAZO As SELRAZO.Data.MyTable
-    <NonSerialized()> <SELRAZO.Carte.Base.NonSerialisable()> _
-    Public oC As SELRAZO.Carte.Base.MyCartes
 #End Region
 #Region "Général"
 
@@ -136,7 +132,7 @@ Partial Public Class MyFlux
                 If vari Is Nothing Then
                     Exit Function
                 End If
-                If vari.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractère Then
+                If vari.mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
                     MsgBox(VariableAmbigues, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Avertissement")
                     Exit Function
                 End If
@@ -882,7 +878,7 @@ Partial Public Class MyFlux
                 mInterval.IsSymbole = False
                 Me.OuvreSchemaBordure(Me.mSchemaBordure, Redessine, False)
             End If
-        ElseIf Vars.Variable(NomVar).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.Caractère Then
+        ElseIf Vars.Variable(NomVar).mType = SELRAZO.Parseur.MyVariable.TypeDeVariable.C Then
             Me.SetCategorieVar(NomVar, Redessine, IsMessage)
 
         End If

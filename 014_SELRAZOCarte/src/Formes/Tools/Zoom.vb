@@ -16,7 +16,7 @@ Partial Public Class Zoom
     Dim mVignette As Bitmap
     Dim PBounds As MyRectangleF
 #Region "Public"
-    Public CsTransformed As Divers.ICarte
+    Public CsTransformed As Base.Divers.ICarte
 #End Region
     Dim Moving As Boolean = False
     Dim Zooming As Boolean = False
@@ -25,7 +25,7 @@ Partial Public Class Zoom
     Dim IsInit As Boolean = False
     Dim IsZoomEnCours As Boolean = False
 
-    Public Sub New(ByVal Appliform As Form, ByVal Cs As Divers.ICarteControl)
+    Public Sub New(ByVal Appliform As Form, ByVal Cs As Base.Divers.ICarteControl)
         MyBase.New()
 
         'Cet appel est requis par le Concepteur Windows Form.
@@ -58,8 +58,8 @@ Partial Public Class Zoom
         'on annule la fermeture pour ne pas détruire la form 
         e.Cancel = True
 
-        CONFIG.CARTE.ToolZoomLocation = Me.Location
-        CONFIG.CARTE.ToolZoomVisible = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible = False
         MyCONFIG.Save()
         Me.Visible = False
         ToolWindowFactory.onVisibilityChanged(False, ToolWindowEnum.Zoom)
@@ -77,7 +77,7 @@ Partial Public Class Zoom
     Public Overrides Sub onMoveEnd()
         ' While locked, the window position is not saved.
         If IsLock Then Return
-        CONFIG.CARTE.ToolZoomLocation = Me.Location
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = Me.Location
 
         MyCONFIG.Save()
     End Sub
