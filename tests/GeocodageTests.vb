@@ -10,10 +10,11 @@ Imports Selrazo.Parseur
 Imports Xunit
 
 ''' <summary>
-''' Geocoding in the TEMP library of a new data folder, in the fr-FR culture the program reads numbers in. The web
-''' services are answered by the stand-in server (ServeurLocal).
+''' Geocoding in the TEMP library of a new data folder, in the fr-FR culture the program reads numbers in (Config
+''' keeps its state in a shared module: these tests run one after another). The web services are answered by the
+''' stand-in server (ServeurLocal).
 ''' </summary>
-<Collection("Cynorel")>
+<Collection("Config")>
 Public Class GeocodageTests
     Implements IDisposable
 
