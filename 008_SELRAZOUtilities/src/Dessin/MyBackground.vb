@@ -117,12 +117,12 @@ Public Class MyBackground
     ''' <summary>
     ''' The fill is drawn before the border so the border stays on top of it.
     ''' </summary>
-    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IBackground.Draw
         Me.Interieur.Draw(g, P)
         Me.Bord.Draw(g, P, Closed)
     End Sub
 
-    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IBackground.Draw
         Me.Interieur.Draw(g, P)
         Me.Bord.Draw(g, P, Closed)
     End Sub

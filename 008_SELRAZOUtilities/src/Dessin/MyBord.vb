@@ -465,7 +465,7 @@ Namespace Dessin
                 Case Else
             End Select
         End Function
-        Public Sub Inflate(ByVal Rapport As Single)
+        Public Sub Inflate(ByVal Rapport As Single) Implements IBord.Inflate
             ' All lengths scale together. Dash values are in pen widths, so the pattern scales
             ' with the line.
             mDWidth1 *= Rapport
@@ -692,7 +692,7 @@ Namespace Dessin
                 Next
             End If
         End Sub
-        Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+        Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IBord.Draw
             If IsBord Then
                 If P IsNot Nothing Then
                     ' Any exception from building the pens or drawing is swallowed. Nothing

@@ -259,7 +259,7 @@ Partial Public Class MyBordReseau
     ''' Accepts a border, a path background or a puce, copying the border each one holds. Other
     ''' types leave this border unchanged.
     ''' </summary>
-    Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable)
+    Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable) Implements IClipBoardable.GetProprietesFrom
         If TypeOf Ob Is MyBordReseau Then
             Dim B As MyBordReseau = CType(Ob, MyBordReseau)
             GetProprietesFromBord(B)
@@ -527,7 +527,7 @@ Partial Public Class MyBordReseau
     ''' Scales every length by Rapport, for example a width of 2 becomes 3 at 1.5. Colours, opacity
     ''' and tension are unchanged. The fields are set directly.
     ''' </summary>
-    Public Sub Inflate(ByVal Rapport As Single)
+    Public Sub Inflate(ByVal Rapport As Single) Implements IBord.Inflate
         mDWidth1 *= Rapport
         mDWidth2 *= Rapport
         mEspace1 *= Rapport
@@ -762,7 +762,7 @@ Partial Public Class MyBordReseau
         End If
     End Sub
 
-    Public Sub Draw(ByVal g As Graphics, ByVal P() As GraphicsPath, ByVal Closed As Boolean) Implements IBord.Draw
+    Public Sub Draw(ByVal g As Graphics, ByVal P() As GraphicsPath, ByVal Closed As Boolean) Implements IClipBoardable.Draw
         If Me.IsBord Then
             For i As Integer = 0 To P.Length - 1
                 If P(i) IsNot Nothing Then
@@ -1243,7 +1243,7 @@ Partial Public Class MyBordReseau
     ''' Compares every drawing value exactly, including the Single widths, but not Nom. A border
     ''' scaled by Inflate will usually no longer match its stored original.
     ''' </summary>
-    Public Function Egale(ByVal Ob As IClipBoardable) As Boolean
+    Public Function Egale(ByVal Ob As IClipBoardable) As Boolean Implements IClipBoardable.Egale
         If TypeOf (Ob) Is MyBordReseau Then
             Dim B As MyBordReseau = CType(Ob, MyBordReseau)
             If MyColor.Equals(Me.Color1, B.Color1) = False Then

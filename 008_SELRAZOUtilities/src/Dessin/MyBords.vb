@@ -67,5 +67,23 @@ Namespace Dessin
                 Return "Bords"
             End Get
         End Property
+
+        ''' <summary>
+        ''' One 48x24 preview per border, a line across the middle, in enumeration order; rebuilt only when Reinit is True.
+        ''' </summary>
+        Public Overrides Function GetListe(ByVal Reinit As Boolean) As List(Of String)
+            If Reinit Then
+                Images = New List(Of Bitmap)
+                For Each kvp As KeyValuePair(Of String, MyXMLObjectFactory) In Me
+                    Dim img As New Bitmap(48, 24)
+                    Dim g As Graphics = Graphics.FromImage(img)
+                    g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+                    kvp.Value.ToBord.DrawLine(g, 4, 12, 44, 12)
+                    g.Dispose()
+                    Images.Add(img)
+                Next
+            End If
+            Return ToStrings()
+        End Function
     End Class
 End Namespace

@@ -47,5 +47,21 @@ Namespace Dessin
                 Return "Fleches"
             End Get
         End Property
+        ''' <summary>
+        ''' One 48x24 preview per arrow, drawn left to right across the middle; rebuilt only when Reinit is True.
+        ''' </summary>
+        Public Overrides Function GetListe(ByVal Reinit As Boolean) As List(Of String)
+            If Reinit Then
+                Images = New List(Of Bitmap)
+                For Each kvp As KeyValuePair(Of String, MyXMLObjectFactory) In Me
+                    Dim img As New Bitmap(48, 24)
+                    Dim g As Graphics = Graphics.FromImage(img)
+                    kvp.Value.ToFleche.Draw(g, New PointF(4, 12), New PointF(44, 12))
+                    g.Dispose()
+                    Images.Add(img)
+                Next
+            End If
+            Return ToStrings()
+        End Function
     End Class
 End Namespace

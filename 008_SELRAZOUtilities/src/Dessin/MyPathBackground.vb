@@ -138,7 +138,7 @@ Public Class MyPathBackground
     Back.Draw(g, P)
     Bord.Draw(g, P, Closed)
   End Sub
-  Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double)
+  Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double) Implements IClipBoardable.Draw
   End Sub
 #End Region
 
@@ -287,7 +287,7 @@ Public Class MyPathBackground
     Bord = CType(B.Bord.Clone, MyBordReseau)
     Back = CType(B.Back.Clone, MyBackPathInterieur)
   End Sub
-  Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable)
+  Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable) Implements IClipBoardable.GetProprietesFrom
     If TypeOf Ob Is MyPathBackground Then
       Dim B As MyPathBackground = CType(Ob, MyPathBackground)
       Me.GetProprietesFromBackground(B)
@@ -299,7 +299,7 @@ Public Class MyPathBackground
       Me.GetProprietesFromBackground(P.mBack)
     End If
   End Sub
-  Public Function Egale(ByVal Ob As IClipBoardable) As Boolean
+  Public Function Egale(ByVal Ob As IClipBoardable) As Boolean Implements IClipBoardable.Egale
     If TypeOf Ob Is MyPathBackground Then
       Dim B As MyPathBackground = CType(Ob, MyPathBackground)
       If Not Back.Egale(B.Back) Then Return False
@@ -811,7 +811,7 @@ Public Class MyPathBackground
 
     Return Fond
   End Function
-  Public Function CloneSansPositions(ByVal Ob As Object) As Object
+  Public Function CloneSansPositions(ByVal Ob As Object) As Object Implements IClipBoardable.CloneSansPositions
     Return Nothing
   End Function
 #End Region
@@ -829,11 +829,11 @@ Public Class MyPathBackground
 #End Region
 
 #Region "IMPLEMENTATION DE L'INTERFACE IBACKGROUND"
-  Property Background() As SELRAZO.Config.IBack Implements SELRAZO.Config.IBackground.Background
+  Property Background() As SELRAZO.Config.IInterieur Implements SELRAZO.Config.IBackground.Background
     Get
       Return Back
     End Get
-    Set(ByVal value As SELRAZO.Config.IBack)
+    Set(ByVal value As SELRAZO.Config.IInterieur)
       Back = CType(value, MyBackPathInterieur)
     End Set
   End Property

@@ -257,7 +257,7 @@ Partial Public Class MyTexte
     End Set
   End Property
   Public mMacroTexte As String
-  Public Property MacroTexte() As String
+  Public Property MacroTexte() As String Implements ITexte.MacroTexte
     Get
       Return mMacroTexte
     End Get
@@ -584,7 +584,7 @@ Partial Public Class MyTexte
     ' CInt rounds halves to even, so 2.5 becomes 2 and 3.5 becomes 4.
     Draw(g, CInt(x), CInt(y))
   End Sub
-  Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+  Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
 
     ' The text is rebuilt from MacroTexte on every draw, so placeholders pick up the current row
     ' and clock. An empty result draws nothing, not even the background.
@@ -595,7 +595,7 @@ Partial Public Class MyTexte
     Draw(g, Texte, x, y)
   End Sub
 
-  Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer)
+  Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
     If Texte = "" Then
       Exit Sub
     End If

@@ -270,7 +270,7 @@ Namespace Dessin
         ''' <param name="x">Position en X</param>
         ''' <param name="y">Position en Y</param>
         ''' <remarks></remarks>
-        Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+        Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
             ' MacroTexte is copied to Texte as is, overwriting what Texte held. Empty macro text
             ' draws nothing.
             Texte = GetTexte(MacroTexte)
@@ -288,7 +288,7 @@ Namespace Dessin
         ''' <param name="x">Position en X</param>
         ''' <param name="y">Position en Y</param>
         ''' <remarks></remarks>
-        Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer)
+        Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
             If Texte = "" Then
                 Exit Sub
             End If

@@ -1,6 +1,6 @@
 Namespace Dessin
   Partial Public Class MyTextes
-    Inherits Formats.MyInstanceFactory
+    Inherits MyInstanceFactory
 
 #Region "Constructeurs"
     Public Sub New()
@@ -17,7 +17,7 @@ Namespace Dessin
     ''' The single shared instance is built and loaded on first access; later calls return that same
     ''' object without loading again.
     ''' </summary>
-    Public Shared ReadOnly Property Instance() As Formats.MyInstanceFactory
+    Public Shared ReadOnly Property Instance() As MyInstanceFactory
       Get
         If mInstance Is Nothing Then
           mInstance = New MyTextes
@@ -29,7 +29,7 @@ Namespace Dessin
 #End Region
 
 #Region "Propriétés Surchargées"
-    Public Overrides ReadOnly Property TypeObject() As Formats.MyInstanceFactory.TypeXMLObject
+    Public Overrides ReadOnly Property TypeObject() As MyInstanceFactory.TypeXMLObject
       Get
         Return TypeXMLObject.Texte
       End Get
@@ -51,6 +51,23 @@ Namespace Dessin
       End Get
     End Property
 #End Region
+
+    ''' <summary>
+    ''' One 48x24 preview per text style, "Abc" drawn at the centre; rebuilt only when Reinit is True.
+    ''' </summary>
+    Public Overrides Function GetListe(ByVal Reinit As Boolean) As List(Of String)
+      If Reinit Then
+        Images = New List(Of Bitmap)
+        For Each kvp As KeyValuePair(Of String, MyXMLObjectFactory) In Me
+          Dim img As New Bitmap(48, 24)
+          Dim g As Graphics = Graphics.FromImage(img)
+          CType(kvp.Value, MyTexte).Draw(g, "Abc", 24, 12)
+          g.Dispose()
+          Images.Add(img)
+        Next
+      End If
+      Return ToStrings()
+    End Function
 
   End Class
 End Namespace

@@ -84,5 +84,34 @@ Public Class MySchemaFleches
         End Get
     End Property
 
+    ''' <summary>
+    ''' One 80x24 preview per scheme: an arrow per item (six at most) stacked in the frame, with the
+    ''' item count over them. Rebuilt only when Reinit is True.
+    ''' </summary>
+    Public Overrides Function GetListe(ByVal Reinit As Boolean) As List(Of String)
+        If Reinit Then
+            Images = New List(Of Bitmap)
+            Dim sf As New StringFormat
+            sf.LineAlignment = StringAlignment.Center
+            sf.Alignment = StringAlignment.Center
+            Dim font As New Font("Arial", 8, FontStyle.Bold)
+            For Each kvp As KeyValuePair(Of String, MyXMLObjectFactory) In Me
+                Dim ph As New Bitmap(80, 24)
+                Dim g As Graphics = Graphics.FromImage(ph)
+                Dim ow As MySchemaFleche = CType(kvp.Value, MySchemaFleche)
+                Dim n As Integer = Math.Min(ow.Count, 6)
+                For i As Integer = 0 To n - 1
+                    Dim y As Single = 2 + (i + 0.5F) * 20 / n
+                    ow.Item(i).Draw(g, New PointF(3, y), New PointF(77, y))
+                Next
+                g.DrawRectangle(Pens.Gray, New Rectangle(1, 1, 78, 22))
+                g.DrawString(ow.Count().ToString() & " items", font, Brushes.Navy, New RectangleF(1, 1, 78, 22), sf)
+                g.Dispose()
+                Images.Add(ph)
+            Next
+            sf.Dispose()
+        End If
+        Return ToStrings()
+    End Function
 End Class
 End Namespace

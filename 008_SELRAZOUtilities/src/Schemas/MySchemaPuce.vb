@@ -391,7 +391,7 @@ Namespace Schemas
 
     End Sub
 
-    Public Overrides Function Clone() As Object
+    Public Overrides Function Clone() As Object Implements ICloneable.Clone
       ' Uses New(False) so the copy does not first pick up the "Defaut" schema's bullets, which
       ' would then be followed by this schema's own.
       Dim m As New MySchemaPuce(False)

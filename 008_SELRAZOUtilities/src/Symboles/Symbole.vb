@@ -236,7 +236,7 @@ Public Class MySymboleItemTexte
     ''' Centres the text box on the origin and then moves it to the first point. For example, a
     ''' 40x10 box becomes (-20,-5,40,10) before the offset.
     ''' </summary>
-    Default Public Overloads Property Bounds(ByVal g As Drawing.Graphics) As MyRectangleF
+    Public Overloads Property Bounds(ByVal g As Drawing.Graphics) As MyRectangleF
         Get
             If Points IsNot Nothing Then
                 Dim RF As Rectangle = Me.Texte.GetBounds(g)

@@ -54,31 +54,6 @@ Partial Public Class SymboleProprietes
         GroupeSelected = 10
     End Enum
 
-    Public mS As MySymbole
-    Public mSToAdd As MySymbole
-    ''' <summary>
-    ''' mSelPoints holds the working copy of the points being drawn or edited. Finaliser copies it
-    ''' into the tool.
-    ''' </summary>
-    Dim mSelPoints, mSelPointsTemp As MyTriPointArray
-    Dim mPointMove As MyTriPoint
-    Dim mAllPoints As MyTriPointArray
-    Dim IsAllPoints As Boolean
-    Dim ModeEffet As ModeEffetEnum
-    Public mSelOutil, mSelOutilSurvol, mSelOutilOver As ISymboleItem
-    Dim mSelItems, mSelGroupes As ArrayList
-    ''' <summary>
-    ''' An empty string means no group is selected.
-    ''' </summary>
-    Dim mSelGroupe As String
-    Dim Mode As ModeEnum
-
-    Friend WithEvents ListItem As Windows.Forms.ListView
-    Friend WithEvents Fichier As Selrazo.Windows.Forms.TextBox
-    Friend WithEvents Rotation As Windows.Forms.MyNumericUpDown
-    Friend WithEvents Tension As Windows.Forms.MyNumericUpDown
-    Friend WithEvents ListGroupes As Windows.Forms.ListView
-    Friend WithEvents P As System.Windows.Forms.PictureBox
 
 
     ''' <summary>
