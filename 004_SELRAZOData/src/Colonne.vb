@@ -113,7 +113,7 @@ Public Class Colonne
       mCells = Value
     End Set
   End Property
-  Default Public ReadOnly Property Cell(ByVal NumLigne As Integer) As Cellule
+  Default Public ReadOnly Property Item(ByVal NumLigne As Integer) As Cellule
     Get
       Return mCells(NumLigne)
     End Get
@@ -429,11 +429,30 @@ Public Class Colonne
     ElseIf mIsRayonCercle Then
       MySymbole.DrawMIS(g, "Disques", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
 
-    ElseIf mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    ElseIf mVar.mType = MyVariable.TypeDeVariable.C Then
       MySymbole.DrawMIS(g, "Caractere", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
     Else
       MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(2, CInt((mHeight - 16) / 2), 16, 16))
     End If
+  End Sub
+
+  ''' <summary>
+  ''' Rebuilds the header bitmap (title, gradient, border and icon) at the header's size.
+  ''' </summary>
+  Public Sub ReDraw()
+    If mBMP IsNot Nothing Then mBMP.Dispose()
+    mBMP = Nothing
+    If mRect.Width <= 0 Or mRect.Height <= 0 Then Exit Sub
+    mBMP = New Bitmap(mRect.Width + 1, mRect.Height + 2)
+    Using g As Graphics = Graphics.FromImage(mBMP)
+      DrawTitre(g)
+    End Using
+  End Sub
+
+  Public Sub Draw(ByVal g As Graphics)
+    If Not IsDrawable() Then Exit Sub
+    If mBMP Is Nothing Then ReDraw()
+    If mBMP IsNot Nothing Then g.DrawImageUnscaled(mBMP, mRect.X, mRect.Y)
   End Sub
 
   Public Sub DrawSelected(ByVal g As Graphics)
@@ -545,7 +564,7 @@ Public Class Colonne
       MySymbole.DrawMIS(g, "VariableAnalyse", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
     ElseIf mIsRayonCercle Then
       MySymbole.DrawMIS(g, "Disques", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
-    ElseIf mVar.mType = MyVariable.TypeDeVariable.Caractere Then
+    ElseIf mVar.mType = MyVariable.TypeDeVariable.C Then
       MySymbole.DrawMIS(g, "Caractere", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
     Else
       MySymbole.DrawMIS(g, "Numerique", True, New RectangleF(mLeft + 2, CInt((mHeight - 16) / 2), 16, 16))
@@ -802,7 +821,7 @@ Public Class Modif
 
         Case ModifTyp.ChangeLongueur
           If DT.Table.mVariables.VariableExiste(mNom) = True Then
-            If DT.Table.mVariables.Variable(mNom).mType = MyVariable.TypeDeVariable.Caractere Then
+            If DT.Table.mVariables.Variable(mNom).mType = MyVariable.TypeDeVariable.C Then
               St = "Alter Table " & DT.TableName & " Alter Column " & mNom & " Type " & "VARCHAR(" & Longueur.ToString & ") ;" & vbCrLf
             End If
           End If

@@ -115,17 +115,17 @@ Public Class ClasseDatabaseEDITEUR
         mToolLV.Visible = False
     End Sub
         Public Sub ReInitOptions()           'sert principalement lorsque les options sont modifiées et que le texte doit être reintégré avec le nouveau style
-        mNumBack = CONFIG.EDITEUR.NumberBackColor
-        mNumSel = CONFIG.EDITEUR.NumberSelected
-        mNumNormal = CONFIG.EDITEUR.NumberNormal
-        mIsNumber = CONFIG.EDITEUR.IsNumber
+        mNumBack = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberBackColor
+        mNumSel = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberSelected
+        mNumNormal = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NumberNormal
+        mIsNumber = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.IsNumber
         Try
             ' The Font setter reads mText, which is still Nothing when this runs from the
             ' constructor. The setter then fails, and the catch only stores the font in mFont
             ' without touching any text box.
-            Me.Font = CONFIG.EDITEUR.Font
+            Me.Font = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         Catch ex As Exception
-            mFont = CONFIG.EDITEUR.Font
+            mFont = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Font
         End Try
 
 
@@ -154,8 +154,8 @@ Public Class ClasseDatabaseEDITEUR
         Set(ByVal value As RichTextBox)
             mText = value
             Lignes.SetRTOri(mText)
-            mText.BackColor = CONFIG.EDITEUR.BackColor
-            mText.ForeColor = CONFIG.EDITEUR.NORMALE.Couleur
+            mText.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.BackColor
+            mText.ForeColor = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.NORMALE.Couleur
         End Set
 
         Get
@@ -412,7 +412,7 @@ Public Class ClasseDatabaseEDITEUR
 #Region "SYSTEME D'EVENEMENTS"
 
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mText.TextChanged
         If IsChangePGMEDIT = True Then Exit Sub
         If mText.Text.Length > 2 AndAlso (mText.Lines.Length > 1 And mText.GetLineFromCharIndex(mText.SelectionStart) > 0) Then
             ' This runs only when the caret is at the start of a line (its line differs from that
@@ -437,14 +437,14 @@ Public Class ClasseDatabaseEDITEUR
     Public Sub Undo()
         mRedo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mUndo.Item(mUndo.Count - 1)
+        RemplaceSelectionRtf(mText, mUndo.Item(mUndo.Count - 1))
         mUndo.Remove(mUndo.Count - 1)
     End Sub
 
     Public Sub Redo()
         mUndo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mRedo.Item(mRedo.Count - 1)
+        RemplaceSelectionRtf(mText, mRedo.Item(mRedo.Count - 1))
         mRedo.Remove(mRedo.Count - 1)
     End Sub
     Public Sub Copy()
@@ -568,7 +568,7 @@ Public Class ClasseDatabaseEDITEUR
         Dim glist As MyProc
         Dim j As Integer
         Dim st As String
-        glist = CONFIG.GENERAL.mProcs(Procedure)
+        glist = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(Procedure)
         For j = 0 To glist.Count - 1
             st &= vbTab & glist(j).Nom & vbCrLf
         Next j
@@ -597,7 +597,7 @@ Public Class ClasseDatabaseEDITEUR
 
         For Each dvNum In CType(TabFonctions, IDictionary)
             fNum = CType(dvNum.Value, MyTabFonc)
-            If fNum.TypeDeLaFonction = MyTabFonc.TypeDeFonction.NUMMER Then st = st & vbTab & fNum.NomDeLaFonctionUpper & "(" & fNum.ParametresDeLaFonction & ")" & " as " & fNum.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fNum.DefinitionDeLaFonction & vbCrLf
+            If fNum.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Numerique Then st = st & vbTab & fNum.NomDeLaFonctionUpper & "(" & fNum.ParametresDeLaFonction & ")" & " as " & fNum.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fNum.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -613,7 +613,7 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions Dates" & vbCrLf
         For Each dvTime In CType(TabFonctions, IDictionary)
             fTime = CType(dvTime.Value, MyTabFonc)
-            If fTime.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DATETIME Then st = st & vbTab & fTime.NomDeLaFonctionUpper & "(" & fTime.ParametresDeLaFonction & ")" & " as " & fTime.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fTime.DefinitionDeLaFonction & vbCrLf
+            If fTime.TypeDeLaFonction = MyTabFonc.TypeDeFonction.DateHeure Then st = st & vbTab & fTime.NomDeLaFonctionUpper & "(" & fTime.ParametresDeLaFonction & ")" & " as " & fTime.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fTime.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -621,7 +621,7 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions Chaînes de caractères" & vbCrLf
         For Each dvChar In CType(TabFonctions, IDictionary)
             fChar = CType(dvChar.Value, MyTabFonc)
-            If fChar.TypeDeLaFonction = MyTabFonc.TypeDeFonction.CHAIN Then st = st & vbTab & fChar.NomDeLaFonctionUpper & "(" & fChar.ParametresDeLaFonction & ")" & " as " & fChar.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fChar.DefinitionDeLaFonction & vbCrLf
+            If fChar.TypeDeLaFonction = MyTabFonc.TypeDeFonction.ChaineDeCaracteres Then st = st & vbTab & fChar.NomDeLaFonctionUpper & "(" & fChar.ParametresDeLaFonction & ")" & " as " & fChar.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fChar.DefinitionDeLaFonction & vbCrLf
         Next
 
         st = st & vbCrLf
@@ -629,16 +629,16 @@ Public Class ClasseDatabaseEDITEUR
         st = st & "Fonctions diverses" & vbCrLf
         For Each dvDiv In CType(TabFonctions, IDictionary)
             fDiv = CType(dvDiv.Value, MyTabFonc)
-            If fDiv.TypeDeLaFonction = MyTabFonc.TypeDeFonction.HIDDEN Then st = st & vbTab & fDiv.NomDeLaFonctionUpper & "(" & fDiv.ParametresDeLaFonction & ")" & " as " & fDiv.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fDiv.DefinitionDeLaFonction & vbCrLf
+            If fDiv.TypeDeLaFonction = MyTabFonc.TypeDeFonction.Divers Then st = st & vbTab & fDiv.NomDeLaFonctionUpper & "(" & fDiv.ParametresDeLaFonction & ")" & " as " & fDiv.ReturnTypeDeLaFonction & vbTab & vbTab & " : " & fDiv.DefinitionDeLaFonction & vbCrLf
         Next
 
         Return st
     End Function
     Public Function ListeFoncMat() As String
         Dim st As String
-        Dim gfunc As MyDefFONC
+        Dim gfunc As Configuration.MyDefFONC
         st = st & "Fonctions Matricielles" & vbCrLf
-        For Each gfunc In CONFIG.EDITEUR.FonctionsMatrix
+        For Each gfunc In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FonctionsMatrix
             st = st & vbTab & gfunc.NomDeLaFonction.ToUpper & "(" & gfunc.ParametresDeLaFonction & ") as " & gfunc.TypeDeLaFonction & vbTab & " : " & gfunc.DefinitionDeLaFonction & vbCrLf
         Next
         Return st
@@ -647,8 +647,8 @@ Public Class ClasseDatabaseEDITEUR
     Public Function ListeDesProc() As String
         Dim lp As Short
         Dim St As String
-        For lp = 0 To CONFIG.GENERAL.mProcs.Count - 1
-            St = St & vbTab & CONFIG.GENERAL.mProcs(lp).NomProc & vbCrLf
+        For lp = 0 To Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs.Count - 1
+            St = St & vbTab & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mProcs(lp).NomProc & vbCrLf
         Next
         Return St
     End Function
@@ -720,7 +720,7 @@ Public Class ClasseDatabaseEDITEUR
         Else
             ' Words without '%' are looked up only when the line's analysis places them inside a
             ' tabular function.
-            If TypePos = MyCodeFonctions.TypeWhereAreWe.FONCTIONTAB Then
+            If TypePos = MyCodeFonctions.TypeWhereAreWe.inTAB Then
                 FonctionTest = onFonctionTab(Mot)
             End If
         End If
@@ -736,8 +736,8 @@ Public Class ClasseDatabaseEDITEUR
     Private Function onMacroSub(ByVal Mot As String) As Boolean
         ' Macros are keyed without the leading '%'. A macro with an empty body gets no tooltip,
         ' and the function returns False.
-        If Not CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
-        Dim Fonc As MySubRoutine = CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.ContainsKey(Mot.Substring(1)) Then Return False
+        Dim Fonc As Configuration.MySubRoutine = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros(Mot.Substring(1))
         If Fonc.CorpsDeLaSubroutine <> Nothing Then
             mToolDesc.MacroSub = Fonc
             If mToolDesc.Visible = False Then
@@ -785,15 +785,15 @@ Public Class ClasseDatabaseEDITEUR
                 If mToolLV.Visible = True Then
                     ' Painting of both controls is suspended here and resumed with a refresh in
                     ' mText_KeyUp. The two must stay paired, or the controls stop repainting.
-                    SendMessage(mText.Handle, WM_SETREDRAW, 0, New IntPtr(0))
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+                    mText.SuspendLayout()
+                    mNum.SuspendLayout()
                 End If
         End Select
 
     End Sub
     Private Sub mText_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles mText.KeyUp
         Dim TT As ToolTip
-        Dim Abbr As MyAbbreviations
+        Dim Abbr As Configuration.MyAbbreviations
         Dim StelS As Integer
         ' Any key released with Ctrl down skips all the analysis below.
         If e.Control Then Exit Sub
@@ -815,9 +815,9 @@ Public Class ClasseDatabaseEDITEUR
                         CacheAide()
                         ArrowMoveOnly(mText.SelectionStart)
                     End If
-                    SendMessage(mText.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mText.ResumeLayout()
                     mText.Refresh()
-                    SendMessage(mNum.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+                    mNum.ResumeLayout()
                     mNum.Refresh()
 
                 Else
@@ -854,7 +854,7 @@ Public Class ClasseDatabaseEDITEUR
         End If
 
         TT = CType(mText.Parent, DatabaseEditeurControl).TTip
-        Abbr = CONFIG.EDITEUR.Abbreviations
+        Abbr = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         Select Case e.KeyCode
             Case Keys.Tab
                 If TT.Active = True Then
@@ -891,12 +891,12 @@ Public Class ClasseDatabaseEDITEUR
     End Sub
 
     Public Sub IsAbbreviation()
-        Dim Abbr As MyAbbreviations
+        Dim Abbr As Configuration.MyAbbreviations
         Dim Abb As SortedDictionary(Of String, String)
         Dim CleAbb As KeyValuePair(Of String, String)
         Dim bl As Boolean
         Dim TT As ToolTip
-        Abbr = CONFIG.EDITEUR.Abbreviations
+        Abbr = Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.Abbreviations
         TT = CType(mText.Parent, DatabaseEditeurControl).TTip
 
         Abb = Abbr
@@ -957,8 +957,8 @@ Public Class ClasseDatabaseEDITEUR
                 Dim ind As Integer = -1
                 j = 0
                 Dim GK As String
-                Dim MyF As KeyValuePair(Of String, MySubRoutine)
-                For Each MyF In CONFIG.EDITEUR.FoncMacros
+                Dim MyF As KeyValuePair(Of String, Configuration.MySubRoutine)
+                For Each MyF In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                     GK = "%" & MyF.Value.NomDeLaSubroutine
                     ' ind is the position of the first macro whose "%name" starts with the
                     ' upper-cased prefix. It indexes mToolLV.Items, so it relies on the list being
@@ -967,14 +967,14 @@ Public Class ClasseDatabaseEDITEUR
                     j = j + 1
                 Next
                 ' The list is refilled only when it is hidden or the macro count has changed.
-                If mToolLV.Visible = False Or mToolLV.Items.Count <> CONFIG.EDITEUR.FoncMacros.Count Then
+                If mToolLV.Visible = False Or mToolLV.Items.Count <> Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros.Count Then
                     mToolLV.BeginUpdate()
                     mToolLV.SetBounds(RefPoint.X, RefPoint.Y, 150, 200)
                     mToolLV.Items.Clear()
                     mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                     mToolLV.SelectionStart = mText.SelectionStart
-                    Dim MyF2 As KeyValuePair(Of String, MySubRoutine)
-                    For Each MyF2 In CONFIG.EDITEUR.FoncMacros
+                    Dim MyF2 As KeyValuePair(Of String, Configuration.MySubRoutine)
+                    For Each MyF2 In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
                         GK = "%" & MyF2.Value.NomDeLaSubroutine
                         mToolLV.Items.Add(GK)
                         mToolLV.Items(mToolLV.Items.Count - 1).ImageIndex = 0
