@@ -1,6 +1,6 @@
 Imports SELRAZO.Config
 Imports SELRAZO.Parseur
-Imports SELRAZO.Utilities.Formats.MSH
+Imports SELRAZO.Config.Formats.MSH
 Imports SELRAZO.Utilities.Serialisation
 Imports SELRAZO.Utilities.Formes.Proprietes
 Imports SELRAZO.Windows.Forms

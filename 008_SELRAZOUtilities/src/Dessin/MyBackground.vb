@@ -5,7 +5,7 @@ Imports Selrazo.Utilities.Formes
 Imports Selrazo.Utilities.Formes.Proprietes
 Imports System.Xml.XPath
 Imports Selrazo.Utilities.Formats
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Utilities.Dessin.Backgrounds
 Imports Selrazo.Utilities.Schemas
 

@@ -1101,7 +1101,7 @@ Namespace Dessin
 
             ' The flags byte is at Index + 30. BA(0) gates the rest, and BA(1) is IsBord. B must
             ' hold at least Index + 100 bytes.
-            BA = Selrazo.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 30))
+            BA = MyConvert.GetBool(B(Index + 30))
 
             If BA(0) Then
                 Bord.IsBord = BA(1)

@@ -1047,7 +1047,7 @@ Partial Public Class MyBordReseau
     ''' an existing file.
     ''' </summary>
     Public Shared Sub CreateAssemblyFile()
-        Dim Chemin As String = Fonctions.RenvoiFichier("COULEURS.Bords.Liste.xml")
+        Dim Chemin As String = Config.Fonctions.RenvoiFichier("COULEURS.Bords.Liste.xml")
         Dim sw As StringBuilder = New StringBuilder
 
         sw.Append("<?xml version='1.0' encoding='UTF-8'?>")
@@ -1465,7 +1465,7 @@ Partial Public Class MyBordReseau
     ''' </summary>
     Public Sub SaveXML(ByVal Nom As String)
 
-        Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+        Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
         Path = Path & ".xml"
         Dim fs As FileStream = New FileStream(Path, FileMode.Create)
 
@@ -1556,7 +1556,7 @@ Partial Public Class MyBordReseau
 
         Else
 
-            Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+            Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
             Path = Path & ".xml"
             Dim myB As MyBordReseau = OpenPath(Path, Nom)
             If Not myB Is Nothing Then
@@ -1627,7 +1627,7 @@ Partial Public Class MyBordReseau
         If IsAssembly(Nom) = True Then
             Return False
         ElseIf IsUserFile(Nom) = True Then
-            Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+            Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
             Path = Path & ".xml"
             System.IO.File.Delete(Path)
             GetListe(True)
@@ -1643,9 +1643,9 @@ Partial Public Class MyBordReseau
     ''' OpenPath can read. A file that fails to load does not count.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-            If Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) = True Then
-                Dim di As DirectoryInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) = True Then
+                Dim di As DirectoryInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                 Dim fi As FileInfo() = di.GetFiles("*.xml")
                 Dim f As FileInfo
                 If fi.Length > 0 Then
@@ -1656,7 +1656,7 @@ Partial Public Class MyBordReseau
                         If NomBord.ToUpper.StartsWith("BORD.") Then
                             NomBord = NomBord.Substring(5)
                             If NomBord.ToUpper = Nom.ToUpper Then
-                                Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+                                Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
                                 Path = Path & ".xml"
                                 Dim myB As MyBordReseau = OpenPath(Path, Nom)
                                 If Not myB Is Nothing Then
@@ -1736,7 +1736,7 @@ Partial Public Class MyBordReseau
     ''' </summary>
     Public Shared Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As MyBordReseau
         Dim myBorde As MyBordReseau = New MyBordReseau
-        Dim Bo() As Boolean = MSH.MyConvert.GetBool(B(Index + 30))
+        Dim Bo() As Boolean = MyConvert.GetBool(B(Index + 30))
         If Bo(0) Then
             myBorde.IsBord = Bo(1)
             ' Three bytes R, G, B at Index + 80; alpha is always 255.

@@ -1,4 +1,4 @@
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Utilities.Formats.SIG
 Imports System.Drawing.Drawing2D
 Imports Selrazo.Utilities.Formes.Proprietes

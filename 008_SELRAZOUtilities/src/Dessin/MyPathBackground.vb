@@ -149,7 +149,7 @@ Public Class MyPathBackground
     Dim bol() As Boolean
 
     'Option Backgroundon
-    bol = SELRAZO.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 29))
+    bol = MyConvert.GetBool(B(Index + 29))
 
     If bol(0) Then
       Back.IsBack = bol(1)
@@ -182,7 +182,7 @@ Public Class MyPathBackground
     Dim bol() As Boolean
 
     'Option BORDURE
-    bol = SELRAZO.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 30))
+    bol = MyConvert.GetBool(B(Index + 30))
     If bol(0) Then
       Bord.IsBord = bol(1)
       Bord.Color1 = Color.FromArgb(CInt(B(Index + 80)), CInt(B(Index + 81)), CInt(B(Index + 82)))
@@ -658,9 +658,9 @@ Public Class MyPathBackground
   End Function
   ''FILE
   Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-    If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-      If IO.Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
-        Dim mDirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+      If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+        Dim mDirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
         Dim mFilesInfo() As IO.FileInfo = mDirInfo.GetFiles("*.xml")
         If mFilesInfo.Length > 0 Then
           For Each Fi As IO.FileInfo In mFilesInfo
@@ -735,9 +735,9 @@ Public Class MyPathBackground
         lCouleurNom.Add(lCouleur(i).Nom)
       Next
 
-      If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-        If IO.Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
-          Dim mDirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+      If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+        If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+          Dim mDirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
           Dim mFilesInfo() As IO.FileInfo = mDirInfo.GetFiles("*.xml")
           If mFilesInfo.Length > 0 Then
             For Each Fi2 As IO.FileInfo In mFilesInfo
@@ -820,11 +820,11 @@ Public Class MyPathBackground
   Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
     ' Loads Defaut first, then the serialized values overwrite it.
     Me.New()
-    Serialisation.MySerialiseur.SetValues(Me, info)
+    MySerialiseur.SetValues(Me, info)
   End Sub
 
   Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-    Serialisation.MySerialiseur.GetValues(Me, info)
+    MySerialiseur.GetValues(Me, info)
   End Sub
 #End Region
 

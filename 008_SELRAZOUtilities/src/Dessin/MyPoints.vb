@@ -314,10 +314,10 @@ Namespace Dessin
     End Sub
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         Me.New()
-        Serialisation.MySerialiseur.SetValues(Me, info, GetType(MyPoint), True, False)
+        MySerialiseur.SetValues(Me, info, GetType(MyPoint), True, False)
     End Sub
     Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-        Serialisation.MySerialiseur.GetValues(Me, info, GetType(MyPoint), True, False)
+        MySerialiseur.GetValues(Me, info, GetType(MyPoint), True, False)
     End Sub
 End Class
 End Namespace

@@ -3,7 +3,7 @@ Imports System
 Imports System.IO
 Imports System.Drawing.Drawing2D
 Imports SELRAZO.Config
-Imports SELRAZO.Utilities.Formats.MSH
+Imports SELRAZO.Config.Formats.MSH
 Imports SELRAZO.Utilities.Formats
 Imports System.Xml
 Imports System.Xml.XPath
@@ -253,8 +253,8 @@ Namespace Dessin
             ' Sizes use ToString, so they follow the current culture's decimal separator.
             If IsSymbol And Not Me.mSymbol Is Nothing Then
                 If mSymbol.Fichier <> "" Then
-                    Dim NF As String = Fonctions.RenvoiFichier(Me.mSymbol.Fichier)
-                    If NF <> "" Then S &= " Symbole = '" & Fonctions.Get_Librairie_Dot_Nom_FromFile(NF) & "' ;"
+                    Dim NF As String = Config.Fonctions.RenvoiFichier(Me.mSymbol.Fichier)
+                    If NF <> "" Then S &= " Symbole = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(NF) & "' ;"
                 End If
             Else
                 S &= " Puce = " & Puce.ToString
@@ -326,7 +326,7 @@ Namespace Dessin
             MyXML.SetBalise(s, niveau + 1, "IsSymbol", IsSymbol.ToString)
             ' IsSymbol True requires mSymbol to be set, since its file name is read here.
             If IsSymbol Then
-                MyXML.SetBalise(s, niveau + 1, "Symbole", Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.mSymbol.Fichier))
+                MyXML.SetBalise(s, niveau + 1, "Symbole", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.mSymbol.Fichier))
             Else
                 ' An empty Symbole element keeps the same element list whether or not a symbol is
                 ' used.
@@ -348,7 +348,7 @@ Namespace Dessin
         End Function
         Public Sub SaveXML(ByVal Nom As String)
             Dim FileN As String
-            FileN = Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
+            FileN = Config.Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
             FileN &= "." & "xml"
             ' FileMode.Create overwrites an existing file of that name.
             Dim FS As New System.IO.FileStream(FileN, IO.FileMode.Create)
@@ -420,7 +420,7 @@ Namespace Dessin
                 Return P
             Else 'c'est un fichier utilisateur
                 Dim FileN As String
-                FileN = Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
+                FileN = Config.Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
                 FileN &= "." & "xml"
                 Dim P As MyPuce = OpenPath(FileN, Nom)
                 If P IsNot Nothing Then
@@ -453,7 +453,7 @@ Namespace Dessin
             If IsAssembly(Nom) Then Return False
             If IsUserFile(Nom) Then
                 Dim FileN As String
-                FileN = Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
+                FileN = Config.Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
                 FileN &= "." & "xml"
                 System.IO.File.Delete(FileN)
                 MyPuce.GetListe(True)
@@ -478,7 +478,7 @@ Namespace Dessin
                                 N = N.Substring(5)
                                 If N.ToUpper = Nom.ToUpper Then 'ok on charge ce fichier user
                                     Dim FileN As String
-                                    FileN = Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
+                                    FileN = Config.Fonctions.RenvoiFichier("COULEURS.Puce." & Nom, "")
                                     FileN &= "." & "xml"
                                     Dim P As MyPuce = MyPuce.OpenPath(FileN, Nom)
                                     If P IsNot Nothing Then Return True
@@ -1102,11 +1102,11 @@ Lb:         'CONSTRUCTION DES ELEMENTS
             ' ones are applied.
             MyClass.New()
 
-            Serialisation.MySerialiseur.SetValues(Me, info)
+            MySerialiseur.SetValues(Me, info)
         End Sub
         Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
 
-            Serialisation.MySerialiseur.GetValues(Me, info)
+            MySerialiseur.GetValues(Me, info)
 
         End Sub
 #End Region

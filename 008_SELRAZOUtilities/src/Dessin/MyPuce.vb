@@ -414,7 +414,7 @@ End Enum
   Hauteur = BitConverter.ToInt16(B, Index + 6)
   Bounds = New Rectangle(X, Y, Largeur, Hauteur)
   Puce = CType(B.GetValue(Index + 8), TypeDePuce)
-  Dim T5() As Boolean = Formats.MSH.MyConvert.GetBool(CByte(B(Index + 9)))
+  Dim T5() As Boolean = MyConvert.GetBool(CByte(B(Index + 9)))
   Me.IsSymbol = T5(0)
   Index += 10
 
@@ -459,7 +459,7 @@ End Enum
   ' CByte throws OverflowException for a type value above 255. Aucune (99) still fits.
   FW.Write(CByte(Puce))
   O(0) = IsSymbol
-  FW.Write(Formats.MSH.MyConvert.BoolToByte(O))
+  FW.Write(MyConvert.BoolToByte(O))
   Dim Bt() As Byte
   ReDim Bt(0 To 99)
   If Not Back.Interieur Is Nothing Then

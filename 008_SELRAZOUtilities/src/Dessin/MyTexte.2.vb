@@ -8,7 +8,7 @@ Imports SELRAZO.Utilities.Formes
 Imports SELRAZO.Config
 Imports SELRAZO.Config.Index
 Imports SELRAZO.Data
-Imports SELRAZO.Utilities.Formats.MSH
+Imports SELRAZO.Config.Formats.MSH
 Imports System.Runtime.Serialization
 Imports System.Security.Permissions
 Imports SELRAZO.Utilities.Serialisation
@@ -585,7 +585,7 @@ Namespace Dessin
             End If
             Me.Texte = Texte
 
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim Rect, RForme As Rectangle
             Dim mGraphicsState As Drawing2D.GraphicsState
             Dim Size As SizeF = GetSize(g)
@@ -595,14 +595,14 @@ Namespace Dessin
             RForme = New Rectangle(CInt(-Size.Width / 2), CInt(-Size.Height / 2), CInt(Size.Width), CInt(Size.Height))
             Dim d As Integer = CInt(Math.Max(Size.Width, Size.Height))
             Rect = New Rectangle(CInt((-d) / 2), CInt((-d) / 2), d, d)
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
             Dim PosText As Point
             ' Arc.Draw receives F in its drawing form. The straight path switches back to the
             ' export form.
             If Me.IsArc Then
                 Me.Arc.Draw(g, Me, x, y)
             Else
-                F = CONFIG.CARTE.GetFontExport(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
                 PosText = GetDecalagePosition(g)
 
                 ' The arrow is drawn first, outside the saved transform, from the shifted label
@@ -663,7 +663,7 @@ Namespace Dessin
             End If
             Me.MacroTexte = Texte
 
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim Size As SizeF = GetSize(g)
             Dim d As Integer = CInt(Math.Max(Size.Width, Size.Height))
             Back.Back.DrawRectangle(g, Rectangle.Round(RText))
@@ -682,14 +682,14 @@ Namespace Dessin
             End If
             Me.MacroTexte = Texte
 
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim Rect, RForme As Rectangle
             Dim mGraphicsState As Drawing2D.GraphicsState
             Dim Size As SizeF = GetSize(g)
             RForme = New Rectangle(CInt(-Size.Width / 2), CInt(-Size.Height / 2), CInt(Size.Width), CInt(Size.Height))
             Dim d As Integer = CInt(Math.Max(Size.Width, Size.Height))
             Rect = New Rectangle(CInt((-d) / 2), CInt((-d) / 2), d, d)
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
             If mPosText <> TypePositionTexte.Libre Then
                 Dim PosTitre As Point = GetPositionTitre(Rectangle.Round(g.VisibleClipBounds))
                 If PosTitre.X > 0 And PosTitre.Y > 0 Then
@@ -701,7 +701,7 @@ Namespace Dessin
             If Me.IsArc Then
                 Me.Arc.Draw(g, Me, x, y)
             Else
-                F = CONFIG.CARTE.GetFontExport(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
                 If (Me.mOffset.X <> 0 Or Me.mOffset.Y <> 0) AndAlso Me.mFleche.mBack.Bord.IsBord = True Then
                     ' Here the arrow starts at the offset point, without the position shift used
@@ -798,7 +798,7 @@ Namespace Dessin
             ' F is switched to its export form while text is measured and drawn, and back to its
             ' drawing form at the end. Every draw path here pairs the two calls, so an exit
             ' between them would leave F in the export form.
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
 
 
@@ -852,7 +852,7 @@ Namespace Dessin
             End If
 
 
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
         End Sub
 
         Private Function GetCleanText(ByVal text As String) As String
@@ -1031,7 +1031,7 @@ Namespace Dessin
         End Sub
 
         Public Sub DrawTexteWithBold(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
@@ -1127,7 +1127,7 @@ Namespace Dessin
                 End If
             End If
 
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
         End Sub
 
@@ -1139,7 +1139,7 @@ Namespace Dessin
 
         Public Sub PrintTexte(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
 
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
@@ -1170,7 +1170,7 @@ Namespace Dessin
             Next
 
 
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
         End Sub
 
@@ -2380,9 +2380,9 @@ Namespace Dessin
         ''' OpenPath.
         ''' </summary>
         Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-                If IO.Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
-                    Dim dir As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+                If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+                    Dim dir As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                     Dim fileinfos As IO.FileInfo() = dir.GetFiles("*.xml")
                     If fileinfos.Length > 0 Then
                         For Each FI As IO.FileInfo In fileinfos

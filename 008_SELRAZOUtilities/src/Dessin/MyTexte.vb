@@ -11,7 +11,7 @@ Imports System.IO
 Imports Selrazo.Config
 Imports Selrazo.Config.Index
 Imports Selrazo.Utilities.Formes.Proprietes
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Utilities.Titres
 
 Imports Selrazo.Parseur
@@ -605,7 +605,7 @@ Partial Public Class MyTexte
       Me.Texte = WordWrap(Me.Texte, WrapCount)
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' The size and both rectangles are measured with the export font. The arc path then draws with
     ' the drawing font, and the rest switches back to the export font.
@@ -619,14 +619,14 @@ Partial Public Class MyTexte
     ' RCercle avec le rayon MINI/2 est placé sur le 3/4 en haut à droite du centre
     Dim RCercle As Rectangle = New Rectangle(CInt(-Mini / 2), CInt(-Mini / 2), Mini, Mini)
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
     If IsArc Then
       Arc.Draw(g, Me, x, y)
       Exit Sub
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim P As Point = GetDecalagePosition(g)
     ' FLECHE : Dessine la flèche, sans décalage du cadre
@@ -695,7 +695,7 @@ Partial Public Class MyTexte
 
     MacroTexte = Texte
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim mSize As SizeF = GetSize(g)
     Dim Mini As Integer = CInt(Math.Max(mSize.Width, mSize.Height))
@@ -723,7 +723,7 @@ Partial Public Class MyTexte
 
     MacroTexte = Texte
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim mSize As SizeF = GetSize(g)
     Dim RText As Rectangle = New Rectangle(CInt(-mSize.Width / 2), CInt(-mSize.Height / 2), CInt(mSize.Width), CInt(mSize.Height))
@@ -732,7 +732,7 @@ Partial Public Class MyTexte
     ' RCercle avec le rayon MINI/2 est placé sur le 3/4 en haut à droite du centre
     Dim RCercle As Rectangle = New Rectangle(CInt(-Mini / 2), CInt(-Mini / 2), Mini, Mini)
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
     If mPosText <> TypePositionTexte.Libre Then
       Dim P As Point = GetPositionTitre(Rectangle.Round(g.VisibleClipBounds))
@@ -748,7 +748,7 @@ Partial Public Class MyTexte
       Exit Sub
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' FLECHE : Dessine la flèche, sans décalage du cadre
     If mOffset.X <> 0 Or mOffset.Y <> 0 Then
@@ -885,7 +885,7 @@ Partial Public Class MyTexte
   Private Sub DrawNormalString(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
     ' Draws with the export font, then switches F back to the drawing font at the end, so callers
     ' see the drawing font afterwards.
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -948,7 +948,7 @@ Partial Public Class MyTexte
       g.DrawString(Texte, F, BackTexte.Interieur.GetBrush(RText), RText, SF)
     End If
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
   End Sub
 
   Private Function GetCleanText(ByVal text As String) As String
@@ -1124,7 +1124,7 @@ Partial Public Class MyTexte
   End Sub
 
   Public Sub DrawTexteWithBold(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -1229,7 +1229,7 @@ Partial Public Class MyTexte
 
     End If
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
 
   End Sub
@@ -1239,7 +1239,7 @@ Partial Public Class MyTexte
   End Function
   Public Sub PrintTexte(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -1268,7 +1268,7 @@ Partial Public Class MyTexte
 
     Next
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
   End Sub
 
@@ -1707,7 +1707,7 @@ Partial Public Class MyTexte
     ByteProp(0) = IsTitre
     ByteProp(1) = IsArc
 
-    FW.Write(Formats.MSH.MyConvert.BoolToByte(ByteProp))
+    FW.Write(MyConvert.BoolToByte(ByteProp))
 
     ' ******************************************************************************
     ' N° : ZZZ Les couleurs des textes

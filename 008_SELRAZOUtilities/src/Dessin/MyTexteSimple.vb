@@ -12,7 +12,7 @@ Imports System.IO
 Imports System.Text
 Imports Selrazo.Utilities.Formes
 Imports Selrazo.Utilities.Titres
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Config
 Imports Selrazo.Config.Index
 Imports Selrazo.Config.Déclarations

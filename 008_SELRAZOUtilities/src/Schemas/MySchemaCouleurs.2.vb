@@ -598,9 +598,9 @@ Namespace Schemas
         Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
 
             'teste si le schéma existe dans la bibliothèque de l'utilisateur
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
                 Dim mFileInfo() As FileInfo
-                Dim mDir As New DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                Dim mDir As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                 mFileInfo = mDir.GetFiles("*.xml")
 
                 If mFileInfo.Length > 0 Then
@@ -700,9 +700,9 @@ Namespace Schemas
                 Next
 
                 'import des fichiers xml de l'utilisateur
-                If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
 
-                    Dim mDir As New DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                    Dim mDir As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                     Dim mFileInfo() As FileInfo
                     mFileInfo = mDir.GetFiles("*.xml")
 
@@ -807,9 +807,9 @@ Namespace Schemas
             Next
 
             'import des fichiers selrazo de l'utilisateur
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
 
-                Dim mDir As New DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                Dim mDir As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                 Dim mFileInfo() As FileInfo
                 mFileInfo = mDir.GetFiles("*.selrazo")
 
@@ -895,11 +895,11 @@ Namespace Schemas
             Next
 
             'Teste la présence d'un fichier Cynorel chez l'utilisateur
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
 
                 ' Windows file names ignore case, so the upper-case extension still finds
                 ' ".selrazo" files.
-                Dim nomfichier As String = CONFIG.GENERAL.mLibs.Chemin("COULEURS") & "\" & Nom & ".SELRAZO"
+                Dim nomfichier As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS") & "\" & Nom & ".SELRAZO"
                 If File.Exists(nomfichier) Then
                     Dim TSelrazo As New MyTable
                     TSelrazo.Fichier = nomfichier

@@ -174,9 +174,9 @@ Namespace Symboles
         ''' </summary>
         Public Sub Save(ByVal Fichier As String)
             Dim a As New Formats.MIS.MyMIS
-            Dim p As String = Fonctions.RenvoiFichier(Fichier, "mis", False)
+            Dim p As String = Config.Fonctions.RenvoiFichier(Fichier, "mis", False)
             a.SaveSymbol(p, Me)
-            Me.Fichier = Fonctions.Get_Librairie_Dot_Nom_FromFile(p)
+            Me.Fichier = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(p)
         End Sub
 
         ''' <summary>
@@ -184,7 +184,7 @@ Namespace Symboles
         ''' </summary>
         Public Function GetBytes() As Byte()
             Dim mys As New Formats.MIS.MyMIS
-            Dim s As String = Fonctions.GetFreeFile("TEMP", "SymbolTemp", ".mis")
+            Dim s As String = Config.Fonctions.GetFreeFile("TEMP", "SymbolTemp", ".mis")
             mys.SaveSymbol(s, Me)
             Dim b() As Byte = mys.GetByteArray(s)
             IO.File.Delete(s)
@@ -272,9 +272,9 @@ Namespace Symboles
         Public Shared Function Open(ByVal Fichier As String) As MySymbole
             Dim mys As New Formats.MIS.MyMIS
             Try
-                Dim s As String = Fonctions.RenvoiFichier(Fichier, "mis", False)
+                Dim s As String = Config.Fonctions.RenvoiFichier(Fichier, "mis", False)
                 mys.Lance(s)
-                mys.Symbol.Fichier = Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
+                mys.Symbol.Fichier = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
                 Return mys.Symbol
             Catch ex As Exception
             End Try
@@ -305,9 +305,9 @@ Namespace Symboles
             Else
                 Try
                     Dim mys As New Formats.MIS.MyMIS
-                    Dim s As String = Fonctions.RenvoiFichier(Fichier, "mis", False)
+                    Dim s As String = Config.Fonctions.RenvoiFichier(Fichier, "mis", False)
                     mys.Lance(s)
-                    mys.Symbol.Fichier = Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
+                    mys.Symbol.Fichier = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
                     Return mys.Symbol
                 Catch ex As Exception
                 End Try
@@ -322,9 +322,9 @@ Namespace Symboles
             Else
                 Try
                     Dim mys As New Formats.MIS.MyMIS
-                    Dim s As String = Fonctions.RenvoiFichier(Fichier, "mis", False)
+                    Dim s As String = Config.Fonctions.RenvoiFichier(Fichier, "mis", False)
                     mys.Lance(s)
-                    mys.Symbol.Fichier = Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
+                    mys.Symbol.Fichier = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
                     Return mys.Symbol
                 Catch ex As Exception
                 End Try
@@ -340,9 +340,9 @@ Namespace Symboles
         Public Shared Function Open(ByVal Fichier As String, ByVal RF As RectangleF) As MySymbole
             Dim mys As New Formats.MIS.MyMIS
             Try
-                Dim s As String = Fonctions.RenvoiFichier(Fichier, "mis", False)
+                Dim s As String = Config.Fonctions.RenvoiFichier(Fichier, "mis", False)
                 mys.Lance(s)
-                mys.Symbol.Fichier = Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
+                mys.Symbol.Fichier = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(s)
                 Dim mrf As MyRectangleF = mys.Symbol.GetBounds
                 Dim p As Double = Math.Min(RF.Width / mrf.Width, RF.Height / mrf.Height)
                 mys.Symbol.Inflate(p)
@@ -414,9 +414,9 @@ Namespace Symboles
                     l.Add(n)
                 End If
             Next
-            If CONFIG.GENERAL.mLibs.NomExist("SYMBOLES") Then
-                If IO.Directory.Exists(CONFIG.GENERAL.mLibs("SYMBOLES")) Then
-                    Dim di As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("SYMBOLES"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("SYMBOLES") Then
+                If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("SYMBOLES")) Then
+                    Dim di As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("SYMBOLES"))
                     Dim f As IO.FileInfo() = di.GetFiles("*.mis")
                     If f.Length > 0 Then
                         For Each Fi As System.IO.FileInfo In f
@@ -450,9 +450,9 @@ Namespace Symboles
                     l.Add(n)
                 End If
             Next
-            If CONFIG.GENERAL.mLibs.NomExist("SYMBOLES") Then
-                If IO.Directory.Exists(CONFIG.GENERAL.mLibs("SYMBOLES")) Then
-                    Dim di As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("SYMBOLES"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("SYMBOLES") Then
+                If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("SYMBOLES")) Then
+                    Dim di As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("SYMBOLES"))
                     Dim f As IO.FileInfo() = di.GetFiles("*.mis")
                     If f.Length > 0 Then
                         For Each Fi As System.IO.FileInfo In f

@@ -155,7 +155,7 @@ Partial Public Class MySymboleButton
         Set(ByVal value As String)
             ' A name whose .mat file, as resolved by RenvoiFichier, does not exist is ignored and
             ' the previous value kept.
-            If File.Exists(Fonctions.RenvoiFichier(value, ".mat", False)) Then
+            If File.Exists(Config.Fonctions.RenvoiFichier(value, ".mat", False)) Then
                 Me.mPGMAction = value
             End If
         End Set
@@ -335,13 +335,13 @@ Partial Public Class MySymboleButton
     End Function
 
     Friend Function IsPGMAction() As Boolean
-        If File.Exists(Fonctions.RenvoiFichier(mPGMAction, ".mat", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(mPGMAction, ".mat", False)) Then
             Return True
         End If
         Return False
     End Function
     Friend Function IsPGMActionUnchecked() As Boolean
-        If File.Exists(Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)) Then
             Return True
         End If
         Return False
@@ -353,7 +353,7 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Friend Function GetPGMAction() As String
         Dim Objet As New System.Windows.Forms.RichTextBox
-        Dim Fichier As String = Fonctions.RenvoiFichier(mPGMAction, ".mat", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier(mPGMAction, ".mat", False)
         Try
             Objet.LoadFile(Fichier)
         Catch ex As Exception
@@ -376,7 +376,7 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Friend Function GetPGMActionUnchecked() As String
         Dim Objet As New System.Windows.Forms.RichTextBox
-        Dim Fichier As String = Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)
         Try
             Objet.LoadFile(Fichier)
         Catch ex As Exception
@@ -924,8 +924,8 @@ Partial Public Class MySymboleButton
         End If
 
         mT = N.Select("FichierSymbole")
-        If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-            Me.GetProprieteFromSymbole(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+        If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+            Me.GetProprieteFromSymbole(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
         End If
 
         '*****************************************************************************
@@ -954,8 +954,8 @@ Partial Public Class MySymboleButton
             End If
 
             mT = N.Select("FichierSymboleUnchecked")
-            If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+            If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
             End If
 
         End If
@@ -1005,8 +1005,8 @@ Partial Public Class MySymboleButton
 
         mT = N.Select("FichierSymbole")
         mT.MoveNext()
-        If mT.Current.Value <> "" AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-            Me.GetProprieteFromSymbole(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+        If mT.Current.Value <> "" AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+            Me.GetProprieteFromSymbole(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
         End If
 
         '*****************************************************************************
@@ -1033,8 +1033,8 @@ Partial Public Class MySymboleButton
             End If
 
             mT = N.Select("FichierSymboleUnchecked")
-            If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+            If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
             End If
 
         End If
@@ -1085,7 +1085,7 @@ Partial Public Class MySymboleButton
 
         ' FichierSymbole is written only while its file exists, so a file that has moved drops the
         ' reference on the next save.
-        If File.Exists(Fonctions.RenvoiFichier(Me.Fichier, ".selrazo", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(Me.Fichier, ".selrazo", False)) Then
             St += Espace + "<FichierSymbole>" + Me.Fichier + "</FichierSymbole>" + vbCrLf
         End If
 
@@ -1111,7 +1111,7 @@ Partial Public Class MySymboleButton
             'ECRITURE DU TEXTE
             St += Espace + "<PGMActionUnchecked>" + Me.mPGMActionUnchecked + "</PGMActionUnchecked>" + vbCrLf
 
-            If File.Exists(Fonctions.RenvoiFichier(Me.mFichierUnchecked, ".selrazo", False)) Then
+            If File.Exists(Config.Fonctions.RenvoiFichier(Me.mFichierUnchecked, ".selrazo", False)) Then
                 St += Espace + "<FichierSymboleUnchecked>" + Me.mFichierUnchecked + "</FichierSymboleUnchecked>" + vbCrLf
             End If
 

@@ -129,14 +129,14 @@ Public Class MySymboleButtonProprietes
         Dim Fic As New Selrazo.Windows.Forms.Librairies.OpenFile
         Fic.Filter = LANGMESSAGES.GetStringByNumber("Filtre.10")
         If Fic.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            PGMAction.Text = Fonctions.Get_Librairie_Dot_Nom_FromFile(Fic.FileName)
+            PGMAction.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fic.FileName)
         End If
     End Sub
     Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim Fic As New Selrazo.Windows.Forms.Librairies.OpenFile
         Fic.Filter = LANGMESSAGES.GetStringByNumber("Filtre.10")
         If Fic.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            PGMActionUnChecked.Text = Fonctions.Get_Librairie_Dot_Nom_FromFile(Fic.FileName)
+            PGMActionUnChecked.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fic.FileName)
         End If
     End Sub
 

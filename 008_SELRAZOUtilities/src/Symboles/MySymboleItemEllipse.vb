@@ -1,5 +1,5 @@
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Utilities.Formats.MIS
 Imports System.Runtime.Serialization

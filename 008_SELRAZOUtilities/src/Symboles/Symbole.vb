@@ -135,7 +135,7 @@ Public Class MySymboleItemReseau
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             Try
                 f.SetValue(Me, info.GetValue(f.Name, f.FieldType))
@@ -152,7 +152,7 @@ Public Class MySymboleItemReseau
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.GetObjectData(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             info.AddValue(f.Name, f.GetValue(Me))
         Next
@@ -357,7 +357,7 @@ Public Class MySymboleItemTexte
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             Try
                 f.SetValue(Me, info.GetValue(f.Name, f.FieldType))
@@ -373,7 +373,7 @@ Public Class MySymboleItemTexte
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.GetObjectData(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             info.AddValue(f.Name, f.GetValue(Me))
         Next

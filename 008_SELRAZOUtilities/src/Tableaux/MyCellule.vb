@@ -322,12 +322,12 @@ Partial Public Class MyCellule
     ''' </summary>
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         Me.New()
-        Utilities.Serialisation.MySerialiseur.SetValues(Me, info)
+        MySerialiseur.SetValues(Me, info)
     End Sub
 #End Region
 
     Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-        Utilities.Serialisation.MySerialiseur.GetValues(Me, info)
+        MySerialiseur.GetValues(Me, info)
     End Sub
 
     ''' <summary>

@@ -48,7 +48,7 @@ Namespace Tableaux
     Public mRect As Rectangle
     Public MaxWidth As Integer
     Public Sub ReInitOptions()
-        MaxWidth = CONFIG.DONNEES.MaxWidth
+        MaxWidth = Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.MaxWidth
     End Sub
     Public Sub SetXML(ByVal It As XPathNodeIterator)
         Dim Ito As XPathNodeIterator

@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.Serialization
 
-Imports Selrazo.Utilities.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Utilities.Serialisation
 Imports System.Text

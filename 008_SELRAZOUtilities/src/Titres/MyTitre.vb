@@ -157,19 +157,19 @@ Namespace Titres
             ' The size is measured with the export font, then F goes back to the drawing font and
             ' is switched again around the straight-text drawing, so F leaves Draw as the drawing
             ' font in both branches.
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim size As SizeF = g.MeasureString(Texte, F)
 
             GetRectangle(size)
 
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
             If IsArc Then
                 'Dessin sur un arc
                 Arc.Draw(g, Me)
             Else
                 'Dessin recal
-                F = CONFIG.CARTE.GetFontExport(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
                 ' The translation, rotation and SmoothingMode last only until Restore, so RText is
                 ' drawn relative to PosTemp and the caller gets g back as it was.
                 Dim state As GraphicsState = g.Save
@@ -220,7 +220,7 @@ Namespace Titres
 
                 ' The main text is drawn after the outline so that it lies on top of it.
                 g.DrawString(Texte, F, New SolidBrush(MyColor.OpacityColor(ForeColor, Opacite)), RText, drawFormat)
-                F = CONFIG.CARTE.GetFontDessin(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
                 drawFormat.Dispose()
                 g.Restore(state)
@@ -302,10 +302,10 @@ Namespace Titres
             ' Fields start from their declared defaults before SetValues applies the stored
             ' values.
             Me.New()
-            Serialisation.MySerialiseur.SetValues(Me, info)
+            MySerialiseur.SetValues(Me, info)
         End Sub
         Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Serialisation.MySerialiseur.GetValues(Me, info)
+            MySerialiseur.GetValues(Me, info)
         End Sub
 #End Region
 

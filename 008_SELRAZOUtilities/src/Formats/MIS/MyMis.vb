@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Config
 Imports Selrazo.Utilities.Symboles
 Imports Selrazo.Utilities.Formats.MIS

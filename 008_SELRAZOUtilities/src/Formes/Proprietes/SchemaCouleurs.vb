@@ -42,10 +42,10 @@ Partial Public Class SchemaCouleurs
         ' In VB an empty string equals Nothing, so an empty name also takes the branches below.
         If Defaut <> Nothing Then
             SchCoul.Text = Defaut
-        ElseIf CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+        ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
             'Défaut car les valeurs dans la liste changent...
             Dim fi() As IO.FileInfo
-            Dim c As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            Dim c As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             fi = c.GetFiles("*.xml")
             ' With no .xml file, the plain default is kept.
             If fi.Length <= 0 Then SchCoul.Text = Defaut : Exit Sub

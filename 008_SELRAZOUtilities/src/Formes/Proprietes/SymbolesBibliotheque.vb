@@ -13,7 +13,7 @@ Public Class SymbolesBibliotheque
 
         ' Cet appel est requis par le Concepteur Windows Form.
         InitializeComponent()
-        Path.Text = CONFIG.GENERAL.LastDirectoryVisited
+        Path.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
 
     End Sub
 
@@ -26,8 +26,8 @@ Public Class SymbolesBibliotheque
     ''' folder leaves the list and current symbol untouched.
     ''' </summary>
     Private Sub ChargeBibliotheque()
-        If CONFIG.GENERAL.mLibs.NomExist(Path.Text) Then
-            Dim dir As String = CONFIG.GENERAL.mLibs.Item(Path.Text)
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Path.Text) Then
+            Dim dir As String = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(Path.Text)
             If Directory.Exists(dir) Then
                 mSymbol = Nothing
                 LSymboles.Items.Clear()
@@ -51,7 +51,7 @@ Public Class SymbolesBibliotheque
 
     Private Sub Path_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Path.TextChanged
         ' Reloads only on a known name, so partial typing does not clear the list.
-        If CONFIG.GENERAL.mLibs.NomExist(Path.Text) Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Path.Text) Then
             ChargeBibliotheque()
         End If
     End Sub
@@ -59,7 +59,7 @@ Public Class SymbolesBibliotheque
     Private Sub ButtonSymbole_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSymbole.Click
         Dim dir As String
         Dim abrir As New Librairies.OpenFile
-        dir = CONFIG.GENERAL.mLibs.Item(Path.Text)
+        dir = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(Path.Text)
         If Directory.Exists(dir) Then
             abrir.InitialDirectory = Path.Text
         End If

@@ -146,7 +146,7 @@ Public Class MyStatDesc
       vbNewLine
     AddCode(msg, "Proc STAT ;")
 
-    AddCode(msg, "  Table " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFile) & " ;")
+    AddCode(msg, "  Table " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFile) & " ;")
     AddCode(msg, "  Class " & VClass.Nom & " ;")
 
     St = "  Var"
@@ -190,11 +190,11 @@ Public Class MyStatDesc
     End If
 
 
-    AddCode(msg, "  TabOut " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
+    AddCode(msg, "  TabOut " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
     AddCode(msg, "FinProc ;")
 
-    AddCode(msg, "  Tab " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
-    AddCode(msg, "    Ouvre " & Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
+    AddCode(msg, "  Tab " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
+    AddCode(msg, "    Ouvre " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
     St = ""
     ' The emptiness test uses the raw text, but the new names use the trimmed prefix.
     If Prefix.Text <> "" Then
