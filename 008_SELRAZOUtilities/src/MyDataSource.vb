@@ -107,7 +107,7 @@ Public Class MyDataSource
 
         Dim frm As Selrazo.Utilities.Formes.Proprietes.DataSource
         frm = New Selrazo.Utilities.Formes.Proprietes.DataSource(Me)
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Me.GetProprieteFrom(frm.mDataSource)
             Return True
         End If

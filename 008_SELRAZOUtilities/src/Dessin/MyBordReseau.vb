@@ -283,7 +283,7 @@ Partial Public Class MyBordReseau
     Public Function SetBordure() As Boolean
         Dim Fr As Proprietes.BordReseau = New Proprietes.BordReseau(Me)
 
-        If Fr.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If Fr.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
             Me.Nom = ""
             If Fr.mBord.IsNamed Then Me.Nom = Fr.mBord.Nom Else Fr.mBord.Nom = ""

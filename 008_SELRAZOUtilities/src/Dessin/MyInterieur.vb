@@ -172,6 +172,18 @@ Partial Public Class MyInterieur
         End Get
     End Property
 
+    ''' <summary>
+    ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+    ''' </summary>
+    Public Sub New(ByVal HasInit As Boolean)
+        If HasInit Then
+            Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
+            If B IsNot Nothing Then
+                Nom = B.Nom
+                GetProprietesFrom(B)
+            End If
+        End If
+    End Sub
     Sub New()
         Me.New(True)
     End Sub

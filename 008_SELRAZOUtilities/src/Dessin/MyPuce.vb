@@ -17,6 +17,18 @@ Implements ICloneable
  Private mSymbol As MySymbole
  Private CBounds As RectangleF
 #Region "Constructeurs"
+  ''' <summary>
+  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' </summary>
+  Public Sub New(ByVal HasInit As Boolean)
+      If HasInit Then
+          Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
+          If B IsNot Nothing Then
+              Nom = B.Nom
+              GetProprietesFrom(B)
+          End If
+      End If
+  End Sub
 Public Sub New()
 Me.New(False)
  

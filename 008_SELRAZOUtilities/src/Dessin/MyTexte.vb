@@ -309,6 +309,28 @@ Partial Public Class MyTexte
   Public IndexPositionDansFichier As Integer
   Private mLastSyntaxeApplied As String
 
+  ''' <summary>
+  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' </summary>
+  Public Sub New(ByVal HasInit As Boolean)
+      If HasInit Then
+          Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
+          If B IsNot Nothing Then
+              Nom = B.Nom
+              GetProprietesFrom(B)
+          End If
+      End If
+  End Sub
+  ''' <summary>
+  ''' A catalogue name copies a clone of that entry; any other name keeps the field initialisers.
+  ''' </summary>
+  Public Sub New(ByVal Nom As String)
+    If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+      Dim B As MyXMLObjectFactory = CType(MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone, MyXMLObjectFactory)
+      Me.Nom = B.Nom
+      GetProprietesFrom(B)
+    End If
+  End Sub
   Public Sub New()
     Me.New(True)
   End Sub

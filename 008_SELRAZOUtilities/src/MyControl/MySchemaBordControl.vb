@@ -183,6 +183,22 @@ Partial Public Class MySchemaBordControl
 
     Dim IsLock As Boolean = True
 
+    ''' <summary>
+    ''' One row per border of the scheme, a line across the rectangle IsOnSchema tests, the hovered
+    ''' one framed.
+    ''' </summary>
+    Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mS Is Nothing Then Exit Sub
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        For I As Integer = 0 To mS.Count - 1
+            Dim R As New Rectangle(10, 5 + I * 25, Width - 50, 20)
+            mS.Item(I).DrawLine(e.Graphics, R.Left, R.Top + R.Height / 2, R.Right, R.Top + R.Height / 2)
+            If mS.Item(I) Is onS Then
+                R.Inflate(2, 2)
+                e.Graphics.DrawRectangle(Pens.Navy, R)
+            End If
+        Next
+    End Sub
 End Class
 
 End Namespace

@@ -174,5 +174,24 @@ Public Class MySchemaCouleurControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' One row per colour of the scheme, at the same rectangles IsOnSchema tests, the hovered one
+    ''' framed.
+    ''' </summary>
+    Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mS Is Nothing Then Exit Sub
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        For I As Integer = 0 To mS.Count - 1
+            Dim r As New Rectangle(10, 5 + I * 25, Me.Width - 50, 20)
+            Using gp As New Drawing2D.GraphicsPath
+                gp.AddRectangle(r)
+                mS.Item(I).Draw(e.Graphics, gp, True)
+            End Using
+            If mS.Item(I) Is onS Then
+                r.Inflate(2, 2)
+                e.Graphics.DrawRectangle(Pens.Navy, r)
+            End If
+        Next
+    End Sub
 End Class
 End Namespace

@@ -83,7 +83,7 @@ Namespace Titres
 
             ' On cancel nothing is copied back and the title keeps its current properties; on OK
             ' the changes are read from the dialog's mTitre, not from Me.
-            If fPTit.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If fPTit.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 'Reprise des propriétés du titre modifié
                 GetProprietesFrom(fPTit.mTitre)
                 Return True

@@ -47,7 +47,7 @@ Partial Public Class BackZones
             ' Seeds the picker's alpha from the opacity percentage, e.g. 50 % gives Int(127.5) =
             ' 127.
             ColorPicker.Color = System.Drawing.Color.FromArgb(Int(.Back.Background.Opacite / 100 * 255), .Back.Background.Col1)
-            If ColorPicker.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If ColorPicker.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 .BackColor = ColorPicker.Color
                 ' Both colour buttons write the same opacity, e.g. alpha 128 gives Int(50.2) = 50.
                 ' Setting Opac already raises ValueChanged, which calls ReInitProprietes.
@@ -309,6 +309,21 @@ Partial Public Class BackZones
 
     Private Sub NomFic_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles NomFic.Load
 
+    End Sub
+    ''' <summary>
+    ''' Preview of the edited fill, redrawn after each change.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        Dim r As New Rectangle(10, 10, PApercu.Width - 20, PApercu.Height - 20)
+        If IsInterieurOnly Then
+            mBack.Interieur.DrawRectangle(e.Graphics, r)
+        Else
+            Using gp As New Drawing2D.GraphicsPath
+                gp.AddRectangle(r)
+                mBack.Draw(e.Graphics, gp, True)
+            End Using
+        End If
     End Sub
 End Class
 End Namespace

@@ -215,5 +215,20 @@ Namespace Formes.Proprietes
                 If mBack.SetBackground Then PApercu.Invalidate()
             End If
         End Sub
+        ''' <summary>
+        ''' Preview of the edited fill, redrawn after each change.
+        ''' </summary>
+        Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+            e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            Dim r As New Rectangle(10, 10, PApercu.Width - 20, PApercu.Height - 20)
+            If IsInterieurOnly Then
+                mBack.Interieur.DrawRectangle(e.Graphics, r)
+            Else
+                Using gp As New Drawing2D.GraphicsPath
+                    gp.AddRectangle(r)
+                    mBack.Draw(e.Graphics, gp, True)
+                End Using
+            End If
+        End Sub
     End Class
 End Namespace

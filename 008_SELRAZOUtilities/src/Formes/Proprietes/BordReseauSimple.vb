@@ -123,5 +123,12 @@ Partial Public Class BordReseauSimple
 
     End Sub
 
+    ''' <summary>
+    ''' Preview of the edited border, redrawn after each change.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        If mBord IsNot Nothing Then mBord.DrawLine(e.Graphics, 10, PApercu.Height / 2, PApercu.Width - 10, PApercu.Height / 2)
+    End Sub
 End Class
 End Namespace

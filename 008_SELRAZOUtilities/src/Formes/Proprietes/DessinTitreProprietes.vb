@@ -157,5 +157,38 @@ Public Class DessinTitreProprietes
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
+    ''' <summary>
+    ''' Copies the controls back into mTitre, the reverse of InitProprietes, and redraws the preview.
+    ''' Nothing is copied while Lock is set. ArcHaut unchecked turns the arc downwards (Signe -1).
+    ''' </summary>
+    Private Sub ReInitProprietes()
+        If Lock Then Exit Sub
+        mTitre.MacroTexte = Libelle.Text
+        mTitre.Back = CType(mBack.Clone, MyBackground)
+        mTitre.ForeColor = PText.BackColor
+        [Enum].TryParse(Alignement.Text, mTitre.Align)
+        [Enum].TryParse(TPos.Text, mTitre.Automatique)
+        mTitre.Angle = CInt(Angle.Value)
+        mTitre.Is3D = Is3D.Checked
+        mTitre.Color3D = P3D.BackColor
+        mTitre.Epaisseur3D = CInt(Ep3D.Value)
+        mTitre.Opacite = CInt(Opac.Value)
+        mTitre.IsArc = IsArc.Checked
+        mTitre.Arc.Espace = ArcEspace.Value
+        mTitre.Arc.Tension = CSng(ArcTension.Value / 100)
+        mTitre.Arc.Signe = CShort(If(ArcHaut.Checked, 1, -1))
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Preview: a copy of the title placed freely at the centre of P.
+    ''' </summary>
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mTitre Is Nothing Then Exit Sub
+        Dim T As MyTitre = CType(mTitre.Clone, MyTitre)
+        T.Automatique = MyTitre.TextePosition.Libre
+        T.Position = New Point(P.Width \ 2, P.Height \ 2)
+        T.Draw(e.Graphics)
+    End Sub
 End Class
 End Namespace

@@ -212,5 +212,12 @@ Public Class FlechesSimple
         End If
 
     End Sub
+    ''' <summary>
+    ''' Preview of the edited arrow, redrawn after each change.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        mFleche.Draw(e.Graphics, New PointF(10, PApercu.Height / 2), New PointF(PApercu.Width - 10, PApercu.Height / 2))
+    End Sub
 End Class
 End Namespace

@@ -274,5 +274,16 @@ Public Partial Class SchemaBordures
 
     End Function
 
+    ''' <summary>
+    ''' Paints slot EXn with border Dizaine * 10 + n of the scheme, as a line across the slot; slots
+    ''' past the last border stay empty.
+    ''' </summary>
+    Private Sub PPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim p As PictureBox = DirectCast(sender, PictureBox)
+        Dim I As Integer = CInt(Dizaine.Value) * 10 + CInt(p.Name.Substring(2))
+        If I >= mSchemas.Count Then Exit Sub
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        mSchemas(I).DrawLine(e.Graphics, 2, p.Height / 2, p.Width - 2, p.Height / 2)
+    End Sub
 End Class
 End Namespace

@@ -153,7 +153,7 @@ Partial Public Class SchemaCouleurs
     End Sub
 
     Private Sub P0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles P0.Click, P9.Click, P8.Click, P7.Click, P6.Click, P5.Click, P4.Click, P3.Click, P2.Click, P1.Click
-        Dim b As Button = DirectCast(sender, Button)
+        Dim b As Selrazo.Windows.Forms.Button = DirectCast(sender, Selrazo.Windows.Forms.Button)
         ' The digit after "P" is the slot on the page. It is added to the page offset to find the
         ' entry.
         Dim I As Int16 = CInt(b.Name.Substring(1))
@@ -350,5 +350,18 @@ Partial Public Class SchemaCouleurs
 
 #End Region
 
+    ''' <summary>
+    ''' Paints slot EXn with entry Dizaine * 10 + n of the scheme, a fill with its border; slots past
+    ''' the last entry stay empty.
+    ''' </summary>
+    Private Sub PPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim p As PictureBox = DirectCast(sender, PictureBox)
+        Dim I As Integer = CInt(Dizaine.Value) * 10 + CInt(p.Name.Substring(2))
+        If I >= mSchemas.Count Then Exit Sub
+        Using gp As New Drawing2D.GraphicsPath
+            gp.AddRectangle(New Rectangle(2, 2, p.Width - 5, p.Height - 5))
+            mSchemas(I).Draw(e.Graphics, gp, True)
+        End Using
+    End Sub
 End Class
 End Namespace

@@ -269,6 +269,29 @@ Partial Public Class TexteSimple
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Copies the controls back into mTexte, the reverse of InitProprietes, and redraws the preview.
+    ''' Nothing is copied while Lock is set. ArcHaut unchecked turns the arc downwards (Signe -1).
+    ''' </summary>
+    Private Sub ReInitProprietes()
+        If Lock Then Exit Sub
+        mTexte.MacroTexte = Libelle.Text
+        mTexte.mFormat = TFormat.Text
+        [Enum].TryParse(TPos.Text, mTexte.mPosText)
+        [Enum].TryParse(LForme.Text, mTexte.mBackType)
+        [Enum].TryParse(Alignement.Text, mTexte.Align)
+        mTexte.Angle = CShort(Angle.Value)
+        mTexte.WrapCount = CInt(WrapCount.Value)
+        mTexte.IsWrap = IsWrap.Checked
+        mTexte.mMarge = New Size(CInt(MargeX.Value), CInt(MargeY.Value))
+        mTexte.mOffset = New Point(CInt(OffsetX.Value), CInt(OffsetY.Value))
+        mTexte.IsArc = IsArc.Checked
+        mTexte.Arc.Espace = ArcEspace.Value
+        mTexte.Arc.Tension = CSng(ArcTension.Value / 100)
+        mTexte.Arc.Signe = CShort(If(ArcHaut.Checked, 1, -1))
+        P.Invalidate()
+    End Sub
+
     Private Function IsValide() As Boolean
         ' An empty label is refused only when the caller asked for a text.
         If Libelle.Text = "" And mNeedTexte = True Then
