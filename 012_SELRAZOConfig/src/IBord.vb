@@ -10,6 +10,8 @@ Public Interface IBord
     ''' </summary>
     Enum TypeBordure
         RouteSimple = 0
+        ' The name the borders of 008 give the plain line.
+        Defaut = RouteSimple
         RouteSimplePointille = 4
         VoieFerre = 2
         ZigZag = 6

@@ -14,6 +14,13 @@ Public Interface IInterieur
         CentreVertical = 4
         CentreHorizontal = 5
         Radial = 6
+        ' The names the fills of 008 give the same gradients.
+        LinAiVsHMx = Horizontal
+        LinAiVsVMx = Vertical
+        Erf = CentreVertical
+        Sigma = CentreHorizontal
+        Rectangle = Radial
+        Vierge = Radial
     End Enum
 
     Property Col1() As Color

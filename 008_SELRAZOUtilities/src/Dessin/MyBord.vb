@@ -1093,6 +1093,27 @@ Namespace Dessin
                 B(i) = T(i - Index)
             Next
         End Sub
+        ''' <summary>
+        ''' Writes this border into a 100-byte record, the reverse of GetFromBytes at Index 0: flags
+        ''' at 30, Color1 RGB at 80 to 82, Color2 at 83 to 85, the six lengths as Int16 from 86 to
+        ''' 97, dash cap at 98 and type at 99. The fill of the same record goes to other bytes.
+        ''' </summary>
+        Public Sub SetBytes(ByVal B() As Byte)
+            Dim BA(7) As Boolean
+            BA(0) = True
+            BA(1) = IsBord
+            B(30) = MyConvert.BoolToByte(BA)
+            B(80) = Color1.R : B(81) = Color1.G : B(82) = Color1.B
+            B(83) = Color2.R : B(84) = Color2.G : B(85) = Color2.B
+            SetByte(B, 86, BitConverter.GetBytes(CShort(DWidth1)))
+            SetByte(B, 88, BitConverter.GetBytes(CShort(DWidth2)))
+            SetByte(B, 90, BitConverter.GetBytes(CShort(Espace1)))
+            SetByte(B, 92, BitConverter.GetBytes(CShort(Espace2)))
+            SetByte(B, 94, BitConverter.GetBytes(CShort(EspaceDot)))
+            SetByte(B, 96, BitConverter.GetBytes(CShort(LongueurDot)))
+            B(98) = CByte(Pointille)
+            B(99) = CByte(mType)
+        End Sub
         Public Shared Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As MyBord
             Dim BA() As Boolean
             ' The parameterless constructor is used, so a record without border data yields a copy

@@ -1222,6 +1222,29 @@ Partial Public Class MyInterieur
     ' *****************************************************************************
     ' ******************************** FromBytes **********************************
     ' *****************************************************************************
+    ''' <summary>
+    ''' Writes this fill into a 100-byte record, the reverse of GetFromBytes at Index 0: flags at 29,
+    ''' centre at 67 and 68, Col1 RGB at 69 to 71, Col2 at 72 to 74, gradient type at 75, hatch
+    ''' style at 76 and opacity at 77. The border of the same record goes to other bytes.
+    ''' </summary>
+    Public Sub SetBytes(ByVal B() As Byte)
+        Dim Bl(7) As Boolean
+        Bl(0) = True
+        Bl(1) = IsBack
+        Bl(2) = (Col1.A = 0)
+        Bl(3) = (Col2.A = 0)
+        Bl(4) = IsHachure
+        Bl(5) = IsDegrade
+        B(29) = MyConvert.BoolToByte(Bl)
+        B(67) = CByte(Math.Max(0, Math.Min(255, Centre.X)))
+        B(68) = CByte(Math.Max(0, Math.Min(255, Centre.Y)))
+        B(69) = Col1.R : B(70) = Col1.G : B(71) = Col1.B
+        B(72) = Col2.R : B(73) = Col2.G : B(74) = Col2.B
+        B(75) = CByte(BackDegrade)
+        B(76) = CByte(TypeHachure)
+        B(77) = CByte(Opacite)
+    End Sub
+
     Public Shared Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As MyInterieur
         ' Reads one record starting at Index: flags at +29, Col1 RGB at +69 to +71, Col2 at +72 to
         ' +74, gradient type at +75, hatch style at +76, centre at +67 and +68 for Rectangle only,

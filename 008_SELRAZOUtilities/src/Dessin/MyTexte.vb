@@ -1349,6 +1349,15 @@ Partial Public Class MyTexte
     End If
     Return False
   End Function
+  ''' <summary>
+  ''' Measures Texte in F on g, adds the margins on both sides, keeps the result for GetSize() and
+  ''' returns it.
+  ''' </summary>
+  Public Function GetSize(ByVal g As Graphics) As SizeF
+    Dim S As SizeF = g.MeasureString(Texte, F)
+    mSize = New SizeF(S.Width + 2 * mMarge.Width, S.Height + 2 * mMarge.Height)
+    Return mSize
+  End Function
   Public Function GetSize() As SizeF
     Return (mSize)
   End Function

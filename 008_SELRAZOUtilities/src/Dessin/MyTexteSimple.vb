@@ -762,6 +762,13 @@ Namespace Dessin
         ''
         '' Gestion du positionnement du texte
         ''
+        ''' <summary>
+        ''' Measures Texte in F on g, keeps the result for GetSize() and returns it.
+        ''' </summary>
+        Public Function GetSize(ByVal g As Graphics) As SizeF
+            mSize = g.MeasureString(Texte, F)
+            Return mSize
+        End Function
         Public Function GetSize() As SizeF
             ' Renvoie les dimensions du texte
             Return mSize
