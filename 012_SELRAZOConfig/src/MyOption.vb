@@ -109,7 +109,7 @@ Public Class MyOption
         Return Args.IsMessages
     End Function
 
-    Public Function GetString(ByVal Defaut As String) As String
+    Public Function GetString(Optional ByVal Defaut As String = "") As String
         Dim Resultat As String = Defaut
 
         ' Defaut applies only when the option was never set; Nothing or "" gives "".

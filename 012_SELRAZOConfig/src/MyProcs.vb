@@ -216,7 +216,7 @@ Public Class MyProc : Inherits DictionaryBase
         Next
         Return False
     End Function
-    Public Function OptionExistAndInit(ByVal NomOption As String, ByVal Indice As Integer) As Boolean
+    Public Function OptionExistAndInit(ByVal NomOption As String, Optional ByVal Indice As Integer = 1) As Boolean
 
         If NomOption = Nothing Then
             Return False

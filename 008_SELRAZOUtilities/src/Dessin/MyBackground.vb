@@ -196,7 +196,7 @@ Public Class MyBackground
         Return MyBackground.HasNom(Op, "")
     End Function
     Public Shared Function HasNom(ByVal Op As MyOption, ByVal Prefix As String) As Boolean
-        Dim NomOp As MyOption = Op.Args.Item(Prefix & "NOM")
+        Dim NomOp As MyArg = Op.Args.Item(Prefix & "NOM")
         Return NomOp.IsInit
     End Function
     Public Shared Function GetNom(ByVal Op As MyOption) As MyBackground
@@ -210,8 +210,8 @@ Public Class MyBackground
     End Function
     Public Shared Function HasSchema(ByVal Op As MyOption) As Boolean
         Dim mReturn As Boolean = False
-        Dim SchemaOp As MyOption = Op.Args.Item("SCHEMA")
-        Dim IndiceSchemaOp As MyOption = Op.Args.Item("INDICESCHEMA")
+        Dim SchemaOp As MyArg = Op.Args.Item("SCHEMA")
+        Dim IndiceSchemaOp As MyArg = Op.Args.Item("INDICESCHEMA")
         ' Both options must be set; one alone returns False.
         If SchemaOp.IsInit And IndiceSchemaOp.IsInit Then
             mReturn = True
@@ -223,8 +223,8 @@ Public Class MyBackground
     End Function
     Public Shared Function GetSchema(ByVal Op As MyOption, ByVal Prefix As String) As MyBackground
         Dim mBack As New MyBackground
-        Dim SchemaOp As MyOption = Op.Args.Item(Prefix & "SCHEMA")
-        Dim IndiceSchemaOp As MyOption = Op.Args.Item(Prefix & "INDICESCHEMA")
+        Dim SchemaOp As MyArg = Op.Args.Item(Prefix & "SCHEMA")
+        Dim IndiceSchemaOp As MyArg = Op.Args.Item(Prefix & "INDICESCHEMA")
         If SchemaOp.IsInit And IndiceSchemaOp.IsInit Then
             Dim Schema As MySchemaCouleur
             ' A missing SCHEMA value falls back to the "Defaut" scheme. An unknown scheme or an

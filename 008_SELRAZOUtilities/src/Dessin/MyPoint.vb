@@ -452,13 +452,13 @@ Namespace Dessin
             If Reinit Then
                 Images = New System.Collections.Generic.List(Of Bitmap)
 
-                For Each item In Me
+                For Each kvp In Me
                     ' Each thumbnail is 48x48 with the symbol drawn at its centre (24,24). Images
                     ' are added in the catalogue's enumeration order.
                     bmp = New Bitmap(48, 48)
                     g = Graphics.FromImage(bmp)
                     g.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 48, 48))
-                    item.Value.Draw(g, 24, 24)
+                    kvp.Value.Draw(g, 24, 24)
                     g.Dispose()
                     Images.Add(bmp)
                 Next

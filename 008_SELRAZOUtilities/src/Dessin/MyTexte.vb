@@ -1689,6 +1689,38 @@ Partial Public Class MyTexte
     Return GetTexteFromOption(Op, "", Defaut)
 
   End Function
+  ''' <summary>
+  ''' The text of a script option, read as MyTexteSimple reads its own: VAR (as "&amp;var") or TEXTE
+  ''' give the macro text, a NOM preset wins over the font and colour options, otherwise Defaut
+  ''' itself takes NOMPOLICE, TAILLEPOLICE, STYLEPOLICE and TEXTCOLOR and is returned.
+  ''' </summary>
+  Public Shared Function GetTexteFromOption(ByVal Op As MyOption, ByVal Prefix As String, ByVal Defaut As MyTexte) As MyTexte
+    Dim STMacroTexte As String
+    If Op.Args(Prefix & "VAR").IsInit Then
+      STMacroTexte = "&" & Op.Args(Prefix & "VAR").GetString("").ToLower
+    ElseIf Op.Args(Prefix & "TEXTE").IsInit Then
+      STMacroTexte = Op.Args(Prefix & "TEXTE").GetString("")
+    Else
+      STMacroTexte = Defaut.MacroTexte
+    End If
+    If HasNom(Op, Prefix) Then
+      Dim T2 As MyTexte = GetNom(Op, Prefix)
+      If T2 IsNot Nothing Then
+        T2.MacroTexte = STMacroTexte.Replace("\|", vbCrLf)
+        Return T2
+      End If
+    End If
+    Dim T As MyTexte = Defaut
+    T.MacroTexte = STMacroTexte.Replace("\|", vbCrLf)
+    Dim STNomPolice As String = Op.Args(Prefix & "NOMPOLICE").GetString(T.F.Name)
+    Dim IntTaillePolice As Integer = Op.Args(Prefix & "TAILLEPOLICE").GetInteger(CInt(T.F.Size))
+    Dim STStylePolice As FontStyle = CType(Op.Args(Prefix & "STYLEPOLICE").GetStylePolice(T.F.Style), FontStyle)
+    T.F = New Font(STNomPolice, IntTaillePolice, STStylePolice)
+    If Op.Args(Prefix & "TEXTCOLOR").IsInit Then
+      T.BackTexte.Interieur.Col1 = Op.Args(Prefix & "TEXTCOLOR").GetColor(T.BackTexte.Interieur.Col1)
+    End If
+    Return T
+  End Function
   Public Shared Function GetTexteBackFromOption(ByVal Op As MyOption, ByVal Prefix As String, ByVal Defaut As MyTexte) As MyTexte
     ' Modifies Defaut itself and returns that same instance.
     Dim T As MyTexte = Defaut
@@ -2147,7 +2179,7 @@ Partial Public Class MyTexte
   ''' and stays set. When Nom is set but the registered text differs, the result is False and Nom is
   ''' kept.
   ''' </summary>
-  Public Function IsNamed(ByVal CheckPos As Boolean) As Boolean
+  Public Overloads Function IsNamed(ByVal CheckPos As Boolean) As Boolean
     '1:A
     Dim Reponse As Boolean = False
     If Nom <> "" Then

@@ -1162,7 +1162,7 @@ Namespace Dessin
             Dim ofs2 As New FileStream(filename, FileMode.Create)
             Dim streamWriter1 As New StreamWriter(ofs2)
 
-            SetBaliseOuvre(Builder, Niveau, "TexteSimples")
+            MyXML.SetBaliseOuvre(Builder, Niveau, "TexteSimples")
             ' ListeAssembly is parallel to Liste and ListeObjet, so GetListe must have run. Only
             ' built-in entries are written.
             For i = 0 To Liste.Count - 1
@@ -1170,7 +1170,7 @@ Namespace Dessin
                     Builder.Append(ListeObjet(i).GetXMLAll(1))
                 End If
             Next i
-            SetBaliseFerme(Builder, Niveau, "TexteSimples")
+            MyXML.SetBaliseFerme(Builder, Niveau, "TexteSimples")
 
             streamWriter1.Write(Builder)
             streamWriter1.Close()
@@ -1187,10 +1187,10 @@ Namespace Dessin
 
             ' Always writes the full style under a Nom attribute, the form SetXMLAll reads back.
             Builder.Append(Tabs & "<TexteSimple Nom=" & """" & Nom & """>" & vbCrLf)
-            SetBalise(Builder, niveau + 1, "Police", GetXMLFont(F))
+            MyXML.SetBalise(Builder, niveau + 1, "Police", MyXML.GetXMLFont(F))
             Builder.Append(BackTexte.GetXML(False, niveau + 1))
 
-            SetBaliseFerme(Builder, niveau, "TexteSimple")
+            MyXML.SetBaliseFerme(Builder, niveau, "TexteSimple")
 
             Return Builder.ToString
 
@@ -1210,7 +1210,7 @@ Namespace Dessin
             ' police de caractères et ses parametres
             itsel = It.Current.Select("Police")
             If itsel.MoveNext = True Then
-                F = GetFontFromXML(itsel.Current.Value)
+                F = MyXML.GetFontFromXML(itsel.Current.Value)
             End If
 
             ' Charge les Couleur
@@ -1287,7 +1287,7 @@ Namespace Dessin
 
                 itsel = It.Current.Select("Police")
                 If itsel.MoveNext = True Then
-                    F = GetFontFromXML(itsel.Current.Value)
+                    F = MyXML.GetFontFromXML(itsel.Current.Value)
                 End If
 
                 ' Charge les Couleur
@@ -1331,11 +1331,11 @@ Namespace Dessin
                 Builder.Append(GetXMLNamed(niveau))
             Else
 
-                SetBaliseOuvre(Builder, niveau, "TexteSimple")
-                SetBalise(Builder, niveau + 1, "Police", GetXMLFont(F))
+                MyXML.SetBaliseOuvre(Builder, niveau, "TexteSimple")
+                MyXML.SetBalise(Builder, niveau + 1, "Police", MyXML.GetXMLFont(F))
                 Builder.Append(BackTexte.GetXML(False, niveau + 1))
 
-                SetBaliseFerme(Builder, niveau, "TexteSimple")
+                MyXML.SetBaliseFerme(Builder, niveau, "TexteSimple")
 
             End If
 

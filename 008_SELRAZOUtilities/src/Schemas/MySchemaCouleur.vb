@@ -319,7 +319,7 @@ Public Class MySchemaCouleur
     ''' </summary>
     Public Overrides Function GetXMLAll(ByVal niveau As Integer) As String
 
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         Dim Sauts As String = ""
         Dim SautsPlus As String
         For i = 1 To niveau
@@ -421,7 +421,7 @@ Public Class MySchemaCouleur
     ''' is True.
     ''' </summary>
     Function GetXML(ByVal IsHeader As Boolean, ByVal niveau As Integer) As String
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         If IsHeader Then
             sb.Append("<?xml version='1.0' encoding='UTF-8'?>")
             sb.Append(vbCrLf)

@@ -304,7 +304,7 @@ Partial Public Class MySchemaFleche
         Return False
     End Function
     Public Overrides Function GetXMLAll(niveau As Integer) As String
-        Dim sXML As New Text.StringBuilder
+        Dim sXML As New System.Text.StringBuilder
         Dim BlancInit As String = ""
         ' For example, niveau 2 gives two tabs before the opening tag, and each arrow is written
         ' at niveau 3.
