@@ -132,24 +132,24 @@ Partial Public Class MyMIS
     End Sub
 #Region "Header"
     Private Function GetBack(ByVal Index As Integer) As MyInterieur
-        Dim b As New MyInterieur
+        Dim Fond As New MyInterieur
         Dim tb() As Boolean = GetBool(B(Index + 29))
         If tb(0) Then
-            b.IsBack = tb(1)
-            b.Col1 = Color.FromArgb(B(Index + 69), B(Index + 70), B(Index + 71))
-            b.Col2 = Color.FromArgb(B(Index + 72), B(Index + 73), B(Index + 74))
-            If tb(2) Then b.Col1 = Color.Transparent
-            If tb(3) Then b.Col2 = Color.Transparent
-            b.IsHachure = tb(4)
-            b.IsDegrade = tb(5)
-            b.BackDegrade = B(Index + 75)
-            b.TypeHachure = B(Index + 76)
-            If b.BackDegrade = 6 Then
-                b.Centre = New Point(B(Index + 67), B(Index + 68))
+            Fond.IsBack = tb(1)
+            Fond.Col1 = Color.FromArgb(B(Index + 69), B(Index + 70), B(Index + 71))
+            Fond.Col2 = Color.FromArgb(B(Index + 72), B(Index + 73), B(Index + 74))
+            If tb(2) Then Fond.Col1 = Color.Transparent
+            If tb(3) Then Fond.Col2 = Color.Transparent
+            Fond.IsHachure = tb(4)
+            Fond.IsDegrade = tb(5)
+            Fond.BackDegrade = B(Index + 75)
+            Fond.TypeHachure = B(Index + 76)
+            If Fond.BackDegrade = 6 Then
+                Fond.Centre = New Point(B(Index + 67), B(Index + 68))
             End If
-            b.Opacite = B(Index + 77)
+            Fond.Opacite = B(Index + 77)
         End If
-        Return b
+        Return Fond
     End Function
     Private Function GetImageHeader(ByVal Index As Integer, ByVal Im As MySymboleItemImage) As Integer
         Im.OriWidth = BitConverter.ToInt32(B, Index)
@@ -202,6 +202,40 @@ Partial Public Class MyMIS
         End If
         Return B1
     End Function
+    ''' <summary>
+    ''' The text item header written by SetHEADERSItemTexte, read back into a title: arc tension at
+    ''' +8, fill and border, alignment and position at +16 and +17, 3D and text colours, 3D width,
+    ''' flags at +26, arc sign, then the font. The text itself follows and is read by GetTexte.
+    ''' </summary>
+    Private Function GetTextHeader(ByVal Index As Integer) As Titres.MyTitre
+        Dim T As New Titres.MyTitre
+        T.Arc.Tension = BitConverter.ToInt32(B, Index + 8)
+        T.Back.Interieur = GetBack(Index)
+        T.Back.Bord = GetBord(Index)
+        T.Align = CType(B(Index + 16), StringAlignment)
+        T.Automatique = CType(B(Index + 17), Titres.MyTitre.TextePosition)
+        T.Color3D = Color.FromArgb(B(Index + 18), B(Index + 19), B(Index + 20))
+        T.ForeColor = Color.FromArgb(B(Index + 21), B(Index + 22), B(Index + 23))
+        T.Epaisseur3D = BitConverter.ToInt16(B, Index + 24)
+        Dim tb() As Boolean = GetBool(B(Index + 26))
+        T.Is3D = tb(0)
+        T.IsArc = tb(1)
+        If T.Is3D Then T.Arc.Signe = BitConverter.ToInt16(B, Index + 27)
+        T.F = GetFont(Index)
+        Return T
+    End Function
+    ''' <summary>
+    ''' Writes the fill into the item header t, at the offsets GetBack reads.
+    ''' </summary>
+    Private Sub SetBackHeader(ByRef t() As Byte, ByVal Back As MyInterieur)
+        Back.SetBytes(t)
+    End Sub
+    ''' <summary>
+    ''' Writes the border into the item header t, at the offsets GetBord reads.
+    ''' </summary>
+    Private Sub SetBordHeader(ByRef t() As Byte, ByVal Bord As MyBord)
+        Bord.SetBytes(t)
+    End Sub
     Private Function GetRotation(ByVal Index As Integer) As Integer
         Dim Rot As Integer = BitConverter.ToInt32(B, Index + 4)
         Return Rot
