@@ -270,6 +270,39 @@ Partial Public Class MyCellule
 
 #End Region
 
+#Region "Constructeurs"
+    ''' <summary>
+    ''' An empty cell with the "Defaut" text and fill styles, outside any column.
+    ''' </summary>
+    Public Sub New()
+        mTexteCellule = New MyTexteSimple
+        mBackCellule = New MyBackground
+    End Sub
+
+    ''' <summary>
+    ''' Cell NumLigne of column Col, with the cell styles of that column and the text Text.
+    ''' </summary>
+    Public Sub New(ByVal Col As MyColonne, ByVal Text As String, ByVal NumLigne As Integer)
+        Me.New()
+        mCol = Col
+        mNumLigne = NumLigne
+        mTexteCellule.GetProprietesFromOpen(Col.mTexteCellule)
+        mBackCellule.GetProprietesFromBackground(Col.mBackCellule)
+        mMargeCellule = Col.mMargeCellule
+        Me.Text = Text
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Fill, formatted text aligned as FormatText decided, then border, in mRect.
+    ''' </summary>
+    Public Sub Draw(ByVal g As Drawing.Graphics)
+        FormatText()
+        mBackCellule.Interieur.DrawRectangle(g, mRect)
+        mTexteCellule.DrawCellule(g, mTextF, mRect, mAlign)
+        mBackCellule.Bord.DrawRectangle(g, mRect)
+    End Sub
+
 #Region "Propriétés"
     Public Property Text() As String
         Get

@@ -369,6 +369,41 @@ Namespace Tableaux
         Next
     End Sub
 
+    ''' <summary>
+    ''' An empty column with the "Defaut" header and cell styles, outside any table.
+    ''' </summary>
+    Public Sub New()
+        mTexteColonne = New MyTexteSimple
+        mBackColonne = New MyBackground
+        mTexteCellule = New MyTexteSimple
+        mBackCellule = New MyBackground
+    End Sub
+
+    ''' <summary>
+    ''' An empty column of table T, with the styles of that table.
+    ''' </summary>
+    Public Sub New(ByVal T As MyTableau)
+        Me.New()
+        Tableau = T
+        mTexteColonne.GetProprietesFromOpen(T.mTexteColonne)
+        mBackColonne.GetProprietesFromBackground(T.mBackColonne)
+        mMargeColonne = T.mMargeColonne
+        mTexteCellule.GetProprietesFromOpen(T.mTexteCellule)
+        mBackCellule.GetProprietesFromBackground(T.mBackCellule)
+        mMargeCellule = T.mMargeCellule
+        OffSet = T.OffSet
+        MaxWidth = T.MaxWidth
+    End Sub
+
+    ''' <summary>
+    ''' The header cell when the table shows headers, then the cells below it, in table-local
+    ''' coordinates (the table translates g to its top-left corner).
+    ''' </summary>
+    Public Sub Draw(ByVal g As Graphics)
+        mRect = New Rectangle(LeftCells, Tableau.HeightTitreTableau, WidthCells, Tableau.HeightHeader)
+        If Tableau.IsEntete Then DrawTitre(g)
+        DrawCells(g)
+    End Sub
 #Region "Serialisation"
 
     ''' <summary>

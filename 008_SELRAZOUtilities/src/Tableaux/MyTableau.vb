@@ -763,6 +763,49 @@ Namespace Tableaux
         Next
         Return T
     End Function
+    ''' <summary>
+    ''' A new table with no column: background, title, header and cell styles from the "Defaut"
+    ''' presets, header shown, title hidden, MaxWidth from the data options.
+    ''' </summary>
+    Public Sub New()
+        mVars = New ArrayList
+        HeightLignes = New ArrayList
+        mBackground = New MyBackground
+        mTexteTitre = New MyTexteSimple
+        mBackTitre = New MyBackground
+        mTexteColonne = New MyTexteSimple
+        mBackColonne = New MyBackground
+        mTexteCellule = New MyTexteSimple
+        mBackCellule = New MyBackground
+        IsEntete = True
+        ReInitOptions()
+    End Sub
+
+    ''' <summary>
+    ''' The title across the top of the table, in the title style; its height is HeightTitreTableau.
+    ''' </summary>
+    Public Sub DrawTitre(ByVal g As Graphics)
+        Dim R As New Rectangle(CInt(Position.X - Size.Width / 2), CInt(Position.Y - Size.Height / 2), Size.Width, HeightTitreTableau)
+        mBackTitre.Interieur.DrawRectangle(g, R)
+        mTexteTitre.DrawCellule(g, mTexteTitre.MacroTexte, R, StringAlignment.Center)
+        mBackTitre.Bord.DrawRectangle(g, R)
+    End Sub
+
+    ''' <summary>
+    ''' Scales the fonts of the title, the headers and every cell by R; the table keeps its place.
+    ''' </summary>
+    Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+        mTexteTitre.ChangeRapportObjectsNonMovable(R)
+        mTexteColonne.ChangeRapportObjectsNonMovable(R)
+        mTexteCellule.ChangeRapportObjectsNonMovable(R)
+        For Each Col As MyColonne In Me
+            Col.mTexteColonne.ChangeRapportObjectsNonMovable(R)
+            Col.mTexteCellule.ChangeRapportObjectsNonMovable(R)
+            For Each Cel As MyCellule In Col
+                Cel.mTexteCellule.ChangeRapportObjectsNonMovable(R)
+            Next
+        Next
+    End Sub
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         ' The parameterless constructor runs before the stored values are applied.
         Me.New()

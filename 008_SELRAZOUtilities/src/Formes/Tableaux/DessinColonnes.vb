@@ -104,6 +104,28 @@ Public Class DessinColonnes
             mTableau.ReDraw()
         End If
     End Sub
+    ''' <summary>
+    ''' Header margin of the selected column (MCX, MCY), then the table is redrawn.
+    ''' </summary>
+    Private Sub MCX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mCol Is Nothing Or Lock Then Exit Sub
+        mCol.mMargeColonne = New Size(CInt(MCX.Value), CInt(MCY.Value))
+        ReinitColonne()
+    End Sub
+
+    ''' <summary>
+    ''' Cell margin of the selected column (MCCX, MCCY), given to each of its cells, then the table
+    ''' is redrawn.
+    ''' </summary>
+    Private Sub MCCX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mCol Is Nothing Or Lock Then Exit Sub
+        mCol.mMargeCellule = New Size(CInt(MCCX.Value), CInt(MCCY.Value))
+        For I As Integer = 1 To mCol.Count
+            mCol.Item(I).mMargeCellule = mCol.mMargeCellule
+        Next
+        ReinitColonne()
+    End Sub
+
     Private Sub InitProprietesColonne()
         ' Lock stays True while the fields are filled, so change events fired by these assignments
         ' do not write half-loaded values back into mCol.

@@ -100,6 +100,35 @@ Public Class DessinTableaux
     ''' <summary>
     ''' Loads the spinners and check boxes from mTableau under Lock.
     ''' </summary>
+    ''' <summary>
+    ''' Header margin of the table (MCX, MCY), then the table is restyled and redrawn.
+    ''' </summary>
+    Private Sub MCX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mTableau Is Nothing Or Lock Then Exit Sub
+        mTableau.mMargeColonne = New Size(CInt(MCX.Value), CInt(MCY.Value))
+        mTableau.ChangeProprietesItems()
+        ReinitTableau()
+    End Sub
+
+    ''' <summary>
+    ''' Cell margin of the table (MCCX, MCCY), then the table is restyled and redrawn.
+    ''' </summary>
+    Private Sub MCCX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mTableau Is Nothing Or Lock Then Exit Sub
+        mTableau.mMargeCellule = New Size(CInt(MCCX.Value), CInt(MCCY.Value))
+        mTableau.ChangeProprietesItems()
+        ReinitTableau()
+    End Sub
+
+    ''' <summary>
+    ''' Title margin of the table (MTX, MTY), then the table is redrawn.
+    ''' </summary>
+    Private Sub MTX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mTableau Is Nothing Or Lock Then Exit Sub
+        mTableau.mMargeTitre = New Size(CInt(MTX.Value), CInt(MTY.Value))
+        ReinitTableau()
+    End Sub
+
     Private Sub InitProprietesTableau()
         Lock = True
         If Not mTableau Is Nothing Then
