@@ -89,6 +89,23 @@ Public Class MySymboleBarreProprietes
         IsLock = False
     End Sub
 
+    ''' <summary>
+    ''' Applies the controls to the bar at once (title, place, margins, button height, visibility,
+    ''' orientation, style) and lays its buttons out again. Nothing is applied while IsLock is set.
+    ''' </summary>
+    Private Sub Reinitproprietes()
+        If IsLock Then Exit Sub
+        mBarre.Text = Titre.Text
+        mBarre.Location = New Point(CInt(X.Value), CInt(Y.Value))
+        mBarre.MargeXButton = CInt(MargeX.Value)
+        mBarre.MargeYButton = CInt(MargeY.Value)
+        mBarre.HauteurButton = CInt(HB.Value)
+        mBarre.Visible = IsAffiche.Checked
+        [Enum].TryParse(Orientation.Text, mBarre.Orientation)
+        [Enum].TryParse(StyleBarre.Text, mBarre.Style)
+        mBarre.ArrangeButton()
+    End Sub
+
     Private Sub IsAffiche_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IsAffiche.CheckedChanged
         Me.Reinitproprietes()
     End Sub

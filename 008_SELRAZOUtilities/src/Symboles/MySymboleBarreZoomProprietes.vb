@@ -69,6 +69,20 @@ Public Class MySymboleBarreZoomProprietes
     End Sub
 
 
+    ''' <summary>
+    ''' Applies the controls to the zoom bar at once (place, button height and width, visibility,
+    ''' style) and lays it out again. Nothing is applied while IsLock is set.
+    ''' </summary>
+    Private Sub Reinitproprietes()
+        If IsLock Then Exit Sub
+        mBarre.Location = New Point(CInt(X.Value), CInt(Y.Value))
+        mBarre.HauteurButton = CInt(HB.Value)
+        mBarre.LargeurButton = CInt(Largeur.Value)
+        mBarre.Visible = IsAffiche.Checked
+        [Enum].TryParse(StyleBarre.Text, mBarre.Style)
+        mBarre.ArrangeButton()
+    End Sub
+
     Private Sub IsAffiche_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IsAffiche.CheckedChanged
         Reinitproprietes()
     End Sub

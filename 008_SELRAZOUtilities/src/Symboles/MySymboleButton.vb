@@ -62,6 +62,37 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Public mCurrentIndex As Integer                 'Is An index in the case of zoom
 
+    ''' <summary>
+    ''' An empty Normal button: no symbol, action or index (-1), 24 pixels square, faded to 30 %
+    ''' until hovered.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        mSymboleName = ""
+        mTag = ""
+        mAction = ""
+        mPGMAction = ""
+        mActionUnchecked = ""
+        mPGMActionUnchecked = ""
+        mFichierUnchecked = ""
+        mToolTipText = ""
+        mIndexAction = -1
+        mIndex = -1
+        Opacite = 30
+        OpaciteOn = 100
+        Size = New Size(24, 24)
+        mValueArray = New List(Of Double)
+        mBackZoom = New MyBackground
+        mTimer = New Timer With {.Interval = 3000}
+    End Sub
+
+    ''' <summary>
+    ''' The point, in band coordinates, lies on this button.
+    ''' </summary>
+    Friend Function IsOnButton(ByVal x As Integer, ByVal y As Integer) As Boolean
+        Return New Rectangle(Location, Size).Contains(x, y)
+    End Function
+
     Public Sub New(ByVal Parent As MySymboleButtonBand, ByVal Node As System.Xml.XPath.XPathNavigator)
         Me.New()
         mParent = Parent

@@ -958,6 +958,131 @@ Partial Public Class MySymboleButtonBand
     End Sub
 
 
+#Region "Constructeurs"
+    ''' <summary>
+    ''' An empty band of type T shown by Parent: horizontal, Windows style, visible, 24-pixel
+    ''' buttons 2 pixels apart, on the control colour.
+    ''' </summary>
+    Public Sub New(ByVal T As TypeBarres, ByVal Parent As IBarreSymboleControl)
+        mType = T
+        mParent = Parent
+        mOrientation = OrientationBarre.Horizontale
+        mStyleBarre = StyleBarre.Windows
+        mVisible = True
+        mBackColor = SystemColors.Control
+        mBack = New MyBackground
+        mT = New MyTexte
+        mText = ""
+        mMargeXButton = 2
+        mMargeYButton = 2
+        mHauteurButton = 24
+        mLargeurButton = 24
+    End Sub
+
+    ''' <summary>
+    ''' A band read from its XML node: a Sample band reads its buttons (the Boutons list), any other
+    ''' band its whole description.
+    ''' </summary>
+    Public Sub New(ByVal T As TypeBarres, ByVal Parent As IBarreSymboleControl, ByVal Node As System.Xml.XPath.XPathNavigator)
+        Me.New(T, Parent)
+        If T = TypeBarres.Sample Then
+            SetXMLBoutons(Node)
+        Else
+            SetXML(Node)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A band read from its XML node, under the title Titre.
+    ''' </summary>
+    Public Sub New(ByVal T As TypeBarres, ByVal Titre As String, ByVal Parent As IBarreSymboleControl, ByVal Node As System.Xml.XPath.XPathNavigator)
+        Me.New(T, Parent, Node)
+        mText = Titre
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Lays the buttons out from the margins: in a row (Horizontale), in a column (Verticale,
+    ''' Liste) or around a ring (Cercle, where Size.Width is the outer diameter and Size.Height the
+    ''' ring thickness, as IsOnBarre reads them), and sizes the band to hold them. Direction-pad and
+    ''' zoom buttons keep their own size.
+    ''' </summary>
+    Public Sub ArrangeButton()
+        Dim H As Integer = mHauteurButton
+        Dim L As Integer = If(mLargeurButton > 0, mLargeurButton, mHauteurButton)
+        Dim x As Integer = mMargeXButton
+        Dim y As Integer = mMargeYButton
+        Dim W As Integer = 0
+        Dim Hmax As Integer = 0
+        For Each btn As MySymboleButton In List
+            If mType <> TypeBarres.Deplacement And mType <> TypeBarres.Zoom Then btn.Size = New Size(L, H)
+            W = Math.Max(W, btn.Width)
+            Hmax = Math.Max(Hmax, btn.Height)
+        Next
+        Select Case mOrientation
+            Case OrientationBarre.Horizontale
+                For Each btn As MySymboleButton In List
+                    btn.Location = New Point(x, mMargeYButton)
+                    x += btn.Width + mMargeXButton
+                Next
+                Size = New Size(x, Hmax + 2 * mMargeYButton)
+            Case OrientationBarre.Verticale, OrientationBarre.Liste
+                For Each btn As MySymboleButton In List
+                    btn.Location = New Point(mMargeXButton, y)
+                    y += btn.Height + mMargeYButton
+                Next
+                Size = New Size(W + 2 * mMargeXButton, y)
+            Case OrientationBarre.Cercle
+                Dim Epaisseur As Integer = Hmax + 2 * mMargeYButton
+                Dim RMilieu As Double = Math.Max(Epaisseur, Count * (W + mMargeXButton) / (2 * Math.PI))
+                Dim D As Integer = CInt(2 * RMilieu + Epaisseur)
+                For i As Integer = 0 To Count - 1
+                    Dim a As Double = -Math.PI / 2 + 2 * Math.PI * i / Count
+                    Dim btn As MySymboleButton = Me.Item(i)
+                    btn.Location = New Point(CInt(D / 2 + RMilieu * Math.Cos(a) - btn.Width / 2), CInt(D / 2 + RMilieu * Math.Sin(a) - btn.Height / 2))
+                Next
+                Size = New Size(D, Epaisseur)
+        End Select
+        If Parent IsNot Nothing Then Parent.RefreshBarres()
+    End Sub
+
+    ''' <summary>
+    ''' Dragging the title strip moves the band. Otherwise the band notes whether the pointer is on
+    ''' its buttons (mIsOn), on the band with its strip (mIsOnBarre) and on the close cross, updates
+    ''' the hovered button, and gives the mouse back to its parent once the pointer has left it.
+    ''' </summary>
+    Private Sub onMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If Mode = ModeDeplacement.Barre Then
+            Location = New Point(Location.X + e.X - mPoint.X, Location.Y + e.Y - mPoint.Y)
+            mPoint = e.Location
+            Parent.RefreshBarres()
+            Exit Sub
+        End If
+        Dim WasOn As Boolean = mIsOn
+        Dim WasOnBarre As Boolean = mIsOnBarre
+        Dim WasOnCroix As Boolean = mIsOnCroix
+        mIsOn = IsOnBarre(e.X, e.Y)
+        mIsOnBarre = IsOnToolBar(e.X, e.Y)
+        mIsOnCroix = mIsOnBarre AndAlso IsOnCroix(e.X, e.Y)
+        SetHover(e.X, e.Y)
+        If (mIsOn Or mIsOnBarre) AndAlso (WasOn <> mIsOn Or WasOnBarre <> mIsOnBarre Or WasOnCroix <> mIsOnCroix) Then Parent.RefreshBarres()
+    End Sub
+
+    ''' <summary>
+    ''' A left press on the title strip (not on its cross) starts a drag that onMouseUp ends; a
+    ''' right press gives the parent the band's context menu.
+    ''' </summary>
+    Private Sub onMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button = MouseButtons.Left Then
+            If IsOnBarrePourDeplacement(e.X, e.Y) And Not IsOnCroix(e.X, e.Y) Then
+                Mode = ModeDeplacement.Barre
+                mPoint = e.Location
+            End If
+        ElseIf e.Button = MouseButtons.Right Then
+            ContexteMenu()
+        End If
+    End Sub
+
 #Region "Xml"
     ''' <summary>
     ''' Location needs both X and Y, or Integer.Parse throws.
