@@ -272,7 +272,7 @@ Namespace Titres
         FW.Write(CByte(255))
 
 
-        FW.Write(BitConverter.GetBytes(CDouble(Me.Espace)))
+        FW.Write(BitConverter.GetBytes(CDbl(Me.Espace)))
         FW.Write(BitConverter.GetBytes(CSng(Me.Tension)))
         FW.Write(BitConverter.GetBytes(CShort(Me.Signe)))
 
@@ -312,6 +312,80 @@ Namespace Titres
     ''' the Y part. Example: Pt1 (-50,0), Pt2 (0,0), Tension 0.5, Signe 1 gives (-25,-12.5). Tension
     ''' 0 gives the plain midpoint.
     ''' </summary>
+    ''' <summary>
+    ''' One line of a text at (x, y), turned by its angle, in the text's fill.
+    ''' </summary>
+    Private Sub Draw(ByVal g As Graphics, ByVal T As MyTexte, ByVal x As Integer, ByVal y As Integer, ByVal Ligne As String, ByVal Offset As Integer, ByVal PathRect As RectangleF, ByVal Pts() As PointF)
+        DrawLigne(g, New PointF(x, y), T.Angle, T.F, T.BackTexte.Interieur.GetBrush(PathRect), Ligne, Offset, PathRect, Pts)
+    End Sub
+
+    ''' <summary>
+    ''' One line of a title at its placed position (PosTemp), in its colour and opacity.
+    ''' </summary>
+    Private Sub Draw(ByVal g As Graphics, ByVal T As MyTitre, ByVal Ligne As String, ByVal Offset As Integer, ByVal PathRect As RectangleF, ByVal Pts() As PointF)
+        DrawLigne(g, T.PosTemp, T.Angle, T.F, New SolidBrush(MyColor.OpacityColor(T.ForeColor, CShort(T.Opacite))), Ligne, Offset, PathRect, Pts)
+    End Sub
+
+    ''' <summary>
+    ''' One line of a text at PositionTemporaire, turned by its angle, in the text's fill.
+    ''' </summary>
+    Private Sub Draw(ByVal g As Graphics, ByVal T As MyTexte, ByVal PositionTemporaire As Point, ByVal Ligne As String, ByVal Offset As Integer, ByVal PathRect As RectangleF, ByVal Pts() As PointF)
+        DrawLigne(g, PositionTemporaire, T.Angle, T.F, T.BackTexte.Interieur.GetBrush(PathRect), Ligne, Offset, PathRect, Pts)
+    End Sub
+
+    ''' <summary>
+    ''' Draws Ligne letter by letter along the arc Pts (drawn about Origine and turned by Angle),
+    ''' centred on the arc's length and spaced by Espace, each letter turned to the arc's direction.
+    ''' Offset moves the line down across the arc. The brush is disposed.
+    ''' </summary>
+    Private Sub DrawLigne(ByVal g As Graphics, ByVal Origine As PointF, ByVal Angle As Single, ByVal F As Font, ByVal Brosse As Brush, ByVal Ligne As String, ByVal Offset As Integer, ByVal PathRect As RectangleF, ByVal Pts() As PointF)
+        If Ligne = "" OrElse Pts.Length < 2 Then Brosse.Dispose() : Exit Sub
+        Dim Etat As GraphicsState = g.Save()
+        g.TranslateTransform(Origine.X, Origine.Y)
+        g.RotateTransform(Angle)
+        Dim Largeurs(Ligne.Length - 1) As Single
+        Dim Total As Double = (Ligne.Length - 1) * Espace
+        For i As Integer = 0 To Ligne.Length - 1
+            Largeurs(i) = g.MeasureString(Ligne.Substring(i, 1), F, PointF.Empty, StringFormat.GenericTypographic).Width
+            Total += Largeurs(i)
+        Next
+        Dim StAli As New StringFormat(StringFormat.GenericTypographic)
+        StAli.Alignment = StringAlignment.Center
+        StAli.LineAlignment = StringAlignment.Center
+        Dim d As Double = (mLongueurPath - Total) / 2
+        For i As Integer = 0 To Ligne.Length - 1
+            Dim P As AnglePosition = GetPosition(Pts, d + Largeurs(i) / 2)
+            Dim EtatLettre As GraphicsState = g.Save()
+            g.TranslateTransform(P.Position.X, P.Position.Y + Offset - PathRect.Height / 2)
+            g.RotateTransform(CSng(P.Angle))
+            g.DrawString(Ligne.Substring(i, 1), F, Brosse, 0, 0, StAli)
+            g.Restore(EtatLettre)
+            d += Largeurs(i) + Espace
+        Next
+        Brosse.Dispose()
+        StAli.Dispose()
+        g.Restore(Etat)
+    End Sub
+
+    ''' <summary>
+    ''' Point at distance D along the polyline and its direction in degrees; D past either end is
+    ''' taken on the prolonged first or last segment.
+    ''' </summary>
+    Private Function GetPosition(ByVal Pts() As PointF, ByVal D As Double) As AnglePosition
+        Dim i As Integer = 0
+        Dim Lg As Double = Distance(Pts(0), Pts(1))
+        Do While D > Lg AndAlso i < Pts.Length - 2
+            D -= Lg
+            i += 1
+            Lg = Distance(Pts(i), Pts(i + 1))
+        Loop
+        Dim R As AnglePosition
+        Dim k As Double = If(Lg = 0, 0, D / Lg)
+        R.Position = New PointF(CSng(Pts(i).X + k * (Pts(i + 1).X - Pts(i).X)), CSng(Pts(i).Y + k * (Pts(i + 1).Y - Pts(i).Y)))
+        R.Angle = Math.Atan2(Pts(i + 1).Y - Pts(i).Y, Pts(i + 1).X - Pts(i).X) * 180 / Math.PI
+        Return R
+    End Function
+
     Public Function GetPointMilieu(ByVal Pt1 As PointF, ByVal Pt2 As PointF) As PointF
 
         Dim ptMi As PointF

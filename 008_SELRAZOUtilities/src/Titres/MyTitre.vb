@@ -235,6 +235,45 @@ Namespace Titres
             Return REtiq.Contains(x, y)
         End Function
 
+        ''' <summary>
+        ''' Places a text of size S: PosTemp is Position, or a corner or edge middle of ParentBounds
+        ''' when Automatique says so; RText is centred on PosTemp, REtiq is RText on the page.
+        ''' </summary>
+        Public Sub GetRectangle(ByVal S As SizeF)
+            Dim P As Point = Position
+            If Automatique <> TextePosition.Libre AndAlso Not ParentBounds.IsEmpty Then
+                Dim Marge As Integer = 5
+                Dim x As Single, y As Single
+                Select Case Automatique
+                    Case TextePosition.GaucheHaut, TextePosition.GaucheBas
+                        x = ParentBounds.Left + Marge + S.Width / 2
+                    Case TextePosition.DroiteHaut, TextePosition.DroiteBas
+                        x = ParentBounds.Right - Marge - S.Width / 2
+                    Case Else
+                        x = ParentBounds.Left + ParentBounds.Width / 2.0F
+                End Select
+                Select Case Automatique
+                    Case TextePosition.GaucheHaut, TextePosition.CentreHaut, TextePosition.DroiteHaut
+                        y = ParentBounds.Top + Marge + S.Height / 2
+                    Case Else
+                        y = ParentBounds.Bottom - Marge - S.Height / 2
+                End Select
+                P = Point.Round(New PointF(x, y))
+            End If
+            PosTemp = P
+            RText = New RectangleF(-S.Width / 2, -S.Height / 2, S.Width, S.Height)
+            REtiq = RText
+            REtiq.Offset(P)
+        End Sub
+
+        ''' <summary>
+        ''' Size of the expanded text measured with g, at the origin.
+        ''' </summary>
+        Public Function GetBounds(ByVal g As Graphics) As Rectangle
+            Dim S As SizeF = g.MeasureString(GetTexte(MacroTexte), F)
+            Return New Rectangle(0, 0, CInt(Math.Ceiling(S.Width)), CInt(Math.Ceiling(S.Height)))
+        End Function
+
         Public Function GetBounds() As Rectangle
             Return Rectangle.Round(REtiq)
         End Function
