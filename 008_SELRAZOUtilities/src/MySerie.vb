@@ -14,7 +14,7 @@ Public Class MySerie
     ''' </summary>
     Public mNom As String = ""
     Public mLibelle As String = ""
-    Public mT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.INCONNU
+    Public mT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.NonDefini
     Public mFormat As String = ""
     Public mValues As New MyValueArray
 

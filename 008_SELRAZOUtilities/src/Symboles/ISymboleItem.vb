@@ -18,6 +18,7 @@ Public Interface ISymboleItem
     Property Rotation() As Int32
     Property Tension() As Int32
     Property Position() As Parseur.GeoProjections.MyTriPoint
+    Property Bounds() As Parseur.GeoProjections.MyRectangleF
     ''' <summary>
     ''' Three Draw overloads: with target rectangles and smoothing mode, with rectangles only, or
     ''' with the Graphics alone.

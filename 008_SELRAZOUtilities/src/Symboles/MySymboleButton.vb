@@ -662,7 +662,7 @@ Partial Public Class MySymboleButton
         ' measured bounds; anything else is skipped.
         If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
             If (pointTriangle.Count = 1 And Me.Count = 1) AndAlso (mS.Item(0).TypeItem = Formats.MIS.MyMIS.ShapesEnum.Texte) Then
-                RSymbole = CType(mS.Item(0), MySymboleItemTexte).BoundsText(g).ToRectangleF()
+                RSymbole = CType(mS.Item(0), MySymboleItemTexte).Bounds(g).ToRectangleF()
 
                 If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
                     Exit Sub
@@ -739,7 +739,7 @@ Partial Public Class MySymboleButton
         Dim RSymbole As RectangleF = pointTriangle.Bounds.ToRectangleF
         If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
             If (pointTriangle.Count = 1 And Me.Count = 1) AndAlso (mS.Item(0).TypeItem = Formats.MIS.MyMIS.ShapesEnum.Texte) Then
-                RSymbole = CType(mS.Item(0), MySymboleItemTexte).BoundsText(g).ToRectangleF()
+                RSymbole = CType(mS.Item(0), MySymboleItemTexte).Bounds(g).ToRectangleF()
 
                 If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
                     Exit Sub

@@ -94,7 +94,7 @@ Namespace Symboles
             End Set
         End Property
 
-        Public Overridable Property Bounds As MyRectangleF
+        Public Overridable Property Bounds As MyRectangleF Implements ISymboleItem.Bounds
             Get
                 Dim R As MyRectangleF
                 If Points IsNot Nothing Then

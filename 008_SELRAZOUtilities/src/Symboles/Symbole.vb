@@ -275,7 +275,7 @@ Public Class MySymboleItemTexte
             ' caller.
             Try
                 Dim Coef As Double = Math.Min(R.Width / RF.Width, R.Height / RF.Height)
-                kt.F = New Drawing.Font(kt.F.FontFamily, kt.F.Size * Coef, kt.F.Style)
+                kt.F = New Drawing.Font(kt.F.FontFamily, CSng(kt.F.Size * Coef), kt.F.Style)
                 kt.Draw(g)
             Catch ex As Exception
 
@@ -296,7 +296,7 @@ Public Class MySymboleItemTexte
             kt.Position = Point.Round(Tp.Item(0).ToPointF)
             Try
                 Dim Coef As Double = Math.Min(R.Width / RF.Width, R.Height / RF.Height)
-                kt.F = New Drawing.Font(kt.F.FontFamily, kt.F.Size * Coef, kt.F.Style)
+                kt.F = New Drawing.Font(kt.F.FontFamily, CSng(kt.F.Size * Coef), kt.F.Style)
                 kt.Draw(g)
             Catch ex As Exception
 

@@ -149,6 +149,12 @@ Namespace Dessin.Colors
     ''' <summary>
     ''' Items are built here, not in the constructor; until this is called the toolbar is empty.
     ''' </summary>
+    ''' <summary>
+    ''' An empty strip; Initialize adds its colour buttons with the current palette.
+    ''' </summary>
+    Public Sub New()
+      MyBase.New()
+    End Sub
     Public Sub Initialize()
 
       SetPalette(CurrentColorPalette)

@@ -140,6 +140,21 @@ Partial Public Class DataSerie
 
     Public mSeries As MySeries
 
+    ''' <summary>
+    ''' The table control's export and properties requests are passed on, as the other table
+    ''' windows do; this dialog acts on neither itself.
+    ''' </summary>
+    Public Event ExporterTable(ByVal Path As String)
+    Public Event ProprietesTable(ByVal Path As String)
+
+    Private Sub DC_Exporter(ByVal Path As String)
+        RaiseEvent ExporterTable(Path)
+    End Sub
+
+    Private Sub DC_Proprietes(ByVal Path As String)
+        RaiseEvent ProprietesTable(Path)
+    End Sub
+
     Private Sub DC_CompileSilent(ByVal StrCode As String, ByVal Silent As Boolean) Handles DC.CompileSilent
         Fonctions.EventRaiser.onCompile(StrCode, Silent, True)
         mTa.Fichier = mTa.Fichier

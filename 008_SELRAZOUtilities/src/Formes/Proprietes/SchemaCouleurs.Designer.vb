@@ -1002,7 +1002,7 @@ Partial Class SchemaCouleurs
         Me.ColorGrid1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Zoom
         Me.ColorGrid1.CausesValidation = False
         Me.ColorGrid1.CellSize = New System.Drawing.Size(16, 16)
-        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Lineaire
+        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Horizontal
         MyInterieur1.BackDegradeSigma = 0.5!
         MyInterieur1.BackDegradeVitesse = 0.5!
         MyInterieur1.Centre = New System.Drawing.Point(50, 50)
@@ -1028,7 +1028,7 @@ Partial Class SchemaCouleurs
         MyBord1.Opacite = 100
         MyBord1.Pointille = System.Drawing.Drawing2D.DashCap.Flat
         MyBord1.Tension = 0
-        MyBord1.Type = Selrazo.Config.IBord.TypeBordure.Simple
+        MyBord1.Type = Selrazo.Config.IBord.TypeBordure.RouteSimple
         MyBackground1.Bord = MyBord1
         MyBackground1.Bordure = MyBord1
         MyBackground1.Interieur = MyInterieur1

@@ -34,7 +34,7 @@ Public Class SymboleImageProprietes
         PTrans.BackColor = mImage.ColorTransparent
         ' Bounds are copied into the boxes only when a point list exists and is empty. WGR and HGR
         ' have a minimum of 5, so a smaller width or height throws here.
-        If Not mImage.Points.Points Is Nothing AndAlso mImage.Points.Points.Count <= 0 Then
+        If Not mImage.Points.mOp Is Nothing AndAlso mImage.Points.mOp.Count <= 0 Then
             LGR.Value = mImage.Bounds.X
             TGR.Value = mImage.Bounds.Y
             WGR.Value = mImage.Bounds.Width

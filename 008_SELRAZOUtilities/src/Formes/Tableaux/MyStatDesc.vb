@@ -233,7 +233,7 @@ Public Class MyStatDesc
       If Not VarsAdd.VariableExiste(V.Nom) Then
         VarsAdd.Add(V)
         ListeVariables()
-        If V.mType = MyVariable.TypeDeVariable.Caractere Then
+        If V.mType = MyVariable.TypeDeVariable.C Then
           MsgBox("La variable étant de type caractère (C)," & vbNewLine & _
                  "la seule fonction possible pour les statistiques descriptives est N", MsgBoxStyle.Information, "Statistiques descriptives")
           N.Checked = True
