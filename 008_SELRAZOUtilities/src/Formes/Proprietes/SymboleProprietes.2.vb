@@ -355,6 +355,102 @@ Partial Public Class SymboleProprietes
 #End Region
 
 #Region "Souris"
+    ''' <summary>
+    ''' Left press on the drawing: notes where the drag starts (PtDeb) for the rubber bands, moves
+    ''' and scalings that P_MouseMove carries on. In Normal mode it picks what the drag acts on: the
+    ''' handle of the selected item or group under the pointer (ModeDeplace, NullePart when none),
+    ''' the multiple selection when the press is inside it, or else a new selection rectangle when
+    ''' nothing lies under the pointer.
+    ''' </summary>
+    Private Sub P_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles P.MouseDown
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        PtDeb = New PointF(e.X, e.Y)
+        PtFin = PtDeb
+        If Mode = ModeEnum.OuvreSymbole Then
+            mTempRectSelection = New Rectangle(e.X, e.Y, 0, 0)
+        ElseIf Mode = ModeEnum.Normal Then
+            Select Case ModeEffet
+                Case ModeEffetEnum.GroupeSelected
+                    ModeDeplace = CType(IsOnPuceGroupe(e.X, e.Y), ModeDeplacementObjet)
+                Case ModeEffetEnum.OutilSelected, ModeEffetEnum.OutilBoundable
+                    ModeDeplace = CType(IsOnPuceBoundable(e.X, e.Y), ModeDeplacementObjet)
+                Case ModeEffetEnum.MultipleOutilSelected
+                    If Not IsOnMultipleOutils(e.X, e.Y) Then
+                        ClearSelections()
+                        ModeEffet = ModeEffetEnum.SelectionEnCours
+                        mTempRectSelection = New Rectangle(e.X, e.Y, 0, 0)
+                    End If
+                Case ModeEffetEnum.Aucun
+                    If mS.IsOnGroupe(e.X, e.Y) = "" AndAlso Not mS.IsOnItem(e.X, e.Y) Then
+                        ModeEffet = ModeEffetEnum.SelectionEnCours
+                        mTempRectSelection = New Rectangle(e.X, e.Y, 0, 0)
+                    End If
+            End Select
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle from the press point to (x, y), whichever way it is dragged.
+    ''' </summary>
+    Private Function RectangleDepuisPtDeb(x As Integer, y As Integer) As Rectangle
+        Return Rectangle.FromLTRB(CInt(Math.Min(PtDeb.X, x)), CInt(Math.Min(PtDeb.Y, y)), CInt(Math.Max(PtDeb.X, x)), CInt(Math.Max(PtDeb.Y, y)))
+    End Function
+
+    ''' <summary>
+    ''' Rubber band from the press point to (x, y); the ungrouped items and the groups lying wholly
+    ''' inside it become the selection.
+    ''' </summary>
+    Private Sub RectangleSelectionEnCours(x As Integer, y As Integer)
+        mTempRectSelection = RectangleDepuisPtDeb(x, y)
+        mSelItems = mS.GetSelectionFromRectangle(mTempRectSelection)
+        mSelGroupes = mS.GetSelectionGroupesFromRectangle(mTempRectSelection)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle the opened symbol will fill, from the press point to (x, y).
+    ''' </summary>
+    Private Sub RectangleOuvertureSymboleEnCours(x As Integer, y As Integer)
+        mTempRectSelection = RectangleDepuisPtDeb(x, y)
+    End Sub
+
+    ''' <summary>
+    ''' Moves the selected item, or else the selected group, by the mouse move since the last call.
+    ''' </summary>
+    Private Sub Translater(x As Integer, y As Integer)
+        Dim dx As Integer = CInt(x - PtDeb.X)
+        Dim dy As Integer = CInt(y - PtDeb.Y)
+        If mSelOutil IsNot Nothing Then
+            mSelOutil.Translate(dx, dy)
+        ElseIf mSelGroupe <> "" Then
+            mS.Translate(mSelGroupe, dx, dy)
+        End If
+        PtDeb = New PointF(x, y)
+    End Sub
+
+    ''' <summary>
+    ''' Moves every item of the symbol by the mouse move since the last call.
+    ''' </summary>
+    Private Sub TranslaterTout(x As Integer, y As Integer)
+        mS.Translate(x - PtDeb.X, y - PtDeb.Y)
+        PtDeb = New PointF(x, y)
+    End Sub
+
+    ''' <summary>
+    ''' Scales the selected item about its centre, or else the selected group: 1 % per pixel the
+    ''' mouse moved up since the last call (down shrinks).
+    ''' </summary>
+    Private Sub Inflate(x As Integer, y As Integer)
+        Dim R As Double = 1 + (PtDeb.Y - y) / 100
+        If R > 0 Then
+            If mSelOutil IsNot Nothing AndAlso mSelOutil.Bounds IsNot Nothing Then
+                mSelOutil.Inflate(R, mSelOutil.Bounds.Centre)
+            ElseIf mSelGroupe <> "" Then
+                mS.Inflate(mSelGroupe, R)
+            End If
+        End If
+        PtDeb = New PointF(x, y)
+    End Sub
+
     Private Sub P_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
         If e.Button = MouseButtons.Left Then
             If Mode = ModeEnum.Normal Then

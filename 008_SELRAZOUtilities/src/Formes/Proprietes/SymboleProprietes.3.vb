@@ -159,7 +159,7 @@ Namespace Formes.Proprietes
                 ' Timer counts seconds since midnight, so in even seconds the white dashes move by
                 ' one dash length (2 px) onto the black gaps and repaints in alternate seconds
                 ' give a marching outline.
-                Dim T As Integer = Int(Timer)
+                Dim T As Integer = Int(Microsoft.VisualBasic.DateAndTime.Timer)
                 If T / 2 = Int(T / 2) Then
                     pb.DashOffset = 2
                 End If
@@ -355,7 +355,7 @@ Namespace Formes.Proprietes
                     Gpoints.Back.Bord.DrawDisque(g, R)
                     If i > 0 Then
                         Dim Prec As MyTriPoint = mSelPoints(i - 1)
-                        g.DrawLine(Pens.Blue, Prec.X, Prec.Y, posi.X, posi.Y)
+                        g.DrawLine(Pens.Blue, CSng(Prec.X), CSng(Prec.Y), CSng(posi.X), CSng(posi.Y))
                     End If
                 Next
             End If
@@ -374,8 +374,8 @@ Namespace Formes.Proprietes
                     If IndexPointAfter > -1 Then
                         If IndexPointAfter < mSelPoints.Count Then
                             Dim pt(0) As PointF
-                            pt(0) = mSelPoints(IndexPointAfter).PointF
-                            Dim R0 As Rectangle = mSelPoints(IndexPointAfter).PointF.RectFromCenter(8)
+                            pt(0) = mSelPoints(IndexPointAfter).ToPointF
+                            Dim R0 As Rectangle = RectFromCoin(Point.Round(mSelPoints(IndexPointAfter).ToPointF), 4)
                             Gpoints.Back.Interieur.Col1 = Color.Purple
                             Gpoints.Back.Interieur.DrawDisque(g, R0)
                             Gpoints.Back.Bord.DrawDisque(g, R0)
@@ -384,8 +384,8 @@ Namespace Formes.Proprietes
                     If IndexPointBefore > -1 Then
                         If IndexPointBefore < mSelPoints.Count Then
                             Dim pt(0) As PointF
-                            pt(0) = mSelPoints(IndexPointBefore).PointF
-                            Dim R0 As Rectangle = mSelPoints(IndexPointBefore).PointF.RectFromCenter(8)
+                            pt(0) = mSelPoints(IndexPointBefore).ToPointF
+                            Dim R0 As Rectangle = RectFromCoin(Point.Round(mSelPoints(IndexPointBefore).ToPointF), 4)
                             Gpoints.Back.Interieur.Col1 = Color.Green
                             Gpoints.Back.Interieur.DrawDisque(g, R0)
                             Gpoints.Back.Bord.DrawDisque(g, R0)
