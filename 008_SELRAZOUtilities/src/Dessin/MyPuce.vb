@@ -17,6 +17,18 @@ Implements ICloneable
  Private mSymbol As MySymbole
  Private CBounds As RectangleF
 #Region "Constructeurs"
+  ''' <summary>
+  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' </summary>
+  Public Sub New(ByVal HasInit As Boolean)
+      If HasInit Then
+          Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
+          If B IsNot Nothing Then
+              Nom = B.Nom
+              GetProprietesFrom(B)
+          End If
+      End If
+  End Sub
 Public Sub New()
 Me.New(False)
  
@@ -414,7 +426,7 @@ End Enum
   Hauteur = BitConverter.ToInt16(B, Index + 6)
   Bounds = New Rectangle(X, Y, Largeur, Hauteur)
   Puce = CType(B.GetValue(Index + 8), TypeDePuce)
-  Dim T5() As Boolean = Formats.MSH.MyConvert.GetBool(CByte(B(Index + 9)))
+  Dim T5() As Boolean = MyConvert.GetBool(CByte(B(Index + 9)))
   Me.IsSymbol = T5(0)
   Index += 10
 
@@ -459,7 +471,7 @@ End Enum
   ' CByte throws OverflowException for a type value above 255. Aucune (99) still fits.
   FW.Write(CByte(Puce))
   O(0) = IsSymbol
-  FW.Write(Formats.MSH.MyConvert.BoolToByte(O))
+  FW.Write(MyConvert.BoolToByte(O))
   Dim Bt() As Byte
   ReDim Bt(0 To 99)
   If Not Back.Interieur Is Nothing Then

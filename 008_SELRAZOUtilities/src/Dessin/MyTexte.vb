@@ -11,7 +11,7 @@ Imports System.IO
 Imports Selrazo.Config
 Imports Selrazo.Config.Index
 Imports Selrazo.Utilities.Formes.Proprietes
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Utilities.Titres
 
 Imports Selrazo.Parseur
@@ -257,7 +257,7 @@ Partial Public Class MyTexte
     End Set
   End Property
   Public mMacroTexte As String
-  Public Property MacroTexte() As String
+  Public Property MacroTexte() As String Implements ITexte.MacroTexte
     Get
       Return mMacroTexte
     End Get
@@ -309,6 +309,28 @@ Partial Public Class MyTexte
   Public IndexPositionDansFichier As Integer
   Private mLastSyntaxeApplied As String
 
+  ''' <summary>
+  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' </summary>
+  Public Sub New(ByVal HasInit As Boolean)
+      If HasInit Then
+          Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
+          If B IsNot Nothing Then
+              Nom = B.Nom
+              GetProprietesFrom(B)
+          End If
+      End If
+  End Sub
+  ''' <summary>
+  ''' A catalogue name copies a clone of that entry; any other name keeps the field initialisers.
+  ''' </summary>
+  Public Sub New(ByVal Nom As String)
+    If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+      Dim B As MyXMLObjectFactory = CType(MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone, MyXMLObjectFactory)
+      Me.Nom = B.Nom
+      GetProprietesFrom(B)
+    End If
+  End Sub
   Public Sub New()
     Me.New(True)
   End Sub
@@ -584,7 +606,7 @@ Partial Public Class MyTexte
     ' CInt rounds halves to even, so 2.5 becomes 2 and 3.5 becomes 4.
     Draw(g, CInt(x), CInt(y))
   End Sub
-  Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+  Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
 
     ' The text is rebuilt from MacroTexte on every draw, so placeholders pick up the current row
     ' and clock. An empty result draws nothing, not even the background.
@@ -595,7 +617,7 @@ Partial Public Class MyTexte
     Draw(g, Texte, x, y)
   End Sub
 
-  Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer)
+  Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
     If Texte = "" Then
       Exit Sub
     End If
@@ -605,7 +627,7 @@ Partial Public Class MyTexte
       Me.Texte = WordWrap(Me.Texte, WrapCount)
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' The size and both rectangles are measured with the export font. The arc path then draws with
     ' the drawing font, and the rest switches back to the export font.
@@ -619,14 +641,14 @@ Partial Public Class MyTexte
     ' RCercle avec le rayon MINI/2 est placé sur le 3/4 en haut à droite du centre
     Dim RCercle As Rectangle = New Rectangle(CInt(-Mini / 2), CInt(-Mini / 2), Mini, Mini)
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
     If IsArc Then
       Arc.Draw(g, Me, x, y)
       Exit Sub
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim P As Point = GetDecalagePosition(g)
     ' FLECHE : Dessine la flèche, sans décalage du cadre
@@ -695,7 +717,7 @@ Partial Public Class MyTexte
 
     MacroTexte = Texte
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim mSize As SizeF = GetSize(g)
     Dim Mini As Integer = CInt(Math.Max(mSize.Width, mSize.Height))
@@ -723,7 +745,7 @@ Partial Public Class MyTexte
 
     MacroTexte = Texte
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     Dim mSize As SizeF = GetSize(g)
     Dim RText As Rectangle = New Rectangle(CInt(-mSize.Width / 2), CInt(-mSize.Height / 2), CInt(mSize.Width), CInt(mSize.Height))
@@ -732,7 +754,7 @@ Partial Public Class MyTexte
     ' RCercle avec le rayon MINI/2 est placé sur le 3/4 en haut à droite du centre
     Dim RCercle As Rectangle = New Rectangle(CInt(-Mini / 2), CInt(-Mini / 2), Mini, Mini)
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
     If mPosText <> TypePositionTexte.Libre Then
       Dim P As Point = GetPositionTitre(Rectangle.Round(g.VisibleClipBounds))
@@ -748,7 +770,7 @@ Partial Public Class MyTexte
       Exit Sub
     End If
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' FLECHE : Dessine la flèche, sans décalage du cadre
     If mOffset.X <> 0 Or mOffset.Y <> 0 Then
@@ -885,7 +907,7 @@ Partial Public Class MyTexte
   Private Sub DrawNormalString(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
     ' Draws with the export font, then switches F back to the drawing font at the end, so callers
     ' see the drawing font afterwards.
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -948,7 +970,7 @@ Partial Public Class MyTexte
       g.DrawString(Texte, F, BackTexte.Interieur.GetBrush(RText), RText, SF)
     End If
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
   End Sub
 
   Private Function GetCleanText(ByVal text As String) As String
@@ -1124,7 +1146,7 @@ Partial Public Class MyTexte
   End Sub
 
   Public Sub DrawTexteWithBold(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -1229,7 +1251,7 @@ Partial Public Class MyTexte
 
     End If
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
 
   End Sub
@@ -1239,7 +1261,7 @@ Partial Public Class MyTexte
   End Function
   Public Sub PrintTexte(ByVal g As Graphics, ByVal RText As Rectangle, ByVal SF As StringFormat)
 
-    F = CONFIG.CARTE.GetFontExport(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
     ' attention, en imprimé, ces paramètres doivent rester impérativement
     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -1268,7 +1290,7 @@ Partial Public Class MyTexte
 
     Next
 
-    F = CONFIG.CARTE.GetFontDessin(F)
+    F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
   End Sub
 
@@ -1326,6 +1348,15 @@ Partial Public Class MyTexte
       End If
     End If
     Return False
+  End Function
+  ''' <summary>
+  ''' Measures Texte in F on g, adds the margins on both sides, keeps the result for GetSize() and
+  ''' returns it.
+  ''' </summary>
+  Public Function GetSize(ByVal g As Graphics) As SizeF
+    Dim S As SizeF = g.MeasureString(Texte, F)
+    mSize = New SizeF(S.Width + 2 * mMarge.Width, S.Height + 2 * mMarge.Height)
+    Return mSize
   End Function
   Public Function GetSize() As SizeF
     Return (mSize)
@@ -1658,6 +1689,38 @@ Partial Public Class MyTexte
     Return GetTexteFromOption(Op, "", Defaut)
 
   End Function
+  ''' <summary>
+  ''' The text of a script option, read as MyTexteSimple reads its own: VAR (as "&amp;var") or TEXTE
+  ''' give the macro text, a NOM preset wins over the font and colour options, otherwise Defaut
+  ''' itself takes NOMPOLICE, TAILLEPOLICE, STYLEPOLICE and TEXTCOLOR and is returned.
+  ''' </summary>
+  Public Shared Function GetTexteFromOption(ByVal Op As MyOption, ByVal Prefix As String, ByVal Defaut As MyTexte) As MyTexte
+    Dim STMacroTexte As String
+    If Op.Args(Prefix & "VAR").IsInit Then
+      STMacroTexte = "&" & Op.Args(Prefix & "VAR").GetString("").ToLower
+    ElseIf Op.Args(Prefix & "TEXTE").IsInit Then
+      STMacroTexte = Op.Args(Prefix & "TEXTE").GetString("")
+    Else
+      STMacroTexte = Defaut.MacroTexte
+    End If
+    If HasNom(Op, Prefix) Then
+      Dim T2 As MyTexte = GetNom(Op, Prefix)
+      If T2 IsNot Nothing Then
+        T2.MacroTexte = STMacroTexte.Replace("\|", vbCrLf)
+        Return T2
+      End If
+    End If
+    Dim T As MyTexte = Defaut
+    T.MacroTexte = STMacroTexte.Replace("\|", vbCrLf)
+    Dim STNomPolice As String = Op.Args(Prefix & "NOMPOLICE").GetString(T.F.Name)
+    Dim IntTaillePolice As Integer = Op.Args(Prefix & "TAILLEPOLICE").GetInteger(CInt(T.F.Size))
+    Dim STStylePolice As FontStyle = CType(Op.Args(Prefix & "STYLEPOLICE").GetStylePolice(T.F.Style), FontStyle)
+    T.F = New Font(STNomPolice, IntTaillePolice, STStylePolice)
+    If Op.Args(Prefix & "TEXTCOLOR").IsInit Then
+      T.BackTexte.Interieur.Col1 = Op.Args(Prefix & "TEXTCOLOR").GetColor(T.BackTexte.Interieur.Col1)
+    End If
+    Return T
+  End Function
   Public Shared Function GetTexteBackFromOption(ByVal Op As MyOption, ByVal Prefix As String, ByVal Defaut As MyTexte) As MyTexte
     ' Modifies Defaut itself and returns that same instance.
     Dim T As MyTexte = Defaut
@@ -1707,7 +1770,7 @@ Partial Public Class MyTexte
     ByteProp(0) = IsTitre
     ByteProp(1) = IsArc
 
-    FW.Write(Formats.MSH.MyConvert.BoolToByte(ByteProp))
+    FW.Write(MyConvert.BoolToByte(ByteProp))
 
     ' ******************************************************************************
     ' N° : ZZZ Les couleurs des textes
@@ -2116,7 +2179,7 @@ Partial Public Class MyTexte
   ''' and stays set. When Nom is set but the registered text differs, the result is False and Nom is
   ''' kept.
   ''' </summary>
-  Public Function IsNamed(ByVal CheckPos As Boolean) As Boolean
+  Public Overloads Function IsNamed(ByVal CheckPos As Boolean) As Boolean
     '1:A
     Dim Reponse As Boolean = False
     If Nom <> "" Then
