@@ -1,4 +1,4 @@
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Namespace Dico
 ''' <summary>
 ''' List of unique background keys (strings). The keys are turned into tools through the parent oO.

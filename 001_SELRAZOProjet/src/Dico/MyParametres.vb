@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 Imports System.Collections
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 
 Namespace Dico
 ''' <summary>

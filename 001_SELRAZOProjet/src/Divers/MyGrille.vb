@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 Imports Selrazo.Carte
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 
 Namespace Divers
 ''' <summary>

@@ -13,6 +13,9 @@ Namespace Interfaces
         Property Outil() As Declarations.TypeOutil
         Property Label() As String
         Property Position() As PointF
+        Property Bounds() As Rectangle
+        Property Cle() As String
+        Property DicoFond() As Dico.MyDicoFonds
         Property Opacite() As Integer
         'Lien entre les outils
         Property Fils() As ArrayList

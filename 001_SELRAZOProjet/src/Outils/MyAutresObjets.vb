@@ -205,7 +205,7 @@ Namespace Outils
             Return MyString
         End Function
 
-        Friend Overrides Function SetLienIN(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienIN(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Discretisable Then
                 ' Only one background can be linked. The slot counts as free when its key no
                 ' longer exists in Parent, so a dangling key gets replaced. With Affecte False,
@@ -213,7 +213,7 @@ Namespace Outils
                 If Not Parent.CleExiste(IOFond) Then
                     If Affecte Then
                         IOFond = IO.Cle
-                        MyBase.SetLienIN(IO)
+                        MyBase.SetLienIN(IO, True)
                     End If
                     Return True
                 Else
@@ -238,13 +238,13 @@ Namespace Outils
             Return False
         End Function
 
-        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Selectionnable Then
                 ' Outputs are stored by key, once each.
                 If Not mArraySelectionnable.Contains(IO.Cle) Then
                     If Affecte Then
                         mArraySelectionnable.Add(IO.Cle)
-                        MyBase.SetLienOUT(IO)
+                        MyBase.SetLienOUT(IO, True)
                     End If
                     Return True
                 End If
@@ -375,7 +375,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 ' Merges both variable lists. Data variables whose name is already in the
                 ' background's list are skipped, so the background's definition wins on shared
@@ -419,7 +419,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     ' A field that is missing from the stream or cannot be read is skipped and
@@ -435,7 +435,7 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next
@@ -585,12 +585,12 @@ Namespace Outils
             Return MyString
         End Function
 
-        Friend Overrides Function SetLienIN(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienIN(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Discretisable Then
                 If Not Parent.CleExiste(IOFond) Then
                     If Affecte Then
                         IOFond = IO.Cle
-                        MyBase.SetLienIN(IO)
+                        MyBase.SetLienIN(IO, True)
                     End If
                     Return True
                 Else
@@ -614,7 +614,7 @@ Namespace Outils
             End If
         End Function
 
-        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             ' Only Discretisable steps may follow a report. Nothing is recorded here.
             If IO.Groupe = GroupeOutil.Discretisable Then
                 Return True
@@ -736,7 +736,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 If Parent.CleExiste(IOFond) Then
                     Return GetIOFond.Variables
@@ -767,7 +767,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     field.SetValue(Me, info.GetValue(field.Name, field.FieldType))
@@ -780,7 +780,7 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next

@@ -1,5 +1,5 @@
 Imports System.Runtime.Serialization
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 
 Namespace Outils
 ''' <summary>

@@ -1,5 +1,5 @@
 Imports Selrazo.Carte.Dessin
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Carte
 Imports Selrazo.Projet.Formes
 Imports System.Reflection
@@ -116,8 +116,8 @@ Public Class MyOutilACP
             ' If the source file's folder is a registered library, its name is used. Otherwise a
             ' temporary library _TEMP1 is declared on that folder and deleted again after the
             ' procedure.
-            If CONFIG.GENERAL.mLibs.PathExist(tempDs.Directory.FullName) Then
-                DS = CONFIG.GENERAL.mLibs.Nom(tempDs.Directory.FullName)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(tempDs.Directory.FullName) Then
+                DS = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(tempDs.Directory.FullName)
             Else
                 LibTemp = True
                 DS = "_TEMP1"
@@ -195,7 +195,7 @@ Public Class MyOutilACP
         End If
 
         'Vérifier la validité de la librairie
-        If Not CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
             Return False
         End If
 
@@ -229,7 +229,7 @@ Public Class MyOutilACP
         End If
 
         'Vérifier la validité de la librairie
-        If Not CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
             Throw New MyTransformerException("La librairie " & mLibOut & " n'existe pas.", Me)
         End If
     End Sub
@@ -309,7 +309,7 @@ Public Class MyOutilACP
         End If
     End Function
 
-    Public Property Variables() As MyVariables
+    Public Property Variables() As MyVariables Implements Interfaces.IJointurable.Variables
         Get
             Dim Var As MyVariables = New MyVariables
             If IsValide() Then
@@ -319,7 +319,7 @@ Public Class MyOutilACP
                 For i As Integer = 0 To LVar.Count - 1
                     ' One axis per input variable, numbered from 1; three variables give the
                     ' identifier followed by AXE1, AXE2 and AXE3.
-                    Var.Add("AXE" & (i + 1).ToString, MyVariable.TypeDeVariable.Num, "0.00", "Axe factoriel " & (i + 1).ToString)
+                    Var.Add("AXE" & (i + 1).ToString, MyVariable.TypeDeVariable.Numeric, "0.00", "Axe factoriel " & (i + 1).ToString)
                 Next
             End If
             Return Var

@@ -5,7 +5,7 @@ Imports Selrazo.Config
 Imports System.Windows.Forms
 Imports System.Runtime.Serialization
 Imports Selrazo.Projet.Formes.Stats
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 
 Namespace Outils
 ''' <summary>
@@ -277,7 +277,7 @@ Public Class MyOutilAggregation
         End If
     End Function
 
-    Public Property Variables As Parseur.MyVariables
+    Public Property Variables As Parseur.MyVariables Implements Interfaces.IJointurable.Variables
         Get
             Dim Vars As New MyVariables
             If IsValide() Then

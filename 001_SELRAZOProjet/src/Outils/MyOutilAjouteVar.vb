@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Carte.Fonctions
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Data
 Imports Selrazo.Config
@@ -510,7 +510,7 @@ fin:
   End Property
 
   'Propriete qui va/doit detenir les variables de la table
-  Public Property Variables() As MyVariables
+  Public Property Variables() As MyVariables Implements Interfaces.IJointurable.Variables, Interfaces.IDiscretisable.Variables
 
     Get
       ' Adds Vadd to the collection returned by the input when no variable of that name exists,

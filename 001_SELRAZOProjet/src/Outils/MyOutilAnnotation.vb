@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 Imports System.Xml.Serialization
 Imports Selrazo.Carte
 Imports Selrazo.Carte.Base
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Utilities.Dessin
 
 Namespace Outils

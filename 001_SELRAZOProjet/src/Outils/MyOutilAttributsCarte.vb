@@ -95,7 +95,7 @@ Namespace Outils
 #Region "Propriétés héritées de l'interface IDiscretisable"
 
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 Return mVars
             End Get
@@ -319,7 +319,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 Try
@@ -337,7 +337,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 info.AddValue(mField.Name, mField.GetValue(Me))

@@ -1,4 +1,4 @@
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Projet.Interfaces
 
 Namespace Outils

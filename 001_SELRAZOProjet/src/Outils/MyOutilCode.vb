@@ -1,4 +1,4 @@
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Projet.Interfaces
 
 Namespace Outils
@@ -111,7 +111,7 @@ Namespace Outils
         End Function
 
         ' Variables
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IJointurable.Variables
             Get
                 ' When the step is not valid, an empty MyVariables is returned rather than
                 ' Nothing.

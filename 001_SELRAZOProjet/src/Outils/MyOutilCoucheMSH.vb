@@ -29,10 +29,13 @@ Namespace Outils
             Groupe = GroupeOutil.Discretisable
         End Sub
 
-        Public Overrides ReadOnly Property Cle() As String
+        Public Overrides Property Cle() As String
             Get
                 Return MyBase.Cle
             End Get
+            Set(ByVal value As String)
+                MyBase.Cle = value
+            End Set
         End Property
         Public Property TableauCarteItems() As ArrayList Implements IDiscretisable.TableauCarteItems
             Get
@@ -346,7 +349,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 Return mVars
             End Get
@@ -370,7 +373,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Assignation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 Try
@@ -385,7 +388,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Sérialisation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 info.AddValue(mi.Name, mi.GetValue(Me))

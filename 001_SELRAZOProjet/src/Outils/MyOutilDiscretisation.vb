@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Formes.Discretisation
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Carte.Base.Discretisation.MyIntervals
 Imports Selrazo.Projet.Formes.Variables
 Namespace Outils
@@ -317,7 +317,7 @@ Namespace Outils
         ''' empty string instead of recursing. The block is emitted only once while the flag stays
         ''' set.
         ''' </summary>
-        Public Overrides Function GetSyntaxe() As String
+        Public Overrides Function GetSyntaxe() As String Implements Interfaces.IDiscretisable.GetSyntaxe
             If IsValide() AndAlso Not IsCodeAlreadySent Then
                 IsCodeAlreadySent = True
                 Return GenereSyntaxe()
@@ -370,7 +370,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 If Parent.CleExiste(IOFond) Then
                     Return GetIOFond.Variables

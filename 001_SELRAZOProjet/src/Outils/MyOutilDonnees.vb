@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Carte.Fonctions
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Data
 
@@ -134,7 +134,7 @@ Public Class MyOutilDonnees
   End Property
 
   'Propriete qui va/doit detenir les variables de la table
-  Public Property Variables() As Parseur.MyVariables
+  Public Property Variables() As Parseur.MyVariables Implements Interfaces.IJointurable.Variables
     Get
       Return Vars
     End Get

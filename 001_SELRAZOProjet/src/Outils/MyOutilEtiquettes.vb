@@ -1,5 +1,5 @@
 Imports Selrazo.Carte.Couches
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Projet.Interfaces
 
 Namespace Outils

@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Formes.Discretisation
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Projet.Formes
 Namespace Outils
     ''' <summary>
@@ -288,7 +288,7 @@ Namespace Outils
         ''' The flag is set before generating, so a cycle back to this step gets an empty string
         ''' instead of recursing.
         ''' </summary>
-        Public Overrides Function GetSyntaxe() As String
+        Public Overrides Function GetSyntaxe() As String Implements Interfaces.IDiscretisable.GetSyntaxe
             If IsValide() AndAlso Not IsCodeAlreadySent Then
                 IsCodeAlreadySent = True
                 Return GenereSyntaxe()
@@ -335,7 +335,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Selrazo.Parseur.MyVariables
+        Public Property Variables() As Selrazo.Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 If Parent.CleExiste(IOFond) AndAlso Me.GetIOFond.DicoFond.activeFond IsNot Nothing Then
                     Return GetIOFond.DicoFond.activeFond.Variables

@@ -51,7 +51,7 @@ Namespace Outils
 			End Set
 		End Property
 
-		Public Overridable Property DicoFond() As Dico.MyDicoFonds
+		Public Overridable Property DicoFond() As Dico.MyDicoFonds Implements IOutil.DicoFond
 			Get
 				Return mDico
 			End Get
@@ -87,7 +87,7 @@ Namespace Outils
 			End Set
 		End Property
 
-		Public Overridable Property Cle() As String
+		Public Overridable Property Cle() As String Implements IOutil.Cle
 			Get
 				Return mCle
 			End Get
@@ -132,13 +132,16 @@ Namespace Outils
 			End Set
 		End Property
 
-		Public ReadOnly Property Position() As PointF
+		Public Property Position() As PointF Implements IOutil.Position
 			Get
 				Return mPosition
 			End Get
+			Set(ByVal Value As PointF)
+				mPosition = Value
+			End Set
 		End Property
 
-		Public Property Bounds() As Rectangle
+		Public Property Bounds() As Rectangle Implements IOutil.Bounds
 			Get
 				Return mBounds
 			End Get
@@ -176,6 +179,45 @@ Namespace Outils
 				Me.mMessage = Value
 			End Set
 		End Property
+
+		''' <summary>
+		''' A new tool: no link, no background, fully opaque, a 32 pixel icon and the default font
+		''' until MyOutils.Add gives it the project's own.
+		''' </summary>
+		Protected Sub New()
+			mFils = New ArrayList
+			mPeres = New ArrayList
+			mDico = New Dico.MyDicoFonds
+			mOpacite = 100
+			mSizeIcon = 32
+			mFont = Control.DefaultFont
+			mLabel = ""
+			mMessage = ""
+		End Sub
+
+		''' <summary>
+		''' The icon centred on Position with the label under it, both at the tool's opacity;
+		''' Bounds covers the two, as IsOnOutil and the links read it.
+		''' </summary>
+		Public Overridable Sub Draw(ByVal g As Graphics) Implements IOutil.Draw
+			Dim TailleTexte As SizeF = g.MeasureString(mLabel, mFont)
+			Dim Largeur As Single = Math.Max(mSizeIcon, TailleTexte.Width)
+			mBounds = New Rectangle(CInt(mPosition.X - Largeur / 2), CInt(mPosition.Y - mSizeIcon / 2), CInt(Largeur), CInt(mSizeIcon + TailleTexte.Height))
+			If mIcon IsNot Nothing Then
+				Dim Attributs As New Imaging.ImageAttributes
+				Dim Matrice As New Imaging.ColorMatrix
+				Matrice.Matrix33 = CSng(mOpacite / 100)
+				Attributs.SetColorMatrix(Matrice)
+				g.DrawImage(mIcon, New Rectangle(CInt(mPosition.X - mSizeIcon / 2), CInt(mPosition.Y - mSizeIcon / 2), mSizeIcon, mSizeIcon), 0, 0, mIcon.Width, mIcon.Height, GraphicsUnit.Pixel, Attributs)
+				Attributs.Dispose()
+			End If
+			Dim SB As New SolidBrush(Color.FromArgb(CInt(255 * mOpacite / 100), Color.Black))
+			Dim SF As New StringFormat
+			SF.Alignment = StringAlignment.Center
+			g.DrawString(mLabel, mFont, SB, mPosition.X, mPosition.Y + mSizeIcon / 2, SF)
+			SF.Dispose()
+			SB.Dispose()
+		End Sub
 
 		Public Sub Redraw() Implements IOutil.Redraw
 
@@ -387,7 +429,7 @@ Namespace Outils
             Me.New()
             'Recherche des membres de la classe de base
             Dim MyType As Type = Me.GetType()
-            Dim Membres As ArrayList = Serialisation.MySerialiseur.GetMembresBaseType(MyType)
+            Dim Membres As ArrayList = Data.Serialisation.MySerialiseur.GetMembresBaseType(MyType)
             'Parcourt des membres
             Dim myValue As Reflection.FieldInfo
             For Each myValue In Membres
@@ -405,7 +447,7 @@ Namespace Outils
         Public Overridable Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
             'Recherche des membres de la classe de base
             Dim MyType As Type = Me.GetType()
-            Dim Membres As ArrayList = Serialisation.MySerialiseur.GetMembresBaseType(MyType)
+            Dim Membres As ArrayList = Data.Serialisation.MySerialiseur.GetMembresBaseType(MyType)
             'Parcourt des membres
             Dim myValue As Reflection.FieldInfo
             For Each myValue In Membres

@@ -2,7 +2,7 @@ Imports Selrazo.Utilitaires.Fichiers
 Imports Selrazo.Utilities
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Config
 Imports Selrazo.Config.Fonctions
 Imports Selrazo.Projet.Formes
@@ -145,7 +145,7 @@ Namespace Outils
             If I > 0 Then
                 S = STemp.Substring(0, I)
                 If IsLib(Fichier) Then
-                    Return CONFIG.GENERAL.Libs.Nom(S)
+                    Return Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Nom(S)
                 Else
                     Return "_TEMP" & NumLib.ToString
                 End If
@@ -165,7 +165,7 @@ Namespace Outils
             If I > 0 Then
                 S = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(S) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(S) Then
                     Return False
                 Else
                     Return True
@@ -192,7 +192,7 @@ Namespace Outils
             If I > 0 Then
                 Chemin = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(Chemin) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(Chemin) Then
                     NomLib = "_TEMP" & NumLib.ToString
                     Res = "Proc LIB ;" & vbCrLf
                     Res &= "  Chem " & Chemin & " ;" & vbCrLf
@@ -221,7 +221,7 @@ Namespace Outils
             If I > 0 Then
                 Chemin = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(Chemin) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(Chemin) Then
                     Init = "Proc LIB ;" & vbCrLf
                     Init &= "  Nom _TEMP" & NumLib.ToString & " ;" & vbCrLf
                     Init &= "  Efface ;" & vbCrLf

@@ -1,5 +1,5 @@
 #Region "Imports"
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports System
 Imports System.Windows.Forms
 Imports System.IO
@@ -178,8 +178,8 @@ Namespace Outils
             ' this folder, then a temporary _TEMP1 library declared on the folder.
             If Me.mLibr <> "" Then
                 [lib] = Me.mLibr
-            ElseIf CONFIG.GENERAL.mLibs.PathExist(lFi.Directory.FullName) Then
-                [lib] = CONFIG.GENERAL.mLibs.Nom(lFi.Directory.FullName)
+            ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(lFi.Directory.FullName) Then
+                [lib] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(lFi.Directory.FullName)
             Else
                 IsTempLib = True
                 [lib] = "_TEMP1"
@@ -508,7 +508,7 @@ Namespace Outils
             mTP = Value
         End Set
     End Property
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             Return mVars
         End Get

@@ -1,6 +1,6 @@
 #Region "Imports"
 Imports System
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports System.Windows.Forms
 Imports System.Runtime.Serialization
 Imports System.Collections
@@ -317,7 +317,7 @@ Namespace Outils
 
         End Set
     End Property
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             If Me.IsValide Then
                 Return Me.GetIOFond1.Variables

@@ -5,7 +5,7 @@ Imports Selrazo.Config
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur.MyVariable
 Imports Selrazo.Parseur
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Geocodage.MyGeocode
 Imports System.Reflection
 Imports Selrazo.Utilitaires.Fichiers
@@ -169,7 +169,7 @@ Namespace Outils
                 Dept = ""
 
                 ''Donnee en entree
-                If Not CONFIG.GENERAL.mLibs.PathExist(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\"))) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\"))) Then
                     ' The input folder is not a registered library, so it is declared as _TEMP1
                     ' before the Proc and dropped after it.
                     CodeInit = "Proc LIB ;" & vbCrLf
@@ -184,7 +184,7 @@ Namespace Outils
                     CodeEnd &= "  Efface ;" & vbCrLf
                     CodeEnd &= "Finproc ;"
                 Else
-                    [Lib] = CONFIG.GENERAL.mLibs.Nom(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\")))
+                    [Lib] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\")))
                 End If
 
                 ' Strips the folder and extension: "C:\d\ventes.selrazo" gives "ventes". The path
@@ -271,7 +271,7 @@ Namespace Outils
                     If GetIODonnees.Variables.VariableExiste(V1) AndAlso _
                        GetIODonnees.Variables.VariableExiste(V2) AndAlso _
                        mFicOut <> "" AndAlso _
-                       CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
+                       Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
 
                         Return True
                     End If
@@ -299,7 +299,7 @@ Namespace Outils
             If mFicOut = "" Then _
             Throw New MyTransformerException("Aucun fichier de sortie n'est spécifié.", Me)
 
-            If Not CONFIG.GENERAL.Libs.NomExist(mLibOut) Then _
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then _
             Throw New MyTransformerException("La librairie " & mLibOut & " n'existe pas.", Me)
         End Sub
 

@@ -55,10 +55,13 @@ Namespace Outils
 			MyClass.Groupe = Declarations.GroupeOutil.Discretisable
 		End Sub
 
-		Public Overrides ReadOnly Property Cle() As String
+		Public Overrides Property Cle() As String
 			Get
 				Return MyBase.Cle
 			End Get
+			Set(ByVal value As String)
+				MyBase.Cle = value
+			End Set
 		End Property
 
 		Public Property TableauCarteItems() As ArrayList Implements Interfaces.IDiscretisable.TableauCarteItems
@@ -139,8 +142,8 @@ Namespace Outils
 					F = mFicOutMSH.Substring(mFicOutMSH.LastIndexOf("\") + 1)
 					F = F.Substring(0, F.LastIndexOf("."))
 					'On définit une nouvelle librairie.
-					If CONFIG.GENERAL.mLibs.PathExist(R) Then
-						mLibrOutMSH = CONFIG.GENERAL.mLibs.Nom(R)
+					If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(R) Then
+						mLibrOutMSH = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(R)
 						mFicOutMSH = F
 					Else
 						mLibrOutMSH = ""
@@ -178,7 +181,7 @@ Namespace Outils
 				' _TEMP1 library is declared on its folder so the file can be named _TEMP1.name.
 				' For example, "C:\Cartes\points.msh" gives Chem C:\Cartes and FichierMSH
 				' "_TEMP1.points".
-				If Not CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) Then
+				If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) Then
 					PathNewLib = mFicOutMSH.Substring(0, mFicOutMSH.LastIndexOf("\"))
 					Nom = mFicOutMSH.Substring(mFicOutMSH.LastIndexOf("\") + 1)
 					Nom = Nom.Substring(0, Nom.LastIndexOf("."))
@@ -263,7 +266,7 @@ Namespace Outils
 						If GetIODonnees.Variables.VariableExiste(mVarY) Then
 							If mFicOutMSH <> "" Then
 								If mLibrOutMSH <> "" Then
-									If CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) = False Then
+									If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) = False Then
 										Return False
 									End If
 								End If
@@ -289,7 +292,7 @@ Namespace Outils
 
 			If mFicOutMSH = "" Then Throw New MyTransformerException("Aucun fichier de sortie n'est spécifié pour l'objet.", Me)
 			If mLibrOutMSH <> "" Then
-				If CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) = False Then
+				If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibrOutMSH) = False Then
 					Throw New MyTransformerException("La librairie " & mLibrOutMSH & " n'existe pas.", Me)
 				End If
 			End If
@@ -474,7 +477,7 @@ Namespace Outils
 			End Set
 		End Property
 
-		Public Property Variables() As Parseur.MyVariables
+		Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
 			Get
 				If Me.Parent.CleExiste(IODonnees) Then
 					Return GetIODonnees.Variables
@@ -494,7 +497,7 @@ Namespace Outils
 		Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
 			MyBase.New(info, context)
 			Dim type As Type = Me.GetType
-			Dim al As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(type)
+			Dim al As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(type)
 			For Each fi As System.Reflection.FieldInfo In al
 				Try
 					fi.SetValue(Me, info.GetValue(fi.Name, fi.FieldType))
@@ -510,7 +513,7 @@ Namespace Outils
 			MyBase.GetObjectData(info, context)
 
 			Dim type As Type = Me.GetType
-			Dim al As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(type)
+			Dim al As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(type)
 			For Each fi As System.Reflection.FieldInfo In al
 				info.AddValue(fi.Name, fi.GetValue(Me))
 			Next

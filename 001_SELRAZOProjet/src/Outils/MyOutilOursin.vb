@@ -65,8 +65,8 @@ Public Class MyOutilOursin
             Dim Fi As New IO.FileInfo(GetIODonnees.FichierSELRAZO)
             Dim IsTEMP1 As Boolean = False
             Dim Libr As String
-            If CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
-                Libr = CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
+                Libr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
             Else
                 IsTEMP1 = True
                 Libr = "_TEMP1"
@@ -342,7 +342,7 @@ Public Class MyOutilOursin
     ''' This returns an empty MyVariables instead of Nothing when the tool is invalid. The setter
     ''' ignores its value.
     ''' </summary>
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IJointurable.Variables, Interfaces.IDiscretisable.Variables
         Get
             Dim V As New Parseur.MyVariables
             If IsValide() Then
@@ -468,7 +468,7 @@ Public Class MyOutilOursin
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -486,7 +486,7 @@ Public Class MyOutilOursin
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -584,7 +584,7 @@ Public Class MyOutilPosition
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -598,7 +598,7 @@ Public Class MyOutilPosition
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -674,8 +674,8 @@ Public Class MyOutilTexte
                 If IO.File.Exists(FichierTitre) Then
                     Dim Fil As New IO.FileInfo(FichierTitre)
                     Me.Label = Get_Librairie_Dot_Nom_FromFile(Fil.Directory.FullName)
-                    If CONFIG.GENERAL.mLibs.PathExist(Fil.Directory.FullName) Then
-                        mLibr = CONFIG.GENERAL.mLibs.Nom(Fil.Directory.FullName)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Fil.Directory.FullName) Then
+                        mLibr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Fil.Directory.FullName)
                         mFic = Fil.Name
                     Else
                         mLibr = ""
@@ -812,7 +812,7 @@ Public Class MyOutilTexte
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -826,7 +826,7 @@ Public Class MyOutilTexte
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next

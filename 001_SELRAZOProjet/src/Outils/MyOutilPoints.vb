@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Dico
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Carte
 Imports System.Xml.Serialization
 Imports Selrazo.Windows.Forms

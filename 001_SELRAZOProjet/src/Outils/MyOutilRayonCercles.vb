@@ -1,6 +1,6 @@
 Imports Selrazo.Projet.Dico
 Imports Selrazo.Projet.Formes
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Carte
 Imports System.Xml.Serialization
 Imports Selrazo.Windows.Forms

@@ -253,7 +253,7 @@ Namespace Outils
         End Set
     End Property
 
-    Public Property Variables() As MyVariables
+    Public Property Variables() As MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             If IsValide() Then
                 Return GetIOFond.DicoFond.ActiveFond.Variables
@@ -276,7 +276,7 @@ Namespace Outils
         MyBase.New(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Carte.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Data.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             Try
                 DField.SetValue(Me, info.GetValue(DField.Name, DField.FieldType))
@@ -293,7 +293,7 @@ Namespace Outils
         MyBase.GetObjectData(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Carte.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Data.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             info.AddValue(DField.Name, DField.GetValue(Me))
         Next

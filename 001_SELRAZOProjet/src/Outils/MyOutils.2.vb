@@ -6,7 +6,7 @@ Imports Selrazo.Projet.Divers
 Imports Selrazo.Projet.Outils
 Imports Selrazo.Carte.Base
 Imports Selrazo.Windows.Forms
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Config.Déclarations
 
 Namespace Outils
@@ -26,6 +26,20 @@ Namespace Outils
     Public mGrille As MyGrille
     Public mZoom As Single
     Public mBounds As RectangleF
+
+    ''' <summary>
+    ''' An empty project: no link, no parameter, the default grid, 32 pixel icons, the default font,
+    ''' zoom 100 %.
+    ''' </summary>
+    Public Sub New()
+        mLiens = New MyLiens
+        mParametres = New MyParametres
+        mGrille = New MyGrille
+        mTailleIcon = 32
+        mF = Control.DefaultFont
+        mZoom = 100
+        mBounds = GetBounds()
+    End Sub
 
     Default Public Property Item(ByVal Cle As String) As IOutil
         Get
@@ -329,7 +343,7 @@ Namespace Outils
     '------------------------------------------------------------------------------------------
     Public Function GetBitmap() As Bitmap
         Dim B As New Bitmap(mBounds.Width, mBounds.Height, Imaging.PixelFormat.Format24bppRgb)
-        B.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        B.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim g As Graphics
         g = Graphics.FromImage(B)
         g.Clear(Color.White)

@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Carte.Serialisation
+Imports Selrazo.Data.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Config.Déclarations
 Imports Selrazo.Config.Fonctions
@@ -110,7 +110,7 @@ Namespace Outils
             Get
                 ' This is empty until a syntax exists and the output library name is registered.
                 ' Callers treat "" as "no usable table".
-                If Syntaxe.Length > 0 AndAlso CONFIG.GENERAL.Libs.NomExist(mLibrOUT) Then
+                If Syntaxe.Length > 0 AndAlso Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibrOUT) Then
                     Return RenvoiFichier(mLibrOUT & "." & mFichierOUT, ".selrazo", False)
                 Else
                     Return ""
@@ -123,7 +123,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As MyVariables
+        Public Property Variables() As MyVariables Implements Interfaces.IJointurable.Variables
             Get
                 Return mVars
             End Get
@@ -287,8 +287,8 @@ Namespace Outils
                 ' If the source file's folder is not a registered library, it is declared as
                 ' _TEMP1 for this script only. The matching Proc LIB with Efface at the end must
                 ' stay after Proc JOINTURE, which still reads from NomLib1.
-                If CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
-                    NomLib1 = CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
+                    NomLib1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
                 Else
                     Lib1 = True
                     NomLib1 = "_TEMP1"
@@ -421,7 +421,7 @@ Namespace Outils
                 Return False
             End If
 
-            If CONFIG.GENERAL.Libs.NomExist(mLibOut) = False Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) = False Then
                 Return False
             End If
 
@@ -463,7 +463,7 @@ Namespace Outils
                 Throw New MyTransformerException("La variable " & LY & " n'existe pas.", Me)
             End If
 
-            If CONFIG.GENERAL.Libs.NomExist(mLibOut) = False Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) = False Then
                 Throw New MyTransformerException("La librairie " & mLibOut & " n'existe pas.", Me)
             End If
         End Sub
@@ -537,7 +537,7 @@ Namespace Outils
         End Function
 
 
-        Public Property Variables() As MyVariables
+        Public Property Variables() As MyVariables Implements Interfaces.IJointurable.Variables
             Get
                 Dim VS As New MyVariables
                 ' When the tool is not valid, an empty variable list is returned rather than
@@ -546,7 +546,7 @@ Namespace Outils
                     VS = GetIODonnees.Variables.Clone
                     ' RESIDUS is added as type R and takes the display format of the estimated
                     ' variable LY.
-                    VS.Add("RESIDUS", MyVariable.TypeDeVariable.R, VS.Variable(LY).mFormat, "")
+                    VS.Add("RESIDUS", MyVariable.TypeDeVariable.[Double], VS.Variable(LY).mFormat, "")
                 End If
                 Return VS
             End Get

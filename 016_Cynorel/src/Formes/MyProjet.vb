@@ -493,10 +493,12 @@ Namespace Formes
         End Sub
 
         ''' <summary>
-        ''' This keeps ProjetC.SelectProjet pointing at whichever project window was activated last.
+        ''' This keeps ProjetC.SelectProjet pointing at whichever project window was activated last,
+        ''' and the tool palette adding its tools to that window's flowchart.
         ''' </summary>
         Private Sub MyProjet_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
             ProjetC.SelectProjet = Me
+            Champs.Maman.OutilsProjetControl.SetOrganigrammeControl(Me.MyOrganControl1)
         End Sub
 
         Private Sub MyProjet_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate

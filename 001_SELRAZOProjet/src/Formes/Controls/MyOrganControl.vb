@@ -289,27 +289,25 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         If IsLock Then Exit Sub
         Dim RectBounds As RectangleF = mOutils.GetBounds()
         IsLock = True
-        Dim HWND As IntPtr = Me.ParentForm.Handle
-        Dim p As New POINTAPI
-        ' WM_SETREDRAW with 0 stops the form repainting until the matching call with 1 below, so
-        ' the size and scroll changes are not shown half done.
-        SendMessage(HWND, WM_SETREDRAW, 0, New IntPtr(0))
-        ' The point read here is handed back after AutoScroll is switched on again, so the view is
-        ' meant to stay where the user left it.
-        SendScrollPosMessage(Me.ParentForm.Handle, EM_GETSCROLLPOS, New IntPtr(0), p)
+        ' The layout of the form is suspended until the matching ResumeLayout below, so the size
+        ' and scroll changes are not shown half done.
+        Me.ParentForm.SuspendLayout()
+        ' The point read here is handed back after AutoScroll is switched on again, so the view
+        ' stays where the user left it (AutoScrollPosition reads negative and is set positive).
+        Dim p As Point = Me.ParentForm.AutoScrollPosition
         Me.ParentForm.AutoScroll = False
         Me.Location = New Point(0, 0)
         ' The size runs from the origin to the far edge of the tools, not just their extent.
         ' Example: bounds (50, 20, 300, 200) give a 350 x 220 canvas.
         Me.Size = New Size(RectBounds.X + RectBounds.Width, RectBounds.Y + RectBounds.Height)
         Me.ParentForm.AutoScroll = True
-        SendScrollPosMessage(Me.ParentForm.Handle, EM_SETSCROLLPOS, New IntPtr(0), p)
-        SendMessage(HWND, WM_SETREDRAW, 1, New IntPtr(0))
+        Me.ParentForm.AutoScrollPosition = New Point(-p.X, -p.Y)
+        Me.ParentForm.ResumeLayout()
         IsLock = False
         Me.ParentForm.Invalidate()
     End Sub
     Private Sub DrawProtectionSansLicence(ByVal g As Graphics)
-        If AccesModuleOrganigramme <> TypeAcces.Aucun And AccesModuleOrganigramme <> TypeAcces.SansLicence Then Exit Sub
+        If AccesModuleOrganigramme <> TypeAcces.Expire And AccesModuleOrganigramme <> TypeAcces.Restreint Then Exit Sub
         Dim Demipas As RectangleF = New RectangleF(-250, -75, 500, 150)
         Dim R1 As RectangleF = New RectangleF(-250, -50, 500, 40)
         Dim R2 As RectangleF = New RectangleF(-250, -10, 500, 20)
@@ -352,7 +350,7 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         sB2.Dispose()
     End Sub
     Private Sub DrawProtectionEvaluation(ByVal g As Graphics)
-        If AccesModuleOrganigramme <> TypeAcces.Limité Then Exit Sub
+        If AccesModuleOrganigramme <> TypeAcces.Evaluation Then Exit Sub
         Dim Demipas As RectangleF = New RectangleF(-200, -75, 400, 150)
         Dim R1 As RectangleF = New RectangleF(-200, -75, 400, 15)
         Dim R2 As RectangleF = New RectangleF(-200, -60, 400, 15)
@@ -408,6 +406,24 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         HasChanges = False
         mSelItems.Clear()
         Mode = ModeEffet.Aucun
+    End Sub
+    ''' <summary>
+    ''' A press on empty space starts the rubber band at (x, y); the previous multiple selection is
+    ''' dropped.
+    ''' </summary>
+    Private Sub RectangleSelectionDebut(ByVal x As Integer, ByVal y As Integer)
+        PtDeb = New PointF(x, y)
+        mTempRectSelection = New Rectangle(x, y, 0, 0)
+        mSelItems.Clear()
+        Mode = ModeEffet.SelectionEnCours
+    End Sub
+    ''' <summary>
+    ''' Rubber band from the press point to (x, y), whichever way it is dragged; the tools lying
+    ''' wholly inside it become the selection.
+    ''' </summary>
+    Private Sub RectangleSelectionEnCours(ByVal x As Integer, ByVal y As Integer)
+        mTempRectSelection = Rectangle.FromLTRB(CInt(Math.Min(PtDeb.X, x)), CInt(Math.Min(PtDeb.Y, y)), CInt(Math.Max(PtDeb.X, x)), CInt(Math.Max(PtDeb.Y, y)))
+        mSelItems = mOutils.GetSelectionFromRectangle(mTempRectSelection)
     End Sub
     Private Sub RectangleSelectionFin()
         If mSelItems.Count > 0 Then
@@ -541,6 +557,41 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         ElseIf e.Delta < 0 Then
             mOutils.ZoomMoins()
             SetNewBounds()
+            Me.Invalidate()
+        End If
+    End Sub
+    ''' <summary>
+    ''' Left button held: the rubber band grows, the selected tool follows the cursor, a boundable
+    ''' tool is resized by its handle, a multiple selection moves as a whole. No button: the tool
+    ''' under the cursor is highlighted. Right button held: the link being drawn follows the cursor.
+    ''' </summary>
+    Private Sub MyOrganControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button = MouseButtons.Left Then
+            Select Case Mode
+                Case ModeEffet.SelectionEnCours
+                    RectangleSelectionEnCours(e.X, e.Y)
+                Case ModeEffet.OutilSelected
+                    mSelOutil.Position = New PointF(e.X, e.Y)
+                    HasChanges = True
+                Case ModeEffet.OutilBoundable
+                    If ModeDeplace <> ModeDeplacementObjet.NullePart Then DeplacementBoundableEnCours(e.X, e.Y)
+                    HasChanges = True
+                Case ModeEffet.MultipleOutilSelected
+                    DeplacementSelection(e.X, e.Y)
+                    HasChanges = True
+                Case Else
+                    Exit Sub
+            End Select
+            Me.Invalidate()
+        ElseIf e.Button = MouseButtons.None Then
+            Dim Survol As IOutil = Nothing
+            If Mode = ModeEffet.Aucun Then Survol = mOutils.GetOutil(e.X, e.Y)
+            If Survol IsNot mSelOutilSurvol Then
+                mSelOutilSurvol = Survol
+                Me.Invalidate()
+            End If
+        ElseIf e.Button = MouseButtons.Right AndAlso Mode = ModeEffet.DessinLienEnCours Then
+            PtFin = New PointF(e.X, e.Y)
             Me.Invalidate()
         End If
     End Sub

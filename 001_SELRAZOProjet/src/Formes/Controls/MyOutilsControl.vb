@@ -34,7 +34,7 @@ Public Class MyOutilsControl
     ''' <summary>
     ''' Clicking an item in these groups adds that tool type to the diagram.
     ''' </summary>
-    Private Sub OutilCarte_ItemClick(ByVal sender As Object, ByVal e As Selrazo.Projet.XPItemEventArgs) Handles OutilStat.ItemClick, OutilDonnees.ItemClick, OutilTool.ItemClick, OutilCarte.ItemClick
+    Private Sub OutilCarte_ItemClick(ByVal sender As Object, ByVal e As Selrazo.Projet.XPItemEventArgs) Handles OutilStat.ItemClick, OutilDonnees.ItemClick, OutilTool.ItemClick, OutilCarte.ItemClick, OutilAnalyse.ItemClick, OutilDivers.ItemClick
 
         onAddOutil(e.XPItem.Outil.Outil)
 

@@ -54,7 +54,7 @@ Public Class ACP
             ' can never be selected. Numeric rows get image 0, modalities image 1.
             If (MyVariable.IsTypeNumeric(Vars.Item(CptVar).mType)) Then
                 ListVar.Items.Add(OneLine).ImageIndex = 0
-            ElseIf Vars.Item(CptVar).mType = MyVariable.TypeDeVariable.Modalites Then
+            ElseIf Vars.Item(CptVar).mType = MyVariable.TypeDeVariable.C Then
                 ListVar.Items.Add(OneLine).ImageIndex = 1
             End If
         Next CptVar

@@ -54,7 +54,7 @@ Partial Public Class Descriptives
             ' date. Any other type is left out, so it can never be selected.
             If MyVariable.IsTypeNumeric(Vars(i).mType) Then
                 ListVar.Items.Add(ObjetListe).ImageIndex = 0
-            ElseIf Vars(i).mType = MyVariable.TypeDeVariable.Date_jj_moins_mm_moins_aaaa Then
+            ElseIf Vars(i).mType = MyVariable.TypeDeVariable.Datetime Then
                 ListVar.Items.Add(ObjetListe).ImageIndex = 1
             End If
         Next

@@ -49,7 +49,7 @@ Public Class REG : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         ' Icône selon le type de la variable
         If MyVariable.IsTypeNumeric(Vars.Item(i).mType) Then
           ListVar.Items.Add(MonItem).ImageIndex = 0  'Val numérique
-        ElseIf Vars.Item(i).mType = MyVariable.TypeDeVariable.Alpha Then
+        ElseIf Vars.Item(i).mType = MyVariable.TypeDeVariable.C Then
           ListVar.Items.Add(MonItem).ImageIndex = 1  'Val caractère
         End If
       Next i

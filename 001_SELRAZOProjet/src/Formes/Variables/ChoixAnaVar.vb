@@ -45,7 +45,7 @@ Public Class ChoixAnaVar
             ' be picked from the list. Numeric rows get image 0 and str rows image 1.
             If Parseur.MyVariable.IsTypeNumeric(Vars(I).mType) Then
                 ListVar.Items.Add(LI).ImageIndex = 0
-            ElseIf Vars(I).mType = Parseur.MyVariable.TypeDeVariable.str Then
+            ElseIf Vars(I).mType = Parseur.MyVariable.TypeDeVariable.C Then
                 ListVar.Items.Add(LI).ImageIndex = 1
             End If
         Next

@@ -80,7 +80,7 @@ Public Class ChoixID : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
             ' string; any other type gets no row.
             If MyVariable.IsTypeNumeric(Vars(Indice).mType) Then
                 ListVar.Items.Add(LI).ImageIndex = 0
-            ElseIf Vars(Indice).mType = Parseur.MyVariable.TypeDeVariable.Chaine Then
+            ElseIf Vars(Indice).mType = Parseur.MyVariable.TypeDeVariable.C Then
                 ListVar.Items.Add(LI).ImageIndex = 1
             End If
         Next
