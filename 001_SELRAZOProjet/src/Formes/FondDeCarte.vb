@@ -10,7 +10,7 @@ Public Class FondDeCarte
     Public mPr As GeoProjections.IProjection
     Public mVars As New MyVariables
 
-    Public mTp As TypeDeParent = TypeDeParent.AucunParent
+    Public mTp As TypeDeParent = TypeDeParent.Aucun
 
     Private Sub FondDeCarte_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim ListePar() As String = [Enum].GetNames(GetType(TypeDeParent))

@@ -113,7 +113,7 @@ Public Class Oursins
         Dim i As Integer
         Dim oCurentIDiscretisable As IDiscretisable
         Select Case lTypeDecoration
-            Case TypeDeParent.AttributArts
+            Case TypeDeParent.Carte
                 GRORI.Visible = False
                 LORI.Visible = False
             Case Else
@@ -122,7 +122,7 @@ Public Class Oursins
         End Select
         ' AttributArts has no layer group, so its list stays empty and hidden.
         Select Case lTypeDecoration
-            Case Is <> TypeDeParent.AttributArts
+            Case Is <> TypeDeParent.Carte
                 ' Ajouter toutes les couches
                 For i = 0 To mDico.Count - 1 Step 1
                     ' Each mDico entry is used as a key into oO, and the object found must
@@ -145,7 +145,7 @@ Public Class Oursins
         Dim i As Integer
         Dim oCurentIDiscretisable As IDiscretisable
         Select Case lTypeDecoration
-            Case TypeDeParent.AttributArts
+            Case TypeDeParent.Carte
                 GRDest.Visible = False
                 LDest.Visible = False
             Case Else
@@ -153,7 +153,7 @@ Public Class Oursins
                 LDest.Visible = True
         End Select
         Select Case lTypeDecoration
-            Case Is <> TypeDeParent.AttributArts
+            Case Is <> TypeDeParent.Carte
                 ' Ajouter toutes les couches
                 For i = 0 To mDico.Count - 1 Step 1
                     oCurentIDiscretisable = CType(oO(CType(mDico.Item(i), String)), IDiscretisable)

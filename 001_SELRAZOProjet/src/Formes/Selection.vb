@@ -55,7 +55,7 @@ Public Class Selection
         GRORI.Items.Clear()
 
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 GRORI.Visible = False
                 LORI.Visible = False
             Case Else
@@ -63,7 +63,7 @@ Public Class Selection
                 LORI.Visible = True
         End Select
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 For i = 0 To mDico.Count - 1
                     ' Every entry of mDico must resolve through oO to an IDiscretisable, or
                     ' DirectCast throws.
@@ -92,7 +92,7 @@ Public Class Selection
         oParentORI = CInt([Enum].Parse(GetType(Carte.Fonctions.TypeDeParent), ParentORI.Text))
 
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 For i = 0 To mDico.Count - 1
                     oD = DirectCast(oO(mDico(i)), IDiscretisable)
                     If oD.TP = oParentORI Then

@@ -173,7 +173,7 @@ Namespace Outils
             ' TOUTES selects every parent and takes no layer name. Any other type selects the
             ' layer by its quoted name.
             Select Case TP
-                Case Carte.Fonctions.TypeDeParent.TOUTES
+                Case Carte.Fonctions.TypeDeParent.Carte
                     MyString &= "  Select " & TP.ToString & " ;" & vbCrLf
                 Case Else
                     MyString &= "  Select " & TP.ToString & " = """ & NomCouche & """ ;" & vbCrLf
@@ -443,6 +443,32 @@ Namespace Outils
 
 #End Region
 
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilJointure
+            n.IOFond = IOFond
+            n.IODonnees = IODonnees
+            n.VarID = VarID
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+            n.Oc = Parent
+            n.Cle = Cle
+            n.Fils = CType(Fils.Clone, ArrayList)
+            n.Peres = CType(Peres.Clone, ArrayList)
+            n.Label = Label
+            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+            n.Position = Position
+            n.TailleIcon = TailleIcon
+            n.Opacite = Opacite
+            n.Police = Police
+            n.Groupe = Groupe
+            n.IsCodeAlreadySent = IsCodeAlreadySent
+            Return n
+        End Function
+
     End Class
 
     ''' <summary>
@@ -452,6 +478,17 @@ Namespace Outils
     <Serializable()> Public Class MyOutilRapportStat
         Inherits MyOutilFactory
         Implements IDiscretisable
+
+        ''' <summary>
+        ''' A new rapport statistique tool of the Discretisable group.
+        ''' </summary>
+        Public Sub New()
+            Outil = Declarations.TypeOutil.RapportStatistique
+            Label = "Rapport statistique"
+            FichierIcon = ""
+            Groupe = Declarations.GroupeOutil.Discretisable
+        End Sub
+
 
         Friend Rapp As MyRapportStatistique
 
@@ -787,6 +824,34 @@ Namespace Outils
         End Sub
 
 #End Region
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilRapportStat
+            n.Rapp = Rapp
+            n.IOFond = IOFond
+            n.IOPosition = IOPosition
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.PosCarte = PosCarte
+            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, MyBackground)
+            n.Var = Var
+            n.Oc = Parent
+            n.Cle = Cle
+            n.Fils = CType(Fils.Clone, ArrayList)
+            n.Peres = CType(Peres.Clone, ArrayList)
+            n.Label = Label
+            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+            n.Position = Position
+            n.TailleIcon = TailleIcon
+            n.Opacite = Opacite
+            n.Police = Police
+            n.Groupe = Groupe
+            n.IsCodeAlreadySent = IsCodeAlreadySent
+            Return n
+        End Function
 
     End Class
 

@@ -344,6 +344,30 @@ Namespace Outils
             Next
         End Sub
 #End Region
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilAttributsCarte
+            n.Syntaxe = Syntaxe
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+            n.IOFond = IOFond
+            n.Oc = Parent
+            n.Cle = Cle
+            n.Fils = CType(Fils.Clone, ArrayList)
+            n.Peres = CType(Peres.Clone, ArrayList)
+            n.Label = Label
+            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+            n.Position = Position
+            n.TailleIcon = TailleIcon
+            n.Opacite = Opacite
+            n.Police = Police
+            n.Groupe = Groupe
+            n.IsCodeAlreadySent = IsCodeAlreadySent
+            Return n
+        End Function
+
     End Class
 
 End Namespace

@@ -12,7 +12,7 @@ Namespace Outils
         Friend mLibr As String
         Dim mID As String
         Dim mVars As Parseur.MyVariables
-        Dim mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Table
+        Dim mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Aucun
         Dim mNomCouche As String
         Dim mPr As Parseur.GeoProjections.IProjection
 
@@ -58,7 +58,7 @@ Namespace Outils
 
         ''' <summary>
         ''' If the header cannot be read, mFic is cleared, so FichierMSH no longer exists and
-        ''' IsValide fails. A shape not listed below leaves mTP unchanged, with Table as the initial
+        ''' IsValide fails. A shape not listed below leaves mTP unchanged, with Aucun as the initial
         ''' value.
         ''' </summary>
         Private Sub SetTypeFond()
@@ -72,16 +72,16 @@ Namespace Outils
                 Exit Sub
             End Try
             Select Case gns.Shape
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Arc
-                    mTP = Carte.Fonctions.TypeDeParent.Ligne
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Node_
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.PolyLine
+                    mTP = Carte.Fonctions.TypeDeParent.Reseau
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Point
                     mTP = Carte.Fonctions.TypeDeParent.Point
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Region
-                    mTP = Carte.Fonctions.TypeDeParent.Region
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Text
-                    mTP = Carte.Fonctions.TypeDeParent.Texte
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Raster
-                    mTP = Carte.Fonctions.TypeDeParent.Image
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Cercle
+                    mTP = Carte.Fonctions.TypeDeParent.Polygone
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Flux
+                    mTP = Carte.Fonctions.TypeDeParent.Flux
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.MultiPoint
+                    mTP = Carte.Fonctions.TypeDeParent.Point
             End Select
         End Sub
         Public Sub VisualiserDonnees()
@@ -395,6 +395,38 @@ Namespace Outils
             Next
         End Sub
 #End Region
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilCoucheMSH
+            n.mFic = mFic
+            n.mLibr = mLibr
+            n.mID = mID
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+            n.mTP = mTP
+            n.mNomCouche = mNomCouche
+            n.mPr = mPr
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+            n.IOout = IOout
+            n.IOLegende = IOLegende
+            n.Oc = Parent
+            n.Cle = Cle
+            n.Fils = CType(Fils.Clone, ArrayList)
+            n.Peres = CType(Peres.Clone, ArrayList)
+            n.Label = Label
+            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+            n.Position = Position
+            n.TailleIcon = TailleIcon
+            n.Opacite = Opacite
+            n.Police = Police
+            n.Groupe = Groupe
+            n.IsCodeAlreadySent = IsCodeAlreadySent
+            Return n
+        End Function
 
     End Class
 

@@ -32,7 +32,7 @@ Namespace Outils
     Friend IsParametre As Boolean = False
 
     Friend mVars As New Parseur.MyVariables
-    Friend mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.RIEN
+    Friend mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Aucun
     Friend mNomCouche As String
 
     Private mPr As GeoProjections.IProjection
@@ -108,16 +108,16 @@ Namespace Outils
             Exit Sub
         End Try
         Select Case lTmp.Shape
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.TmgStandard
-                mTP = Carte.Fonctions.TypeDeParent.POINT
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Ligne
-                mTP = Carte.Fonctions.TypeDeParent.LIGNE
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Multi, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Texte
-                mTP = Carte.Fonctions.TypeDeParent.TEXTE
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Res
-                mTP = Carte.Fonctions.TypeDeParent.RES
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Region
-                mTP = Carte.Fonctions.TypeDeParent.REGION
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Point
+                mTP = Carte.Fonctions.TypeDeParent.Point
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.PolyLine
+                mTP = Carte.Fonctions.TypeDeParent.Reseau
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.MultiPoint
+                mTP = Carte.Fonctions.TypeDeParent.Point
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Flux
+                mTP = Carte.Fonctions.TypeDeParent.Flux
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon
+                mTP = Carte.Fonctions.TypeDeParent.Polygone
 
         End Select
         lTmp.Dispose()
@@ -192,7 +192,7 @@ Namespace Outils
             lStr &= "  NoRedraw ;" & vbCrLf
 
             Select Case mTP
-                Case Carte.Fonctions.TypeDeParent.POINT
+                Case Carte.Fonctions.TypeDeParent.Point
                     lStr &= "  Ouvre Fichier = '" & [lib] & "." & lFi.Name & "' IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " ;" & vbCrLf
 
@@ -210,7 +210,7 @@ Namespace Outils
             lStr &= "Proc COUCHEMSH ;" & vbCrLf
             lStr &= "  NoRedraw ;" & vbCrLf
             Select Case Me.mTP
-                Case Carte.Fonctions.TypeDeParent.POINT
+                Case Carte.Fonctions.TypeDeParent.Point
                     lStr &= "  Ouvre Fichier = """ & Me.mFic & """ IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " ;" & vbCrLf
                 Case Else
@@ -563,6 +563,38 @@ Namespace Outils
 
 #End Region
 
+
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilFondDeCarte
+        n.mFic = mFic
+        n.mLibr = mLibr
+        n.mID = mID
+        n.IsParametre = IsParametre
+        If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+        n.mTP = mTP
+        n.mNomCouche = mNomCouche
+        n.mPr = mPr
+        n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+        n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+        n.IOLegende = IOLegende
+        n.Oc = Parent
+        n.Cle = Cle
+        n.Fils = CType(Fils.Clone, ArrayList)
+        n.Peres = CType(Peres.Clone, ArrayList)
+        n.Label = Label
+        n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+        n.Position = Position
+        n.TailleIcon = TailleIcon
+        n.Opacite = Opacite
+        n.Police = Police
+        n.Groupe = Groupe
+        n.IsCodeAlreadySent = IsCodeAlreadySent
+        Return n
+    End Function
 
 End Class
 End Namespace

@@ -15,6 +15,17 @@ Namespace Outils
         Inherits MyOutilFactory
         Implements Selrazo.Projet.Interfaces.IDiscretisable
 
+        ''' <summary>
+        ''' A new graphique externe tool of the Discretisable group.
+        ''' </summary>
+        Public Sub New()
+            Outil = Declarations.TypeOutil.GraphExterne
+            Label = "Graphique externe"
+            FichierIcon = ""
+            Groupe = Declarations.GroupeOutil.Discretisable
+        End Sub
+
+
 #Region " Membres "
         ''' <summary>
         ''' Key of the linked background tool in Parent, or "" when none is linked. Links are kept
@@ -256,10 +267,10 @@ Namespace Outils
 
             Str &= "Proc RAPPORTSTAT ;" & vbCrLf
             Str &= "  NoRedraw ;" & vbCrLf
-            ' A Table parent is selected without a name. Any other parent is selected by the
+            ' An Aucun parent is selected without a name. Any other parent is selected by the
             ' background's layer name.
             Select Case TP
-                Case Carte.Fonctions.TypeDeParent.Table 'ON A RIEN ACTUELLEMENT
+                Case Carte.Fonctions.TypeDeParent.Aucun 'ON A RIEN ACTUELLEMENT
                     Str &= "  Select " & TP.ToString & " ;" & vbCrLf
                 Case Else
                     Str &= "  Select " & TP.ToString & " = " & NomCouche & " ;" & vbCrLf
@@ -415,6 +426,35 @@ Namespace Outils
         End Sub
 #End Region
 
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilGraphExterne
+            n.IOFond = IOFond
+            n.IOPosition = IOPosition
+            n.mLibOut = mLibOut
+            n.mFicOut = mFicOut
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.PosCarte = PosCarte
+            n.Size = Size
+            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, MyBackground)
+            n.Oc = Parent
+            n.Cle = Cle
+            n.Fils = CType(Fils.Clone, ArrayList)
+            n.Peres = CType(Peres.Clone, ArrayList)
+            n.Label = Label
+            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+            n.Position = Position
+            n.TailleIcon = TailleIcon
+            n.Opacite = Opacite
+            n.Police = Police
+            n.Groupe = Groupe
+            n.IsCodeAlreadySent = IsCodeAlreadySent
+            Return n
+        End Function
 
     End Class
 End Namespace

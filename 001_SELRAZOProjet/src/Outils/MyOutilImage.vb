@@ -12,6 +12,17 @@ Partial Public Class MyOutilImage
     Inherits MyOutilFactory
     Implements Interfaces.ICarteItem
 
+    ''' <summary>
+    ''' A new image tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Image
+        Label = "Image"
+        FichierIcon = "Image.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+    End Sub
+
+
     Private IOFond As String = ""
     Private IOPosition As String = ""
     Private mLibOut As String = ""

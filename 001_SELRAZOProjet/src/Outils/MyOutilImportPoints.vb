@@ -470,7 +470,7 @@ Namespace Outils
 		''' </summary>
 		Public Property TP() As Selrazo.Carte.Fonctions.TypeDeParent Implements Interfaces.IDiscretisable.TP
 			Get
-				Return Carte.Fonctions.TypeDeParent.Couche
+				Return Carte.Fonctions.TypeDeParent.Point
 			End Get
 			Set(ByVal Value As Carte.Fonctions.TypeDeParent)
 				'RAS
@@ -520,6 +520,36 @@ Namespace Outils
 
 		End Sub
 #End Region
+
+		''' <summary>
+		''' The clone shares the parent and the key; its lists, links and background dictionary are
+		''' copies.
+		''' </summary>
+		Public Overrides Function Clone() As Object
+			Dim n As New MyOutilImportPoints
+			n.mFicOutMSH = mFicOutMSH
+			n.mLibrOutMSH = mLibrOutMSH
+			n.IODonnees = IODonnees
+			n.IOLegende = IOLegende
+			n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+			n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+			n.mVarX = mVarX
+			n.mVarY = mVarY
+			n.mPr = mPr
+			n.Oc = Parent
+			n.Cle = Cle
+			n.Fils = CType(Fils.Clone, ArrayList)
+			n.Peres = CType(Peres.Clone, ArrayList)
+			n.Label = Label
+			n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+			n.Position = Position
+			n.TailleIcon = TailleIcon
+			n.Opacite = Opacite
+			n.Police = Police
+			n.Groupe = Groupe
+			n.IsCodeAlreadySent = IsCodeAlreadySent
+			Return n
+		End Function
 
 	End Class
 End Namespace

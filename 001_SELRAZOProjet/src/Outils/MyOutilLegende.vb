@@ -13,6 +13,17 @@ Namespace Outils
 Partial Public Class MyOutilLegende
     Inherits MyOutilFactory
     Implements ILegende
+
+    ''' <summary>
+    ''' A new légende tool of the Legende group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Legende
+        Label = "Légende"
+        FichierIcon = "Legende.mis"
+        Groupe = Declarations.GroupeOutil.Legende
+    End Sub
+
     '--------------------------------------------------
     '            Les Variables
     '--------------------------------------------------

@@ -12,6 +12,18 @@ Namespace Outils
 Partial Public Class MyOutilLegendeCouche
     Inherits MyOutilFactory
     Implements ILegende
+
+    ''' <summary>
+    ''' A new légende tool of the LegendeCouche group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.LegendeCouche
+        Label = "Légende"
+        FichierIcon = "Legende.mis"
+        Groupe = Declarations.GroupeOutil.LegendeCouche
+        mLegend = New Selrazo.Carte.Legendes.MyLegends
+    End Sub
+
     '--------------------------------------------------
     '            Les Variables
     '--------------------------------------------------

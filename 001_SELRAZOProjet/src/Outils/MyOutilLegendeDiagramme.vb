@@ -14,6 +14,17 @@ Namespace Outils
 Partial Public Class MyOutilLegendeDiagramme
     Inherits MyOutilFactory
     Implements ILegendeDiagramme
+
+    ''' <summary>
+    ''' A new légende tool of the LegendeDiagramme group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.LegendeDiagramme
+        Label = "Légende" & vbCrLf & "diagrammes"
+        FichierIcon = "Legende.mis"
+        Groupe = Declarations.GroupeOutil.LegendeDiagramme
+    End Sub
+
     '--------------------------------------------------
     '            Les Variables
     '--------------------------------------------------

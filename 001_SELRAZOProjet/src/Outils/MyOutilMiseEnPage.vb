@@ -11,6 +11,17 @@ Partial Public Class MyOutilMiseEnPage
     Inherits MyOutilFactory
     Implements Interfaces.ICarteItem
 
+    ''' <summary>
+    ''' A new mise en page tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.MiseEnPage
+        Label = "Mise en page"
+        FichierIcon = "MiseEnPage.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+    End Sub
+
+
     Private IOFond As String = ""
     Private mSize As Size
     Private mRectCarte As Rectangle

@@ -81,17 +81,17 @@ Public Class MyOutilOursin
             AddCode(Txt, "  NoRedraw ;")
             AddCode(Txt, "  Table " & Libr & "." & Fi.Name & " ;")
 
-            ' With type _None no "= layer" suffix is written, because there is no layer name to
+            ' With type Aucun no "= layer" suffix is written, because there is no layer name to
             ' bind the identifier to.
             Select Case GetIOOri.TP
-                Case TypeDeParent._None
+                Case TypeDeParent.Aucun
                     AddCode(Txt, "  IDOrigine Var = " & mIDOri & " " & GetIOOri.TP.ToString & " ;")
                 Case Else
                     AddCode(Txt, "  IDOrigine Var = " & mIDOri & " " & GetIOOri.TP.ToString & " = " & GetIOOri.NomCouche & " ;")
             End Select
 
             Select Case GetIODest.TP
-                Case TypeDeParent._None
+                Case TypeDeParent.Aucun
                     AddCode(Txt, "  IDDestination Var = " & mIDDest & " " & GetIODest.TP.ToString & " ;")
                 Case Else
                     AddCode(Txt, "  IDDestination Var = " & mIDDest & " " & GetIODest.TP.ToString & " = " & GetIODest.NomCouche & " ;")
@@ -432,11 +432,11 @@ Public Class MyOutilOursin
 
     Public Property TP() As TypeDeParent Implements IDiscretisable.TP
         Get
-            ' With no background linked, the getter reports ___none.
+            ' With no background linked, the getter reports Aucun.
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.TP
             End If
-            Return TypeDeParent.___none
+            Return TypeDeParent.Aucun
         End Get
         Set(ByVal value As TypeDeParent)
 
@@ -503,12 +503,53 @@ Public Class MyOutilOursin
         Groupe = GroupeOutil.Discretisable
     End Sub
 
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilOursin
+        n.IODonnees = IODonnees
+        n.IOFond = IOFond
+        n.mID = mID
+        n.mIDDest = mIDDest
+        n.mIDOri = mIDOri
+        n.mColor = mColor
+        n.mWidth = mWidth
+        n.IOOri = IOOri
+        n.IODest = IODest
+        n.Oc = Parent
+        n.Cle = Cle
+        n.Fils = CType(Fils.Clone, ArrayList)
+        n.Peres = CType(Peres.Clone, ArrayList)
+        n.Label = Label
+        n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+        n.Position = Position
+        n.TailleIcon = TailleIcon
+        n.Opacite = Opacite
+        n.Police = Police
+        n.Groupe = Groupe
+        n.IsCodeAlreadySent = IsCodeAlreadySent
+        Return n
+    End Function
+
 End Class
 
 <Serializable()> _
 Public Class MyOutilPosition
     Inherits MyOutilFactory
     Implements IPositionnable
+
+    ''' <summary>
+    ''' A new position tool of the Positionnable group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Positions
+        Label = "Position"
+        FichierIcon = "Position.mis"
+        Groupe = Declarations.GroupeOutil.Positionnable
+    End Sub
+
 
     Private mPositionObjet As Point
 
@@ -643,6 +684,18 @@ End Class
 Public Class MyOutilTexte
     Inherits MyOutilFactory
     Implements ICarteItem
+
+    ''' <summary>
+    ''' A new texte tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Texte
+        Label = "Texte"
+        FichierIcon = "Texte.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+        mT = New MyTexte("Texte")
+    End Sub
+
 
 #Region "Fonctions Write"
     Public IOPosition As String

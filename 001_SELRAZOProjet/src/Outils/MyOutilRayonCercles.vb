@@ -85,11 +85,11 @@ Namespace Outils
 
         Public Overrides Sub CatchException()
             If Not Parent.CleExiste(IOFond) Then
-                Throw New Exceptions.MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
+                Throw New MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
             ElseIf GetIOFond.Variables Is Nothing Then
-                Throw New Exceptions.MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
+                Throw New MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
             ElseIf Not GetIOFond.Variables.VariableExiste(mVar) Then
-                Throw New Exceptions.MyTransformerException("Les propriétés de l'objet ne sont pas définies.", Me)
+                Throw New MyTransformerException("Les propriétés de l'objet ne sont pas définies.", Me)
 
             End If
         End Sub

@@ -79,9 +79,9 @@ Namespace Outils
         Public Overrides Sub CatchException()
             ' Same order as IsValide: missing link first, then missing variables.
             If Not Parent.CleExiste(IOFond) Then
-                Throw New Exceptions.MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
+                Throw New MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
             ElseIf GetIOFond.Variables Is Nothing Then
-                Throw New Exceptions.MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
+                Throw New MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
             End If
         End Sub
 

@@ -310,5 +310,29 @@ Namespace Outils
         Set(ByVal value As ArrayList)
         End Set
     End Property
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilSelection
+        n.IOFond = IOFond
+        n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+        n.mFiltre = mFiltre
+        n.Oc = Parent
+        n.Cle = Cle
+        n.Fils = CType(Fils.Clone, ArrayList)
+        n.Peres = CType(Peres.Clone, ArrayList)
+        n.Label = Label
+        n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+        n.Position = Position
+        n.TailleIcon = TailleIcon
+        n.Opacite = Opacite
+        n.Police = Police
+        n.Groupe = Groupe
+        n.IsCodeAlreadySent = IsCodeAlreadySent
+        Return n
+    End Function
+
 End Class
 End Namespace

@@ -105,9 +105,9 @@ Namespace Outils
 
         Public Overrides Sub CatchException()
             If Not Parent.CleExiste(IOFond) Then
-                Throw New Exceptions.MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
+                Throw New MyTransformerException("Aucun fond de carte n'est relié à l'objet.", Me)
             ElseIf GetIOFond.Variables Is Nothing Then
-                Throw New Exceptions.MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
+                Throw New MyTransformerException("Les propriétés de la source de données ne sont pas définies.", Me)
 
             End If
             ' Reached only if neither link check threw. Selection has no extra requirement.
@@ -116,14 +116,14 @@ Namespace Outils
                 Case TypeZoom.Coordonnees
                     ' Only a zero size throws here, while IsValide also rejects negative sizes.
                     If BoundsZoom.Width = 0 Or BoundsZoom.Height = 0 Then _
-                        Throw New Exceptions.MyTransformerException("Les dimensions doivent être positives.", Me)
+                        Throw New MyTransformerException("Les dimensions doivent être positives.", Me)
                 Case TypeZoom.Centre_XY_PCT
                     ' Same threshold as IsValide: 5 passes, 4 throws.
                     If mPct < 5 Then _
-                        Throw New Exceptions.MyTransformerException("Le facteur de zoom doit être supérieur à 5 %.", Me)
+                        Throw New MyTransformerException("Le facteur de zoom doit être supérieur à 5 %.", Me)
                 Case TypeZoom.Centre_LL_PCT
                     If mPct < 5 Then _
-                        Throw New Exceptions.MyTransformerException("Le facteur de zoom doit être supérieur à 5 %.", Me)
+                        Throw New MyTransformerException("Le facteur de zoom doit être supérieur à 5 %.", Me)
 
             End Select
         End Sub
