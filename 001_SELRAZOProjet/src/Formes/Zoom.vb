@@ -64,6 +64,20 @@ Public Class Zoom
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Reads the boxes of the checked mode into BoundsZoom, or PtZoom and mPct, as numbers of the
+    ''' current culture; False while one of them is not a number.
+    ''' </summary>
+    Private Function IsValide() As Boolean
+        Try
+            If IsCoordonnees.Checked Then BoundsZoom = New RectangleF(CSng(X.Text), CSng(Y.Text), CSng(W.Text), CSng(H.Text))
+            If IsCentreXY.Checked Then PtZoom = New PointF(CSng(CentreX.Text), CSng(CentreY.Text)) : mPct = CInt(PctXY.Text)
+            If IsCentreLL.Checked Then PtZoom = New PointF(CSng(CentreLong.Text), CSng(CentreLat.Text)) : mPct = CInt(PctLL.Text)
+        Catch ex As InvalidCastException
+            Return False
+        End Try
+        Return True
+    End Function
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' While IsValide returns False the dialog stays open with no result.
         If IsValide() Then

@@ -27,6 +27,27 @@ Namespace Outils
             Groupe = GroupeOutil.Discretisable
         End Sub
 
+        ''' <summary>
+        ''' Asks for the .msh file the layer is copied to: a file in a library folder is kept as library
+        ''' and name, any other as its full path.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Selrazo.Windows.Forms.Librairies.SaveFile
+            F.Filter = "Fond de carte Cynorel (*.msh)|*.msh"
+            If F.ShowDialog = DialogResult.OK Then
+                Dim FI As New IO.FileInfo(F.FileName)
+                If Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(FI.Directory.FullName) Then
+                    mLibr = Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(FI.Directory.FullName)
+                    mFic = IO.Path.GetFileNameWithoutExtension(FI.Name)
+                    Label = mLibr & "." & mFic
+                Else
+                    mLibr = ""
+                    mFic = FI.FullName
+                    Label = FI.Name
+                End If
+            End If
+        End Sub
+
         Public Overrides Property Cle() As String
             Get
                 Return MyBase.Cle
@@ -71,12 +92,10 @@ Namespace Outils
                 ' IsValide refuses a non-empty mLibr that is not a known library, so this branch
                 ' is reached only when mLibr is empty. mFic is then a full path.
                 If Not Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibr) Then
-                    ' mFic must hold a folder path, a backslash and a file name with a dot, or
-                    ' Substring throws. For example "C:\Cartes\Rues.msh" gives the folder
-                    ' "C:\Cartes" and the short name "Rues".
-                    [lib] = mFic.Substring(0, mFic.LastIndexOf("\"))
-                    ShortFic = mFic.Substring(mFic.LastIndexOf("\") + 1)
-                    ShortFic = ShortFic.Substring(0, ShortFic.LastIndexOf("."))
+                    ' mFic holds a full path. For example "/cartes/Rues.msh" gives the folder
+                    ' "/cartes" and the short name "Rues".
+                    [lib] = IO.Path.GetDirectoryName(mFic)
+                    ShortFic = IO.Path.GetFileNameWithoutExtension(mFic)
                     vIsTemp = True
                     vLibTemp = "_TEMP1"
                     ' A temporary library named _TEMP1 is declared on the output folder so that

@@ -29,6 +29,31 @@ Namespace Outils
             Groupe = GroupeOutil.Discretisable
         End Sub
 
+        ''' <summary>
+        ''' Asks for the .msh layer: its kind is read from its header, its variables from the .selrazo
+        ''' table beside it; a file in a library folder is kept as library and name.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Selrazo.Windows.Forms.Librairies.OpenFile
+            F.Filter = "Fond de carte Cynorel (*.msh)|*.msh"
+            If F.ShowDialog = DialogResult.OK Then
+                Dim FI As New FileInfo(F.FileName)
+                mLibr = ""
+                mFic = FI.FullName
+                SetTypeFond()
+                If mFic = "" Then Exit Sub
+                Dim Table As String = Path.ChangeExtension(FI.FullName, ".selrazo")
+                mVars = New Parseur.MyVariables
+                If File.Exists(Table) Then mVars.OpenStructure(Table)
+                Label = FI.Name
+                If Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(FI.Directory.FullName) Then
+                    mLibr = Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(FI.Directory.FullName)
+                    mFic = FI.Name
+                    Label = mLibr & "." & mFic
+                End If
+            End If
+        End Sub
+
         Public Overrides Property Cle() As String
             Get
                 Return MyBase.Cle

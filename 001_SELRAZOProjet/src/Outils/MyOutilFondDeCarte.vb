@@ -92,6 +92,46 @@ Namespace Outils
         FichierIcon = "CarteVierge.mis"
         Groupe = GroupeOutil.Discretisable
     End Sub
+
+    ''' <summary>
+    ''' The background dialog: a .msh file (its kind read from its header, kept as library and name
+    ''' when its folder is a library) or, in parameter mode, a file name, a layer kind and name and a
+    ''' variable structure; then the identifier and the projection. Kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.FondDeCarte
+        F.mTp = mTP
+        F.mVars = CType(mVars.Clone, Parseur.MyVariables)
+        F.Fond.Text = If(IsParametre, mFic, FichierMSH)
+        F.Identifiant.Text = mID
+        F.IsParam.Checked = IsParametre
+        F.NomCouche.Text = mNomCouche
+        F.Projection = mPr
+        If F.ShowDialog = DialogResult.OK Then
+            IsParametre = F.IsParam.Checked
+            mID = F.Identifiant.Text
+            mVars = F.mVars
+            mPr = If(F.IsProj, F.Projection, Nothing)
+            mLibr = ""
+            mFic = F.Fond.Text
+            If IsParametre Then
+                mTP = CType([Enum].Parse(GetType(Carte.Fonctions.TypeDeParent), F.TP.Text), Carte.Fonctions.TypeDeParent)
+                mNomCouche = F.NomCouche.Text
+                Label = mNomCouche
+            Else
+                SetTypeFond()
+                If mFic = "" Then Exit Sub
+                Dim FI As New System.IO.FileInfo(mFic)
+                Label = FI.Name
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(FI.Directory.FullName) Then
+                    mLibr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(FI.Directory.FullName)
+                    mFic = FI.Name
+                    Label = mLibr & "." & mFic
+                End If
+            End If
+        End If
+        F.Close()
+    End Sub
 #End Region
 
 #Region "Méthodes privées"

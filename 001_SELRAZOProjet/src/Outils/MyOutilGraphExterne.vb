@@ -25,6 +25,29 @@ Namespace Outils
             Groupe = Declarations.GroupeOutil.Discretisable
         End Sub
 
+        ''' <summary>
+        ''' The dialog gives the .mmg graph ("LIB.name", WORK when no library is named) and the size of
+        ''' its frame; they are kept on OK.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Formes.GraphExterne
+            If mFicOut <> "" Then F.TOut.Nom.Text = mLibOut & "." & mFicOut
+            If Size.Width > 0 Then F.X.Value = Size.Width : F.Y.Value = Size.Height
+            If F.ShowDialog = DialogResult.OK AndAlso F.TOut.Nom.Text <> "" Then
+                Dim Nom As String = F.TOut.Nom.Text
+                If Nom.IndexOf(".") > 0 Then
+                    mLibOut = Nom.Substring(0, Nom.IndexOf("."))
+                    mFicOut = Nom.Substring(Nom.IndexOf(".") + 1)
+                Else
+                    mLibOut = "WORK"
+                    mFicOut = Nom
+                End If
+                Size = New Size(CInt(F.X.Value), CInt(F.Y.Value))
+                Label = mLibOut & "." & mFicOut
+            End If
+            F.Close()
+        End Sub
+
 
 #Region " Membres "
         ''' <summary>

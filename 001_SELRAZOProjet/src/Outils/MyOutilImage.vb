@@ -22,6 +22,39 @@ Partial Public Class MyOutilImage
         Groupe = Declarations.GroupeOutil.CarteItem
     End Sub
 
+    ''' <summary>
+    ''' The image dialog: the file (kept as library and name when its folder is a library), its
+    ''' frame on the map, its opacity and transparent colour; kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.Images
+        If mFicOut <> "" Then F.Path.Text = If(mLibOut <> "", Config.Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, "", False), mFicOut)
+        F.LGR.Value = PosCarte.X
+        F.TGR.Value = PosCarte.Y
+        F.WGR.Value = Size.Width
+        F.HGR.Value = Size.Height
+        F.Opac.Value = OpaciteImage
+        F.IsTransparent.Checked = IsTransparent
+        F.PTrans.BackColor = ColorTransparent
+        If F.ShowDialog = DialogResult.OK AndAlso F.Path.Text <> "" Then
+            Dim Dossier As String = IO.Path.GetDirectoryName(F.Path.Text)
+            If Déclarations.CONFIG.GENERAL.mLibs.PathExist(Dossier) Then
+                mLibOut = Déclarations.CONFIG.GENERAL.mLibs.Nom(Dossier)
+                mFicOut = IO.Path.GetFileName(F.Path.Text)
+            Else
+                mLibOut = ""
+                mFicOut = F.Path.Text
+            End If
+            PosCarte = New Point(CInt(F.LGR.Value), CInt(F.TGR.Value))
+            Size = New Size(CInt(F.WGR.Value), CInt(F.HGR.Value))
+            OpaciteImage = CInt(F.Opac.Value)
+            IsTransparent = F.IsTransparent.Checked
+            ColorTransparent = F.PTrans.BackColor
+            Label = IO.Path.GetFileName(F.Path.Text)
+        End If
+        F.Close()
+    End Sub
+
 
     Private IOFond As String = ""
     Private IOPosition As String = ""

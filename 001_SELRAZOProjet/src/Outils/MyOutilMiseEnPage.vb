@@ -21,6 +21,30 @@ Partial Public Class MyOutilMiseEnPage
         Groupe = Declarations.GroupeOutil.CarteItem
     End Sub
 
+    ''' <summary>
+    ''' The page dialog: image size (X, Y), map frame (XC, YC, WC, HC) and window adjustment; kept on
+    ''' OK, once the dialog has checked them.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.MiseEnPage
+        If mSize.Width > 0 Then
+            F.X.Text = mSize.Width.ToString
+            F.Y.Text = mSize.Height.ToString
+            F.XC.Text = mRectCarte.X.ToString
+            F.YC.Text = mRectCarte.Y.ToString
+            F.WC.Text = mRectCarte.Width.ToString
+            F.HC.Text = mRectCarte.Height.ToString
+        End If
+        F.Ajuster.Checked = IsAdjust
+        If F.ShowDialog = DialogResult.OK Then
+            mSize = New Size(CInt(F.X.Text.Replace(".", ",")), CInt(F.Y.Text.Replace(".", ",")))
+            mRectCarte = New Rectangle(CInt(F.XC.Text.Replace(".", ",")), CInt(F.YC.Text.Replace(".", ",")), CInt(F.WC.Text.Replace(".", ",")), CInt(F.HC.Text.Replace(".", ",")))
+            IsAdjust = F.Ajuster.Checked
+            Label = "Mise en page" & vbCrLf & mSize.Width.ToString & " x " & mSize.Height.ToString
+        End If
+        F.Close()
+    End Sub
+
 
     Private IOFond As String = ""
     Private mSize As Size

@@ -504,6 +504,28 @@ Public Class MyOutilOursin
     End Sub
 
     ''' <summary>
+    ''' Needs the linked table and background: the dialog picks the origin and destination
+    ''' identifiers in the table, the origin and destination layers among the backgrounds, and the
+    ''' colour and width of the lines; they are kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        If Parent.CleExiste(IODonnees) AndAlso Parent.CleExiste(IOFond) AndAlso GetIODonnees.Variables IsNot Nothing Then
+            Dim F As New Formes.Oursins(Parent, DicoFond, GetIODonnees.Variables)
+            F.mFleche.Interieur.Color1 = mColor
+            F.mFleche.Width = mWidth
+            If F.ShowDialog = DialogResult.OK Then
+                mIDOri = F.IDOri.Text
+                mIDDest = F.IDDest.Text
+                IOOri = DicoFond.GetIOFond(F.ParentORI.Text, F.GRORI.Text).Cle
+                IODest = DicoFond.GetIOFond(F.ParentDEST.Text, F.GRDest.Text).Cle
+                mColor = F.mFleche.Interieur.Color1
+                mWidth = CInt(F.mFleche.Width)
+            End If
+            F.Close()
+        End If
+    End Sub
+
+    ''' <summary>
     ''' The clone shares the parent and the key; its lists, links and background dictionary are
     ''' copies.
     ''' </summary>

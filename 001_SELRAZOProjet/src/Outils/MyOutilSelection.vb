@@ -26,6 +26,19 @@ Namespace Outils
         FichierIcon = "FiltreCarte.mis"
         Groupe = Declarations.GroupeOutil.Discretisable
     End Sub
+
+    ''' <summary>
+    ''' The selection dialog lists the layers of the linked background and builds the Where filter;
+    ''' the filter is kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        If Parent.CleExiste(IOFond) AndAlso GetIOFond.DicoFond.ActiveFond IsNot Nothing Then
+            Dim F As New Formes.Selection(Parent, GetIOFond.DicoFond, GetIOFond.DicoFond.ActiveFond.Variables)
+            F.Syntaxe.Text = mFiltre
+            If F.ShowDialog = DialogResult.OK Then mFiltre = F.Syntaxe.Text
+            F.Close()
+        End If
+    End Sub
 #End Region
     Public Overrides Property Cle() As String
         Get

@@ -40,6 +40,21 @@ Namespace Outils
             FichierIcon = "Loupe.mis"
             Groupe = GroupeOutil.Selectionnable
         End Sub
+
+        ''' <summary>
+        ''' The zoom dialog opens on the current mode and values; on OK the checked mode and the values
+        ''' it has read are kept.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Formes.Zoom(mType, BoundsZoom, PointZoom, mPct)
+            If F.ShowDialog = DialogResult.OK Then
+                If F.IsSelection.Checked Then mType = TypeZoom.Selection
+                If F.IsCoordonnees.Checked Then mType = TypeZoom.Coordonnees : BoundsZoom = F.BoundsZoom
+                If F.IsCentreXY.Checked Then mType = TypeZoom.Centre_XY_PCT : PointZoom = F.PtZoom : mPct = F.mPct
+                If F.IsCentreLL.Checked Then mType = TypeZoom.Centre_LL_PCT : PointZoom = F.PtZoom : mPct = F.mPct
+            End If
+            F.Close()
+        End Sub
 #End Region
 #Region "Propriétés privées"
         Private Function GetIOFond() As Interfaces.IDiscretisable
