@@ -72,7 +72,7 @@ Public Class OutilGroup
         Me.New(sTitre, bOuvert)
         ' A Nothing array yields a group with only its title and open state.
         If OtuilItems Is Nothing Then Exit Sub
-        Dim XOI As Outils.OutilItem
+        Dim XOI As OutilItem
         For Each XOI In OtuilItems
             Me.Items.Add(XOI)
         Next
@@ -553,7 +553,7 @@ Public Class OutilGroup
 
         ' Hover handling is skipped while any button is held, so a drag does not change
         ' highlighting or help.
-        If e.Button <> Windows.Forms.MouseButtons.None Then Exit Sub
+        If e.Button <> System.Windows.Forms.MouseButtons.None Then Exit Sub
 
         ' Over the title only the title is redrawn directly through CreateGraphics, avoiding a
         ' full repaint. The method returns before the item hit test.
@@ -598,7 +598,7 @@ Public Class OutilGroup
         MyBase.OnMouseUp(e)
         ' A left click on the title toggles Ouvert unless a BeforeCollapse or BeforeExpand
         ' handler sets Cancel. The After events fire only once the state has changed.
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso e.Y <= HauteurTitre Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso e.Y <= HauteurTitre Then
             Dim ce As New CancelEventArgs
             If Ouvert Then
                 OnBeforeCollapse(ce)
@@ -619,7 +619,7 @@ Public Class OutilGroup
         End If
         ' getHoverItem is only called after IsOnItem succeeded, so the event argument always
         ' carries an item.
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso IsOnItem(e.X, e.Y) Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso IsOnItem(e.X, e.Y) Then
             OnItemClick(New XPItemEventArgs(getHoverItem(e.X, e.Y)))
         End If
     End Sub
@@ -651,7 +651,7 @@ Public Class OutilGroup
         MyBase.OnMouseDown(e)
         ' Clicks = 1 keeps the second press of a double-click from starting a new drag. The
         ' data passed is the name of the tool's Outil value.
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso e.Clicks = 1 Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso e.Clicks = 1 Then
             mToolObjet.Visible = False
             If IsOnItem(e.X, e.Y) Then
                 DoDragDrop(getHoverItem(e.X, e.Y).Outil.Outil.ToString, DragDropEffects.All)
@@ -678,7 +678,7 @@ Public Class OutilGroup
             Dim tOutil As Declarations.TypeOutil
             Try
                 tOutil = [Enum].Parse(GetType(Declarations.TypeOutil), sOutil)
-                Me.mSelOutil = GetOutil(tOutil)
+                Me.mSelOutil = MyOutils.GetOutil(tOutil)
                 ' The cursor position is converted to client coordinates so the
                 ' half-transparent preview (Opacite 50) is drawn under the pointer inside this
                 ' control.

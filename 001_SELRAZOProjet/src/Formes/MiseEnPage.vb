@@ -301,6 +301,17 @@ Partial Public Class MiseEnPage
         End If
     End Sub
 
+    ''' <summary>
+    ''' A left press on a map handle starts dragging it (TypeDeBord and ModeDeplacement share their
+    ''' first members, NullePart falling on Normal); on the frame corner it starts resizing the
+    ''' frame.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        mMode = CType(IsOnBorder(RectCarte, e.X, e.Y), ModeDeplacement)
+        If mMode = ModeDeplacement.Normal AndAlso IsOnCadre(e.X, e.Y) Then mMode = ModeDeplacement.Cadre
+    End Sub
+
     Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
         'Est-ce qu'on fait un déplacement ?
         Dim b As TypeDeBord = IsOnBorder(RectCarte, e.X, e.Y)

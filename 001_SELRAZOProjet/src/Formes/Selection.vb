@@ -37,7 +37,7 @@ Public Class Selection
         Dim frmAssistPHRASE As Selrazo.Data.AssistPHRASE
         ' The assistant is built on the variables of the layer selected last.
         frmAssistPHRASE = New Selrazo.Data.AssistPHRASE(Vs)
-        If frmAssistPHRASE.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If frmAssistPHRASE.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Syntaxe.Text = frmAssistPHRASE.GetSyntaxe
         End If
         frmAssistPHRASE.Close()
@@ -114,12 +114,12 @@ Public Class Selection
         ' The dialog stays open, with no message, until the parent type and group name match an
         ' existing layer.
         If mDico.GetIOFond(ParentORI.Text, GRORI.Text) IsNot Nothing Then
-            DialogResult = Windows.Forms.DialogResult.OK
+            DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Fermer.Click
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 End Class
 End Namespace

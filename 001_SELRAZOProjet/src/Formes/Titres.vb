@@ -50,6 +50,20 @@ Public Class Titres
         P.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The spinners give the centre of the title box (OffsetX, OffsetY) and its size (Largeur,
+    ''' Hauteur): BoundsTitre is rebuilt from the four of them.
+    ''' </summary>
+    Private Sub OffsetY_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If IsLock Then Exit Sub
+        mTitre.BoundsTitre = New Rectangle(CInt(OffsetX.Value - Largeur.Value / 2), CInt(OffsetY.Value - Hauteur.Value / 2), CInt(Largeur.Value), CInt(Hauteur.Value))
+        P.Invalidate()
+    End Sub
+
+    Private Sub Largeur_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        OffsetY_ValueChanged(sender, e)
+    End Sub
+
     Private Sub TAncre_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TAncre.SelectedIndexChanged
         ReInitProperties()
     End Sub

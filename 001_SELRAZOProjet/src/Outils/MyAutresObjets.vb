@@ -75,7 +75,7 @@ Namespace Outils
                 ' The dialog starts with the current identifier. Cancelling keeps that identifier
                 ' and shows a reminder to check the data link.
                 frmID.TID.Text = VarID
-                If frmID.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If frmID.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     VarID = frmID.TID.Text
                 Else
                     MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information, "Choix de l'identifiant")
@@ -487,6 +487,7 @@ Namespace Outils
             Label = "Rapport statistique"
             FichierIcon = ""
             Groupe = Declarations.GroupeOutil.Discretisable
+            Rapp = New MyRapportStatistique
         End Sub
 
 
@@ -552,7 +553,7 @@ Namespace Outils
                     ' it before the dialog opens.
                     Rapp.Var = Var
                     Dim FrmVRapp As New Formes.Rapport(GetIOFond.Variables, Rapp)
-                    If FrmVRapp.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    If FrmVRapp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                         ' On OK the stored report is replaced by the Clone of the dialog's report,
                         ' and Var and the box background are then read from it. On cancel nothing
                         ' changes.

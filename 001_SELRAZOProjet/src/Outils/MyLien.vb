@@ -26,25 +26,38 @@ Namespace Outils
     Public Sub Draw(ByVal g As Graphics)
         Dim PtO As PointF = GetPointOri()
         Dim PtD As PointF = GetPointDest()
-        Dim c As Color = F.Interieur.Color1
+        Dim c As Color = F.Interieur.Col1
         Dim epais As Integer = CInt(F.Width)
         ' Fill is switched on at every draw and is not restored.
         F.Interieur.IsBack = True
         ' An invalid link is drawn OrangeRed at double width, then colour and width are restored.
         ' The width comes back as an Integer.
         If Not Me.IsValide Then
-            F.Interieur.Color1 = System.Drawing.Color.OrangeRed
+            F.Interieur.Col1 = System.Drawing.Color.OrangeRed
             F.Width = 2 * F.Width
         End If
         F.Draw(g, PtO, PtD)
         If Not Me.IsValide Then
-            F.Interieur.Color1 = c
+            F.Interieur.Col1 = c
             F.Width = epais
         End If
         ' The label is placed at the midpoint of the two anchors, for example (0,0) and (100,40)
         ' give (50,20).
         Dim PtTexte As PointF = GetMiddlePoint(PtO, PtD)
         DrawTexte(g, PtTexte)
+    End Sub
+
+    ''' <summary>
+    ''' The link's text centred on Pt over a white box, in the origin tool's font; BoundsTexte keeps
+    ''' the box for IsOnTexte. An empty text draws nothing and leaves an empty box.
+    ''' </summary>
+    Private Sub DrawTexte(ByVal g As Graphics, ByVal Pt As PointF)
+        BoundsTexte = Rectangle.Empty
+        If Texte = "" Then Exit Sub
+        Dim Taille As SizeF = g.MeasureString(Texte, Origine.Police)
+        BoundsTexte = New Rectangle(CInt(Pt.X - Taille.Width / 2), CInt(Pt.Y - Taille.Height / 2), CInt(Taille.Width), CInt(Taille.Height))
+        g.FillRectangle(Brushes.White, BoundsTexte)
+        g.DrawString(Texte, Origine.Police, Brushes.Black, BoundsTexte.X, BoundsTexte.Y)
     End Sub
 
     Private Function GetMiddlePoint(ByVal Pt1 As PointF, ByVal Pt2 As PointF) As PointF
@@ -115,14 +128,14 @@ Namespace Outils
     End Function
 
     Public Sub DrawSelected(ByVal g As Graphics)
-        Dim c As Color = F.Interieur.Color1
+        Dim c As Color = F.Interieur.Col1
         Dim epais As Integer = CInt(F.Width)
         ' If the link is also invalid, Draw recolours it OrangeRed and doubles again, giving four
         ' times the width.
-        F.Interieur.Color1 = Color.ForestGreen
+        F.Interieur.Col1 = Color.ForestGreen
         F.Width = 2 * F.Width
         Draw(g)
-        F.Interieur.Color1 = c
+        F.Interieur.Col1 = c
         F.Width = epais
     End Sub
 

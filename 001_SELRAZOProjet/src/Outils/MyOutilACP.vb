@@ -291,7 +291,7 @@ Public Class MyOutilACP
             If IsValide() Then
                 ' The path comes from the output library and table, e.g. WORK._ACPRES; an invalid
                 ' step returns "".
-                Ficmis = Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, ".selrazo", False)
+                Ficmis = Config.Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, ".selrazo", False)
             End If
             Return Ficmis
         End Get

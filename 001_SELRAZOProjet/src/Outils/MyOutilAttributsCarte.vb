@@ -81,7 +81,7 @@ Namespace Outils
             ' Only the extension after the last dot is replaced, e.g. "C:\data\france.msh" gives
             ' "C:\data\france.selrazo".
             FichSelrazoASauver = FichSelrazoASauver.Substring(0, FichSelrazoASauver.LastIndexOf(".")) + ".selrazo"
-            Dim AssistMMT As New Data.AssistMMT2(FichSelrazoASauver, GetIOFond().Variables, Data.AssistMMT2.ModeAttributs.Menu)
+            Dim AssistMMT As New Data.AssistMMT2(FichSelrazoASauver, GetIOFond().Variables, Data.AssistMMT2.ModeAttributs.AucuneTableSansSortie)
             ' Syntaxe and mVars change only on OK. Cancel keeps the previous choice.
             If AssistMMT.ShowDialog() = DialogResult.OK Then
                 Syntaxe = AssistMMT.GetSyntaxe()
@@ -351,7 +351,7 @@ Namespace Outils
         Public Overrides Function Clone() As Object
             Dim n As New MyOutilAttributsCarte
             n.Syntaxe = Syntaxe
-            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, Parseur.MyVariables)
             n.IOFond = IOFond
             n.Oc = Parent
             n.Cle = Cle

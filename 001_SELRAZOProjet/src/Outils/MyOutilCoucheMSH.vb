@@ -430,7 +430,7 @@ Namespace Outils
             n.mFic = mFic
             n.mLibr = mLibr
             n.mID = mID
-            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, Parseur.MyVariables)
             n.mTP = mTP
             n.mNomCouche = mNomCouche
             n.mPr = mPr

@@ -215,7 +215,7 @@ Namespace Outils
 		' This constructor and GetObjectData both list GetMembres of the runtime type and key each
 		' value by field name. Renaming a field therefore changes what is read back from a saved
 		' project.
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			Try
 				mmbr.SetValue(Me, info.GetValue(mmbr.Name, mmbr.FieldType))
@@ -229,7 +229,7 @@ Namespace Outils
 
 		Dim mmbr As Reflection.FieldInfo
 
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			info.AddValue(mmbr.Name, mmbr.GetValue(Me))
 		Next
@@ -429,7 +429,7 @@ End Class
 
 		Dim mmbr As Reflection.FieldInfo
 
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			Try
 				mmbr.SetValue(Me, info.GetValue(mmbr.Name, mmbr.FieldType))
@@ -443,7 +443,7 @@ End Class
 
 		Dim mmbr As Reflection.FieldInfo
 
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			info.AddValue(mmbr.Name, mmbr.GetValue(Me))
 		Next
@@ -642,7 +642,7 @@ End Class
 
 		Dim mmbr As Reflection.FieldInfo
 
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			Try
 				mmbr.SetValue(Me, info.GetValue(mmbr.Name, mmbr.FieldType))
@@ -656,7 +656,7 @@ End Class
 
 		Dim mmbr As Reflection.FieldInfo
 
-		Dim Vchamps As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
+		Dim Vchamps As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.[GetType]())
 		For Each mmbr In Vchamps
 			info.AddValue(mmbr.Name, mmbr.GetValue(Me))
 		Next

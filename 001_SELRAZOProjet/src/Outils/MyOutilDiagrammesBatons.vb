@@ -29,14 +29,14 @@ Namespace Outils
             Me.Label = "Batons"
             Groupe = GroupeOutil.Selectionnable
             Me.FichierIcon = "Histogramme.mis"
-            mBack.Interieur.Color1 = Color.Violet
+            mBack.Interieur.Col1 = Color.Violet
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.EnHaut
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
 
 
-            mBack2.Interieur.Color1 = Color.Gold
+            mBack2.Interieur.Col1 = Color.Gold
             mBack2.Interieur.IsDegrade = True
-            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.EnHaut
+            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         End Sub
 
         ''' <summary>

@@ -30,9 +30,9 @@ Namespace Outils
             Me.Label = "Disques"
             Groupe = GroupeOutil.Selectionnable
             Me.FichierIcon = "Disques.mis"
-            mBack.Interieur.Color1 = Color.Violet
+            mBack.Interieur.Col1 = Color.Violet
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.EnBas
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
 
         End Sub
 

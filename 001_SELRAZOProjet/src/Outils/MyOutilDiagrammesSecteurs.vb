@@ -31,13 +31,13 @@ Namespace Outils
             Me.Label = "Secteurs"
             Groupe = GroupeOutil.Selectionnable
             Me.FichierIcon = "Camembert.mis"
-            mBack.Interieur.Color1 = Color.Violet
+            mBack.Interieur.Col1 = Color.Violet
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.EnBas
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
 
-            mBack2.Interieur.Color2 = Color.GreenYellow
+            mBack2.Interieur.Col2 = Color.GreenYellow
             mBack2.Interieur.IsDegrade = True
-            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.EnBas
+            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
 
         End Sub
 

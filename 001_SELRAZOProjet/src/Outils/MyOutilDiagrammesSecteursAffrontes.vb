@@ -22,10 +22,10 @@ Namespace Outils
             Groupe = Declarations.GroupeOutil.Selectionnable
             FichierIcon = "SecteursAffrontes.mis"
 
-            mBack.Interieur.Color1 = Color.Indigo
+            mBack.Interieur.Col1 = Color.Indigo
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.vertical
-            mBack2.Interieur.Color2 = Color.LavenderBlush
+            mBack2.Interieur.Col2 = Color.LavenderBlush
             mBack2.Interieur.IsDegrade = True
             mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.vertical
         End Sub

@@ -23,12 +23,12 @@ Namespace Outils
             Groupe = Declarations.GroupeOutil.Selectionnable
             FichierIcon = "Symboles.mis"
 
-            mBack.Interieur.Color1 = Color.Violet
+            mBack.Interieur.Col1 = Color.Violet
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.diagonal3
-            mBack2.Interieur.Color1 = Color.Gold
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Radial
+            mBack2.Interieur.Col1 = Color.Gold
             mBack2.Interieur.IsDegrade = True
-            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.diagonal3
+            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.Radial
         End Sub
         Private Function GetIOFond() As IDiscretisable
             Return Parent.Item(IOFond)

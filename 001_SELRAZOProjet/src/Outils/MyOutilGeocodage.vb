@@ -38,7 +38,7 @@ Namespace Outils
         ''' The join type decides which Type line is written and whether V2 goes out as CodePostal
         ''' or Departement.
         ''' </summary>
-        Private mJoint As TypeJoin = TypeJoin.COMMCP
+        Private mJoint As TypeJoin = TypeJoin.CommuneCP
 
         ''' <summary>
         ''' V1 fills the Commune or CodeCommune line and V2 the CodePostal or Departement line. Both
@@ -77,13 +77,13 @@ Namespace Outils
             Dim Fm As New Formes.MMTChoixCOMMCP(GetIODonnees.Variables)
 
             Select Case mJoint
-                Case TypeJoin.COMMDEPT
+                Case TypeJoin.CommuneDept
                     Fm.IsCOMMDEPT = True
-                Case TypeJoin.CODECOMM
+                Case TypeJoin.CodeCommune
                     Fm.IsCODECOMM = True
-                Case TypeJoin.COMM
+                Case TypeJoin.Commune
                     Fm.IsCOMM = True
-                Case TypeJoin.COMMCP
+                Case TypeJoin.CommuneCP
                     Fm.IsCOMMCP = True
             End Select
 
@@ -101,13 +101,13 @@ Namespace Outils
                 ' If several flags are set, COMMDEPT wins, then COMMCP, COMM and CODECOMM. If none
                 ' is set, mJoint keeps its value.
                 If Fm.IsCOMMDEPT Then
-                    mJoint = TypeJoin.COMMDEPT
+                    mJoint = TypeJoin.CommuneDept
                 ElseIf Fm.IsCOMMCP Then
-                    mJoint = TypeJoin.COMMCP
+                    mJoint = TypeJoin.CommuneCP
                 ElseIf Fm.IsCOMM Then
-                    mJoint = TypeJoin.COMM
+                    mJoint = TypeJoin.Commune
                 ElseIf Fm.IsCODECOMM Then
-                    mJoint = TypeJoin.CODECOMM
+                    mJoint = TypeJoin.CodeCommune
                 End If
 
                 V1 = Fm.MmtSelectCOMMCP.TCommune.Text
@@ -200,20 +200,20 @@ Namespace Outils
 
                     ' Despite the names, Commune holds the CodeCommune line and CP the Commune
                     ' line. COMMDEPT writes no Type line.
-                    Case TypeJoin.CODECOMM
+                    Case TypeJoin.CodeCommune
                         CodeCom = "  Type CodeCommune ; "
                         Commune = "  CodeCommune " & V1 & " ;"
 
-                    Case TypeJoin.COMM
+                    Case TypeJoin.Commune
                         CodeCom = "  Type Commune ; "
                         CP = "  Commune " & V1 & " ;"
 
-                    Case TypeJoin.COMMCP
+                    Case TypeJoin.CommuneCP
                         CodeCom = "  Type Commune_et_CodePostal ; "
                         CP = "  Commune " & V1 & " ;"
                         CodePostal = "  CodePostal " & V2 & " ;"
 
-                    Case TypeJoin.COMMDEPT
+                    Case TypeJoin.CommuneDept
                         CP = "  Commune " & V1 & " ;"
                         Dept = "  Departement " & V2 & " ;"
 

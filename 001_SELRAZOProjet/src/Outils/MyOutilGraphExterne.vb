@@ -463,7 +463,7 @@ Namespace Outils
             n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
             n.PosCarte = PosCarte
             n.Size = Size
-            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, MyBackground)
+            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, Utilities.Dessin.MyBackground)
             n.Oc = Parent
             n.Cle = Cle
             n.Fils = CType(Fils.Clone, ArrayList)

@@ -36,7 +36,7 @@ Namespace Outils
     Public Overrides Sub SetProprietes()
         Dim F As New Selrazo.Projet.Formes.LabelCouche(mLabel)
         ' Cancelling the dialog keeps the previous text, so a label that was empty stays invalid.
-        If F.ShowDialog = Windows.Forms.DialogResult.OK Then mLabel = F.Libelle.Text
+        If F.ShowDialog = System.Windows.Forms.DialogResult.OK Then mLabel = F.Libelle.Text
     End Sub
 
     Public Function GenereSyntaxe() As String

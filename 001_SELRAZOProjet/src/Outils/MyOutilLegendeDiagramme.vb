@@ -68,7 +68,7 @@ Partial Public Class MyOutilLegendeDiagramme
         Dim F As New Selrazo.Projet.Formes.LegendesDiagrammes(Me.ListeValeurs, Me.IsImbrique, Me.Ancre)
         F.IsMasquer.Checked = Me.IsMasquer
         F.IsMasquerVariables.Checked = Me.IsMasquerVariable
-        If F.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If F.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Me.ListeValeurs = F.ListeVal.Text
             Me.IsImbrique = F.IsImbrique.Checked
             ' TAncre.Text must be an AncreEnum name or Parse throws. By then ListeValeurs and

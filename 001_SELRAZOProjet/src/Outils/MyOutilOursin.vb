@@ -511,14 +511,14 @@ Public Class MyOutilOursin
     Public Overrides Sub SetProprietes()
         If Parent.CleExiste(IODonnees) AndAlso Parent.CleExiste(IOFond) AndAlso GetIODonnees.Variables IsNot Nothing Then
             Dim F As New Formes.Oursins(Parent, DicoFond, GetIODonnees.Variables)
-            F.mFleche.Interieur.Color1 = mColor
+            F.mFleche.Interieur.Col1 = mColor
             F.mFleche.Width = mWidth
             If F.ShowDialog = DialogResult.OK Then
                 mIDOri = F.IDOri.Text
                 mIDDest = F.IDDest.Text
                 IOOri = DicoFond.GetIOFond(F.ParentORI.Text, F.GRORI.Text).Cle
                 IODest = DicoFond.GetIOFond(F.ParentDEST.Text, F.GRDest.Text).Cle
-                mColor = F.mFleche.Interieur.Color1
+                mColor = F.mFleche.Interieur.Col1
                 mWidth = CInt(F.mFleche.Width)
             End If
             F.Close()

@@ -38,9 +38,9 @@ Namespace Outils
         Public Overrides Sub SetProprietes()
             Dim mImport As New OpenFile()
             mImport.Filter = LANGMESSAGES.GetStringByNumber("Filtre.7")
-            If mImport.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If mImport.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 Dim FrmImportXLS As New DonneesImportExcel(mImport.FileName)
-                If FrmImportXLS.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If FrmImportXLS.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     If FrmImportXLS.IsValide = True Then
 
                         ' The syntax and variables are taken only when the dialog returns OK and
@@ -241,7 +241,7 @@ Namespace Outils
                     mForm.StatREG1.VReg.Text = LY
                     mForm.StatREG1.IsConst.Checked = IsConstante
 
-                    If mForm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    If mForm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                         mFicOut = mForm.StatREG1.TOut.Nom.Text
                         ' The tool's label follows the output table name.
                         Me.Label = mFicOut

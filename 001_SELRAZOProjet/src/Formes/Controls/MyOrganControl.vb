@@ -231,7 +231,7 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         PenB.DashPattern = intervals
         ' Timer is seconds since midnight. On even seconds the white dashes shift by one dash, so
         ' the outline appears to move between repaints.
-        Dim TT As Integer = CInt(Math.Floor(Timer))
+        Dim TT As Integer = CInt(Math.Floor(DateAndTime.Timer))
         If TT / 2 = Int(TT / 2) Then
             PenB.DashOffset = 2
         End If

@@ -43,28 +43,28 @@ Namespace Formes.Controls.Stats
         ''' backwards so that RemoveAt does not shift the items still to be visited.
         ''' </summary>
         Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click, Button5.Click
-            Dim L As ListView = If(sender Is Button2, LVar, LMod)
-            For lIndice As Integer = L.Items.Count - 1 To 0 Step -1
-                If L.Items(lIndice).Selected Then L.Items.RemoveAt(lIndice)
+            Dim L As System.Windows.Forms.ListView.ListViewItemCollection = If(sender Is Button2, LVar.Items, LMod.Items)
+            For lIndice As Integer = L.Count - 1 To 0 Step -1
+                If L(lIndice).Selected Then L.RemoveAt(lIndice)
             Next
         End Sub
 
         Public Sub SetVar(ByVal V() As String)
-            AddVar(LVar, V)
+            AddVar(LVar.Items, V)
         End Sub
 
         Public Sub SetModal(ByVal V() As String)
-            AddVar(LMod, V)
+            AddVar(LMod.Items, V)
         End Sub
 
         ''' <summary>
         ''' A name goes in only when neither list holds it yet and it is neither the individuals nor
         ''' the explained variable, comparing without regard to case.
         ''' </summary>
-        Private Sub AddVar(ByVal L As ListView, ByVal V() As String)
+        Private Sub AddVar(ByVal L As System.Windows.Forms.ListView.ListViewItemCollection, ByVal V() As String)
             For lIndice As Integer = 0 To V.Length - 1
                 If IsNewVar(V(lIndice)) AndAlso V(lIndice).ToUpper <> Ind.Text.ToUpper AndAlso V(lIndice).ToUpper <> VReg.Text.ToUpper Then
-                    L.Items.Add(V(lIndice))
+                    L.Add(V(lIndice))
                 End If
             Next
         End Sub
