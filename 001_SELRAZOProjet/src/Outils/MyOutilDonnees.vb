@@ -51,7 +51,7 @@ Public Class MyOutilDonnees
         mLibr = ""
       End If
       Dim myTable As New MyTable
-      myTable.Fichier = mFic
+      myTable.Fichier = Me.FichierSELRAZO
       Vars = myTable.VariablesAttributs
       If mLibr <> "" Then
         Me.Label = mLibr & "." & mFic

@@ -117,12 +117,12 @@ Namespace Outils
 #Region "Genere le flux de commandes"
 
         ''' <summary>
-        ''' Returns the part after the last backslash, for example "C:\d\t.selrazo" gives "t.selrazo". With
-        ''' no backslash, or one only at index 0, the whole string is returned.
+        ''' Returns the part after the last directory separator, for example "/d/t.selrazo" gives
+        ''' "t.selrazo". With no separator, or one only at index 0, the whole string is returned.
         ''' </summary>
         Private Function GetFic(ByVal Fichier As String) As String
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
@@ -140,7 +140,7 @@ Namespace Outils
         ''' </summary>
         Private Function GetLibr(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
@@ -160,7 +160,7 @@ Namespace Outils
         ''' </summary>
         Private Function IsLib(ByVal Fichier As String) As Boolean
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
@@ -177,11 +177,11 @@ Namespace Outils
         ''' <summary>
         ''' Builds a Proc LIB block naming the folder of the linked source's FichierSELRAZO as _TEMP and
         ''' NumLib. It returns "" when that folder is already a registered library or the path has
-        ''' no backslash past index 0.
+        ''' no directory separator past index 0.
         ''' </summary>
         Private Function GetStrLibIn(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = GetIODonnees.FichierSELRAZO
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
             Dim Res As String = ""
@@ -210,7 +210,7 @@ Namespace Outils
         ''' </summary>
         Private Function GetStrLibOut(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = GetIODonnees.FichierSELRAZO
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
             Dim Res As String = ""

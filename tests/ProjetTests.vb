@@ -1,0 +1,206 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports SELRAZO.Config
+Imports SELRAZO.Config.Configuration
+Imports SELRAZO.Data
+Imports SELRAZO.Parseur
+Imports SELRAZO.Projet
+Imports SELRAZO.Projet.Formes.Controls
+Imports SELRAZO.Projet.Interfaces
+Imports SELRAZO.Projet.Outils
+Imports Xunit
+
+''' <summary>
+''' The project flowchart as its window runs it: tools added to the canvas, linked by a right drag
+''' from one to the other, set up through their own dialogs (answered by a timer, as a user would),
+''' in a new data folder read in fr-FR. Config keeps its state in a shared module.
+''' </summary>
+<Collection("Config")>
+Public Class ProjetTests
+    Private ReadOnly D As String
+    Private ReadOnly Fenetre As New Form
+    Private ReadOnly Canevas As MyOrganControl
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        D = Path.Combine(Path.GetTempPath(), "SelrazoProjet_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(D)
+        Déclarations.AppRacine = D
+        Déclarations.CONFIG.GENERAL.mAppRacine = D
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        Canevas = New MyOrganControl(Fenetre)
+        Fenetre.Controls.Add(Canevas)
+    End Sub
+
+    ''' <summary>
+    ''' WORK.VILLES, a table of three towns and their population.
+    ''' </summary>
+    Private Function Villes() As MyTable
+        Dim T As New MyTable
+        T.NouveauFichier = Fonctions.RenvoiFichier("VILLES", ".selrazo", False)
+        Dim V As New MyVariables
+        V.Add("NOM", "C", "", "Nom", 10)
+        V.Add("POP", "N", "", "Population")
+        T.InitTab(V)
+        For Each L As String() In {New String() {"Lyon", "513"}, New String() {"Brest", "139"}, New String() {"Paris", "2133"}}
+            V.SetValues(L)
+            T.RempliTab(V, False)
+        Next
+        T.RempliFin()
+        T.CloseTable()
+        Return T
+    End Function
+
+    ''' <summary>
+    ''' A tool of the palette put on the canvas at (x, y), then a click on empty space.
+    ''' </summary>
+    Private Function Ajoute(ByVal T As TypeOutil, ByVal x As Integer, ByVal y As Integer) As IOutil
+        Canevas.AddOutil(T)
+        Dim O As IOutil = Canevas.mSelOutil
+        O.Position = New PointF(x, y)
+        Using B As New Bitmap(600, 400), g As Graphics = Graphics.FromImage(B)
+            Canevas.mOutils.Draw(g)
+        End Using
+        Souris("OnMouseDown", MouseButtons.Left, 5, 390)
+        Souris("OnMouseUp", MouseButtons.Left, 5, 390)
+        Return O
+    End Function
+
+    ''' <summary>
+    ''' A right drag from the tool A to the tool B.
+    ''' </summary>
+    Private Sub Lie(ByVal A As IOutil, ByVal B As IOutil)
+        Souris("OnMouseDown", MouseButtons.Right, CInt(A.Position.X), CInt(A.Position.Y))
+        Souris("OnMouseUp", MouseButtons.Right, CInt(B.Position.X), CInt(B.Position.Y))
+    End Sub
+
+    Private Sub Souris(ByVal Evenement As String, ByVal Bouton As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        GetType(Control).GetMethod(Evenement, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Canevas, {New MouseEventArgs(Bouton, 1, x, y, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next window of type T that opens: Reponse fills it, then it closes with OK.
+    ''' </summary>
+    Private Shared Sub Repondre(Of T As Form)(ByVal Reponse As Action(Of T))
+        Dim Minuterie As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Minuterie.Tick,
+            Sub()
+                Dim F As T = Application.OpenForms.OfType(Of T).FirstOrDefault
+                If F Is Nothing Then Return
+                Minuterie.Stop()
+                Reponse(F)
+                F.DialogResult = DialogResult.OK
+            End Sub
+        Minuterie.Start()
+    End Sub
+
+    Private Shared Function Controle(Of T As Control)(ByVal F As Control, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True).First, T)
+    End Function
+
+    ''' <summary>
+    ''' Data, filter and statistics tools linked in a chain give the filter's Tab step, then the
+    ''' PROC STAT on its output; the .mip saved and opened again gives the same project and script.
+    ''' </summary>
+    <Fact>
+    Public Sub DonneesFiltreStatistiquesSyntaxeEtFichierMip()
+        Dim Table As MyTable = Villes()
+        Dim Don As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Filtre As IOutil = Ajoute(TypeOutil.Filtre, 220, 60)
+        Dim Stat As IOutil = Ajoute(TypeOutil.Aggregation, 380, 60)
+        CType(Don, IJointurable).FichierSELRAZO = Table.Fichier
+        CType(Don, IJointurable).Variables = Table.VariablesAttributs
+        Lie(Don, Filtre)
+        Lie(Filtre, Stat)
+        Assert.Equal(2, Canevas.mOutils.mLiens.Count)
+
+        Repondre(Of Formes.Filtre)(Sub(F)
+                                       F.Syntaxe.Text = "POP > 200"
+                                       F.TOut.Nom.Text = "WORK.GRANDES"
+                                   End Sub)
+        Filtre.SetProprietes()
+        Repondre(Of Formes.Stats.Descriptives)(Sub(F)
+                                                   Controle(Of SELRAZO.Windows.Forms.ListView)(F, "LVar").Items.Add("POP")
+                                                   Controle(Of RadioButton)(F, "SUM").Checked = True
+                                                   Controle(Of SELRAZO.Data.EXCELTableMMT)(F, "TOut").Nom.Text = "STATS"
+                                               End Sub)
+        Stat.SetProprietes()
+
+        Assert.True(Canevas.HasSyntaxe)
+        Dim W As String = Déclarations.CONFIG.GENERAL.mLibs.Nom(Path.GetDirectoryName(Table.Fichier))
+        Dim Attendu As String =
+            "Tab " & W & ".GRANDES.selrazo ;" & vbCrLf &
+            "  Ouvre " & W & ".VILLES.selrazo ;" & vbCrLf &
+            "  Where POP > 200 ;" & vbCrLf &
+            "Fintab ;" & vbCrLf & vbCrLf &
+            "Proc STAT ;" & vbCrLf &
+            "  Table " & W & ".GRANDES.selrazo ;" & vbCrLf &
+            "  Var POP ;" & vbCrLf &
+            "  Fonctions SUM ;" & vbCrLf &
+            "  TabOut WORK.STATS;" & vbCrLf &
+            "FinProc ;" & vbCrLf
+        Assert.Equal(Attendu, Canevas.GetSyntaxe)
+
+        Dim Mip As String = Path.Combine(D, "Projet.mip")
+        Canevas.EnregistrerSous(Mip)
+        Dim Rouvert As New MyOrganControl(Fenetre)
+        Fenetre.Controls.Add(Rouvert)
+        Rouvert.Ouvrir(Mip)
+        Assert.Equal(3, Rouvert.mOutils.Count)
+        Assert.Equal(2, Rouvert.mOutils.mLiens.Count)
+        Assert.Equal("WORK.GRANDES" & vbCrLf & "POP > 200", Rouvert.mOutils(Filtre.Cle).Label)
+        Assert.Equal(Attendu, Rouvert.GetSyntaxe)
+    End Sub
+
+    ''' <summary>
+    ''' A statistics tool with no data source is refused by the validation with the reason; a
+    ''' second data source refused by the filter leaves no link.
+    ''' </summary>
+    <Fact>
+    Public Sub ValidationRefuseUnOutilNonRelie()
+        Dim Stat As IOutil = Ajoute(TypeOutil.Aggregation, 60, 60)
+        Assert.False(Canevas.HasSyntaxe)
+        Assert.Equal("Aucune source de données n'est relié à l'objet.", Canevas.GetMessage)
+        Assert.Same(Stat, Canevas.mSelErreur)
+
+        Dim Filtre As IOutil = Ajoute(TypeOutil.Filtre, 220, 60)
+        Dim Don1 As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 200)
+        Dim Don2 As IOutil = Ajoute(TypeOutil.FichierDonnees, 220, 200)
+        Lie(Don1, Filtre)
+        Lie(Don2, Filtre)
+        Assert.Equal(1, Canevas.mOutils.mLiens.Count)
+        Assert.Empty(Don2.Fils)
+    End Sub
+
+    ''' <summary>
+    ''' In a new install the project module is restricted: the fifth tool brings the licence
+    ''' message, and the script of a project of five tools is withheld.
+    ''' </summary>
+    <Fact>
+    Public Sub LicenceLimiteQuatreOutils()
+        Assert.Equal(TypeAcces.Restreint, Déclarations.AccesModuleOrganigramme)
+        Dim Messages As New List(Of String)
+        Dim Minuterie As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Minuterie.Tick,
+            Sub()
+                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Text = "Licence du module PROJET").ToList
+                    Messages.Add(F.Text)
+                    F.Close()
+                Next
+            End Sub
+        Minuterie.Start()
+        For i As Integer = 1 To 4
+            Ajoute(TypeOutil.FichierDonnees, 60 * i, 60)
+        Next
+        Assert.Empty(Messages)
+        Ajoute(TypeOutil.FichierDonnees, 300, 60)
+        Assert.Single(Messages)
+        Assert.Equal("", Canevas.GetSyntaxe)
+        Minuterie.Stop()
+        Assert.Equal(2, Messages.Count)
+    End Sub
+
+End Class
