@@ -8,7 +8,7 @@ Imports Selrazo.Config.Déclarations
 ''' Base of every preset. Two instances are equal when their TypeObject matches and Egale accepts
 ''' them.
 ''' </summary>
-Public MustInherit Class MyXMLObjectFactory
+<Serializable()> Public MustInherit Class MyXMLObjectFactory
     Implements IClipBoardable, IEquatable(Of MyXMLObjectFactory)
     Public MustOverride ReadOnly Property TypeObject() As MyInstanceFactory.TypeXMLObject
     ''' <summary>

@@ -1,4 +1,4 @@
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Namespace Dico
 ''' <summary>
 ''' List of unique background keys (strings). The keys are turned into tools through the parent oO.
@@ -13,7 +13,7 @@ Namespace Dico
     ''' <summary>
     ''' Not serialised. After loading it stays Nothing until Parent is set or Add(IOutil) fills it.
     ''' </summary>
-    <NonSerialized(), Carte.Base.NonSerialisable()> Private oO As Outils.MyOutils
+    <NonSerialized(), Config.Serialisation.NonSerialisable()> Private oO As Outils.MyOutils
     Private mActiveCle As String
 #End Region
 

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 Imports System.Collections
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 
 Namespace Dico
 ''' <summary>

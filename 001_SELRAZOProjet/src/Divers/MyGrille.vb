@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 Imports Selrazo.Carte
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 
 Namespace Divers
 ''' <summary>

@@ -419,7 +419,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     ' A field that is missing from the stream or cannot be read is skipped and
@@ -435,7 +435,7 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next
@@ -805,7 +805,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     field.SetValue(Me, info.GetValue(field.Name, field.FieldType))
@@ -818,7 +818,7 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Data.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next

@@ -1,5 +1,5 @@
 Imports System.Runtime.Serialization
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 
 Namespace Outils
 ''' <summary>

@@ -1,5 +1,5 @@
 Imports Selrazo.Carte.Dessin
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte
 Imports Selrazo.Projet.Formes
 Imports System.Reflection

@@ -1,4 +1,4 @@
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 
 Namespace Outils
     ''' <summary>

@@ -5,7 +5,7 @@ Imports Selrazo.Config
 Imports System.Windows.Forms
 Imports System.Runtime.Serialization
 Imports Selrazo.Projet.Formes.Stats
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 
 Namespace Outils
 ''' <summary>

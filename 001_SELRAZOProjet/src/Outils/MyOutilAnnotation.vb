@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 Imports System.Xml.Serialization
 Imports Selrazo.Carte
 Imports Selrazo.Carte.Base
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Utilities.Dessin
 
 Namespace Outils

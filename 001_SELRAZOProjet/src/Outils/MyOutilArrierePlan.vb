@@ -88,7 +88,7 @@ Public Class MyOutilArrierePlan
         ' routine de dé-sérialisation
 
         MyBase.New(info, context)
-        Dim Ret As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             Try
                 champ.SetValue(Me, info.GetValue(champ.Name, champ.FieldType))
@@ -106,7 +106,7 @@ Public Class MyOutilArrierePlan
         ' routine de sérialisation
         MyBase.GetObjectData(info, context)
 
-        Dim Ret As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             info.AddValue(champ.Name, champ.GetValue(Me))
         Next

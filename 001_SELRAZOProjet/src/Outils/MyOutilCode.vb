@@ -1,4 +1,4 @@
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Projet.Interfaces
 
 Namespace Outils

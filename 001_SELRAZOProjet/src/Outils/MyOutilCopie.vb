@@ -429,7 +429,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Assignation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 Try
@@ -444,7 +444,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Sérialisation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 info.AddValue(mi.Name, mi.GetValue(Me))

@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Base.Variables
 Imports Selrazo.Utilities.Dessin
@@ -189,7 +189,7 @@ Namespace Outils
             ' Get serializable members
             Dim members As ArrayList
             ' Tout sauf volatile
-            members = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(Me.GetType)
+            members = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(Me.GetType)
 
             ' A field that is missing or unreadable in the stream is skipped and keeps its
             ' initializer value, so renaming a field silently drops its saved value.
@@ -209,7 +209,7 @@ Namespace Outils
             ' Get serializable members
             Dim members As ArrayList
             ' Tout sauf volatile
-            members = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(Me.GetType)
+            members = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(Me.GetType)
             ' Serialize it
             For Each member As System.Reflection.FieldInfo In members
                 ' Each field is stored under its own name, which is the key the deserializing

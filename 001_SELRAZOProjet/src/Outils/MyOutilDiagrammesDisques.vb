@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Base.Variables
 Imports Selrazo.Utilities.Dessin
@@ -188,7 +188,7 @@ Namespace Outils
             ' Get serializable members
             Dim members As ArrayList
             ' Tout sauf volatile
-            members = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(Me.GetType)
+            members = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(Me.GetType)
 
             ' A field that cannot be read from the stream is skipped and keeps its initializer
             ' value, so a renamed field loses its saved value without error.
@@ -206,7 +206,7 @@ Namespace Outils
             ' Get serializable members
             Dim members As ArrayList
             ' Tout sauf volatile
-            members = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(Me.GetType)
+            members = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(Me.GetType)
             ' Serialize it
             For Each member As System.Reflection.FieldInfo In members
                 ' Stored under the field name, the key read back by the deserializing constructor.

@@ -221,7 +221,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 Try
@@ -235,7 +235,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 info.AddValue(mField.Name, mField.GetValue(Me))

@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Formes.Discretisation
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte.Base.Discretisation.MyIntervals
 Imports Selrazo.Projet.Formes.Variables
 Namespace Outils

@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Carte.Fonctions
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Data
 

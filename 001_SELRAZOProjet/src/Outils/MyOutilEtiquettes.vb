@@ -1,5 +1,5 @@
 Imports Selrazo.Carte.Couches
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Projet.Interfaces
 
 Namespace Outils

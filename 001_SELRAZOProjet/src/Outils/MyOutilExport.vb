@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Formes.Discretisation
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Projet.Formes
 Namespace Outils
     ''' <summary>

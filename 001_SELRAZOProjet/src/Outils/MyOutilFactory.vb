@@ -17,7 +17,7 @@ Namespace Outils
 
 		'Propriétés
 
-		<NonSerialized()> <NonSerialisable()> _
+		<NonSerialized()> <Config.Serialisation.NonSerialisable()> _
 		Public Oc As MyOutils
 		Private mCle As String
 		Private mFils, mPeres As ArrayList

@@ -2,7 +2,7 @@ Imports Selrazo.Utilitaires.Fichiers
 Imports Selrazo.Utilities
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Config
 Imports Selrazo.Config.Fonctions
 Imports Selrazo.Projet.Formes

@@ -1,5 +1,5 @@
 #Region "Imports"
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System
 Imports System.Windows.Forms
 Imports System.IO

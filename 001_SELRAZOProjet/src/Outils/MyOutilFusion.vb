@@ -1,6 +1,6 @@
 #Region "Imports"
 Imports System
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System.Windows.Forms
 Imports System.Runtime.Serialization
 Imports System.Collections

@@ -5,7 +5,7 @@ Imports Selrazo.Config
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur.MyVariable
 Imports Selrazo.Parseur
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Geocodage.MyGeocode
 Imports System.Reflection
 Imports Selrazo.Utilitaires.Fichiers

@@ -497,7 +497,7 @@ Namespace Outils
 		Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
 			MyBase.New(info, context)
 			Dim type As Type = Me.GetType
-			Dim al As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(type)
+			Dim al As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(type)
 			For Each fi As System.Reflection.FieldInfo In al
 				Try
 					fi.SetValue(Me, info.GetValue(fi.Name, fi.FieldType))
@@ -513,7 +513,7 @@ Namespace Outils
 			MyBase.GetObjectData(info, context)
 
 			Dim type As Type = Me.GetType
-			Dim al As ArrayList = Data.Serialisation.MySerialiseur.GetMembres(type)
+			Dim al As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(type)
 			For Each fi As System.Reflection.FieldInfo In al
 				info.AddValue(fi.Name, fi.GetValue(Me))
 			Next

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.Serialization
 Imports System.Reflection

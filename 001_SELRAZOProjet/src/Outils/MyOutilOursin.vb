@@ -468,7 +468,7 @@ Public Class MyOutilOursin
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -486,7 +486,7 @@ Public Class MyOutilOursin
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -647,7 +647,7 @@ Public Class MyOutilPosition
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -661,7 +661,7 @@ Public Class MyOutilPosition
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -887,7 +887,7 @@ Public Class MyOutilTexte
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -901,7 +901,7 @@ Public Class MyOutilTexte
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Data.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next

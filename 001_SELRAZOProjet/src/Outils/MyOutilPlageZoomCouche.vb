@@ -1,5 +1,5 @@
 Imports System.Runtime.Serialization
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System.Reflection
 Namespace Outils
 ''' <summary>

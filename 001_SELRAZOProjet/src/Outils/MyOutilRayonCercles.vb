@@ -1,6 +1,6 @@
 Imports Selrazo.Projet.Dico
 Imports Selrazo.Projet.Formes
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte
 Imports System.Xml.Serialization
 Imports Selrazo.Windows.Forms

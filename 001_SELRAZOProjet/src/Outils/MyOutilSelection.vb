@@ -289,7 +289,7 @@ Namespace Outils
         MyBase.New(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Data.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Config.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             Try
                 DField.SetValue(Me, info.GetValue(DField.Name, DField.FieldType))
@@ -306,7 +306,7 @@ Namespace Outils
         MyBase.GetObjectData(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Data.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Config.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             info.AddValue(DField.Name, DField.GetValue(Me))
         Next

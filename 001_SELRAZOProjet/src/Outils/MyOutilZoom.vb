@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Dico
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte
 Imports System.Xml.Serialization
 Imports Selrazo.Windows.Forms

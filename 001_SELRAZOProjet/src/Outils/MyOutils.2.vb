@@ -6,7 +6,7 @@ Imports Selrazo.Projet.Divers
 Imports Selrazo.Projet.Outils
 Imports Selrazo.Carte.Base
 Imports Selrazo.Windows.Forms
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Config.Déclarations
 
 Namespace Outils
@@ -18,7 +18,7 @@ Namespace Outils
     Public mParametres As MyParametres
 
     <NonSerialized()> _
-    <NonSerialisable()> _
+    <Config.Serialisation.NonSerialisable()> _
     Friend Appliform As System.Windows.Forms.Form
 
     Public mTailleIcon As Integer
@@ -505,8 +505,13 @@ Namespace Outils
         OC.mZoom = mZoom
         OC.mBounds = mBounds
 
+        ' Each copy belongs to the new collection, as MyOutils.Add makes it, so the tools it reaches
+        ' through Parent are the copies.
         For Each d As DictionaryEntry In Me.Dictionary
-            OC.Dictionary.Add(d.Key, CType(d.Value, IOutil).Clone)
+            Dim O As IOutil = CType(CType(d.Value, IOutil).Clone, IOutil)
+            O.Parent = OC
+            O.DicoFond.Parent = OC
+            OC.Dictionary.Add(d.Key, O)
         Next
         Return OC
 

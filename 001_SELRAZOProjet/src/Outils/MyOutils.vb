@@ -1,5 +1,5 @@
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Data.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Config.Déclarations
 Imports Selrazo.Config.Fonctions

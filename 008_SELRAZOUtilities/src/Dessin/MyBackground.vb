@@ -14,7 +14,7 @@ Namespace Dessin
 ''' Pairs a fill and a border that are drawn together on map shapes. A named background is shared
 ''' through the MyBackgrounds registry and is written as a reference by name.
 ''' </summary>
-Public Class MyBackground
+<Serializable()> Public Class MyBackground
     Inherits MyXMLObjectFactory
     Implements ICloneable
     Implements IBackground

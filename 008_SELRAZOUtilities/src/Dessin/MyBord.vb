@@ -9,7 +9,7 @@ Namespace Dessin
     ''' A border style that builds one or two GDI+ pens from its type and draws with them. It is
     ''' read and written as XML, binary records, table rows and option text.
     ''' </summary>
-    Public Class MyBord
+    <Serializable()> Public Class MyBord
         Inherits MyXMLObjectFactory
         Implements ICloneable, IBord
 

@@ -5,7 +5,7 @@ Imports System.Xml.XPath
 Imports System.Xml
 
 Namespace Dessin
-    Public Class MyFleche
+    <Serializable()> Public Class MyFleche
         Inherits MyXMLObjectFactory
         Implements ICloneable
 

@@ -5,7 +5,7 @@ Imports Selrazo.Utilities.Formes.Proprietes
 Imports System.Xml.XPath
 
 Namespace Dessin
-Partial Public Class MyInterieur
+<Serializable()> Partial Public Class MyInterieur
     Inherits MyXMLObjectFactory
     Implements ICloneable, Config.IInterieur
     ''' <summary>

@@ -18,7 +18,7 @@ Imports Selrazo.Parseur
 Imports Selrazo.Data
 
 Namespace Dessin
-Partial Public Class MyTexte
+<Serializable()> Partial Public Class MyTexte
   Inherits MyXMLObjectFactory
   Implements ICloneable
 
