@@ -46,6 +46,9 @@ Public Class OutilBar
         MyBase.OnControlAdded(e)
 
         'On ne peut rajouter que des XPGroup
+        ' The scroll bars, and the plain Control of their corner, that Mono adds as child controls
+        ' of a scrollable control are not a user's addition.
+        If TypeOf e.Control Is ScrollBar OrElse e.Control.GetType Is GetType(Control) Then Exit Sub
         If GetType(OutilGroup) IsNot e.Control.GetType Then
             MessageBox.Show("Ce contrôle est surtout prévu pour contenir des OutilGroup", "Attention !", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
