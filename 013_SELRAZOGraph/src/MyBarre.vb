@@ -38,8 +38,8 @@ Partial Public Class MyBarre
             ' Lookup order: the style named in the configuration (user file or embedded), then the
             ' embedded "Defaut", else the current defaults are written to a user file named
             ' "Defaut".
-            If NomExist(CONFIG.GRAPH.Barres) Then
-                Dim S As MyBarre = Open(CONFIG.GRAPH.Barres)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Barres) Then
+                Dim S As MyBarre = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Barres)
                 If S IsNot Nothing Then
                     nom = S.Nom
                     GetProprietesFromOpen(S)
@@ -378,8 +378,8 @@ Partial Public Class MyBarre
         Dim path As String
 
         'tenter de trouver le fichier xml
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-            path = CONFIG.GENERAL.mLibs("COULEURS")
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+            path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")
             If IO.Directory.Exists(path) Then
                 Dim d As New IO.DirectoryInfo(path)
                 Dim objT() As IO.FileInfo
@@ -478,8 +478,8 @@ Partial Public Class MyBarre
             Dim path As String
 
             'tenter de trouver le fichier xml
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                path = CONFIG.GENERAL.mLibs("COULEURS")
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                path = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")
                 If IO.Directory.Exists(path) Then
                     Dim d As New IO.DirectoryInfo(path)
                     Dim objT() As IO.FileInfo

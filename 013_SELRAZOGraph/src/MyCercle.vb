@@ -30,8 +30,8 @@ Partial Public Class MyCercle
         mR = 1
         mIsSchema = True
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Cercle) Then
-                Dim C As MyCercle = Open(CONFIG.GRAPH.Cercle)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Cercle) Then
+                Dim C As MyCercle = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Cercle)
                 If C IsNot Nothing Then
                     Nom = C.Nom
                     GetProprietesFromOpen(C)
@@ -326,11 +326,11 @@ Partial Public Class MyCercle
     End Function
     Public Overloads Shared Function IsUserFile(ByVal Nom As String) As Boolean
 
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
-            System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
+            System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
 
 
-            Dim dirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            Dim dirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim t() As System.IO.FileInfo = dirInfo.GetFiles("*.xml")
             If t.Length <= 0 Then Return False
             Dim f1 As System.IO.FileInfo
@@ -409,10 +409,10 @@ Partial Public Class MyCercle
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
-       System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
+       System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
 
-                Dim dirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                Dim dirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim t() As System.IO.FileInfo = dirInfo.GetFiles("*.xml")
 
                 If t.Length > 0 Then

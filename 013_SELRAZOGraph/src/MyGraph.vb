@@ -230,7 +230,7 @@ Partial Public Class MyGraph
     ''' </summary>
     Public Function GetBitmap(ByVal Width As Integer, ByVal Height As Integer) As Bitmap
         Dim tmpResult As Bitmap = New Bitmap(Width, Height, Imaging.PixelFormat.Format24bppRgb)
-        tmpResult.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        tmpResult.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(tmpResult)
         myGraphics.Clear(Drawing.Color.White)
         ListeBMP.Draw(myGraphics, 0, 0)
@@ -444,7 +444,7 @@ Partial Public Class MyGraph
                 ListeBMP.Add(cle, New MyBMPCalque(True, ObjCopie))
             End If
             Dim myBMP As New Bitmap(Width, Height)
-            myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             Dim myBMPGraphics As Graphics = System.Drawing.Graphics.FromImage(myBMP)
             myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             myBMPGraphics.Clear(Color.Transparent)
@@ -457,7 +457,7 @@ Partial Public Class MyGraph
                     ListeBMP.Add(cle2, New MyBMPCalque(True, ObjCopie))
                 End If
                 myBMP = New Bitmap(Width, Height)
-                myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 myBMPGraphics = System.Drawing.Graphics.FromImage(myBMP)
                 myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 myBMPGraphics.Clear(Color.Transparent)
@@ -493,15 +493,15 @@ Partial Public Class MyGraph
     ''' </summary>
     Friend Sub RedrawBMPFinal(ByVal Width As Integer, ByVal Height As Integer)
         Dim myBMP As New Bitmap(Width, Height)
-        myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         '
-        CONFIG.CARTE.ModeExport = True
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
         Dim myBMPGraphics As Graphics = System.Drawing.Graphics.FromImage(myBMP)
         myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         myBMPGraphics.Clear(Color.Transparent)
         DrawCALQUES(myBMPGraphics)
         myBMPGraphics.Dispose()
-        CONFIG.CARTE.ModeExport = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
         BMPFinal.IsMemoryBMP = True
         BMPFinal.mBMP = myBMP
         RaiseEvent DessinChanged()

@@ -22,7 +22,7 @@ Imports Selrazo.Config
     ''' </summary>
     Public mSeries As New MyGraphSerie
     Public mDataSource As New MyDataSource
-    Public mSchema As New MySchemaCouleur(CONFIG.GRAPH.SchemaDefaut)
+    Public mSchema As New MySchemaCouleur(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.SchemaDefaut)
     Public mSchemaBordure As New MySchemaBord("Defaut")
     Public mSchemaPuce As New MySchemaPuce("Defaut")
     Public mPoliceAbscisses As New MyTexte

@@ -32,8 +32,8 @@ Public Class MyLabelAbscisse
         mRefValue = 0
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.LabelAxe) Then
-                Dim C As MyLabelAbscisse = Open(CONFIG.GRAPH.LabelAxe)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelAxe) Then
+                Dim C As MyLabelAbscisse = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelAxe)
                 If Not C Is Nothing Then
                     Me.Nom = C.Nom
                     GetProprietesFromOpen(C)
@@ -248,11 +248,11 @@ Public Class MyLabelAbscisse
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
         Dim _Chemin As String
 
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = False Then Return Nothing
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = False Then Return Nothing
         Try
-            If Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
                 Dim FI As System.IO.FileInfo()
-                Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                 FI = DI.GetFiles("*.xml")
                 If FI.Length <= 0 Then Return False
                 Dim Fichier As IO.FileInfo
@@ -322,10 +322,10 @@ Public Class MyLabelAbscisse
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
                     Dim FI As System.IO.FileInfo()
-                    Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                    Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                     FI = DI.GetFiles("*.xml")
                     If FI.Length > 0 Then
                         Dim Fichier As IO.FileInfo

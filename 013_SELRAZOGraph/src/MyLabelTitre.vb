@@ -19,8 +19,8 @@ Imports System.ComponentModel
 		If HasInit Then
 			' Lookup order: the style named in the config, then the built-in "Defaut" resource,
 			' and otherwise the current fresh settings are written out as "Defaut".
-			If NomExist(CONFIG.GRAPH.LabelTitre) Then
-				Dim l As MyLabelTitre = Open(CONFIG.GRAPH.LabelTitre)
+			If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelTitre) Then
+				Dim l As MyLabelTitre = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelTitre)
 				If Not l Is Nothing Then
 					Me.Nom = l.Nom
 					GetProprietesFromOpen(l)
@@ -344,9 +344,9 @@ Imports System.ComponentModel
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-		If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-			If IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-				Dim d As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+		If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+			If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+				Dim d As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 				Dim res() As System.IO.FileInfo
 				' Récupération de tous les fichier .xml
 				res = d.GetFiles("*.xml")
@@ -429,9 +429,9 @@ Imports System.ComponentModel
 				End If
 			Next
 			'Lecture des fichiers du dossier init
-			If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-				If IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-					Dim d As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+			If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+				If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+					Dim d As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 					Dim res() As System.IO.FileInfo
 					' Récupération de tous les fichier .xml
 					res = d.GetFiles("*.xml")

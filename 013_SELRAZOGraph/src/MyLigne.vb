@@ -32,8 +32,8 @@ Partial Public Class MyLigne
       mSeries.SetDefaultSerie(Type)
       If HasInit Then
 
-         If NomExist(CONFIG.GRAPH.Ligne) Then
-            Dim tmpLigne As MyLigne = MyLigne.Open(CONFIG.GRAPH.Ligne)
+         If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Ligne) Then
+            Dim tmpLigne As MyLigne = MyLigne.Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Ligne)
             If tmpLigne IsNot Nothing Then
                Nom = tmpLigne.Nom
                GetProprietesFromOpen(tmpLigne)
@@ -362,8 +362,8 @@ Partial Public Class MyLigne
    Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
       Dim SDir As String
 
-      If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-         Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+      If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+         Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
          Dim FI() As System.IO.FileInfo = DI.GetFiles("*.xml")
          If FI.Length > 0 Then
 
@@ -463,8 +463,8 @@ Partial Public Class MyLigne
             End If
          Next
 
-         If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+         If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim FI() As System.IO.FileInfo = DI.GetFiles("*.xml")
             If FI.Length > 0 Then
                Dim SS As String

@@ -29,8 +29,8 @@ Partial Public Class MyOrdonnee
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
             ' JE recherche dans lobjet si cest le defaut , alors je met la config du defaut si le defaut mest donné par la config
-            If NomExist(CONFIG.GRAPH.Axe) Then
-                Dim MTemp As MyOrdonnee = Open(CONFIG.GRAPH.Axe)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Axe) Then
+                Dim MTemp As MyOrdonnee = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Axe)
                 If MTemp IsNot Nothing Then
                     Me.Nom = MTemp.Nom
                     GetProprietesFromOpen(MTemp)
@@ -280,9 +280,9 @@ Partial Public Class MyOrdonnee
     ''' Names match without regard to case, and a file counts only if OpenPath can read it.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-            If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim Dir As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+            If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim Dir As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim FichiersXML() As System.IO.FileInfo
                 FichiersXML = Dir.GetFiles("*.xml")
                 If FichiersXML.Length > 0 Then
@@ -357,9 +357,9 @@ Partial Public Class MyOrdonnee
             Next
 
             ' JE complete par les propriétés de lutil
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                    Dim Dir As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                    Dim Dir As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 
                     Dim FichiersXML() As System.IO.FileInfo
                     FichiersXML = Dir.GetFiles("*.xml")

@@ -48,8 +48,8 @@ Partial Public Class MyPie
         mR = 10
         mIsSchema = True
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Pie) Then
-                Dim G As MyPie = Open(CONFIG.GRAPH.Pie)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Pie) Then
+                Dim G As MyPie = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Pie)
                 If Not G Is Nothing Then
                     Me.Nom = G.Nom
                     Me.GetProprietesFromOpen(G)
@@ -364,8 +364,8 @@ Partial Public Class MyPie
     ''' Name matching is case-insensitive.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim drive As New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim drive As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim infos() As FileInfo
 
             infos = drive.GetFiles("*.xml")
@@ -447,8 +447,8 @@ Partial Public Class MyPie
 
             Dim infos() As FileInfo
             'User files
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim drive As New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim drive As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 infos = drive.GetFiles("*.xml")
                 If infos.Length > 0 Then
                     For Each File As FileInfo In infos

@@ -61,9 +61,9 @@ Imports Selrazo.Config.Déclarations
         ' "Defaut", and failing both the current state is written out as the user style
         ' "Defaut".
         If HasInit = True Then
-            If NomExist(CONFIG.GRAPH.Point) = True Then
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Point) = True Then
                 Dim P As MyPoint
-                P = Open(CONFIG.GRAPH.Point)
+                P = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Point)
                 If P IsNot Nothing Then
                     Me.Nom = P.Nom
                     GetProprietesFromOpen(P)
@@ -422,10 +422,10 @@ Imports Selrazo.Config.Déclarations
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
         ' Matching is case-insensitive on both the namespace prefix and the name. A matching
         ' file that fails to load through OpenPath counts as absent.
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-            If Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                 Dim DirInfo As DirectoryInfo
-                DirInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                DirInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim SubFiles As FileInfo()
                 SubFiles = DirInfo.GetFiles("*" + ".xml")
 
@@ -517,10 +517,10 @@ Imports Selrazo.Config.Déclarations
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-                If Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                     Dim DirInfo As DirectoryInfo
-                    DirInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                    DirInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                     Dim SubFiles As FileInfo()
                     SubFiles = DirInfo.GetFiles("*" + ".xml")
 

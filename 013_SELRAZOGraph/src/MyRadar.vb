@@ -36,8 +36,8 @@ Partial Public Class MyRadar
     Public Sub New(ByVal HasInit As Boolean)
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Radar) Then 'niveau user > assembly
-                Dim Radar As MyRadar = Open(CONFIG.GRAPH.Radar)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Radar) Then 'niveau user > assembly
+                Dim Radar As MyRadar = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Radar)
                 If Radar IsNot Nothing Then
                     Nom = Radar.Nom
                     GetProprietesFromOpen(Radar)
@@ -339,8 +339,8 @@ Partial Public Class MyRadar
         Return False
     End Function
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim DirectoryInfo As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim DirectoryInfo As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim lstFiles() As IO.FileInfo = DirectoryInfo.GetFiles("*.xml")
             If lstFiles.Length > 0 Then
                 For Each Fichier As IO.FileInfo In lstFiles
@@ -414,8 +414,8 @@ Partial Public Class MyRadar
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim DirectoryInfo As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim DirectoryInfo As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim lstFiles() As IO.FileInfo = DirectoryInfo.GetFiles("*.xml")
                 If lstFiles.Length > 0 Then
                     For Each Fichier As IO.FileInfo In lstFiles

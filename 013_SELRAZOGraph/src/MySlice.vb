@@ -47,8 +47,8 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
         mIsSchema = True
         mR = 10
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Slice) Then
-                Dim M As MySlice = Open(CONFIG.GRAPH.Slice)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Slice) Then
+                Dim M As MySlice = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Slice)
                 If M IsNot Nothing Then
                     Nom = M.Nom
                     GetProprietesFromOpen(M)
@@ -373,9 +373,9 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     ''' opened is the path RenvoiFichier builds from Nom.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-            If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim DirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+            If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim DirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim FInfos() As System.IO.FileInfo = DirInfo.GetFiles("*.xml")
                 If FInfos.Length > 0 Then
                     For Each FInfo As System.IO.FileInfo In FInfos
@@ -443,9 +443,9 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                    Dim DirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                    Dim DirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                     Dim FInfos() As System.IO.FileInfo = DirInfo.GetFiles("*.xml")
                     If FInfos.Length > 0 Then
                         For Each FInfo As System.IO.FileInfo In FInfos

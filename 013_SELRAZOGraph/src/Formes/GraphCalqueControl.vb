@@ -25,7 +25,7 @@ Partial Public Class GraphCalqueControl
     End Sub
 
     Private Sub CalqueControl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.BackColor = CONFIG.GENERAL.ToolWindowsC1
+        Me.BackColor = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
     End Sub
 
     ''' <summary>

@@ -49,15 +49,15 @@ Public Class DessinCalqueProprietes
         m.AddRectangle(e.ClipRectangle)
         mBack.Draw(e.Graphics, m, True)
 
-        Dim c As Color = CONFIG.GENERAL.ToolWindowsCPolice
+        Dim c As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
         Dim sf As New StringFormat()
         sf.LineAlignment = StringAlignment.Center
         sf.Alignment = StringAlignment.Near
         ' An empty label previews the layer name instead.
         If LabelCalque.Text <> "" Then
-            e.Graphics.DrawString(LabelCalque.Text, CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(c), r, sf)
+            e.Graphics.DrawString(LabelCalque.Text, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(c), r, sf)
         Else
-            e.Graphics.DrawString(mNom, CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(c), r, sf)
+            e.Graphics.DrawString(mNom, Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(c), r, sf)
         End If
         sf.Dispose()
 
