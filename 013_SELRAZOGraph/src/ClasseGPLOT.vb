@@ -453,6 +453,32 @@ Partial Public Class ClasseGPLOT
 
     End Sub
 
+    ''' <summary>
+    ''' Legend of the selected series: a named style (NOM), then the same settings as the legend
+    ''' syntax of MyLegend.GetSyntaxeCOUCHEMSH. Each one keeps its value when its argument is absent;
+    ''' ISLEGENDE shows the legend.
+    ''' </summary>
+    Private Sub GestionSERIESLEGEND(ByVal Op As MyOption)
+
+        If ISer Is Nothing Then
+            Throw New MyErreurException("Vous devez sélectionner une série avec l'option SELECT.", Op)
+        End If
+        Dim Leg As MyLegend = ISer.Legende
+        If MyLegend.NomExist(Op.Args("NOM").GetString("")) Then
+            Leg.GetProprietesFromOpen(MyLegend.Open(Op.Args("NOM").GetString("")))
+        End If
+        If MyTextes.Instance.ContainsKey(Op.Args("TEXTENOM").GetString("")) Then
+            Leg.Texte = CType(MyTextes.Instance.Item(Op.Args("TEXTENOM").GetString("")).Clone, MyTexte)
+        End If
+        Leg.IsLegende = Op.Args("ISLEGENDE").IsInit
+        Leg.mPosition = New Point(Op.Args("X").GetInteger(Leg.mPosition.X), Op.Args("Y").GetInteger(Leg.mPosition.Y))
+        Leg.mSizePuce = New Size(Op.Args("LARGEURPUCE").GetInteger(Leg.mSizePuce.Width), Op.Args("HAUTEURPUCE").GetInteger(Leg.mSizePuce.Height))
+        Leg.mEspacePuce = CShort(Op.Args("ESPACEPUCE").GetInteger(Leg.mEspacePuce))
+        Leg.mMargeGaucheDroite = New Point(Op.Args("LEFTMARGE").GetInteger(Leg.mMargeGaucheDroite.X), Op.Args("RIGHTMARGE").GetInteger(Leg.mMargeGaucheDroite.Y))
+        Leg.mMargeHautBas = New Point(Op.Args("TOPMARGE").GetInteger(Leg.mMargeHautBas.X), Op.Args("BOTTOMMARGE").GetInteger(Leg.mMargeHautBas.Y))
+
+    End Sub
+
     Private Sub GestionTEXTEBACK(ByVal Op As MyOption)
 
         If ISer Is Nothing And ILab Is Nothing Then

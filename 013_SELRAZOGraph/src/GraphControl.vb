@@ -260,6 +260,11 @@ Public Class GraphControl
         Me.Graph.SaveSnapshot()
     End Sub
 
+    Private Sub GraphControl_Load(ByVal sender As Object, ByVal e As EventArgs)
+        ' The cursor window was made before the control had a parent; now its form can own it.
+        TSouris.CTL = Me
+    End Sub
+
     Public Sub SetPictureBoxBounds(ByVal x As Integer, ByVal y As Integer)
         Me.Width = x
         Me.Height = y

@@ -392,7 +392,7 @@ Public Class MyAbscisse
             For Each rs As String In resources
                 If rs.ToUpper.StartsWith(Thisexe.GetName().Name.ToUpper + "." & GetNameSpace.ToUpper) And rs.ToUpper.EndsWith(".XML") Then
                     Dim rsname As String = rs.Remove(rs.Length - 4, 4)
-                    rsname = rsname.Remove(0, 10 + GetNameSpace.Length)
+                    rsname = rsname.Remove(0, Thisexe.GetName().Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(rsname)
                 End If
             Next

@@ -468,7 +468,7 @@ Partial Public Class MyBarre
             For Each s As String In str
                 If s.ToUpper.StartsWith(CurrentAssembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper()) And s.ToUpper.EndsWith(".XML") Then
                     Dim nom As String = s.Remove(s.Length - 4, 4)
-                    nom = nom.Remove(0, 10 + GetNameSpace.Length)
+                    nom = nom.Remove(0, CurrentAssembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(nom)
 
                 End If

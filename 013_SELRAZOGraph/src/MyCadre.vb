@@ -524,7 +524,7 @@ Public Class MyCadre
                 ' second time.
                 If S.ToUpper.StartsWith(Assem.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And S.ToUpper.EndsWith(".XML") Then
                     Dim SCopy As String = S.Remove(S.Length - 4, 4)
-                    SCopy = SCopy.Remove(0, 10 + GetNameSpace.Length)
+                    SCopy = SCopy.Remove(0, Assem.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(SCopy)
                 End If
             Next

@@ -194,6 +194,29 @@ Partial Public Class MyCalque
         myPen.Dispose()
     End Sub
     '
+    Private Sub MyCalque_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        MyCalque_SizeChanged(sender, e)
+    End Sub
+    '
+    ''' <summary>
+    ''' Places the hit zones of the 36-pixel header: thumbnail 3-33, number, plus box, the
+    ''' visibility check box (designer position 64, 8), the name, and the up and down arrows on
+    ''' the right edge.
+    ''' </summary>
+    Private Sub MyCalque_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        RNum = New RectangleF(34, 0, 16, 36)
+        RPlus = New RectangleF(50, 13, 10, 10)
+        RVisible = New RectangleF(Me.VisibleCheck2.Bounds.X, Me.VisibleCheck2.Bounds.Y, Me.VisibleCheck2.Bounds.Width, Me.VisibleCheck2.Bounds.Height)
+        RText = New RectangleF(RVisible.Right + 2, 0, Math.Max(Me.Width - RVisible.Right - 22, 0), 36)
+        RUp = New RectangleF(Me.Width - 18, 2, 16, 15)
+        RDown = New RectangleF(Me.Width - 18, 19, 16, 15)
+    End Sub
+    '
+    Private Sub DrawUpDown(ByVal g As System.Drawing.Graphics)
+        ControlPaint.DrawScrollButton(g, Rectangle.Round(RUp), ScrollButton.Up, ButtonState.Flat)
+        ControlPaint.DrawScrollButton(g, Rectangle.Round(RDown), ScrollButton.Down, ButtonState.Flat)
+    End Sub
+    '
     Public Sub DrawThumb(ByVal g As System.Drawing.Graphics)
         ' The thumbnail is scaled to 30 by 30 at (3, 3), inside the 36-pixel header.
         If mThumb IsNot Nothing Then g.DrawImage(mThumb, 3, 3, 30, 30)

@@ -402,9 +402,7 @@ Partial Public Class MyCercle
             For Each NAME As String In RessourcesNames
                 If NAME.ToUpper.StartsWith(MyAssembly.GetName.Name.ToUpper + "." + GetNameSpace.ToUpper) And NAME.ToUpper.EndsWith(".XML") Then
                     Dim NOMFICHIER As String = NAME.Remove(NAME.Length - 4, 4)
-                    ' Drops the first 10 characters plus the 13 of "Graph.Cercle.", 23 in all,
-                    ' leaving only the style name.
-                    NOMFICHIER = NOMFICHIER.Remove(0, 10 + GetNameSpace.Length)
+                    NOMFICHIER = NOMFICHIER.Remove(0, MyAssembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(NOMFICHIER)
                 End If
             Next

@@ -381,10 +381,7 @@ Partial Public Class MyLabel
             For Each res As String In listeRes
                 If res.ToUpper.StartsWith(Reflexion.GetName.Name.ToUpper() & "." & GetNameSpace.ToUpper) And res.ToUpper.EndsWith(".XML") Then
                     Dim NomFic As String = res.Remove(res.Length - 4, 4)
-                    ' A fixed 10 characters plus the namespace are stripped from the front. This
-                    ' gives the bare style name only when the prefix before the namespace, dot
-                    ' included, is 10 characters long.
-                    NomFic = NomFic.Remove(0, 10 + GetNameSpace().Length)
+                    NomFic = NomFic.Remove(0, Reflexion.GetName.Name.Length + 1 + GetNameSpace().Length)
                     Liste.Add(NomFic)
                 End If
             Next

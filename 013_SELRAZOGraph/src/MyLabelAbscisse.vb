@@ -283,7 +283,7 @@ Public Class MyLabelAbscisse
         Dim S As String
         For Each S In noms
             Dim N As String = S.Remove(S.Length - 4, 4)
-            If N.ToUpper = "SELRAZO.GRAPH." & GetNameSpace().ToUpper & Nom.ToUpper And S.ToUpper.EndsWith(".XML") Then Return True
+            If N.ToUpper = myAssembly.GetName.Name.ToUpper & "." & GetNameSpace().ToUpper & Nom.ToUpper And S.ToUpper.EndsWith(".XML") Then Return True
         Next
         Return False
     End Function
@@ -294,7 +294,7 @@ Public Class MyLabelAbscisse
         Dim S As String
         For Each S In noms
             Dim N As String = S.Remove(S.Length - 4, 4)
-            If N.ToUpper = "SELRAZO.GRAPH." & GetNameSpace().ToUpper & Nom.ToUpper And S.ToUpper.EndsWith(".XML") Then Return S
+            If N.ToUpper = myAssembly.GetName.Name.ToUpper & "." & GetNameSpace().ToUpper & Nom.ToUpper And S.ToUpper.EndsWith(".XML") Then Return S
         Next
         Return ""
     End Function
@@ -315,9 +315,9 @@ Public Class MyLabelAbscisse
             Dim noms() As String = myAssembly.GetManifestResourceNames()
             Dim S As String
             For Each S In noms
-                If S.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace().ToUpper) And S.ToUpper.EndsWith(".XML") Then
+                If S.ToUpper.StartsWith(myAssembly.GetName.Name.ToUpper & "." & GetNameSpace().ToUpper) And S.ToUpper.EndsWith(".XML") Then
                     Dim N As String = S.Remove(S.Length - 4, 4)
-                    N = N.Remove(0, 10 + GetNameSpace().Length)
+                    N = N.Remove(0, myAssembly.GetName.Name.Length + 1 + GetNameSpace().Length)
                     Liste.Add(N)
                 End If
             Next

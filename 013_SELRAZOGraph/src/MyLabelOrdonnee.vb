@@ -448,9 +448,7 @@ Partial Public Class MyLabelOrdonnee
                     'Il part dans l'assembly, à partir du répertoire enregistré
                     'dans la variable thisExe.GetName.Name ---> Nom complet de l'assembly
                     Dim IsName As String = object_name.Remove(object_name.Length - 4, 4)
-                    ' GetNameSpace is 15 characters long, so 25 leading characters are removed
-                    ' from the resource name after its ".xml" suffix is dropped.
-                    IsName = IsName.Remove(0, 10 + GetNameSpace.Length)
+                    IsName = IsName.Remove(0, thisExe.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(IsName)
                 End If
             Next

@@ -421,10 +421,7 @@ Imports System.ComponentModel
 			For Each n As String In sc
 				If n.ToUpper.StartsWith(q.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And n.ToUpper().EndsWith(".XML") Then
 					Dim ne As String = n.Remove(n.Length - 4, 4)
-					' Strips the first 10 characters plus the namespace length from the resource
-					' name, which has already lost its 4-character extension. With "Graph.Titre."
-					' (12 characters) that removes 22 characters.
-					ne = ne.Remove(0, 10 + GetNameSpace.Length)
+					ne = ne.Remove(0, q.GetName.Name.Length + 1 + GetNameSpace.Length)
 					Liste.Add(ne)
 				End If
 			Next

@@ -453,11 +453,7 @@ Partial Public Class MyLigne
                    S1.ToUpper.EndsWith(".XML") Then
                S2 = S1.Remove(S1.Length - 4, 4)
 
-               ' Removes 10 + 12 = 22 characters: the assembly name with its dot, then
-               ' "Graph.Ligne.". This leaves only the style name when the assembly name is nine
-               ' characters long. For a resource named as nine letters, a dot, then
-               ' "Graph.Ligne.Bleu.xml", the result is "Bleu".
-               S2 = S2.Remove(0, 10 + MyLigne.GetNameSpace.Length)
+               S2 = S2.Remove(0, truc.GetName.Name.Length + 1 + MyLigne.GetNameSpace.Length)
 
                Liste.Add(S2)
             End If

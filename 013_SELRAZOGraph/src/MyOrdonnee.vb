@@ -349,9 +349,7 @@ Partial Public Class MyOrdonnee
                 Dim NomProp As String
                 If nomressource.ToUpper.StartsWith(Assembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And nomressource.ToUpper.EndsWith(".XML") Then
                     NomProp = nomressource.Remove(nomressource.Length - 4, 4)
-                    ' Removes 10 plus the 10 characters of Graph.Axe., that is 20 characters,
-                    ' leaving the style name.
-                    NomProp = NomProp.Remove(0, (10 + GetNameSpace.Length))
+                    NomProp = NomProp.Remove(0, (Assembly.GetName.Name.Length + 1 + GetNameSpace.Length))
                     Liste.Add(NomProp)
                 End If
             Next

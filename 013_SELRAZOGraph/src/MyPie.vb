@@ -440,7 +440,7 @@ Partial Public Class MyPie
                 If s.ToUpper.StartsWith(assem.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And s.ToUpper.EndsWith(".XML") Then
                     Dim str1 As String = s.Remove(s.Length - 4, 4)
                     'seulement qu'il veut la partie du milieu
-                    str1 = str1.Remove(0, 10 + GetNameSpace.Length)
+                    str1 = str1.Remove(0, assem.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(str1)
                 End If
             Next

@@ -512,7 +512,7 @@ Imports Selrazo.Config.Déclarations
                 If (S.ToUpper.StartsWith(current.GetName.Name.ToUpper + "." + GetNameSpace().ToUpper) _
                     And S.ToUpper.EndsWith(".XML")) Then
                     Dim F As String = S.Remove(S.Length - 4, 4)
-                    F = F.Remove(0, 10 + GetNameSpace().Length)
+                    F = F.Remove(0, current.GetName.Name.Length + 1 + GetNameSpace().Length)
                     Liste.Add(F)
                 End If
             Next

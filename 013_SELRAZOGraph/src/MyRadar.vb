@@ -407,9 +407,7 @@ Partial Public Class MyRadar
             For Each MyString As String In lstStrings
                 If MyString.ToUpper.StartsWith(MyAssembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And MyString.ToUpper.EndsWith(".XML") Then
                     Dim w As String = MyString.Remove(MyString.Length - 4, 4)
-                    ' Strips a fixed 10 + 12 = 22 leading characters. This matches the prefix
-                    ' tested above only when the assembly name plus its dot is 10 characters long.
-                    w = w.Remove(0, 10 + GetNameSpace.Length)
+                    w = w.Remove(0, MyAssembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(w)
                 End If
             Next

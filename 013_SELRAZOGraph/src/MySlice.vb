@@ -438,7 +438,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
             For Each Ree As String In Ress
                 If ((Ree.ToUpper.StartsWith(Courante.GetName.Name.ToUpper + "." + GetNameSpace.ToUpper)) And (Ree.ToUpper.EndsWith(".XML"))) Then
                     Dim NomF As String = Ree.Remove(Ree.Length - 4, 4)
-                    NomF = NomF.Remove(0, 10 + GetNameSpace.Length)
+                    NomF = NomF.Remove(0, Courante.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(NomF)
                 End If
             Next

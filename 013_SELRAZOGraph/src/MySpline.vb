@@ -431,10 +431,7 @@ Partial Public Class MySpline
             For Each sNom As String In _Assembly.GetManifestResourceNames
                 If sNom.ToUpper.StartsWith(_Assembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And sNom.ToUpper.EndsWith(".XML") Then
                     Dim NewNom As String = sNom.Remove(sNom.Length - 4, 4)
-                    ' This strips a fixed 10 characters plus the 13 of GetNameSpace, 23 in all,
-                    ' from the front of the resource name. The trailing ".xml" was already removed
-                    ' on the line above.
-                    NewNom = NewNom.Remove(0, 10 + GetNameSpace.Length)
+                    NewNom = NewNom.Remove(0, _Assembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(NewNom)
                 End If
             Next

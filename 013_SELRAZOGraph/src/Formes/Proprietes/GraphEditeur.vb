@@ -41,12 +41,43 @@ Namespace Formes.Proprietes
             Me.PanelOutils.Flottant = False
             Me.PanelOutils.DimensionMax = Déclarations.CONFIG.GENERAL.ExplorateurWidth
             Me.PanelOutils.Epingle = True
+            CreeMenu()
 
             ' This assigns the same graph as the constructor, again after the panels are set up.
             Me.GR.Graph = mGR
             Me.GR.IsLock = False
             GR.RefreshGraph()
             GR.Graph.ReInitTree()
+        End Sub
+
+        ''' <summary>
+        ''' Builds the File menu. Its items sit at the positions that MenuFichier_Click,
+        ''' SubMenu1Fichier_Click and SubMenu2Fichier_Click dispatch on.
+        ''' </summary>
+        Private Sub CreeMenu()
+            Dim MS As New MenuStrip
+            Dim MenuFic As New ToolStripMenuItem(NEWLANG.GetStringByNumber("GRAPH.1"))
+            Dim aMenuFicHandler As EventHandler = AddressOf MenuFichier_Click
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.2"), aMenuFicHandler, Keys.Control Or Keys.O))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.3"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.4"), aMenuFicHandler, Keys.Control Or Keys.S))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.5"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New ToolStripSeparator)
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.6"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.7"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New ToolStripSeparator)
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.8"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.9"), aMenuFicHandler, Keys.None))
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.10"), aMenuFicHandler, Keys.Control Or Keys.P))
+            MenuFic.DropDownItems.Add(New ToolStripSeparator)
+            MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.11"), aMenuFicHandler, Keys.None))
+            For Each Fmt As String In New String() {"BMP", "JPG", "TIFF", "PNG", "ICO"}
+                DirectCast(MenuFic.DropDownItems(5), ToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem("Format " & Fmt, AddressOf SubMenu1Fichier_Click, Keys.None))
+                DirectCast(MenuFic.DropDownItems(6), ToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem("Format " & Fmt, AddressOf SubMenu2Fichier_Click, Keys.None))
+            Next
+            MS.Items.Add(MenuFic)
+            Me.Controls.Add(MS)
+            Me.MainMenuStrip = MS
         End Sub
 
         Private Sub Graphique_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
@@ -189,6 +220,21 @@ Namespace Formes.Proprietes
                 Case 4
                     ExporterGRAPH("ICO")
             End Select
+        End Sub
+        ''' <summary>
+        ''' Same positions as SubMenu1Fichier_Click, at a width and height asked for in pixels.
+        ''' </summary>
+        Private Sub SubMenu2Fichier_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+            Dim Ms As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
+            Dim Ext As String = New String() {"BMP", "JPG", "TIFF", "PNG", "ICO"}(Ms.GetCurrentParent.Items.IndexOf(Ms))
+            Dim X, Y As Int16
+            Try
+                X = CInt(InputBox("Largeur de l'image en pixels", "Saisie des dimensions", "800"))
+                Y = CInt(InputBox("Hauteur de l'image en pixels", "Saisie des dimensions", "600"))
+            Catch ex As Exception
+                Exit Sub
+            End Try
+            ExporterGRAPH(Ext, X, Y)
         End Sub
         Sub CopierLesObjets()
             GR.CopierLesObjets()
