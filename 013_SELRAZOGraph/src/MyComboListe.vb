@@ -82,7 +82,7 @@ Public Class MyComboListe
 
         End Set
     End Property
-    Public Property LabelTexte() As String
+    Public Property LabelTexte() As String Implements IComboListe.LabelTexte
         Get
             Return Label.Text
         End Get

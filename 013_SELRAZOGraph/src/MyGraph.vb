@@ -91,6 +91,88 @@ Partial Public Class MyGraph
     ''' "Cadre 0" follows the "Type Groupe" key for the frame in group 0 and needs mItems to hold at
     ''' least one item.
     ''' </summary>
+    ''' <summary>
+    ''' An empty graph: its frame, its layers, the root of its tree and an empty undo stack, drawn
+    ''' at 800 by 600 until a control or a size is given, on the range -10 to 10.
+    ''' </summary>
+    Public Sub New()
+        mItems = New MyGraphItems
+        AddHandler mItems.DrawItem, AddressOf onDrawItem
+        AddHandler mItems.RemovedItem, AddressOf onRemovedItem
+        AddHandler mItems.DataSourceChanged, AddressOf OnDataSourceChanged
+        ListeBMP = New MyBMPCalques
+        BMPFinal = New MyBMPCalque(False, Nothing)
+        m_UndoStack = New MyUndoFiles
+        m_DrawingObjects = New MyGraph() {}
+        mGraphNode = New MyGraphTreenode()
+        mGraphNode.Text = "Graph"
+        mGraphNode.Graph = Me
+        BMP_WIDTH = 800
+        BMP_HEIGHT = 600
+        mRapportImpression = 1.0
+        MargeGaucheDroite = New Point(60, 20)
+        MargeHautBas = New Point(40, 40)
+        Min = New PointF(-10, -10)
+        Max = New PointF(10, 10)
+        Clear()
+        InitialiseCalques()
+    End Sub
+
+    Public Sub setGraphControl(ByVal GR As GraphControl)
+        mGR = GR
+    End Sub
+
+    Private Sub DefinitionDesRectangles(ByVal Zone As Control)
+        DefinitionDesRectangles(Zone.Size)
+    End Sub
+
+    Private Sub DefinitionDesRectangles(ByVal Zone As Image)
+        DefinitionDesRectangles(Zone.Size)
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the drawing: the whole graph, the plotting area inside the margins (when HasMarge
+    ''' is set), and the title band above it, the left band and the bottom band around it.
+    ''' </summary>
+    Private Sub DefinitionDesRectangles(ByVal Taille As Size)
+        Dim G, D, H, B As Integer
+        If HasMarge Then
+            G = MargeGaucheDroite.X
+            D = MargeGaucheDroite.Y
+            H = MargeHautBas.X
+            B = MargeHautBas.Y
+        End If
+        mRectGraph = New RectangleF(0, 0, Taille.Width, Taille.Height)
+        mRectCentre = New RectangleF(G, H, Math.Max(Taille.Width - G - D, 1), Math.Max(Taille.Height - H - B, 1))
+        mRectTitre = New RectangleF(0, 0, Taille.Width, H)
+        mRectGauche = New RectangleF(0, H, G, mRectCentre.Height)
+        mRectBas = New RectangleF(0, mRectCentre.Bottom, Taille.Width, B)
+    End Sub
+
+    ''' <summary>
+    ''' Reads one Graph element written by GetXML: the range, then each Item in draw order. The
+    ''' frame already in the graph takes the saved frame's settings.
+    ''' </summary>
+    Public Sub SetXML(ByVal It As XPath.XPathNodeIterator, ByVal WithData As Boolean)
+        Min = New PointF(CSng(It.Current.SelectSingleNode("MinX").Value), CSng(It.Current.SelectSingleNode("MinY").Value))
+        Max = New PointF(CSng(It.Current.SelectSingleNode("MaxX").Value), CSng(It.Current.SelectSingleNode("MaxY").Value))
+        Dim ItItem As XPath.XPathNodeIterator = It.Current.Select("Item")
+        While ItItem.MoveNext
+            Dim T As IGraphItem.TypeItem = CType([Enum].Parse(GetType(IGraphItem.TypeItem), ItItem.Current.GetAttribute("Type", "")), IGraphItem.TypeItem)
+            Dim ItObj As XPath.XPathNodeIterator = ItItem.Current.Select(GetBalise(T))
+            If ItObj.MoveNext Then
+                If T = IGraphItem.TypeItem.Cadre Then
+                    mItems.GetGraphItem(IGraphItem.TypeItem.Cadre).SetXML(ItObj, WithData)
+                Else
+                    Dim Obj As MyGraphItemFactory = CType(GetItem(Me, T), MyGraphItemFactory)
+                    Obj.SetXML(ItObj, WithData)
+                    AddItem(Obj)
+                End If
+            End If
+        End While
+        InitMinMax(Min.X, Min.Y, Max.X, Max.Y)
+    End Sub
+
     Public Sub InitialiseCalques()
         AddHandler ListeBMP.AddCalque, AddressOf ChangeCalque
         AddHandler ListeBMP.RemoveCalque, AddressOf ChangeCalque

@@ -1,7 +1,7 @@
 Namespace Formes.Proprietes
     Partial Public Class MyOrdonneeProprietes
         Inherits Windows.Forms.MyToolBoxStyle
-        Public mOrdonnee As Formes.MyOrdonnee
+        Public mOrdonnee As MyOrdonnee
 
         Public Sub New(ByVal T As MyOrdonnee)
             MyBase.New()
