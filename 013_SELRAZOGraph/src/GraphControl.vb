@@ -263,6 +263,8 @@ Public Class GraphControl
     Private Sub GraphControl_Load(ByVal sender As Object, ByVal e As EventArgs)
         ' The cursor window was made before the control had a parent; now its form can own it.
         TSouris.CTL = Me
+        ' No move in progress: Paint previews a move only while mPoint.X is above -1.
+        mPoint = New Point(-1, -1)
     End Sub
 
     Public Sub SetPictureBoxBounds(ByVal x As Integer, ByVal y As Integer)
@@ -763,6 +765,64 @@ Public Class GraphControl
             Return New PointF(P2.X - P1.X, P2.Y - P1.Y)
         End If
     End Function
+
+    ''' <summary>
+    ''' A press on the selected object: the move starts, and Paint previews it from mPoint.
+    ''' </summary>
+    Private Sub DefinitionDebutDeplacementObjet(ByVal x As Integer, ByVal y As Integer)
+        m_Declarations.mMode = m_Declarations.ModificationMode.DeplacementObjet
+        mPoint = New Point(x, y)
+        P.Invalidate()
+    End Sub
+
+    Private Sub DefinitionDeplacementObjetEnCours(ByVal x As Integer, ByVal y As Integer)
+        mPoint = New Point(x, y)
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The whole group of the selected object moves by the previewed translation, then the move
+    ''' mark (mPoint.X = -1) is put back.
+    ''' </summary>
+    Private Sub DefinitionDeplacementObjetFin()
+        Dim T As PointF = GetTranslationObjet()
+        For Each Obj As MyGraphItemFactory In mGraph.mItems.GetGraphItems(mGraph.SelectedObject.Type, mGraph.SelectedObject.Groupe)
+            Obj.Translate(T)
+        Next
+        m_Declarations.mMode = m_Declarations.ModificationMode.Normal
+        mPoint = New Point(-1, -1)
+        mGraph.ReDraw()
+        mGraph.SaveSnapshot()
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The selected legend follows the cursor, centred on it.
+    ''' </summary>
+    Private Sub DefinitionDeplacementLegendeEnCours(ByVal x As Integer, ByVal y As Integer)
+        mSelectedLegend.mPosition = New Point(x - mSelectedLegend.mSize.Width \ 2, y - mSelectedLegend.mSize.Height \ 2)
+        P.Invalidate()
+    End Sub
+
+    Private Sub DefinitionDeplacementLegendeFin()
+        m_Declarations.mMode = m_Declarations.ModificationMode.Normal
+        mGraph.ReDraw()
+        mGraph.SaveSnapshot()
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Fits the graph range to the values of a series, with a tenth of each span added on both
+    ''' sides.
+    ''' </summary>
+    Private Sub AjusterISerie(ByVal Obj As MyGraphItemSerie)
+        Dim R As RectangleF = Obj.GetBoundsSeries
+        If R.Width <= 0 Or R.Height <= 0 Then Exit Sub
+        mGraph.InitMinMax(R.Left - R.Width / 10, R.Top - R.Height / 10, R.Right + R.Width / 10, R.Bottom + R.Height / 10)
+        mGraph.ReDraw()
+        mGraph.SaveSnapshot()
+        P.Invalidate()
+    End Sub
 
     Public Sub CopierLesObjets()
         Dim I As MyGraphItemFactory
