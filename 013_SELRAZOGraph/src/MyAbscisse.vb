@@ -435,6 +435,16 @@ Public Class MyAbscisse
     End Function
     Public Shared ImageListeImages As ArrayList
 
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyAbscisse(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim myArray As New List(Of Bitmap)
         ' ImageListeImages must be filled before this call; a Nothing list throws. Each bitmap

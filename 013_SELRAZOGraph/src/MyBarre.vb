@@ -515,6 +515,16 @@ Partial Public Class MyBarre
         Return listef
     End Function
 
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyBarre(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As Generic.List(Of Bitmap)
         Dim listef As New Generic.List(Of Bitmap)
         For i As Integer = 0 To ImageListeImages.Count - 1

@@ -453,6 +453,16 @@ Partial Public Class MyCercle
         Return LISTE_RETOUR
     End Function
 
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyCercle(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Overloads Shared Function GetListeImages() As List(Of Bitmap)
         Dim LISTE_RETOUR As New List(Of Bitmap)
 

@@ -583,6 +583,36 @@ Imports System.Xml.XPath
         Return False
     End Function
 
+    ''' <summary>
+    ''' Preview of the item's style, as MyCadre draws its list: a copy of the item, with the
+    ''' sample series of its type when it holds no values, alone in a W by H graph without margins
+    ''' and fitted to its values. A frame is previewed as the frame of that graph.
+    ''' </summary>
+    Public Function GetApercu(ByVal W As Integer, ByVal H As Integer) As Bitmap
+        Dim Bmp As New Bitmap(Math.Max(W, 1), Math.Max(H, 1))
+        Dim G As Graphics = Graphics.FromImage(Bmp)
+        Dim GrAPH As New MyGraph
+        GrAPH.HasMarge = False
+        If Type = IGraphItem.TypeItem.Cadre Then
+            GrAPH.mItems.GetGraphItem(IGraphItem.TypeItem.Cadre).GetProprietesFrom(Me)
+        Else
+            Dim It As MyGraphItemFactory = CType(Clone(), MyGraphItemFactory)
+            If TypeOf It Is MyGraphItemSerie Then
+                Dim S As MyGraphItemSerie = CType(It, MyGraphItemSerie)
+                If S.mSeries.mX.Count = 0 And S.mSeries.mSeries.Count = 0 Then S.mSeries.SetDefaultSerie(Type)
+                Dim R As RectangleF = S.GetBoundsSeries
+                If R.Width > 0 And R.Height > 0 Then GrAPH.InitMinMax(R.Left - R.Width / 10, R.Top - R.Height / 10, R.Right + R.Width / 10, R.Bottom + R.Height / 10)
+            End If
+            GrAPH.AddItem(It)
+        End If
+        GrAPH.ReDraw(Bmp.Width, Bmp.Height)
+        GrAPH.Draw(G)
+        G.DrawRectangle(Pens.Gray, 0, 0, Bmp.Width - 1, Bmp.Height - 1)
+        G.Dispose()
+        GrAPH.ListeBMP.EffaceImageTemporaires()
+        Return Bmp
+    End Function
+
 #Region "Events"
     Protected Sub onAffichePanel(ByVal Index As Short, ByVal Info As String) Implements IGraphItem.onAffichePanel
         RaiseEvent AffichePanel(Index, Info)

@@ -416,6 +416,16 @@ Partial Public Class MyLabel
         Next
         Return retour
     End Function
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyLabel(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim liste As New List(Of Bitmap)
         For i As Integer = 0 To ImageListeImages.Count - 1 Step 1

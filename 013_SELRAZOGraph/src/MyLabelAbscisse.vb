@@ -307,7 +307,7 @@ Public Class MyLabelAbscisse
     Public Shared Liste As ArrayList
     Public Shared ImageListeImages As ArrayList
     'Get Method
-    Public Shared Function GetListe(ByVal Reinit As Boolean) As ArrayList
+    Public Shared Function GetListe(ByVal Reinit As Boolean) As List(Of String)
         If Reinit = True Or Liste Is Nothing Then
             Liste = New ArrayList
             Dim myAssembly As System.Reflection.Assembly
@@ -348,7 +348,22 @@ Public Class MyLabelAbscisse
             Liste.Sort()
             DrawListe()
         End If
-        Return Liste
+        ' A copy, as the sibling styles return, so callers cannot change the shared list.
+        Return Liste.Cast(Of String).ToList
+    End Function
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyLabelAbscisse(N).GetApercu(100, 100))
+        Next
+    End Sub
+
+    Public Shared Function GetListeImages() As List(Of Bitmap)
+        Return ImageListeImages.Cast(Of Bitmap).Select(Function(B) CType(B.Clone, Bitmap)).ToList
     End Function
 
 #End Region

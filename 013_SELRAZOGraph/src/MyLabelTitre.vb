@@ -459,6 +459,16 @@ Imports System.ComponentModel
 		Return NewList
 	End Function
 
+	''' <summary>
+	''' One 100 by 100 preview per style of Liste, in the same order.
+	''' </summary>
+	Private Shared Sub DrawListe()
+	    ImageListeImages = New List(Of Bitmap)
+	    For Each N As String In Liste
+	        ImageListeImages.Add(New MyLabelTitre(N).GetApercu(100, 100))
+	    Next
+	End Sub
+
 	Public Shared Function GetListeImages() As List(Of Drawing.Bitmap)
 		Dim l As New List(Of Drawing.Bitmap)
 		For i As Integer = 0 To ImageListeImages.Count - 1

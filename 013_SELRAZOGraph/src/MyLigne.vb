@@ -496,6 +496,16 @@ Partial Public Class MyLigne
       Return T
    End Function
 
+   ''' <summary>
+   ''' One 100 by 100 preview per style of Liste, in the same order.
+   ''' </summary>
+   Private Shared Sub DrawListe()
+       ImageListeImages = New List(Of Bitmap)
+       For Each N As String In Liste
+           ImageListeImages.Add(New MyLigne(N).GetApercu(100, 100))
+       Next
+   End Sub
+
    Public Shared Function GetListeImages() As List(Of System.Drawing.Bitmap)
       Dim T As New List(Of System.Drawing.Bitmap)
       For i As Integer = 0 To ImageListeImages.Count - 1

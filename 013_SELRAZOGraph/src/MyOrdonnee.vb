@@ -391,6 +391,16 @@ Partial Public Class MyOrdonnee
         Return newlist
     End Function
     Private Shared ImageListeImages As List(Of Bitmap)
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyOrdonnee(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim newlist As New List(Of Bitmap)
         For i As Integer = 0 To ImageListeImages.Count - 1

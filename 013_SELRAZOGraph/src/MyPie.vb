@@ -475,6 +475,16 @@ Partial Public Class MyPie
         Return L
     End Function
     ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyPie(N).GetApercu(100, 100))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Clones are returned so callers may dispose them without touching the shared images.
     ''' </summary>
     Public Shared Function GetListeImages() As List(Of Bitmap)

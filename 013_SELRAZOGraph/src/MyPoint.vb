@@ -553,6 +553,16 @@ Imports Selrazo.Config.Déclarations
         Return LC
     End Function
 
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyPoint(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As System.Collections.Generic.List(Of Bitmap)
         Dim LC As New System.Collections.Generic.List(Of Bitmap)
 

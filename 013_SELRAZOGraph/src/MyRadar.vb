@@ -441,6 +441,19 @@ Partial Public Class MyRadar
         Next
         Return Liste2
     End Function
+    Private Shared Liste As List(Of String)
+    Private Shared ImageListeImages As List(Of Bitmap)
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyRadar(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim Liste2 As New List(Of Bitmap)
         For Each image As Bitmap In ImageListeImages

@@ -473,6 +473,16 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     End Function
 
     ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MySlice(N).GetApercu(100, 100))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns clones, so callers may dispose of them.
     ''' </summary>
     Public Shared Function GetListeImages() As List(Of Bitmap)

@@ -463,6 +463,16 @@ Partial Public Class MySpline
         Next
         Return mRoombati
     End Function
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MySpline(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Shared Function GetListeImages() As List(Of Bitmap)
         Dim mListeimage As New List(Of Bitmap)
         For i As Integer = 0 To MySpline.ImageListeImages.Count - 1

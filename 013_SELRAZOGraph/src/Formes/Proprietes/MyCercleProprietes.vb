@@ -169,5 +169,13 @@ Namespace Formes.Proprietes
             End If
         End Sub
 
+        ''' <summary>
+        ''' Preview of the edited style, as the sibling dialogs show theirs.
+        ''' </summary>
+        Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+            Dim B As Bitmap = mCercle.GetApercu(P.Width, P.Height)
+            e.Graphics.DrawImage(B, 0, 0)
+            B.Dispose()
+        End Sub
     End Class 'MyCercleProprietes
 End Namespace 'Selrazo.Graph.Formes.Proprietes

@@ -117,5 +117,13 @@ Partial Public Class MyLabelProprietes
             P.Invalidate()
         End If
     End Sub
+    ''' <summary>
+    ''' Preview of the edited style, as the sibling dialogs show theirs.
+    ''' </summary>
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim B As Bitmap = mLabel.GetApercu(P.Width, P.Height)
+        e.Graphics.DrawImage(B, 0, 0)
+        B.Dispose()
+    End Sub
 End Class
 End Namespace
