@@ -303,8 +303,7 @@ Partial Public Class ClasseGPLOT
 
                 Dim mask As String = CStr(mmm(i))
 
-                Dim dra As String = Déclarations.CONFIG.GENERAL.mLibs(Fx) & "\"
-                Dim Fic2 As String = dra & Nom & mask.ToLower
+                Dim Fic2 As String = IO.Path.Combine(Déclarations.CONFIG.GENERAL.mLibs(Fx), Nom & mask.ToLower)
 
                 If mask = ".BMP" _
                 Or mask = ".JPG" _

@@ -489,7 +489,7 @@ Namespace Dessin
             ' contain a dot, or Substring throws.
             Dim fi As New System.IO.FileInfo(Fichier)
 
-            Return fi.DirectoryName & "\" & fi.Name.Substring(0, fi.Name.LastIndexOf(".")) & "Gros" & fi.Extension
+            Return System.IO.Path.Combine(fi.DirectoryName, fi.Name.Substring(0, fi.Name.LastIndexOf(".")) & "Gros" & fi.Extension)
         End Function
 
         ''' <summary>

@@ -73,7 +73,7 @@ Namespace Formats
             Dim F As New IO.FileInfo(Path)
             ' Throws if the file name has no dot, since LastIndexOf returns -1.
             mName = F.Name.Substring(0, F.Name.LastIndexOf("."))
-            mRep = F.DirectoryName & "\"
+            mRep = F.DirectoryName & IO.Path.DirectorySeparatorChar
 
         End Sub
 
