@@ -441,9 +441,6 @@ Partial Public Class MyRadar
         Next
         Return Liste2
     End Function
-    Private Shared Liste As List(Of String)
-    Private Shared ImageListeImages As List(Of Bitmap)
-
     ''' <summary>
     ''' One 100 by 100 preview per style of Liste, in the same order.
     ''' </summary>

@@ -4,7 +4,6 @@ Imports System.Drawing.Bitmap
 Imports System.Drawing.Imaging
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports Selrazo.Config
-Imports Selrazo.Config.IInterieur
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Graph.Formes
 Imports Selrazo.Graph.Formes.Proprietes
