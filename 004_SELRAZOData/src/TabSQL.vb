@@ -28,12 +28,12 @@ Public Class TabSQL
     Next
 
     ' Valeurs par defaut
-    Serveur.Text = CONFIG.GENERAL.mSQLParms.Server
-    Base.Text = CONFIG.GENERAL.mSQLParms.Base
-    ID.Text = CONFIG.GENERAL.mSQLParms.User
-    PWD.Text = CONFIG.GENERAL.mSQLParms.Pwd
-    Pilote.Text = CONFIG.GENERAL.mSQLParms.Provider
-    ConnStr.Text = CONFIG.GENERAL.mSQLParms.ConnexionString
+    Serveur.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Server
+    Base.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Base
+    ID.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.User
+    PWD.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Pwd
+    Pilote.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.Provider
+    ConnStr.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mSQLParms.ConnexionString
 
 
   End Sub
@@ -236,7 +236,7 @@ Public Class TabSQL
           ListVar.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Type"), 50, HorizontalAlignment.Left)
           ListVar.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Format"), 200, HorizontalAlignment.Left)
           For Cur As Int16 = 0 To dt.VariablesAttributs.Count - 1
-            Dim Att As Selrazo.Parseur.MyVariable = dt.VariablesAttributs(Cur)
+            Dim Att As Selrazo.Parseur.MyVariable = dt.VariablesAttributs.Item(Cur)
             Item = New ListViewItem(Att.Nom)
             Item.SubItems.Add(Att.Longueur.ToString())
             Item.SubItems.Add(Att.mType.ToString())

@@ -412,7 +412,7 @@ Public Class ClasseDatabaseEDITEUR
 #Region "SYSTEME D'EVENEMENTS"
 
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mText.TextChanged
         If IsChangePGMEDIT = True Then Exit Sub
         If mText.Text.Length > 2 AndAlso (mText.Lines.Length > 1 And mText.GetLineFromCharIndex(mText.SelectionStart) > 0) Then
             ' This runs only when the caret is at the start of a line (its line differs from that
@@ -437,14 +437,14 @@ Public Class ClasseDatabaseEDITEUR
     Public Sub Undo()
         mRedo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mUndo.Item(mUndo.Count - 1)
+        RemplaceSelectionRtf(mText, mUndo.Item(mUndo.Count - 1))
         mUndo.Remove(mUndo.Count - 1)
     End Sub
 
     Public Sub Redo()
         mUndo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mRedo.Item(mRedo.Count - 1)
+        RemplaceSelectionRtf(mText, mRedo.Item(mRedo.Count - 1))
         mRedo.Remove(mRedo.Count - 1)
     End Sub
     Public Sub Copy()

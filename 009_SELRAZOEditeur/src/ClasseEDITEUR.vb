@@ -1372,7 +1372,7 @@ Public Class ClasseEDITEUR
 
     End Sub
 
-    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mText.TextChanged
         If IsChangePGMEDIT Then Exit Sub
         If Not IsActive Then Exit Sub
         If mText.Text.Length > 2 Then
@@ -1405,7 +1405,7 @@ Public Class ClasseEDITEUR
     Public Sub Undo()
         mRedo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mUndo.Item(mUndo.Count - 1)
+        RemplaceSelectionRtf(mText, mUndo.Item(mUndo.Count - 1))
         mUndo.Remove(mUndo.Count - 1)
     End Sub
 
@@ -1415,7 +1415,7 @@ Public Class ClasseEDITEUR
     Public Sub Redo()
         mUndo.Add(mText.Rtf)
         mText.SelectAll()
-        mText.SelectedRtf = mRedo.Item(mRedo.Count - 1)
+        RemplaceSelectionRtf(mText, mRedo.Item(mRedo.Count - 1))
         mRedo.Remove(mRedo.Count - 1)
     End Sub
 

@@ -10,7 +10,7 @@ Public Class ClasseJOIN
 #Region "Déclaration variable"
 
   Private Gcl(2) As GereClasses
-  Private TableSortie As Donnees.MyTable
+  Private TableSortie As MyTable
 
   Private Vars As New MyVariables
   Private FS As IO.FileStream
@@ -46,7 +46,7 @@ Public Class ClasseJOIN
       Return ""
     End Get
     Set(ByVal Value As String)
-      Gcl(1).Ta = New Donnees.MyTable
+      Gcl(1).Ta = New MyTable
 
       Gcl(1).Ta.Fichier = RenvoiFichier(Value, ".selrazo", False)
       ' NbObsPages keeps the value from whichever table was set last.
@@ -88,7 +88,7 @@ Public Class ClasseJOIN
       Return ""
     End Get
     Set(ByVal Value As String)
-      Gcl(2).Ta = New Donnees.MyTable
+      Gcl(2).Ta = New MyTable
 
       Gcl(2).Ta.Fichier = RenvoiFichier(Value, ".selrazo", False)
       NbObsPages = Gcl(2).Ta.NbObsPage
@@ -236,19 +236,19 @@ Public Class ClasseJOIN
 
     ' The two flags are always the last two output columns. GetLigne and JointureSansBy write them
     ' through UBound - 1 and UBound.
-    Vars.Add("_IN1", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 1")
-    Vars.Add("_IN2", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 2")
+    Vars.Add("_IN1", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 1")
+    Vars.Add("_IN2", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 2")
 
     ReDim Preserve Cls_Typ(UBound(Cls_Typ) + 2)
-    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.nombre
-    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.nombre
+    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.Numeric
+    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.Numeric
     NbV = NbV + 2
 
     ' The output is rebuilt from scratch, and File.Delete does not fail when the file is absent.
     ' The key and sort checks in CreationDesClasses run before this, so those errors leave an
     ' existing output file as it was.
     IO.File.Delete(FicOut)
-    TableSortie = New Donnees.MyTable()
+    TableSortie = New MyTable()
     TableSortie.NouveauFichier = FicOut
   End Sub 'InitTableAvecBy
 
@@ -280,15 +280,15 @@ Public Class ClasseJOIN
       Loop
       NbV = NbV + i - 1
     End If
-    Vars.Add("_IN1", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 1")
-    Vars.Add("_IN2", MyVariable.TypeDeVariable.nombre, "0", "Present dans la table 2")
+    Vars.Add("_IN1", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 1")
+    Vars.Add("_IN2", MyVariable.TypeDeVariable.Numeric, "0", "Present dans la table 2")
 
     ReDim Preserve Cls_Typ(UBound(Cls_Typ) + 2)
-    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.nombre
-    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.nombre
+    Cls_Typ(UBound(Cls_Typ) - 1) = MyVariable.TypeDeVariable.Numeric
+    Cls_Typ(UBound(Cls_Typ)) = MyVariable.TypeDeVariable.Numeric
     NbV = NbV + 2
     IO.File.Delete(FicOut)
-    TableSortie = New Donnees.MyTable()
+    TableSortie = New MyTable()
     TableSortie.NouveauFichier = FicOut
   End Sub 'InitTableSansBy
 
@@ -1028,7 +1028,7 @@ Public Class ClasseJOIN
       For j = 0 To ListeVariablesCLASSE.Length - 1
         ' get_IndiceVar is 1-based, so a missing variable gives -1 here. TIndCL holds 0-based
         ' positions into the row array.
-        Gcl(i).TIndCL(j) = Gcl(i).Ta.get_IndiceVar(ListeVariablesCLASSE(j)) - 1
+        Gcl(i).TIndCL(j) = Gcl(i).Ta.IndiceVar(ListeVariablesCLASSE(j)) - 1
         If Gcl(i).TIndCL(j) = -1 Then 'la variable n'est pas dans la table : erreur
           Throw New InvalidCastException("ERREUR:" & vbTab & "La variable " & ListeVariablesCLASSE(j) &
                                 " n'est pas dans la table " & Gcl(i).Ta.Fichier &
@@ -1206,7 +1206,7 @@ Public Class ClasseJOIN
     ReDim Gcl(1).TIndVa(0), Gcl(2).TIndVa(0)
 
     For i = 1 To Gcl(1).Ta.P
-      Var = UCase(Gcl(1).Ta.get_NomVar(i))
+      Var = UCase(Gcl(1).Ta.NomVar(i))
       OK = True
       If Not IsNothing(ListeVariablesCLASSE) Then
         For j = 0 To ListeVariablesCLASSE.Length - 1
@@ -1220,13 +1220,13 @@ Public Class ClasseJOIN
         ReDim Preserve Gcl(1).TIndVa(UBound(Gcl(1).LVar) + 1), Gcl(2).TIndVa(UBound(Gcl(2).LVar) + 1)
         Gcl(1).LVar(UBound(Gcl(1).LVar)) = Var
         ' Table 2's entries at these indices stay empty until the loop below fills them.
-        Gcl(1).TIndVa(UBound(Gcl(1).LVar)) = Gcl(1).Ta.get_IndiceVar(Var) - 1
+        Gcl(1).TIndVa(UBound(Gcl(1).LVar)) = Gcl(1).Ta.IndiceVar(Var) - 1
       End If
     Next i
     'Pour Table2
     Dim L As Integer = 1
     For i = 1 To Gcl(2).Ta.P
-      Var = UCase(Gcl(2).Ta.get_NomVar(i))
+      Var = UCase(Gcl(2).Ta.NomVar(i))
       OK = True
       If Not IsNothing(ListeVariablesCLASSE) Then
         For j = 0 To ListeVariablesCLASSE.Length - 1
@@ -1237,7 +1237,7 @@ Public Class ClasseJOIN
       End If
       ' The comparison runs against all of table 1's variables, keys included.
       For j = 1 To Gcl(1).Ta.P
-        If UCase(Gcl(1).Ta.get_NomVar(j)) = Var Then
+        If UCase(Gcl(1).Ta.NomVar(j)) = Var Then
           OK = False : Exit For
         End If
       Next j
@@ -1248,7 +1248,7 @@ Public Class ClasseJOIN
           ReDim Preserve Gcl(1).TIndVa(L), Gcl(2).TIndVa(L)
         End If
         Gcl(2).LVar(L) = Var
-        Gcl(2).TIndVa(L) = Gcl(2).Ta.get_IndiceVar(Var) - 1
+        Gcl(2).TIndVa(L) = Gcl(2).Ta.IndiceVar(Var) - 1
         L = L + 1
       End If
     Next i
@@ -1295,7 +1295,7 @@ Public Class ClasseJOIN
     Public Cls_Label() As String
     Public Cls_Long() As Integer
 
-    Public Ta As Donnees.MyTable
+    Public Ta As MyTable
     Public Sub New()
       Fcl = New MyFSs
       MyCl = New MyClasses
