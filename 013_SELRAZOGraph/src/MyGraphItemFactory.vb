@@ -870,6 +870,109 @@ Imports System.Xml.XPath
     End Sub
 
     ''' <summary>
+    ''' Reads back what WriteBytes writes, from the 100-byte block at Index, and returns the index
+    ''' just past the record.
+    ''' </summary>
+    Public Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As Integer Implements IGraphItem.GetFromBytes
+        Dim I0 As Integer = Index
+        Groupe = BitConverter.ToInt32(B, I0 + 4)
+        Select Case Type
+            Case IGraphItem.TypeItem.Barre
+                CType(Me, MyBarre).mTypeBarre = BitConverter.ToInt16(B, I0 + 8)
+                CType(Me, MyBarre).mWidth = BitConverter.ToSingle(B, I0 + 10)
+                CType(Me, MyBarre).IsEmpile = MyConvert.GetBool(B(I0 + 14))(0)
+            Case IGraphItem.TypeItem.Radar
+                CType(Me, MyRadar).mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                CType(Me, MyRadar).mTypeRadar = B(I0 + 16)
+            Case IGraphItem.TypeItem.Cercle
+                CType(Me, MyCercle).mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+            Case IGraphItem.TypeItem.Pie
+                Dim F() As Boolean = MyConvert.GetBool(B(I0 + 22))
+                With CType(Me, MyPie)
+                    .mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                    .mEpaisseur3D = BitConverter.ToInt16(B, I0 + 16)
+                    .mExtrusion = BitConverter.ToInt16(B, I0 + 18)
+                    .mInclinaison3D = BitConverter.ToInt16(B, I0 + 20)
+                    .Is3D = F(0)
+                    .IsLabelIN = F(1)
+                    .IsLabelPCT = F(2)
+                End With
+            Case IGraphItem.TypeItem.Slice
+                Dim F() As Boolean = MyConvert.GetBool(B(I0 + 22))
+                With CType(Me, MySlice)
+                    .mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                    .mEpaisseur3D = BitConverter.ToInt16(B, I0 + 16)
+                    .mExtrusion = BitConverter.ToInt16(B, I0 + 18)
+                    .mInclinaison3D = BitConverter.ToInt16(B, I0 + 20)
+                    .Is3D = F(0)
+                    .IsLabelIN = F(1)
+                    .IsLabelPCT = F(2)
+                End With
+            Case IGraphItem.TypeItem.Cadre
+                CType(Me, MyCadre).oParent.MargeGaucheDroite = New Point(BitConverter.ToInt16(B, I0 + 8), BitConverter.ToInt16(B, I0 + 10))
+                CType(Me, MyCadre).oParent.MargeHautBas = New Point(BitConverter.ToInt16(B, I0 + 12), BitConverter.ToInt16(B, I0 + 14))
+            Case IGraphItem.TypeItem.Spline
+                CType(Me, MySpline).Tension = CSng(BitConverter.ToInt32(B, I0 + 8) / 100)
+        End Select
+        Back = MyInterieur.GetFromBytes(B, I0)
+        Bord = MyBord.GetFromBytes(B, I0)
+        Index = I0 + 100
+        If TypeOf Me Is ISerie Then
+            Dim S As ISerie = CType(Me, ISerie)
+            Index = S.Series.GetFromBytes(B, Index)
+            Index = S.PoliceAbscisses.GetFromBytes(B, Index)
+            Index = S.PoliceValeurs.GetFromBytes(B, Index)
+            Dim NomSchema As String = ""
+            Index = GetStringFromBytes(B, Index, NomSchema)
+            S.Schema = New Schemas.MySchemaCouleur(NomSchema)
+            Dim F() As Boolean = MyConvert.GetBool(B(Index))
+            S.IsAbscisseLabel = F(0)
+            S.IsValuesLabel = F(1)
+            S.IsSchema = F(2)
+            Index += 1
+        Else
+            Dim N As Integer = BitConverter.ToInt32(B, Index)
+            Index += 4
+            For i As Integer = 0 To N - 1
+                Dim Pt As New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                If i = 0 Then Coord1 = Pt
+                If i = 1 Then Coord2 = Pt
+                Index += 16
+            Next
+        End If
+        If TypeOf Me Is ILegende Then
+            Index = CType(Me, ISerie).Legende.GetFromBytes(B, Index)
+        End If
+        If TypeOf Me Is IPuceable Then
+            CType(Me, IPuceable).IsPoint = MyConvert.GetBool(B(Index))(0)
+            Index = CType(Me, IPuceable).Puce.GetFromBytes(B, Index + 1)
+        End If
+        If TypeOf Me Is MyLabelTitre Then
+            Index = CType(Me, MyLabelTitre).Texte.GetFromBytes(B, Index)
+        End If
+        If TypeOf Me Is ILabelAxe Then
+            CType(Me, ILabelAxe).RefValue = BitConverter.ToDouble(B, Index)
+            Index += 8
+        End If
+        Select Case Type
+            Case IGraphItem.TypeItem.Radar
+                Coord1 = New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                CType(Me, MyRadar).BackRadar = MyInterieur.GetFromBytes(B, Index + 16)
+                CType(Me, MyRadar).BordRadar = MyBord.GetFromBytes(B, Index + 16)
+                Index += 116
+            Case IGraphItem.TypeItem.Slice, IGraphItem.TypeItem.Pie
+                Coord1 = New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                Index += 16
+            Case IGraphItem.TypeItem.Cadre
+                CType(Me, MyCadre).Marge = MyConvert.GetBool(B(Index))(0)
+                CType(Me, MyCadre).mBackGround.Interieur = MyInterieur.GetFromBytes(B, Index + 1)
+                CType(Me, MyCadre).mBackGround.Bord = MyBord.GetFromBytes(B, Index + 1)
+                Index += 101
+        End Select
+        Return Index
+    End Function
+
+    ''' <summary>
     ''' Reads the WriteStringBytes format: an Int16 character count, then two bytes per UTF-16
     ''' character. It returns the index just past the string. "abc" takes 2 + 3 × 2 = 8 bytes.
     ''' </summary>

@@ -230,6 +230,21 @@ Imports System.IO
     End Sub
 
     ''' <summary>
+    ''' Reads back what WriteBytes writes and returns the index just past the record.
+    ''' </summary>
+    Public Function GetFromBytes(ByVal B As Byte(), ByVal Index As Integer) As Integer
+        Index = Me.mT.GetFromBytes(B, Index + 4)
+        Me.mPosition = New Point(BitConverter.ToInt16(B, Index), BitConverter.ToInt16(B, Index + 2))
+        Me.mSizePuce = New Size(BitConverter.ToInt16(B, Index + 4), BitConverter.ToInt16(B, Index + 6))
+        Me.mMargeGaucheDroite = New Point(BitConverter.ToInt16(B, Index + 8), BitConverter.ToInt16(B, Index + 10))
+        Me.mMargeHautBas = New Point(BitConverter.ToInt16(B, Index + 12), BitConverter.ToInt16(B, Index + 14))
+        Me.mEspacePuce = BitConverter.ToInt16(B, Index + 16)
+        Me.Puce = CType(B(Index + 18), TypeDePuce)
+        Me.mIsLegende = Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 19))(0)
+        Return Index + 20 + 100 + 4
+    End Function
+
+    ''' <summary>
     ''' The layout is an Int16 length followed by two bytes per UTF-16 unit, so "Ab" takes 2 + 4 = 6
     ''' bytes. Strings longer than 32767 overflow CShort.
     ''' </summary>

@@ -119,6 +119,34 @@ Namespace Formats
             Graph.SetBMPCalques(OrderList, OrderBool)
         End Sub
 
+        ''' <summary>
+        ''' Reads the header SetHEADERMMG writes into Graph, and the layer order and visibility into
+        ''' OrderList and OrderBool, and returns the index of the first item record.
+        ''' </summary>
+        Private Function GetHeaderMMG() As Integer
+            Graph.Min = New PointF(CSng(BitConverter.ToDouble(B, 0)), CSng(BitConverter.ToDouble(B, 8)))
+            Graph.Max = New PointF(CSng(BitConverter.ToDouble(B, 16)), CSng(BitConverter.ToDouble(B, 24)))
+            Graph.Centre = New PointF(CSng(BitConverter.ToDouble(B, 32)), CSng(BitConverter.ToDouble(B, 40)))
+            Graph.Unité = New PointF(CSng(BitConverter.ToDouble(B, 48)), CSng(BitConverter.ToDouble(B, 56)))
+            Graph.BMP_WIDTH = BitConverter.ToInt32(B, 64)
+            Graph.BMP_HEIGHT = BitConverter.ToInt32(B, 68)
+            Graph.mRapportImpression = CSng(BitConverter.ToDouble(B, 72))
+            Graph.HasMarge = Selrazo.Utilities.Formats.MSH.MyConvert.GetBool(B(80))(0)
+            Dim M As Short = BitConverter.ToInt16(B, 81)
+            Dim Index As Integer = 83
+            OrderList.Clear()
+            OrderBool.Clear()
+            For i As Integer = 0 To M - 1
+                Dim Nom As String = CType(B(Index + 2), IGraphItem.TypeItem).ToString & " " & BitConverter.ToInt16(B, Index).ToString
+                ' A legend layer is written with the type and group of its item, after the item's.
+                If OrderList.Contains(Nom) Then Nom = "Legende " & Nom
+                OrderList.Add(Nom)
+                OrderBool.Add(Selrazo.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 3))(0))
+                Index += 4
+            Next
+            Return Index
+        End Function
+
         Public Sub SaveGRAPH(ByVal Fichier As String, ByVal Gr As MyGraph)
             ' FileMode.Create overwrites an existing file.
             FSMMG = New System.IO.FileStream(Fichier, System.IO.FileMode.Create, System.IO.FileAccess.Write)
