@@ -12,7 +12,7 @@ Imports System.IO
 Imports System.Text
 Imports Selrazo.Utilities.Formes
 Imports Selrazo.Utilities.Titres
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Config
 Imports Selrazo.Config.Index
 Imports Selrazo.Config.Déclarations
@@ -270,7 +270,7 @@ Namespace Dessin
         ''' <param name="x">Position en X</param>
         ''' <param name="y">Position en Y</param>
         ''' <remarks></remarks>
-        Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+        Public Overloads Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
             ' MacroTexte is copied to Texte as is, overwriting what Texte held. Empty macro text
             ' draws nothing.
             Texte = GetTexte(MacroTexte)
@@ -288,7 +288,7 @@ Namespace Dessin
         ''' <param name="x">Position en X</param>
         ''' <param name="y">Position en Y</param>
         ''' <remarks></remarks>
-        Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer)
+        Public Overloads Sub Draw(ByVal g As Graphics, ByVal Texte As String, ByVal x As Integer, ByVal y As Integer) Implements ITexte.Draw
             If Texte = "" Then
                 Exit Sub
             End If
@@ -762,6 +762,13 @@ Namespace Dessin
         ''
         '' Gestion du positionnement du texte
         ''
+        ''' <summary>
+        ''' Measures Texte in F on g, keeps the result for GetSize() and returns it.
+        ''' </summary>
+        Public Function GetSize(ByVal g As Graphics) As SizeF
+            mSize = g.MeasureString(Texte, F)
+            Return mSize
+        End Function
         Public Function GetSize() As SizeF
             ' Renvoie les dimensions du texte
             Return mSize
@@ -1155,7 +1162,7 @@ Namespace Dessin
             Dim ofs2 As New FileStream(filename, FileMode.Create)
             Dim streamWriter1 As New StreamWriter(ofs2)
 
-            SetBaliseOuvre(Builder, Niveau, "TexteSimples")
+            MyXML.SetBaliseOuvre(Builder, Niveau, "TexteSimples")
             ' ListeAssembly is parallel to Liste and ListeObjet, so GetListe must have run. Only
             ' built-in entries are written.
             For i = 0 To Liste.Count - 1
@@ -1163,7 +1170,7 @@ Namespace Dessin
                     Builder.Append(ListeObjet(i).GetXMLAll(1))
                 End If
             Next i
-            SetBaliseFerme(Builder, Niveau, "TexteSimples")
+            MyXML.SetBaliseFerme(Builder, Niveau, "TexteSimples")
 
             streamWriter1.Write(Builder)
             streamWriter1.Close()
@@ -1180,10 +1187,10 @@ Namespace Dessin
 
             ' Always writes the full style under a Nom attribute, the form SetXMLAll reads back.
             Builder.Append(Tabs & "<TexteSimple Nom=" & """" & Nom & """>" & vbCrLf)
-            SetBalise(Builder, niveau + 1, "Police", GetXMLFont(F))
+            MyXML.SetBalise(Builder, niveau + 1, "Police", MyXML.GetXMLFont(F))
             Builder.Append(BackTexte.GetXML(False, niveau + 1))
 
-            SetBaliseFerme(Builder, niveau, "TexteSimple")
+            MyXML.SetBaliseFerme(Builder, niveau, "TexteSimple")
 
             Return Builder.ToString
 
@@ -1203,7 +1210,7 @@ Namespace Dessin
             ' police de caractères et ses parametres
             itsel = It.Current.Select("Police")
             If itsel.MoveNext = True Then
-                F = GetFontFromXML(itsel.Current.Value)
+                F = MyXML.GetFontFromXML(itsel.Current.Value)
             End If
 
             ' Charge les Couleur
@@ -1280,7 +1287,7 @@ Namespace Dessin
 
                 itsel = It.Current.Select("Police")
                 If itsel.MoveNext = True Then
-                    F = GetFontFromXML(itsel.Current.Value)
+                    F = MyXML.GetFontFromXML(itsel.Current.Value)
                 End If
 
                 ' Charge les Couleur
@@ -1324,11 +1331,11 @@ Namespace Dessin
                 Builder.Append(GetXMLNamed(niveau))
             Else
 
-                SetBaliseOuvre(Builder, niveau, "TexteSimple")
-                SetBalise(Builder, niveau + 1, "Police", GetXMLFont(F))
+                MyXML.SetBaliseOuvre(Builder, niveau, "TexteSimple")
+                MyXML.SetBalise(Builder, niveau + 1, "Police", MyXML.GetXMLFont(F))
                 Builder.Append(BackTexte.GetXML(False, niveau + 1))
 
-                SetBaliseFerme(Builder, niveau, "TexteSimple")
+                MyXML.SetBaliseFerme(Builder, niveau, "TexteSimple")
 
             End If
 
