@@ -400,6 +400,36 @@ Public Class MySerie
     End Function
 
     ''' <summary>
+    ''' Writes the series in the layout GetFromBytes reads: name, label, type byte, format, text
+    ''' width (the longest value), value count, then each value's byte length in a 4-byte slot and
+    ''' its bytes. A missing value is written as ",", which GetFromBytes reads back as missing.
+    ''' </summary>
+    Public Sub WriteBytes(ByVal FW As BinaryWriter)
+        Dim Enc As System.Text.Encoding = System.Text.Encoding.GetEncoding(Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO)
+        WriteStringBytes(FW, mNom)
+        WriteStringBytes(FW, mLibelle)
+        FW.Write(CByte(mT))
+        WriteStringBytes(FW, mFormat)
+        Dim V As New MyVariable
+        V.mType = mT
+        Dim LongString As Short = 0
+        If Not MyVariable.IsTypeNumeric(mT) Then
+            For i As Integer = 0 To Count() - 1
+                LongString = CShort(Math.Max(LongString, CStr(Item(i).mValeur).Length))
+            Next
+        End If
+        V.Longueur = LongString
+        FW.Write(BitConverter.GetBytes(LongString))
+        FW.Write(BitConverter.GetBytes(Count()))
+        For i As Integer = 0 To Count() - 1
+            Dim Va As MyValue = Item(i)
+            Dim Octets() As Byte = MyVariable.GetBytes(If(Va.mIsMissing, ",", CStr(Va.mValeur)), V, mT, Enc)
+            FW.Write(BitConverter.GetBytes(Octets.Length))
+            FW.Write(Octets)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Writes an Int16 character count followed by 2 bytes per character, the layout
     ''' GetStringFromBytes reads. A string longer than 32767 characters makes the Short conversion
     ''' overflow.

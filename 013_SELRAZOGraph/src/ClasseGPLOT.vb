@@ -995,7 +995,7 @@ Partial Public Class ClasseGPLOT
                 Next
             End If
 
-            Dim XT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.Reel
+            Dim XT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.[Double]
             If XV.IsInit Then
                 Src = XV.GetString("").Split(",")
                 ' XVALUES and BOUNDSVALUES must have as many items as YVALUES. YVALUES2, YVALUES3
@@ -1007,17 +1007,17 @@ Partial Public Class ClasseGPLOT
                     ' A single non-numeric item makes the whole X series alphanumeric: 1,2,A turns
                     ' all three into text categories.
                     If Not IsNumeric(Src(i).Replace(".", ",")) Then
-                        XT = MyVariable.TypeDeVariable.Alphanumeriq
+                        XT = MyVariable.TypeDeVariable.C
                     End If
                 Next
             End If
 
-            Dim LT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.Reel
+            Dim LT As MyVariable.TypeDeVariable = MyVariable.TypeDeVariable.[Double]
             If LV.IsInit Then
                 Src = LV.GetString("").Split(",")
                 For i = 0 To Src.Length - 1
                     If Not IsNumeric(Src(i).Replace(".", ",")) Then
-                        LT = MyVariable.TypeDeVariable.Alphanumeriq
+                        LT = MyVariable.TypeDeVariable.C
                     End If
                 Next
             End If
@@ -1044,12 +1044,12 @@ Partial Public Class ClasseGPLOT
             Se.Series.mSeries.Clear()
             Se.Series.mX.Clear()
             Se.Series.mGroup.Clear()
-            Se.Series.mSeries.Add(New MySerie("Serie_1", MyVariable.TypeDeVariable.Reel, "0.00", "", YV.GetString("")))
+            Se.Series.mSeries.Add(New MySerie("Serie_1", MyVariable.TypeDeVariable.[Double], "0.00", "", YV.GetString("")))
             If Y2.IsInit = True Then
-                Se.Series.mSeries.Add(New MySerie("Serie_2", MyVariable.TypeDeVariable.Reel, "0.00", "", Y2.GetString("")))
+                Se.Series.mSeries.Add(New MySerie("Serie_2", MyVariable.TypeDeVariable.[Double], "0.00", "", Y2.GetString("")))
             End If
             If Y3.IsInit = True Then
-                Se.Series.mSeries.Add(New MySerie("Serie_3", MyVariable.TypeDeVariable.Reel, "0.00", "", Y3.GetString("")))
+                Se.Series.mSeries.Add(New MySerie("Serie_3", MyVariable.TypeDeVariable.[Double], "0.00", "", Y3.GetString("")))
             End If
             If XV.IsInit = True Then
                 Se.Series.mX = New MySerie("X", XT, "0.00", "", XV.GetString(""))
@@ -1058,7 +1058,7 @@ Partial Public Class ClasseGPLOT
                 Se.Series.mLabel = New MySerie("LABEL", LT, "0.00", "", LV.GetString(""))
             End If
             If BV.IsInit = True Then
-                Se.Series.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.Reel, "0.00", "", BV.GetString(""))
+                Se.Series.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.[Double], "0.00", "", BV.GetString(""))
             End If
             If NEWGROUP Then
                 mGR.Graph.AddItem(Se)
@@ -1164,7 +1164,7 @@ Partial Public Class ClasseGPLOT
             MyS = CType(Se, ILabelAxe).Values
             MyS.Nom = "VALUES"
             MyS.Format = FO.GetString(MyS.Format)
-            MyS.Type = MyVariable.TypeDeVariable.Reel
+            MyS.Type = MyVariable.TypeDeVariable.[Double]
 
             If XV.IsInit Then
                 MyS.AddListe(XV.GetString(""))
@@ -1199,7 +1199,7 @@ Partial Public Class ClasseGPLOT
                         ' 2.5, 5, 7.5, 10. When FROM is above TO and the step is positive, no
                         ' value is added.
                         For sel = ValF To ValT Step STRS
-                            MyS.Add(New MyValue(sel.ToString, MyVariable.TypeDeVariable.Reel))
+                            MyS.Add(New MyValue(sel.ToString, MyVariable.TypeDeVariable.[Double]))
                         Next
                     Else
                         'ERREUR
@@ -1221,7 +1221,7 @@ Partial Public Class ClasseGPLOT
                     While Tsel <= TF
                         ' Dates are stored as OLE Automation numbers so the axis stays numeric:
                         ' one day is 1.0 and one hour about 0.0417.
-                        MyS.Add(New MyValue(Tsel.ToOADate.ToString, MyVariable.TypeDeVariable.Reel))
+                        MyS.Add(New MyValue(Tsel.ToOADate.ToString, MyVariable.TypeDeVariable.[Double]))
                         Select Case TS
                             Case ILabelAxe.TypeStep.Secondes
                                 Tsel = Tsel.AddSeconds(STRS)
@@ -1595,7 +1595,7 @@ Partial Public Class ClasseGPLOT
             Val = GRIL.GetString("")
             Se.mSeries.mGroup.Clear()
             Se.mSeries.mGroup.Nom = "Grille"
-            Se.mSeries.mGroup.mT = MyVariable.TypeDeVariable.Reel
+            Se.mSeries.mGroup.mT = MyVariable.TypeDeVariable.[Double]
             ' GRIDVALUES replaces the rings with the given comma list.
             Se.mSeries.mGroup.AddListe(Val)
         Else
@@ -1608,7 +1608,7 @@ Partial Public Class ClasseGPLOT
                 Next
                 Se.mSeries.mGroup.Clear()
                 Se.mSeries.mGroup.Nom = "Grille"
-                Se.mSeries.mGroup.mT = MyVariable.TypeDeVariable.Reel
+                Se.mSeries.mGroup.mT = MyVariable.TypeDeVariable.[Double]
                 Se.mSeries.mGroup.AddListe(Val)
             End If
         End If
@@ -1869,7 +1869,7 @@ Partial Public Class ClasseGPLOT
 
         If G3.IsInit = True Then
             Dim Val As String = G3.GetString("")
-            Se.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Reel, "0", "", Val)
+            Se.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", Val)
             If NEWGROUP Then
                 mGR.Graph.AddItem(Se)
             End If
@@ -1913,7 +1913,7 @@ Partial Public Class ClasseGPLOT
 
         If G3.IsInit = True Then
             Dim Val As String = G3.GetString("")
-            Se.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Reel, "0", "", Val)
+            Se.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", Val)
             mGR.Graph.AddItem(Se)
             If NEWGROUP Then
                 mGR.Graph.AddItem(Se)

@@ -484,7 +484,7 @@ Public Class GraphControl
             ' frame (the legend wins), then the move preview on top of both.
             If mSelectedLegend IsNot Nothing Then
                 mSelectedLegend.Draw(e.Graphics, mGraph.mSelectedObj)
-                Dim MyBord As New Dessin.MyBord
+                Dim MyBord As New Utilities.Dessin.MyBord
                 MyBord.Color1 = Color.Red
                 MyBord.DWidth1 = 2
                 MyBord.IsBord = True

@@ -652,11 +652,11 @@ Public Class MyAbscisse
                 End If
             Next
         End If
-        mSerieBounds.Add(New MySerie("X", MyVariable.TypeDeVariable.Nombre, "0", "", myX))
-        mSerieBounds.Add(New MySerie("Y", MyVariable.TypeDeVariable.Nombre, "0", "", myY))
+        mSerieBounds.Add(New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", myX))
+        mSerieBounds.Add(New MySerie("Y", MyVariable.TypeDeVariable.[Double], "0", "", myY))
 
-        mSerieBounds.Add(New MySerie("WIDTH", MyVariable.TypeDeVariable.Nombre, "0", "", myWidth))
-        mSerieBounds.Add(New MySerie("HEIGHT", MyVariable.TypeDeVariable.Nombre, "0", "", myHeight))
+        mSerieBounds.Add(New MySerie("WIDTH", MyVariable.TypeDeVariable.[Double], "0", "", myWidth))
+        mSerieBounds.Add(New MySerie("HEIGHT", MyVariable.TypeDeVariable.[Double], "0", "", myHeight))
 
         g.Restore(g_state)
         mtr.Dispose()

@@ -677,6 +677,68 @@ Partial Public Class MyBarre
     End Sub
 
 
+    ''' <summary>
+    ''' Box of the bar extent Coord1-Coord2, in drawing units (RectVrai) and in pixels (Rect), as
+    ''' the other items build theirs.
+    ''' </summary>
+    Public Sub InitRectangle()
+        Dim P1 As New PointF(CoordX(Coord1.X), CoordY(Coord1.Y))
+        Dim P2 As New PointF(CoordX(Coord2.X), CoordY(Coord2.Y))
+        RectVrai = New RectangleF(Math.Min(P1.X, P2.X), Math.Min(P1.Y, P2.Y), Math.Abs(P1.X - P2.X), Math.Abs(P1.Y - P2.Y))
+        Rect = New Rectangle(CInt(RectVrai.X / Rapport.X), CInt(RectVrai.Y / Rapport.Y), CInt(RectVrai.Width / Rapport.X), CInt(RectVrai.Height / Rapport.Y))
+    End Sub
+
+    ''' <summary>
+    ''' The abscissa of each category written under the plotting area, in the abscissa font.
+    ''' </summary>
+    Private Sub DrawAbscissesLabels(ByVal g As Graphics)
+        Dim gs As Drawing2D.GraphicsState = g.Save
+        g.TranslateTransform(Me.RectCentre.Left, Me.RectCentre.Top)
+        For i As Integer = 0 To Me.mSeries.mX.Count - 1
+            Dim Xv As Single = i + 1
+            If Not Me.mSeries.mX.IsString Then
+                If Me.mSeries.mX(i).mIsMissing Then Continue For
+                Xv = CSng(Me.mSeries.mX(i).Valeur)
+            End If
+            Me.PoliceAbscisses.Draw(g, Me.mSeries.mX.GetLabel(i), CInt(CoordX(Xv)), CInt(Me.RectCentre.Height))
+        Next
+        g.Restore(gs)
+    End Sub
+
+    ''' <summary>
+    ''' The value of each bar written at its end, in the values font, with the geometry DrawBarre
+    ''' gives the bar.
+    ''' </summary>
+    Private Sub DrawValuesLabels(ByVal g As Graphics)
+        Dim gs As Drawing2D.GraphicsState = g.Save
+        g.TranslateTransform(Me.RectCentre.Left, Me.RectCentre.Top)
+        Dim MySeries(Me.mSeries.mSeries.Count - 1) As MySerie
+        Dim ind As Integer = 0
+        For Each KV As DictionaryEntry In Me.mSeries.mSeries
+            MySeries(ind) = KV.Value
+            ind += 1
+        Next
+        For nSerie As Integer = 0 To MySeries.Length - 1
+            Dim S As MySerie = MySeries(nSerie)
+            If S.IsNumeric Then
+                For i As Integer = 0 To S.Count - 1
+                    If S(i).mIsMissing Then Continue For
+                    Dim Xv As Double = i + 1
+                    If Not (Me.mSeries.mX.IsString Or Me.mSeries.mX.Count = 0) Then
+                        If Me.mSeries.mX(i) Is Nothing OrElse Me.mSeries.mX(i).mIsMissing Then Continue For
+                        Xv = Me.mSeries.mX(i).Valeur
+                    End If
+                    Dim Bound As MyValue = Me.mSeries.mBounds(i)
+                    Dim IsBound As Boolean = Bound IsNot Nothing AndAlso Not Bound.mIsMissing
+                    Dim C1 As PointF = GetCoord1(Xv, MySeries, i, nSerie, IsBound)
+                    Dim C2 As PointF = GetCoord2(Xv, If(IsBound, CDbl(Bound.Valeur), Me.mWidth), MySeries, i, nSerie, IsBound)
+                    Me.PoliceValeurs.Draw(g, S.GetLabel(i), CInt((C1.X + C2.X) / 2), CInt(Math.Min(C1.Y, C2.Y)))
+                Next
+            End If
+        Next
+        g.Restore(gs)
+    End Sub
+
     Public Sub DrawBarre(ByVal g As System.Drawing.Graphics, ByVal Is3D As Boolean)
         ' The state is saved so the margin clip and RectCentre translation do not leak. Labels are
         ' drawn after Restore, in untranslated space.
@@ -798,10 +860,10 @@ Partial Public Class MyBarre
         Next
         ' The four series share one index per drawn bar. IsOnObject and GetFirstPoint read them in
         ' step.
-        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.mNumeric, "0", "", Xserie))
-        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.mNumeric, "0", "", Yserie))
-        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.mNumeric, "0", "", Wserie))
-        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.mNumeric, "0", "", Hserie))
+        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Xserie))
+        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Yserie))
+        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Wserie))
+        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Hserie))
 
         gm.Dispose()
         g.Restore(gs)

@@ -663,12 +663,15 @@ Public Class MyCadre
     ''' <returns></returns>
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Marge"), System.ComponentModel.Description("Marge à gauche")> _
-    Public ReadOnly Property MargeGauche() As Integer
+    Public Property MargeGauche() As Integer
         Get
             ' MargeGaucheDroite holds two margins in one pair: X is the left margin and Y the
             ' right one.
             Return oParent.MargeGaucheDroite.X
         End Get
+        Set(ByVal value As Integer)
+            oParent.MargeGaucheDroite = New Point(value, oParent.MargeGaucheDroite.Y)
+        End Set
     End Property
     ''' <summary>
     ''' Marge du cadre
@@ -677,10 +680,13 @@ Public Class MyCadre
     ''' <returns></returns>
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Marge"), System.ComponentModel.Description("Marge à droite")> _
-    Public ReadOnly Property MargeDroite() As Integer
+    Public Property MargeDroite() As Integer
         Get
             Return oParent.MargeGaucheDroite.Y
         End Get
+        Set(ByVal value As Integer)
+            oParent.MargeGaucheDroite = New Point(oParent.MargeGaucheDroite.X, value)
+        End Set
     End Property
     ''' <summary>
     ''' Marge du cadre
@@ -689,12 +695,15 @@ Public Class MyCadre
     ''' <returns></returns>
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Marge"), System.ComponentModel.Description("Marge du haut")> _
-    Public ReadOnly Property MargeHaut() As Integer
+    Public Property MargeHaut() As Integer
         Get
             ' MargeHautBas holds two margins in one pair: X is the top margin and Y the bottom
             ' one.
             Return oParent.MargeHautBas.X
         End Get
+        Set(ByVal value As Integer)
+            oParent.MargeHautBas = New Point(value, oParent.MargeHautBas.Y)
+        End Set
 
     End Property
     ''' <summary>
@@ -704,10 +713,13 @@ Public Class MyCadre
     ''' <returns></returns>
     ''' <remarks></remarks>
     <System.ComponentModel.Category("Marge"), System.ComponentModel.Description("Marge du bas")> _
-    Public ReadOnly Property MargeBas() As Integer
+    Public Property MargeBas() As Integer
         Get
             Return oParent.MargeHautBas.Y
         End Get
+        Set(ByVal value As Integer)
+            oParent.MargeHautBas = New Point(oParent.MargeHautBas.X, value)
+        End Set
     End Property
 #End Region
 #Region "Coordonnées"

@@ -179,10 +179,10 @@ Partial Public Class MyCalque
             myPath.AddRectangle(e.ClipRectangle)
             mBMPCalque.mBack.Interieur.Draw(e.Graphics, myPath)
             myPath.Dispose()
-            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Color1
+            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Col1
         Else
-            e.Graphics.Clear(mBMPCalque.mBack.Interieur.Color2)
-            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Color2
+            e.Graphics.Clear(mBMPCalque.mBack.Interieur.Col2)
+            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Col2
         End If
         ' ------------------------------ message Visible
         DrawVisible(e.Graphics)
@@ -281,13 +281,13 @@ Partial Public Class MyCalque
         End If
         Dim i As Short
         For i = 1 To GetNbOption()
-            Dim b As New MyBackground()
-            b.Bord.Color1 = MyColor.OpacityColor(Color.LightGray, 60)
-            b.Interieur.Color1 = mBMPCalque.mBack.Interieur.Color1
+            Dim b As New Utilities.Dessin.MyBackground()
+            b.Bord.Color1 = Utilities.Dessin.MyColor.OpacityColor(Color.LightGray, 60)
+            b.Interieur.Col1 = mBMPCalque.mBack.Interieur.Col1
             ' Even-numbered rows get a vertical gradient to Color2, and odd rows keep a plain
             ' fill, which alternates the row look.
             If i / 2 = Int(i / 2) Then
-                b.Interieur.Color2 = mBMPCalque.mBack.Interieur.Color2
+                b.Interieur.Col2 = mBMPCalque.mBack.Interieur.Col2
                 b.Interieur.IsDegrade = True
                 b.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
             End If

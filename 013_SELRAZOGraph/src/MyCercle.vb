@@ -87,13 +87,13 @@ Partial Public Class MyCercle
     ''' source, coordinates and name are kept.
     ''' </summary>
     Public Sub GetProprietesFromOpen(ByVal C As MyCercle)
-        mBack = CType(C.mBack.Clone, Dessin.MyBackground)
+        mBack = CType(C.mBack.Clone, Utilities.Dessin.MyBackground)
         mSchema = CType(C.mSchema.Clone, Schemas.MySchemaCouleur)
         mIsSchema = C.mIsSchema
         mLegend = CType(C.mLegend.Clone, MyLegend)
         mR = C.mR
-        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Dessin.MyTexte)
-        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Dessin.MyTexte)
+        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Utilities.Dessin.MyTexte)
+        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Utilities.Dessin.MyTexte)
         mIsAbscisseLabel = C.mIsAbscisseLabel
         mIsValuesLabel = C.mIsValuesLabel
     End Sub
@@ -222,7 +222,7 @@ Partial Public Class MyCercle
 
     Public Overloads Sub SaveXML(ByVal Nom As String)
         Dim MyStream As System.IO.FileStream
-        Dim monpath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+        Dim monpath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
         monpath &= ".xml"
         ' FileMode.Create replaces any existing file of the same name.
         MyStream = New System.IO.FileStream(monpath, IO.FileMode.Create)
@@ -284,7 +284,7 @@ Partial Public Class MyCercle
             Return S
         Else
             Dim S As MyCercle
-            Dim monpath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+            Dim monpath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
             monpath &= ".xml"
             S = OpenPath(monpath, Nom)
             If S IsNot Nothing Then
@@ -343,7 +343,7 @@ Partial Public Class MyCercle
                 If NOMFICHIER.ToUpper.StartsWith(GetNameSpace.ToUpper) Then
                     NOMFICHIER = NOMFICHIER.Substring(GetNameSpace.Length)
                     If NOMFICHIER.ToUpper = Nom.ToUpper Then
-                        path = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+                        path = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
                         path &= ".xml"
                         ' A file counts only if it loads, so an unreadable file is reported as
                         ' absent.
@@ -589,7 +589,7 @@ Partial Public Class MyCercle
                             R = VBounds.Valeur
                         End If
 
-                        Dim BB As Dessin.MyBackground
+                        Dim BB As Utilities.Dessin.MyBackground
                         ' The background is chosen by position in the series collection, so
                         ' colours follow its enumeration order.
                         BB = Me.GetBack(NumSerie)
@@ -637,7 +637,7 @@ Partial Public Class MyCercle
             If Serie.IsNumeric = True Then
                 ' Same index as in DrawCercle, so each bullet matches its bubbles; DrawPuce
                 ' works on a copy.
-                Dim B As Dessin.MyBackground = CType(GetBack(NumSerie).Clone, Dessin.MyBackground)
+                Dim B As Utilities.Dessin.MyBackground = CType(GetBack(NumSerie).Clone, Utilities.Dessin.MyBackground)
                 Dim RPuce As New Rectangle(RBounds.X + mLegend.mMargeGaucheDroite.X, Y, mLegend.mSizePuce.Width, mLegend.mSizePuce.Height)
                 mLegend.DrawPuce(g, B, RPuce)
                 ' The text box starts half a spacing above the bullet and is one spacing
@@ -725,7 +725,7 @@ Partial Public Class MyCercle
         Dim C As MyCercle = CType(It, MyCercle)
 
         Nom = C.Nom
-        mBack = CType(C.mBack.Clone, Dessin.MyBackground)
+        mBack = CType(C.mBack.Clone, Utilities.Dessin.MyBackground)
 
         Coord1 = C.Coord1
         Coord2 = C.Coord2
@@ -736,8 +736,8 @@ Partial Public Class MyCercle
         mIsSchema = C.mIsSchema
 
         mLegend = CType(C.mLegend.Clone, MyLegend)
-        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Dessin.MyTexte)
-        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Dessin.MyTexte)
+        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Utilities.Dessin.MyTexte)
+        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Utilities.Dessin.MyTexte)
         mIsAbscisseLabel = C.mIsAbscisseLabel
         mIsValuesLabel = C.mIsValuesLabel
     End Sub
@@ -800,7 +800,7 @@ Partial Public Class MyCercle
         Dim C As New MyCercle(False)
         C.Nom = Nom
         C.Groupe = Groupe
-        C.mBack = CType(mBack.Clone, Dessin.MyBackground)
+        C.mBack = CType(mBack.Clone, Utilities.Dessin.MyBackground)
 
         C.Coord1 = Coord1
         C.Coord2 = Coord2

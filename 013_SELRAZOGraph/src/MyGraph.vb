@@ -661,7 +661,7 @@ Partial Public Class MyGraph
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", ar)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ar)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -686,7 +686,7 @@ Partial Public Class MyGraph
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", ar)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ar)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -702,13 +702,13 @@ Partial Public Class MyGraph
             tmpAbs = mGR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Abscisse, Groupe)
             ' An existing group has its positions replaced by Ax, not extended.
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
         Else
             tmpAbs = New MyAbscisse
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -723,13 +723,13 @@ Partial Public Class MyGraph
         If OnAdd Then
             tmpAbs = mGR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ordonnee, Groupe)
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
         Else
             tmpAbs = New MyOrdonnee
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -740,8 +740,8 @@ Partial Public Class MyGraph
         tmpLabel.IsSchema = False
         tmpLabel.Texte = T.Clone
         tmpLabel.mSeries.Clear()
-        tmpLabel.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
-        tmpLabel.mSeries.mSeries.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ay))
+        tmpLabel.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
+        tmpLabel.mSeries.mSeries.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ay))
         tmpLabel.mSeries.mLabel = New MySerie("LABELS", Typ, Format, "", ALabels)
 
         AddItem(tmpLabel)
@@ -753,19 +753,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabel
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -787,19 +787,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabel
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -814,20 +814,20 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelAbscisse
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
         ' Labels on the X axis fix Y at 0.
-        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -848,19 +848,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelAbscisse
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -875,20 +875,20 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelOrdonnee
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
         ' Labels on the Y axis fix X at 0.
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -909,19 +909,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelOrdonnee
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -935,7 +935,7 @@ Partial Public Class MyGraph
         Dim AxeX As New ArrayList
         AxeX.Add(AxeDesX)
         ObjAxeX.mSeries.Clear()
-        ObjAxeX.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", AxeX)
+        ObjAxeX.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", AxeX)
         ' Each call adds a new abscissa and ordinate, numbered one past the current group count of
         ' their type.
         ObjAxeX.Groupe = mItems.CountGroupe(IGraphItem.TypeItem.Abscisse) + 1
@@ -944,7 +944,7 @@ Partial Public Class MyGraph
         Dim AxeY As New ArrayList
         AxeY.Add(AxeDesY)
         ObjAxeY.mSeries.Clear()
-        ObjAxeY.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", AxeY)
+        ObjAxeY.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", AxeY)
         ObjAxeY.Groupe = mItems.CountGroupe(IGraphItem.TypeItem.Ordonnee) + 1
         AddItem(ObjAxeY)
     End Sub
@@ -962,10 +962,10 @@ Partial Public Class MyGraph
     End Sub
 
     Public Sub SetAutomatiqueLabelAbscisses(ByVal LL As MyLabelAbscisse, ByVal nInterval As Integer, ByVal refvalue As Double)
-        SetAutomatiqueLabelAbscisses(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.MONDOUBLE)
+        SetAutomatiqueLabelAbscisses(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.[Double])
     End Sub
     Public Sub SetAutomatiqueLabelOrdonnees(ByVal LL As MyLabelOrdonnee, ByVal nInterval As Integer, ByVal refvalue As Double)
-        SetAutomatiqueLabelOrdonnees(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.MONDOUBLE, "0")
+        SetAutomatiqueLabelOrdonnees(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.[Double], "0")
     End Sub
     Public Sub SetAutomatiqueLabelAbscisses(ByVal LL As MyLabelAbscisse, ByVal nInterval As Integer, ByVal refvalue As Double, ByVal NomAxe As String, ByVal T As MyVariable.TypeDeVariable)
         Dim MinX As Double = Min.X

@@ -3,7 +3,7 @@ Imports System.Drawing.Text
 
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports System.Xml.XPath
@@ -487,7 +487,7 @@ Imports System.Xml.XPath
         Select Case Type
             Case IGraphItem.TypeItem.Cadre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyCadreProprietes(CType(Me, MyCadre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mCadre)
                     ' Only the frame asks its parent to redraw; for the other types the caller has
                     ' to refresh.
@@ -496,85 +496,85 @@ Imports System.Xml.XPath
                 End If
             Case IGraphItem.TypeItem.Label
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelProprietes(CType(Me, MyLabel))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mLabel)
                     Return True
                 End If
             Case IGraphItem.TypeItem.LabelAbscisse
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelAbscisseProprietes(CType(Me, MyLabelAbscisse))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mAbscisse)
                     Return True
                 End If
             Case IGraphItem.TypeItem.LabelOrdonnee
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelOrdonneeProprietes(CType(Me, MyLabelOrdonnee))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mOrdonnee)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Titre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelTitreProprietes(CType(Me, MyLabelTitre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mTitre)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Pie
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyPieProprietes(CType(Me, MyPie))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mPie)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Slice
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MySliceProprietes(CType(Me, MySlice))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mSlice)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Barre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyBarreProprietes(CType(Me, MyBarre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mBarre)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Radar
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyRadarProprietes(CType(Me, MyRadar))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mRadar)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Spline
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MySplineProprietes(CType(Me, MySpline))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mSpline)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Cercle
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyCercleProprietes(CType(Me, MyCercle))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mCercle)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Ligne
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLigneProprietes(CType(Me, MyLigne))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mLigne)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Point
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyPointProprietes(CType(Me, MyPoint))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mPoint)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Abscisse
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyAbscisseProprietes(CType(Me, MyAbscisse))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mAbscisse)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Ordonnee
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyOrdonneeProprietes(CType(Me, MyOrdonnee))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mOrdonnee)
                     Return True
                 End If

@@ -142,7 +142,7 @@ Public Class MyGraphSerie
             Case IGraphItem.TypeItem.Slice
                 Me.mSeries.Clear()
                 Me.mX.Nom = "Abscisse"
-                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.Text
+                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.C
                 Me.mX.AddListe("Item 1,Item 2,Item 3")
                 Dim MyS As New Utilities.MySerie
                 MyS.Nom = "ANGLE_1"
@@ -162,7 +162,7 @@ Public Class MyGraphSerie
                 mBounds.AddListe("10,5,7")
             Case IGraphItem.TypeItem.Pie
                 Me.mX.Nom = "Abscisse"
-                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.Text
+                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.C
                 Me.mX.AddListe("Item 1,Item 2,Item 3")
                 Dim MyS As New Utilities.MySerie
                 MyS.Nom = "SERIE"
@@ -178,7 +178,7 @@ Public Class MyGraphSerie
                 mBounds.AddListe("10,10,10")
             Case IGraphItem.TypeItem.Radar
                 Me.mX.Nom = "ITEMS"
-                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.Text
+                Me.mX.mT = Parseur.MyVariable.TypeDeVariable.C
                 Me.mX.AddListe("Item 1,Item 2,Item 3,Item 4,Item 5")
                 ' For Radar, the group serie holds the grid levels, here 2 to 10 in steps of 2.
                 Me.mGroup.Nom = "GRILLE"
@@ -199,7 +199,7 @@ Public Class MyGraphSerie
                 MyS.mT = Parseur.MyVariable.TypeDeVariable.Decimal
                 MyS.AddListe("-6,-3,0,3,6")
                 Me.mSeries.Add(MyS)
-                Me.mLabel.mT = Parseur.MyVariable.TypeDeVariable.Text
+                Me.mLabel.mT = Parseur.MyVariable.TypeDeVariable.C
                 Me.mLabel.Nom = "LABELS"
                 Me.mLabel.mFormat = ""
                 Me.mLabel.AddListe("Label 1,Label 2,Label 3,Label 4,Label 5")

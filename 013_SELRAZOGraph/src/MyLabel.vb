@@ -630,10 +630,10 @@ Partial Public Class MyLabel
         Next
         ' The boxes are kept as four parallel series indexed alike. IsOnObject and GetFirstPoint
         ' rely on all four being present.
-        mSerieBounds.Add(New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeX))
-        mSerieBounds.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeY))
-        mSerieBounds.Add(New MySerie("WIDTH", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeWidth))
-        mSerieBounds.Add(New MySerie("HEIGHT", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeHeight))
+        mSerieBounds.Add(New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeX))
+        mSerieBounds.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeY))
+        mSerieBounds.Add(New MySerie("WIDTH", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeWidth))
+        mSerieBounds.Add(New MySerie("HEIGHT", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeHeight))
         Mat.Dispose()
         g.Restore(Etat)
     End Sub

@@ -28,7 +28,7 @@ Public Class MyLabelAbscisse
 
     Public Sub New(ByVal HasInit As Boolean)
         mPoliceValeurs = New MyTexte("LabelAxe")
-        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.POS_TEXTE_BAS_DECALE
+        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.Bas
         mRefValue = 0
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
@@ -119,7 +119,7 @@ Public Class MyLabelAbscisse
             It2.MoveNext()
             mRefValue = Double.Parse(It2.Current.Value)
             It2 = It.Current.Select("Texte")
-            If It2.MoveNext Then mPoliceValeurs.SetXML(It2)
+            If It2.MoveNext Then mPoliceValeurs.SetXMLAll(It2)
             SetXMLISerie(It, WithData)
         End If
     End Sub
@@ -170,7 +170,7 @@ Public Class MyLabelAbscisse
 
     Public Sub SaveXML(ByVal Nom As String)
         Dim _Chemin As String
-        _Chemin = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
+        _Chemin = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
         _Chemin &= ".xml"
         Dim _FileStr As New FileStream(_Chemin, FileMode.Create)
         Dim _FileWri As New StreamWriter(_FileStr)
@@ -215,7 +215,7 @@ Public Class MyLabelAbscisse
             Return C
         Else
             Dim _Chemin As String
-            _Chemin = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
+            _Chemin = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
             _Chemin &= ".xml"
 
             Dim C As MyLabelAbscisse = OpenPath(_Chemin, Nom)
@@ -250,9 +250,9 @@ Public Class MyLabelAbscisse
 
         If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = False Then Return Nothing
         Try
-            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                 Dim FI As System.IO.FileInfo()
-                Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 FI = DI.GetFiles("*.xml")
                 If FI.Length <= 0 Then Return False
                 Dim Fichier As IO.FileInfo
@@ -263,7 +263,7 @@ Public Class MyLabelAbscisse
                         NomFic = NomFic.Substring(GetNameSpace.Length)
                         If NomFic.ToUpper = Nom.ToUpper Then
                             Dim M1 As MyLabelAbscisse
-                            _Chemin = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
+                            _Chemin = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "")
                             _Chemin &= ".xml"
                             M1 = OpenPath(_Chemin, Nom)
                             If Not M1 Is Nothing Then Return True
@@ -323,9 +323,9 @@ Public Class MyLabelAbscisse
             Next
 
             If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                     Dim FI As System.IO.FileInfo()
-                    Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+                    Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                     FI = DI.GetFiles("*.xml")
                     If FI.Length > 0 Then
                         Dim Fichier As IO.FileInfo
@@ -407,7 +407,7 @@ Public Class MyLabelAbscisse
     System.ComponentModel.TypeConverter(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyTexteConverter)), _
     System.ComponentModel.Editor(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyTexteUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)), _
     System.ComponentModel.Category("Texte")> _
-    Public Overloads Property Texte() As MyTexte
+    Public Overloads Property Texte() As MyTexte Implements ILabel.Texte
         Get
             Return mPoliceValeurs
         End Get
@@ -449,7 +449,7 @@ Public Class MyLabelAbscisse
     System.ComponentModel.Description("Valeurs des abscisses"), _
     System.ComponentModel.TypeConverter(GetType(SELRAZO.Utilities.TypeConverters.MySerieConverter)), _
     System.ComponentModel.Category("Données")> _
-    Public Property Values() As MySerie
+    Public Property Values() As MySerie Implements ILabelAxe.Values
         Get
             Return mSeries.mX
         End Get
@@ -462,7 +462,7 @@ Public Class MyLabelAbscisse
 
 #Region "Position"
 
-    Public Overloads Property Position() As System.Drawing.PointF Implements ILabel.Position
+    Public Overloads Property Position() As System.Drawing.PointF
         Get
             Return Coord1
         End Get
@@ -491,7 +491,7 @@ Public Class MyLabelAbscisse
 
     <System.ComponentModel.Description("Valeur de référence des abscisses"), _
     System.ComponentModel.Category("Coordonnées")> _
-    Public Overloads Property RefValue() As Double
+    Public Overloads Property RefValue() As Double Implements ILabelAxe.RefValue
         Get
             Return mRefValue
         End Get
@@ -542,22 +542,22 @@ Public Class MyLabelAbscisse
     <System.ComponentModel.Description("Intérieur"), System.ComponentModel.Category("Apparence"), _
     System.ComponentModel.Editor(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyBackUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)), _
     System.ComponentModel.TypeConverter(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyBackConverter))> _
-    Public Overrides Property Back() As SELRAZO.Utilities.Dessin.MyBackPathInterieur
+    Public Overrides Property Back() As MyInterieur
         Get
-            Return mPoliceValeurs.Back.Back
+            Return mPoliceValeurs.Back.Interieur
         End Get
-        Set(ByVal Value As SELRAZO.Utilities.Dessin.MyBackPathInterieur)
-            mPoliceValeurs.Back.Back = Value
+        Set(ByVal Value As MyInterieur)
+            mPoliceValeurs.Back.Interieur = Value
         End Set
     End Property
     <System.ComponentModel.Description("Bordure"), System.ComponentModel.Category("Apparence"), _
     System.ComponentModel.TypeConverter(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyBordReseauConverter)), _
     System.ComponentModel.Editor(GetType(SELRAZO.Utilities.Dessin.TypeConverters.MyBordReseauUITypeEditor), GetType(System.Drawing.Design.UITypeEditor))> _
-    Public Overrides Property Bord() As SELRAZO.Utilities.Dessin.MyBordReseau
+    Public Overrides Property Bord() As MyBord
         Get
             Return mPoliceValeurs.Back.Bord
         End Get
-        Set(ByVal Value As SELRAZO.Utilities.Dessin.MyBordReseau)
+        Set(ByVal Value As MyBord)
             mPoliceValeurs.Back.Bord = Value
         End Set
     End Property
@@ -581,7 +581,7 @@ Public Class MyLabelAbscisse
         Dim oldReg As New Region
         oldReg.MakeEmpty()
         Dim VisibleClip As RectangleF = g.VisibleClipBounds
-        Dim BK As MyPathBackground = GetBack(0)
+        Dim BK As MyBackground = GetBack(0)
         mSerieBounds.Clear()
         Dim Xarr As New ArrayList
         Dim Yarr As New ArrayList
@@ -622,10 +622,10 @@ Public Class MyLabelAbscisse
             Next
         End If
 
-        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.Nombre, "0", "", Xarr))
-        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.Nombre, "0", "", Yarr))
-        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.Nombre, "0", "", Warr))
-        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.Nombre, "0", "", Harr))
+        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Xarr))
+        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Yarr))
+        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Warr))
+        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Harr))
 
         transform.Dispose()
         g.Restore(S)
@@ -692,10 +692,10 @@ Public Class MyLabelAbscisse
     Public Overrides Sub GetProprietesFrom(ByVal It As IGraphItem)
         Dim A As MyLabelAbscisse = DirectCast(It, MyLabelAbscisse)
         Nom = A.Nom
-        mBack = DirectCast(A.mBack.Clone, MyPathBackground)
+        mBack = DirectCast(A.mBack.Clone, MyBackground)
         mSeries = DirectCast(A.mSeries.Clone, MyGraphSerie)
         mDataSource = DirectCast(mDataSource.Clone, MyDataSource)
-        mSchema = DirectCast(A.mSchema.Clone, MySchemaCouleurs)
+        mSchema = DirectCast(A.mSchema.Clone, MySchemaCouleur)
         mIsSchema = A.mIsSchema
         mRefValue = A.mRefValue
         PoliceAbscisses = DirectCast(A.PoliceAbscisses.Clone, MyTexte)
@@ -714,7 +714,7 @@ Public Class MyLabelAbscisse
         Texte &= GetSyntaxeBackground()
         Return Texte
     End Function
-    Function GetSyntaxeLabelAxe() As String
+    Function GetSyntaxeLabelAxe() As String Implements ILabelAxe.GetSyntaxeLabelAxe
         Dim Texte As String
         Texte = "LabelAxe Type = " & Type.ToString
         Texte &= " RefValue = " & RefValue.ToString
@@ -726,7 +726,7 @@ Public Class MyLabelAbscisse
     Public Overrides Function GetSyntaxeBackground() As String
         Return Texte.GetSyntaxeGRAPHTEXTEBACK("")
     End Function
-    Function GetSyntaxeTexte() As String
+    Function GetSyntaxeTexte() As String Implements ILabel.GetSyntaxeTexte
         Dim Texte As String = ""
         Texte = Texte & "Texte " & Me.Texte.GetSyntaxeGRAPHTEXTE("", True) & " ;"
 

@@ -38,7 +38,7 @@ Partial Public Class MyLabelOrdonnee
 
         'Police des ordonnées
         PoliceValeurs = New MyTexte("LabelAxe")
-        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.GAUCHEBAS
+        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.BasGauche
 
         mRefValue = 0
 

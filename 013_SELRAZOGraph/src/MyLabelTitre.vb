@@ -681,7 +681,7 @@ Imports System.ComponentModel
 		Dim sz As SizeF = Texte.GetSize
 		' When an automatic position is set, Coord1 is recomputed from the visible clip after
 		' drawing. Rect and later hit tests therefore use the recomputed position.
-		If mTexte.mPosText <> Utilities.Dessin.MyTexte.TypePositionTexte.Aucune Then
+		If mTexte.mPosText <> Utilities.Dessin.MyTexte.TypePositionTexte.Libre Then
 			Coord1 = mTexte.GetPositionTitre(Rectangle.Round(g.VisibleClipBounds))
 		End If
 		' The box is centred on Coord1 plus the offset. For example, Coord1 (200,30), offset (0,5)

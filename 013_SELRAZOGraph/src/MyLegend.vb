@@ -49,6 +49,31 @@ Imports System.IO
         Me.New(True)
         Me.mT.MacroTexte = "Légende"
     End Sub
+    ''' <summary>
+    ''' A legend with the default layout. HasInit also gives it the listed style named "Defaut",
+    ''' when there is one.
+    ''' </summary>
+    Sub New(ByVal HasInit As Boolean)
+        Me.mT = New Utilities.Dessin.MyTexte(HasInit)
+        Me.mSizePuce = New Size(10, 10)
+        Me.mEspacePuce = 4
+        Me.mMargeHautBas = New Point(5, 5)
+        Me.mMargeGaucheDroite = New Point(5, 5)
+        Me.mPosition = New Point(10, 10)
+        If HasInit AndAlso NomExist("Defaut") Then
+            Me.GetProprietesFromOpen(Open("Defaut"))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The listed style of that name, as the style editor returns it.
+    ''' </summary>
+    Sub New(ByVal Nom As String)
+        Me.New(False)
+        If NomExist(Nom) Then
+            Me.GetProprietesFromOpen(Open(Nom))
+        End If
+    End Sub
 #End Region
 
 #Region "properties"
@@ -140,6 +165,39 @@ Imports System.IO
         Me.Back.Bord.DrawRectangle(g, rS)
     End Sub
 
+    ''' <summary>
+    ''' Box of a legend of NbItem rows whose longest text is LargeurTexte wide: margins, then one
+    ''' bullet and its text per row, rows mEspacePuce apart. Its size is kept in mSize.
+    ''' </summary>
+    Private Function GetBounds(ByVal NbItem As Integer, ByVal LargeurTexte As Integer) As Rectangle
+        Me.mSize = New Size(Me.mMargeGaucheDroite.X + Me.mSizePuce.Width + 10 + LargeurTexte + Me.mMargeGaucheDroite.Y,
+                            Me.mMargeHautBas.X + NbItem * (Me.mSizePuce.Height + Me.mEspacePuce) - Me.mEspacePuce + Me.mMargeHautBas.Y)
+        Return Me.GetBounds
+    End Function
+
+    ''' <summary>
+    ''' Box of the legend of It, at mPosition.
+    ''' </summary>
+    Public Function GetBounds(ByVal g As Graphics, ByVal It As ILegende) As Rectangle
+        Return GetBounds(It.GetLegendNbItem, It.GetLegendWidth(g))
+    End Function
+
+    ''' <summary>
+    ''' Box of the sample legend, one row per colour of the scheme.
+    ''' </summary>
+    Public Function GetBoundsSample(ByVal g As Graphics, ByVal sch As Utilities.Schemas.MySchemaCouleur) As Rectangle
+        Return GetBounds(sch.Count, CInt(Me.GetLegendWidthSample(g)))
+    End Function
+
+    ''' <summary>
+    ''' The bullet of one row, in the shape of Puce, filled and outlined with B.
+    ''' </summary>
+    Public Sub DrawPuce(ByVal g As Graphics, ByVal B As Utilities.Dessin.MyBackground, ByVal R As Rectangle)
+        Dim P As New Utilities.Dessin.MyPuce(False)
+        P.Puce = CType([Enum].Parse(GetType(Utilities.Dessin.MyPuce.TypeDePuce), Me.Puce.ToString), Utilities.Dessin.MyPuce.TypeDePuce)
+        P.Back = B
+        P.DrawPuce(g, R)
+    End Sub
     Public Function GetBoundsSample() As Rectangle
         Dim r As Rectangle
         r = New Rectangle(Point.Empty, Me.mSize)
@@ -220,7 +278,7 @@ Imports System.IO
         ' False.
         Dim Temp(7) As Boolean
         Temp(0) = Me.mIsLegende
-        FW.Write(Utilities.Formats.MSH.MyConvert.BoolToByte(Temp))
+        FW.Write(Config.Formats.MSH.MyConvert.BoolToByte(Temp))
         Dim buffer(99) As Byte
         FW.Write(buffer)
         FW.Write(CByte(255))
@@ -240,7 +298,7 @@ Imports System.IO
         Me.mMargeHautBas = New Point(BitConverter.ToInt16(B, Index + 12), BitConverter.ToInt16(B, Index + 14))
         Me.mEspacePuce = BitConverter.ToInt16(B, Index + 16)
         Me.Puce = CType(B(Index + 18), TypeDePuce)
-        Me.mIsLegende = Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 19))(0)
+        Me.mIsLegende = Config.Formats.MSH.MyConvert.GetBool(B(Index + 19))(0)
         Return Index + 20 + 100 + 4
     End Function
 

@@ -699,10 +699,10 @@ Public Property BoundsLabels() As MySeries
       Next
       ' IsOnObject and GetFirstPoint require exactly four series and look them up by these
       ' names, so the names and count must match.
-      mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbX))
-      mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbY))
-      mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbW))
-      mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbH))
+      mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbX))
+      mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbY))
+      mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbW))
+      mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbH))
 
 
       ' Dessin des puces

@@ -606,10 +606,10 @@ Partial Public Class MyOrdonnee
         End With
         ' Added even when the series is not numeric, so Count is 4 after every Draw and only
         ' an undrawn item fails the check in IsOnObject.
-        mSerieBounds.Add(New MySerie("X", TypeDeVariable.Numerique, "0", "", Xx))
-        mSerieBounds.Add(New MySerie("Y", TypeDeVariable.Numerique, "0", "", Yy))
-        mSerieBounds.Add(New MySerie("WIDTH", TypeDeVariable.Numerique, "0", "", Width))
-        mSerieBounds.Add(New MySerie("HEIGHT", TypeDeVariable.Numerique, "0", "", Height))
+        mSerieBounds.Add(New MySerie("X", TypeDeVariable.[Double], "0", "", Xx))
+        mSerieBounds.Add(New MySerie("Y", TypeDeVariable.[Double], "0", "", Yy))
+        mSerieBounds.Add(New MySerie("WIDTH", TypeDeVariable.[Double], "0", "", Width))
+        mSerieBounds.Add(New MySerie("HEIGHT", TypeDeVariable.[Double], "0", "", Height))
 
         g.Restore(G0)
         NewTranslate.Dispose()

@@ -40,7 +40,7 @@ Partial Public Class MyPie
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
         MyBase.New()
-        Back.Color1 = Color.Violet
+        Back.Col1 = Color.Violet
         Back.IsDegrade = False
         Bord.Color1 = Color.SteelBlue
         mSeries.SetDefaultSerie(Type)
@@ -710,7 +710,7 @@ Partial Public Class MyPie
                             pp.AddLine(B2, B3)
                             ' Only the clone is darkened, so the slice's own background keeps its
                             ' colour for the top face and the legend.
-                            mBack.Interieur.Color1 = MyColor.Assombrir(mBack.Interieur.Color1, 100)
+                            mBack.Interieur.Col1 = MyColor.Assombrir(mBack.Interieur.Col1, 100)
                             mBack.Interieur.Draw(g, pp)
                             ' Excluding the outer wall from the clip stops walls drawn later,
                             ' belonging to other slices, from painting over it.

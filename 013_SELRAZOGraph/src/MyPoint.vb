@@ -309,7 +309,7 @@ Imports Selrazo.Config.Déclarations
         Dim FileName As String
         Dim fs As FileStream
         Dim sw As StreamWriter
-        FileName = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+        FileName = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
         FileName += ".xml"
         fs = New FileStream(FileName, FileMode.Create)
         sw = New StreamWriter(fs)
@@ -373,7 +373,7 @@ Imports Selrazo.Config.Déclarations
             Pt.Nom = Nom
             Return Pt
         Else
-            Path = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+            Path = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
             Path = Path + ".xml"
             Pt = MyPoint.OpenPath(Path, Nom)
             If Pt IsNot Nothing Then
@@ -439,7 +439,7 @@ Imports Selrazo.Config.Déclarations
                             BaseName = BaseName.Substring(GetNameSpace().Length)
                             If BaseName.ToUpper = Nom.ToUpper Then
                                 Dim FileName As String
-                                FileName = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+                                FileName = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
                                 FileName = FileName + ".xml"
                                 Dim tx As MyPoint
                                 tx = MyPoint.OpenPath(FileName, Nom)
@@ -687,6 +687,24 @@ Imports Selrazo.Config.Déclarations
     ''' Puce.Back and Puce.Bounds are overwritten for each series and each point. They are saved
     ''' here and restored at the end so the configured style survives drawing.
     ''' </summary>
+    ''' <summary>
+    ''' The label of each point (mLabel, one per value) written at the point, in the values font.
+    ''' </summary>
+    Public Sub DrawValuesLabels(ByVal g As Graphics)
+        Dim GS As System.Drawing.Drawing2D.GraphicsState = g.Save()
+        g.TranslateTransform(RectCentre.Left, RectCentre.Top)
+        For Each kvp As DictionaryEntry In Me.mSeries.mSeries
+            Dim serie As MySerie = kvp.Value
+            If serie.IsNumeric And Me.mSeries.mX.IsNumeric Then
+                For k As Integer = 0 To Math.Min(serie.Count, Me.mSeries.mX.Count) - 1
+                    If serie(k).mIsMissing Or Me.mSeries.mX(k).mIsMissing Then Continue For
+                    Me.PoliceValeurs.Draw(g, Me.mSeries.mLabel.GetLabel(k), CInt(CoordX(CSng(Me.mSeries.mX(k).Valeur))), CInt(CoordY(CSng(serie(k).Valeur))))
+                Next
+            End If
+        Next
+        g.Restore(GS)
+    End Sub
+
     Public Sub DrawPoint(ByVal g As Graphics)
 
         Dim Back As MyBackground

@@ -202,7 +202,7 @@ Partial Public Class MyRadar
         End While
     End Sub
     Public Overrides Function GetXML(ByVal IsHeader As Boolean, ByVal niveau As Integer, ByVal WithData As Boolean) As String
-        Dim SB As New Text.StringBuilder
+        Dim SB As New System.Text.StringBuilder
         If IsHeader Then
             SB.Append("<?xml version='1.0' encoding='UTF-8'?>")
             SB.Append(vbCrLf)
@@ -259,7 +259,7 @@ Partial Public Class MyRadar
 
         ' FileMode.Create overwrites any existing file of that name. Only the style is saved,
         ' because WithData is False.
-        Dim Fichier As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
         Fichier &= ".xml"
 
         Dim stream As New System.IO.FileStream(Fichier, IO.FileMode.Create)
@@ -313,7 +313,7 @@ Partial Public Class MyRadar
             Radar.Nom = Nom
             Return Radar
         Else
-            Dim Fichier As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+            Dim Fichier As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
             Fichier &= ".xml"
             Radar = OpenPath(Fichier, Nom)
             If Radar IsNot Nothing Then
@@ -351,7 +351,7 @@ Partial Public Class MyRadar
                     If A.ToUpper.StartsWith(GetNameSpace.ToUpper) Then
                         A = A.Substring(GetNameSpace.Length)
                         If A.ToUpper = Nom.ToUpper Then
-                            Dim Fichier2 As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+                            Dim Fichier2 As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
                             Fichier2 &= ".xml"
                             Dim Style As MyRadar = OpenPath(Fichier2, Nom)
                             If Style IsNot Nothing Then
@@ -781,6 +781,33 @@ Editor(GetType(MySerieUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)
         End If
 
     End Sub
+    ''' <summary>
+    ''' The name of each branch (mX) written at its end, in the abscissa font.
+    ''' </summary>
+    Public Sub DrawAbscissesLabels(ByVal g As Graphics)
+        Dim GrState As GraphicsState = g.Save
+        g.TranslateTransform(Me.RectCentre.Left, Me.RectCentre.Top)
+        For i As Integer = 0 To Me.mSeries.mX.Count - 1
+            Dim P As PointF = GetCoord2(i)
+            Me.PoliceAbscisses.Draw(g, Me.mSeries.mX.GetLabel(i), CInt(P.X), CInt(P.Y))
+        Next
+        g.Restore(GrState)
+    End Sub
+
+    ''' <summary>
+    ''' The value of each ring written on the first branch, in the abscissa font. DrawGrille calls
+    ''' it inside DrawRadar's translation.
+    ''' </summary>
+    Public Sub DrawGrilleLabels(ByVal g As Graphics)
+        For i As Integer = 0 To GridValues.Count - 1
+            Dim A As MyValue = GridValues(i)
+            If Not A.mIsMissing AndAlso A.Valeur > 0 Then
+                Dim P As PointF = GetCoord2(0, A.Valeur)
+                Me.PoliceAbscisses.Draw(g, GridValues.GetLabel(i), CInt(P.X), CInt(P.Y))
+            End If
+        Next
+    End Sub
+
     Public Sub DrawValuesLabels(ByVal g As Graphics)
         Dim Region As New Region
         Region.MakeEmpty()

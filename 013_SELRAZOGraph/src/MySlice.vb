@@ -40,7 +40,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     ''' and OpenPath use New(False) because New(True) itself calls Open.
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
-        Back.Color1 = Color.Violet
+        Back.Col1 = Color.Violet
         Back.IsDegrade = False
         Bord.Color1 = Color.SteelBlue
         mSeries.SetDefaultSerie(Type)
@@ -717,7 +717,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                             GR.AddArc(R1, R1_R, R_R1 - R1_R)
                             GR.AddLine(PB2, PB1)
                             ' Walls use a darker tone of the slice colour so they read as shading.
-                            Back.Interieur.Color1 = MyColor.Assombrir(Back.Interieur.Color1, 100)
+                            Back.Interieur.Col1 = MyColor.Assombrir(Back.Interieur.Col1, 100)
                             Back.Interieur.Draw(g, GR)
                             Dim Region As New System.Drawing.Region(GR)
                             ' Once drawn, the outer wall is taken out of the clip, so radial walls

@@ -282,7 +282,7 @@ Partial Public Class MySpline
     End Function
     Public Sub SaveXML(ByVal Nom As String)
         Dim FileStream As System.IO.FileStream
-        Dim FilePath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+        Dim FilePath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
         FilePath &= ".xml"
         ' FileMode.Create overwrites an existing file of the same name.
         FileStream = New System.IO.FileStream(FilePath, System.IO.FileMode.Create)
@@ -340,7 +340,7 @@ Partial Public Class MySpline
             mTmp.Nom = Nom
             Return mTmp
         Else
-            Dim FilePath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+            Dim FilePath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
             FilePath &= ".xml"
             Dim A As MySpline = OpenPath(FilePath, Nom)
             If A IsNot Nothing Then
@@ -388,7 +388,7 @@ Partial Public Class MySpline
                     If NewNom.ToUpper.StartsWith(GetNameSpace.ToUpper) Then
                         NewNom = NewNom.Substring(GetNameSpace.Length)
                         If NewNom.ToUpper() = Nom.ToUpper Then
-                            Dim FilePath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+                            Dim FilePath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
                             FilePath &= ".xml"
                             Dim A As MySpline = OpenPath(FilePath, Nom)
                             If A IsNot Nothing Then
@@ -542,8 +542,8 @@ Partial Public Class MySpline
             mTension = Value
         End Set
     End Property
-    <TypeConverter(GetType(Dessin.TypeConverters.MyPuceConverter))>
-    <Editor(GetType(Dessin.TypeConverters.MyPuceUITypeEditor), GetType(System.Drawing.Design.UITypeEditor))>
+    <TypeConverter(GetType(Utilities.Dessin.TypeConverters.MyPuceConverter))>
+    <Editor(GetType(Utilities.Dessin.TypeConverters.MyPuceUITypeEditor), GetType(System.Drawing.Design.UITypeEditor))>
     <Category("Apparence")>
     <Description("Puce")>
     Public Property Puce() As MyPuce Implements IPuceable.Puce
@@ -692,10 +692,10 @@ Partial Public Class MySpline
 
         ' IsOnObject and GetFirstPoint need exactly these four series. Until the first draw the
         ' count is not 4, so no point can be hit.
-        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.LNombreReel, "0", "", mX))
-        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.LNombreReel, "0", "", mY))
-        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.LNombreReel, "0", "", mWidth))
-        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.LNombreReel, "0", "", mHeight))
+        mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", mX))
+        mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", mY))
+        mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", mWidth))
+        mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", mHeight))
         g.Restore(mGS)
         mMatrix.Dispose()
     End Sub
@@ -917,11 +917,11 @@ Partial Public Class MySpline
         Else
             mSerie = New MySerie
             mSerie.Nom = "Serie1"
-            mSerie.mT = parseur.MyVariable.TypeDeVariable.LNombreReel
+            mSerie.mT = parseur.MyVariable.TypeDeVariable.[Double]
             mSeries.mX.Clear()
         End If
-        mSeries.mX.Add(New MyValue(CStr(Pt.X), parseur.MyVariable.TypeDeVariable.LNombreReel))
-        mSerie.Add(New MyValue(CStr(Pt.Y), parseur.MyVariable.TypeDeVariable.LNombreReel))
+        mSeries.mX.Add(New MyValue(CStr(Pt.X), parseur.MyVariable.TypeDeVariable.[Double]))
+        mSerie.Add(New MyValue(CStr(Pt.Y), parseur.MyVariable.TypeDeVariable.[Double]))
     End Sub
 
     Public Overrides Function Clone() As Object

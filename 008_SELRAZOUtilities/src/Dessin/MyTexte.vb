@@ -1823,6 +1823,37 @@ Partial Public Class MyTexte
     Next
   End Sub
 
+  ''' <summary>
+  ''' Reads back what WriteBytes writes, starting at its first 255 marker, and returns the index
+  ''' just past the record.
+  ''' </summary>
+  Public Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As Integer
+    Dim NomPolice As String = ""
+    Index = GetStringFromBytes(B, Index + 4, mMacroTexte)
+    Index = GetStringFromBytes(B, Index, Texte)
+    Index = GetStringFromBytes(B, Index, mFormat)
+    Index = GetStringFromBytes(B, Index, NomPolice)
+    F = New Font(NomPolice, CSng(BitConverter.ToDouble(B, Index)), CType(BitConverter.ToInt16(B, Index + 8), FontStyle))
+    Align = CType(BitConverter.ToInt16(B, Index + 10), StringAlignment)
+    Angle = BitConverter.ToInt16(B, Index + 12)
+    mPosText = CType(BitConverter.ToInt16(B, Index + 14), TypePositionTexte)
+    mBackType = CType(BitConverter.ToInt16(B, Index + 16), TypeBackground)
+    mOffset = New Point(BitConverter.ToInt16(B, Index + 18), BitConverter.ToInt16(B, Index + 20))
+    mMarge = New Size(BitConverter.ToInt16(B, Index + 22), BitConverter.ToInt16(B, Index + 24))
+    mSize = New SizeF(BitConverter.ToInt16(B, Index + 26), BitConverter.ToInt16(B, Index + 28))
+    Dim ByteProp() As Boolean = MyConvert.GetBool(B(Index + 30))
+    IsTitre = ByteProp(0)
+    IsArc = ByteProp(1)
+    Index += 31
+    BackTexte.Interieur = MyInterieur.GetFromBytes(B, Index)
+    BackTexte.Bord = MyBord.GetFromBytes(B, Index)
+    Back.Interieur = MyInterieur.GetFromBytes(B, Index + 100)
+    Back.Bord = MyBord.GetFromBytes(B, Index + 100)
+    Fleche.Interieur = MyInterieur.GetFromBytes(B, Index + 200)
+    Index = Arc.GetFromBytes(B, Index + 300)
+    Return Index + 100 + 4
+  End Function
+
   ' Retourne le nombre de byte lu donc da taille de la chaine
   Private Function GetStringFromBytes(ByVal B() As Byte, ByVal Index As Integer, ByRef Str As String) As Integer
     ' Returns the index just past the string, not its length: a 3-character string read from index

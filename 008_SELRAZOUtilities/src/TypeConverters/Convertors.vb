@@ -180,6 +180,25 @@ Namespace TypeConverters
 
     End Class
 
+    ''' <summary>
+    ''' Shows one MySerie by its name, as MySeriesConverter shows a collection. Text is refused, so
+    ''' the values are changed only through MySerieUITypeEditor.
+    ''' </summary>
+    Public Class MySerieConverter : Inherits TypeConverter
+
+        Public Overloads Overrides Function CanConvertFrom(ByVal context As ITypeDescriptorContext, ByVal sourceType As Type) As Boolean
+            If sourceType Is GetType(String) Then Return False
+            Return MyBase.CanConvertFrom(context, sourceType)
+        End Function
+
+        Public Overloads Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
+            If destinationType Is GetType(String) AndAlso TypeOf value Is MySerie Then
+                Return CType(value, MySerie).mNom
+            End If
+            Return MyBase.ConvertTo(context, culture, value, destinationType)
+        End Function
+
+    End Class
 #End Region
 
 

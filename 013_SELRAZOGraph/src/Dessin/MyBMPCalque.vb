@@ -400,8 +400,8 @@ Namespace Dessin
         Public Sub New()
             ' The background defaults to a vertical gradient between the tool window colours from
             ' the configuration.
-            mBack.Interieur.Color1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Col1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical

@@ -131,7 +131,7 @@ Namespace Formats
             Graph.BMP_WIDTH = BitConverter.ToInt32(B, 64)
             Graph.BMP_HEIGHT = BitConverter.ToInt32(B, 68)
             Graph.mRapportImpression = CSng(BitConverter.ToDouble(B, 72))
-            Graph.HasMarge = Selrazo.Utilities.Formats.MSH.MyConvert.GetBool(B(80))(0)
+            Graph.HasMarge = Config.Formats.MSH.MyConvert.GetBool(B(80))(0)
             Dim M As Short = BitConverter.ToInt16(B, 81)
             Dim Index As Integer = 83
             OrderList.Clear()
@@ -141,7 +141,7 @@ Namespace Formats
                 ' A legend layer is written with the type and group of its item, after the item's.
                 If OrderList.Contains(Nom) Then Nom = "Legende " & Nom
                 OrderList.Add(Nom)
-                OrderBool.Add(Selrazo.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 3))(0))
+                OrderBool.Add(Config.Formats.MSH.MyConvert.GetBool(B(Index + 3))(0))
                 Index += 4
             Next
             Return Index
@@ -219,7 +219,7 @@ Namespace Formats
             ' Eight flags are packed into one byte. Only bl(0) is set; the others stay False.
             Dim bl(7) As Boolean
             bl(0) = Gr.HasMarge
-            B(80) = Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl)
+            B(80) = Config.Formats.MSH.MyConvert.BoolToByte(bl)
             FWMMG.Write(B)
 
             ' The layer count is an Int16. More than 32767 layers throws on conversion.
@@ -253,7 +253,7 @@ Namespace Formats
 
                     FWMMG.Write(Num)
                     FWMMG.Write(T1)
-                    FWMMG.Write(Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl))
+                    FWMMG.Write(Config.Formats.MSH.MyConvert.BoolToByte(bl))
                 End If
             Next
 

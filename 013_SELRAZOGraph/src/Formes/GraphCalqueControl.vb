@@ -241,7 +241,7 @@ Partial Public Class GraphCalqueControl
 
     Private Sub C_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
         ' IsLock stays set for the whole drag so that no rebuild or redraw runs meanwhile; every
         ' MouseUp path ends in ClearTempCalque, which releases it.
         IsLock = True
@@ -280,7 +280,7 @@ Partial Public Class GraphCalqueControl
 
     Private Sub C_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        If e.Button <> Windows.Forms.MouseButtons.Left Then
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then
             ClearTempCalque()
             Exit Sub
         End If
@@ -348,7 +348,7 @@ Partial Public Class GraphCalqueControl
         If VerifHasChanged() Then
             Exit Sub
         End If
-        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
         Dim c As MyCalque
         If TypeOf (sender) Is CheckBox Then
             c = DirectCast(DirectCast(sender, CheckBox).Parent, MyCalque)

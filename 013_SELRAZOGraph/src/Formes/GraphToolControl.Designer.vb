@@ -179,7 +179,7 @@ Partial Class GraphToolControl
         Me.Splitter2.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Splitter2.Location = New System.Drawing.Point(0, 424)
         Me.Splitter2.Name = "Splitter2"
-        Me.Splitter2.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Vertical
+        Me.Splitter2.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Haut
         Me.Splitter2.Size = New System.Drawing.Size(184, 8)
         Me.Splitter2.TabIndex = 1
         Me.Splitter2.TabStop = False

@@ -461,8 +461,8 @@ Partial Public Class GraphToolControl
     End Sub
 
     Private Sub Splitter2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Splitter2.MouseUp
-        ' The tree panel is shown only while the splitter orientation is Vertical.
-        If Splitter2.Orientation = MySplitterHorizontal.Oriente.Vertical Then
+        ' The tree panel is shown only while the splitter orientation is Haut.
+        If Splitter2.Orientation = MySplitterHorizontal.Oriente.Haut Then
             Me.Panel2.Visible = True
         Else
             Me.Panel2.Visible = False

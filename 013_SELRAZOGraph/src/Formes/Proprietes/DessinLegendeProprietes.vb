@@ -70,6 +70,22 @@ Public Class DessinLegendeProprietes
 
         IsLegende.Checked = mLeg.IsLegende
     End Sub
+    ''' <summary>
+    ''' Writes the controls back into the legend and redraws the preview, except while Load fills
+    ''' them.
+    ''' </summary>
+    Private Sub ReInitProprietes()
+        If Lock Then Exit Sub
+        mLeg.mEspacePuce = CShort(Espace.Value)
+        mLeg.mPosition = New Point(CInt(PosX.Value), CInt(PosY.Value))
+        mLeg.mSizePuce = New Size(CInt(LPuce.Value), CInt(HPuce.Value))
+        If Puce.Text <> "" Then mLeg.Puce = CType([Enum].Parse(GetType(MyLegend.TypeDePuce), Puce.Text), MyLegend.TypeDePuce)
+        mLeg.mMargeGaucheDroite = New Point(CInt(MargeGauche.Value), CInt(MargeDroite.Value))
+        mLeg.mMargeHautBas = New Point(CInt(MargeHaut.Value), CInt(MargeBas.Value))
+        mLeg.IsLegende = IsLegende.Checked
+        P.Invalidate()
+    End Sub
+
     Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles P.Paint
         Dim LL As MyLegend = CType(mLeg.Clone, MyLegend)
         ' The sample is centered in the preview box, e.g. 366 x 301 gives 183, 150.5.

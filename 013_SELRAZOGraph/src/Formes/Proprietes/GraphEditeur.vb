@@ -93,11 +93,11 @@ Namespace Formes.Proprietes
         Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
             ' Setting DialogResult closes the form when it is shown modally. Appliquer returns OK
             ' and Fermer returns Cancel.
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End Sub
 
         Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         End Sub
 
         Private Sub Graphique_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
@@ -118,7 +118,7 @@ Namespace Formes.Proprietes
             Dim BO As New SaveFile
             BO.InitialDirectory = Déclarations.CONFIG.GENERAL.Libs("WORK")
             BO.Filter = "Graphique Cynorel (*.mmg)|*.mmg"
-            If BO.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If BO.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 SaveATTRIBUTS(BO.FileName)
             End If
 
@@ -137,7 +137,7 @@ Namespace Formes.Proprietes
             Dim BO As New OpenFile
             BO.InitialDirectory = Déclarations.CONFIG.GENERAL.Libs("WORK")
             BO.Filter = "Graphique Cynorel (*.mmg)|*.mmg"
-            If BO.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If BO.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 LoadATTRIBUTS(BO.FileName)
             End If
 
@@ -155,7 +155,7 @@ Namespace Formes.Proprietes
             Dim BO As New OpenFile
             BO.InitialDirectory = Déclarations.CONFIG.GENERAL.Libs("WORK")
             BO.Filter = "Graphique Cynorel (*.mmg)|*.mmg"
-            If BO.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If BO.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 SuperposeATTRIBUTS(BO.FileName)
             End If
 
@@ -263,7 +263,7 @@ Namespace Formes.Proprietes
             Dim BO As New SaveFile
             BO.Filter = "Graphique (*." & Ext.ToLower & ")|*." & Ext.ToLower
 
-            If BO.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If BO.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 Dim Im As Imaging.ImageFormat = Imaging.ImageFormat.Bmp
                 Select Case Ext.ToUpper
                     Case "BMP"
@@ -291,7 +291,7 @@ Namespace Formes.Proprietes
             Dim BO As New SaveFile
             BO.Filter = "Graphique (*." & Ext.ToLower & ")|*." & Ext.ToLower
 
-            If BO.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If BO.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 Dim Im As Imaging.ImageFormat = Imaging.ImageFormat.Bmp
                 Select Case Ext.ToUpper
                     Case "BMP"

@@ -55,7 +55,7 @@ Public Class MyBarreProprietes
         Button8.IsBack = True
         Button8.Back = mBarre.mBack.Clone
 
-        Is3D.Checked = (mBarre.mTypeBarre = Formes.MyBarre.TypeDeBarre.Barre3D)
+        Is3D.Checked = (mBarre.mTypeBarre = MyBarre.TypeDeBarre.Barre3D)
         Epaisseur3D.Value = mBarre.mRapport3D
         Largeur.Text = mBarre.Largeur.ToString
         IsSchema.Checked = mBarre.mIsSchema
@@ -71,9 +71,9 @@ Public Class MyBarreProprietes
         ' Events raised while the form is being filled must not overwrite mBarre.
         If Lock Then Exit Sub
         If (Is3D.Checked) Then
-            mBarre.mTypeBarre = Formes.MyBarre.TypeDeBarre.Barre3D
+            mBarre.mTypeBarre = MyBarre.TypeDeBarre.Barre3D
         Else
-            mBarre.mTypeBarre = Formes.MyBarre.TypeDeBarre.Flat
+            mBarre.mTypeBarre = MyBarre.TypeDeBarre.Flat
         End If
         mBarre.mIsSchema = IsSchema.Checked
         mBarre.mIsValuesLabel = IsValeur.Checked

@@ -49,7 +49,7 @@ Public Class MyDataSourceProprietes
             Dimensions.Text = ""
             Groupes.Text = ""
         Else
-            Table.Text = Fonctions.Get_Librairie_Dot_Nom_FromFile(mS.DataSource.Table.Fichier)
+            Table.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(mS.DataSource.Table.Fichier)
             Abscisses.Text = mS.DataSource.mX
             Series.Text = mS.DataSource.ToStringSeries
             Labels.Text = mS.DataSource.mLabel
