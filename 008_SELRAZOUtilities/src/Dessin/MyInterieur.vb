@@ -174,8 +174,10 @@ Partial Public Class MyInterieur
 
     ''' <summary>
     ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+    ''' The icon of the fill starts empty.
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
+        mIcone = New MyBackIcone
         If HasInit Then
             Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
             If B IsNot Nothing Then

@@ -18,9 +18,11 @@ Implements ICloneable
  Private CBounds As RectangleF
 #Region "Constructeurs"
   ''' <summary>
-  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' True copies the catalogue entry "Defaut"; False keeps the starting values, as Clone needs: an
+  ''' empty fill and border.
   ''' </summary>
   Public Sub New(ByVal HasInit As Boolean)
+      mBack = New MyBackground(False)
       If HasInit Then
           Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
           If B IsNot Nothing Then

@@ -310,9 +310,20 @@ Partial Public Class MyTexte
   Private mLastSyntaxeApplied As String
 
   ''' <summary>
-  ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+  ''' True copies the catalogue entry "Defaut"; False keeps the starting values, as Clone needs:
+  ''' empty texts, Arial 10 centred, empty fills, arrow and arc.
   ''' </summary>
   Public Sub New(ByVal HasInit As Boolean)
+      mMacroTexte = ""
+      Texte = ""
+      mFormat = ""
+      mFiltre = ""
+      Align = StringAlignment.Center
+      F = New Font("Arial", 10)
+      Arc = New MyTexteArc
+      Back = New MyBackground(False)
+      BackTexte = New MyBackground(False)
+      mFleche = New MyFleche(False)
       If HasInit Then
           Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
           If B IsNot Nothing Then
