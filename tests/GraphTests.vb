@@ -17,13 +17,15 @@ Imports Xunit
 Public Class GraphTests
 
     ''' <summary>
-    ''' Points the WORK, TEMP and COULEURS libraries at a new empty folder, in the culture the
-    ''' program runs in.
+    ''' Points the program's folder and the WORK, TEMP and COULEURS libraries at a new empty
+    ''' folder, in the culture the program runs in.
     ''' </summary>
     Private Shared Function Bibliotheque() As String
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
         Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoGraph_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(D)
+        Déclarations.AppRacine = D
+        Déclarations.CONFIG.GENERAL.mAppRacine = D
         For Each L As String In New String() {"WORK", "TEMP", "COULEURS"}
             Déclarations.CONFIG.GENERAL.mLibs.Remove(L)
             Déclarations.CONFIG.GENERAL.mLibs.Add(L, D)

@@ -60,7 +60,7 @@ Imports System.IO
         Me.mMargeHautBas = New Point(5, 5)
         Me.mMargeGaucheDroite = New Point(5, 5)
         Me.mPosition = New Point(10, 10)
-        If HasInit AndAlso NomExist("Defaut") Then
+        If HasInit AndAlso NomExist("Defaut") AndAlso Open("Defaut") IsNot Nothing Then
             Me.GetProprietesFromOpen(Open("Defaut"))
         End If
     End Sub
@@ -70,7 +70,7 @@ Imports System.IO
     ''' </summary>
     Sub New(ByVal Nom As String)
         Me.New(False)
-        If NomExist(Nom) Then
+        If NomExist(Nom) AndAlso Open(Nom) IsNot Nothing Then
             Me.GetProprietesFromOpen(Open(Nom))
         End If
     End Sub

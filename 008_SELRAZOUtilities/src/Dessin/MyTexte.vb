@@ -333,9 +333,11 @@ Partial Public Class MyTexte
       End If
   End Sub
   ''' <summary>
-  ''' A catalogue name copies a clone of that entry; any other name keeps the field initialisers.
+  ''' A catalogue name copies a clone of that entry; any other name keeps the starting values of
+  ''' New(False).
   ''' </summary>
   Public Sub New(ByVal Nom As String)
+    Me.New(False)
     If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
       Dim B As MyXMLObjectFactory = CType(MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone, MyXMLObjectFactory)
       Me.Nom = B.Nom

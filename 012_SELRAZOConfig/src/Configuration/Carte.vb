@@ -65,7 +65,7 @@ Public Class Carte
     ''' <summary>
     ''' Used as the divisor in GetRapportResolution96, so it must not be zero for a finite ratio.
     ''' </summary>
-    Public ImageResolution As Integer '96 ;72 ; 120
+    Public ImageResolution As Integer = 96 '96 ;72 ; 120
 
 
     'Cette variable et celles qui suivent sont reprises depuis le Theme lors de la creation de la Carte
