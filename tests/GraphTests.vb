@@ -68,7 +68,8 @@ Public Class GraphTests
         TableVentes(D)
         Dim GR As New GraphControl
         GR.NouveauGraph()
-        ProcGraph(GR, "Series Type=Barre Table=WORK.ventes Vars=A,B VarX=X",
+        ProcGraph(GR, "MinMax XMin=2000 XMax=2004 YMin=0 YMax=14",
+                      "Series Type=Barre Table=WORK.ventes Vars=A,B VarX=X",
                       "Barres Width=0.4 IsValueLabel",
                       "Titre Texte='Ventes' X=200 Y=20",
                       "SaveAs Fichier=WORK.ventes PNG MMG Width=400 Height=300")
@@ -81,6 +82,82 @@ Public Class GraphTests
             Assert.Equal(New Size(400, 300), Image.Size)
         End Using
         Assert.True(File.Exists(Path.Combine(D, "ventes.mmg")))
+    End Sub
+
+    <Fact>
+    Public Sub MmgEnregistrePuisRelu()
+        Dim D As String = Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=10",
+                      "Series Type=Ligne XValues=1,2,3 YValues=2,5,3",
+                      "Series Type=Barre YValues=4,6,8",
+                      "Titre Texte='Essai'")
+        Dim Fichier As String = Path.Combine(D, "essai.mmg")
+        GR.Graph.SaveAs(Fichier)
+
+        Dim Relu As New GraphControl
+        Relu.OuvrirGraph(Fichier)
+        Dim G As MyGraph = Relu.Graph
+        Assert.Equal(New PointF(0, 0), G.Min)
+        Assert.Equal(New PointF(4, 10), G.Max)
+        Dim L As MyLigne = CType(G.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
+        Assert.Equal("2,5,3", CType(L.mSeries.mSeries.Item("Serie_1"), Selrazo.Utilities.MySerie).GetListeValues)
+        Assert.Equal("1,2,3", L.mSeries.mX.GetListeValues)
+        Assert.Equal(3, CType(G.mItems.GetGraphItem(IGraphItem.TypeItem.Barre, 0), MyBarre).mSeries.mSeries.Item("Serie_1").Count)
+        Assert.Equal("Essai", CType(G.mItems.GetGraphItem(IGraphItem.TypeItem.Titre, 0), MyLabelTitre).Texte.MacroTexte)
+    End Sub
+
+    <Fact>
+    Public Sub ExportPngALaTailleDemandee()
+        Dim D As String = Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=10", "Series Type=Barre YValues=9,9,9")
+        Dim G As MyGraph = GR.Graph
+        Dim Taille As New Size(G.BMP_WIDTH, G.BMP_HEIGHT)
+        Dim Fichier As String = Path.Combine(D, "export.png")
+        G.SaveBMP(Fichier, ImageFormat.Png, 320, 200)
+        Using Image As New Bitmap(Fichier)
+            Assert.Equal(New Size(320, 200), Image.Size)
+            ' The middle bar stands in the middle of the picture, drawn in its scheme colour.
+            Assert.NotEqual(Color.White.ToArgb, Image.GetPixel(160, 120).ToArgb)
+        End Using
+        Assert.Equal(Taille, New Size(G.BMP_WIDTH, G.BMP_HEIGHT))
+    End Sub
+
+    <Fact>
+    Public Sub UneOptionFautiveArreteLaProcedure()
+        Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        Dim Ex As InvalidCastException = Assert.Throws(Of InvalidCastException)(Sub() ProcGraph(GR, "Series Type=Barre YValues=1,2", "Select Type=Barre Groupe=3", "Series Type=Ligne YValues=3,4"))
+        Assert.Contains("Option SELECT", Ex.Message)
+        Assert.Contains("N°3 n'existent pas", Ex.Message)
+        ' The options before the faulty one were applied, the ones after it were not.
+        Assert.True(GR.Graph.mItems.GroupeExiste(IGraphItem.TypeItem.Barre, 0))
+        Assert.False(GR.Graph.mItems.GroupeExiste(IGraphItem.TypeItem.Ligne, 0))
+        ' A series needs values, from a table or given in the option.
+        Ex = Assert.Throws(Of InvalidCastException)(Sub() ProcGraph(GR, "Series Type=Ligne"))
+        Assert.Contains("VAR", Ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub AnnulerPuisRetablir()
+        Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "Series Type=Barre YValues=1,2")
+        GR.Graph.SaveSnapshot()
+        ProcGraph(GR, "Series Type=Ligne XValues=1,2 YValues=3,4")
+        GR.Graph.SaveSnapshot()
+        GR.Undo()
+        Assert.False(GR.Graph.mItems.GroupeExiste(IGraphItem.TypeItem.Ligne, 0))
+        Assert.True(GR.Graph.mItems.GroupeExiste(IGraphItem.TypeItem.Barre, 0))
+        Assert.True(GR.Graph.RedoEnabled)
+        GR.Redo()
+        Dim L As MyLigne = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
+        Assert.Equal("3,4", CType(L.mSeries.mSeries.Item("Serie_1"), Selrazo.Utilities.MySerie).GetListeValues)
     End Sub
 
 End Class
