@@ -7,6 +7,7 @@ Imports Selrazo.Config.Configuration
 Imports Selrazo.Data
 Imports Selrazo.Graph
 Imports Selrazo.Parseur
+Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -158,6 +159,46 @@ Public Class GraphTests
         GR.Redo()
         Dim L As MyLigne = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
         Assert.Equal("3,4", CType(L.mSeries.mSeries.Item("Serie_1"), Selrazo.Utilities.MySerie).GetListeValues)
+    End Sub
+
+    <Fact>
+    Public Sub EditeurEnregistreParSonMenuFichier()
+        Dim D As String = Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "Series Type=Barre YValues=2,3")
+        Dim F As New Formes.Proprietes.GraphEditeur(GR.Graph)
+        F.Show()
+        Dim Fichier As String = Path.Combine(D, "editeur.mmg")
+        F.GR.Graph.Fichier = Fichier
+        Dim Menu As ToolStripMenuItem = CType(F.MainMenuStrip.Items(0), ToolStripMenuItem)
+        ' Enregistrer sits at the position MenuFichier_Click saves on, the export formats under
+        ' Exporter.
+        Menu.ShowDropDown()
+        Menu.DropDownItems(2).PerformClick()
+        Assert.True(File.Exists(Fichier))
+        Assert.Equal(5, CType(Menu.DropDownItems(5), ToolStripMenuItem).DropDownItems.Count)
+        F.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ProprietesDesPointsMontrentLeurApercu()
+        Bibliotheque()
+        Dim F As New Formes.Proprietes.MyPointProprietes(New MyPoint)
+        F.Show()
+        Dim P As Control = F.Controls.Find("P", True)(0)
+        Using B As New Bitmap(P.Width, P.Height)
+            P.DrawToBitmap(B, New Rectangle(0, 0, P.Width, P.Height))
+            Dim Couleurs As New HashSet(Of Integer)
+            For x As Integer = 0 To B.Width - 1 Step 4
+                For y As Integer = 0 To B.Height - 1 Step 4
+                    Couleurs.Add(B.GetPixel(x, y).ToArgb)
+                Next
+            Next
+            ' The sample series are drawn in the scheme's colours over the frame.
+            Assert.True(Couleurs.Count > 3)
+        End Using
+        F.Close()
     End Sub
 
 End Class
