@@ -930,7 +930,7 @@ Partial Public Class MyGraph
         AddItem(ObjLab)
     End Sub
     '
-    Public Sub Axes(ByVal AxeDesX As Single, ByVal AxeDesY As Single)
+    Public Sub Axes(Optional ByVal AxeDesX As Single = 0, Optional ByVal AxeDesY As Single = 0)
         Dim ObjAxeX As New MyAbscisse
         Dim AxeX As New ArrayList
         AxeX.Add(AxeDesX)
