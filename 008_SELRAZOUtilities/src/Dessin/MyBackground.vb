@@ -427,7 +427,7 @@ Public Class MyBackground
     Public Overrides Function IsInterne() As Boolean
         If Me.Nom <> "" And Me.IsNamed Then
             Dim I As InternalEnum = InternalEnum.None
-            [Enum].TryParse(Of InternalEnum)(Me.Nom, True, I)
+            If Not [Enum].TryParse(Of InternalEnum)(Me.Nom, True, I) Then I = InternalEnum.None
             If I <> InternalEnum.None Then
                 Return True
             End If

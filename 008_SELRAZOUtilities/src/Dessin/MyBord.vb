@@ -897,7 +897,7 @@ Namespace Dessin
             ' Only named borders can be internal.
             If Nom <> "" And IsNamed() Then
                 Dim IntE = InternalEnum.None
-                [Enum].TryParse(Of InternalEnum)(Nom, True, IntE)
+                If Not [Enum].TryParse(Of InternalEnum)(Nom, True, IntE) Then IntE = InternalEnum.None
                 If IntE <> InternalEnum.None Then Return True
             End If
             Return False

@@ -279,7 +279,7 @@ Namespace Dessin
         Public Overrides Function IsInterne() As Boolean
             If Nom <> "" And IsNamed() Then
                 Dim rEI As InternalEnum = InternalEnum.None
-                [Enum].TryParse(Nom, True, rEI)
+                If Not [Enum].TryParse(Nom, True, rEI) Then rEI = InternalEnum.None
                 If rEI <> InternalEnum.None Then
                     Return True
                 End If

@@ -961,7 +961,7 @@ Partial Public Class MyInterieur
     Public Overrides Function IsInterne() As Boolean
         If Nom <> "" And IsNamed() Then
             Dim I As InternalEnum = InternalEnum.None
-            [Enum].TryParse(Nom, True, I)
+            If Not [Enum].TryParse(Nom, True, I) Then I = InternalEnum.None
             If I <> InternalEnum.None Then
                 Return True
             End If

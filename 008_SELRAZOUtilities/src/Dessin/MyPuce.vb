@@ -171,7 +171,7 @@ End Enum
   Dim I As InternalEnum
   If Me.Nom <> "" And Me.IsNamed Then
    I = InternalEnum.None
-   [Enum].TryParse(Of InternalEnum)(Nom, True, I)
+   If Not [Enum].TryParse(Of InternalEnum)(Nom, True, I) Then I = InternalEnum.None
    If I <> InternalEnum.None Then
     Return True
    End If

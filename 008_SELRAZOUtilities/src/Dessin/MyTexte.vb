@@ -1949,7 +1949,7 @@ Partial Public Class MyTexte
       Dim internalEnumVal As InternalEnum = InternalEnum.None
       ' Parsing is case-insensitive, and Enum.TryParse also accepts numeric strings, so a name
       ' like "5" counts as internal. "None" itself parses to None and is not internal.
-      [Enum].TryParse(Nom, True, internalEnumVal)
+      If Not [Enum].TryParse(Nom, True, internalEnumVal) Then internalEnumVal = InternalEnum.None
       If Not internalEnumVal = InternalEnum.None Then
         Return True
       End If

@@ -314,7 +314,7 @@ Namespace Schemas
         Public Overrides Function IsInterne() As Boolean
             If Me.Nom <> "" And Me.IsNamed Then
                 Dim intrn As InternalEnum = InternalEnum.None
-                [Enum].TryParse(Me.Nom, True, intrn)
+                If Not [Enum].TryParse(Me.Nom, True, intrn) Then intrn = InternalEnum.None
                 If intrn <> InternalEnum.None Then
                     Return True
                 End If

@@ -304,7 +304,7 @@ Public Class MySchemaCouleur
         If nom <> "" And IsNamed() Then
             Dim s As InternalEnum = InternalEnum.None
             ' The name is matched ignoring case.
-            [Enum].TryParse(nom, True, s)
+            If Not [Enum].TryParse(nom, True, s) Then s = InternalEnum.None
             If s <> InternalEnum.None Then
                 Return True
             End If

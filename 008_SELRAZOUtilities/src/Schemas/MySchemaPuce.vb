@@ -293,7 +293,7 @@ Namespace Schemas
     Public Overrides Function IsInterne() As Boolean
       If Me.Nom <> "" And IsNamed() Then
         Dim Int As InternalEnum = InternalEnum.None
-        [Enum].TryParse(Me.Nom, True, Int)
+        If Not [Enum].TryParse(Me.Nom, True, Int) Then Int = InternalEnum.None
         If Int <> InternalEnum.None Then Return True
       End If
       Return False
