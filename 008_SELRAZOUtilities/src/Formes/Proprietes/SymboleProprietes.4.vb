@@ -640,8 +640,8 @@ Partial Public Class SymboleProprietes
                 ElseIf Fichier.Text <> "" Then
                     ' For C:\Sym\a.mis this gives MyDir C:\Sym and MyfFichier \a.mis. The file
                     ' part keeps the leading backslash.
-                    Dim MyDir As String = Fichier.Text.Substring(0, Fichier.Text.LastIndexOf("\"))
-                    Dim MyfFichier As String = Fichier.Text.Substring(Fichier.Text.LastIndexOf("\"))
+                    Dim MyDir As String = IO.Path.GetDirectoryName(Fichier.Text)
+                    Dim MyfFichier As String = IO.Path.GetFileName(Fichier.Text)
                     If IO.Directory.Exists(MyDir) And MyfFichier <> "" Then
                         mS.Save(Fichier.Text)
                     Else
