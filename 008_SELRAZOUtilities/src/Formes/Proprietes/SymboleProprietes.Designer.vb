@@ -36,7 +36,7 @@ Partial Class SymboleProprietes
     Friend WithEvents P16 As System.Windows.Forms.PictureBox
     'Requis par le Concepteur Windows Form
     ''' <summary>
-    ''' The editor's window: the tool buttons (their Tag names the action) in two bands, the drawing
+    ''' The editor's content, in PanelControls: the tool buttons (their Tag names the action) in two bands, the drawing
     ''' P, the file, opening and saving buttons, rotation, tension and quality, the lists of items and
     ''' groups, the 32 and 16 pixel previews, the mode label and OK / Annuler.
     ''' </summary>
@@ -365,7 +365,7 @@ Partial Class SymboleProprietes
         Me.Fermer.Text = "Annuler"
         ' Form
         Me.ClientSize = New System.Drawing.Size(894, 606)
-        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.HoverButtonBand1, Me.HBBand1, Me.P, Me.Label2, Me.Fichier, Me.Button2, Me.Button7, Me.Button3, Me.Button8, Me.Label3, Me.Rotation, Me.Label4, Me.Tension, Me.Label5, Me.Qualite, Me.ListItem, Me.ListGroupes, Me.Button5, Me.Button6, Me.Button4, Me.PPetit, Me.Label6, Me.P16, Me.Label7, Me.Label1, Me.Button1, Me.Fermer})
+        Me.PanelControls.Controls.AddRange(New System.Windows.Forms.Control() {Me.HoverButtonBand1, Me.HBBand1, Me.P, Me.Label2, Me.Fichier, Me.Button2, Me.Button7, Me.Button3, Me.Button8, Me.Label3, Me.Rotation, Me.Label4, Me.Tension, Me.Label5, Me.Qualite, Me.ListItem, Me.ListGroupes, Me.Button5, Me.Button6, Me.Button4, Me.PPetit, Me.Label6, Me.P16, Me.Label7, Me.Label1, Me.Button1, Me.Fermer})
         Me.Name = "SymboleProprietes"
         Me.Text = "Symbole"
         Me.ResumeLayout(False)
