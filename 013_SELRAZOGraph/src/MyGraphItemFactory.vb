@@ -3,7 +3,7 @@ Imports System.Drawing.Text
 
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports System.Xml.XPath

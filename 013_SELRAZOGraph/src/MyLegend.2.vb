@@ -3,7 +3,7 @@ Imports SELRAZO.Utilities.Dessin
 Imports SELRAZO.Utilities.Schemas
 Imports System.IO
 Imports System.Xml.XPath
-Imports SELRAZO.Utilities.Formats.MSH
+Imports SELRAZO.Config.Formats.MSH
 Imports System.Text
 
 <Serializable()> Partial Public Class MyLegend

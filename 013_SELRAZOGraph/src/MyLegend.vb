@@ -220,7 +220,7 @@ Imports System.IO
         ' False.
         Dim Temp(7) As Boolean
         Temp(0) = Me.mIsLegende
-        FW.Write(Utilities.Formats.MSH.MyConvert.BoolToByte(Temp))
+        FW.Write(Config.Formats.MSH.MyConvert.BoolToByte(Temp))
         Dim buffer(99) As Byte
         FW.Write(buffer)
         FW.Write(CByte(255))

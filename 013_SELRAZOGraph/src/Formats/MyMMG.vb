@@ -191,7 +191,7 @@ Namespace Formats
             ' Eight flags are packed into one byte. Only bl(0) is set; the others stay False.
             Dim bl(7) As Boolean
             bl(0) = Gr.HasMarge
-            B(80) = Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl)
+            B(80) = Selrazo.Config.Formats.MSH.MyConvert.BoolToByte(bl)
             FWMMG.Write(B)
 
             ' The layer count is an Int16. More than 32767 layers throws on conversion.
@@ -225,7 +225,7 @@ Namespace Formats
 
                     FWMMG.Write(Num)
                     FWMMG.Write(T1)
-                    FWMMG.Write(Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl))
+                    FWMMG.Write(Selrazo.Config.Formats.MSH.MyConvert.BoolToByte(bl))
                 End If
             Next
 

@@ -14,7 +14,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 Imports SELRAZO.Parseur.GeoProjections
-Imports SELRAZO.Utilities.Geometrie
+Imports SELRAZO.Config.Geometrie
 Imports SELRAZO.Utilities.Réseau
 Imports SELRAZO.Utilities
 Imports SELRAZO.Parseur

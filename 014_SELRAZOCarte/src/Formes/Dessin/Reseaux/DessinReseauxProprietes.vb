@@ -3,7 +3,7 @@ Imports System.Drawing.Drawing2D
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Couches
 Imports System.Threading
-Imports Selrazo.Utilities.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Config
 Imports Selrazo.Windows.Forms
 Namespace Formes.Dessin.Reseaux
