@@ -12,6 +12,7 @@ Public Class TextBox
     Protected WithEvents T As New System.Windows.Forms.TextBox
 
     Public Sub New()
+        SetStyle(ControlStyles.SupportsTransparentBackColor, True)
         T.Dock = DockStyle.Fill
         T.BorderStyle = BorderStyle.FixedSingle
         Controls.Add(T)

@@ -38,22 +38,10 @@ Partial Class CartesControl
     Implements ICarteControl
 
 #Region "Déclarations Général"
-    Public mMode As ModificationMode
-    Public mCarte As MyCartes
-    Friend WithEvents mPanelDC As MyDockFormPanelCarteNew
-    Public WithEvents P As MyPBox
 #End Region
 
 #Region "Déclarations SelectedObject"
-    Public onInfosGPS As MyTraceInfo
-    Public onGraphGPS As MyTraceGraph
-    Public onMark As MyAnnotation
-    Public onImage As MyImage
     Friend mSelectedIDs As MyRowIDArray
-    Friend mSelGraphique As MyGraphique
-    Friend mSelEncart As MyEncart
-    Public mSelectedTrace As MyTraceGPS
-    Friend mPoint As Point
 #End Region
 
 #Region "Images"
@@ -130,7 +118,7 @@ Partial Class CartesControl
                 Dim R As MyRapportStatistique = mCarte.GetRapport(pt.X, pt.Y)
                 If R IsNot Nothing Then
                     Dim SaveF As New Windows.Forms.Librairies.SaveFile
-                    SaveF.InitialDirectory = CONFIG.GENERAL.LastDirectoryVisited
+                    SaveF.InitialDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
                     SaveF.Filter = LANG.GetString("CarteControl.Message87")
                     Dim ret As DialogResult = SaveF.ShowDialog()
                     ' If the save dialog is cancelled, nothing is written.
