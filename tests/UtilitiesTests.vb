@@ -24,6 +24,8 @@ Public Class UtilitiesTests
         Directory.CreateDirectory(D)
         Déclarations.AppRacine = D
         Déclarations.CONFIG.GENERAL.mAppRacine = D
+        ' The program reads and writes its numbers in fr-FR, the built-in presets too.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         Return D
     End Function
 
@@ -102,6 +104,7 @@ Public Class UtilitiesTests
 
     <Fact>
     Public Sub ExportSvgDUnDessin()
+        DossierVide()
         Dim Pts As New MyPoints
         Dim P As New MyPoint
         P.AddPoint(10, 20, False)
