@@ -103,6 +103,29 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub TableauDessineSesCellulesSurLaCarte()
+        DossierVide()
+        Dim T As New Selrazo.Utilities.Tableaux.MyTableau
+        T.InitTableau(2, 3)
+        T.Item(0).Typ = Selrazo.Parseur.MyVariable.TypeDeVariable.C
+        T.Item(0).Item(2).Text = "Paris"
+        T.Position = New Point(200, 150)
+        Using B As New Bitmap(400, 300), g As Graphics = Graphics.FromImage(B)
+            T.Draw(g)
+            ' Two columns side by side, a header row then three rows, centred on Position.
+            Dim Taille As Size = T.Size
+            Assert.True(Taille.Width > 0 AndAlso Taille.Height > 0)
+            Dim Cellule As Selrazo.Utilities.Tableaux.MyCellule = T.Item(0).Item(2)
+            Assert.Equal("Paris", Cellule.TextF)
+            Assert.Equal(T.Item(0).Item(1).Rect.Bottom, Cellule.Rect.Top)
+            Assert.Equal(Cellule.Rect.Right, T.Item(1).Item(2).Rect.Left)
+            ' A point on the cell, in map coordinates, finds it.
+            Dim Centre As New Point(T.GetBounds.X + Cellule.Rect.X + Cellule.Rect.Width \ 2, T.GetBounds.Y + Cellule.Rect.Y + Cellule.Rect.Height \ 2)
+            Assert.Same(Cellule, T.GetCellule(CShort(Centre.X), CShort(Centre.Y)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExportSvgDUnDessin()
         DossierVide()
         Dim Pts As New MyPoints
