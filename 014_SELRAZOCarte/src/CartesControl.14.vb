@@ -117,6 +117,15 @@ Partial Public Class CartesControl
         End If
     End Sub
 
+    Public Sub AfficherEditeurLigne()
+        If IsModule Then
+            Dim PD As New Data.Formes.MyEditLigne(Me.AppliForm, mPanelEditeurLigne, Me.mED)
+            PD.Show()
+        Else
+            Selrazo.Carte.Formes.Tools.ToolWindowFactory.AfficherToolsDonneesEditeurLigne(Me)
+        End If
+
+    End Sub
 
     Public Sub AfficherCalques()
         If IsModule Then

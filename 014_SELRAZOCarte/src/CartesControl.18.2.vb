@@ -38,10 +38,22 @@ Partial Class CartesControl
     Implements ICarteControl
 
 #Region "Déclarations Général"
+    Public mMode As ModificationMode
+    Public mCarte As MyCartes
+    Friend WithEvents mPanelDC As MyDockFormPanelCarteNew
+    Public WithEvents P As MyPBox
 #End Region
 
 #Region "Déclarations SelectedObject"
+    Public onInfosGPS As MyTraceInfo
+    Public onGraphGPS As MyTraceGraph
+    Public onMark As MyAnnotation
+    Public onImage As MyImage
     Friend mSelectedIDs As MyRowIDArray
+    Friend mSelGraphique As MyGraphique
+    Friend mSelEncart As MyEncart
+    Public mSelectedTrace As MyTraceGPS
+    Friend mPoint As Point
 #End Region
 
 #Region "Images"

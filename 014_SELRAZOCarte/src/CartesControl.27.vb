@@ -26,7 +26,6 @@ Imports SELRAZO.Parseur
 Partial Public Class CartesControl
     Inherits System.Windows.Forms.UserControl
 
-    Public mCarte As MyCartes 'carte en cours
 
 #Region "Infos et informations diverses - A l'ancienne"
 

@@ -430,8 +430,5 @@ Partial Public Class CartesControl
     Public Delegate Sub SelectionActivateEventHandler()
     Public Delegate Sub SelectionDeActivateEventHandler()
     Public Delegate Sub ZoomChangedEventHandler()
-    Public Delegate Sub AfficheRegroupeEventHandler(ByVal Sender As ICarte, ByVal Panel As Short, ByVal Text As String, ByVal Mode As ModeDonneesPanel, ByVal NbZones As Integer)
-    Public Delegate Sub ChangeListeCouchesEventHandler()
-    Public Delegate Sub LibraryEventHandler()
 
 End Class

@@ -50,7 +50,6 @@ Imports SELRAZO.Carte.Couches.Points
 Imports SELRAZO.Editeur
 
 
-<System.Serializable(), LicenseProviderAttribute(GetType(SELRAZO.Config.MyLicenceProvider)), ToolboxBitmap(GetType(CartesControl), "Carte.ico")> _
 Partial Public Class CartesControl
     Inherits UserControl
     Implements ICarteControl
@@ -81,13 +80,13 @@ Partial Public Class CartesControl
 
 
 
-    Public onCercle As Couches.Cercles.MyCercle
-    Public onFlu As Couches.Flux.MyFlu
+    Public onCercle As Couches.MyCercle
+    Public onFlu As Couches.MyFlu
     Public onLegendeGraphVilles As MyVilles
     Public onLegendeGraphPolys As MyPolygones
-    Public onLegendeGraphCercles As Couches.Cercles.MyCercles
+    Public onLegendeGraphCercles As Couches.MyCercles
     Public onLegendeGraphReseaux As MyReseaux
-    Public onLegendeDiscretFlux As Couches.Flux.MyFlux
+    Public onLegendeDiscretFlux As Couches.MyFlux
     Public CsToAdd As MyCartes
 
 
@@ -97,13 +96,6 @@ Partial Public Class CartesControl
 #Region "Events"
 
     Public Event Rechercher(ByVal aObj As Object)
-    ''' <summary>
-    ''' These three events satisfy ICarteControl. Their names and signatures must stay in step with
-    ''' the interface.
-    ''' </summary>
-    Public Event MainMoved() Implements ICarteControl.MainMoved
-    Public Event ProjectionChanged() Implements ICarteControl.ProjectionChanged
-    Public Event TraceActiveChanged() Implements ICarteControl.TraceActiveChanged
 
 #End Region
 

@@ -23,6 +23,48 @@ Partial Public Class CartesControl
 
 #Region "Dessin de la carte"
     ''' <summary>
+    ''' Drawn only in the two inset modes and with an inset selected. The frame comes from
+    ''' ScreenBounds, converted to integer pixels by ToRectangle.
+    ''' </summary>
+    Private Overloads Sub DrawPoigneesEncart(ByVal g As System.Drawing.Graphics)
+        If Not (mMode = ModificationMode.ModifieEncart Or mMode = ModificationMode.SelectionEncart) Then Exit Sub
+        If mSelEncart Is Nothing Then Exit Sub
+
+        Dim bord As MyBordReseau
+        Dim ptC1 As Point
+        Dim ptC2 As Point
+        Dim ptC3 As Point
+        Dim ptC4 As Point
+        Dim ptCenter As Point
+
+        Dim rect As MyRectangleF
+        rect = mSelEncart.ScreenBounds
+
+
+        bord = New MyBordReseau("Bleu")
+        bord.DrawRectangle(g, rect.ToRectangle)
+
+
+        ptC1 = New Point(rect.Left, rect.Top)
+        ptC2 = New Point(rect.Left + rect.Width, rect.Top)
+        ptC3 = New Point(rect.Left, rect.Top + rect.Height)
+        ptC4 = New Point(rect.Left + rect.Width, rect.Top + rect.Height)
+        Call DrawPanNWSE(g, ptC1.X, ptC1.Y)
+        Call DrawPanNESW(g, ptC2.X, ptC2.Y)
+        Call DrawPanNESW(g, ptC3.X, ptC3.Y)
+        Call DrawPanNWSE(g, ptC4.X, ptC4.Y)
+
+        ptCenter = New Point(rect.Left + rect.Width / 2, rect.Top + rect.Height / 2)
+        Call DrawPanALL(g, ptCenter.X, ptCenter.Y)
+        ' The squares are drawn after the frame so their white fill masks the frame line under
+        ' each handle.
+        Call DrawCoin(g, RectFromCoin(ptC1, 3), Color.Blue)
+        Call DrawCoin(g, RectFromCoin(ptC2, 3), Color.Blue)
+        Call DrawCoin(g, RectFromCoin(ptC3, 3), Color.Blue)
+        Call DrawCoin(g, RectFromCoin(ptC4, 3), Color.Blue)
+        Call DrawCoin(g, RectFromCoin(ptCenter, 3), Color.Blue)
+    End Sub
+    ''' <summary>
     ''' Only the drawing frame also gets a handle at the middle of each side, nine in all. Its top
     ''' and bottom midpoints get north-south arrows, and its left and right midpoints get west-east
     ''' arrows.

@@ -46,6 +46,7 @@ Imports Selrazo.Carte.Couches.Titres
     Inherits System.Windows.Forms.UserControl
     Implements ICarteControl
 
+    Public mCarte As MyCartes 'carte en cours
     Friend mAppliForm As Object
     ''' <summary>
     ''' Assigning to a WithEvents field detaches every Handles method from the old object and

@@ -859,34 +859,4 @@ Partial Public Class CartesControl
 #End Region
 
 
-    Public Function GetCoucheFactory(ByVal TP As Fonctions.TypeDeParent, ByVal NomGroupe As String) As Couches.MyCoucheFactory
-        ' Without a map there is no factory. Callers treat Nothing as "no layer selected".
-        If mCarte Is Nothing Then Return Nothing
-        Return mCarte.GetCoucheFactory(TP, NomGroupe)
-    End Function
-    ''' <summary>
-    ''' Returns the factory for the group type and group name currently shown in the dock panel, or
-    ''' Nothing.
-    ''' </summary>
-    Public Function GetCoucheFactorySelected() As Couches.MyCoucheFactory
-        If mCarte Is Nothing Then Return Nothing
-        Dim TP As Fonctions.TypeDeParent
-        Try
-            ' The parse ignores case. Empty or unknown text, or any other failure here, yields
-            ' Nothing rather than an exception.
-            TP = [Enum].Parse(GetType(Fonctions.TypeDeParent), mPanelDC.ListeGroupe.Text, True)
-        Catch ex As Exception
-            Return Nothing
-        End Try
-        Return GetCoucheFactory(TP, mPanelDC.NomGroupe.Text)
-    End Function
-    Public Sub AfficherEditeurLigne()
-        If IsModule Then
-            Dim PD As New Data.Formes.MyEditLigne(Me.AppliForm, mPanelEditeurLigne, Me.mED)
-            PD.Show()
-        Else
-            Selrazo.Carte.Formes.Tools.ToolWindowFactory.AfficherToolsDonneesEditeurLigne(Me)
-        End If
-
-    End Sub
 End Class

@@ -750,10 +750,10 @@ Namespace Couches.Flux
                     If oFs.oC IsNot Nothing Then
                         TR = oFs.oC.GetTransformRapportTrait
                     End If
-                    If oFs.mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discretisation Then
+                    If oFs.mTypeAnalyse = MyFlux.TypeAnalyse.Discretisation Then
                         ' In plain discretisation the width never depends on the value.
                         Epaisseur = mBack.Bord.DWidth1
-                    ElseIf oFs.mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discret_et_Proportionnelle Then
+                    ElseIf oFs.mTypeAnalyse = MyFlux.TypeAnalyse.Discret_et_Proportionnelle Then
                         If Me.mIsMissing Then
                             Epaisseur = mBack.Bord.DWidth1
                         Else
@@ -1156,14 +1156,14 @@ Namespace Couches.Flux
             End Set
         End Property
 
-        Public Event BoundsChanged As System.EventHandler Implements Base.Divers.IItemDiscretisable.BoundsChanged
+        Public Event BoundsChanged As System.EventHandler Implements Divers.IItemDiscretisable.BoundsChanged
 #Region "IItemDiscretisable"
 
         ''' <summary>
         ''' Row is one less than IndexPostionDansFichier. Table columns elsewhere are passed as
         ''' index + 1.
         ''' </summary>
-        Public ReadOnly Property Row() As Integer Implements Base.Divers.IItemDiscretisable.Row
+        Public ReadOnly Property Row() As Integer Implements Divers.IItemDiscretisable.Row
             Get
                 Return IndexPostionDansFichier - 1
             End Get

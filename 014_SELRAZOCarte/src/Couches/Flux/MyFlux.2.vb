@@ -37,11 +37,21 @@ Partial Public Class MyFlux
 
 #Region "Declarations Propriétés"
 
+    <NonSerialized()> <NonSerialisable()> Public TaSELRAZO As MyTable
+    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
 #End Region
 
 #Region "Propriétés"
 
+    Public Property NomCouche() As String
+        Get
+            Return mNom
+        End Get
+        Set(ByVal Value As String)
+            mNom = Value
+        End Set
+    End Property
 
     Public Property TypeParent() As Fonctions.TypeDeParent
         Get
@@ -141,7 +151,7 @@ Partial Public Class MyFlux
         ' This runs after ChangeProprietesItems has overwritten every flow's style with the
         ' template. Re-running the analysis restores the interval or category colours. Swapping
         ' the two steps would leave every flow drawn with the plain template.
-        If mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discret_et_Proportionnelle Or mTypeAnalyse = MyCoucheFactory.TypeAnalyseEnum.Discretisation Then RecreerAnalyse()
+        If mTypeAnalyse = TypeAnalyse.Discret_et_Proportionnelle Or mTypeAnalyse = TypeAnalyse.Discretisation Then RecreerAnalyse()
 
     End Sub
 

@@ -30,6 +30,12 @@ Namespace Couches.Flux
 #Region "Déclarations"
 
         'ID
+        ''' <summary>
+        ''' Not serialized: TaSELRAZO, oC, MSH and mDV must be reassigned after a layer is loaded,
+        ''' while the path fields above persist.
+        ''' </summary>
+        <NonSerialized()> <NonSerialisable()> Public TaSELRAZO As MyTable
+        <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
 #End Region
 
@@ -39,6 +45,7 @@ Namespace Couches.Flux
 
         'GEOMETRIE
         ' Tableaux de points
+        <NonSerialized()> <NonSerialisable()> Public MSH As MyMSH
 
 #End Region
 

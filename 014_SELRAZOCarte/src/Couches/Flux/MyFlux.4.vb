@@ -26,6 +26,19 @@ Namespace Couches.Flux
         Implements ICloneable, IDisposable, ISerializable, ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, IRapportable, ICoucheMSH, IProjectable, IRequetable
 
 
+        ''' <summary>
+        ''' Not serialized; OpenPathMIGetMSH rebuilds it from PathTaSELRAZO, LibTaSELRAZO and NomFicTaSELRAZO,
+        ''' which are serialized.
+        ''' </summary>
+        <NonSerialized()> _
+         <NonSerialisable()> _
+        Public TaSELRAZO As MyTable
+        <NonSerialized()> _
+        <NonSerialisable()> _
+        Public oC As MyCartes
+        <NonSerialized()> _
+         <NonSerialisable()> _
+        Public MSH As MyMSH
 
 
         ''' <summary>

@@ -14,6 +14,7 @@ Partial Public Class MyFlux
     Implements ICloneable, IDisposable, ISerializable, ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, IRapportable, ICoucheMSH, IProjectable, IRequetable
 
 #Region "Déclarations"
+    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
 #End Region
 

@@ -688,6 +688,12 @@ Namespace Couches.Flux
 #Region "Attributs"
 
 #Region "Viaire"
+        ''' <summary>
+        ''' The map link is not serialized. It has to be set again, as SetParentCarte does, before
+        ''' any redraw, because every redraw exits early without it.
+        ''' </summary>
+        <NonSerialized(), NonSerialisable()>
+        Public oC As MyCartes 'La carte ou appartient la couche
 
 
 

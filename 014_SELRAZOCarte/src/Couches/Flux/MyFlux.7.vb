@@ -28,8 +28,23 @@ Namespace Couches.Flux
 
         ' NomFicTaSELRAZO : nom du fichier d'attributs SEUL
 
+        ''' <summary>
+        ''' The table and the map are not saved, so they are Nothing after restoring until they are
+        ''' set again.
+        ''' </summary>
+        <NonSerialized()>
+        <NonSerialisable>
+        Public TaSELRAZO As MyTable
 
+        <NonSerialized()>
+        <NonSerialisable>
+        Public oC As MyCartes
 
+        Enum TypeAnalyse
+            Discretisation
+            Proportionnelle
+            Discret_et_Proportionnelle
+        End Enum
 
         ' Flux
 

@@ -37,7 +37,7 @@ Namespace Couches.Flux
 #Region "Declarations"
 <Serializable()> Partial Public Class MyFlux
     Inherits System.Collections.CollectionBase
-    Implements System.ICloneable, Base.Divers.ICalque, System.IDisposable, Base.Divers.IDiscretisable, Base.Divers.IAttributable, Base.Divers.ILegendable, Base.Divers.IEtiquettable, Base.Divers.IRapportable, ICoucheMSH, Base.Divers.IProjectable, Base.Divers.IRequetable, System.Runtime.Serialization.ISerializable
+    Implements System.ICloneable, Divers.ICalque, System.IDisposable, Divers.IDiscretisable, Divers.IAttributable, Divers.ILegendable, Divers.IEtiquettable, Base.Divers.IRapportable, ICoucheMSH, Divers.IProjectable, Divers.IRequetable, System.Runtime.Serialization.ISerializable
 
 #Region "Declarations Additionelles Thèmes"
     Public Vars As New MyVariables
@@ -73,7 +73,7 @@ Namespace Couches.Flux
     <NonSerializedAttribute()> <NonSerialisable()> Public MSH As MyMSH
 #End Region
 
-#Region "Declaration Base.Divers.IDiscretisable"
+#Region "Declaration Divers.IDiscretisable"
     'Variable graph en cours
     Public mGraphs As New MyGraphs
 #End Region
@@ -104,7 +104,11 @@ Namespace Couches.Flux
 
 #Region "Analyse"
     'Declarations des variables Analyse Flux
-    Public mTypeAnalyse As MyCoucheFactory.TypeAnalyseEnum = MyCoucheFactory.TypeAnalyseEnum.Proportionnelle
+    Public Enum TypeAnalyse
+        Proportionnelle = 1
+        Uniforme = 2
+    End Enum
+    Public mTypeAnalyse As MyFlux.TypeAnalyse = MyFlux.TypeAnalyse.Proportionnelle
 #End Region
 
 #Region "Remplissage"
@@ -253,7 +257,7 @@ Namespace Couches.Flux
         While D.MoveNext()
             Dim Debut As DictionaryEntry = D.Current
             Dim Et As MyEtiquette = Debut.Value
-            Dim oP As Base.Divers.IEtiquettable = Et.ParentObjet
+            Dim oP As Divers.IEtiquettable = Et.ParentObjet
             ' This filter compares layer names, while SetXMLStyle compares ParentObjet by
             ' reference. Labels of any layer sharing this name are written here.
             If oP.NomCouche = NomCouche Then
@@ -756,7 +760,7 @@ Namespace Couches.Flux
     ''' The position of a flow is its origin point. The result is Nothing when Index is out of
     ''' range.
     ''' </summary>
-    Public Function GetPosition(ByVal Index As Integer) As MyTriPoint Implements Base.Divers.IAttributable.GetPosition
+    Public Function GetPosition(ByVal Index As Integer) As MyTriPoint Implements Divers.IAttributable.GetPosition
         Dim Fl As MyFlu = Item(Index)
         If Fl IsNot Nothing Then
             Return Fl.GetPtOri
@@ -768,7 +772,7 @@ Namespace Couches.Flux
     ''' <summary>
     ''' Returns -1 when no item has this ID.
     ''' </summary>
-    Public Function GetIndexItem(ByVal ID As String) As Integer Implements Base.Divers.IAttributable.GetIndexItem
+    Public Function GetIndexItem(ByVal ID As String) As Integer Implements Divers.IAttributable.GetIndexItem
         For i = 0 To Count - 1
             If Item(i).ID = ID Then
                 Return i
@@ -805,7 +809,7 @@ Namespace Couches.Flux
             List(Index) = value
         End Set
     End Property
-    Public Function CategorieExiste(ByVal Categorie As String) As Boolean Implements Base.Divers.IDiscretisable.CategorieExiste
+    Public Function CategorieExiste(ByVal Categorie As String) As Boolean Implements Divers.IDiscretisable.CategorieExiste
         For i = 0 To Count - 1
             If Item(i).mCategorie = Categorie Then
                 Return True
@@ -861,7 +865,7 @@ Namespace Couches.Flux
         End Set
     End Property
 
-    Public Property ItemEtiquette(ByVal ID As String, ByVal Index As Integer) As IEtiquettes Implements Base.Divers.IEtiquettable.ItemEtiquette
+    Public Property ItemEtiquette(ByVal ID As String, ByVal Index As Integer) As IEtiquettes Implements Divers.IEtiquettable.ItemEtiquette
         Get
             Try
                 Return Item(Index).mEtiquettes.Item(ID)

@@ -23,6 +23,10 @@ Partial Public Class MyFlux
 
     'Variables
 
+    <NonSerialized()> <SELRAZO.Carte.Base.NonSerialisable()> _
+    Public TaSELRAZO As SELRAZO.Data.MyTable
+    <NonSerialized()> <SELRAZO.Carte.Base.NonSerialisable()> _
+    Public oC As SELRAZO.Carte.Base.MyCartes
 #End Region
 #Region "Général"
 

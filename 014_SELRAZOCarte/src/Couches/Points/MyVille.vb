@@ -190,12 +190,12 @@ Namespace Couches.Points
             End Set
         End Property
 
-        Public Property Parent() As SELRAZO.Carte.Couches.ICoucheMSH
+        Public Property Parent() As SELRAZO.Carte.Base.ICoucheMSH
             Get
                 Return oVs
 
             End Get
-            Set(ByVal Value As SELRAZO.Carte.Couches.ICoucheMSH)
+            Set(ByVal Value As SELRAZO.Carte.Base.ICoucheMSH)
                 oVs = Value
             End Set
         End Property

@@ -27,7 +27,7 @@ Public Class StatsSelection
 
         'Ajoutez une initialisation quelconque après l'appel InitializeComponent()
         Me.mCC = CC
-        Me.mIR = mCC.GetIRapportableSelected
+        Me.mIR = mCC.GetCoucheFactorySelected
         Me.mTA = Ta
         If Me.mTA IsNot Nothing Then
             Vars = Me.mTA.VariablesAttributs
@@ -139,7 +139,7 @@ Public Class StatsSelection
         mStat.Dispose()
     End Sub
     Friend Sub SetTable(ByVal Ta As MyTable)
-        Me.mIR = mCC.GetIRapportableSelected
+        Me.mIR = mCC.GetCoucheFactorySelected
         Me.mTA = Ta
 
         If Me.mTA IsNot Nothing Then
