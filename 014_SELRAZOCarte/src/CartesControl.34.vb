@@ -59,8 +59,8 @@ Partial Public Class CartesControl
 
 
 
-    Friend DZoom As ChoixZoom
-    Private DDist As ADistance
+    Friend DZoom As Formes.Tools.Zoom
+    Private DDist As Formes.Tools.Distance
 
     Private DStatSelection As StatsSelection
     ''' <summary>

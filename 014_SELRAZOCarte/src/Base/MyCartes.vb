@@ -29,7 +29,6 @@ Partial Public Class MyCartes
 
     Private mP As CartesControl
 
-    Private mCouchesInfoTableSELRAZO As MyCouchesInfoTableSELRAZO
     Private mListeCouches As MyListeCouches
     Private mRasters As MyGroupesRasters
     Private mDockManager As MyDockManager
@@ -39,7 +38,7 @@ Partial Public Class MyCartes
     Private mTitre2 As MyTitre2s
     Private mEncart As MyEncarts
     Private mTracesGPS As MyTracesGPS
-    Private mGraphiques As MyGraphiques
+    Private mGraphiques As Couches.Graphiques.MyGraphiques
 
     Private mWidth As Integer
     Private mHeight As Integer
@@ -55,8 +54,8 @@ Partial Public Class MyCartes
     Private mIsUndoRedoPossible As Boolean
     Private mIsAsync As Boolean
 
-    Private mIsochrone As MyIsochrone
-    Private mImages As MyImages
+    Private mIsochrone As Couches.Isochrones.MyIsochrone
+    Private mImages As Couches.Images.MyImages
 
 #End Region
 

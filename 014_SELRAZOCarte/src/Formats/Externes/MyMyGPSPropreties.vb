@@ -120,6 +120,26 @@ Namespace Formats.Externes
         Public Property Segs As IEnumerable(Of MyTrackSegment)
 
     End Class
+    Public Class MyTrackSegment
+        Public Property Latitude As String
+        Public Property Longitude As String
+        Public Property Elevation As String
+        Public Property Time As String
+    End Class
+    Public Class MyFitlogTracks
+        Public Property Name As String
+        Public Property StartTime As String
+        Public Property Segs As IEnumerable(Of MyFitlogTrackSegment)
+    End Class
+    Public Class MyTCXTracks
+        Public Property Name As String
+        Public Property StartTime As String
+        Public Property Segs As IEnumerable(Of MyTCXTrack)
+    End Class
+    Public Class MyTCXTrack
+        Public Property Name As String
+        Public Property Segs As IEnumerable(Of MyTCXTrackSegment)
+    End Class
     Public Class MyFitlogTrackSegment
 
         Public Property Latitude As String
@@ -140,5 +160,19 @@ Namespace Formats.Externes
     End Class
     Public Class MyTCXHeart
         Public Property Value As String
+    End Class
+    Public Class MyTCXPosition
+        Public Property Latitude As String
+        Public Property Longitude As String
+    End Class
+    Public Class MyMGPBounds
+        Public Property X As String
+        Public Property Y As String
+        Public Property Width As String
+        Public Property Height As String
+    End Class
+    Public Class MyMGPPas
+        Public Property X As String
+        Public Property Y As String
     End Class
 End Namespace

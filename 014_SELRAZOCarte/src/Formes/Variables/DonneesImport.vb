@@ -10,7 +10,7 @@ Imports Selrazo.Editeur
 Namespace Formes.Variables
 Partial Public Class DonneesImport
     Private mCC As CartesControl
-    Private mIA As Selrazo.Data.InfosAttributs
+    Private mIA As Base.Divers.IAttributable
     Private mFic As String
     Private mNomVar As String = ""
     Private IsDeleteAfter As Boolean = False

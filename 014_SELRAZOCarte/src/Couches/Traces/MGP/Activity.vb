@@ -36,4 +36,10 @@ Namespace Couches.Traces.MGP
         Public Property Longitude As Double
     End Class
 
+    Public Class Lap
+
+        Public Property Tracks As List(Of Track)
+
+    End Class
+
 End Namespace

@@ -29,4 +29,22 @@ Namespace Couches.Traces.TCX
 
     End Class
 
+    Public Class Lap
+
+        Public Property Tracks As List(Of Track)
+
+    End Class
+
+    Public Class TrackPoint
+
+        Public Property Time As String
+
+        Public Property AltitudeMeters As Double
+
+        Public Property HeartRateBpm As Int32
+
+        Public Property Position As Position
+
+    End Class
+
 End Namespace

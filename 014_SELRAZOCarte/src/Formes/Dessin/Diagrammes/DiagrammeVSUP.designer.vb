@@ -47,7 +47,7 @@ Partial Class DiagrammeVSUP
         Me.Button5 = New Selrazo.Windows.Forms.Button(Me.components)
         Me.HMin = New Selrazo.Windows.Forms.MyNumericUpDown()
         Me.Label7 = New System.Windows.Forms.Label()
-        Me.MyListe = New Selrazo.Carte.Formes.Dessin.Diagrammes.MyListeVariableCheckCtrl()
+        Me.MyListe = New Selrazo.Carte.Formes.MyListeVariableCheckCtrl()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.Schemas = New Selrazo.Carte.MyControl.MySchemaCouleurControl()
         Me.Button8 = New Selrazo.Windows.Forms.Button(Me.components)
@@ -502,6 +502,6 @@ Partial Class DiagrammeVSUP
     Friend WithEvents Button7 As Selrazo.Windows.Forms.Button
     Friend WithEvents Button3 As Selrazo.Windows.Forms.Button
     Friend WithEvents Button5 As Selrazo.Windows.Forms.Button
-    Friend WithEvents MyListe As Selrazo.Carte.Formes.Dessin.Diagrammes.MyListeVariableCheckCtrl
+    Friend WithEvents MyListe As Selrazo.Carte.Formes.MyListeVariableCheckCtrl
 End Class
 End Namespace
