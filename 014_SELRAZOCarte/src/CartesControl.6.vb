@@ -135,7 +135,7 @@ Partial Public Class CartesControl
         P1 = P1.GetTransfromProjection(mCarte.Projection, Proj)
         Return New MyRectangleF(P0, P1)
     End Function
-    Public Sub ActiveOpenStreetMap(ByVal T As MyOpenStreetMap.TileTypeEnum)
+    Public Sub ActiveOpenStreetMap(ByVal T As Couches.Rasters.MyOpenStreetMap.TileTypeEnum)
         If mCarte Is Nothing Then
             LANGMESSAGES.GetAvertissement("Carte.1")
         ElseIf mCarte.Projection Is Nothing Then

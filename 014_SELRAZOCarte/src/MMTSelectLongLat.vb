@@ -15,7 +15,7 @@ Public Class MMTSelectLongLat
     ''' Variables
     ''' </summary>
     ''' <remarks></remarks>
-    Private Vars As MyVariables
+    Private Vars As Parseur.MyVariables
     ''' <summary>
     ''' Evènement : ok pour suivant
     ''' </summary>
@@ -49,11 +49,11 @@ Public Class MMTSelectLongLat
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Property Variables() As MyVariables
+    Friend Property Variables() As Parseur.MyVariables
         Get
             Variables = Vars
         End Get
-        Set(ByVal Value As MyVariables)
+        Set(ByVal Value As Parseur.MyVariables)
             Vars = Value
             ' Each assignment rebuilds the columns and items but leaves TLONG, TLAT and ID
             ' unchanged.

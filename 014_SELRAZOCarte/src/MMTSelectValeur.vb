@@ -13,7 +13,7 @@ Imports Selrazo.Carte.Base.Variables
 Public Class MMTSelectValeur
     Inherits System.Windows.Forms.UserControl
 
-    Private Vars As MyVariables
+    Private Vars As Parseur.MyVariables
 
     Public Sub New()
 
@@ -29,11 +29,11 @@ Public Class MMTSelectValeur
     Public Event OKForSuivant()
     Public Event NotOKForSuivant()
 
-    Friend Property Variables() As MyVariables
+    Friend Property Variables() As Parseur.MyVariables
         Get
             Return Vars
         End Get
-        Set(ByVal Value As MyVariables)
+        Set(ByVal Value As Parseur.MyVariables)
             Vars = Value
             ' Every assignment rebuilds the list, so Variables must be set before either button is
             ' used.

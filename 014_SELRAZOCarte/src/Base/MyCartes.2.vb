@@ -29,7 +29,7 @@ Namespace Base
         ' ------------------------------------------------------------------------------------------------------------
         ' Ouverture de la Table SELRAZO
         ' ------------------------------------------------------------------------------------------------------------
-        Public Function OpenPathMIGetMSH() As Boolean
+        Public Overloads Function OpenPathMIGetMSH() As Boolean
 
             ' The table is replaced before any check, so after a False return TableSELRAZO is a
             ' new, empty MyTable.

@@ -109,6 +109,37 @@ End Interface
 ''' Label contract. Clone, CloneSansPositions and CloneAvecPositionsRelative all return Object.
 ''' </summary>
 Public Interface IEtiquettes
+    Property oCartes() As Base.MyCartes
+    Property TypeParent() As Fonctions.TypeDeParent
+    Property ParentObjet() As Couches.MyCoucheFactory
+    Property ID() As String
+    Property FusionID() As String
+    Property NomCoucheParent() As String
+    Property Label() As String
+    Property REtiquette() As System.Drawing.RectangleF
+    Property T() As Selrazo.Utilities.Dessin.MyTexte
+    Property PositionTemporaire() As System.Drawing.Point
+    Property PositionRelative() As System.Drawing.Point
+    Property Marge() As System.Drawing.Size
+    Property MacroTexte() As String
+    Property Texte() As String
+    Property F() As System.Drawing.Font
+    Property BackTexte() As Selrazo.Utilities.Dessin.MyBackground
+    Property IsAffiche() As Boolean
+    Property EpObjet() As Integer
+    Property Angle() As Integer
+    Property TriIndex() As Integer
+    Property IsTriAscendant() As Boolean
+    Property Back() As Selrazo.Utilities.Dessin.MyBackground
+    Property Fleche() As Selrazo.Utilities.Dessin.MyFleche
+    Property PosText() As Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte
+    Property Filtre() As String
+    Property IsArc() As Boolean
+    Property Arc() As Selrazo.Utilities.Titres.MyTexteArc
+    Property IsChevauchement() As Boolean
+    Property IsFusionFond() As Boolean
+    Property Opacite() As Integer
+
     Sub GetProprietesFromSansTexte(ByVal B As MyEtiquette)
     Sub GetProprietesFrom(ByVal Ob As Utilities.Dessin.IClipBoardable)
     Function GetSyntaxeCOUCHEMSH() As String

@@ -877,7 +877,7 @@ Partial Public MustInherit Class MyCoucheFactory
     ''' An invalid index returns Nothing instead of throwing. Being Shadows, this applies only
     ''' through a MyCoucheFactory-typed reference, while a List(Of) reference still throws.
     ''' </summary>
-    Public Shadows Property Item(ByVal Index As Integer) As MyCoucheItemFactory
+    Default Public Shadows Property Item(ByVal Index As Integer) As MyCoucheItemFactory
         Get
             Try
                 Return MyBase.Item(Index)

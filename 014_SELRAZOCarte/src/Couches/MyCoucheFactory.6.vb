@@ -21,7 +21,7 @@ Partial Public MustInherit Class MyCoucheFactory
     ''' Get returns the first item whose Identifiant matches, or Nothing. Set replaces every
     ''' matching item and adds nothing when none match.
     ''' </summary>
-    Default Public Overridable Overloads Property Item(ID As String) As MyCoucheItemFactory
+    Default Public Overridable Shadows Property Item(ID As String) As MyCoucheItemFactory
         Get
             For Each Zone As MyCoucheItemFactory In Me
                 If Zone.Identifiant = ID Then

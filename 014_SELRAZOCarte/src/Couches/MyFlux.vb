@@ -447,7 +447,7 @@ Namespace Couches
         ''' <summary>
         ''' The layer's interior is the arrow's interior, not Back's.
         ''' </summary>
-        Public Overrides Property BackInterieur() As MyInterieur Implements Base.Divers.ICalque.BackInterieur
+        Public Overrides Property BackInterieur() As MyInterieur
             Get
                 Return Fleche.Interieur
             End Get
@@ -457,7 +457,7 @@ Namespace Couches
         End Property
 
         Private oC As MyCartes
-        Public Overrides Property Carte() As MyCartes Implements Base.Divers.ICalque.Carte
+        Public Overrides Property Carte() As MyCartes
             Get
                 Return oC
             End Get
@@ -466,7 +466,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides Property CarteControl() As CartesControl Implements Base.Divers.ICalque.CarteControl
+        Public Overrides Property CarteControl() As CartesControl
             Get
                 If oC IsNot Nothing Then
                     Return oC.CarteControl
@@ -480,7 +480,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides ReadOnly Property IsOpenPTS() As Boolean Implements Base.Divers.ICalque.IsOpenPTS
+        Public Overrides ReadOnly Property IsOpenPTS() As Boolean
             Get
                 Return True
             End Get
@@ -489,7 +489,7 @@ Namespace Couches
         ''' <summary>
         ''' A flow's position is its origin point.
         ''' </summary>
-        Public Overrides Function GetPosition(Index As Integer) As GeoProjections.MyTriPoint Implements Base.Divers.ICalque.GetPosition
+        Public Overrides Function GetPosition(Index As Integer) As GeoProjections.MyTriPoint
             Dim Flu As MyFlu = Item(Index)
             If Flu IsNot Nothing Then
                 Return Flu.GetPtOri
@@ -497,7 +497,7 @@ Namespace Couches
             Return Nothing
         End Function
 
-        Public Overrides Property CarteBounds As MyRectangleF Implements Base.Divers.ICalque.CarteBounds
+        Public Overrides Property CarteBounds As MyRectangleF
             Get
                 If Me.Carte IsNot Nothing Then
                     Return Me.Carte.Bounds
@@ -599,7 +599,7 @@ Namespace Couches
             Next
         End Sub
 
-        Public Overrides Function SelectRegion(RFList As System.Collections.Generic.List(Of MyRectangleF), Inter As Fonctions.TypeIntersection) As Config.Index.MyRowIDArray Implements Base.Divers.ICalque.SelectRegion
+        Public Overrides Function SelectRegion(RFList As System.Collections.Generic.List(Of MyRectangleF), Inter As Fonctions.TypeIntersection) As Config.Index.MyRowIDArray
             Dim ai As New Config.Index.MyRowIDArray
             Dim LstOb As List(Of IQuadObject)
             Dim R As New MyRectangleF
@@ -881,7 +881,7 @@ Namespace Couches
                 Return False
             End If
         End Function
-        Public Overrides Property ZoomLimiteSup As Double Implements Base.Divers.ICalque.ZoomLimiteSup
+        Public Overrides Property ZoomLimiteSup As Double
             Get
                 Return mZoomLimiteSup
             End Get
@@ -890,7 +890,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Overrides Property ZoomLimiteInf As Double Implements Base.Divers.ICalque.ZoomLimiteInf
+        Public Overrides Property ZoomLimiteInf As Double
             Get
                 Return mZoomLimiteInf
             End Get
@@ -1701,13 +1701,13 @@ Namespace Couches
 
 #Region "Les 5 pour options du calque"
 
-        Public Function CalqueNbOption() As Integer
+        Public Function CalqueNbOption() As Integer Implements Base.Divers.ICalque.CalqueNbOption
             ' This must equal the number of cases in CalqueOptionName, CalqueSetOption and
             ' CalqueOptionVignette, which is 0 to 5.
             Return 6
         End Function
 
-        Public Function CalqueOptionName(Index As Integer) As String
+        Public Function CalqueOptionName(Index As Integer) As String Implements Base.Divers.ICalque.CalqueOptionName
             Select Case Index
                 Case 0
                     Return "Générales"
@@ -1724,7 +1724,7 @@ Namespace Couches
             End Select
         End Function
 
-        Public Sub CalqueSetOption(Index As Integer)
+        Public Sub CalqueSetOption(Index As Integer) Implements Base.Divers.ICalque.CalqueSetOption
             Select Case Index
                 Case 0
                     If Me.SetProprietes Then
@@ -1770,7 +1770,7 @@ Namespace Couches
         ''' <param name="Index">Index dans le tableau des vignettes</param>
         ''' <param name="W">Width of the Button</param>
         ''' <param name="H">Height of the Button</param>
-        Public Function CalqueOptionVignette(Index As Integer, W As Short, H As Short) As Bitmap
+        Public Function CalqueOptionVignette(Index As Integer, W As Short, H As Short) As Bitmap Implements Base.Divers.ICalque.CalqueOptionVignette
             Dim BMP As New Bitmap(W, H)
             Dim G As Graphics = Graphics.FromImage(BMP)
             G.Clear(Color.Transparent)
@@ -1797,15 +1797,15 @@ Namespace Couches
             Return BMP
         End Function
 
-        Public Function CalqueHeight() As Short
+        Public Function CalqueHeight() As Short Implements Base.Divers.ICalque.CalqueHeight
             ' A 36-pixel header plus 16 pixels per option: 36 + 16 × 6 = 132.
             Return 36 + 16 * CalqueNbOption()
         End Function
-        Public Function CalqueOptionHeight() As Short
+        Public Function CalqueOptionHeight() As Short Implements Base.Divers.ICalque.CalqueOptionHeight
             Return 16
         End Function
 
-        Public Function CalqueIndexFromX(x As Short) As Short
+        Public Function CalqueIndexFromX(x As Short) As Short Implements Base.Divers.ICalque.CalqueIndexFromX
             ' Int rounds toward negative infinity. x = 70 gives Int(2.125) = 2, and any x below 36
             ' gives a negative index.
             Return Int((x - 36) / 16)

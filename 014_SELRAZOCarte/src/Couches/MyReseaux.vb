@@ -152,7 +152,7 @@ Fin:
             End If
         End Set
     End Property
-    Public Overrides Function GetPosition(ByVal Index As Integer) As MyTriPoint
+    Public Overrides Function GetPosition(ByVal Index As Integer) As GeoProjections.MyTriPoint
         Dim R As MyReseau = Me(Index)
         If Not R Is Nothing Then
             GetPosition = R.GetPosition()
@@ -161,11 +161,11 @@ Fin:
     ''' <summary>
     ''' The setter ignores its value; the bounds always come from the map.
     ''' </summary>
-    Public Overrides Property CarteBounds() As MyRectangleF
+    Public Overrides Property CarteBounds() As GeoProjections.MyRectangleF
         Get
             Return oC.Bounds
         End Get
-        Set(ByVal value As MyRectangleF)
+        Set(ByVal value As GeoProjections.MyRectangleF)
 
         End Set
     End Property
@@ -288,10 +288,10 @@ Fin:
     ''' overload, and the three must stay in step.
     ''' </summary>
     Public Overrides Sub ReBuildSpatialIndex()
-        Dim ZoomFactor As New MyTriPoint(1, 1)
+        Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
             If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
-                ZoomFactor = New MyTriPoint(100, 100)
+                ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
         Me.TreeQuadIndex = New MyQuadTripointIndex(Of IQuadObject)(ZoomFactor, 0, True)
@@ -320,10 +320,10 @@ Fin:
         ReBuildSpatialIndex()
     End Sub
     Public Sub ReBuildSpatialIndexAsync()
-        Dim ZoomFactor As New MyTriPoint(1, 1)
+        Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
             If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
-                ZoomFactor = New MyTriPoint(100, 100)
+                ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
         ' IsTreeQuadLoading stays true during the build, so the bounded overload does not start a
@@ -357,7 +357,7 @@ Fin:
     ''' done. With an index, it is replaced by a new tree that holds only the items found inside
     ''' VisibleReelBounds. Items outside stay out of the index until a full rebuild.
     ''' </summary>
-    Public Overrides Sub ReBuildSpatialIndex(ByVal Cs As ICarte, ByVal VisibleReelBounds As MyRectangleF, ByVal IsAsync As Boolean)
+    Public Overrides Sub ReBuildSpatialIndex(ByVal Cs As ICarte, ByVal VisibleReelBounds As GeoProjections.MyRectangleF, ByVal IsAsync As Boolean)
         SetParentCarte(Cs)
         If Me.TreeQuadIndex Is Nothing Then
             If Not Me.IsTreeQuadLoading Then
@@ -369,10 +369,10 @@ Fin:
             End If
             Exit Sub
         End If
-        Dim ZoomFactor As New MyTriPoint(1, 1)
+        Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
             If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
-                ZoomFactor = New MyTriPoint(100, 100)
+                ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
         Dim Index As New MyQuadTripointIndex(Of IQuadObject)(ZoomFactor, 0, True)
@@ -458,11 +458,11 @@ Fin:
     ''' line, are left out. The result is Nothing with no map, with an empty layer, or when only
     ''' such items exist.
     ''' </summary>
-    Public Overrides Function GetCarteBounds() As MyRectangleF
-        Dim R As MyRectangleF
+    Public Overrides Function GetCarteBounds() As GeoProjections.MyRectangleF
+        Dim R As GeoProjections.MyRectangleF
         If Not oC Is Nothing Then
             For Each o As MyReseau In Me
-                Dim R2 As MyRectangleF = o.GetCarteBounds
+                Dim R2 As GeoProjections.MyRectangleF = o.GetCarteBounds
                 If Not (R2.Width = 0 Or R2.Height = 0) Then
                     If R Is Nothing Then
                         R = R2
@@ -474,11 +474,11 @@ Fin:
         End If
         Return R
     End Function
-    Public Overrides Function GetReelBounds() As MyRectangleF
-        Dim R As MyRectangleF
+    Public Overrides Function GetReelBounds() As GeoProjections.MyRectangleF
+        Dim R As GeoProjections.MyRectangleF
         If Not oC Is Nothing Then
             For Each o As MyReseau In Me
-                Dim R2 As MyRectangleF = o.Bounds
+                Dim R2 As GeoProjections.MyRectangleF = o.Bounds
                 If Not (R2.Width = 0 Or R2.Height = 0) Then
                     If R Is Nothing Then
                         R = R2
@@ -630,16 +630,16 @@ Fin:
     ''' <summary>
     ''' A holds item indexes. The result is the box around all their bounds.
     ''' </summary>
-    Public Function GetBoundsSelection(ByVal A As MyRowIDArray) As MyRectangleF
-        Dim TriArray As New MyTriPointArray
+    Public Function GetBoundsSelection(ByVal A As MyRowIDArray) As GeoProjections.MyRectangleF
+        Dim TriArray As New GeoProjections.MyTriPointArray
         For i As Integer = 0 To A.Count - 1
             Dim R As MyReseau = Me.Item(A.Item(i))
-            Dim X As MyRectangleF = R.Bounds
+            Dim X As GeoProjections.MyRectangleF = R.Bounds
             TriArray.AddSansBounds(X.TopLeft)
             TriArray.AddSansBounds(X.BottomRight)
         Next
         TriArray.CalculBounds()
-        Return CType(TriArray.Bounds, MyRectangleF)
+        Return CType(TriArray.Bounds, GeoProjections.MyRectangleF)
     End Function
     ''' <summary>
     ''' The union of all rectangles narrows the candidates through the index, or every item is a
@@ -647,11 +647,11 @@ Fin:
     ''' Exit For stops a row being added twice where rectangles overlap. An empty list selects
     ''' nothing.
     ''' </summary>
-    Public Overrides Function SelectRegion(ByVal RFList As List(Of MyRectangleF), ByVal Inter As TypeIntersection) As MyRowIDArray
+    Public Overrides Function SelectRegion(ByVal RFList As List(Of GeoProjections.MyRectangleF), ByVal Inter As TypeIntersection) As MyRowIDArray
         SelectRegion = New MyRowIDArray
-        Dim Bound As New MyRectangleF
+        Dim Bound As New GeoProjections.MyRectangleF
         If RFList.Count > 0 Then
-            Bound = CType(RFList.Item(0).Clone, MyRectangleF)
+            Bound = CType(RFList.Item(0).Clone, GeoProjections.MyRectangleF)
         End If
         For i As Integer = 1 To (RFList.Count - 1)
             Bound.Union(RFList.Item(i))
@@ -672,7 +672,7 @@ Fin:
                     Dim R As MyReseau = CType(LQ.Item(i), MyReseau)
                     ' The centre of the item's bounds stands for its position, not the geometric
                     ' centroid of the line.
-                    Dim Centroid As MyTriPoint = R.Bounds.Centre
+                    Dim Centroid As GeoProjections.MyTriPoint = R.Bounds.Centre
                     For j As Integer = 0 To RFList.Count - 1
                         If RFList(j).Contains(Centroid) Then
                             SelectRegion.Add(LQ.Item(i).Row)
@@ -751,7 +751,7 @@ Fin:
                 Dim V As New MyVille
                 V.Identifiant = S.Noeud
                 V.Successeurs = Ford.mSommets.GetSuccesseursCapables(S.Noeud)
-                V.Coord = New MyTriPoint(S.Coordonnees)
+                V.Coord = New GeoProjections.MyTriPoint(S.Coordonnees)
                 C.Add(V)
             End If
         Next
@@ -768,7 +768,7 @@ Fin:
         If Not mIsOpenPTS Then
             Me.OpenPTS()
         End If
-        Dim p As New MyTriPointArray
+        Dim p As New GeoProjections.MyTriPointArray
         For i As Integer = 0 To Me.Count - 1
             Dim R As MyReseau = Me.Item(i)
             Dim IsOpenPTS As Boolean = R.IsOpenPTS
@@ -779,8 +779,8 @@ Fin:
                 ' Only the first part of each item is used. A part with fewer than two points
                 ' leaves the item's nodes unchanged.
                 If R.mPts.Item(0).mOp.Length > 1 Then
-                    Dim pori As MyTriPoint = R.mPts.Item(0).mOp(0)
-                    Dim pdest As MyTriPoint = R.mPts.Item(0).mOp(R.mPts.Item(0).mOp.Length - 1)
+                    Dim pori As GeoProjections.MyTriPoint = R.mPts.Item(0).mOp(0)
+                    Dim pdest As GeoProjections.MyTriPoint = R.mPts.Item(0).mOp(R.mPts.Item(0).mOp.Length - 1)
                     ' Endpoints are matched with p.Contains, so each new endpoint is compared with
                     ' every endpoint already found.
                     If p.Contains(pori) Then
@@ -859,11 +859,11 @@ Fin:
     ''' renvoit tous les points du réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Public Function GetPoints() As MyTriPointArray
+    Public Function GetPoints() As GeoProjections.MyTriPointArray
         ' Returns clones of the distinct vertices of all parts, so changing the result does not
         ' move any line. Duplicates are found with Contains, with one pass over the result per
         ' vertex.
-        Dim P As New MyTriPointArray
+        Dim P As New GeoProjections.MyTriPointArray
         Dim mIsOpenPTS As Boolean = Me.IsOpenPTS
         If Not mIsOpenPTS Then
             Me.OpenPTS()
@@ -1194,40 +1194,40 @@ Fin:
                 oC.ListeBMP.Add(NomXXX, New MyBMPCalque(True, Me, mOpacite))
             End If
             Dim ListRowIndex As New List(Of Integer)
-            Dim ListBoundsR As New List(Of MyRectangleF)
+            Dim ListBoundsR As New List(Of GeoProjections.MyRectangleF)
             Me.OpenPTS()
             Dim Lister As List(Of IQuadObject)
-            Dim ScreenReelBounds As MyRectangleF
+            Dim ScreenReelBounds As GeoProjections.MyRectangleF
             If Not Me.TreeQuadIndex Is Nothing Then
                 If oC.TranslateDeplacement Is Nothing Then
-                    Dim R As New MyRectangleF(0, 0, CDbl(oC.mWidth), CDbl(oC.mHeight))
+                    Dim R As New GeoProjections.MyRectangleF(0, 0, CDbl(oC.mWidth), CDbl(oC.mHeight))
                     ScreenReelBounds = oC.GetReelBoundsFromPTPBox(R.ToRectangleF)
                     Lister = Me.TreeQuadIndex.Query(ScreenReelBounds)
                 Else
-                    Dim R1 As MyRectangleF
-                    Dim R2 As MyRectangleF
+                    Dim R1 As GeoProjections.MyRectangleF
+                    Dim R2 As GeoProjections.MyRectangleF
                     ' When only a pan is being redrawn, the uncovered area is an L shape split
                     ' into two strips. R1 spans the full height on the side the map moved away
                     ' from, and R2 covers the rest of the top or bottom edge without the shared
                     ' corner. For a move of (+50, -30) on an 800 x 600 view, R1 is (0, 0, 50, 600)
                     ' and R2 is (50, 570, 750, 30).
                     If oC.TranslateDeplacement.X > 0 Then
-                        R1 = New MyRectangleF(0, 0, oC.TranslateDeplacement.X, oC.mHeight)
+                        R1 = New GeoProjections.MyRectangleF(0, 0, oC.TranslateDeplacement.X, oC.mHeight)
                         If oC.TranslateDeplacement.Y > 0 Then
-                            R2 = New MyRectangleF(oC.TranslateDeplacement.X, 0, oC.mWidth - oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y)
+                            R2 = New GeoProjections.MyRectangleF(oC.TranslateDeplacement.X, 0, oC.mWidth - oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y)
                         Else
-                            R2 = New MyRectangleF(oC.TranslateDeplacement.X, oC.mHeight + oC.TranslateDeplacement.Y, oC.mWidth - oC.TranslateDeplacement.X, -oC.TranslateDeplacement.Y)
+                            R2 = New GeoProjections.MyRectangleF(oC.TranslateDeplacement.X, oC.mHeight + oC.TranslateDeplacement.Y, oC.mWidth - oC.TranslateDeplacement.X, -oC.TranslateDeplacement.Y)
                         End If
                     Else
-                        R1 = New MyRectangleF(oC.mWidth + oC.TranslateDeplacement.X, 0, -oC.TranslateDeplacement.X, oC.mHeight)
+                        R1 = New GeoProjections.MyRectangleF(oC.mWidth + oC.TranslateDeplacement.X, 0, -oC.TranslateDeplacement.X, oC.mHeight)
                         If oC.TranslateDeplacement.Y > 0 Then
-                            R2 = New MyRectangleF(0, 0, oC.mWidth + oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y)
+                            R2 = New GeoProjections.MyRectangleF(0, 0, oC.mWidth + oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y)
                         Else
-                            R2 = New MyRectangleF(0, oC.mHeight + oC.TranslateDeplacement.Y, oC.mWidth + oC.TranslateDeplacement.X, -oC.TranslateDeplacement.Y)
+                            R2 = New GeoProjections.MyRectangleF(0, oC.mHeight + oC.TranslateDeplacement.Y, oC.mWidth + oC.TranslateDeplacement.X, -oC.TranslateDeplacement.Y)
                         End If
                     End If
-                    Dim RB1 As MyRectangleF = oC.GetReelBoundsFromPTPBox(R1.ToRectangleF)
-                    Dim RB2 As MyRectangleF = oC.GetReelBoundsFromPTPBox(R2.ToRectangleF)
+                    Dim RB1 As GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(R1.ToRectangleF)
+                    Dim RB2 As GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(R2.ToRectangleF)
                     ' Items that cross both strips come back from both queries and appear twice in
                     ' Lister.
                     Lister = Me.TreeQuadIndex.Query(RB1)
@@ -1260,7 +1260,7 @@ Fin:
                 Next
             End If
             If Not oC.TranslateDeplacement Is Nothing Then
-                ScreenReelBounds = New MyRectangleF(oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y, CDbl(oC.mWidth), CDbl(oC.mHeight))
+                ScreenReelBounds = New GeoProjections.MyRectangleF(oC.TranslateDeplacement.X, oC.TranslateDeplacement.Y, CDbl(oC.mWidth), CDbl(oC.mHeight))
             End If
             Dim NbBMP As Integer = MyBMPCalques.GetNbImages(oC.mWidth, oC.mHeight)
             Dim ListCalq As New List(Of Bitmap)
@@ -1268,7 +1268,7 @@ Fin:
             For i = 1 To NbBMP
                 oC.onPerformStep()
                 Dim BoundsImage As Rectangle = MyBMPCalques.GetBoundsImage(i, oC.mWidth, oC.mHeight)
-                Dim ReelBounds As MyRectangleF = oC.GetReelBoundsFromPTPBox(BoundsImage)
+                Dim ReelBounds As GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(BoundsImage)
                 Dim IsContinue As Boolean = False
                 ' Tiles outside the inset rectangle are saved as empty and produce no bitmap.
                 If Not oC.RectangleEncart Is Nothing AndAlso Not BoundsImage.IntersectsWith(oC.RectangleEncart.ToRectangle) Then
@@ -1350,7 +1350,7 @@ Fin:
             Dim j1 As Integer = 0
             For j As Integer = 1 To NbBMP
                 Dim BoundsImage As Rectangle = MyBMPCalques.GetBoundsImage(j, oC.mWidth, oC.mHeight)
-                Dim ReelBounds As MyRectangleF = oC.GetReelBoundsFromPTPBox(BoundsImage)
+                Dim ReelBounds As GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(BoundsImage)
                 Dim IsContinue As Boolean = False
                 If Not oC.RectangleEncart Is Nothing AndAlso Not BoundsImage.IntersectsWith(oC.RectangleEncart.ToRectangle) Then
                     oC.SaveCalque(Nothing, NomXXX, j - 1)
@@ -1450,7 +1450,7 @@ Fin:
             If Not IsOpenPTS Then
                 OpenPTS()
             End If
-            Dim R As New MyRectangleF(ReelBounds.X, ReelBounds.Y, ReelBounds.Width, ReelBounds.Height)
+            Dim R As New GeoProjections.MyRectangleF(ReelBounds.X, ReelBounds.Y, ReelBounds.Width, ReelBounds.Height)
             For Each s As MyReseau In Me
                 Dim IsOpenPTSItem As Boolean = s.IsOpenPTS
                 If Not IsOpenPTSItem Then
@@ -1515,7 +1515,7 @@ Fin:
             End If
             Dim clip As RectangleF = g.ClipBounds
             ' The label index is queried with the tile's pixel bounds.
-            Dim Lister As List(Of IQuadObject) = Me.LQE(ID).Query(New MyRectangleF(BoundsImage.X, BoundsImage.Y, BoundsImage.Width, BoundsImage.Height))
+            Dim Lister As List(Of IQuadObject) = Me.LQE(ID).Query(New GeoProjections.MyRectangleF(BoundsImage.X, BoundsImage.Y, BoundsImage.Width, BoundsImage.Height))
             For i As Integer = 0 To Lister.Count - 1
                 Dim R As MyReseau = CType(Me.Item(Lister.Item(i).Row), MyReseau)
                 Dim IsOpenPTSItem As Boolean = R.IsOpenPTS
@@ -1566,9 +1566,9 @@ Fin:
     ''' </summary>
     Public Function GetItemIndice(ByVal x As Integer, ByVal y As Integer) As Integer
         If Me.IsDrawableZoom Then
-            Dim p As MyTriPoint = oC.GetReelCoordonneesFromPTPBox(x, y)
+            Dim p As GeoProjections.MyTriPoint = oC.GetReelCoordonneesFromPTPBox(x, y)
             Dim rf As New RectangleF(x - 1, y - 1, 2, 2)
-            Dim V As MyRectangleF = oC.GetReelBoundsFromPTPBox(rf)
+            Dim V As GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(rf)
             Dim ListeR As List(Of IQuadObject) = Me.TreeQuadIndex.Query(V)
             For i As Integer = 0 To ListeR.Count - 1
                 Dim R As MyReseau = CType(ListeR.Item(i), MyReseau)
@@ -1621,10 +1621,10 @@ Fin:
     ''' The 11 options must match cases 0 to 10 in CalqueOptionName, CalqueSetOption and
     ''' CalqueOptionVignette.
     ''' </summary>
-    Public Function CalqueNbOption() As Integer
+    Public Function CalqueNbOption() As Integer Implements Base.Divers.ICalque.CalqueNbOption
         CalqueNbOption = 11
     End Function
-    Public Function CalqueOptionName(ByVal Index As Integer) As String
+    Public Function CalqueOptionName(ByVal Index As Integer) As String Implements Base.Divers.ICalque.CalqueOptionName
         Select Case Index
             Case 0
                 '"Proprietes"
@@ -1665,7 +1665,7 @@ Fin:
                 Return "Nouveau"
         End Select
     End Function
-    Public Sub CalqueSetOption(ByVal Index As Integer)
+    Public Sub CalqueSetOption(ByVal Index As Integer) Implements Base.Divers.ICalque.CalqueSetOption
         If oC Is Nothing Then Exit Sub
         Select Case Index
             Case 0
@@ -1730,7 +1730,7 @@ Fin:
                 Me.AddNewItem()
         End Select
     End Sub
-    Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Int16, ByVal H As Int16) As Bitmap
+    Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Int16, ByVal H As Int16) As Bitmap Implements Base.Divers.ICalque.CalqueOptionVignette
         Dim Res As New Bitmap(W, H)
         Dim g As Graphics = Graphics.FromImage(Res)
         g.Clear(Color.Transparent)
@@ -1779,17 +1779,17 @@ Fin:
     ''' <summary>
     ''' 36 pixels of header plus 16 per option: 36 + 16 x 11 = 212.
     ''' </summary>
-    Public Function CalqueHeight() As Int16
+    Public Function CalqueHeight() As Int16 Implements Base.Divers.ICalque.CalqueHeight
         Return 36 + 16 * CalqueNbOption()
     End Function
-    Public Function CalqueOptionHeight() As Int16
+    Public Function CalqueOptionHeight() As Int16 Implements Base.Divers.ICalque.CalqueOptionHeight
         Return 16
     End Function
     ''' <summary>
     ''' Int rounds down. An x from 36 to 51 gives 0, x = 60 gives 1, and any x below 36 gives a
     ''' negative index.
     ''' </summary>
-    Public Function CalqueIndexFromX(ByVal x As Int16) As Int16
+    Public Function CalqueIndexFromX(ByVal x As Int16) As Int16 Implements Base.Divers.ICalque.CalqueIndexFromX
         Return CShort(Int((x - 36) / 16))
     End Function
 

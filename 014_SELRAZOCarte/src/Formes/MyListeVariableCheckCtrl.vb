@@ -5,7 +5,7 @@ Imports Selrazo.Parseur
 
 Namespace Formes
 Partial Public Class MyListeVariableCheckCtrl
-	Friend mVars As MyVariables
+	Friend mVars As Parseur.MyVariables
 	Private mIsSingleCheck As Boolean = False	'Un seul élément peut-être Checker
 	Private IsLock As Boolean = True
 	Public LockEventChargement As Boolean = False
@@ -59,7 +59,7 @@ Partial Public Class MyListeVariableCheckCtrl
 		IsLock = False
 	End Sub
 
-	Public Sub Open(ByVal Vs As MyVariables)
+	Public Sub Open(ByVal Vs As Parseur.MyVariables)
 		mVars = Vs
 		ChargeCtrl()
 	End Sub

@@ -596,6 +596,21 @@ Public Class MySegmentConnexionComparer
         End Set
     End Property
 
+    ''' <summary>
+    ''' Orders by the stored point, then by row, so entries with the same point stay distinct.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+        Dim res As Integer = CompareUnique(x, y)
+        If res <> 0 Then Return res
+        Return RowCompare.Compare(DirectCast(x, IIndexValue).Row, DirectCast(y, IIndexValue).Row)
+    End Function
+    ''' <summary>
+    ''' Compares the stored point only, so a search finds every row that holds it.
+    ''' </summary>
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Return ObjectCompare.Compare(DirectCast(x, IIndexValue).T(0), DirectCast(y, IIndexValue).T(0))
+    End Function
+
 End Class
 
 Public Class MySegmentIndexValue
@@ -754,6 +769,16 @@ Public Class MySegmentIndexValueComparer
         End Set
     End Property
 
+    ''' <summary>
+    ''' Compares the segments (T(1)) of the two values, whichever way round they were drawn.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+        Return CompareUnique(x, y)
+    End Function
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Return ObjectCompare.Compare(DirectCast(x, IIndexValue).T(1), DirectCast(y, IIndexValue).T(1))
+    End Function
+
 End Class
 
 Public Class MySegmentIndexValueSeulComparer
@@ -772,6 +797,21 @@ Public Class MySegmentIndexValueSeulComparer
             mIsUnique = Value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Orders by the stored segment, then by row, so entries with the same segment stay distinct.
+    ''' </summary>
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+        Dim res As Integer = CompareUnique(x, y)
+        If res <> 0 Then Return res
+        Return RowCompare.Compare(DirectCast(x, IIndexValue).Row, DirectCast(y, IIndexValue).Row)
+    End Function
+    ''' <summary>
+    ''' Compares the stored segment only, so a search finds every row that holds it.
+    ''' </summary>
+    Public Function CompareUnique(ByVal x As Object, ByVal y As Object) As Integer Implements IIndexValueComparer.CompareUnique
+        Return ObjectCompare.Compare(DirectCast(x, IIndexValue).T(0), DirectCast(y, IIndexValue).T(0))
+    End Function
 
 End Class
 

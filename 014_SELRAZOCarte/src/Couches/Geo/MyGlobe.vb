@@ -4,7 +4,6 @@ Imports Selrazo.Config.Déclarations
 Imports Selrazo.Datas
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Parseur.GeoProjections.Declarations
-Imports Selrazo.Parseur.GeoProjections.IProjection
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Carte.Serialisation
 

@@ -52,7 +52,7 @@ Namespace Couches.Rapports
         Public Var As String ' code de la variable
         <NonSerialized()> _
         <NonSerialisable()>
-        Public V As MyVariable
+        Public V As Parseur.MyVariable
         Public FiltreVar As String
         Public FiltreOp As String
         Public FiltreValue As String
@@ -435,7 +435,7 @@ Namespace Couches.Rapports
             Return False
         End Function
 
-        Public Overloads Function IsFiltreOK(ByVal Vs As MyVariables, ByVal St() As String, ByVal NumeroLigne As Integer) As Boolean
+        Public Overloads Function IsFiltreOK(ByVal Vs As Parseur.MyVariables, ByVal St() As String, ByVal NumeroLigne As Integer) As Boolean
             If FiltreVar = "" And FiltreValue = "" Then Return True
             ' As in the other overload, FiltreValue is changed in place, and one enclosing pair of
             ' parentheses is removed per call.

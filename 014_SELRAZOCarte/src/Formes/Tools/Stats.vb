@@ -37,7 +37,7 @@ Public Class Stats
 
 #Region "Variables"
 
-	Dim Vars As New MyVariables
+	Dim Vars As New Parseur.MyVariables
 	Public mTA As MyTable
 	Event ChangeID(ByVal NomVar As String)
 	Public mIR As IRapportable

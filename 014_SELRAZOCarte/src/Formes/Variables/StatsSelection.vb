@@ -8,7 +8,7 @@ Imports SELRAZO.Carte.Formes.Base
 Namespace Formes.Variables
 Public Class StatsSelection
     Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
-    Private Vars As New MyVariables
+    Private Vars As New Parseur.MyVariables
     Public mTA As MyTable
     Public Event ChangeID(ByVal NomVar As String)
     Public mCC As CartesControl
