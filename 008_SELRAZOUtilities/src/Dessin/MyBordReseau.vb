@@ -259,7 +259,7 @@ Partial Public Class MyBordReseau
     ''' Accepts a border, a path background or a puce, copying the border each one holds. Other
     ''' types leave this border unchanged.
     ''' </summary>
-    Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable)
+    Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable) Implements IClipBoardable.GetProprietesFrom
         If TypeOf Ob Is MyBordReseau Then
             Dim B As MyBordReseau = CType(Ob, MyBordReseau)
             GetProprietesFromBord(B)
@@ -283,7 +283,7 @@ Partial Public Class MyBordReseau
     Public Function SetBordure() As Boolean
         Dim Fr As Proprietes.BordReseau = New Proprietes.BordReseau(Me)
 
-        If Fr.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If Fr.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
             Me.Nom = ""
             If Fr.mBord.IsNamed Then Me.Nom = Fr.mBord.Nom Else Fr.mBord.Nom = ""
@@ -527,7 +527,7 @@ Partial Public Class MyBordReseau
     ''' Scales every length by Rapport, for example a width of 2 becomes 3 at 1.5. Colours, opacity
     ''' and tension are unchanged. The fields are set directly.
     ''' </summary>
-    Public Sub Inflate(ByVal Rapport As Single)
+    Public Sub Inflate(ByVal Rapport As Single) Implements IBord.Inflate
         mDWidth1 *= Rapport
         mDWidth2 *= Rapport
         mEspace1 *= Rapport
@@ -762,7 +762,7 @@ Partial Public Class MyBordReseau
         End If
     End Sub
 
-    Public Sub Draw(ByVal g As Graphics, ByVal P() As GraphicsPath, ByVal Closed As Boolean) Implements IBord.Draw
+    Public Sub Draw(ByVal g As Graphics, ByVal P() As GraphicsPath, ByVal Closed As Boolean) Implements IClipBoardable.Draw
         If Me.IsBord Then
             For i As Integer = 0 To P.Length - 1
                 If P(i) IsNot Nothing Then
@@ -1047,7 +1047,7 @@ Partial Public Class MyBordReseau
     ''' an existing file.
     ''' </summary>
     Public Shared Sub CreateAssemblyFile()
-        Dim Chemin As String = Fonctions.RenvoiFichier("COULEURS.Bords.Liste.xml")
+        Dim Chemin As String = Config.Fonctions.RenvoiFichier("COULEURS.Bords.Liste.xml")
         Dim sw As StringBuilder = New StringBuilder
 
         sw.Append("<?xml version='1.0' encoding='UTF-8'?>")
@@ -1243,7 +1243,7 @@ Partial Public Class MyBordReseau
     ''' Compares every drawing value exactly, including the Single widths, but not Nom. A border
     ''' scaled by Inflate will usually no longer match its stored original.
     ''' </summary>
-    Public Function Egale(ByVal Ob As IClipBoardable) As Boolean
+    Public Function Egale(ByVal Ob As IClipBoardable) As Boolean Implements IClipBoardable.Egale
         If TypeOf (Ob) Is MyBordReseau Then
             Dim B As MyBordReseau = CType(Ob, MyBordReseau)
             If MyColor.Equals(Me.Color1, B.Color1) = False Then
@@ -1465,7 +1465,7 @@ Partial Public Class MyBordReseau
     ''' </summary>
     Public Sub SaveXML(ByVal Nom As String)
 
-        Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+        Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
         Path = Path & ".xml"
         Dim fs As FileStream = New FileStream(Path, FileMode.Create)
 
@@ -1556,7 +1556,7 @@ Partial Public Class MyBordReseau
 
         Else
 
-            Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+            Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
             Path = Path & ".xml"
             Dim myB As MyBordReseau = OpenPath(Path, Nom)
             If Not myB Is Nothing Then
@@ -1627,7 +1627,7 @@ Partial Public Class MyBordReseau
         If IsAssembly(Nom) = True Then
             Return False
         ElseIf IsUserFile(Nom) = True Then
-            Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+            Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
             Path = Path & ".xml"
             System.IO.File.Delete(Path)
             GetListe(True)
@@ -1643,9 +1643,9 @@ Partial Public Class MyBordReseau
     ''' OpenPath can read. A file that fails to load does not count.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-            If Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) = True Then
-                Dim di As DirectoryInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) = True Then
+                Dim di As DirectoryInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
                 Dim fi As FileInfo() = di.GetFiles("*.xml")
                 Dim f As FileInfo
                 If fi.Length > 0 Then
@@ -1656,7 +1656,7 @@ Partial Public Class MyBordReseau
                         If NomBord.ToUpper.StartsWith("BORD.") Then
                             NomBord = NomBord.Substring(5)
                             If NomBord.ToUpper = Nom.ToUpper Then
-                                Dim Path As String = Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
+                                Dim Path As String = Config.Fonctions.RenvoiFichier("COULEURS.Bord." & Nom, "")
                                 Path = Path & ".xml"
                                 Dim myB As MyBordReseau = OpenPath(Path, Nom)
                                 If Not myB Is Nothing Then
@@ -1736,7 +1736,7 @@ Partial Public Class MyBordReseau
     ''' </summary>
     Public Shared Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As MyBordReseau
         Dim myBorde As MyBordReseau = New MyBordReseau
-        Dim Bo() As Boolean = MSH.MyConvert.GetBool(B(Index + 30))
+        Dim Bo() As Boolean = MyConvert.GetBool(B(Index + 30))
         If Bo(0) Then
             myBorde.IsBord = Bo(1)
             ' Three bytes R, G, B at Index + 80; alpha is always 255.
