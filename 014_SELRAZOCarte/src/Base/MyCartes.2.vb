@@ -110,6 +110,35 @@ Namespace Base
             SauverMSH(Path, IsOpenPTS)
         End Sub
 
+        ''' <summary>
+        ''' Saves the selected items of the map, with their attribute rows, as Pref.msh and
+        ''' Pref.selrazo (the same steps as a layer's selection save).
+        ''' </summary>
+        Public Overrides Sub SauverMSHSelection(ByVal Pref As String, ByVal ArrayIndexSelection As Config.Index.MyRowIDArray)
+            If ArrayIndexSelection.Count = 0 OrElse TableSELRAZO Is Nothing Then Exit Sub
+            Dim Cs As New MyCartes
+            Cs.TableSELRAZO = New Data.MyTable
+            Cs.TableSELRAZO.Fichier = Pref & ".selrazo"
+            Dim MyVarMT As Parseur.MyVariables = TableSELRAZO.VariablesAttributs
+            Cs.TableSELRAZO.InitTab(MyVarMT)
+            Cs.FichierSourceMSH = FichierSourceMSH
+            Cs.Projection = Projection
+            For i = 0 To ArrayIndexSelection.Count - 1
+                If ArrayIndexSelection(i) + 1 <= TableSELRAZO.N Then
+                    Dim C As MyCarte = Me(ArrayIndexSelection(i))
+                    If Not C Is Nothing Then
+                        Cs.Add(C)
+                        MyVarMT.SetValues(TableSELRAZO.RecupLigneTexte(C.IndexPostionDansFichier))
+                        Cs.TableSELRAZO.RempliTab(MyVarMT, True)
+                    End If
+                End If
+            Next
+            Cs.TableSELRAZO.RempliFin()
+            Cs.TableSELRAZO.CloseTable()
+            TableSELRAZO.CloseTable()
+            Cs.SauverMSH(Pref & ".msh")
+        End Sub
+
 #End Region
 
 #Region "Gestion de la carte"
@@ -746,7 +775,7 @@ Namespace Base
 
 #Region "Propriétés spécifiques"
 
-        Public Overrides Property TreeQuadIndex() As MyQuadTripointIndex(Of IQuadObject)
+        Public Overrides Property TreeQuadIndex() As MyQuadTripointIndex(Of IQuadObject) Implements Selrazo.Carte.Base.Divers.ICarte.TreeQuadIndex
             Get
                 Return MyBase.TreeQuadIndex
             End Get

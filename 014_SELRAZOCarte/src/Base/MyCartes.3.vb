@@ -243,7 +243,7 @@ Partial Public Class MyCartes
 
     Public Overrides Sub ReBuildSpatialIndex(ByVal Cs As Selrazo.Carte.Base.Divers.ICarte,
                                              ByVal VisibleReelBounds As Selrazo.Parseur.GeoProjections.MyRectangleF,
-                                             ByVal IsAsync As Boolean)
+                                             ByVal IsAsync As Boolean) Implements Selrazo.Carte.Base.Divers.ICarte.ReBuildSpatialIndex
 
         If Me.TreeQuadIndex Is Nothing Then
 
@@ -381,12 +381,12 @@ Partial Public Class MyCartes
 
     End Sub
 
-    Public Function GetBoundsAt100Pct() As System.Drawing.Rectangle
+    Public Function GetBoundsAt100Pct() As System.Drawing.Rectangle Implements Selrazo.Carte.Base.Divers.ICarte.GetBoundsAt100Pct
         ' The drawing frame last set by SetCadreDessin.
         Return mCadreDessin
 
     End Function
-    Public Function GetRegion() As Drawing.Region Implements ICalque.GetRegion
+    Public Function GetRegion() As Drawing.Region
 
         Dim RgCarte As Drawing.Region = New Drawing.Region()
         RgCarte.MakeEmpty()
@@ -401,7 +401,7 @@ Partial Public Class MyCartes
         Return RgCarte
 
     End Function
-    Public Function GetRegionPBox() As System.Drawing.Region
+    Public Function GetRegionPBox() As System.Drawing.Region Implements Selrazo.Carte.Base.Divers.ICarte.GetRegionPBox
 
         Dim Rg As Region = Me.GetRegion
 
@@ -410,14 +410,14 @@ Partial Public Class MyCartes
         Return Rg
     End Function
 
-    Public Function GetTransformRapportTrait() As Single
+    Public Function GetTransformRapportTrait() As Single Implements Selrazo.Carte.Base.Divers.ICarte.GetTransformRapportTrait
 
         ' Real units per displayed unit. Example: 100 real units drawn over 200 gives 0.5.
         Return Me.OrigineBounds.Width / Me.Bounds.Width
 
     End Function
 
-    Public Function GetTransformMatrix() As Drawing2D.Matrix
+    Public Function GetTransformMatrix() As Drawing2D.Matrix Implements Selrazo.Carte.Base.Divers.ICarte.GetTransformMatrix
 
 
         Dim TransformMatrix As New Matrix
@@ -525,18 +525,18 @@ Partial Public Class MyCartes
         Return New MyTriPoint(px, py)
 
     End Function
-    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint
+    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint Implements Selrazo.Carte.Base.Divers.ICarte.GetReelCoordonneesFromPTPBox
 
         Return GetReelCoordonneesFromPTPBox(CType(x, Double), CType(y, Double))
 
     End Function
 
-    Public Function GetReelCoordonneesFromPTPBox(ByVal Pt As Drawing.PointF) As MyTriPoint
+    Public Function GetReelCoordonneesFromPTPBox(ByVal Pt As Drawing.PointF) As MyTriPoint Implements Selrazo.Carte.Base.Divers.ICarte.GetReelCoordonneesFromPTPBox
         Return GetReelCoordonneesFromPTPBox(CType(Pt.X, Double), CType(Pt.Y, Double))
 
     End Function
 
-    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Double, ByVal y As Double) As MyTriPoint
+    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Double, ByVal y As Double) As MyTriPoint Implements Selrazo.Carte.Base.Divers.ICarte.GetReelCoordonneesFromPTPBox
 
         Dim TrN As Parseur.DotNetMatrix.GeneralMatrix = Me.GetTransformDotNetMatrix
         Dim TrNI As Parseur.DotNetMatrix.GeneralMatrix = TrN.Inverse
@@ -559,7 +559,7 @@ Partial Public Class MyCartes
 
     End Function
 
-    Public Function GetPTPBoxFromReelCoordonnees(ByVal Pt As MyTriPoint) As PointF
+    Public Function GetPTPBoxFromReelCoordonnees(ByVal Pt As MyTriPoint) As PointF Implements Selrazo.Carte.Base.Divers.ICarte.GetPTPBoxFromReelCoordonnees
 
         Dim ptX As Double = Me.Bounds.Left + (Pt.X - Me.OrigineBounds.Left) * Me.Bounds.Width / Me.OrigineBounds.Width
 
@@ -585,7 +585,7 @@ Partial Public Class MyCartes
 
     End Function
 
-    Public Function GetBoundsPBoxFromReelCoordonnees(ByVal R As MyRectangleF) As RectangleF
+    Public Function GetBoundsPBoxFromReelCoordonnees(ByVal R As MyRectangleF) As RectangleF Implements Selrazo.Carte.Base.Divers.ICarte.GetBoundsPBoxFromReelCoordonnees
 
         Dim p1 As New MyTriPoint(R.X, R.Y)
         Dim p2 As New MyTriPoint(R.X + R.Width, R.Y + R.Height)
@@ -598,7 +598,17 @@ Partial Public Class MyCartes
 
     End Function
 
-    Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte
+    ''' <summary>
+    ''' The inverse of GetBoundsPBoxFromReelCoordonnees: the rectangle drawn on the picture box, in
+    ''' real coordinates. The Y flip swaps the corners, hence Min and Abs.
+    ''' </summary>
+    Public Function GetReelBoundsFromPTPBox(ByVal R As RectangleF) As MyRectangleF Implements Selrazo.Carte.Base.Divers.ICarte.GetReelBoundsFromPTPBox
+        Dim P1 As MyTriPoint = Me.GetReelCoordonneesFromPTPBox(CType(R.Left, Double), CType(R.Top, Double))
+        Dim P2 As MyTriPoint = Me.GetReelCoordonneesFromPTPBox(CType(R.Right, Double), CType(R.Bottom, Double))
+        Return New MyRectangleF(Math.Min(P1.X, P2.X), Math.Min(P1.Y, P2.Y), Math.Abs(P1.X - P2.X), Math.Abs(P1.Y - P2.Y))
+    End Function
+
+    Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte Implements Selrazo.Carte.Base.Divers.ICarte.GetCarteMercator
         Dim MercatorCarte As New MyCartes
         MercatorCarte.Projection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
         MercatorCarte.Projection.Unite = IProjection.UniteLongueur.Degrees
@@ -625,7 +635,7 @@ Partial Public Class MyCartes
         Me.CarteControl.P.Invalidate()
     End Sub
 
-    Public Overloads Sub AjusteCarteTailleCadre()
+    Public Overloads Sub AjusteCarteTailleCadre() Implements Selrazo.Carte.Base.Divers.ICarte.AjusteCarteTailleCadre
         ' Bounds is moved to 0,0 first, so the next translations place it relative to the frame.
         ' Example: Bounds 1000x500 and a 500x500 frame at 10,10 give cf=0.5, size 500x250, then a
         ' move to 10,10 and 125 down to centre it.
@@ -650,7 +660,7 @@ Partial Public Class MyCartes
     End Sub
 
 
-    Public Overloads Sub AjusterRapportSansRedraw()
+    Public Overloads Sub AjusterRapportSansRedraw() Implements Selrazo.Carte.Base.Divers.ICarte.AjusterRapportSansRedraw
         Me.ReplaceALOrigineSansRedraw()
 
         Dim NewBounds As MyRectangleF = Me.Bounds
@@ -692,6 +702,17 @@ Partial Public Class MyCartes
         Me.CarteControl.P.Invalidate()
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Scales the map's screen bounds and its zoom by R about the picture box origin; WithObjects
+    ''' also scales the objects placed on the map, WithCadreDessin the drawing frame.
+    ''' </summary>
+    Public Sub ChangeRapportSansRedraw(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean) Implements Selrazo.Carte.Base.Divers.ICarte.ChangeRapportSansRedraw
+        Me.Bounds = New MyRectangleF(Me.Bounds.X * R, Me.Bounds.Y * R, Me.Bounds.Width * R, Me.Bounds.Height * R)
+        Me.ZoomFactor *= R
+        If WithObjects Then Me.ChangeRapportObjects(R)
+        If WithCadreDessin Then mCadreDessin = New Rectangle(CInt(mCadreDessin.X * R), CInt(mCadreDessin.Y * R), CInt(mCadreDessin.Width * R), CInt(mCadreDessin.Height * R))
     End Sub
 
     Public Overloads Sub ChangeRapport(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean)

@@ -13,7 +13,7 @@ Imports Selrazo.Carte.Couches.Duplication
 Namespace Base
     Partial Public Class MyCartes
         Inherits MyCoucheFactory
-        Implements ICalque, IDrawable, ITableauAble, ICarte
+        Implements Base.Divers.ICalque, IDrawable, ITableauAble, ICarte
 
 #Region "Traitement spécifiques propres"
 
@@ -111,6 +111,14 @@ Namespace Base
 
 #Region "Gestion des tailles et des coordonnées"
 
+        ''' <summary>
+        ''' For the map, the objects that do not move with the layers are rescaled by its own
+        ''' ChangeRapportObjects (legend, labels, titles, insets).
+        ''' </summary>
+        Public Shadows Sub ChangeRapportObjectsNonMovable(ByVal R As Double) Implements ICarte.ChangeRapportObjectsNonMovable
+            ChangeRapportObjects(R)
+        End Sub
+
         Public Overloads Sub ChangeRapportObjects(ByVal R As Double)
             MyBase.ChangeRapportObjects(R)
             mListeCouches.Legende.ChangeRapportObjects(R)
@@ -207,7 +215,7 @@ Namespace Base
             End Set
         End Property
 
-        Public Sub Translate(ByVal x As Double, ByVal y As Double)
+        Public Sub Translate(ByVal x As Double, ByVal y As Double) Implements Selrazo.Carte.Base.Divers.ICarte.Translate
             ' The offset is exposed through TranslateDeplacement only for the length of this
             ' redraw, and is then reset to Nothing.
             mTranslateDeplacement = New MyTriPoint(x, y)
@@ -218,7 +226,7 @@ Namespace Base
 
 
         End Sub
-        Public Sub TranslateSansRedraw(ByVal x As Double, ByVal y As Double)
+        Public Sub TranslateSansRedraw(ByVal x As Double, ByVal y As Double) Implements Selrazo.Carte.Base.Divers.ICarte.TranslateSansRedraw
 
             Bounds = New MyRectangleF(Bounds.X + x, Bounds.Y + y, Bounds.Width, Bounds.Height)
         End Sub
@@ -287,7 +295,7 @@ Namespace Base
             LoadAsyncSpatialIndex()
         End Sub
 
-        Public Function Project(ByVal P As MyProjectionTransform) As Boolean Implements ICalque.Project
+        Public Function Project(ByVal P As MyProjectionTransform) As Boolean
             ' No redraw happens when the projection fails.
             If ProjectSansRedraw(P) Then
                 ReDrawMovable(CarteControl.Width, CarteControl.Height, True, False)
@@ -302,7 +310,7 @@ Namespace Base
         ''' </summary>
         ''' <param name="P">la projection</param>
         ''' <remarks>la projection est du type de mercator ou Lambert équivalente</remarks>
-        Public Function ProjectSansRedraw(ByVal P As MyProjectionTransform) As Boolean Implements ICalque.ProjectSansRedraw
+        Public Function ProjectSansRedraw(ByVal P As MyProjectionTransform) As Boolean Implements Selrazo.Carte.Base.Divers.ICarte.ProjectSansRedraw
             Try
                 Dim obj As MyCarte
                 mLockTreeQuadAsync = True
@@ -345,7 +353,7 @@ Namespace Base
             TranslateSansRedraw(Left, Top)
         End Sub
 
-        Public Sub SetTailleCadreSansRedraw(ByVal Width As Integer, ByVal Height As Integer) Implements ICalque.SetTailleCadreSansRedraw
+        Public Sub SetTailleCadreSansRedraw(ByVal Width As Integer, ByVal Height As Integer)
             mWidth = Width
             mHeight = Height
             ' The control is resized only when mP is set; otherwise only the stored size changes.
@@ -739,7 +747,7 @@ Namespace Base
             Return Pts
         End Function
 
-        Public Sub RecalculBoundsCouches()
+        Public Sub RecalculBoundsCouches() Implements Selrazo.Carte.Base.Divers.ICarte.RecalculBoundsCouches
             ' The parent map is set before recalculation, so the layers and rasters compute their
             ' bounds against this map.
             mListeCouches.SetParentCarte(Me)
@@ -748,7 +756,7 @@ Namespace Base
             mRasters.RecalculBounds()
         End Sub
 
-        Public Sub SetProjectionBeforeProjecting()
+        Public Sub SetProjectionBeforeProjecting() Implements Selrazo.Carte.Base.Divers.ICarte.SetProjectionBeforeProjecting
             ' Without a current projection, the layers are left untouched.
             If Not Projection Is Nothing Then
 

@@ -85,7 +85,7 @@ Namespace Base
             Return s
         End Function
 
-        Public Function GetBitmapContour(ByVal Width As Integer, ByVal Height As Integer, ByVal IsCadredessinOnly As Boolean) As Bitmap
+        Public Function GetBitmapContour(ByVal Width As Integer, ByVal Height As Integer, ByVal IsCadredessinOnly As Boolean) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmapContour
             ' The map bounds are swapped for the target size while drawing and put back before
             ' returning.
             Dim Bound As MyRectangleF = Me.Bounds.Clone
@@ -139,7 +139,7 @@ Namespace Base
             Return BIT
         End Function
 
-        Public Function GetBitmap(ByVal Width As Integer, ByVal Height As Integer, ByVal IsTransparent As Boolean) As Bitmap
+        Public Function GetBitmap(ByVal Width As Integer, ByVal Height As Integer, ByVal IsTransparent As Boolean) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmap
             Dim BIT As Bitmap
             If IsTransparent Then
                 BIT = New Bitmap(Width, Height, Drawing.Imaging.PixelFormat.Format32bppPArgb)
@@ -166,7 +166,7 @@ Namespace Base
             Return BIT
         End Function
 
-        Public Function GetBitmap(ByVal IsTransparent As Boolean) As Bitmap
+        Public Function GetBitmap(ByVal IsTransparent As Boolean) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmap
             Dim BIT As Bitmap
             If IsTransparent Then
                 BIT = New Bitmap(mWidth, mHeight, Drawing.Imaging.PixelFormat.Format32bppPArgb)
@@ -185,7 +185,7 @@ Namespace Base
         End Function
 
 
-        Public Function GetBitmap(ByVal Resolution As Printing.PrinterResolution) As Bitmap
+        Public Function GetBitmap(ByVal Resolution As Printing.PrinterResolution) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmap
             Dim BIT As New Bitmap(mWidth, mHeight, Drawing.Imaging.PixelFormat.Format32bppPArgb)
             ' Only the DPI stored in the bitmap changes. The pixel size stays mWidth × mHeight.
             BIT.SetResolution(Resolution.X, Resolution.Y)
@@ -217,7 +217,7 @@ Namespace Base
         ''' <summary>
         ''' Retourne une image calque de numéro nImages sous forme de BitMap
         ''' </summary>
-        Public Function GetBitmap(ByVal i As Integer, ByVal Width As Integer, ByVal Height As Integer) As Bitmap
+        Public Function GetBitmap(ByVal i As Integer, ByVal Width As Integer, ByVal Height As Integer) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmap
             ' The tile size is shared through MyBMPCalques, so it is swapped in only while this
             ' tile is drawn and put back before returning. Any other drawing during that time sees
             ' the temporary size.
@@ -245,7 +245,7 @@ Namespace Base
         ''' <summary>
         ''' Retourne une image calque de numéro nImages sous forme de BitMap à partir de la résolution de l'imprimante
         ''' </summary>
-        Public Function GetBitmap(ByVal i As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal Resolution As Printing.PrinterResolution) As Bitmap
+        Public Function GetBitmap(ByVal i As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal Resolution As Printing.PrinterResolution) As Bitmap Implements Selrazo.Carte.Base.Divers.ICarte.GetBitmap
             Dim l As Integer = MyBMPCalques.TailleDalleX
             Dim h As Integer = MyBMPCalques.TailleDalleY
             ' The tile size is converted from 96-dpi units to printer dots. For example, a 512
@@ -273,7 +273,7 @@ Namespace Base
         ''' clone la carte uniquement et ne redensifie pas 
         ''' toutes les structures (index spatial, tableaux)
         ''' </summary>
-        Public Function GetTransformedParent2(ByVal R As Double) As ICarte Implements ICarte.GetTransformedParent
+        Public Function GetTransformedParent2(ByVal R As Double) As ICarte Implements ICarte.GetTransformedParent2
             ' The copy is built without its spatial index. The size is set first so that the index
             ' is rebuilt at the new size.
             Dim C As MyCartes = Me.CloneSansSpatialIndex
@@ -296,6 +296,17 @@ Namespace Base
             C.CarteControl = Nothing
             Return C
         End Function
+
+        Public Function GetTransformedParent2(ByVal Width As Integer, ByVal Height As Integer) As ICarte Implements ICarte.GetTransformedParent2
+            ' Takes the smaller of the two ratios so the whole map fits in the target size. For
+            ' example, a target of 1600x600 for an 800x600 map gives ratios 2 and 1, so Rapport is 1.
+            Dim Rapport As Double = Width / mWidth
+            If Height / mHeight < Rapport Then
+                Rapport = Height / mHeight
+            End If
+            Return GetTransformedParent2(Rapport)
+        End Function
+
 
         'le control est actif ou bien il s'agit d'une carte fictive qui ne connait pas de contrôle
 #Region "Gestion de la progress bar"
@@ -371,7 +382,7 @@ Namespace Base
             Me.onFinProgress()
         End Sub
 
-        Public Sub ReDrawSansBMPFinal(ByVal Width As Integer, ByVal Height As Integer)
+        Public Sub ReDrawSansBMPFinal(ByVal Width As Integer, ByVal Height As Integer) Implements Selrazo.Carte.Base.Divers.ICarte.ReDrawSansBMPFinal
             SetSize(Width, Height)
             Me.onDemarreProgress()
             ' The rotating 3D view redraws only a reduced set of layers, and the bar is sized for
@@ -447,7 +458,7 @@ Namespace Base
             ReDrawMovable(mWidth, mHeight, True, IsAsync)
         End Sub
 
-        Public Sub RedrawBMPFinal() Implements Carte.Base.Divers.ICarte.RedrawBMPFinal
+        Public Sub RedrawBMPFinal() Implements ITableauAble.RedrawBMPFinal
             ' This is a reentrancy guard. A call made while a final redraw is running returns at
             ' once, and the flag is cleared only at the end.
             If mLockRedrawFinal Then Exit Sub
@@ -553,7 +564,7 @@ Namespace Base
             mLockRedrawFinal = False
         End Sub
 
-        Public Sub RedrawBMPFinalPartiel() Implements Carte.Base.Divers.ICarte.RedrawBMPFinalPartiel
+        Public Sub RedrawBMPFinalPartiel() Implements ITableauAble.RedrawBMPFinalPartiel
             'Effectue un redessin partiel des BMPFinal suivant la liste des fichiers (X)
             Me.onInitialiseProgressBar(mFileIDs.Count)
             Me.onDemarreProgress()
@@ -594,7 +605,7 @@ Namespace Base
             mLockRedrawFinal = False
         End Sub
 
-        Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
+        Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics) Implements Selrazo.Carte.Base.Divers.ICarte.Draw
             For k As Integer = 1 To MyBMPCalques.GetNbImages(mWidth, mHeight)
                 Dim dest As Rectangle = MyBMPCalques.GetBoundsImage(k, mWidth, mHeight)
                 ' Only tiles that intersect the visible clip are drawn.

@@ -82,15 +82,6 @@ Partial Public Class MyCartes
         Return mCarte
     End Function
 
-    Public Function GetTransformedParent2(ByVal Width As Integer, ByVal Height As Integer) As Divers.ICarte Implements Divers.ICarte.GetTransformedParent2
-        ' Takes the smaller of the two ratios so the whole map fits in the target size. For
-        ' example, a target of 1600x600 for an 800x600 map gives ratios 2 and 1, so Rapport is 1.
-        Dim Rapport As Double = Width / mWidth
-        If Height / mHeight < Rapport Then
-            Rapport = Height / mHeight
-        End If
-        Return GetTransformedParent2(Rapport)
-    End Function
 
     Public Sub onProgressInfoText(ByVal text As String) Implements Divers.ICarte.onProgressInfoText
         ' Progress is forwarded only when a control is attached and no inset rectangle is set.

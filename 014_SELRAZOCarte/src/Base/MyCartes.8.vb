@@ -364,7 +364,7 @@ Partial Public Class MyCartes
    ''' <summary>
    ''' Dessine tous les tableaux de la carte
    ''' </summary>
-   Public Sub RedrawTableaux()
+   Public Sub RedrawTableaux() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
       mTableaux.SetParentCarte(Me)
 
       For Each Tableau As MyTableau In mTableaux
@@ -375,7 +375,7 @@ Partial Public Class MyCartes
    ''' <summary>
    ''' Dessin d'un tableau particulier.
    ''' </summary>
-   Public Sub RedrawTableaux(ByVal ID As String)
+   Public Sub RedrawTableaux(ByVal ID As String) Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
       ' An unknown ID exits without touching any layer. The parent map is set by the parameterless
       ' overload.
       Dim vTableau As MyTableau = mTableaux(ID)
@@ -441,7 +441,7 @@ Partial Public Class MyCartes
 
    'Dessine tous les encarts de la carte
 
-   Public Sub RedrawEncart()
+   Public Sub RedrawEncart() Implements Selrazo.Carte.Base.Divers.ICarte.RedrawEncart
       mEncart.SetParentCarte(Me)
 
       ' Each inset redraws its own layer once the parent map has been set.

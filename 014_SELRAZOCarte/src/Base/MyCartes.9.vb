@@ -228,14 +228,14 @@ Namespace Base
         ''' <summary>
         ''' Equivalent to Clone(True, True): the copy never comes without a spatial index.
         ''' </summary>
-        Public Overloads Function Clone() As Object Implements System.ICloneable.Clone
+        Public Overloads Function Clone() As Object Implements Selrazo.Carte.Base.Divers.ICarte.Clone
             Dim NewObj As MyCartes
             NewObj = CloneSansSpatialIndex()
             NewObj.LoadAsyncSpatialIndex()
             Return NewObj
         End Function
 
-        Public Overloads Function Clone(ByVal IsSpatialIndex As Boolean, ByVal IsAsync As Boolean) As Object
+        Public Overloads Function Clone(ByVal IsSpatialIndex As Boolean, ByVal IsAsync As Boolean) As Object Implements Selrazo.Carte.Base.Divers.ICarte.Clone
             Dim NewObj As MyCartes
             NewObj = CloneSansSpatialIndex()
             ' With IsSpatialIndex False the copy has no spatial index. IsAsync picks
@@ -433,7 +433,7 @@ Namespace Base
             mFiches.Clear()
         End Sub
 
-        Public Overrides Sub Dispose()
+        Public Overrides Sub Dispose() Implements IDisposable.Dispose
             ' Any exception ends the remaining steps without being reported, because the Catch is
             ' empty.
             Try
@@ -627,12 +627,12 @@ Namespace Base
             Return CType(Int((x - 36) / 16), Short)
         End Function
 
-        Public Sub AddNewItem()
+        Public Sub AddNewItem() Implements Selrazo.Carte.Base.Divers.IDrawable.AddNewItem
             Dim DI As New Formes.Dessin.Cartes.DessinZonesIdentifiant(CarteControl.AppliForm, mP)
             DI.Show()
         End Sub
 
-        Public Sub ModifyItem(ByVal ID As String)
+        Public Sub ModifyItem(ByVal ID As String) Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
             ' An unknown ID does nothing, so no dialog opens.
             If IDExiste(ID) Then
                 Dim DI As New Formes.Dessin.Cartes.DessinZonesIdentifiant(CarteControl.AppliForm, mP, ID)
@@ -640,7 +640,7 @@ Namespace Base
             End If
         End Sub
 
-        Public Sub ModifyItem()
+        Public Sub ModifyItem() Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
             ' Editing needs exactly one selected zone. None selected shows warning "Carte.170";
             ' several show "Carte.169".
             If SelectedIDs.Count = 0 Then
@@ -657,7 +657,7 @@ Namespace Base
 #Region "Interface Selrazo.utilities.IBMPListe"
 
 
-        Public Property BmpListe() As Utilities.Tableaux.IBmpListe Implements Utilities.Tableaux.IBmpListe.BmpListe
+        Public Property BmpListe() As Utilities.Tableaux.IBmpListe Implements Selrazo.Utilities.Tableaux.ITableauAble.BmpListe
             Get
                 Return ListeBMP
             End Get
@@ -666,7 +666,7 @@ Namespace Base
             End Set
         End Property
 
-        Public Property FilesID() As Config.Index.MyRowIDArray
+        Public Property FilesID() As Config.Index.MyRowIDArray Implements Selrazo.Utilities.Tableaux.ITableauAble.FilesID
             Set(ByVal Value As Config.Index.MyRowIDArray)
                 mFileIDs = Value
             End Set
@@ -679,7 +679,7 @@ Namespace Base
         ''' Ajoute une liste de fichiers BMP en accès disque à partir de la marge indiquée en pixel.
         ''' </summary>
         ''' <param name="R">Marge en pixel de la scène</param>
-        Public Sub AddFilesID(ByVal R As Rectangle)
+        Public Sub AddFilesID(ByVal R As Rectangle) Implements Selrazo.Utilities.Tableaux.ITableauAble.AddFilesID
             ' New file IDs for the margin R are merged with the existing ones rather than
             ' replacing them.
             mFileIDs = Config.Index.MyRowIDArray.Union(mFileIDs, Base.Divers.MyBMPCalques.GetFileIDs(mWidth, mHeight, R))
@@ -689,7 +689,7 @@ Namespace Base
 
 #Region "Interface ICarte"
 
-        Public Sub Invalidate() Implements Divers.ICarte.Invalidate
+        Public Sub Invalidate() Implements Selrazo.Utilities.Tableaux.ITableauAble.Invalidate
             ' Without a control, nothing is invalidated.
             If CarteControl IsNot Nothing Then
                 CarteControl.P.Invalidate()

@@ -22,7 +22,7 @@ Imports Selrazo.Utilities
 Namespace Base
 Partial Public Class MyCartes
     Inherits MyCoucheFactory
-    Implements ICalque, IDrawable, ITableauAble, ICarte
+    Implements Base.Divers.ICalque, IDrawable, ITableauAble, ICarte
 
 
 #Region "Membres"
@@ -98,7 +98,7 @@ Partial Public Class MyCartes
     ''' FileMode.Create overwrites any existing file. StreamWriter writes UTF-8 by default, which
     ''' matches the encoding declared in the header GetXML adds.
     ''' </summary>
-    Public Sub SaveXML(ByVal Path As String)
+    Public Sub SaveXML(ByVal Path As String) Implements Selrazo.Carte.Base.Divers.ICarte.SaveXML
         Path = Fonctions.RenvoiFichier(Path, "", False)
         Dim Fso As New FileStream(Path, FileMode.Create)
         Dim Sw As New StreamWriter(Fso)
@@ -593,7 +593,7 @@ Partial Public Class MyCartes
     ''' <summary>
     ''' Always returns this map. Assignments are ignored.
     ''' </summary>
-    Public Overrides Property Carte() As MyCartes Implements ITableauAble.Carte
+    Public Overrides Property Carte() As MyCartes
         Get
             Return Me
         End Get
@@ -603,7 +603,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Overrides Property CarteControl() As CartesControl Implements ITableauAble.CarteControl
+    Public Overrides Property CarteControl() As CartesControl
         Get
             Return Me.mP
         End Get
@@ -622,7 +622,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property DockManager() As MyDockManager
+    Public Property DockManager() As MyDockManager Implements Selrazo.Carte.Base.Divers.ICarte.DockManager
         Get
             Return mDockManager
         End Get
@@ -632,7 +632,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property Echelle() As MyEchelle
+    Public Property Echelle() As MyEchelle Implements Selrazo.Carte.Base.Divers.ICarte.Echelle
         Get
             Return Me.mEchelle
         End Get
@@ -641,7 +641,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property Tableaux() As MyTableaux
+    Public Property Tableaux() As MyTableaux Implements Selrazo.Carte.Base.Divers.ICarte.Tableaux
         Get
             Return Me.mTableaux
         End Get
@@ -660,7 +660,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property Encart() As MyEncarts
+    Public Property Encart() As MyEncarts Implements Selrazo.Carte.Base.Divers.ICarte.Encart
         Get
             Return Me.mEncart
         End Get
@@ -697,7 +697,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property RectangleEncart() As MyRectangleF
+    Public Property RectangleEncart() As MyRectangleF Implements Selrazo.Carte.Base.Divers.ICarte.RectangleEncart
         Get
             Return mRectangleEncart
         End Get
@@ -706,7 +706,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property LockRedrawFinal() As Boolean
+    Public Property LockRedrawFinal() As Boolean Implements Selrazo.Carte.Base.Divers.ICarte.LockRedrawFinal
         Get
             Return mLockRedrawFinal
         End Get
@@ -725,7 +725,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overloads Property BackGround() As MyCadreBackground
+    Public Overloads Property BackGround() As MyCadreBackground Implements Selrazo.Carte.Base.Divers.ICarte.BackGround
         Get
             Return mBackGround
         End Get
@@ -734,7 +734,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property OpenRaster() As MyOpenRaster
+    Public Property OpenRaster() As MyOpenRaster Implements Selrazo.Carte.Base.Divers.ICarte.OpenRaster
         Get
             Return mOpenRaster
         End Get
@@ -744,7 +744,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property IsUndoRedoPossible() As Boolean
+    Public Property IsUndoRedoPossible() As Boolean Implements Selrazo.Carte.Base.Divers.ICarte.IsUndoRedoPossible
         Get
             Return mIsUndoRedoPossible
         End Get
@@ -780,7 +780,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property GetWidth() As Integer Implements ICarte.Width
+    Public Property GetWidth() As Integer Implements ICarte.GetWidth
         Get
             Return Me.mWidth
         End Get
@@ -789,7 +789,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property GetHeight() As Integer Implements ICarte.Height
+    Public Property GetHeight() As Integer Implements ICarte.GetHeight
         Get
             Return Me.mHeight
         End Get
@@ -808,7 +808,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overloads Overrides Property Projection() As IProjection
+    Public Overloads Overrides Property Projection() As IProjection Implements Selrazo.Carte.Base.Divers.ICarte.Projection
         Get
             Return MyBase.Projection
         End Get
@@ -895,7 +895,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overrides Property CarteBounds() As MyRectangleF Implements ICarte.CarteBounds, ITableauAble.CarteBounds
+    Public Overrides Property CarteBounds() As MyRectangleF Implements ICarte.CarteBounds
         Get
             Return Me.Bounds
         End Get
@@ -908,7 +908,7 @@ Partial Public Class MyCartes
     ''' P must be a CartesControl, or CType throws. The map size is copied from the control at that
     ''' moment and is not kept in sync afterwards.
     ''' </summary>
-    Public Sub SetPictureBox(ByVal P As ICarteControl)
+    Public Sub SetPictureBox(ByVal P As ICarteControl) Implements Selrazo.Carte.Base.Divers.ICarte.SetPictureBox
         CarteControl = CType(P, CartesControl)
         mWidth = CarteControl.Width
         mHeight = CarteControl.Height

@@ -499,6 +499,16 @@ Partial Public Class MyFlu
             Parent.ToFlux.Fleche.Inflate(1 / Scale)
         End If
     End Sub
+    ''' <summary>
+    ''' The legend cell shows the flow's arrow across the middle of R, no thicker than the cell.
+    ''' </summary>
+    Public Overrides Sub DrawLegende(ByVal g As System.Drawing.Graphics, ByVal R As System.Drawing.RectangleF)
+        Dim Cap As Drawing2D.AdjustableArrowCap = Fleche.GetAdjustableArrowCap
+        g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.HighQuality
+        Dim Pts() As PointF = {New PointF(R.Left, R.Top + R.Height / 2), New PointF(R.Right, R.Top + R.Height / 2)}
+        Fleche.DrawFleche(g, CInt(Math.Min(GetEpaisseur(Fleche.Width), R.Height)), Pts, Cap)
+        Cap.Dispose()
+    End Sub
     Sub DrawCourbe(ByVal g As Drawing.Graphics, ByVal Epaisseur As Integer, ByVal PtOri As PointF, ByVal PtDest As PointF)
         Dim Cap As Drawing2D.AdjustableArrowCap
         Dim Fle As MyFleche, Arc As MyArc, Pts() As PointF

@@ -33,7 +33,7 @@ Namespace Couches
         Public mFlotAversB As String = ""
         Public mFlotBversA As String = ""
 
-        Public mPts As New MyPoints
+        Public mPts As New Base.MyPoints
         Public mPath As GraphicsPath
 
 #End Region
@@ -93,7 +93,7 @@ Namespace Couches
 
         End Function
 
-        Public Function GetPath(ByVal Pts As MyPoints) As GraphicsPath
+        Public Function GetPath(ByVal Pts As Base.MyPoints) As GraphicsPath
 
             Dim g As New GraphicsPath
             Dim MP As MyPoint
@@ -400,6 +400,13 @@ Namespace Couches
 
 #Region "Draw"
 
+        ''' <summary>
+        ''' The legend cell shows the network's line across the middle of R.
+        ''' </summary>
+        Public Overloads Overrides Sub DrawLegende(ByVal g As Graphics, ByVal R As RectangleF)
+            DrawLegende(g, New PointF() {New PointF(R.Left, R.Top + R.Height / 2), New PointF(R.Right, R.Top + R.Height / 2)})
+        End Sub
+
         Private Overloads Sub DrawLegende(ByVal g As Graphics, ByVal mOp As PointF())
 
             If IsNothing(mOp) Then Exit Sub
@@ -409,7 +416,7 @@ Namespace Couches
 
         End Sub
 
-        Private Sub Draw(ByVal g As Graphics, ByVal Pts As MyPoints)
+        Private Sub Draw(ByVal g As Graphics, ByVal Pts As Base.MyPoints)
 
             If Me.Back.Bord.IsBord = False Then Exit Sub
             If Me.Back.Bord.Nom = "Vierge" Then Exit Sub

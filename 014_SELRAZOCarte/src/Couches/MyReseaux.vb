@@ -10,7 +10,7 @@ Namespace Couches
 ''' <remarks></remarks>
 Public Class MyReseaux
     Inherits MyCoucheFactory
-    Implements ICalque, IDrawable
+    Implements Base.Divers.ICalque, IDrawable
 
     Public mIs3D As Boolean = False
 #Region "nouvelles Variables"

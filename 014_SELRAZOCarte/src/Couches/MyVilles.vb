@@ -19,7 +19,7 @@ Imports Selrazo.Carte.Couches.Rapports
 Namespace Couches
     Public Class MyVilles
         Inherits MyCoucheFactory
-        Implements ICalque
+        Implements Base.Divers.ICalque
         Protected mIs3D As Boolean = False
         Public IsRecreerSelrazo As Boolean = False
         Protected mPathEcw As String
@@ -1269,12 +1269,12 @@ Namespace Couches
             Me.Variables.Dispose()
             Graphs.Dispose()
         End Sub
-        Public Function CalqueNbOption() As Integer Implements ICalque.CalqueNbOption
+        Public Function CalqueNbOption() As Integer Implements Base.Divers.ICalque.CalqueNbOption
             ' Must equal the number of cases in CalqueOptionName, CalqueSetOption and
             ' CalqueOptionVignette.
             Return 9
         End Function
-        Public Function CalqueOptionName(ByVal Index As Integer) As String Implements ICalque.CalqueOptionName
+        Public Function CalqueOptionName(ByVal Index As Integer) As String Implements Base.Divers.ICalque.CalqueOptionName
             Select Case Index
                 Case 0
                     Return "Générales"
@@ -1298,7 +1298,7 @@ Namespace Couches
                     Return "Trier"
             End Select
         End Function
-        Public Sub CalqueSetOption(ByVal Index As Integer) Implements ICalque.CalqueSetOption
+        Public Sub CalqueSetOption(ByVal Index As Integer) Implements Base.Divers.ICalque.CalqueSetOption
             Select Case Index
                 Case 0
                     If Me.SetProprietes Then
@@ -1363,7 +1363,7 @@ Namespace Couches
             End Select
         End Sub
 
-        Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Short, ByVal H As Short) As Bitmap Implements ICalque.CalqueOptionVignette
+        Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Short, ByVal H As Short) As Bitmap Implements Base.Divers.ICalque.CalqueOptionVignette
             Dim bmp As New Bitmap(W, H)
             Dim g As Graphics = Graphics.FromImage(bmp)
             g.Clear(Color.Transparent)
@@ -1395,14 +1395,14 @@ Namespace Couches
             g.Dispose()
             Return bmp
         End Function
-        Public Function CalqueHeight() As Short Implements ICalque.CalqueHeight
+        Public Function CalqueHeight() As Short Implements Base.Divers.ICalque.CalqueHeight
             ' 36 + 16 × 9 = 180 pixels with the current nine options.
             Return CShort(36 + 16 * CalqueNbOption)
         End Function
-        Public Function CalqueOptionHeight() As Short Implements ICalque.CalqueOptionHeight
+        Public Function CalqueOptionHeight() As Short Implements Base.Divers.ICalque.CalqueOptionHeight
             Return 16
         End Function
-        Public Function CalqueIndexFromX(ByVal x As Short) As Short Implements ICalque.CalqueIndexFromX
+        Public Function CalqueIndexFromX(ByVal x As Short) As Short Implements Base.Divers.ICalque.CalqueIndexFromX
             ' Inverse of the layout in CalqueHeight: a 36-pixel header, then 16 pixels per option.
             ' x from 36 to 51 gives 0, x = 52 gives 1, and x below 36 gives a negative index such
             ' as -1 for x = 30.

@@ -33,7 +33,7 @@ Public Class MyLegend
     Public IsTextePerso As Boolean = False
     Public TextePerso As String = ""
     Public TexteOrigine As String = ""
-    Public mSymbole As MyPuce
+    Public mSymbole As Utilities.Dessin.MyPuce
     Public IsSymbole As Boolean = False
     Public LegendBounds As New Rectangle
     Public PositionRelative As New Point

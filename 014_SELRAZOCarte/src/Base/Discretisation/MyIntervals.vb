@@ -33,7 +33,7 @@ Public Class MyIntervals
     Public TEXTManquant As String = "Données manquantes"
     Public BackManquant As New MyBackground(False)
     Public mBackDefaut As New MyBackground(False)
-    Public SymboleSchemaManquant As New MyPuce
+    Public SymboleSchemaManquant As New Utilities.Dessin.MyPuce
     Public FlecheManquant As New MyFleche(False)
     Public Stat As New MyStat()
 

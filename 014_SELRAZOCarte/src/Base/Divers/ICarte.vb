@@ -29,6 +29,38 @@ Public Interface ICarte
     Inherits ITableauAble
     Event DessinChanged()
 
+    Property TreeQuadIndex() As MyQuadTripointIndex(Of IQuadObject)
+    Property IsAsync() As Boolean
+    Property Rasters() As MyGroupesRasters
+    Property DockManager() As MyDockManager
+    Property Echelle() As Couches.Geo.MyEchelle
+    Property Tableaux() As MyTableaux
+    Property Titres() As Couches.Titres.MyTitre2s
+    Property Encart() As Couches.Duplication.MyEncarts
+    Property ZoomFactor() As Double
+    Property OrigineBounds() As MyRectangleF
+    Property Bounds() As MyRectangleF
+    Property CarteBounds() As MyRectangleF
+    Property Picture() As ICarteControl
+    Property Projection() As IProjection
+    Property BackGround() As MyCadreBackground
+    Property RectangleEncart() As MyRectangleF
+    Property LockRedrawFinal() As Boolean
+    Property IsUndoRedoPossible() As Boolean
+    ReadOnly Property Count() As Integer
+    Property OpenRaster() As MyOpenRaster
+    Property GetWidth() As Integer
+    Property GetHeight() As Integer
+    Property CadreDessin() As Rectangle
+    Property TranslateDeplacement() As MyTriPoint
+
+    Function HasIcones() As Boolean
+    Function HasSymboles() As Boolean
+    Function GetAllPoints() As MyTriPointArray
+    Function GetPoints() As MyTriPointArray
+    Sub SetSize(ByVal Width As Integer, ByVal Height As Integer)
+    Sub RedrawBMPFinalMovable()
+
 
     ''' <summary>
     ''' These three overloads turn picture box coordinates into real coordinates.

@@ -16,7 +16,7 @@ Imports Selrazo.Utilities.Dessin
 Namespace Couches.Geo
 Public Class MyFlecheNord
 
-    Implements ICloneable, ICalque, IDockable
+    Implements ICloneable, Base.Divers.ICalque, IDockable
 
     Public mCalque As String
     Public mManager As MyDockManager
@@ -816,11 +816,11 @@ Public Class MyFlecheNord
         Return F
     End Function
 
-    Public Function CalqueNbOption() As Integer Implements ICalque.CalqueNbOption
+    Public Function CalqueNbOption() As Integer Implements Base.Divers.ICalque.CalqueNbOption
         Return 1
     End Function
 
-    Public Function CalqueOptionName(ByVal Index As Integer) As String Implements ICalque.CalqueOptionName
+    Public Function CalqueOptionName(ByVal Index As Integer) As String Implements Base.Divers.ICalque.CalqueOptionName
         Select Case Index
             Case 0
                 Return "Générales"
@@ -828,7 +828,7 @@ Public Class MyFlecheNord
         Return ""
     End Function
 
-    Public Sub CalqueSetOption(ByVal Index As Integer) Implements ICalque.CalqueSetOption
+    Public Sub CalqueSetOption(ByVal Index As Integer) Implements Base.Divers.ICalque.CalqueSetOption
         Select Case Index
             Case 0
                 If Me.SetProprietes(oC) Then
@@ -842,7 +842,7 @@ Public Class MyFlecheNord
 
     End Sub
 
-    Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Short, ByVal H As Short) As Bitmap Implements ICalque.CalqueOptionVignette
+    Public Function CalqueOptionVignette(ByVal Index As Integer, ByVal W As Short, ByVal H As Short) As Bitmap Implements Base.Divers.ICalque.CalqueOptionVignette
         Dim BM As New Bitmap(W, H)
 
         Select Case Index
@@ -853,15 +853,15 @@ Public Class MyFlecheNord
         Return BM
     End Function
 
-    Public Function CalqueHeight() As Short Implements ICalque.CalqueHeight
+    Public Function CalqueHeight() As Short Implements Base.Divers.ICalque.CalqueHeight
         Return 52
     End Function
 
-    Public Function CalqueOptionHeight() As Short Implements ICalque.CalqueOptionHeight
+    Public Function CalqueOptionHeight() As Short Implements Base.Divers.ICalque.CalqueOptionHeight
         Return 52
     End Function
 
-    Public Function CalqueIndexFromX(ByVal x As Short) As Short Implements ICalque.CalqueIndexFromX
+    Public Function CalqueIndexFromX(ByVal x As Short) As Short Implements Base.Divers.ICalque.CalqueIndexFromX
         ' Maps x to a slot 16 pixels wide starting at 36. x = 36 gives 0 and x = 52 gives 1. Int
         ' rounds down, so x = 30 gives -1.
         Return Int((x - 36) / 16)

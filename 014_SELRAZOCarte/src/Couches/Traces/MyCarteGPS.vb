@@ -110,7 +110,7 @@ Namespace Couches.Traces
         ''' <summary>
         ''' Adds the IDs of tiles touched by R to the set that RedrawBMPFinalPartiel redraws later.
         ''' </summary>
-        Public Sub AddFilesID(ByVal R As Rectangle)
+        Public Sub AddFilesID(ByVal R As Rectangle) Implements Selrazo.Utilities.Tableaux.ITableauAble.AddFilesID
             mFileIDs = Selrazo.Config.Index.MyRowIDArray.Union(Me.mFileIDs, MyBMPCalques.GetFileIDs(Me.mWidth, Me.mHeight, R))
         End Sub
 
@@ -1780,7 +1780,7 @@ Namespace Couches.Traces
                 Me.mP.InitialiseProgressBar(C * Count)
             End If
         End Sub
-        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer)
+        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer) Implements Selrazo.Carte.Base.Divers.ICarte.SetSize
             Me.mWidth = Width
             Me.mHeight = Height
         End Sub
@@ -1872,7 +1872,7 @@ Namespace Couches.Traces
         ''' Recalculer toutes les images de la carte
         ''' </summary>
         ''' <remarks></remarks>
-        Public Sub RedrawBMPFinal()
+        Public Sub RedrawBMPFinal() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinal
             ' Re-entry guard. While the full composite renders, calls arriving from inside it
             ' (DessinChanged handlers, layer events) return at once. The flag is cleared again at
             ' the end of this method.
@@ -2019,7 +2019,7 @@ Namespace Couches.Traces
         ''' one snapshot on this thread. The progress bar is sized as the ID count times the tile
         ''' count.
         ''' </summary>
-        Public Sub RedrawBMPFinalPartiel()
+        Public Sub RedrawBMPFinalPartiel() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinalPartiel
             Me.onInitialiseProgressBar(Me.mFileIDs.Count)
             Me.onDemarreProgress()
 
@@ -2163,7 +2163,7 @@ Namespace Couches.Traces
             Next
         End Sub
 
-        Public Sub RedrawTableaux()
+        Public Sub RedrawTableaux() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'On remet la liaison avec la couche
 
             mTableaux.SetParentCarte(Me)
@@ -2180,7 +2180,7 @@ Namespace Couches.Traces
         ''' Unknown IDs are ignored. The table's layer is named "TABLEAU " plus the uppercased ID
         ''' and is created on first draw.
         ''' </summary>
-        Public Sub RedrawTableaux(ByVal ID As String)
+        Public Sub RedrawTableaux(ByVal ID As String) Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'Calcul sur PBox et pas sur Bmp
             Dim Tx As MyTableau = Me.mTableaux.Item(ID)
             If Tx Is Nothing Then Exit Sub

@@ -1166,7 +1166,7 @@ Partial Public Class MyMSH
 
     End Function
 
-    Public Overloads Function GetPolygone2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As MyPoints
+    Public Overloads Function GetPolygone2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As Base.MyPoints
 
         Dim I As Integer, VI As Integer
         Dim V As Double, V2 As Double
@@ -1252,7 +1252,7 @@ Partial Public Class MyMSH
 
     End Function
 
-    Public Overloads Function GetPolyLine2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As MyPoints
+    Public Overloads Function GetPolyLine2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As Base.MyPoints
 
         Dim I As Integer, VI As Integer
         Dim V As Double, V2 As Double
@@ -1341,7 +1341,7 @@ Partial Public Class MyMSH
 
     End Function
 
-    Public Overloads Function GetPolyLine3D2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As MyPoints
+    Public Overloads Function GetPolyLine3D2(ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, ByVal ReflectFactor As Integer, ByVal B() As Byte) As Base.MyPoints
 
         Dim I As Integer, VI As Integer
         Dim V As Double, V2 As Double, V3 As Double
@@ -1557,7 +1557,7 @@ Partial Public Class MyMSH
     ''' <summary>
     ''' Map item rings only get the old-version flip here, with no reprojection and no reflection.
     ''' </summary>
-    Private Function GetCarteAlaVolee2(ByVal B() As Byte) As MyPoints
+    Private Function GetCarteAlaVolee2(ByVal B() As Byte) As Base.MyPoints
 
         Dim I As Integer, VI As Integer
         Dim V As Double, V2 As Double
@@ -1633,7 +1633,7 @@ Partial Public Class MyMSH
                               ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, _
                               ByVal ShapeType As ShapesEnum, _
                               ByVal ProjectionCarte As Selrazo.Parseur.GeoProjections.IProjection, _
-                              ByVal ReflectFactor As Integer) As MyPoints
+                              ByVal ReflectFactor As Integer) As Base.MyPoints
 
         ' Returns Nothing for other shape types, or when the item cannot be read.
         Dim TabByte() As Byte = GetByteArray(NumItem)
@@ -1685,7 +1685,7 @@ Partial Public Class MyMSH
     Public Function GetPointsCarte(ByVal Fichier As String, _
                               ByVal NumItem As Integer, _
                               ByVal OrigineBounds As Selrazo.Parseur.GeoProjections.MyRectangleF, _
-                              ByVal NewBounds As System.Drawing.Rectangle) As MyPoints
+                              ByVal NewBounds As System.Drawing.Rectangle) As Base.MyPoints
 
         Dim TabByte() As Byte = GetByteArray(NumItem)
         If TabByte IsNot Nothing Then
@@ -1694,7 +1694,7 @@ Partial Public Class MyMSH
 
     End Function
 
-    Public Function GetPointsCarte(ByVal NumItem As Integer) As MyPoints
+    Public Function GetPointsCarte(ByVal NumItem As Integer) As Base.MyPoints
 
         Dim TabByte() As Byte = GetByteArray(NumItem)
         If TabByte IsNot Nothing Then

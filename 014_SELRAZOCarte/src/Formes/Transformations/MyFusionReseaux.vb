@@ -55,9 +55,9 @@ Public Class MyFusionReseaux
     Public BSel As New MyBackground("BouleVerte")
     Public B1 As New MyBackground("BouleRouge")
     Public B2 As New MyBackground("BouleBleue")
-    Public Puce1 As New MyPuce("defaut")
-    Public Puce2 As New MyPuce("Survol")
-    Public Puce3 As New MyPuce("Selection")
+    Public Puce1 As New Utilities.Dessin.MyPuce("defaut")
+    Public Puce2 As New Utilities.Dessin.MyPuce("Survol")
+    Public Puce3 As New Utilities.Dessin.MyPuce("Selection")
 
     Dim mPoint As New Point
     Dim mPoint2 As New Point

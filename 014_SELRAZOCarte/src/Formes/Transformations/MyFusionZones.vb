@@ -58,9 +58,9 @@ Public Class MyFusionZones
     Public BSel As New MyBackground("BouleVerte")
     Public B1 As New MyBackground("BouleRouge")
     Public B2 As New MyBackground("BouleBleue")
-    Public Puce1 As New MyPuce("defaut")
-    Public Puce2 As New MyPuce("Survol")
-    Public Puce3 As New MyPuce("Selection")
+    Public Puce1 As New Utilities.Dessin.MyPuce("defaut")
+    Public Puce2 As New Utilities.Dessin.MyPuce("Survol")
+    Public Puce3 As New Utilities.Dessin.MyPuce("Selection")
     Private mPoint As New Point
     Private mPoint2 As New Point
     Private mSelPoint As MyTriPoint

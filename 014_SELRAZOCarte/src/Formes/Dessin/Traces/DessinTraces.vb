@@ -35,9 +35,9 @@ Partial Public Class DessinTraces
     Public OrigineBoundsSaved As MyRectangleF
     Public CadreBounds As MyRectangleF
     Public mBack As MyInterieur
-    Public PuceSurvol As MyPuce
+    Public PuceSurvol As Utilities.Dessin.MyPuce
     Private mSchemaAltitude As Selrazo.Utilities.Schemas.MySchemaCouleur
-    Public Puce3 As MyPuce
+    Public Puce3 As Utilities.Dessin.MyPuce
     Private Mode As ModeEnum
     ''' <summary>
     ''' Drag start and current points. Their difference is the pan offset applied in Main mode;
