@@ -354,7 +354,7 @@ Partial Public Class CartesControl
     ''' symbol is drawn. It is called outside the Try, so the band list must be set before the first
     ''' paint.
     ''' </summary>
-    Sub DrawButtonBand(ByVal g As Graphics)
+    Sub DrawButtonBand(ByVal g As Graphics) Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.DrawButtonBand
 
         Dim i As Integer
 

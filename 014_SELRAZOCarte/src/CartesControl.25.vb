@@ -157,7 +157,7 @@ Partial Class CartesControl
         End Select
     End Sub
 
-    Public Sub SetEtiquettes(ByVal Var As MyVariable) Implements ICarteControl.SetEtiquettes
+    Public Sub SetEtiquettes(ByVal Var As MyVariable)
         If mCarte Is Nothing Then Exit Sub
 
         ' Récupère la catégorie de couche sélectionnée

@@ -196,7 +196,7 @@ Partial Public Class CartesControl
 
 #Region "IPicture"
 
-    Public Property P_ContextMenu() As System.Windows.Forms.ContextMenuStrip Implements ICarteControl.P_ContextMenu
+    Public Property P_ContextMenu() As System.Windows.Forms.ContextMenuStrip Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.P_ContextMenu
         Get
             Return Me.P.ContextMenuStrip
         End Get
@@ -205,7 +205,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property P_Cursor() As System.Windows.Forms.Cursor Implements ICarteControl.P_Cursor
+    Public Property P_Cursor() As System.Windows.Forms.Cursor Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.P_Cursor
         Get
             Return Me.P.Cursor
         End Get
@@ -218,7 +218,7 @@ Partial Public Class CartesControl
     ''' <summary>
     ''' Unlike the other P_ properties, this reads and writes the control's own Font, not P's.
     ''' </summary>
-    Public Property P_Font() As System.Drawing.Font Implements ICarteControl.P_Font
+    Public Property P_Font() As System.Drawing.Font Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.P_Font
         Get
             Return Me.Font
         End Get
@@ -254,7 +254,7 @@ Partial Public Class CartesControl
         End If
     End Sub
 
-    Public Property P_Size() As System.Drawing.Size Implements ICarteControl.P_Size
+    Public Property P_Size() As System.Drawing.Size Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.P_Size
         Get
             Return Me.P.Size
         End Get
@@ -265,11 +265,11 @@ Partial Public Class CartesControl
 
 #Region "IBarre"
 
-    Public Sub RefreshBarres() Implements ICarteControl.RefreshBarres
+    Public Sub RefreshBarres() Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.RefreshBarres
         Me.P.Invalidate()
     End Sub
 
-    Public Sub BarresChanged() Implements ICarteControl.BarresChanged
+    Public Sub BarresChanged() Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.BarresChanged
         ToolWindowFactory.AfficherToolsXML(Me)
     End Sub
 
@@ -281,7 +281,7 @@ Partial Public Class CartesControl
         P.Invalidate()
     End Sub
 
-    Property SymbolesButtonBandXml As MySymboleButtonBandArray Implements IBarreSymboleControl.mSymbolesButtonBandXml
+    Property SymbolesButtonBandXml As MySymboleButtonBandArray Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.SymbolesButtonBandXml
         Get
             Return mSymbolesButtonBandXml
         End Get
@@ -296,7 +296,7 @@ Partial Public Class CartesControl
             mPicture = P
         End Get
     End Property
-    Public Property IsSymbolBarreHandle() As Boolean Implements ICarteControl.IsSymbolBarreHandle
+    Public Property IsSymbolBarreHandle() As Boolean Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.IsSymbolBarreHandle
         Get
             Return mIsSymbolBarreHandle
         End Get

@@ -4,7 +4,7 @@ Imports System.Xml
 Partial Public Class CartesControl
     Inherits UserControl
 
-    Public Property SelectedTrace As Couches.Traces.MyTraceGPS
+    Public Property SelectedTrace As Couches.Traces.MyTraceGPS Implements Selrazo.Carte.Base.Divers.ICarteControl.SelectedTrace
         Get
             Return mSelectedTrace
         End Get
@@ -15,7 +15,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property DistancePts As Parseur.GeoProjections.MyTriPointArray
+    Public Property DistancePts As Parseur.GeoProjections.MyTriPointArray Implements Selrazo.Carte.Base.Divers.ICarteControl.DistancePts
         Get
             Return mDistancePts
         End Get
@@ -24,7 +24,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property Mode As Fonctions.ModificationMode
+    Public Property Mode As Fonctions.ModificationMode Implements Selrazo.Carte.Base.Divers.ICarteControl.Mode
         Get
             Return mMode
         End Get
@@ -33,7 +33,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property AppliForm As Object
+    Public Property AppliForm As Object Implements Selrazo.Carte.Base.Divers.ICarteControl.AppliForm
         Get
             Return mAppliForm
         End Get
@@ -42,7 +42,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property ProjectionsControl As Formes.Transformations.Geo.ProjectionsControl
+    Public Property ProjectionsControl As Formes.Transformations.Geo.ProjectionsControl Implements Selrazo.Carte.Base.Divers.ICarteControl.ProjectionsControl
         Get
             Return mProjectionsControl
         End Get
@@ -51,7 +51,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property CalquesControl As Formes.Calques.CalqueControl
+    Public Property CalquesControl As Formes.Calques.CalqueControl Implements Selrazo.Carte.Base.Divers.ICarteControl.CalquesControl
         Get
             Return mCalquesControl
         End Get
@@ -60,7 +60,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property Carte As Base.Divers.ICarte
+    Public Property Carte As Base.Divers.ICarte Implements Selrazo.Carte.Base.Divers.ICarteControl.Carte
         Get
             Return mCarte
         End Get
@@ -97,7 +97,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property IsLockProgress As Boolean
+    Public Property IsLockProgress As Boolean Implements Selrazo.Carte.Base.Divers.ICarteControl.IsLockProgress
         Get
             Return mIsLockProgress
         End Get
@@ -116,7 +116,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property ClipRectangle As Rectangle
+    Public Property ClipRectangle As Rectangle Implements Selrazo.Carte.Base.Divers.ICarteControl.ClipRectangle
         Get
             Return mClipRectangle
         End Get

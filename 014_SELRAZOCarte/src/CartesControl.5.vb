@@ -248,13 +248,13 @@ Partial Public Class CartesControl
     ''' <summary>
     ''' No-op when no map is loaded.
     ''' </summary>
-    Public Sub Undo()
+    Public Sub Undo() Implements Selrazo.Carte.Base.Divers.ICarteControl.Undo
         If mCarte Is Nothing Then
             Exit Sub
         End If
         mCarte.Undo()
     End Sub
-    Public Sub Redo()
+    Public Sub Redo() Implements Selrazo.Carte.Base.Divers.ICarteControl.Redo
         If mCarte Is Nothing Then
             Exit Sub
         End If

@@ -82,8 +82,7 @@ Partial Public Class CartesControl
 
 #Region "Chargement Valeurs d'analyse"
 
-    Public Sub ChangerDeVariableDAnalyse() _
-            Implements ICarteControl.ChangerDeVariableDAnalyse
+    Public Sub ChangerDeVariableDAnalyse()
         If mCarte Is Nothing Then Exit Sub
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected()
         If fTa IsNot Nothing Then
@@ -93,8 +92,7 @@ Partial Public Class CartesControl
 
 
 #Region "Tables"
-    Public Sub OuvreValeur(ByVal Redessine As Boolean) _
-            Implements ICarteControl.OuvreValeur
+    Public Sub OuvreValeur(ByVal Redessine As Boolean)
         If mCarte Is Nothing Then
             LANGMESSAGES.GetAvertissement("Carte.64")
             Exit Sub
@@ -132,8 +130,7 @@ Partial Public Class CartesControl
     ''' column (IDIndex &gt; -1) because the computed areas are keyed by the ID value of each
     ''' object.
     ''' </summary>
-    Public Sub AjouteVariableAires() _
-            Implements ICarteControl.AjouteVariableAires
+    Public Sub AjouteVariableAires()
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected
         Dim dAires As Hashtable
         If fTa IsNot Nothing Then
@@ -159,8 +156,7 @@ Partial Public Class CartesControl
     ''' <summary>
     ''' Same flow as AjouteVariableAires, but it writes perimeters into a "PERIMETRE" column.
     ''' </summary>
-    Public Sub AjouteVariablePerimetres() _
-            Implements ICarteControl.AjouteVariablePerimetres
+    Public Sub AjouteVariablePerimetres()
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected
         Dim dAires As Hashtable
         If fTa IsNot Nothing Then
@@ -185,8 +181,7 @@ Partial Public Class CartesControl
     ''' Same flow, but the result per ID is a MyTriPoint whose X is the gain and whose Y is the
     ''' loss. These go into two columns.
     ''' </summary>
-    Public Sub AjouteVariableDeniveles() _
-            Implements ICarteControl.AjouteVariableDeniveles
+    Public Sub AjouteVariableDeniveles()
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected
         Dim dez As Hashtable
         If fTa IsNot Nothing Then
@@ -316,8 +311,7 @@ Partial Public Class CartesControl
     End Sub
 #End Region
 
-    Public Function ReInitCouche() _
-            Implements ICarteControl.ReInitCouche
+    Public Function ReInitCouche()
         If mCarte Is Nothing Then Exit Function
 
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected()
@@ -327,8 +321,7 @@ Partial Public Class CartesControl
     End Function
 
 
-    Public Function CreeClasseQuartiles() _
-            Implements ICarteControl.CreeClasseQuartiles
+    Public Function CreeClasseQuartiles()
         If mCarte Is Nothing Then
             LANGMESSAGES.GetAvertissement("Carte.64")
             Exit Function
@@ -342,8 +335,7 @@ Partial Public Class CartesControl
 
     End Function
 
-    Public Sub Analyse(ByVal T As Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme) _
-            Implements ICarteControl.Analyse
+    Public Sub Analyse(ByVal T As Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme)
         If mCarte Is Nothing Then
             LANGMESSAGES.GetAvertissement("Carte.64")
             Exit Sub
@@ -401,7 +393,7 @@ Partial Public Class CartesControl
     ''' Needs a network connection. The search window is created once and reused: later calls only
     ''' make it visible again. The map is invalidated even when no connection is available.
     ''' </summary>
-    Public Sub RechercherAdresses() Implements ICarteControl.RechercherAdresses
+    Public Sub RechercherAdresses()
         If Config.MyTelechargement.IsConnected Then
             If DAdresses Is Nothing Then
                 DAdresses = New Formes.Geocodage.RechercheAdresse(AppliForm, Me)
@@ -419,7 +411,7 @@ Partial Public Class CartesControl
     ''' <summary>
     ''' Same single-instance pattern as RechercherAdresses, for the distance search window.
     ''' </summary>
-    Public Sub RechercherDistanceAdresses() Implements ICarteControl.RechercherDistanceAdresses
+    Public Sub RechercherDistanceAdresses()
         If Config.MyTelechargement.IsConnected Then
             If DDistanceAdresses Is Nothing Then
                 DDistanceAdresses = New Formes.Geocodage.RechercheDistanceAdresse(AppliForm, Me)
@@ -447,13 +439,13 @@ Partial Public Class CartesControl
     ''' <summary>
     ''' Toggles the state and returns its new value.
     ''' </summary>
-    Public Function DrawOnSurvolActiverDesactiver() As Boolean Implements Divers.ICarteControl.DrawOnSurvolActiverDesactiver
+    Public Function DrawOnSurvolActiverDesactiver() As Boolean
         IsDrawOnSurvol = Not IsDrawOnSurvol
         Return IsDrawOnSurvol
     End Function
 
 
-    Public Sub RechercheDonnees() Implements ICarteControl.RechercheDonnees
+    Public Sub RechercheDonnees()
         Dim mFTA As MyCoucheFactory = Me.GetCoucheFactorySelected()
         If mFTA IsNot Nothing Then mFTA.Where(False, False)
     End Sub
@@ -555,8 +547,7 @@ Partial Public Class CartesControl
         AfficherCalques()
     End Function
 
-    Public Function ReInitValues() As Object _
-            Implements ICarteControl.ReInitialiserSymbole
+    Public Function ReInitValues() As Object
         If mCarte Is Nothing Then Exit Function
 
         Dim fTa As MyCoucheFactory = Me.GetCoucheFactorySelected()
@@ -573,8 +564,7 @@ Partial Public Class CartesControl
     ''' Toggles whether undo and redo are allowed and returns the new state. It returns False when
     ''' no map is loaded.
     ''' </summary>
-    Public Function BloquerActiverUndoRedo() As Boolean _
-            Implements ICarteControl.BloquerActiverUndoRedo
+    Public Function BloquerActiverUndoRedo() As Boolean
         If mCarte IsNot Nothing Then
             mCarte.mIsUndoRedoPossible = Not mCarte.mIsUndoRedoPossible
             Return mCarte.mIsUndoRedoPossible
@@ -585,8 +575,7 @@ Partial Public Class CartesControl
     ''' Copies the current layout into the default configuration and saves it once at the end. Map
     ''' bounds are truncated to whole numbers through CInt, which rounds half to even.
     ''' </summary>
-    Public Function SaveParametresParDefaut() _
-            Implements ICarteControl.SaveParametresParDefaut
+    Public Function SaveParametresParDefaut()
         If mCarte Is Nothing Then Exit Function
         With mCarte
 
@@ -723,8 +712,7 @@ Partial Public Class CartesControl
         End With
     End Function
 
-    Public Function OptionsParDefaut() _
-            Implements ICarteControl.OptionsParDefaut
+    Public Function OptionsParDefaut()
         Dim d As New Formes.Divers.ConfigOPTIONS
         d.ShowDialog()
     End Function

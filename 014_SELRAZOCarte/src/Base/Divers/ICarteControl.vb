@@ -42,6 +42,24 @@ Public Interface ICarteControl
     Sub OuvreGPX()
     Sub OuvreGPX(ByVal Redraw As Boolean)
     Sub OuvreGPX(ByVal Path As String, ByVal Redraw As Boolean)
+    Property AppliForm() As Object
+    Property CalquesControl() As Formes.Calques.CalqueControl
+    Property Carte() As ICarte
+    Property ClipRectangle() As Rectangle
+    Property DistancePts() As Parseur.GeoProjections.MyTriPointArray
+    Sub Incremente(ByVal Value As Integer)
+    Sub InitialiseProgressBar(ByVal max As Integer)
+    Property IsLockProgress() As Boolean
+    Property Mode() As Fonctions.ModificationMode
+    Sub PassageModeDistanceLignes()
+    Sub PassageModeNormal()
+    Sub PerformStep()
+    Sub ProgressInfoText(ByVal Texte As String)
+    Property ProjectionsControl() As Formes.Transformations.Geo.ProjectionsControl
+    Sub Redo()
+    Sub Refresh()
+    Property SelectedTrace() As Couches.Traces.MyTraceGPS
+    Sub Undo()
 End Interface
 
 End Namespace

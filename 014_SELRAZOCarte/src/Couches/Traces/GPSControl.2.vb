@@ -35,12 +35,6 @@ Partial Public Class GPSControl
     Implements Selrazo.Carte.Base.Divers.ICarteControl, IBarreSymboleControl
 
 
-    Public WriteOnly Property IsLockProgress() As Boolean
-        Set(ByVal value As Boolean)
-            mIsLockProgress = value
-        End Set
-    End Property
-
     Public Property IsLockZoom() As Boolean
         Get
             Return mIsLockZoom

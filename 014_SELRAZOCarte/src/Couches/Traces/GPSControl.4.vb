@@ -370,7 +370,7 @@ Partial Public Class GPSControl
         End With
     End Sub
 
-    Public Sub DrawButtonBand(g As Graphics)
+    Public Sub DrawButtonBand(g As Graphics) Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.DrawButtonBand
         Dim i As Integer
         For i = 0 To Me.mSymbolesButtonBandXml.Count - 1
             ' Toolbar-type bands are skipped, and every other band draws itself.
@@ -509,12 +509,12 @@ Partial Public Class GPSControl
     ''' <summary>
     ''' Also restores the default cursor, which distance mode sets to a cross.
     ''' </summary>
-    Public Sub PassageModeNormal()
+    Public Sub PassageModeNormal() Implements Selrazo.Carte.Base.Divers.ICarteControl.PassageModeNormal
         mMode = Fonctions.ModificationMode.Normal
         Me.Cursor = Cursors.Default
     End Sub
 
-    Public Sub PassageModeDistanceLignes()
+    Public Sub PassageModeDistanceLignes() Implements Selrazo.Carte.Base.Divers.ICarteControl.PassageModeDistanceLignes
         ' Points are kept when switching from another non-normal mode, so a measurement in
         ' progress can continue. A fresh list is made only from normal mode, or when none exists
         ' yet.

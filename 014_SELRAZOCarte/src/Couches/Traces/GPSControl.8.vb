@@ -430,18 +430,18 @@ Partial Public Class GPSControl
 
     Private Sub SetFinProgress()
     End Sub
-    Public Sub PerformStep()
+    Public Sub PerformStep() Implements Selrazo.Carte.Base.Divers.ICarteControl.PerformStep
         ' Progress events are suppressed while IsLockProgress is set. FinProgress and
         ' DemarreDessin are not affected by it.
         If Not IsLockProgress Then RaiseEvent IncrementeProgresse(1)
     End Sub
-    Public Sub InitialiseProgressBar(ByVal max As Integer)
+    Public Sub InitialiseProgressBar(ByVal max As Integer) Implements Selrazo.Carte.Base.Divers.ICarteControl.InitialiseProgressBar
         If Not IsLockProgress Then RaiseEvent InitProgresse(max)
     End Sub
-    Public Sub Incremente(ByVal Value As Integer)
+    Public Sub Incremente(ByVal Value As Integer) Implements Selrazo.Carte.Base.Divers.ICarteControl.Incremente
         If Not IsLockProgress Then RaiseEvent IncrementeProgresse(Value)
     End Sub
-    Public Sub ProgressInfoText(ByVal Texte As String)
+    Public Sub ProgressInfoText(ByVal Texte As String) Implements Selrazo.Carte.Base.Divers.ICarteControl.ProgressInfoText
         ' Progress text always goes to panel 1 in Progress mode.
         If Not IsLockProgress Then RaiseEvent AffichePanelProgresse(1, Texte, ModeDonneesPanel.Progress)
     End Sub
@@ -457,7 +457,7 @@ Partial Public Class GPSControl
 #End Region
 
 #Region "Barre des Symboles"
-    Public Property P_ContextMenu As System.Windows.Forms.ContextMenuStrip
+    Public Property P_ContextMenu As System.Windows.Forms.ContextMenuStrip Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.P_ContextMenu
         Get
             Return P.ContextMenuStrip
         End Get
@@ -516,7 +516,7 @@ Partial Public Class GPSControl
     Public Sub BarresChanged() Implements IBarreSymboleControl.BarresChanged
         P.Invalidate()
     End Sub
-    Public Sub Refresh() Implements IBarreSymboleControl.Refresh
+    Public Sub Refresh() Implements ICarteControl.Refresh
         P.Invalidate()
     End Sub
 

@@ -399,14 +399,13 @@ Namespace Couches.Traces
             End Set
         End Property
 
-        ''' <summary>
-        ''' Read-only through ICarteControl, but mIsLockProgress is a public field that callers can
-        ''' still set directly.
-        ''' </summary>
-        Public ReadOnly Property IsLockProgress() As Boolean Implements ICarteControl.IsLockProgress
+        Public Property IsLockProgress() As Boolean Implements ICarteControl.IsLockProgress
             Get
                 Return mIsLockProgress
             End Get
+            Set(ByVal value As Boolean)
+                mIsLockProgress = value
+            End Set
         End Property
 #End Region
 
