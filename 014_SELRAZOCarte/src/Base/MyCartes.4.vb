@@ -596,7 +596,7 @@ Namespace Base
 
 #End Region
 
-        Public Function HasIcones() As Boolean Implements ICarte.HasIcones
+        Public Function HasIcones() As Boolean
             Dim ON0 As MyCarte
             For Each ON0 In Me
                 ' An icon counts when it is set and either is not the hidden type or its file
@@ -652,7 +652,7 @@ Namespace Base
             Return True
         End Function
 
-        Public Function GetAllPoints() As MyTriPointArray Implements ICarte.GetAllPoints
+        Public Function GetAllPoints() As MyTriPointArray
             Dim Pts As New MyTriPointArray
             ' This map's own shape points are taken without de-duplication. Points from polygons,
             ' networks, towns and circles are added only when they are not already present.
@@ -722,7 +722,7 @@ Namespace Base
             Pts.CalculCentroidArea()
             Return Pts
         End Function
-        Public Function GetPoints() As MyTriPointArray Implements ICarte.GetPoints
+        Public Function GetPoints() As MyTriPointArray
             Dim Pts As New MyTriPointArray
             ' Reads of mPts are bracketed by OpenPTS and ClosePTS, both on the map and on each
             ' object.

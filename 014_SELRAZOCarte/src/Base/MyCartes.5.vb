@@ -346,7 +346,7 @@ Namespace Base
             CarteControl.InitialiseProgressBar(nImages * Count)
         End Sub
 
-        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer) Implements ICarte.SetSize
+        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer)
             mWidth = Width : mHeight = Height
         End Sub
 
@@ -578,7 +578,7 @@ Namespace Base
             SaveSnapshot()
         End Sub
 
-        Public Sub RedrawBMPFinalMovable() Implements Carte.Base.Divers.ICarte.RedrawBMPFinalMovable
+        Public Sub RedrawBMPFinalMovable()
             If mLockRedrawFinal Then Exit Sub
             mLockRedrawFinal = True
             Dim mFile As New MyBMPCalque

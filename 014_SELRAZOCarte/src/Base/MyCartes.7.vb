@@ -606,7 +606,7 @@ Namespace Base
         ''' True only for the Puces schema when at least one zone has a PuceSchema. An empty
         ''' collection gives False.
         ''' </summary>
-        Public Function HasSymboles() As Boolean Implements ICarte.HasSymboles
+        Public Function HasSymboles() As Boolean
 
             If Me.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.Puces Then
                 For Idx As Integer = 0 To Me.Count - 1

@@ -895,7 +895,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overrides Property CarteBounds() As MyRectangleF Implements ICarte.CarteBounds
+    Public Overrides Property CarteBounds() As MyRectangleF
         Get
             Return Me.Bounds
         End Get

@@ -455,7 +455,7 @@ Namespace Couches
             MinWidthObjects *= Rapport
         End Function
 
-        Public ReadOnly Property ItemByPositionDansFichier(ByVal Index As Integer) As MyCoucheItemFactory
+        Public ReadOnly Property ItemByPositionDansFichier(ByVal Index As Integer) As MyCoucheItemFactory Implements Selrazo.Carte.Base.Divers.IAttributable.ItemByPositionDansFichier
             Get
                 ' Linear search on file position. Returns Nothing when no item matches or the scan
                 ' raises.

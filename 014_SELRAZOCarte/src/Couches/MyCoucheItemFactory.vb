@@ -190,7 +190,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
     ''' <summary>
     ''' Retourne le N° de la ligne stocké dans IndexPostionDansFichier, (-1) pour obtenir un index dans le cas de tableaux
     ''' </summary>
-    Public ReadOnly Property Row As Integer
+    Public ReadOnly Property Row As Integer Implements Selrazo.Parseur.GeoProjections.IQuadObject.Row
         Get
             Return IndexPostionDansFichier - 1
         End Get

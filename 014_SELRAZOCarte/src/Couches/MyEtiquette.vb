@@ -127,7 +127,7 @@ Public Class MyEtiquette
     ''' <summary>
     ''' Once a parent object is known, its type wins and the setter has no effect.
     ''' </summary>
-    Public Overridable Property TypeParent As Fonctions.TypeDeParent Implements IEtiquettes.TypeParent, Selrazo.Utilities.Dessin.IClipBoardable.TypeParent
+    Public Overridable Property TypeParent As Fonctions.TypeDeParent Implements IEtiquettes.TypeParent
         Get
             If mParentObjet Is Nothing Then Return mTypeParent
             Return mParentObjet.TypeParent
@@ -142,7 +142,7 @@ Public Class MyEtiquette
     ''' itself. Once it is resolved it is cached, so a later change of NomCoucheParent does not
     ''' re-resolve it.
     ''' </summary>
-    Public Overridable Property ParentObjet As Couches.MyCoucheFactory Implements IEtiquettes.ParentObjet, Selrazo.Utilities.Dessin.IClipBoardable.ParentObjet
+    Public Overridable Property ParentObjet As Couches.MyCoucheFactory Implements IEtiquettes.ParentObjet
         Get
             If mParentObjet Is Nothing AndAlso oC IsNot Nothing Then
                 If NomCoucheParent = "CARTE" Then
@@ -162,7 +162,7 @@ Public Class MyEtiquette
             End If
         End Set
     End Property
-    Public Property ID As String Implements IEtiquettes.ID, Selrazo.Utilities.Dessin.IClipBoardable.ID
+    Public Property ID As String Implements IEtiquettes.ID
         Get
             Return mNom
         End Get
@@ -178,7 +178,7 @@ Public Class MyEtiquette
             mFusionID = Value
         End Set
     End Property
-    Public Property NomCoucheParent As String Implements IEtiquettes.NomCoucheParent, Selrazo.Utilities.Dessin.IClipBoardable.NomCoucheParent
+    Public Property NomCoucheParent As String Implements IEtiquettes.NomCoucheParent
         Get
             Return mNomCoucheParent
         End Get
@@ -206,7 +206,7 @@ Public Class MyEtiquette
     ''' Offset, margin, font, filter, arrow, arc and visibility all live in mT, so replacing T
     ''' replaces all of them at once.
     ''' </summary>
-    Public Property T As Selrazo.Utilities.Dessin.MyTexte Implements IEtiquettes.T, Selrazo.Utilities.Dessin.IClipBoardable.T
+    Public Property T As Selrazo.Utilities.Dessin.MyTexte Implements IEtiquettes.T
         Get
             Return mT
         End Get
@@ -233,7 +233,7 @@ Public Class MyEtiquette
             mT.mOffset = value
         End Set
     End Property
-    Public Property Marge As System.Drawing.Size Implements IEtiquettes.Marge, Selrazo.Utilities.Dessin.IClipBoardable.Marge
+    Public Property Marge As System.Drawing.Size Implements IEtiquettes.Marge
         Get
             Return mT.mMarge
         End Get
@@ -241,7 +241,7 @@ Public Class MyEtiquette
             mT.mMarge = value
         End Set
     End Property
-    Public Property MacroTexte As String Implements IEtiquettes.MacroTexte, Selrazo.Utilities.Dessin.IClipBoardable.MacroTexte
+    Public Property MacroTexte As String Implements IEtiquettes.MacroTexte
         Get
             Return mT.MacroTexte
         End Get
@@ -249,7 +249,7 @@ Public Class MyEtiquette
             mT.MacroTexte = value
         End Set
     End Property
-    Public Property Texte As String Implements IEtiquettes.Texte, Selrazo.Utilities.Dessin.IClipBoardable.Texte
+    Public Property Texte As String Implements IEtiquettes.Texte
         Get
             Return mT.Texte
         End Get
@@ -257,7 +257,7 @@ Public Class MyEtiquette
             mT.Texte = value
         End Set
     End Property
-    Public Property F As System.Drawing.Font Implements IEtiquettes.F, Selrazo.Utilities.Dessin.IClipBoardable.F
+    Public Property F As System.Drawing.Font Implements IEtiquettes.F
         Get
             Return mT.F
         End Get
@@ -265,7 +265,7 @@ Public Class MyEtiquette
             mT.F = value
         End Set
     End Property
-    Public Property BackTexte As Selrazo.Utilities.Dessin.MyBackground Implements IEtiquettes.BackTexte, Selrazo.Utilities.Dessin.IClipBoardable.BackTexte
+    Public Property BackTexte As Selrazo.Utilities.Dessin.MyBackground Implements IEtiquettes.BackTexte
         Get
             Return mT.BackTexte
         End Get
@@ -276,7 +276,7 @@ Public Class MyEtiquette
     ''' <summary>
     ''' Visibility is stored as mT.IsTitre.
     ''' </summary>
-    Public Property IsAffiche As Boolean Implements IEtiquettes.IsAffiche, Selrazo.Utilities.Dessin.IClipBoardable.IsAffiche
+    Public Property IsAffiche As Boolean Implements IEtiquettes.IsAffiche
         Get
             Return mT.IsTitre
         End Get
@@ -292,7 +292,7 @@ Public Class MyEtiquette
             mEpObjet = value
         End Set
     End Property
-    Public Property Angle As Integer Implements IEtiquettes.Angle, Selrazo.Utilities.Dessin.IClipBoardable.Angle
+    Public Property Angle As Integer Implements IEtiquettes.Angle
         Get
             Return mT.Angle
         End Get
@@ -300,7 +300,7 @@ Public Class MyEtiquette
             mT.Angle = value
         End Set
     End Property
-    Public Property TriIndex As Integer Implements IEtiquettes.TriIndex, Selrazo.Utilities.Dessin.IClipBoardable.TriIndex
+    Public Property TriIndex As Integer Implements IEtiquettes.TriIndex
         Get
             Return mTriIndex
         End Get
@@ -308,7 +308,7 @@ Public Class MyEtiquette
             mTriIndex = value
         End Set
     End Property
-    Public Property IsTriAscendant As Boolean Implements IEtiquettes.IsTriAscendant, Selrazo.Utilities.Dessin.IClipBoardable.IsTriAscendant
+    Public Property IsTriAscendant As Boolean Implements IEtiquettes.IsTriAscendant
         Get
             Return mIsTriAscendant
         End Get
@@ -316,7 +316,7 @@ Public Class MyEtiquette
             mIsTriAscendant = value
         End Set
     End Property
-    Public Property Back As Selrazo.Utilities.Dessin.MyBackground Implements IEtiquettes.Back, Selrazo.Utilities.Dessin.IClipBoardable.Back
+    Public Property Back As Selrazo.Utilities.Dessin.MyBackground Implements IEtiquettes.Back
         Get
             Return mT.Back
         End Get
@@ -324,7 +324,7 @@ Public Class MyEtiquette
             mT.Back = value
         End Set
     End Property
-    Public Property Fleche As Selrazo.Utilities.Dessin.MyFleche Implements IEtiquettes.Fleche, Selrazo.Utilities.Dessin.IClipBoardable.Fleche
+    Public Property Fleche As Selrazo.Utilities.Dessin.MyFleche Implements IEtiquettes.Fleche
         Get
             Return mT.Fleche
         End Get
@@ -333,13 +333,13 @@ Public Class MyEtiquette
         End Set
     End Property
 
-    Public ReadOnly Property CBounds As Parseur.GeoProjections.MyRectangleF Implements Carte.Base.Divers.ICalque.CBounds
+    Public ReadOnly Property CBounds As Parseur.GeoProjections.MyRectangleF
         Get
             If ParentObjet IsNot Nothing Then Return ParentObjet.CarteBounds
             Return New Parseur.GeoProjections.MyRectangleF
         End Get
     End Property
-    Public Property PosText As Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte Implements IEtiquettes.PosText, Selrazo.Utilities.Dessin.IClipBoardable.PosText
+    Public Property PosText As Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte Implements IEtiquettes.PosText
         Get
             Return mT.mPosText
         End Get
@@ -347,7 +347,7 @@ Public Class MyEtiquette
             mT.mPosText = value
         End Set
     End Property
-    Public Property Filtre As String Implements IEtiquettes.Filtre, Selrazo.Utilities.Dessin.IClipBoardable.Filtre
+    Public Property Filtre As String Implements IEtiquettes.Filtre
         Get
             Return mT.mFiltre
         End Get
@@ -355,7 +355,7 @@ Public Class MyEtiquette
             mT.mFiltre = value
         End Set
     End Property
-    Public Property IsArc As Boolean Implements IEtiquettes.IsArc, Selrazo.Utilities.Dessin.IClipBoardable.IsArc
+    Public Property IsArc As Boolean Implements IEtiquettes.IsArc
         Get
             Return mT.IsArc
         End Get
@@ -363,7 +363,7 @@ Public Class MyEtiquette
             mT.IsArc = value
         End Set
     End Property
-    Public Property Arc As Selrazo.Utilities.Titres.MyTexteArc Implements IEtiquettes.Arc, Selrazo.Utilities.Dessin.IClipBoardable.Arc
+    Public Property Arc As Selrazo.Utilities.Titres.MyTexteArc Implements IEtiquettes.Arc
         Get
             Return mT.Arc
         End Get
@@ -926,7 +926,7 @@ Public Class MyEtiquette
     ''' With an arrow, the bounds also take in the anchor point. For r = (100,50,40,20) and PosCarte
     ''' = (80,90) the result is (80,50,60,40).
     ''' </summary>
-    Public Function GetFullBoundsForme(ByVal PosCarte As System.Drawing.Point, ByVal x As Integer, ByVal y As Integer) As System.Drawing.Rectangle Implements Selrazo.Utilities.Dessin.IClipBoardable.GetFullBoundsForme
+    Public Function GetFullBoundsForme(ByVal PosCarte As System.Drawing.Point, ByVal x As Integer, ByVal y As Integer) As System.Drawing.Rectangle
         Dim r As Rectangle = mT.GetBoundsForme(x, y)
         If mT.Fleche.IsFleche Then
             Dim Xmax As Integer = Math.Max(PosCarte.X, r.X + r.Width)

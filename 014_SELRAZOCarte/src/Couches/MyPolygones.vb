@@ -1526,20 +1526,20 @@ Public Class MyPolygones
         Return Int((x - 36) / 16)
     End Function
 
-    Public Sub AddNewItem()
+    Public Sub AddNewItem() Implements Selrazo.Carte.Base.Divers.IDrawable.AddNewItem
         ' The form is modeless, so this returns before the polygon is added.
         Dim Form As New Formes.Dessin.Polygones.DessinPolygonesIdentifiant(oC.CarteControl.AppliForm, oC.CarteControl, Me)
         Form.Show()
     End Sub
 
-    Public Sub ModifyItem(ByVal ID As String)
+    Public Sub ModifyItem(ByVal ID As String) Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
         If ItemExiste(ID) Then
             Dim Form As New Formes.Dessin.Polygones.DessinPolygonesIdentifiant(oC.CarteControl.AppliForm, oC.CarteControl, Me, Me.Item(ID))
             Form.Show()
         End If
     End Sub
 
-    Public Sub ModifyItem()
+    Public Sub ModifyItem() Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
         ' Exactly one selected polygon is required. Zero or several only show a warning.
         If SelectedIDs.Count = 0 Then
             Config.LANGMESSAGES.GetAvertissement("Carte.170")

@@ -620,7 +620,7 @@ Partial Public Class MyPuce
 
 #End Region
 
-    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double)
+    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double) Implements Selrazo.Utilities.Dessin.IClipBoardable.Draw
         ' Saving and restoring the state keeps the translation from leaking into later drawing.
         ' The bounds are relative to (x, y).
         Dim gs As System.Drawing.Drawing2D.GraphicsState = g.Save
@@ -640,11 +640,11 @@ Partial Public Class MyPuce
         mPuce.DrawPuce(g, RG)
     End Sub
 
-    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IClipBoardable.Draw
 
 
     End Sub
-    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements Selrazo.Utilities.Dessin.IClipBoardable.Draw
 
 
     End Sub
@@ -658,7 +658,7 @@ Partial Public Class MyPuce
         p.oC = oC
         Return p
     End Function
-    Public Function CloneSansPositions(ByVal Ob As Object) As Object
+    Public Function CloneSansPositions(ByVal Ob As Object) As Object Implements Selrazo.Utilities.Dessin.IClipBoardable.CloneSansPositions
         Dim pts As Base.MyPoints
         Return pts
 

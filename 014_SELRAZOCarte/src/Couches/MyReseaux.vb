@@ -1799,11 +1799,11 @@ Fin:
     ''' Ajoute un nouvel objet réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub AddNewItem()
+    Public Sub AddNewItem() Implements Selrazo.Carte.Base.Divers.IDrawable.AddNewItem
         Dim NewItem As New DessinReseauxIdentifiant(oC.mP.AppliForm, oC.mP, Me)
         NewItem.Show()
     End Sub
-    Public Overloads Sub ModifyItem(ByVal ID As String)
+    Public Overloads Sub ModifyItem(ByVal ID As String) Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
         If Me.ItemExiste(ID) Then
             Dim NewItem As New DessinReseauxIdentifiant(oC.mP.AppliForm, oC.mP, Me, Me(ID))
             NewItem.Show()
@@ -1812,7 +1812,7 @@ Fin:
     ''' <summary>
     ''' Modifying needs exactly one selected item; otherwise a warning is shown.
     ''' </summary>
-    Public Overloads Sub ModifyItem()
+    Public Overloads Sub ModifyItem() Implements Selrazo.Carte.Base.Divers.IDrawable.ModifyItem
         If SelectedIDs.Count <> 0 Then
             If SelectedIDs.Count = 1 Then
                 ModifyItem(Me.Item(SelectedIDs.Item(0)).Identifiant)

@@ -40,7 +40,6 @@ Public Interface ICarte
     Property ZoomFactor() As Double
     Property OrigineBounds() As MyRectangleF
     Property Bounds() As MyRectangleF
-    Property CarteBounds() As MyRectangleF
     Property Picture() As ICarteControl
     Property Projection() As IProjection
     Property BackGround() As MyCadreBackground
@@ -54,12 +53,6 @@ Public Interface ICarte
     Property CadreDessin() As Rectangle
     Property TranslateDeplacement() As MyTriPoint
 
-    Function HasIcones() As Boolean
-    Function HasSymboles() As Boolean
-    Function GetAllPoints() As MyTriPointArray
-    Function GetPoints() As MyTriPointArray
-    Sub SetSize(ByVal Width As Integer, ByVal Height As Integer)
-    Sub RedrawBMPFinalMovable()
 
 
     ''' <summary>

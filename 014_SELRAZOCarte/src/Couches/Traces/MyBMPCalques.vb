@@ -51,7 +51,7 @@ Namespace Couches.Traces
         ''' <summary>
         ''' The setter accepts any list. Names matching no key are skipped by drawing and by GetXML.
         ''' </summary>
-        Public Property OrderDraw() As List(Of String)
+        Public Property OrderDraw() As List(Of String) Implements Selrazo.Utilities.Tableaux.IBmpListe.OrderDraw
             Get
                 Return mOrderDraw
             End Get
@@ -145,7 +145,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     item(NomCalque) as IBmpCalque
         ' -----------------------------------------------------------------
-        Default Public Property Item(ByVal NomCalque As String) As IBmpCalque
+        Default Public Property Item(ByVal NomCalque As String) As IBmpCalque Implements Selrazo.Utilities.Tableaux.IBmpListe.Item
             Get
                 ' Keys are stored upper-cased, so lookups here ignore case. A Nothing name throws
                 ' NullReferenceException.
@@ -162,7 +162,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     item(Index) as IBmpCalque
         ' -----------------------------------------------------------------
-        Default Public Property Item(ByVal Index As Integer) As IBmpCalque
+        Default Public Property Item(ByVal Index As Integer) As IBmpCalque Implements Selrazo.Utilities.Tableaux.IBmpListe.Item
             Get
                 ' Index is a position in OrderDraw, and an out-of-range value throws
                 ' ArgumentOutOfRangeException. A listed name with no dictionary entry gives
@@ -186,7 +186,7 @@ Namespace Couches.Traces
         ' ------------------------------------------------------------------------------------------
         '     27/11/2012
         ' ------------------------------------------------------------------------------------------
-        Default Public Property Item(ByVal ParentObject As Object) As IBmpCalque
+        Default Public Property Item(ByVal ParentObject As Object) As IBmpCalque Implements Selrazo.Utilities.Tableaux.IBmpListe.Item
             Get
                 ' Dispatches on the runtime type. Only a boxed Integer or String is recognised;
                 ' anything else, a Long for instance, gives Nothing.
@@ -261,7 +261,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     Contains
         ' -----------------------------------------------------------------
-        Public Function Contains(ByVal Key As String) As Boolean
+        Public Function Contains(ByVal Key As String) As Boolean Implements Selrazo.Utilities.Tableaux.IBmpListe.Contains
             ' Exact comparison against upper-cased keys. Key is not upper-cased here, unlike in
             ' Item.
             Return Me.Dictionary.Contains(Key)
@@ -270,7 +270,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     GetIndiceOrder
         ' -----------------------------------------------------------------
-        Public Function GetIndiceOrder(ByVal NomCalque As String) As Integer
+        Public Function GetIndiceOrder(ByVal NomCalque As String) As Integer Implements Selrazo.Utilities.Tableaux.IBmpListe.GetIndiceOrder
             For Indice As Integer = 0 To OrderDraw.Count - 1
                 ' Exact, case-sensitive comparison. The first match wins.
                 If NomCalque = OrderDraw(Indice) Then

@@ -918,6 +918,9 @@ Namespace Couches.Traces
         Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
             Return Me.GetReelCoordonneesFromPTPBox(New PointF(x, y))
         End Function
+        Public Function GetReelCoordonneesFromPTPBox(ByVal x As Double, ByVal y As Double) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
+            Return Me.GetReelCoordonneesFromPTPBox(New PointF(CSng(x), CSng(y)))
+        End Function
 
         ''' <summary>
         ''' Inverse of GetTransformMatrix. Both rectangles need nonzero width and height, or the
@@ -952,6 +955,15 @@ Namespace Couches.Traces
             ' the smaller coordinates and absolute sizes.
             Dim RF As New RectangleF(Math.Min(Pt1.X, Pt2.X), Math.Min(Pt1.Y, Pt2.Y), Math.Abs(Pt1.X - Pt2.X), Math.Abs(Pt1.Y - Pt2.Y))
             Return RF
+        End Function
+        ''' <summary>
+        ''' The inverse of GetBoundsPBoxFromReelCoordonnees: a picture-box rectangle in real
+        ''' coordinates, rebuilt from its two corners because of the Y flip.
+        ''' </summary>
+        Public Function GetReelBoundsFromPTPBox(ByVal R As RectangleF) As MyRectangleF Implements ICarte.GetReelBoundsFromPTPBox
+            Dim P1 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Left, R.Top))
+            Dim P2 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Right, R.Bottom))
+            Return New MyRectangleF(Math.Min(P1.X, P2.X), Math.Min(P1.Y, P2.Y), Math.Abs(P1.X - P2.X), Math.Abs(P1.Y - P2.Y))
         End Function
         ''' <summary>
         ''' Builds a separate map for one OpenStreetMap tile type. The bounds are reprojected from
@@ -1044,6 +1056,17 @@ Namespace Couches.Traces
 
         Public Sub ReplaceALOrigineSansRedraw()
             Me.Bounds = New MyRectangleF(0, 0, Me.Bounds.Width, Me.Bounds.Height)
+        End Sub
+
+        ''' <summary>
+        ''' Scales the map's screen bounds and its zoom by R about the picture box origin; WithObjects
+        ''' also scales the objects placed on it, WithCadreDessin the drawing frame.
+        ''' </summary>
+        Public Sub ChangeRapportSansRedraw(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean) Implements ICarte.ChangeRapportSansRedraw
+            Me.Bounds = New MyRectangleF(Me.Bounds.X * R, Me.Bounds.Y * R, Me.Bounds.Width * R, Me.Bounds.Height * R)
+            Me.ZoomFactor *= R
+            If WithObjects Then Me.ChangeRapportObjectsNonMovable(R)
+            If WithCadreDessin Then Me.CadreDessin = New Rectangle(CInt(Me.CadreDessin.X * R), CInt(Me.CadreDessin.Y * R), CInt(Me.CadreDessin.Width * R), CInt(Me.CadreDessin.Height * R))
         End Sub
 
         Public Sub ChangeRapport(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean)

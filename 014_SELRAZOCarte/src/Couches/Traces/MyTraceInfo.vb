@@ -290,7 +290,7 @@ Namespace Couches.Traces
             Me.mActivite = TypeActiviteEnum.Course
         End Sub
 
-        Public Function Clone() As Object Implements System.ICloneable.Clone
+        Public Function Clone() As Object Implements System.ICloneable.Clone, ICloneable.Clone
             Dim tmp As New MyTraceUser
             tmp.mObservation = Me.mObservation
             tmp.mLibelle = Me.mLibelle
