@@ -91,6 +91,88 @@ Partial Public Class MyGraph
     ''' "Cadre 0" follows the "Type Groupe" key for the frame in group 0 and needs mItems to hold at
     ''' least one item.
     ''' </summary>
+    ''' <summary>
+    ''' An empty graph: its frame, its layers, the root of its tree and an empty undo stack, drawn
+    ''' at 800 by 600 until a control or a size is given, on the range -10 to 10.
+    ''' </summary>
+    Public Sub New()
+        mItems = New MyGraphItems
+        AddHandler mItems.DrawItem, AddressOf onDrawItem
+        AddHandler mItems.RemovedItem, AddressOf onRemovedItem
+        AddHandler mItems.DataSourceChanged, AddressOf OnDataSourceChanged
+        ListeBMP = New MyBMPCalques
+        BMPFinal = New MyBMPCalque(False, Nothing)
+        m_UndoStack = New MyUndoFiles
+        m_DrawingObjects = New MyGraph() {}
+        mGraphNode = New MyGraphTreenode()
+        mGraphNode.Text = "Graph"
+        mGraphNode.Graph = Me
+        BMP_WIDTH = 800
+        BMP_HEIGHT = 600
+        mRapportImpression = 1.0
+        MargeGaucheDroite = New Point(60, 20)
+        MargeHautBas = New Point(40, 40)
+        Min = New PointF(-10, -10)
+        Max = New PointF(10, 10)
+        Clear()
+        InitialiseCalques()
+    End Sub
+
+    Public Sub setGraphControl(ByVal GR As GraphControl)
+        mGR = GR
+    End Sub
+
+    Private Sub DefinitionDesRectangles(ByVal Zone As Control)
+        DefinitionDesRectangles(Zone.Size)
+    End Sub
+
+    Private Sub DefinitionDesRectangles(ByVal Zone As Image)
+        DefinitionDesRectangles(Zone.Size)
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the drawing: the whole graph, the plotting area inside the margins (when HasMarge
+    ''' is set), and the title band above it, the left band and the bottom band around it.
+    ''' </summary>
+    Private Sub DefinitionDesRectangles(ByVal Taille As Size)
+        Dim G, D, H, B As Integer
+        If HasMarge Then
+            G = MargeGaucheDroite.X
+            D = MargeGaucheDroite.Y
+            H = MargeHautBas.X
+            B = MargeHautBas.Y
+        End If
+        mRectGraph = New RectangleF(0, 0, Taille.Width, Taille.Height)
+        mRectCentre = New RectangleF(G, H, Math.Max(Taille.Width - G - D, 1), Math.Max(Taille.Height - H - B, 1))
+        mRectTitre = New RectangleF(0, 0, Taille.Width, H)
+        mRectGauche = New RectangleF(0, H, G, mRectCentre.Height)
+        mRectBas = New RectangleF(0, mRectCentre.Bottom, Taille.Width, B)
+    End Sub
+
+    ''' <summary>
+    ''' Reads one Graph element written by GetXML: the range, then each Item in draw order. The
+    ''' frame already in the graph takes the saved frame's settings.
+    ''' </summary>
+    Public Sub SetXML(ByVal It As XPath.XPathNodeIterator, ByVal WithData As Boolean)
+        Min = New PointF(CSng(It.Current.SelectSingleNode("MinX").Value), CSng(It.Current.SelectSingleNode("MinY").Value))
+        Max = New PointF(CSng(It.Current.SelectSingleNode("MaxX").Value), CSng(It.Current.SelectSingleNode("MaxY").Value))
+        Dim ItItem As XPath.XPathNodeIterator = It.Current.Select("Item")
+        While ItItem.MoveNext
+            Dim T As IGraphItem.TypeItem = CType([Enum].Parse(GetType(IGraphItem.TypeItem), ItItem.Current.GetAttribute("Type", "")), IGraphItem.TypeItem)
+            Dim ItObj As XPath.XPathNodeIterator = ItItem.Current.Select(GetBalise(T))
+            If ItObj.MoveNext Then
+                If T = IGraphItem.TypeItem.Cadre Then
+                    mItems.GetGraphItem(IGraphItem.TypeItem.Cadre).SetXML(ItObj, WithData)
+                Else
+                    Dim Obj As MyGraphItemFactory = CType(GetItem(Me, T), MyGraphItemFactory)
+                    Obj.SetXML(ItObj, WithData)
+                    AddItem(Obj)
+                End If
+            End If
+        End While
+        InitMinMax(Min.X, Min.Y, Max.X, Max.Y)
+    End Sub
+
     Public Sub InitialiseCalques()
         AddHandler ListeBMP.AddCalque, AddressOf ChangeCalque
         AddHandler ListeBMP.RemoveCalque, AddressOf ChangeCalque
@@ -230,7 +312,7 @@ Partial Public Class MyGraph
     ''' </summary>
     Public Function GetBitmap(ByVal Width As Integer, ByVal Height As Integer) As Bitmap
         Dim tmpResult As Bitmap = New Bitmap(Width, Height, Imaging.PixelFormat.Format24bppRgb)
-        tmpResult.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        tmpResult.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(tmpResult)
         myGraphics.Clear(Drawing.Color.White)
         ListeBMP.Draw(myGraphics, 0, 0)
@@ -444,7 +526,7 @@ Partial Public Class MyGraph
                 ListeBMP.Add(cle, New MyBMPCalque(True, ObjCopie))
             End If
             Dim myBMP As New Bitmap(Width, Height)
-            myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             Dim myBMPGraphics As Graphics = System.Drawing.Graphics.FromImage(myBMP)
             myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             myBMPGraphics.Clear(Color.Transparent)
@@ -457,7 +539,7 @@ Partial Public Class MyGraph
                     ListeBMP.Add(cle2, New MyBMPCalque(True, ObjCopie))
                 End If
                 myBMP = New Bitmap(Width, Height)
-                myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 myBMPGraphics = System.Drawing.Graphics.FromImage(myBMP)
                 myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 myBMPGraphics.Clear(Color.Transparent)
@@ -493,15 +575,15 @@ Partial Public Class MyGraph
     ''' </summary>
     Friend Sub RedrawBMPFinal(ByVal Width As Integer, ByVal Height As Integer)
         Dim myBMP As New Bitmap(Width, Height)
-        myBMP.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        myBMP.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         '
-        CONFIG.CARTE.ModeExport = True
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
         Dim myBMPGraphics As Graphics = System.Drawing.Graphics.FromImage(myBMP)
         myBMPGraphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         myBMPGraphics.Clear(Color.Transparent)
         DrawCALQUES(myBMPGraphics)
         myBMPGraphics.Dispose()
-        CONFIG.CARTE.ModeExport = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
         BMPFinal.IsMemoryBMP = True
         BMPFinal.mBMP = myBMP
         RaiseEvent DessinChanged()
@@ -579,7 +661,7 @@ Partial Public Class MyGraph
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", ar)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ar)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -604,7 +686,7 @@ Partial Public Class MyGraph
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", ar)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ar)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -620,13 +702,13 @@ Partial Public Class MyGraph
             tmpAbs = mGR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Abscisse, Groupe)
             ' An existing group has its positions replaced by Ax, not extended.
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
         Else
             tmpAbs = New MyAbscisse
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -641,13 +723,13 @@ Partial Public Class MyGraph
         If OnAdd Then
             tmpAbs = mGR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ordonnee, Groupe)
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
         Else
             tmpAbs = New MyOrdonnee
             tmpAbs.Groupe = Groupe
             tmpAbs.IsSchema = False
             tmpAbs.mSeries.Clear()
-            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
+            tmpAbs.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
             AddItem(tmpAbs)
         End If
     End Sub
@@ -658,8 +740,8 @@ Partial Public Class MyGraph
         tmpLabel.IsSchema = False
         tmpLabel.Texte = T.Clone
         tmpLabel.mSeries.Clear()
-        tmpLabel.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ax)
-        tmpLabel.mSeries.mSeries.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", Ay))
+        tmpLabel.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ax)
+        tmpLabel.mSeries.mSeries.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Ay))
         tmpLabel.mSeries.mLabel = New MySerie("LABELS", Typ, Format, "", ALabels)
 
         AddItem(tmpLabel)
@@ -671,19 +753,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabel
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -705,19 +787,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabel
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -732,20 +814,20 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelAbscisse
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
         ' Labels on the X axis fix Y at 0.
-        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -766,19 +848,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelAbscisse
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(X1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -793,20 +875,20 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelOrdonnee
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
         ' Labels on the Y axis fix X at 0.
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -827,19 +909,19 @@ Partial Public Class MyGraph
         Dim ObjLab As New MyLabelOrdonnee
         ObjLab.IsSchema = False
         ObjLab.mSeries.Clear()
-        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
-        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE
+        ObjLab.mSeries.mX.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        ObjLab.mSeries.mX.Add(New MyValue(CStr(0), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
+        ObjLab.mSeries.mLabel.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.C
         ObjLab.mSeries.mLabel.Nom = "LABELS"
         ObjLab.mSeries.mLabel.mFormat = Forma
-        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.MONTEXTE))
+        ObjLab.mSeries.mLabel.Add(New MyValue(CStr(Text), Selrazo.Parseur.MyVariable.TypeDeVariable.C))
         Dim mySerie1 As New MySerie
         mySerie1.Nom = "Serie1"
-        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE
-        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE))
+        mySerie1.mT = Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]
+        mySerie1.Add(New MyValue(CStr(Y1), Selrazo.Parseur.MyVariable.TypeDeVariable.[Double]))
         ObjLab.mSeries.mSeries.Add(mySerie1)
-        ObjLab.PoliceValeurs.BackTexte.Interieur.Color1 = Col
-        ObjLab.Back.Color1 = colback
+        ObjLab.PoliceValeurs.BackTexte.Interieur.Col1 = Col
+        ObjLab.Back.Col1 = colback
         ObjLab.PoliceValeurs.MacroTexte = Text
         ObjLab.PoliceValeurs.mFormat = Forma
         ObjLab.Groupe = Gr
@@ -853,7 +935,7 @@ Partial Public Class MyGraph
         Dim AxeX As New ArrayList
         AxeX.Add(AxeDesX)
         ObjAxeX.mSeries.Clear()
-        ObjAxeX.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", AxeX)
+        ObjAxeX.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", AxeX)
         ' Each call adds a new abscissa and ordinate, numbered one past the current group count of
         ' their type.
         ObjAxeX.Groupe = mItems.CountGroupe(IGraphItem.TypeItem.Abscisse) + 1
@@ -862,7 +944,7 @@ Partial Public Class MyGraph
         Dim AxeY As New ArrayList
         AxeY.Add(AxeDesY)
         ObjAxeY.mSeries.Clear()
-        ObjAxeY.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.MONDOUBLE, "0", "", AxeY)
+        ObjAxeY.mSeries.mX = New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", AxeY)
         ObjAxeY.Groupe = mItems.CountGroupe(IGraphItem.TypeItem.Ordonnee) + 1
         AddItem(ObjAxeY)
     End Sub
@@ -880,10 +962,10 @@ Partial Public Class MyGraph
     End Sub
 
     Public Sub SetAutomatiqueLabelAbscisses(ByVal LL As MyLabelAbscisse, ByVal nInterval As Integer, ByVal refvalue As Double)
-        SetAutomatiqueLabelAbscisses(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.MONDOUBLE)
+        SetAutomatiqueLabelAbscisses(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.[Double])
     End Sub
     Public Sub SetAutomatiqueLabelOrdonnees(ByVal LL As MyLabelOrdonnee, ByVal nInterval As Integer, ByVal refvalue As Double)
-        SetAutomatiqueLabelOrdonnees(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.MONDOUBLE, "0")
+        SetAutomatiqueLabelOrdonnees(LL, nInterval, refvalue, "Defaut", MyVariable.TypeDeVariable.[Double], "0")
     End Sub
     Public Sub SetAutomatiqueLabelAbscisses(ByVal LL As MyLabelAbscisse, ByVal nInterval As Integer, ByVal refvalue As Double, ByVal NomAxe As String, ByVal T As MyVariable.TypeDeVariable)
         Dim MinX As Double = Min.X

@@ -73,7 +73,7 @@ Namespace Formats
             Dim F As New IO.FileInfo(Path)
             ' Throws if the file name has no dot, since LastIndexOf returns -1.
             mName = F.Name.Substring(0, F.Name.LastIndexOf("."))
-            mRep = F.DirectoryName & "\"
+            mRep = F.DirectoryName & IO.Path.DirectorySeparatorChar
 
         End Sub
 
@@ -118,6 +118,34 @@ Namespace Formats
             ' Layer order and visibility are applied only after every record has been added.
             Graph.SetBMPCalques(OrderList, OrderBool)
         End Sub
+
+        ''' <summary>
+        ''' Reads the header SetHEADERMMG writes into Graph, and the layer order and visibility into
+        ''' OrderList and OrderBool, and returns the index of the first item record.
+        ''' </summary>
+        Private Function GetHeaderMMG() As Integer
+            Graph.Min = New PointF(CSng(BitConverter.ToDouble(B, 0)), CSng(BitConverter.ToDouble(B, 8)))
+            Graph.Max = New PointF(CSng(BitConverter.ToDouble(B, 16)), CSng(BitConverter.ToDouble(B, 24)))
+            Graph.Centre = New PointF(CSng(BitConverter.ToDouble(B, 32)), CSng(BitConverter.ToDouble(B, 40)))
+            Graph.Unité = New PointF(CSng(BitConverter.ToDouble(B, 48)), CSng(BitConverter.ToDouble(B, 56)))
+            Graph.BMP_WIDTH = BitConverter.ToInt32(B, 64)
+            Graph.BMP_HEIGHT = BitConverter.ToInt32(B, 68)
+            Graph.mRapportImpression = CSng(BitConverter.ToDouble(B, 72))
+            Graph.HasMarge = Config.Formats.MSH.MyConvert.GetBool(B(80))(0)
+            Dim M As Short = BitConverter.ToInt16(B, 81)
+            Dim Index As Integer = 83
+            OrderList.Clear()
+            OrderBool.Clear()
+            For i As Integer = 0 To M - 1
+                Dim Nom As String = CType(B(Index + 2), IGraphItem.TypeItem).ToString & " " & BitConverter.ToInt16(B, Index).ToString
+                ' A legend layer is written with the type and group of its item, after the item's.
+                If OrderList.Contains(Nom) Then Nom = "Legende " & Nom
+                OrderList.Add(Nom)
+                OrderBool.Add(Config.Formats.MSH.MyConvert.GetBool(B(Index + 3))(0))
+                Index += 4
+            Next
+            Return Index
+        End Function
 
         Public Sub SaveGRAPH(ByVal Fichier As String, ByVal Gr As MyGraph)
             ' FileMode.Create overwrites an existing file.
@@ -191,7 +219,7 @@ Namespace Formats
             ' Eight flags are packed into one byte. Only bl(0) is set; the others stay False.
             Dim bl(7) As Boolean
             bl(0) = Gr.HasMarge
-            B(80) = Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl)
+            B(80) = Config.Formats.MSH.MyConvert.BoolToByte(bl)
             FWMMG.Write(B)
 
             ' The layer count is an Int16. More than 32767 layers throws on conversion.
@@ -225,7 +253,7 @@ Namespace Formats
 
                     FWMMG.Write(Num)
                     FWMMG.Write(T1)
-                    FWMMG.Write(Selrazo.Utilities.Formats.MSH.MyConvert.BoolToByte(bl))
+                    FWMMG.Write(Config.Formats.MSH.MyConvert.BoolToByte(bl))
                 End If
             Next
 
