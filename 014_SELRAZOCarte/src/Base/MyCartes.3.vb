@@ -23,7 +23,7 @@ Partial Public Class MyCartes
     Inherits MyCoucheFactory
     Implements ITableauAble
     Implements ICarte
-    Implements ICalque
+    Implements Base.Divers.ICalque
     Implements IDrawable
 
 #Region "SELRAZO Carte V11 Stat"

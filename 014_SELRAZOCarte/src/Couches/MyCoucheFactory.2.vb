@@ -808,6 +808,114 @@ Namespace Couches
             SetRapportStatistique("", V, GS, x, y, Redessine)
         End Sub
 
+        ''' <summary>
+        ''' Adds the statistics report ID (a free one named after V when ID is empty) for V, centred
+        ''' at (x, y): one line per entry "label:key:decimals" of A, showing the label and the
+        ''' statistic &amp;key with that many decimals.
+        ''' </summary>
+        Public Sub SetRapportStatistique(ByVal ID As String, ByVal V As Selrazo.Parseur.MyVariable, ByVal A As ArrayList, ByVal x As Integer, ByVal y As Integer, ByVal Redessine As Boolean) Implements IRapportable.SetRapportStatistique
+            If TableSELRAZO Is Nothing OrElse V Is Nothing Then Exit Sub
+            Dim RS As New Rapports.MyRapportStatistique
+            If ID = "" Then ID = RapportStatistiques.GetFreeID(V.Nom)
+            RS.ID = ID
+            RS.Fichier = TableSELRAZO.Fichier
+            RS.Var = V.Nom
+            RS.Position = New Point(x, y)
+            RS.SetStat()
+            For i As Integer = 0 To A.Count - 1
+                Dim T() As String = CStr(A(i)).Split(":"c)
+                Dim It As New Rapports.MyRapportStatistique.MyItem
+                It.ID = T(1)
+                It.MacroTexte = T(0) & " : %format(&" & T(1) & "," & If(CInt(T(2)) > 0, "0." & New String("0"c, CInt(T(2))), "0") & ")"
+                It.F = New Font("Arial", 8)
+                It.ColNom = Color.Black
+                It.mBack = New Utilities.Dessin.MyBackground(False)
+                It.Aligne = StringAlignment.Near
+                It.Bounds = New Rectangle(0, 0, RS.Size.Width - 10, 14)
+                It.Relative = New Point(5 - RS.Size.Width \ 2, 5 - RS.Size.Height \ 2 + 16 * i)
+                RS.Items.Add(It)
+            Next
+            RapportStatistiques.Add(RS)
+            If Redessine Then
+                RedrawRapports()
+                Carte.RedrawBMPFinal()
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Scales the layer's and its items' border widths by R; R = 0.5 turns a width of 2 into 1.
+        ''' </summary>
+        Public Overridable Sub ChangeRapportObjects(ByVal R As Double) Implements IAttributable.ChangeRapportObjects
+            If Back IsNot Nothing Then Back.Bord.DWidth1 *= R
+            For Each It As MyCoucheItemFactory In Me
+                If It.Back IsNot Nothing Then It.Back.Bord.DWidth1 *= R
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Runs the stored query numbered Index on the layer's database, with no values, with the
+        ''' attribute values of file row RowID, or with the lists of values of the rows RowIDs
+        ''' (each variable then reads "(v1,v2...)", which the query turns into IN), and shows the
+        ''' result in a data window.
+        ''' </summary>
+        Public Sub ExecuteQueury(ByVal Index As Integer) Implements IRequetable.ExecuteQueury
+            ExecuteQueury(Index, New Selrazo.Parseur.MyVariables)
+        End Sub
+        Public Sub ExecuteQueury(ByVal Index As Integer, ByVal RowID As Integer) Implements IRequetable.ExecuteQueury
+            Dim Vs As Selrazo.Parseur.MyVariables = TableSELRAZO.VariablesAttributs
+            Vs.SetValues(TableSELRAZO.RecupLigneTexte(RowID))
+            ExecuteQueury(Index, Vs)
+        End Sub
+        Public Sub ExecuteQueury(ByVal Index As Integer, ByVal RowIDs As Config.Index.MyRowIDArray) Implements IRequetable.ExecuteQueury
+            Dim Vs As Selrazo.Parseur.MyVariables = TableSELRAZO.VariablesAttributs
+            Dim Listes(Vs.Count - 1) As List(Of String)
+            For j As Integer = 0 To Vs.Count - 1
+                Listes(j) = New List(Of String)
+            Next
+            For i As Integer = 0 To RowIDs.Count - 1
+                Dim L() As String = TableSELRAZO.RecupLigneTexte(RowIDs(i))
+                For j As Integer = 0 To Vs.Count - 1
+                    If Selrazo.Parseur.MyVariable.IsTypeNumeric(Vs.Item(j).mType) Then Listes(j).Add(L(j)) Else Listes(j).Add("'" & L(j) & "'")
+                Next
+            Next
+            For j As Integer = 0 To Vs.Count - 1
+                Vs.Item(j).Valeur = "(" & String.Join(",", Listes(j)) & ")"
+            Next
+            ExecuteQueury(Index, Vs)
+        End Sub
+        Private Sub ExecuteQueury(ByVal Index As Integer, ByVal Vs As Selrazo.Parseur.MyVariables)
+            If Database Is Nothing OrElse Not Requetes.KeyExiste(Index) Then Exit Sub
+            Dim Requete As Data.Database.MyDatabaseRequete = Requetes.Item(Index)
+            Dim DT As Data.Database.MyDatabaseTable = Requete.ExecuteQueury(Database, Vs)
+            If DT IsNot Nothing Then
+                Dim F As New Data.Formes.Database.DatabaseDonnees(DT, Requete.KeyName)
+                F.Show()
+            End If
+        End Sub
+        Public Sub CloseDonneesView() Implements IRequetable.CloseDonneesView
+            If DonneesView IsNot Nothing Then
+                DonneesView.Close()
+                DonneesView = Nothing
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Writes the layer sorted by the variables ByVars under Path (a prefix without extension):
+        ''' the program's TriMSH script is filled with the layer's map, the destination and the sort
+        ''' keys and run through the map control, as PROC COUCHEMSH does.
+        ''' </summary>
+        Public Sub TriMSH(ByVal Path As String, ByVal ByVars As String, ByVal TableSELRAZO As MyTable, ByVal IDIndex As Integer) Implements ICoucheMSH.TriMSH
+            Dim s As IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Selrazo.Carte.PGM.TriMSH.mat")
+            If s Is Nothing OrElse CarteControl Is Nothing Then Exit Sub
+            Dim sr As New IO.StreamReader(s)
+            Dim PRG As String = sr.ReadToEnd
+            sr.Close()
+            PRG = PRG.Replace("##SOURCE##", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FichierSourceMSH))
+            PRG = PRG.Replace("##TEMPMSH##", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Path & ".msh"))
+            PRG = PRG.Replace("##SORTBY##", ByVars)
+            CarteControl.onCompile(PRG, True, True)
+        End Sub
+
         ''' <summary>Légende des intervals associés à la couche</summary>
         Public Property Legende() As Legendes.MyLegends Implements ILegendable.Legende
             Get

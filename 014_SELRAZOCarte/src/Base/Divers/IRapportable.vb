@@ -23,7 +23,7 @@ Public Interface IRequetable
 
     Sub ExecuteQueury(ByVal Index As Integer)
     Sub ExecuteQueury(ByVal Index As Integer, ByVal RowID As Integer)
-    Sub ExecuteQueury(ByVal Index As Integer, ByVal RowIDs As Index.MyRowIDArray)
+    Sub ExecuteQueury(ByVal Index As Integer, ByVal RowIDs As Config.Index.MyRowIDArray)
     Sub SetProprietesRequetes()
 
     Sub CloseDonneesView()

@@ -239,7 +239,7 @@ Namespace Base.Divers
         ''' Runs the properties dialog. Only on OK are the background, label and opacity copied back
         ''' and PropertyChanged raised with True; on cancel nothing changes and False is returned.
         ''' </summary>
-        Public Function SetProprietes() As Boolean
+        Public Function SetProprietes() As Boolean Implements Utilities.Tableaux.IBmpCalque.SetProprietes
             ' Dessin
             Dim F As New DessinCalqueProprietes(Me)
             If F.ShowDialog() = DialogResult.OK Then

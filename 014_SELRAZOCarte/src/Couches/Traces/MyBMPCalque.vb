@@ -164,7 +164,7 @@ Namespace Couches.Traces
         End Property
 
 
-        Public Function SetProprietes() As Boolean Implements Selrazo.Utilities.Tableaux.IBmpCalque.SetProprietes, Selrazo.Utilities.Tableaux.IBmpCalque.SetProprietes
+        Public Function SetProprietes() As Boolean Implements Selrazo.Utilities.Tableaux.IBmpCalque.SetProprietes
             Dim fBMP As New DessinCalqueProprietes(Me)
             If fBMP.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 Me.mBack.GetProprietesFromBackground(fBMP.mBack)

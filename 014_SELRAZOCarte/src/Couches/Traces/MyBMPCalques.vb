@@ -552,7 +552,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     CloneWithFiles
         ' -----------------------------------------------------------------
-        Public Function CloneWithFiles() As Object Implements IBmpListe.CloneWithFiles
+        Public Function CloneWithFiles() As Object
             Dim C As New MyBMPCalques
             Dim NC As DictionaryEntry
             Dim myEnum As IDictionaryEnumerator = Me.GetEnumerator()
@@ -572,7 +572,7 @@ Namespace Couches.Traces
         ' -----------------------------------------------------------------
         '     EffaceImageTemporaires
         ' -----------------------------------------------------------------
-        Public Sub EffaceImageTemporaires() Implements IBmpListe.EffaceImageTemporaires
+        Public Sub EffaceImageTemporaires()
             Dim NC As DictionaryEntry
             Dim myEnum As IDictionaryEnumerator = Me.GetEnumerator()
             While myEnum.MoveNext

@@ -1803,7 +1803,7 @@ Namespace Couches.Traces
                 Me.mP.InitialiseProgressBar(C * Count)
             End If
         End Sub
-        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer) Implements Selrazo.Carte.Base.Divers.ICarte.SetSize
+        Public Sub SetSize(ByVal Width As Integer, ByVal Height As Integer)
             Me.mWidth = Width
             Me.mHeight = Height
         End Sub

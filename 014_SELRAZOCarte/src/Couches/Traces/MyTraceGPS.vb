@@ -55,7 +55,7 @@ Namespace Couches.Traces
         End Sub
 #Region "Attributs de la Trace"
 
-        Public Property ID() As String Implements IQuadObject.ID
+        Public Property ID() As String
             Get
                 Return mID
             End Get

@@ -194,6 +194,22 @@ Public Class MyTraceGraph
             mCalque = value
         End Set
     End Property
+    ''' <summary>
+    ''' Leaving the top or bottom edge for another anchor cuts the width to a third, leaving a side
+    ''' edge cuts the height to a third (as for the titles); the dock manager then lays the anchors
+    ''' out again.
+    ''' </summary>
+    Public Sub SetAncrage(ByVal A As AncreEnum) Implements IDockable.SetAncrage
+        Select Case mAncre
+            Case AncreEnum.Haut, AncreEnum.Bas
+                If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
+            Case AncreEnum.Gauche, AncreEnum.Droite
+                If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
+        End Select
+        mAncre = A
+        DockManager.RecalculAncrage()
+    End Sub
+
     Public Property Ancre() As AncreEnum Implements IDockable.Ancre
         Get
             Return mAncre

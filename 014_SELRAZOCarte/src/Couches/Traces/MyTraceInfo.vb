@@ -25,6 +25,14 @@ Namespace Couches.Traces
         ''' </summary>
         Public oP As MyTraceGPS
 
+        ''' <summary>
+        ''' A copy of the box (same bounds, text, flags, font ratio and trace), used while it is
+        ''' dragged on the map.
+        ''' </summary>
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
+
         Private mListeParcours As List(Of String)
         Private mListeTemps As List(Of String)
 
@@ -290,7 +298,7 @@ Namespace Couches.Traces
             Me.mActivite = TypeActiviteEnum.Course
         End Sub
 
-        Public Function Clone() As Object Implements System.ICloneable.Clone, ICloneable.Clone
+        Public Function Clone() As Object Implements System.ICloneable.Clone
             Dim tmp As New MyTraceUser
             tmp.mObservation = Me.mObservation
             tmp.mLibelle = Me.mLibelle

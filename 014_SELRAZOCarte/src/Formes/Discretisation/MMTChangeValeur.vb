@@ -115,7 +115,7 @@ Public Class MMTChangeValeur
         ' Selecting only records the variable. It is applied when it is checked.
         mVar = Sender.mVar
     End Sub
-    Private Sub MyListe_CheckChanged(ByVal Sender As MyVariableCheckCtrl) Handles MyListe.CheckChanged
+    Private Sub MyListe_CheckChanged(ByVal Sender As Selrazo.Parseur.Formes.MyVariableCheckCtrl) Handles MyListe.CheckChanged
         If Lock Then Exit Sub
         If mIA Is Nothing Then Exit Sub
         If Sender.Checked Then

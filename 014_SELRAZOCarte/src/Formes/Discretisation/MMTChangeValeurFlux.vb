@@ -148,13 +148,13 @@ Public Class MMTChangeValeurFlux
     ''' <summary>
     ''' Selecting only records the variable. The analysis is re-run from CheckChanged.
     ''' </summary>
-    Private Sub MyListe_Selected(ByVal Sender As MyVariableCheckCtrl) Handles MyListe.Selected
+    Private Sub MyListe_Selected(ByVal Sender As Selrazo.Parseur.Formes.MyVariableCheckCtrl) Handles MyListe.Selected
         If mIA Is Nothing Then Exit Sub
         If Sender.Checked Then
             mVar = Sender.mVar
         End If
     End Sub
-    Private Sub MyListe_CheckChanged(ByVal Sender As MyVariableCheckCtrl) Handles MyListe.CheckChanged
+    Private Sub MyListe_CheckChanged(ByVal Sender As Selrazo.Parseur.Formes.MyVariableCheckCtrl) Handles MyListe.CheckChanged
         If Lock Then Exit Sub
         If mIA Is Nothing Then Exit Sub
         If Sender.Checked Then

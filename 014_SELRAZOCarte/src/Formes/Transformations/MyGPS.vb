@@ -4,7 +4,6 @@ Imports System.Drawing.Text
 Imports Selrazo.ToolBox
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Parseur.GeoProjections.IProjection
 
 
 Namespace Formes.Transformations
