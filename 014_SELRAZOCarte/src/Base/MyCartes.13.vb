@@ -238,9 +238,6 @@ Namespace Base
 #Region "Attributes"
 
 
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Public mFileIDs As SELRAZO.Config.Index.MyRowIDArray
 
         ''' <summary>
         ''' The owning control is not serialized. Code reached from this map must handle mP being

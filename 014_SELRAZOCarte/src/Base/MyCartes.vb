@@ -27,35 +27,36 @@ Partial Public Class MyCartes
 
 #Region "Membres"
 
-    Private mP As CartesControl
+    Public mP As CartesControl
 
-    Private mListeCouches As MyListeCouches
-    Private mRasters As MyGroupesRasters
-    Private mDockManager As MyDockManager
-    Private mEchelle As MyEchelle
-    Private mFlecheNord As MyFlecheNord
-    Private mTableaux As MyTableaux
-    Private mTitre2 As MyTitre2s
-    Private mEncart As MyEncarts
-    Private mTracesGPS As MyTracesGPS
-    Private mGraphiques As Couches.Graphiques.MyGraphiques
+    Public mListeCouches As MyListeCouches
+    <NonSerialisable()> Public mFileIDs As SELRAZO.Config.Index.MyRowIDArray
+    Public mRasters As MyGroupesRasters
+    Public mDockManager As MyDockManager
+    Public mEchelle As MyEchelle
+    Public mFlecheNord As MyFlecheNord
+    Public mTableaux As MyTableaux
+    Public mTitre2 As MyTitre2s
+    Public mEncart As MyEncarts
+    Public mTracesGPS As MyTracesGPS
+    Public mGraphiques As Couches.Graphiques.MyGraphiques
 
-    Private mWidth As Integer
-    Private mHeight As Integer
-    Private mCadreDessin As Rectangle
+    Public mWidth As Integer
+    Public mHeight As Integer
+    Public mCadreDessin As Rectangle
 
     Private mOrigineBounds, mBounds As MyRectangleF
-    Private mZoomFactor As Double
+    Public mZoomFactor As Double
     Private mRectangleEncart As MyRectangleF
-    Private mBackGround As MyCadreBackground
-    Private mOpenRaster As MyOpenRaster
+    Public mBackGround As MyCadreBackground
+    Public mOpenRaster As MyOpenRaster
     Private mLockRedrawFinal As Boolean
 
-    Private mIsUndoRedoPossible As Boolean
+    Public mIsUndoRedoPossible As Boolean
     Private mIsAsync As Boolean
 
-    Private mIsochrone As Couches.Isochrones.MyIsochrone
-    Private mImages As Couches.Images.MyImages
+    Public mIsochrone As Couches.Isochrones.MyIsochrone
+    Public mImages As Couches.Images.MyImages
 
 #End Region
 

@@ -96,6 +96,7 @@ Namespace Couches
                 Return False
             End If
         End Function
+        Private oC As Base.MyCartes
         Public Overrides Property Carte() As Base.MyCartes
             Get
                 Return oC

@@ -89,6 +89,7 @@ Public Class MyPolygones
         Return MyBackIf Is Nothing OrElse Not Ob.Back.Egale(MyBackIf)
     End Function
 
+    Private oC As Base.MyCartes
     Public Overrides Property Carte() As Base.MyCartes
         Get
             Return oC

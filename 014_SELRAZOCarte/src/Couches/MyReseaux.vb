@@ -130,6 +130,7 @@ Fin:
 #End Region
 
 #Region "implémentation de MyCoucheFactory"
+    Private oC As Base.MyCartes
     Public Overrides Property Carte() As Base.MyCartes
         Get
             Return oC

@@ -135,6 +135,7 @@ Namespace Couches
                 Puce.mPuce.Back.Bord = value
             End Set
         End Property
+        Private oC As Base.MyCartes
         Public Overrides Property Carte() As Base.MyCartes
             Get
                 Return oC
