@@ -29,8 +29,8 @@ Partial Public Class MyOrdonnee
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
             ' JE recherche dans lobjet si cest le defaut , alors je met la config du defaut si le defaut mest donné par la config
-            If NomExist(CONFIG.GRAPH.Axe) Then
-                Dim MTemp As MyOrdonnee = Open(CONFIG.GRAPH.Axe)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Axe) Then
+                Dim MTemp As MyOrdonnee = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Axe)
                 If MTemp IsNot Nothing Then
                     Me.Nom = MTemp.Nom
                     GetProprietesFromOpen(MTemp)
@@ -280,9 +280,9 @@ Partial Public Class MyOrdonnee
     ''' Names match without regard to case, and a file counts only if OpenPath can read it.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-            If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim Dir As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+            If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim Dir As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim FichiersXML() As System.IO.FileInfo
                 FichiersXML = Dir.GetFiles("*.xml")
                 If FichiersXML.Length > 0 Then
@@ -349,17 +349,15 @@ Partial Public Class MyOrdonnee
                 Dim NomProp As String
                 If nomressource.ToUpper.StartsWith(Assembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And nomressource.ToUpper.EndsWith(".XML") Then
                     NomProp = nomressource.Remove(nomressource.Length - 4, 4)
-                    ' Removes 10 plus the 10 characters of Graph.Axe., that is 20 characters,
-                    ' leaving the style name.
-                    NomProp = NomProp.Remove(0, (10 + GetNameSpace.Length))
+                    NomProp = NomProp.Remove(0, (Assembly.GetName.Name.Length + 1 + GetNameSpace.Length))
                     Liste.Add(NomProp)
                 End If
             Next
 
             ' JE complete par les propriétés de lutil
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                    Dim Dir As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                    Dim Dir As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 
                     Dim FichiersXML() As System.IO.FileInfo
                     FichiersXML = Dir.GetFiles("*.xml")
@@ -393,6 +391,16 @@ Partial Public Class MyOrdonnee
         Return newlist
     End Function
     Private Shared ImageListeImages As List(Of Bitmap)
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyOrdonnee(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim newlist As New List(Of Bitmap)
         For i As Integer = 0 To ImageListeImages.Count - 1
@@ -598,10 +606,10 @@ Partial Public Class MyOrdonnee
         End With
         ' Added even when the series is not numeric, so Count is 4 after every Draw and only
         ' an undrawn item fails the check in IsOnObject.
-        mSerieBounds.Add(New MySerie("X", TypeDeVariable.Numerique, "0", "", Xx))
-        mSerieBounds.Add(New MySerie("Y", TypeDeVariable.Numerique, "0", "", Yy))
-        mSerieBounds.Add(New MySerie("WIDTH", TypeDeVariable.Numerique, "0", "", Width))
-        mSerieBounds.Add(New MySerie("HEIGHT", TypeDeVariable.Numerique, "0", "", Height))
+        mSerieBounds.Add(New MySerie("X", TypeDeVariable.[Double], "0", "", Xx))
+        mSerieBounds.Add(New MySerie("Y", TypeDeVariable.[Double], "0", "", Yy))
+        mSerieBounds.Add(New MySerie("WIDTH", TypeDeVariable.[Double], "0", "", Width))
+        mSerieBounds.Add(New MySerie("HEIGHT", TypeDeVariable.[Double], "0", "", Height))
 
         g.Restore(G0)
         NewTranslate.Dispose()

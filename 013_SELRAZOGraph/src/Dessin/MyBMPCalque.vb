@@ -4,7 +4,6 @@ Imports System.Drawing.Bitmap
 Imports System.Drawing.Imaging
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports Selrazo.Config
-Imports Selrazo.Config.IInterieur
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Graph.Formes
 Imports Selrazo.Graph.Formes.Proprietes
@@ -401,8 +400,8 @@ Namespace Dessin
         Public Sub New()
             ' The background defaults to a vertical gradient between the tool window colours from
             ' the configuration.
-            mBack.Interieur.Color1 = CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Col1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
@@ -489,7 +488,7 @@ Namespace Dessin
             ' contain a dot, or Substring throws.
             Dim fi As New System.IO.FileInfo(Fichier)
 
-            Return fi.DirectoryName & "\" & fi.Name.Substring(0, fi.Name.LastIndexOf(".")) & "Gros" & fi.Extension
+            Return System.IO.Path.Combine(fi.DirectoryName, fi.Name.Substring(0, fi.Name.LastIndexOf(".")) & "Gros" & fi.Extension)
         End Function
 
         ''' <summary>

@@ -65,12 +65,12 @@ Partial Public Class MyLabelTitreProprietes
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If IsValide() Then
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 
     End Sub
 
@@ -126,5 +126,13 @@ Partial Public Class MyLabelTitreProprietes
     End Sub
 
 #End Region
+    ''' <summary>
+    ''' Preview of the edited style, as the sibling dialogs show theirs.
+    ''' </summary>
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim B As Bitmap = mTitre.GetApercu(P.Width, P.Height)
+        e.Graphics.DrawImage(B, 0, 0)
+        B.Dispose()
+    End Sub
 End Class
 End Namespace
