@@ -135,7 +135,7 @@ Partial Public Class CartesControl
         P1 = P1.GetTransfromProjection(mCarte.Projection, Proj)
         Return New MyRectangleF(P0, P1)
     End Function
-    Public Sub ActiveOpenStreetMap(ByVal T As MyOpenStreetMap.TileTypeEnum)
+    Public Sub ActiveOpenStreetMap(ByVal T As Couches.Rasters.MyOpenStreetMap.TileTypeEnum)
         If mCarte Is Nothing Then
             LANGMESSAGES.GetAvertissement("Carte.1")
         ElseIf mCarte.Projection Is Nothing Then
@@ -316,28 +316,28 @@ Partial Public Class CartesControl
         ' The order of these Add calls fixes the indexes 0 to 20 used below. Inserting or moving a
         ' parameter shifts every Item(n) assignment.
         Parametres = New MyVariables
-        Parametres.Add("GROUPE", MyVariable.TypeDeVariable.MyString, "", "Nom du groupe d'objets", 256)
-        Parametres.Add("ID", MyVariable.TypeDeVariable.MyString, "", "Identifiant de l'objet", 256)
-        Parametres.Add("X", MyVariable.TypeDeVariable.MyDouble, "0", "Coordonnées X")
-        Parametres.Add("Y", MyVariable.TypeDeVariable.MyDouble, "0", "Coordonnée Y")
-        Parametres.Add("TYPE", MyVariable.TypeDeVariable.MyString, "", "Type d'objet", 256)
-        Parametres.Add("R1", MyVariable.TypeDeVariable.MyInteger, "0", "Composante rouge de la 1ère couleur")
-        Parametres.Add("G1", MyVariable.TypeDeVariable.MyInteger, "0", "Composante verte de la 1ère couleur")
-        Parametres.Add("B1", MyVariable.TypeDeVariable.MyInteger, "0", "Composante bleue de la 1ère couleur")
-        Parametres.Add("R2", MyVariable.TypeDeVariable.MyInteger, "0", "Composante rouge de la 2ème couleur")
-        Parametres.Add("G2", MyVariable.TypeDeVariable.MyInteger, "0", "Composante verte de la 2ème couleur")
-        Parametres.Add("B2", MyVariable.TypeDeVariable.MyInteger, "0", "Composante bleue de la 2ème couleur")
-        Parametres.Add("TENSION", MyVariable.TypeDeVariable.MyDouble, "0", "Tension de la courbure")
-        Parametres.Add("EPAISSEURBORD", MyVariable.TypeDeVariable.MyFloat, "0", "Epaisseur des bordures")
-        Parametres.Add("OPACITE", MyVariable.TypeDeVariable.MyFloat, "0", "Opacité des réseaux")
-        Parametres.Add("ISPLEIN", MyVariable.TypeDeVariable.MyBoolean, "0", "plein=1 ou vide=0")
-        Parametres.Add("ISBORD", MyVariable.TypeDeVariable.MyBoolean, "0", "Bordure ou non")
+        Parametres.Add("GROUPE", MyVariable.TypeDeVariable.C, "", "Nom du groupe d'objets", 256)
+        Parametres.Add("ID", MyVariable.TypeDeVariable.C, "", "Identifiant de l'objet", 256)
+        Parametres.Add("X", MyVariable.TypeDeVariable.[Double], "0", "Coordonnées X")
+        Parametres.Add("Y", MyVariable.TypeDeVariable.[Double], "0", "Coordonnée Y")
+        Parametres.Add("TYPE", MyVariable.TypeDeVariable.C, "", "Type d'objet", 256)
+        Parametres.Add("R1", MyVariable.TypeDeVariable.Int32, "0", "Composante rouge de la 1ère couleur")
+        Parametres.Add("G1", MyVariable.TypeDeVariable.Int32, "0", "Composante verte de la 1ère couleur")
+        Parametres.Add("B1", MyVariable.TypeDeVariable.Int32, "0", "Composante bleue de la 1ère couleur")
+        Parametres.Add("R2", MyVariable.TypeDeVariable.Int32, "0", "Composante rouge de la 2ème couleur")
+        Parametres.Add("G2", MyVariable.TypeDeVariable.Int32, "0", "Composante verte de la 2ème couleur")
+        Parametres.Add("B2", MyVariable.TypeDeVariable.Int32, "0", "Composante bleue de la 2ème couleur")
+        Parametres.Add("TENSION", MyVariable.TypeDeVariable.[Double], "0", "Tension de la courbure")
+        Parametres.Add("EPAISSEURBORD", MyVariable.TypeDeVariable.[Double], "0", "Epaisseur des bordures")
+        Parametres.Add("OPACITE", MyVariable.TypeDeVariable.[Double], "0", "Opacité des réseaux")
+        Parametres.Add("ISPLEIN", MyVariable.TypeDeVariable.[Boolean], "0", "plein=1 ou vide=0")
+        Parametres.Add("ISBORD", MyVariable.TypeDeVariable.[Boolean], "0", "Bordure ou non")
 
-        Parametres.Add("DASHCAP", MyVariable.TypeDeVariable.MyInteger, "0", "")
-        Parametres.Add("DASHSTYLE", MyVariable.TypeDeVariable.MyInteger, "0", "")
-        Parametres.Add("ENDCAP", MyVariable.TypeDeVariable.MyInteger, "0", "")
-        Parametres.Add("STARTCAP", MyVariable.TypeDeVariable.MyInteger, "0", "")
-        Parametres.Add("LINEJOIN", MyVariable.TypeDeVariable.MyInteger, "0", "")
+        Parametres.Add("DASHCAP", MyVariable.TypeDeVariable.Int32, "0", "")
+        Parametres.Add("DASHSTYLE", MyVariable.TypeDeVariable.Int32, "0", "")
+        Parametres.Add("ENDCAP", MyVariable.TypeDeVariable.Int32, "0", "")
+        Parametres.Add("STARTCAP", MyVariable.TypeDeVariable.Int32, "0", "")
+        Parametres.Add("LINEJOIN", MyVariable.TypeDeVariable.Int32, "0", "")
 
         ' Each object gives one table row per coordinate pair, and every row repeats the group,
         ' ID, type and style columns. Cont records whether any row was written. If none was, the

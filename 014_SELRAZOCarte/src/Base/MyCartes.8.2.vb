@@ -14,7 +14,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 Imports SELRAZO.Parseur.GeoProjections
-Imports SELRAZO.Utilities.Geometrie
+Imports SELRAZO.Config.Geometrie
 Imports SELRAZO.Utilities.Réseau
 Imports SELRAZO.Utilities
 Imports SELRAZO.Parseur
@@ -82,15 +82,6 @@ Partial Public Class MyCartes
         Return mCarte
     End Function
 
-    Public Function GetTransformedParent2(ByVal Width As Integer, ByVal Height As Integer) As Divers.ICarte Implements Divers.ICarte.GetTransformedParent2
-        ' Takes the smaller of the two ratios so the whole map fits in the target size. For
-        ' example, a target of 1600x600 for an 800x600 map gives ratios 2 and 1, so Rapport is 1.
-        Dim Rapport As Double = Width / mWidth
-        If Height / mHeight < Rapport Then
-            Rapport = Height / mHeight
-        End If
-        Return GetTransformedParent2(Rapport)
-    End Function
 
     Public Sub onProgressInfoText(ByVal text As String) Implements Divers.ICarte.onProgressInfoText
         ' Progress is forwarded only when a control is attached and no inset rectangle is set.
@@ -301,10 +292,10 @@ Partial Public Class MyCartes
             mBoundsImage = MyBMPCalques.GetBoundsImage(i, mWidth, mHeight)
             onProgressInfoText("Dessin de l'image finalisée " & i.ToString & "/" & mNbImages.ToString)
             bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             ' ModeExport is on only while this tile is being drawn and is switched off before the
             ' save.
-            CONFIG.CARTE.ModeExport = True
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             gg = Graphics.FromImage(bmp)
             ' Shifts drawing so that map coordinates land inside this tile. For example, a tile at
             ' (1024, 0) draws map point (1100, 10) at (76, 10).
@@ -312,7 +303,7 @@ Partial Public Class MyCartes
             gg.Clear(Color.Transparent)
             DrawCALQUES(gg, i)
             gg.Dispose()
-            CONFIG.CARTE.ModeExport = False
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
             bmp.Save(BMPFinal.Fichier(i - 1))
             BMPFinal.IsFile(i - 1) = True
             bmp.Dispose()
@@ -350,14 +341,14 @@ Partial Public Class MyCartes
         mBoundsImage = MyBMPCalques.GetBoundsImage(nImages, mWidth, mHeight)
         onProgressInfoText("Dessin de l'image finalisée " & nImages.ToString & "/" & mNbImages.ToString)
         bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-        bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-        CONFIG.CARTE.ModeExport = True
+        bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
         gg = Graphics.FromImage(bmp)
         gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
         gg.Clear(Color.Transparent)
         DrawCALQUES(gg, nImages)
         gg.Dispose()
-        CONFIG.CARTE.ModeExport = False
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
         bmp.Save(BMPFinal.Fichier(nImages - 1))
         BMPFinal.IsFile(nImages - 1) = True
         bmp.Dispose()
@@ -382,8 +373,8 @@ Partial Public Class MyCartes
             onPerformStep()
             mBoundsImage = MyBMPCalques.GetBoundsImage(i, mWidth, mHeight)
             bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = True
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
             gg = Graphics.FromImage(bmp)
             gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
             gg.Clear(Color.Transparent)
@@ -392,7 +383,7 @@ Partial Public Class MyCartes
             gg.SetClip(mReg, Drawing2D.CombineMode.Intersect)
             DrawCALQUES(gg, i)
             gg.Dispose()
-            CONFIG.CARTE.ModeExport = False
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
             bmp.Save(BMPFinal.Fichier(i - 1))
             BMPFinal.IsFile(i - 1) = True
             bmp.Dispose()
@@ -496,8 +487,8 @@ Partial Public Class MyCartes
                 If mEvite = False Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des fiches " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
@@ -510,7 +501,7 @@ Partial Public Class MyCartes
                         mFiches(ii).IsInListe = True
                         mFiches(ii).Draw(gg, True)
                     Next
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -588,14 +579,14 @@ Partial Public Class MyCartes
                 If Not mEvite Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des globes " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
                     '######### Mode Cadre #########
                     gg.SetClip(mBackGround.GetRoundedRectPath)
-                    CONFIG.CARTE.ModeExport = True
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     ' Any exception while drawing is swallowed, and the tile is still saved with
                     ' whatever was drawn before it.
                     Try
@@ -604,7 +595,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -649,8 +640,8 @@ Partial Public Class MyCartes
 
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des méridiens " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
@@ -667,7 +658,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -712,14 +703,14 @@ Partial Public Class MyCartes
                 If Not mEvite Then
                     bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                     onProgressInfoText("Dessin des parallèles " & k.ToString)
-                    bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     gg = Graphics.FromImage(bmp)
                     gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                     gg.Clear(Color.Transparent)
                     '######### Mode Cadre #########
                     gg.SetClip(mBackGround.GetRoundedRectPath)
-                    CONFIG.CARTE.ModeExport = True
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     Try
                         mParalleles.mMinLatitude = mMeridiens.Min
                         mParalleles.mMaxLatitude = mMeridiens.Max
@@ -728,7 +719,7 @@ Partial Public Class MyCartes
 
                     End Try
 
-                    CONFIG.CARTE.ModeExport = False
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     gg.Dispose()
                     SaveCalque(bmp, mCalque, k - 1)
                     bmp.Dispose()
@@ -807,8 +798,8 @@ Partial Public Class MyCartes
             If mEvite = False Then
                 bmp = New Bitmap(mBoundsImage.Width, mBoundsImage.Height)
                 onProgressInfoText("Dessin du cadre et de l'arrière plan " & k.ToString)
-                bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = True
+                bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 gg = Graphics.FromImage(bmp)
                 gg.TranslateTransform(-mBoundsImage.X, -mBoundsImage.Y)
                 gg.Clear(Color.Transparent)

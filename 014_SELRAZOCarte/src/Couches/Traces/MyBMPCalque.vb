@@ -46,8 +46,8 @@ Namespace Couches.Traces
 
 
         Public Sub New()
-            mBack.Interieur.Color1 = CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Color1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Color2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.H
@@ -164,7 +164,7 @@ Namespace Couches.Traces
         End Property
 
 
-        Public Function SetProprietes() As Boolean
+        Public Function SetProprietes() As Boolean Implements Selrazo.Utilities.Tableaux.IBmpCalque.SetProprietes
             Dim fBMP As New DessinCalqueProprietes(Me)
             If fBMP.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 Me.mBack.GetProprietesFromBackground(fBMP.mBack)

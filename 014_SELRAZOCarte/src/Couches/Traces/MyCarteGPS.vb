@@ -110,7 +110,7 @@ Namespace Couches.Traces
         ''' <summary>
         ''' Adds the IDs of tiles touched by R to the set that RedrawBMPFinalPartiel redraws later.
         ''' </summary>
-        Public Sub AddFilesID(ByVal R As Rectangle)
+        Public Sub AddFilesID(ByVal R As Rectangle) Implements Selrazo.Utilities.Tableaux.ITableauAble.AddFilesID
             mFileIDs = Selrazo.Config.Index.MyRowIDArray.Union(Me.mFileIDs, MyBMPCalques.GetFileIDs(Me.mWidth, Me.mHeight, R))
         End Sub
 
@@ -806,11 +806,11 @@ Namespace Couches.Traces
             Dim hRapport As Double
             Dim vRapport As Double
             Dim Rapport As Double
-            FW = CONFIG.CARTE.CadreWidth
-            FH = CONFIG.CARTE.CadreHeight
+            FW = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreWidth
+            FH = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CadreHeight
 
-            hRapport = nBounds.Width / CONFIG.CARTE.CarteWidth
-            vRapport = nBounds.Height / CONFIG.CARTE.CarteHeight
+            hRapport = nBounds.Width / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth
+            vRapport = nBounds.Height / Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight
             If hRapport > 1 Or vRapport > 1 Then
                 Rapport = 1 / Math.Max(hRapport, vRapport)
             Else
@@ -818,7 +818,7 @@ Namespace Couches.Traces
             End If
             ' X and Y are 0 here, so only the size changes before centring.
             nBounds = New MyRectangleF(nBounds.X * Rapport, nBounds.Y * Rapport, nBounds.Width * Rapport, nBounds.Height * Rapport)
-            nBounds = New MyRectangleF(CONFIG.CARTE.CarteLeft + (CONFIG.CARTE.CarteWidth - nBounds.Width) / 2, CONFIG.CARTE.CarteTop + (CONFIG.CARTE.CarteHeight - nBounds.Height) / 2, nBounds.Width, nBounds.Height)
+            nBounds = New MyRectangleF(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteLeft + (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteWidth - nBounds.Width) / 2, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteTop + (Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.CarteHeight - nBounds.Height) / 2, nBounds.Width, nBounds.Height)
 
             Return nBounds
         End Function
@@ -918,6 +918,9 @@ Namespace Couches.Traces
         Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
             Return Me.GetReelCoordonneesFromPTPBox(New PointF(x, y))
         End Function
+        Public Function GetReelCoordonneesFromPTPBox(ByVal x As Double, ByVal y As Double) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
+            Return Me.GetReelCoordonneesFromPTPBox(New PointF(CSng(x), CSng(y)))
+        End Function
 
         ''' <summary>
         ''' Inverse of GetTransformMatrix. Both rectangles need nonzero width and height, or the
@@ -952,6 +955,15 @@ Namespace Couches.Traces
             ' the smaller coordinates and absolute sizes.
             Dim RF As New RectangleF(Math.Min(Pt1.X, Pt2.X), Math.Min(Pt1.Y, Pt2.Y), Math.Abs(Pt1.X - Pt2.X), Math.Abs(Pt1.Y - Pt2.Y))
             Return RF
+        End Function
+        ''' <summary>
+        ''' The inverse of GetBoundsPBoxFromReelCoordonnees: a picture-box rectangle in real
+        ''' coordinates, rebuilt from its two corners because of the Y flip.
+        ''' </summary>
+        Public Function GetReelBoundsFromPTPBox(ByVal R As RectangleF) As MyRectangleF Implements ICarte.GetReelBoundsFromPTPBox
+            Dim P1 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Left, R.Top))
+            Dim P2 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Right, R.Bottom))
+            Return New MyRectangleF(Math.Min(P1.X, P2.X), Math.Min(P1.Y, P2.Y), Math.Abs(P1.X - P2.X), Math.Abs(P1.Y - P2.Y))
         End Function
         ''' <summary>
         ''' Builds a separate map for one OpenStreetMap tile type. The bounds are reprojected from
@@ -1044,6 +1056,17 @@ Namespace Couches.Traces
 
         Public Sub ReplaceALOrigineSansRedraw()
             Me.Bounds = New MyRectangleF(0, 0, Me.Bounds.Width, Me.Bounds.Height)
+        End Sub
+
+        ''' <summary>
+        ''' Scales the map's screen bounds and its zoom by R about the picture box origin; WithObjects
+        ''' also scales the objects placed on it, WithCadreDessin the drawing frame.
+        ''' </summary>
+        Public Sub ChangeRapportSansRedraw(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean) Implements ICarte.ChangeRapportSansRedraw
+            Me.Bounds = New MyRectangleF(Me.Bounds.X * R, Me.Bounds.Y * R, Me.Bounds.Width * R, Me.Bounds.Height * R)
+            Me.ZoomFactor *= R
+            If WithObjects Then Me.ChangeRapportObjectsNonMovable(R)
+            If WithCadreDessin Then Me.CadreDessin = New Rectangle(CInt(Me.CadreDessin.X * R), CInt(Me.CadreDessin.Y * R), CInt(Me.CadreDessin.Width * R), CInt(Me.CadreDessin.Height * R))
         End Sub
 
         Public Sub ChangeRapport(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean)
@@ -1494,7 +1517,7 @@ Namespace Couches.Traces
 
             GetBitmapContour = New Bitmap(Width, Height)
 
-            GetBitmapContour.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmapContour.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
             vidage = Graphics.FromImage(GetBitmapContour)
 
             vidage.Clear(Color.Transparent)
@@ -1504,7 +1527,7 @@ Namespace Couches.Traces
 
                 rect1 = MyBMPCalques.GetBoundsImage(i, Width, Height)
 
-                CONFIG.CARTE.ModeExport = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim G As Drawing2D.GraphicsState = vidage.Save()
 
                 Dim Mz As New Drawing2D.Matrix
@@ -1523,7 +1546,7 @@ Namespace Couches.Traces
                 vidage.Transform = GetTransformMatrix(New MyRectangleF(0, 0, Width, Height))
                 vidage.Transform.Translate(-rect1.X, -rect1.Y, Drawing2D.MatrixOrder.Append)
                 vidage.Restore(G)
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
 
             Next
 
@@ -1546,7 +1569,7 @@ Namespace Couches.Traces
                 GetBitmap = New Bitmap(Me.mWidth, Me.mHeight, Imaging.PixelFormat.Format24bppRgb)
             End If
 
-            GetBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             g = Graphics.FromImage(GetBitmap)
 
@@ -1646,7 +1669,7 @@ Namespace Couches.Traces
 
             GetBitmap = New Bitmap(Rect1.Width, Rect1.Height, Imaging.PixelFormat.Format24bppRgb)
 
-            GetBitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+            GetBitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
             g = Graphics.FromImage(GetBitmap)
             ' Shifting puts the tile's map coordinates at the bitmap origin, so the watermark
@@ -1872,7 +1895,7 @@ Namespace Couches.Traces
         ''' Recalculer toutes les images de la carte
         ''' </summary>
         ''' <remarks></remarks>
-        Public Sub RedrawBMPFinal()
+        Public Sub RedrawBMPFinal() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinal
             ' Re-entry guard. While the full composite renders, calls arriving from inside it
             ' (DessinChanged handlers, layer events) return at once. The flag is cleared again at
             ' the end of this method.
@@ -1899,11 +1922,11 @@ Namespace Couches.Traces
 
 
                 bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
-                bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+                bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
 
                 ' ModeExport is a shared flag read by the drawing code. It is on only while this
                 ' tile is drawn.
-                CONFIG.CARTE.ModeExport = True
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
 
                 Dim Im As Graphics = Drawing.Graphics.FromImage(bitmap)
 
@@ -1915,7 +1938,7 @@ Namespace Couches.Traces
                 Im.Dispose()
 
 
-                CONFIG.CARTE.ModeExport = False
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
 
                 bitmap.Save(Me.BMPFinal.Fichier(i - 1))
 
@@ -1956,15 +1979,15 @@ Namespace Couches.Traces
 
             bmp = New Bitmap(TailleDalle.Width, TailleDalle.Height)
 
-            bmp.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-            CONFIG.CARTE.ModeExport = (True)
+            bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
 
             g = Drawing.Graphics.FromImage(bmp)
             g.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
             g.Clear(Color.Transparent)
             Me.DrawCALQUES(g, nImages)
             g.Dispose()
-            CONFIG.CARTE.ModeExport = (False)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (False)
 
             bmp.Save(Me.BMPFinal.Fichier(nImages - 1))
 
@@ -1995,15 +2018,15 @@ Namespace Couches.Traces
                 TailleDalle = MyBMPCalques.GetBoundsImage(i, Me.mWidth, Me.mHeight)
 
                 bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
-                bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                CONFIG.CARTE.ModeExport = (True)
+                bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
                 Dim Im As Graphics = Drawing.Graphics.FromImage(bitmap)
                 Im.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
                 Im.Clear(Color.Transparent)
                 Im.SetClip(mReg, Drawing2D.CombineMode.Intersect)
                 Me.DrawCALQUES(Im, i)
                 Im.Dispose()
-                CONFIG.CARTE.ModeExport = (False)
+                Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (False)
                 bitmap.Save(Me.BMPFinal.Fichier(i - 1))
                 Me.BMPFinal.IsFile(i - 1) = True
                 bitmap.Dispose()
@@ -2019,7 +2042,7 @@ Namespace Couches.Traces
         ''' one snapshot on this thread. The progress bar is sized as the ID count times the tile
         ''' count.
         ''' </summary>
-        Public Sub RedrawBMPFinalPartiel()
+        Public Sub RedrawBMPFinalPartiel() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinalPartiel
             Me.onInitialiseProgressBar(Me.mFileIDs.Count)
             Me.onDemarreProgress()
 
@@ -2106,8 +2129,8 @@ Namespace Couches.Traces
                     bitmap = New Bitmap(TailleDalle.Width, TailleDalle.Height)
 
                     Me.onProgressInfoText("Dessin du cadre et de l'arrière plan " & c.ToString)
-                    bitmap.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = True
+                    bitmap.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                     bg = Drawing.Graphics.FromImage(bitmap)
 
                     bg.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
@@ -2163,7 +2186,7 @@ Namespace Couches.Traces
             Next
         End Sub
 
-        Public Sub RedrawTableaux()
+        Public Sub RedrawTableaux() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'On remet la liaison avec la couche
 
             mTableaux.SetParentCarte(Me)
@@ -2180,7 +2203,7 @@ Namespace Couches.Traces
         ''' Unknown IDs are ignored. The table's layer is named "TABLEAU " plus the uppercased ID
         ''' and is created on first draw.
         ''' </summary>
-        Public Sub RedrawTableaux(ByVal ID As String)
+        Public Sub RedrawTableaux(ByVal ID As String) Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'Calcul sur PBox et pas sur Bmp
             Dim Tx As MyTableau = Me.mTableaux.Item(ID)
             If Tx Is Nothing Then Exit Sub
@@ -2212,8 +2235,8 @@ Namespace Couches.Traces
 
                     Me.onProgressInfoText("Dessin du tableau :" & Txt & " " & i.ToString)
 
-                    BitTableau.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
-                    CONFIG.CARTE.ModeExport = (True)
+                    BitTableau.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (True)
                     Dim g As Graphics = Drawing.Graphics.FromImage(BitTableau)
                     g.TranslateTransform(-TailleDalle.X, -TailleDalle.Y)
                     g.Clear(Color.Transparent)

@@ -60,7 +60,7 @@ Public Class MMTChangeValeurFlux
                     MyListe.SetSelectedVariable(Var)
                     ' For a non-numeric variable the sort choice stays visible, but the sort and
                     ' custom-text buttons are hidden.
-                    If Var.mType = MyVariable.TypeDeVariable.Numerique Then
+                    If Var.mType = MyVariable.TypeDeVariable.Numeric Then
                         Button1.Visible = True
                         Button2.Visible = True
                         Tri.Visible = True
@@ -148,13 +148,13 @@ Public Class MMTChangeValeurFlux
     ''' <summary>
     ''' Selecting only records the variable. The analysis is re-run from CheckChanged.
     ''' </summary>
-    Private Sub MyListe_Selected(ByVal Sender As MyVariableCheckCtrl) Handles MyListe.Selected
+    Private Sub MyListe_Selected(ByVal Sender As Selrazo.Parseur.Formes.MyVariableCheckCtrl) Handles MyListe.Selected
         If mIA Is Nothing Then Exit Sub
         If Sender.Checked Then
             mVar = Sender.mVar
         End If
     End Sub
-    Private Sub MyListe_CheckChanged(ByVal Sender As MyVariableCheckCtrl) Handles MyListe.CheckChanged
+    Private Sub MyListe_CheckChanged(ByVal Sender As Selrazo.Parseur.Formes.MyVariableCheckCtrl) Handles MyListe.CheckChanged
         If Lock Then Exit Sub
         If mIA Is Nothing Then Exit Sub
         If Sender.Checked Then
