@@ -72,12 +72,14 @@ Public Class GraphTests
         ProcGraph(GR, "MinMax XMin=2000 XMax=2004 YMin=0 YMax=14",
                       "Series Type=Barre Table=WORK.ventes Vars=A,B VarX=X",
                       "Barres Width=0.4 IsValueLabel",
+                      "SeriesLegend IsLegende X=300 Y=40",
                       "Titre Texte='Ventes' X=200 Y=20",
                       "SaveAs Fichier=WORK.ventes PNG MMG Width=400 Height=300")
         Dim Barres As MyBarre = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Barre, 0), MyBarre)
         Assert.Equal(2, Barres.mSeries.mSeries.Count)
         Assert.Equal(0.4, Barres.mWidth, 3)
         Assert.True(Barres.IsValuesLabel)
+        Assert.Equal(New Point(300, 40), Barres.mLegend.mPosition)
         Assert.Equal("Ventes", CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Titre, 0), MyLabelTitre).Texte.MacroTexte)
         Using Image As New Bitmap(Path.Combine(D, "ventes.png"))
             Assert.Equal(New Size(400, 300), Image.Size)
