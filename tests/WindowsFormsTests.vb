@@ -60,6 +60,26 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' Saving a GPS trace: the save dialog takes its types from the language file's filter, and
+    ''' the type chosen gives the file its extension, which decides the format written.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveFileNommeLaTraceSelonLeTypeChoisi()
+        Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoLib_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(D)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TRACES", D)
+        Using S As New Selrazo.Windows.Forms.Librairies.SaveFile
+            S.Filter = Déclarations.LANGMESSAGES.GetStringByNumber("Filtre.3")
+            S.InitialLibrairie = "TRACES"
+            S.NomFichier = "Parcours"
+            S.Show()
+            CType(S.Controls.Find("FiltreItem", True)(0), ComboBox).SelectedIndex = 1
+            CType(S.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+            Assert.Equal(Path.Combine(D, "Parcours.gpx"), S.FileName)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The DIALOG procedure's window gives back one %Let line an input, a number kept within its
     ''' bounds.
     ''' </summary>

@@ -281,7 +281,7 @@ Partial Public Class MyMenuManager
     'Import de données (Fonctions) dans l'état actuel de la carte 
     Public Shared Sub MenuImportDonneesFonctionCarte()
         Dim [OF] As New OpenFile
-        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.82")
+        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
         Dim Retour As DialogResult = [OF].ShowDialog()
         If Retour = DialogResult.OK Then MenuImportDonneesFonctionCarte([OF].FileName)
     End Sub

@@ -426,7 +426,7 @@ Namespace Formes
 
         Public Sub OuvrePROJET()
             Dim iBox As Librairies.OpenFile = New Librairies.OpenFile
-            iBox.Filter = NEWLANG.GetStringByNumber("Filtre.9")
+            iBox.Filter = LANGMESSAGES.GetStringByNumber("Filtre.9")
             If iBox.ShowDialog = DialogResult.OK Then OuvrePROJET(iBox.FileName)
             iBox.Dispose()
         End Sub
