@@ -182,7 +182,7 @@ public Class ClassGROUPBY
 			RaiseEvent InfoLog("")
 
 			Temps = Now.Subtract(l_Start)
-			RaiseEvent InfoLog("NOTE: Fin de la procédure GROUPBY, le traitement a pris : " & FormatIntervalTemps(Temps))
+			RaiseEvent InfoLog("NOTE: Fin de la procédure GROUPBY, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(Temps))
        
 			' With no TABOUT, the result is shown instead of being kept under a chosen name.
 			If Not P.Item("TABOUT").IsInit Then
@@ -268,7 +268,7 @@ public Class ClassGROUPBY
 		End If
 
 		'DELETE DE LA TABLE DE SORTIE SI ELLE EXISTE
-		If mFicOut = "" Then mFicOut = RenvoiFichier("TEMP.ResStat", ".selrazo", False)
+		If mFicOut = "" Then mFicOut = RenvoiFichier("TEMP._ResStat", ".selrazo", False)
 		' The output is deleted first, so a rerun does not add to an older result.
 		File.Delete(mFicOut)
 
@@ -284,7 +284,7 @@ public Class ClassGROUPBY
 		For i As Integer = 0 To ListeVariableSTATOut.Count - 1  'AJOUT DES NOUVELLES VARIABLES
 			l_VarOut = New MyVariable
 			l_VarOut.Nom = Vars.GetValideVarName(ListeVariableSTATOut(i))
-			l_VarOut.mType = MyVariable.TypeDeVariable.Num
+			l_VarOut.mType = MyVariable.TypeDeVariable.Numeric
 			l_VarOut.Label = ListeVariableSTATOut(i)
 			Vars.Add(l_VarOut)
 			' The list now holds the validated column name, not the text written by the user.
@@ -348,7 +348,7 @@ public Class ClassGROUPBY
 					If l_Tab(IndiceVariableSTAT(Var)) <> "," Then
 						l_Val = CDbl(l_Tab(IndiceVariableSTAT(Var)))
 						Select Case ListeFonctions(Var).ToUpper
-							Case "SUM", "MEAN", "VAR"
+							Case "SUM", "MEAN", "VAR", "STD"
 								TabSum(Var) += l_Val
 								TabCarre(Var) += l_Val ^ 2
 							Case "MAX"
@@ -372,6 +372,7 @@ public Class ClassGROUPBY
 							Case "KURTOSIS"
 								TabSum(Var) += l_Val
 								TabSomInter(Var) += l_Val ^ 4
+								TabSomInter3(Var) += l_Val ^ 3
 								TabCarre(Var) += l_Val ^ 2
 						End Select
 						TabNumObs(Var) += 1
@@ -408,7 +409,7 @@ public Class ClassGROUPBY
 				Case "SKEWNESS"
 					TabMean(L_i) = TabSum(L_i) / TabNumObs(L_i)
 					If TabCarre(L_i) > 0 Then
-						TabSomInter3(L_i) = (1 / TabNumObs(L_i)) * (TabSomInter3(L_i) - (3 * TabMean(L_i)) * TabCarre(L_i) + (3 * TabNumObs(L_i)) * (TabMean(L_i) ^ 2) - (TabMean(L_i)) ^ 3)
+						TabSomInter3(L_i) = (1 / TabNumObs(L_i)) * (TabSomInter3(L_i) - (3 * TabMean(L_i)) * TabCarre(L_i) + (2 * TabNumObs(L_i)) * (TabMean(L_i) ^ 3))
 						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabSomInter3(L_i).ToString
 					End If
 				Case "KURTOSIS"

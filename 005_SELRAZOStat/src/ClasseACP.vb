@@ -76,27 +76,27 @@ Public Class ClasseACP
 
         Dim Lst1 As String
 
-        If P.OptionExistAndInit("TABLE") Then
-            TT.Fichier = RenvoiFichier(P("TABLE").GetString(""))
-            If TT.N = 0 Then Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "La table " & P("TABLE").GetString("") & " n'existe pas")
-            If P.OptionExistAndInit("IND") = False Then
+        If P.OptionExistAndInit("TABLE", 1) Then
+            TT.Fichier = RenvoiFichier(P("TABLE", 1).GetString(""))
+            If TT.N = 0 Then Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "La table " & P("TABLE", 1).GetString("") & " n'existe pas")
+            If P.OptionExistAndInit("IND", 1) = False Then
                 Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "L'option IND est requise pour la Proc ACP")
             End If
-            If P.OptionExistAndInit("VAR") = True Then
+            If P.OptionExistAndInit("VAR", 1) = True Then
                 ' _ALL_ expands to every column of the table. With IND empty, the first column
                 ' becomes IND and the others become VAR; otherwise every column except IND goes
                 ' into VAR.
-                If P("VAR").GetString("").ToUpper = "_ALL_" Then
-                    P("VAR").Texte = ""
-                    If P("IND").GetString("") = "" Then
+                If P("VAR", 1).GetString("").ToUpper = "_ALL_" Then
+                    P("VAR", 1).Texte = ""
+                    If P("IND", 1).GetString("") = "" Then
                         For i = 2 To TT.P
-                            P("VAR").Texte &= TT.NomVar(i) & " "
+                            P("VAR", 1).Texte &= TT.NomVar(i) & " "
                         Next
-                        P("IND").Texte = TT.NomVar(1)
+                        P("IND", 1).Texte = TT.NomVar(1)
                     Else
                         For i = 1 To TT.P
-                            If P("IND").Texte.ToUpper <> TT.NomVar(i) Then
-                                P("VAR").Texte &= TT.NomVar(i) & " "
+                            If P("IND", 1).Texte.ToUpper <> TT.NomVar(i) Then
+                                P("VAR", 1).Texte &= TT.NomVar(i) & " "
                             End If
                         Next
                     End If
@@ -105,15 +105,15 @@ Public Class ClasseACP
                 Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "L'option VAR est requise pour la Proc ACP")
             End If
             'Verification que les variables existent bien.
-            TT.IsVarInTab(P("IND").GetString("") & " " & P("VAR").GetString(""), Lst1)
-            If Lst1 <> "" Then Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "Les variables " & Lst1 & " n'appartiennent pas à la table " & P("TABLE").Texte)
+            TT.IsVarInTab(P("IND", 1).GetString("") & " " & P("VAR", 1).GetString(""), Lst1)
+            If Lst1 <> "" Then Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "Les variables " & Lst1 & " n'appartiennent pas à la table " & P("TABLE", 1).Texte)
 
             'Effaces les eventuels reliquats d'executions précédentes.
             FermeACP()
             ChDir(Déclarations.RepTemp)
             Dim FicsTemp As String = Dir("ACP_*.*")
             Do While (FicsTemp <> Nothing)
-                File.Delete(Déclarations.RepTemp & "\" & FicsTemp)
+                File.Delete(IO.Path.Combine(Déclarations.RepTemp, FicsTemp))
                 FicsTemp = Dir()
             Loop
             h = Now()
@@ -123,30 +123,30 @@ Public Class ClasseACP
             ' The same WHERE clause filters both copies, so row i of ACP_X and row i of
             ' ACP_Individus describe the same individual. The labels and exports later rely on
             ' that row alignment.
-            If P.OptionExistAndInit("WHERE") = True Then
-                LigneExec = "Tab temp.ACP_X;Ouvre " & P("TABLE").GetString("")
-                LigneExec &= "; Keep " & P("VAR").GetString("")
-                LigneExec &= "; Where " & P("WHERE").GetString("")
+            If P.OptionExistAndInit("WHERE", 1) = True Then
+                LigneExec = "Tab temp.ACP_X;Ouvre " & P("TABLE", 1).GetString("")
+                LigneExec &= "; Keep " & P("VAR", 1).GetString("")
+                LigneExec &= "; Where " & P("WHERE", 1).GetString("")
                 LigneExec &= "; Fintab ;"
                 RaiseEvent Compile(LigneExec, True, True)
-                LigneExec = "Tab temp.ACP_Individus;Ouvre " & P("TABLE").GetString("")
-                LigneExec &= "; Keep " & P("IND").GetString("")
-                LigneExec &= "; Where " & P("WHERE").GetString("")
+                LigneExec = "Tab temp.ACP_Individus;Ouvre " & P("TABLE", 1).GetString("")
+                LigneExec &= "; Keep " & P("IND", 1).GetString("")
+                LigneExec &= "; Where " & P("WHERE", 1).GetString("")
                 LigneExec &= "; Fintab ;"
                 RaiseEvent Compile(LigneExec, True, True)
             Else
-                RaiseEvent CopieFicSansDecomp(P("TABLE").GetString(""), "temp.ACP_X", P("VAR").GetString(""))
-                RaiseEvent CopieFicSansDecomp(P("TABLE").GetString(""), "temp.ACP_Individus", P("IND").GetString(""))
+                RaiseEvent CopieFicSansDecomp(P("TABLE", 1).GetString(""), "temp.ACP_X", P("VAR", 1).GetString(""))
+                RaiseEvent CopieFicSansDecomp(P("TABLE", 1).GetString(""), "temp.ACP_Individus", P("IND", 1).GetString(""))
             End If
 
             ' With NORMEE the axes come from the correlation matrix; without it, from the
             ' covariance matrix.
-            IsNormee = P.OptionExistAndInit("NORMEE")
+            IsNormee = P.OptionExistAndInit("NORMEE", 1)
 
 
-            IsClassif = P.OptionExistAndInit("CLASSIF")
+            IsClassif = P.OptionExistAndInit("CLASSIF", 1)
             If IsClassif = True Then
-                Op = P("CLASSIF")
+                Op = P("CLASSIF", 1)
                 ' Each later test overrides the earlier ones, so if several methods are given the
                 ' last one in this list wins. When none is given, the Ward default stays.
                 If Op.Args("MINIMUMLINKAGE").IsInit = True Then TypeClassif = ClassifMethode.MinimumLinkage
@@ -159,18 +159,18 @@ Public Class ClasseACP
             ' This table is opened only to log the row and column counts.
             Dim Tab As New MyTable
             Tab.Fichier = RenvoiFichier("Temp.ACP_X")
-            RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Variables de l'analyse:" & ControlChars.Tab & P("VAR").GetString(""))
+            RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Variables de l'analyse:" & ControlChars.Tab & P("VAR", 1).GetString(""))
             RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Nb OBS :" & ControlChars.Tab & Tab.N.ToString)
             RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Nb VARS :" & ControlChars.Tab & Tab.P.ToString)
             ACP()
 
             ' Each export is guarded by an N > 0 test, so a table that ACP did not fill is
             ' skipped.
-            If P.OptionExistAndInit("SORTIES") = True Then
-                GestionSORTIES(P("SORTIES"))
+            If P.OptionExistAndInit("SORTIES", 1) = True Then
+                GestionSORTIES(P("SORTIES", 1))
             End If
 
-            If P.OptionExistAndInit("GRAPH") = True Then
+            If P.OptionExistAndInit("GRAPH", 1) = True Then
                 GestionGRAPHS(P)
             End If
             ' Tables must be closed before the cleanup loop below can delete their files.
@@ -179,12 +179,12 @@ Public Class ClasseACP
             ChDir(Déclarations.RepTemp)
             FicsTemp = Dir("ACP_*.*")
             Do While (FicsTemp <> Nothing)
-                Kill(Déclarations.RepTemp & "\" & FicsTemp)
+                Kill(IO.Path.Combine(Déclarations.RepTemp, FicsTemp))
                 FicsTemp = Dir()
             Loop
             Dim Span As TimeSpan = System.DateTime.Now.Subtract(h)
             RaiseEvent InfoLog("")
-            RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Fin de la procédure ACP, le traitement a pris : " & FormatIntervalTemps(Span))
+            RaiseEvent InfoLog("NOTE:" & ControlChars.Tab & "Fin de la procédure ACP, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(Span))
         Else
             RaiseEvent InfoLog("ERREUR:" & ControlChars.Tab & "Vérifiez la synthaxe de la procédure ACP")
         End If
@@ -464,7 +464,7 @@ Public Class ClasseACP
             For j = 1 To X.P
                 VAR(j - 1).Valeur = TabX.T(i, j) ^ 2.0 / CosT
             Next
-            Cos2.RempliTab(VAR)
+            Cos2.RempliTab(VAR, True)
         Next
         Cos2.RempliFin()
         TabX.EcraseMat()
@@ -491,7 +491,7 @@ Public Class ClasseACP
                 ' per row.
                 VAR(y1 - 1).Valeur = TabVect.T(x1, y1) * (Math.Sqrt(Math.Abs(Tabval.T(y1, 1))))
             Next
-            CoordVar.RempliTab(VAR)
+            CoordVar.RempliTab(VAR, True)
         Next
         CoordVar.RempliFin()
         TabVect.EcraseMat()
@@ -521,9 +521,9 @@ Public Class ClasseACP
         Dim Cercle As MyCercle = New MyCercle()
         G.InitMinMax(-1.1F, -1.1F, 1.1F, 1.1F) 'cas particulier Il faut que le rapport X/Y soit constant pour que le cercle soit un rond
         Cercle.mSeries.mX.Clear()
-        Cercle.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.VDOUBLE, "0", "", "0")
+        Cercle.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", "0")
         Cercle.mSeries.mSeries.Clear()
-        Cercle.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.VDOUBLE, "0", "", "0"))
+        Cercle.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.[Double], "0", "", "0"))
         Cercle.Groupe = 1
         Cercle.Rayon = 1.0F
         Cercle.mBack = MyBackgrounds.Instance("Densite")
@@ -560,12 +560,12 @@ Public Class ClasseACP
         ligne = New MyLigne
         ligne.Groupe = 1
         ligne.mSeries.mX.Clear()
-        ligne.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.VDOUBLE, "0", "", CorrX)
+        ligne.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", CorrX)
         ligne.mSeries.mSeries.Clear()
-        ligne.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.VDOUBLE, "0", "", CorrY))
+        ligne.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.[Double], "0", "", CorrY))
         G.AddItem(ligne)
         P.mSeries.mLabel.Clear()
-        P.mSeries.mLabel = New MySerie("LABEL", MyVariable.TypeDeVariable.[STRING], "", "", Corrs)
+        P.mSeries.mLabel = New MySerie("LABEL", MyVariable.TypeDeVariable.C, "", "", Corrs)
 
         G.AddItem(P)
         G.EndGraph()
@@ -655,7 +655,7 @@ Public Class ClasseACP
             ValeurCos2s.Add(W)
         Next XX
         Sup.mSeries.mBounds.Clear()
-        Sup.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.VDOUBLE, "0.0", "", ValeurCos2s)
+        Sup.mSeries.mBounds = New MySerie("BOUNDS", MyVariable.TypeDeVariable.[Double], "0.0", "", ValeurCos2s)
         G.AddItem(Sup)
         G.EndGraph()
         G.SaveAs(RenvoiFichier(Fichier, ".mmg"))

@@ -114,7 +114,7 @@ Public Class ClasseAFC
                 ' On Error Resume Next stays in force for the rest of this Sub, so any later
                 ' error, including one raised inside AFC, resumes at the next statement.
                 On Error Resume Next
-                Kill(RepTemp & "\" & NomVar)
+                Kill(IO.Path.Combine(RepTemp, NomVar))
                 NomVar = Dir()
             End While
             ' ******************* Gestion de la clause WHERE ********************
@@ -150,13 +150,13 @@ Public Class ClasseAFC
             ' Runs after AFC has closed its tables through FermeAFC.
             ChDir(RepTemp) : NomVar = Dir("AFC_*.*")
             While NomVar <> Nothing
-                Kill(RepTemp & "\" & NomVar)
+                Kill(IO.Path.Combine(RepTemp, NomVar))
                 NomVar = Dir()
             End While
             Dim HfV As Date = Date.Now
             Dim IntervalLW As TimeSpan = HfV.Subtract(Hdeb)
             RaiseEvent InfoLog("")
-            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure AFC, le traitement a pris : " & FormatIntervalTemps(IntervalLW))
+            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure AFC, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(IntervalLW))
         Else
             RaiseEvent InfoLog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure AFC")
         End If

@@ -115,7 +115,7 @@ Public Class ClasseAFD
                 ' From this point on, run-time errors in this procedure no longer raise. A file
                 ' that cannot be deleted is skipped.
                 On Error Resume Next
-                Kill(RepTemp & "\" & FicTrav)
+                Kill(IO.Path.Combine(RepTemp, FicTrav))
                 FicTrav = Dir()
             Loop
 
@@ -171,7 +171,7 @@ Public Class ClasseAFD
             ChDir(RepTemp)
             FicTrav = Dir("AFD_*.*")
             Do While FicTrav <> vbNullString
-                Kill(RepTemp & "\" & FicTrav)
+                Kill(IO.Path.Combine(RepTemp, FicTrav))
                 FicTrav = Dir()
             Loop
 
@@ -179,7 +179,7 @@ Public Class ClasseAFD
             'B2 - Fin de la Proc AFD
             TempsTraitement = Now.Subtract(DateDebut)
             RaiseEvent InfoLog("")
-            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure AFD, le traitement a pris : " & FormatIntervalTemps(TempsTraitement))
+            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure AFD, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(TempsTraitement))
             Exit Sub
         End If
         RaiseEvent InfoLog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure AFD")

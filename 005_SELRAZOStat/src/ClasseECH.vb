@@ -241,7 +241,7 @@ L0:
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure DENSITE, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure DENSITE, vous devez initialiser les options LOI et SORTIES")
         End If
@@ -355,13 +355,13 @@ L0:
             ChDir(Selrazo.Config.Déclarations.RepTemp)
             Y = Dir("ECH_*.*")
             While Not (Y = "")
-                Kill(Selrazo.Config.Déclarations.RepTemp & "\" & Y)
+                Kill(IO.Path.Combine(Selrazo.Config.Déclarations.RepTemp, Y))
                 Y = Dir()
             End While
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure ECHANTILLON, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         ElseIf L.IsInit Then
             ' GENERE must be present when no TABLE is given; its value is not read.
             If Not (L.Args("GENERE").IsInit) Then
@@ -412,13 +412,13 @@ L0:
             Dim zz As String
             zz = Dir("ECH_*.*")
             While Not (zz = "")
-                Kill(Selrazo.Config.Déclarations.RepTemp & "\" & zz)
+                Kill(IO.Path.Combine(Selrazo.Config.Déclarations.RepTemp, zz))
                 zz = Dir()
             End While
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure ECHANTILLON, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure ECHANTILLON, vous devez initialiser les options TABLE et LOI ou LOI")
         End If
@@ -577,10 +577,10 @@ L0:
         Dim I As Integer
         Dim X As New MyVariables, VX As New MyVariable, VRe As New MyVariable
         VX.Nom = "X"
-        VX.mType = MyVariable.TypeDeVariable.NUM
+        VX.mType = MyVariable.TypeDeVariable.Numeric
         VX.mFormat = "0.000"
         VRe.Nom = "REPARTITION"
-        VRe.mType = MyVariable.TypeDeVariable.NUM
+        VRe.mType = MyVariable.TypeDeVariable.Numeric
         VRe.mFormat = "0.000"
         X.Add(VX)
         X.Add(VRe)
@@ -945,9 +945,9 @@ L0:
             Bars.mIsSchema = False
             Bars.Width = pas
             Bars.mSeries.Clear()
-            Bars.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xs)
-            Bars.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xx))
-            Bars.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.REEL, "0", "", Pas2)
+            Bars.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xs)
+            Bars.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xx))
+            Bars.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.Numeric, "0", "", Pas2)
             Bars.mIsAbscisseLabel = False
             Bars.mIsValuesLabel = False
             X.AddItem(Bars)
@@ -971,9 +971,9 @@ L0:
             Bars2.mIsValuesLabel = False
             Bars2.Width = pas
             Bars2.mSeries.Clear()
-            Bars2.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xy)
-            Bars2.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xx2))
-            Bars2.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.REEL, "0", "", Pas2)
+            Bars2.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xy)
+            Bars2.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xx2))
+            Bars2.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.Numeric, "0", "", Pas2)
             X.AddItem(Bars2)
 
         End If
@@ -990,7 +990,7 @@ L0:
         Xz.Add(Quartile(U, 0.5))
         Xz.Add(Quartile(U, 0.75))
         Xz.Add(Quartile(U, 0.95))
-        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
+        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
         X.AddItem(Ord)
 
         X.AddLabel(Quartile(U, 0.25), 0, "25%=" & Format(Quartile(U, 0.25), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
@@ -1035,8 +1035,8 @@ L0:
             End If
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
     Public Sub Densité(ByVal MyGr As MyGraph)
@@ -1068,8 +1068,8 @@ L0:
             Xi = Xi + Pas
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
     Public Sub Repartition(ByVal MyGr As MyGraph)
@@ -1101,8 +1101,8 @@ L0:
             Xi = Xi + Pas
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
 
@@ -1284,9 +1284,9 @@ L0:
             If I > U.Length - 1 Then Exit While
         End While
         Spli.mSeries.mX.Clear()
-        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xx)
+        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xx)
         Spli.mSeries.mSeries.Clear()
-        Spli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        Spli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         X.AddItem(Spli)
         X.AddLabel(Quartile(U, 0.05), 0, "5%=" & Format(Quartile(U, 0.05), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
         Dim Xz As New ArrayList
@@ -1300,7 +1300,7 @@ L0:
         Xz.Add(Quartile(U, 0.5))
         Xz.Add(Quartile(U, 0.75))
         Xz.Add(Quartile(U, 0.95))
-        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
+        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
         X.AddItem(Ord)
         X.AddLabel(Quartile(U, 0.25), 0, "25%=" & Format(Quartile(U, 0.25), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
         X.AddLabel(Quartile(U, 0.5), 0, "50%=" & Format(Quartile(U, 0.5), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
@@ -1371,8 +1371,8 @@ L0:
                 Xi = Xi + Pas
             Next
             MySpli.mSeries.Clear()
-            MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-            MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+            MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+            MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
             MyGr.Clear()
             Cadr = MyGr.mItems.GetGraphItem(IGraphItem.TypeItem.CADRE)
             Cadr.mBack = BackCadre.Clone

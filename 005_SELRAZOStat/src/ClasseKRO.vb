@@ -220,7 +220,7 @@ Partial Public Class ClasseKRO
         Dim op_graph As MyOption = P("GRAPHOPTIONS")
         Dim op_prev As MyOption = P("PREVOPTIONS")
         ' NOGRAPH turns off both drawing and the GraphProducted event.
-        mIsGraph = Not P("NOGRAPH").IsInit()
+        mIsGraph = Not P("NOGRAPH").IsInit
 
         If op_graph.IsInit Then
             BackCadre = CType(MyBackgrounds.Instance(op_graph.Args("CADRE").GetString("Cadre")), MyBackground)
@@ -373,7 +373,7 @@ Partial Public Class ClasseKRO
                 End If
             End If
             D2 = Date.Now : Ts = D2.Subtract(D1)
-            onInfolog("") : onInfolog("NOTE:" & vbTab & "Fin de la procédure PREVISION, le traitement a pris : " & FormatIntervalTemps(Ts))
+            onInfolog("") : onInfolog("NOTE:" & vbTab & "Fin de la procédure PREVISION, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(Ts))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure PREVISION, vous devez initialiser l'option TABLE")
         End If
@@ -386,7 +386,7 @@ Partial Public Class ClasseKRO
         Dim op_Table As MyOption = P("TABLE")
         Dim op_graph As MyOption = P("GRAPHOPTIONS")
         Dim op_prev As MyOption = P("PREVOPTIONS")
-        mIsGraph = Not P("NOGRAPH").IsInit()
+        mIsGraph = Not P("NOGRAPH").IsInit
         If op_graph.IsInit Then
             BackCadre = CType(MyBackgrounds.Instance(op_graph.Args("CADRE").GetString("Cadre")), MyBackground)
             BackGround = CType(MyBackgrounds.Instance(op_graph.Args("ARRIEREPLAN").GetString("ArrierePlan")), MyBackground)
@@ -490,13 +490,13 @@ Partial Public Class ClasseKRO
             ' Every KRO_* file in RepTemp is removed, including KRO_Dates, KRO_CVS and KRO_CS, so
             ' this must come after the SORTIES scripts that merge them.
             Do While Not (FichierTemp = "")
-                Kill(RepTemp & "\" & FichierTemp)
+                Kill(IO.Path.Combine(RepTemp, FichierTemp))
                 ' Dir() with no argument continues the previous pattern search.
                 FichierTemp = (Dir())
             Loop
 
             D2 = Date.Now : Ts = D2.Subtract(D1)
-            onInfolog("") : onInfolog("NOTE:" & vbTab & "Fin de la procédure X11, le traitement a pris : " & FormatIntervalTemps(Ts))
+            onInfolog("") : onInfolog("NOTE:" & vbTab & "Fin de la procédure X11, le traitement a pris : " & Fonctions.FonctionsStat.FormatIntervalTemps(Ts))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure X11, vous devez initialiser l'option TABLE")
         End If

@@ -140,8 +140,8 @@ Public Class ClasseREG
         Dim i As Integer, j As Integer, T As Integer, V As MyOption, k As Integer, Tab() As String
 
         If P.Item("TABLE").IsInit Then
-            TabTemp.Fichier = RenvoiFichier(P.Item("TABLE").GetString(), ".selrazo", False)
-            If TabTemp.N = 0 Then Throw New InvalidCastException("ERREUR:" & vbTab & "La table " & P.Item("TABLE").GetString() & " n'existe pas") : Return
+            TabTemp.Fichier = RenvoiFichier(P.Item("TABLE").GetString(""), ".selrazo", False)
+            If TabTemp.N = 0 Then Throw New InvalidCastException("ERREUR:" & vbTab & "La table " & P.Item("TABLE").GetString("") & " n'existe pas") : Return
             If Not P.Item("Y").IsInit Then Throw New InvalidCastException("ERREUR:" & vbTab & "L'option Y est requise pour la Proc REG") : Return
             If Not (P.Item("X").IsInit Or P.Item("MOD").IsInit) Then Throw New InvalidCastException("ERREUR:" & vbTab & "L'une des options X ou MOD est requise pour la Proc REG") : Return
 
@@ -162,9 +162,9 @@ Public Class ClasseREG
 
             ' _ALL_ takes every column except the index; with no IND option, column 1 becomes the
             ' index and columns 2 to P the regressors.
-            If P.Item("X").IsInit AndAlso P.Item("X").GetString().ToUpper() = "_ALL_" Then
+            If P.Item("X").IsInit AndAlso P.Item("X").GetString("").ToUpper() = "_ALL_" Then
                 P.Item("X").Texte = ""
-                If P.Item("IND").GetString() = "" Then
+                If P.Item("IND").GetString("") = "" Then
                     For i = 2 To TabTemp.P
                         P.Item("X").Texte &= TabTemp.NomVar(i) & " "
                     Next i
@@ -177,8 +177,8 @@ Public Class ClasseREG
             End If
             ' All named variables are checked in one call; Str receives the missing names and is
             ' empty when all exist.
-            TabTemp.IsVarInTab(P.Item("IND").GetString() & " " & P.Item("X").GetString() & " " & _
-                        P.Item("Y").GetString() & " " & P.Item("MOD").GetString(), Str)
+            TabTemp.IsVarInTab(P.Item("IND").GetString("") & " " & P.Item("X").GetString("") & " " & _
+                        P.Item("Y").GetString("") & " " & P.Item("MOD").GetString(""), Str)
             If Str <> "" Then Throw New InvalidCastException("ERREUR:" & vbTab & "Les variables " & Str & " n'appartiennent pas à la table " & P.Item("TABLE").Texte) : Exit Sub
             ' Tables are closed first so that the REG_* files of an earlier run can be deleted
             ' from the temporary folder. ChDir also changes the process current directory.
@@ -186,7 +186,7 @@ Public Class ClasseREG
             ChDir(RepTemp) : Str = Dir("REG_*.*")
 
             While Str <> vbNullString
-                File.Delete(RepTemp & "\" & Str)
+                File.Delete(IO.Path.Combine(RepTemp, Str))
                 Str = Dir()
             End While
 
@@ -198,28 +198,28 @@ Public Class ClasseREG
             ' the same record; the regression pairs them by row position only.
             If P.Item("WHERE").IsInit = True Then 'La table de sortie est construite en remplaçant les ?
 
-                Str = "Tab temp.REG_Y; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("Y").GetString()
-                Str &= "; Where " & P.Item("WHERE").GetString()
+                Str = "Tab temp.REG_Y; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("Y").GetString("")
+                Str &= "; Where " & P.Item("WHERE").GetString("")
                 Str &= "; Fintab ;"
 
                 RaiseEvent Compile(Str, True, True)
                 If P.Item("X").IsInit Then
-                    Str = "Tab temp.REG_X; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("X").GetString()
-                    Str &= "; Where " & P.Item("WHERE").GetString()
+                    Str = "Tab temp.REG_X; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("X").GetString("")
+                    Str &= "; Where " & P.Item("WHERE").GetString("")
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
                 End If
                 If P.Item("IND").IsInit Then
-                    Str = "Tab temp.REG_Ind; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("IND").GetString()
-                    Str &= "; Where " & P.Item("WHERE").GetString()
+                    Str = "Tab temp.REG_Ind; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("IND").GetString("")
+                    Str &= "; Where " & P.Item("WHERE").GetString("")
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
                 End If
                 If P.Item("MOD").IsInit Then
-                    Str = "Tab temp.REG_Moda; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("MOD").GetString()
-                    Str &= "; Where " & P.Item("WHERE").GetString()
+                    Str = "Tab temp.REG_Moda; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("MOD").GetString("")
+                    Str &= "; Where " & P.Item("WHERE").GetString("")
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
@@ -227,14 +227,14 @@ Public Class ClasseREG
             Else 'La table de sortie est extraite directement depuis la table
                 ' Without WHERE the tables are copied whole, so their rows stay aligned by
                 ' position.
-                If P.Item("X").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_X", P.Item("X").GetString())
-                RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Y", P.Item("Y").GetString())
-                If P.Item("IND").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Ind", P.Item("IND").GetString())
-                If P.Item("MOD").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Moda", P.Item("MOD").GetString())
+                If P.Item("X").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_X", P.Item("X").GetString(""))
+                RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Y", P.Item("Y").GetString(""))
+                If P.Item("IND").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Ind", P.Item("IND").GetString(""))
+                If P.Item("MOD").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Moda", P.Item("MOD").GetString(""))
             End If
 
             RaiseEvent InfoLog("      Résolution de l'équation :")
-            RaiseEvent InfoLog("      " & UCase(P.Item("Y").GetString() & " = " & P.Item("X").GetString() & " " & P.Item("MOD").GetString()))
+            RaiseEvent InfoLog("      " & UCase(P.Item("Y").GetString("") & " = " & P.Item("X").GetString("") & " " & P.Item("MOD").GetString("")))
 
             Me.REGRESS() 'Regression sur données
 
@@ -246,7 +246,7 @@ Public Class ClasseREG
             DeltaTemp = Now.Subtract(D)
 
             RaiseEvent InfoLog("")
-            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure REG, le traitement a pris : " + FormatIntervalTemps(DeltaTemp))
+            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure REG, le traitement a pris : " + Fonctions.FonctionsStat.FormatIntervalTemps(DeltaTemp))
         Else
             RaiseEvent InfoLog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure REG")
         End If
@@ -273,7 +273,7 @@ Public Class ClasseREG
                 If Indi.N = X.N Then
                     VarSorties.Add(CType(Indi.VariablesAttributs()(0).Clone(), MyVariable))
                 Else
-                    VarSorties.Add("", MyVariable.TypeDeVariable.Numerique, "0", "")
+                    VarSorties.Add("", MyVariable.TypeDeVariable.Numeric, "0", "")
                 End If
 
                 '-------------------------------------------------------
@@ -307,14 +307,14 @@ Public Class ClasseREG
 
                 ' Student t quantile at 0.975 with N - P degrees of freedom gives a two-sided 95 %
                 ' band; with N = 20 and P = 3 it is about 2.11.
-                Precision = CDbl(ProbInv(NomLoiProba.Proba_T, 0.975, X.N - X.P, 0, 30))
+                Precision = CDbl(ProbInv(NomLoiProba.T, 0.975, X.N - X.P, 0, 30))
                 For i = 1 To X.N
                     ' l'indice
                     If Indi.N = X.N Then
                         Str = Indi.CellSansClose(i, 1)
                         If MyVariable.IsTypeNumeric(VarSorties(0).mType) Then
                             If Len(Str) > 0 Then VarSorties(0).Valeur = Str
-                        ElseIf VarSorties(0).mType = MyVariable.TypeDeVariable.Texte Then
+                        ElseIf VarSorties(0).mType = MyVariable.TypeDeVariable.C Then
                             VarSorties(0).Valeur = Str
                         End If
                     Else
@@ -374,7 +374,7 @@ Public Class ClasseREG
             ResEst.NouveauFichier = FicEst
 
             Dim VarSorties As New MyVariables
-            VarSorties.Add("VARIABLE", MyVariable.TypeDeVariable.Texte, "", "Régresseurs", 256)
+            VarSorties.Add("VARIABLE", MyVariable.TypeDeVariable.C, "", "Régresseurs", 256)
 
             c1 = New MyVariable : c1.SetParams("ESTIME", "N", "0.00") : VarSorties.Add(c1)
             Cmp = New MyVariable : Cmp.SetParams("VARIANCE", "N", "0.000") : VarSorties.Add(Cmp)
@@ -494,8 +494,8 @@ Suivant:
         Next
 
         'Visu des resultats
-        Dim tbl As New MyVariables : tbl.Add("LISTEVAR", MyVariable.TypeDeVariable.Texte, "", "Liste des régresseurs", 512)
-        tbl.Add("R2", MyVariable.TypeDeVariable.Numerique, "0.000", "") : tbl.Add("SIGMA", MyVariable.TypeDeVariable.Numerique, "0.000", "")
+        Dim tbl As New MyVariables : tbl.Add("LISTEVAR", MyVariable.TypeDeVariable.C, "", "Liste des régresseurs", 512)
+        tbl.Add("R2", MyVariable.TypeDeVariable.Numeric, "0.000", "") : tbl.Add("SIGMA", MyVariable.TypeDeVariable.Numeric, "0.000", "")
 
         ' Model i lists the chosen columns in the order they entered; column 1, present in every
         ' model, is not named.

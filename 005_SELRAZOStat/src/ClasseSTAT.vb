@@ -246,7 +246,7 @@ Public Class ClasseSTAT
         End If
 
 
-        If mFicOut = "" Then mFicOut = Selrazo.Config.Fonctions.RenvoiFichier("TEMP.ResStat", ".selrazo", False)
+        If mFicOut = "" Then mFicOut = Selrazo.Config.Fonctions.RenvoiFichier("TEMP._ResStat", ".selrazo", False)
         ' Any earlier output file is removed before writing starts.
         File.Delete(mFicOut)
 
@@ -256,9 +256,9 @@ Public Class ClasseSTAT
         If IsVarNum Then
             ' _FONCTION_ is added last, so Vars(Vars.Count - 1) refers to it when each row is
             ' written.
-            Vars.Add("_FONCTION_", MyVariable.TypeDeVariable.Texte, "", "Fonction statistique", 10)
+            Vars.Add("_FONCTION_", MyVariable.TypeDeVariable.C, "", "Fonction statistique", 10)
         ElseIf IsClassVar Then
-            Vars.Add("_NBOBS_", MyVariable.TypeDeVariable.Entier, "0", "Nombre d'observations")
+            Vars.Add("_NBOBS_", MyVariable.TypeDeVariable.Int32, "0", "Nombre d'observations")
         End If
 
         TableSortie = New MyTable
@@ -380,7 +380,7 @@ Public Class ClasseSTAT
                         Test = False
                         For J = 0 To UBound(ListeFonctions)
                             Select Case ListeFonctions(J).ToUpper
-                                Case "SUM", "MEAN", "VAR"
+                                Case "SUM", "MEAN", "VAR", "STD"
                                     ' Test keeps the sum and sum of squares from being added more
                                     ' than once per value when several of SUM, MEAN, VAR, SKEWNESS
                                     ' and KURTOSIS are requested.
@@ -402,6 +402,7 @@ Public Class ClasseSTAT
                                     End If
                                 Case "KURTOSIS"
                                     DateO(I) += System.Math.Pow(Variable(I), 4)
+                                    If Array.IndexOf(ListeFonctions, "SKEWNESS") < 0 Then Coeff3(I) += System.Math.Pow(Variable(I), 3)
                                     If Not Test Then
                                         Somme(I) += Variable(I)
                                         Coeff1(I) += System.Math.Pow(Variable(I), 2)
@@ -443,7 +444,7 @@ Public Class ClasseSTAT
                         + (6 / Total(I)) * (Moyenne(I) ^ 2) * Coeff1(I) - 3 * (Moyenne(I) ^ 4)
 
                     Coeff3(I) = (1 / Total(I)) * (Coeff3(I) - 3 * Moyenne(I) * Coeff1(I) _
-                    + 3 * Total(I) * (Moyenne(I) ^ 2) - (Moyenne(I) ^ 3))
+                    + 2 * Total(I) * (Moyenne(I) ^ 3))
 
                     ' Population variance, dividing by N. Example: values 1, 2, 3 give 14/3 - 2² ≈
                     ' 0.667.

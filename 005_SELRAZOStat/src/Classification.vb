@@ -50,14 +50,14 @@ Public Sub Cluster_Table(ByVal A As MyTable,
     B.NouveauFichier = RenvoiFichier("TEMP.Classif", ".selrazo", False)
 
     Dim Vars As New MyVariables
-    Vars.Add("NOEUD", MyVariable.TypeDeVariable.NUM, "0", "Numéro du noeud")
-    Vars.Add("BENJAMIN", MyVariable.TypeDeVariable.NUM, "0", "")
-    Vars.Add("AINE", MyVariable.TypeDeVariable.NUM, "0", "")
-    Vars.Add("INDICE", MyVariable.TypeDeVariable.NUM, "0", "")
-    Vars.Add("NOMBENJAMIN", MyVariable.TypeDeVariable.TEXTE, "", "", 256)
-    Vars.Add("NOMAINE", MyVariable.TypeDeVariable.TEXTE, "", "", 256)
-    Vars.Add("NBELEM", MyVariable.TypeDeVariable.TEXTE, "", "", 256)
-    Vars.Add("NUMELEM", MyVariable.TypeDeVariable.TEXTE, "", "", 256)
+    Vars.Add("NOEUD", MyVariable.TypeDeVariable.Numeric, "0", "Numéro du noeud")
+    Vars.Add("BENJAMIN", MyVariable.TypeDeVariable.Numeric, "0", "")
+    Vars.Add("AINE", MyVariable.TypeDeVariable.Numeric, "0", "")
+    Vars.Add("INDICE", MyVariable.TypeDeVariable.Numeric, "0", "")
+    Vars.Add("NOMBENJAMIN", MyVariable.TypeDeVariable.C, "", "", 256)
+    Vars.Add("NOMAINE", MyVariable.TypeDeVariable.C, "", "", 256)
+    Vars.Add("NBELEM", MyVariable.TypeDeVariable.C, "", "", 256)
+    Vars.Add("NUMELEM", MyVariable.TypeDeVariable.C, "", "", 256)
 
     TabD.N = A.N
     TabX.N = A.N
@@ -420,9 +420,9 @@ Public Sub GrDendo_Table(ByVal ResClassif As MyTable, ByVal NomGraph As String)
             XX.Add(TabPdDendo(j + 1, 1) + 1)
             YY.Add(TabPdDendo(j + 1, 2))
         Next
-        ilgn.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0.0", "", XX)
+        ilgn.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0.0", "", XX)
         ilgn.mSeries.mSeries.Clear()
-        ilgn.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0.0", "", YY))
+        ilgn.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0.0", "", YY))
         ilgn.Bord.Color1 = Color.Orange
         ResCity.AddItem(ilgn)
     Next
@@ -452,7 +452,7 @@ Public Sub GrDendo_Table(ByVal ResClassif As MyTable, ByVal NomGraph As String)
         ' while the lines are placed by rank.
         vlbl.Add(ResClassif.Cell((i + NbIndiv), 4))
     Next
-    ResCity.AddLabel(1, xlbl, ylbl, vlbl, New MyTexte("Defaut"), MyVariable.TypeDeVariable.REEL, "0.00")
+    ResCity.AddLabel(1, xlbl, ylbl, vlbl, New MyTexte("Defaut"), MyVariable.TypeDeVariable.Numeric, "0.00")
     xlbl.Clear() : ylbl.Clear() : vlbl.Clear()
     For i As Integer = 1 To NbIndiv
         xlbl.Add(CDbl(i))
@@ -460,7 +460,7 @@ Public Sub GrDendo_Table(ByVal ResClassif As MyTable, ByVal NomGraph As String)
         ' These labels are the slot numbers 1 to NbIndiv, not the individual at each slot.
         vlbl.Add(i)
     Next
-    ResCity.AddLabel(2, xlbl, ylbl, vlbl, New MyTexte("TraceInfo"), MyVariable.TypeDeVariable.REEL, "0")
+    ResCity.AddLabel(2, xlbl, ylbl, vlbl, New MyTexte("TraceInfo"), MyVariable.TypeDeVariable.Numeric, "0")
 
 
     xlbl.Clear() : ylbl.Clear() : vlbl.Clear()
@@ -469,13 +469,13 @@ Public Sub GrDendo_Table(ByVal ResClassif As MyTable, ByVal NomGraph As String)
         ylbl.Add(PositionNodeY(i) - NbIndiv)
         vlbl.Add(i.ToString)
     Next
-    ResCity.AddLabel(3, xlbl, ylbl, vlbl, New MyTexte("TraceInfo"), MyVariable.TypeDeVariable.TEXTE, "")
+    ResCity.AddLabel(3, xlbl, ylbl, vlbl, New MyTexte("TraceInfo"), MyVariable.TypeDeVariable.C, "")
 
     ' The dots reuse the node-label positions just filled, so those lists must keep their
     ' values until here.
-    iPoint.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0.0", "", xlbl)
+    iPoint.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0.0", "", xlbl)
     iPoint.mSeries.mSeries.Clear()
-    iPoint.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0.0", "", ylbl))
+    iPoint.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0.0", "", ylbl))
     ResCity.AddItem(iPoint)
     ResCity.EndGraph()
 

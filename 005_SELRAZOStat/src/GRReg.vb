@@ -95,6 +95,17 @@ Public Class GRReg
         End If
     End Sub
 
+    ''' <summary>
+    ''' Keeps the point under the cursor, if any, and where the cursor is, so that P_Paint draws
+    ''' its label there.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If mCoord Is Nothing Then Exit Sub
+        PtTEMP = mCoord.IsOnObject(e.X, e.Y)
+        mPoint = e.Location
+        P.Invalidate()
+    End Sub
+
 
 #Region "Classe Map"
 

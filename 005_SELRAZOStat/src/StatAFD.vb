@@ -85,7 +85,7 @@ Public Class StatAFD
         Next
         C = C & ";" & vbCrLf
         Classification.AddCode(C, "  Ind " & Ind.Text & ";")
-        Classification.AddCode(C, "  Classe " & CLA.Text & ";")
+        Classification.AddCode(C, "  Groupe " & CLA.Text & ";")
         Classification.AddCode(C, "FinProc ;")
 
         Return C

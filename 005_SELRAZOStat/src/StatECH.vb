@@ -130,9 +130,9 @@ Public Class StatECH
         If IsLoi.Checked Then
             ECH.mIsParam = True
 
-            Dim Loi As NomLoiProba = NomLoiProba.Gauss
+            Dim Loi As NomLoiProba = NomLoiProba.NORMALE
             Try
-                ' The match ignores case. Text that names no law leaves Gauss without raising an
+                ' The match ignores case. Text that names no law leaves NORMALE without raising an
                 ' error.
                 Loi = CInt([Enum].Parse(GetType(NomLoiProba), Densite.Text, True))
             Catch ex As Exception
