@@ -154,7 +154,7 @@ Public Class AssistReg
             X(I - 1) = MyFile.Cell(I, 1)
         Next
 
-        MyFile.Fichier = RenvoiFichier("TEMP.REG_YHAT", ".selrazo", False)
+        MyFile.Fichier = RenvoiFichier("TEMP.REG_YHat", ".selrazo", False)
         ReDim YHat(MyFile.N - 1)
 
         For I = 1 To MyFile.N
@@ -171,8 +171,8 @@ Public Class AssistReg
             Y(I - 1) = MyFile.Cell(I, 1)
             MyCourb(I - 1) = I.ToString
         Next
-        If System.IO.File.Exists(RenvoiFichier("TEMP.REG_IND", ".selrazo", False)) Then
-            MyFile.Fichier = RenvoiFichier("TEMP.REG_IND", ".selrazo", False)
+        If System.IO.File.Exists(RenvoiFichier("TEMP.REG_Ind", ".selrazo", False)) Then
+            MyFile.Fichier = RenvoiFichier("TEMP.REG_Ind", ".selrazo", False)
             For I = 1 To MyFile.N
                 MyCourb(I - 1) = MyFile.Cell(I, 1)
             Next
@@ -191,18 +191,18 @@ Public Class AssistReg
         Dim MyCommande As String
 
         ' The residuals can only be joined to the map through the identifiers in REG_IND.
-        If Not System.IO.File.Exists(RenvoiFichier("TEMP.REG_IND", ".selrazo", False)) Then
+        If Not System.IO.File.Exists(RenvoiFichier("TEMP.REG_Ind", ".selrazo", False)) Then
             MsgBox("Aucune variable d'identifiants n'est selectionée," & vbCrLf & "recommencez la régression.", MsgBoxStyle.Information, "Problème")
             Exit Sub
         End If
 
         MyFile = New MyTable
-        MyFile.Fichier = RenvoiFichier("TEMP.REG_IND", ".selrazo", False)
+        MyFile.Fichier = RenvoiFichier("TEMP.REG_Ind", ".selrazo", False)
         NomVar = MyFile.NomVar(1)
         MyFile.CloseTable()
 
         MyCommande = "Tab CARTES.Residus ;" & vbCrLf
-        MyCommande &= "  LeftJoin TEMP.REG_IND TEMP.REG_UI ;" & vbCrLf
+        MyCommande &= "  LeftJoin TEMP.REG_Ind TEMP.REG_Ui ;" & vbCrLf
         MyCommande &= "  Valeur = COL1 ;" & vbCrLf
         ' The first variable of REG_IND is the identifier. If it is not already named ID, it is
         ' copied into ID and then dropped.

@@ -63,7 +63,7 @@ Public Class ClasseACP
     ''' </summary>
     Private Sub Init()
         X.Fichier = RenvoiFichier("TEMP.ACP_X")
-        Indi.Fichier = RenvoiFichier("TEMP.ACP_individus")
+        Indi.Fichier = RenvoiFichier("TEMP.ACP_Individus")
     End Sub
 
     Public Sub SetProcOptions(ByVal P As MyProc)
@@ -247,7 +247,7 @@ Public Class ClasseACP
             If VectP.N > 0 Then
                 NewLigne = ""
                 NewLigne &= "Tab " & Op.Args("VECTP").GetString("") & " ;" & ControlChars.NewLine
-                NewLigne &= "  Ouvre TEMP.ACP_VECTP ;" & ControlChars.NewLine
+                NewLigne &= "  Ouvre TEMP.ACP_VectP ;" & ControlChars.NewLine
                 NewLigne &= "Fintab ;" & ControlChars.NewLine
                 RaiseEvent Compile(NewLigne, True, True)
             End If

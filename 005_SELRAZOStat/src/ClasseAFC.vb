@@ -169,7 +169,7 @@ Public Class ClasseAFC
     ''' </summary>
     Private Sub Init()
         X.Fichier = RenvoiFichier("TEMP.AFC_X", ".selrazo", False)
-        Indi.Fichier = RenvoiFichier("TEMP.AFC_indi", ".selrazo", False)
+        Indi.Fichier = RenvoiFichier("TEMP.AFC_Indi", ".selrazo", False)
         Vars.NouveauFichier = "TEMP.AFC_VARS"
         InitTabRes(Vars, 1, "_VARS", "", "", "C", 256)
         Dim i As Integer

@@ -354,7 +354,7 @@ Partial Public Class ClasseKRO
                     LISSout = RenvoiFichier(P("SORTIES").Args("LISSEE").GetString("TEMP.LISSEE_OUT"), ".selrazo", False)
                     TempVar = Split(Trim(vars), " ")
                     code = "Tab " & P("SORTIES").Args("LISSEE").GetString("TEMP.LISSEE_OUT") & ";"
-                    code = code & "FullMerge temp.KRO_Dates temp.KRO_LISS ; Keep " & Vardate
+                    code = code & "FullMerge temp.KRO_Dates temp.KRO_Liss ; Keep " & Vardate
                     For j1 = 0 To UBound(TempVar) : code = code & " LISS" & TempVar(j1) : Next
                     For j2 = 0 To UBound(TempVar) : code = code & "; LISS" & TempVar(j2) & " = COL" & j2 + 1 : Next
                     code = code & "; Fintab ;"
@@ -365,7 +365,7 @@ Partial Public Class ClasseKRO
                     PREVIout = RenvoiFichier(P("SORTIES").Args("PREVI").GetString("TEMP.PREVI_OUT"), ".selrazo", False)
                     TempVar = Split(Trim(vars), " ")
                     code = "Tab " & P("SORTIES").Args("PREVI").GetString("TEMP.PREVI_OUT") & ";"
-                    code = code & "FullMerge temp.KRO_Dates temp.KRO_PREVI ; Keep " & Vardate
+                    code = code & "FullMerge temp.KRO_Dates temp.KRO_Previ ; Keep " & Vardate
                     For j1 = 0 To UBound(TempVar) : code = code & " PREVI" & TempVar(j1) : Next
                     For j2 = 0 To UBound(TempVar) : code = code & "; PREVI" & TempVar(j2) & " = COL" & j2 + 1 : Next
                     code = code & "; Fintab ;"

@@ -324,7 +324,7 @@ Public Class ClasseREG
                     'La valeur a expliquer
                     VarSorties(1).Valeur = CStr(CDbl(Y.CellSansClose(i, 1)))
 
-                    Str = YHat.CellSansClose(i, 1)
+                    Str = CStr(CelluleNum(YHat.CellSansClose(i, 1)))
                     ' La valeur predite et l'intervalle de confiance 95% 
                     VarSorties(2).Valeur = Str.Replace(".", ",")
                     ' The half-width uses SigReg alone, so every row gets the same band; with
@@ -333,7 +333,7 @@ Public Class ClasseREG
                     VarSorties(4).Valeur = CStr(CDbl(Str) + SigReg * Precision)
 
                     'Valeur des residus et
-                    L = CDbl(ui.CellSansClose(i, 1))
+                    L = CelluleNum(ui.CellSansClose(i, 1))
                     ' Leverage is the hat-matrix diagonal taken as an absolute value; the
                     ' divisions below need it to be below 1.
                     Levier = CDbl(CStr(Math.Abs(CDbl(Hii.CellSansClose(i, 1)))))
@@ -384,20 +384,28 @@ Public Class ClasseREG
 
             For i = 1 To X.P
                 VarSorties(0).Valeur = X.NomVar(i)
-                VarSorties(1).Valeur = BHat.CellSansClose(i, 1)
+                VarSorties(1).Valeur = CStr(CelluleNum(BHat.CellSansClose(i, 1)))
                 ' The variance of an estimate is SigReg² times the matching diagonal entry of the
                 ' inverse saved by REG.
                 ST = (SigReg ^ 2) * CDbl(Tabinv.Cell(i, i))
                 VarSorties(2).Valeur = CStr(ST) : VarSorties(3).Valeur = CStr(Math.Sqrt(ST))
-                VarSorties(4).Valeur = CStr(Math.Abs(CDbl(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST))
+                VarSorties(4).Valeur = CStr(Math.Abs(CelluleNum(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST))
                 ' The P value is the complement of ProbT at |t| with N - P degrees of freedom.
-                VarSorties(5).Valeur = CStr(1 - ProbT(Math.Abs(CDbl(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST), X.N - X.P))
+                VarSorties(5).Valeur = CStr(1 - ProbT(Math.Abs(CelluleNum(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST), X.N - X.P))
 
                 ResEst.RempliTab(VarSorties, True)
             Next
             ResEst.RempliFin()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Put_MatDansTable writes a zero as ",", so such a cell of a result table reads back as 0.
+    ''' </summary>
+    Private Shared Function CelluleNum(ByVal Cellule As String) As Double
+        If Cellule = "," Then Return 0
+        Return CDbl(Cellule)
+    End Function
 
     Public Sub FermeREG()
         X.CloseTable() : Xc.CloseTable() : XTemp.CloseTable()
