@@ -684,7 +684,7 @@ L0:
                     I = I + 1
                     Bino = Bino + Hi
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
-                ElseIf I = mNbCl And U(J) > mFin Then
+                ElseIf I = mNbCl And U(J) >= mFin Then
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
                     If mDeb > U(1) Then
                         Histo(1) = 0
@@ -715,7 +715,7 @@ L0:
                     Bino = mTClasses(I)
                     Hi = mTClasses(I) - mTClasses(I - 1)
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
-                ElseIf I = UBound(mTClasses) And U(J) > mFin Then
+                ElseIf I = UBound(mTClasses) And U(J) >= mFin Then
                     ' In this branch all remaining observations, from J to mN, are added to
                     ' the last class at once.
                     Histo(I) = Histo(I) + (mN - J + 1) / (mN * Hi)
