@@ -10,21 +10,9 @@ Imports Selrazo.Data
 Partial Public Class CartesControl
     Inherits System.Windows.Forms.UserControl
 
-    Private DVilles As Formes.Dessin.Points.DessinVilles
 
-    ''' <summary>
-    ''' These five lists are read together by index in SaveRoutes, so they must have the same count
-    ''' and the same order, one entry per route.
-    ''' </summary>
-    Friend mSelPointsCheminLonLat As List(Of MyTriPointArray)
-    Friend mListeTemps As List(Of Single)
-    Friend mListeDistance As List(Of Single)
-    Friend mListeNoeudOri As List(Of String)
-    Friend mListeNoeudDest As List(Of String)
 
-    Public Event CopieFicSansDecomp As CopieFicSansDecompEventHandler
 
-    Friend WithEvents mPanelDC As Selrazo.Windows.Forms.MyDockFormPanelCarteNew
 
     ''' <summary>
     ''' Opens the point-to-circle dialog modally for the selected point layer; any other layer type
@@ -140,10 +128,10 @@ Partial Public Class CartesControl
                     Dim VarsO As MyVariables = CpVO.VariablesAttributs
                     ' GetFreeName gives each new column a name that does not clash with columns
                     ' the saved table already has.
-                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.Chaine, "", "Noeud d'origine de la route", LngMaxOri)
-                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.Chaine, "", "Noeud de destination de la route", LngMaxDest)
-                    VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points en Km")
-                    VarsO.Add(VarsO.GetFreeName("TEMPS"), MyVariable.TypeDeVariable.Reel, "0.0", "Temps de parcours en mn")
+                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.C, "", "Noeud d'origine de la route", LngMaxOri)
+                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.C, "", "Noeud de destination de la route", LngMaxDest)
+                    VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points en Km")
+                    VarsO.Add(VarsO.GetFreeName("TEMPS"), MyVariable.TypeDeVariable.Numeric, "0.0", "Temps de parcours en mn")
 
                     Dim CpV As New MyTable
                     ' The extended table is written to a free temporary file and then copied over
@@ -270,14 +258,14 @@ Partial Public Class CartesControl
                     CpVO.Fichier = FicOut & ".selrazo"
 
                     Dim VarsO As MyVariables = CpVO.VariablesAttributs
-                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.Chaine, "", "Noeud d'origine de l'arc", LngMaxOri)
-                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.Chaine, "", "Noeud de destination de l'arc", LngMaxDest)
+                    VarsO.Add(VarsO.GetFreeName("ORIGINE"), MyVariable.TypeDeVariable.C, "", "Noeud d'origine de l'arc", LngMaxOri)
+                    VarsO.Add(VarsO.GetFreeName("DESTINATION"), MyVariable.TypeDeVariable.C, "", "Noeud de destination de l'arc", LngMaxDest)
                     ' The distance unit is named in the description only when the map has a
                     ' projection.
                     If mCarte.Projection IsNot Nothing Then
-                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points en " & mCarte.Projection.Unite.ToString)
+                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points en " & mCarte.Projection.Unite.ToString)
                     Else
-                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Reel, "0.0", "Distance entre les points")
+                        VarsO.Add(VarsO.GetFreeName("DISTANCE"), MyVariable.TypeDeVariable.Numeric, "0.0", "Distance entre les points")
                     End If
 
                     Dim CpV As New MyTable
