@@ -97,11 +97,11 @@ Partial Public Class DataSerie
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' The series are rebuilt before closing, because the Closing handler deletes the file.
         SetSerie()
-        DialogResult = Windows.Forms.DialogResult.OK
+        DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Fermer.Click
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
 
@@ -139,6 +139,21 @@ Partial Public Class DataSerie
     End Sub
 
     Public mSeries As MySeries
+
+    ''' <summary>
+    ''' The table control's export and properties requests are passed on, as the other table
+    ''' windows do; this dialog acts on neither itself.
+    ''' </summary>
+    Public Event ExporterTable(ByVal Path As String)
+    Public Event ProprietesTable(ByVal Path As String)
+
+    Private Sub DC_Exporter(ByVal Path As String)
+        RaiseEvent ExporterTable(Path)
+    End Sub
+
+    Private Sub DC_Proprietes(ByVal Path As String)
+        RaiseEvent ProprietesTable(Path)
+    End Sub
 
     Private Sub DC_CompileSilent(ByVal StrCode As String, ByVal Silent As Boolean) Handles DC.CompileSilent
         Fonctions.EventRaiser.onCompile(StrCode, Silent, True)
