@@ -76,13 +76,13 @@ Public Class ClasseACP
 
         Dim Lst1 As String
 
-        If P.OptionExistAndInit("TABLE", 1) Then
+        If P.OptionExistAndInit("TABLE") Then
             TT.Fichier = RenvoiFichier(P("TABLE", 1).GetString(""))
             If TT.N = 0 Then Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "La table " & P("TABLE", 1).GetString("") & " n'existe pas")
-            If P.OptionExistAndInit("IND", 1) = False Then
+            If P.OptionExistAndInit("IND") = False Then
                 Throw New InvalidCastException("ERREUR:" & ControlChars.Tab & "L'option IND est requise pour la Proc ACP")
             End If
-            If P.OptionExistAndInit("VAR", 1) = True Then
+            If P.OptionExistAndInit("VAR") = True Then
                 ' _ALL_ expands to every column of the table. With IND empty, the first column
                 ' becomes IND and the others become VAR; otherwise every column except IND goes
                 ' into VAR.
@@ -123,7 +123,7 @@ Public Class ClasseACP
             ' The same WHERE clause filters both copies, so row i of ACP_X and row i of
             ' ACP_Individus describe the same individual. The labels and exports later rely on
             ' that row alignment.
-            If P.OptionExistAndInit("WHERE", 1) = True Then
+            If P.OptionExistAndInit("WHERE") = True Then
                 LigneExec = "Tab temp.ACP_X;Ouvre " & P("TABLE", 1).GetString("")
                 LigneExec &= "; Keep " & P("VAR", 1).GetString("")
                 LigneExec &= "; Where " & P("WHERE", 1).GetString("")
@@ -141,10 +141,10 @@ Public Class ClasseACP
 
             ' With NORMEE the axes come from the correlation matrix; without it, from the
             ' covariance matrix.
-            IsNormee = P.OptionExistAndInit("NORMEE", 1)
+            IsNormee = P.OptionExistAndInit("NORMEE")
 
 
-            IsClassif = P.OptionExistAndInit("CLASSIF", 1)
+            IsClassif = P.OptionExistAndInit("CLASSIF")
             If IsClassif = True Then
                 Op = P("CLASSIF", 1)
                 ' Each later test overrides the earlier ones, so if several methods are given the
@@ -166,11 +166,11 @@ Public Class ClasseACP
 
             ' Each export is guarded by an N > 0 test, so a table that ACP did not fill is
             ' skipped.
-            If P.OptionExistAndInit("SORTIES", 1) = True Then
+            If P.OptionExistAndInit("SORTIES") = True Then
                 GestionSORTIES(P("SORTIES", 1))
             End If
 
-            If P.OptionExistAndInit("GRAPH", 1) = True Then
+            If P.OptionExistAndInit("GRAPH") = True Then
                 GestionGRAPHS(P)
             End If
             ' Tables must be closed before the cleanup loop below can delete their files.

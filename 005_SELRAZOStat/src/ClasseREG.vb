@@ -140,8 +140,8 @@ Public Class ClasseREG
         Dim i As Integer, j As Integer, T As Integer, V As MyOption, k As Integer, Tab() As String
 
         If P.Item("TABLE").IsInit Then
-            TabTemp.Fichier = RenvoiFichier(P.Item("TABLE").GetString(""), ".selrazo", False)
-            If TabTemp.N = 0 Then Throw New InvalidCastException("ERREUR:" & vbTab & "La table " & P.Item("TABLE").GetString("") & " n'existe pas") : Return
+            TabTemp.Fichier = RenvoiFichier(P.Item("TABLE").GetString(), ".selrazo", False)
+            If TabTemp.N = 0 Then Throw New InvalidCastException("ERREUR:" & vbTab & "La table " & P.Item("TABLE").GetString() & " n'existe pas") : Return
             If Not P.Item("Y").IsInit Then Throw New InvalidCastException("ERREUR:" & vbTab & "L'option Y est requise pour la Proc REG") : Return
             If Not (P.Item("X").IsInit Or P.Item("MOD").IsInit) Then Throw New InvalidCastException("ERREUR:" & vbTab & "L'une des options X ou MOD est requise pour la Proc REG") : Return
 
@@ -162,9 +162,9 @@ Public Class ClasseREG
 
             ' _ALL_ takes every column except the index; with no IND option, column 1 becomes the
             ' index and columns 2 to P the regressors.
-            If P.Item("X").IsInit AndAlso P.Item("X").GetString("").ToUpper() = "_ALL_" Then
+            If P.Item("X").IsInit AndAlso P.Item("X").GetString().ToUpper() = "_ALL_" Then
                 P.Item("X").Texte = ""
-                If P.Item("IND").GetString("") = "" Then
+                If P.Item("IND").GetString() = "" Then
                     For i = 2 To TabTemp.P
                         P.Item("X").Texte &= TabTemp.NomVar(i) & " "
                     Next i
@@ -177,8 +177,8 @@ Public Class ClasseREG
             End If
             ' All named variables are checked in one call; Str receives the missing names and is
             ' empty when all exist.
-            TabTemp.IsVarInTab(P.Item("IND").GetString("") & " " & P.Item("X").GetString("") & " " & _
-                        P.Item("Y").GetString("") & " " & P.Item("MOD").GetString(""), Str)
+            TabTemp.IsVarInTab(P.Item("IND").GetString() & " " & P.Item("X").GetString() & " " & _
+                        P.Item("Y").GetString() & " " & P.Item("MOD").GetString(), Str)
             If Str <> "" Then Throw New InvalidCastException("ERREUR:" & vbTab & "Les variables " & Str & " n'appartiennent pas à la table " & P.Item("TABLE").Texte) : Exit Sub
             ' Tables are closed first so that the REG_* files of an earlier run can be deleted
             ' from the temporary folder. ChDir also changes the process current directory.
@@ -198,28 +198,28 @@ Public Class ClasseREG
             ' the same record; the regression pairs them by row position only.
             If P.Item("WHERE").IsInit = True Then 'La table de sortie est construite en remplaçant les ?
 
-                Str = "Tab temp.REG_Y; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("Y").GetString("")
-                Str &= "; Where " & P.Item("WHERE").GetString("")
+                Str = "Tab temp.REG_Y; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("Y").GetString()
+                Str &= "; Where " & P.Item("WHERE").GetString()
                 Str &= "; Fintab ;"
 
                 RaiseEvent Compile(Str, True, True)
                 If P.Item("X").IsInit Then
-                    Str = "Tab temp.REG_X; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("X").GetString("")
-                    Str &= "; Where " & P.Item("WHERE").GetString("")
+                    Str = "Tab temp.REG_X; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("X").GetString()
+                    Str &= "; Where " & P.Item("WHERE").GetString()
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
                 End If
                 If P.Item("IND").IsInit Then
-                    Str = "Tab temp.REG_Ind; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("IND").GetString("")
-                    Str &= "; Where " & P.Item("WHERE").GetString("")
+                    Str = "Tab temp.REG_Ind; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("IND").GetString()
+                    Str &= "; Where " & P.Item("WHERE").GetString()
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
                 End If
                 If P.Item("MOD").IsInit Then
-                    Str = "Tab temp.REG_Moda; Ouvre " & P.Item("TABLE").GetString("") & "; Keep " & P.Item("MOD").GetString("")
-                    Str &= "; Where " & P.Item("WHERE").GetString("")
+                    Str = "Tab temp.REG_Moda; Ouvre " & P.Item("TABLE").GetString() & "; Keep " & P.Item("MOD").GetString()
+                    Str &= "; Where " & P.Item("WHERE").GetString()
                     Str &= "; Fintab ;"
 
                     RaiseEvent Compile(Str, True, True)
@@ -227,14 +227,14 @@ Public Class ClasseREG
             Else 'La table de sortie est extraite directement depuis la table
                 ' Without WHERE the tables are copied whole, so their rows stay aligned by
                 ' position.
-                If P.Item("X").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_X", P.Item("X").GetString(""))
-                RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Y", P.Item("Y").GetString(""))
-                If P.Item("IND").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Ind", P.Item("IND").GetString(""))
-                If P.Item("MOD").GetString("") <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(""), "temp.REG_Moda", P.Item("MOD").GetString(""))
+                If P.Item("X").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_X", P.Item("X").GetString())
+                RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Y", P.Item("Y").GetString())
+                If P.Item("IND").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Ind", P.Item("IND").GetString())
+                If P.Item("MOD").GetString() <> "" Then RaiseEvent CopieFicSansDecomp(P.Item("TABLE").GetString(), "temp.REG_Moda", P.Item("MOD").GetString())
             End If
 
             RaiseEvent InfoLog("      Résolution de l'équation :")
-            RaiseEvent InfoLog("      " & UCase(P.Item("Y").GetString("") & " = " & P.Item("X").GetString("") & " " & P.Item("MOD").GetString("")))
+            RaiseEvent InfoLog("      " & UCase(P.Item("Y").GetString() & " = " & P.Item("X").GetString() & " " & P.Item("MOD").GetString()))
 
             Me.REGRESS() 'Regression sur données
 
