@@ -179,10 +179,10 @@ Partial Public Class MyCalque
             myPath.AddRectangle(e.ClipRectangle)
             mBMPCalque.mBack.Interieur.Draw(e.Graphics, myPath)
             myPath.Dispose()
-            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Color1
+            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Col1
         Else
-            e.Graphics.Clear(mBMPCalque.mBack.Interieur.Color2)
-            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Color2
+            e.Graphics.Clear(mBMPCalque.mBack.Interieur.Col2)
+            Me.VisibleCheck2.BackColor = mBMPCalque.mBack.Interieur.Col2
         End If
         ' ------------------------------ message Visible
         DrawVisible(e.Graphics)
@@ -192,6 +192,29 @@ Partial Public Class MyCalque
         Dim myPen As New Pen(Color.Black)
         e.Graphics.DrawLine(myPen, 0, Me.Height - 1, Me.Width, Me.Height - 1)
         myPen.Dispose()
+    End Sub
+    '
+    Private Sub MyCalque_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        MyCalque_SizeChanged(sender, e)
+    End Sub
+    '
+    ''' <summary>
+    ''' Places the hit zones of the 36-pixel header: thumbnail 3-33, number, plus box, the
+    ''' visibility check box (designer position 64, 8), the name, and the up and down arrows on
+    ''' the right edge.
+    ''' </summary>
+    Private Sub MyCalque_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        RNum = New RectangleF(34, 0, 16, 36)
+        RPlus = New RectangleF(50, 13, 10, 10)
+        RVisible = New RectangleF(Me.VisibleCheck2.Bounds.X, Me.VisibleCheck2.Bounds.Y, Me.VisibleCheck2.Bounds.Width, Me.VisibleCheck2.Bounds.Height)
+        RText = New RectangleF(RVisible.Right + 2, 0, Math.Max(Me.Width - RVisible.Right - 22, 0), 36)
+        RUp = New RectangleF(Me.Width - 18, 2, 16, 15)
+        RDown = New RectangleF(Me.Width - 18, 19, 16, 15)
+    End Sub
+    '
+    Private Sub DrawUpDown(ByVal g As System.Drawing.Graphics)
+        ControlPaint.DrawScrollButton(g, Rectangle.Round(RUp), ScrollButton.Up, ButtonState.Flat)
+        ControlPaint.DrawScrollButton(g, Rectangle.Round(RDown), ScrollButton.Down, ButtonState.Flat)
     End Sub
     '
     Public Sub DrawThumb(ByVal g As System.Drawing.Graphics)
@@ -258,13 +281,13 @@ Partial Public Class MyCalque
         End If
         Dim i As Short
         For i = 1 To GetNbOption()
-            Dim b As New MyBackground()
-            b.Bord.Color1 = MyColor.OpacityColor(Color.LightGray, 60)
-            b.Interieur.Color1 = mBMPCalque.mBack.Interieur.Color1
+            Dim b As New Utilities.Dessin.MyBackground()
+            b.Bord.Color1 = Utilities.Dessin.MyColor.OpacityColor(Color.LightGray, 60)
+            b.Interieur.Col1 = mBMPCalque.mBack.Interieur.Col1
             ' Even-numbered rows get a vertical gradient to Color2, and odd rows keep a plain
             ' fill, which alternates the row look.
             If i / 2 = Int(i / 2) Then
-                b.Interieur.Color2 = mBMPCalque.mBack.Interieur.Color2
+                b.Interieur.Col2 = mBMPCalque.mBack.Interieur.Col2
                 b.Interieur.IsDegrade = True
                 b.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
             End If

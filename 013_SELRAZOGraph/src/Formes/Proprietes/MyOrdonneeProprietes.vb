@@ -1,7 +1,7 @@
 Namespace Formes.Proprietes
     Partial Public Class MyOrdonneeProprietes
         Inherits Windows.Forms.MyToolBoxStyle
-        Public mOrdonnee As Formes.MyOrdonnee
+        Public mOrdonnee As MyOrdonnee
 
         Public Sub New(ByVal T As MyOrdonnee)
             MyBase.New()
@@ -139,6 +139,14 @@ Namespace Formes.Proprietes
                 Lock = False
                 Me.P.Invalidate()
             End If
+        End Sub
+        ''' <summary>
+        ''' Preview of the edited style, as the sibling dialogs show theirs.
+        ''' </summary>
+        Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+            Dim B As Bitmap = mOrdonnee.GetApercu(P.Width, P.Height)
+            e.Graphics.DrawImage(B, 0, 0)
+            B.Dispose()
         End Sub
     End Class
 End Namespace
