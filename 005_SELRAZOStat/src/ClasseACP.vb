@@ -534,7 +534,7 @@ Public Class ClasseACP
         T = New MyLabelTitre()
         T.Texte.MacroTexte = "ACP: Corrélation des variables du Plan " & Plan
         G.AddItem(T)
-        Dim P As New MyPoint
+        Dim P As New Graph.MyPoint
         P.Puce.Back = MyBackgrounds.Instance("BouleRouge")
         W = 4.0F
         P.Puce.Bounds = New Rectangle(CInt(-W / 2.0F), CInt(-W / 2.0F), CInt(W), CInt(W))
@@ -542,9 +542,9 @@ Public Class ClasseACP
         P.Groupe = 1
         P.IsSchema = False
         P.mSeries.mX.Clear()
-        P.mSeries.mX = New MySerie(CoordVar, CoordVar.VariablesAttributs(Axe1 - 1).Nom, False)
+        P.mSeries.mX = New MySerie(CoordVar, CoordVar.VariablesAttributs()(Axe1 - 1).Nom, False)
         P.mSeries.mSeries.Clear()
-        P.mSeries.mSeries.Add(New MySerie(CoordVar, CoordVar.VariablesAttributs(Axe2 - 1).Nom, False))
+        P.mSeries.mSeries.Add(New MySerie(CoordVar, CoordVar.VariablesAttributs()(Axe2 - 1).Nom, False))
 
         ' Each variable is drawn as a segment from the origin. CorrX and CorrY receive consecutive
         ' (0, value) pairs, the origin followed by the variable's coordinate.
@@ -586,7 +586,7 @@ Public Class ClasseACP
         Dim TabAxes As New ClasseMatrice
         Dim ValY As Single
         Dim G As MyGraph
-        Dim Sup As MyPoint
+        Dim Sup As Graph.MyPoint
         Dim T As MyLabelTitre
         Dim MonCadre As MyCadre
         Dim M2 As Single
@@ -627,22 +627,22 @@ Public Class ClasseACP
         T = New MyLabelTitre()
         T.Texte.MacroTexte = "ACP: Individus du Plan " & Plan
         G.AddItem(T)
-        Sup = New MyPoint()
+        Sup = New Graph.MyPoint()
         Sup.Puce.Back = MyBackgrounds.Instance("BouleRouge")
         Sup.IsSchema = False
         W = 4.0F
         Sup.Puce.Bounds = New Rectangle(CInt(-W / 2.0F), CInt(-W / 2.0F), CInt(W), CInt(W))
         Sup.Groupe = 1
         Sup.mSeries.mX.Clear()
-        Sup.mSeries.mX = New MySerie(CoordIndi, CoordIndi.VariablesAttributs(Axe1 - 1).Nom, False)
+        Sup.mSeries.mX = New MySerie(CoordIndi, CoordIndi.VariablesAttributs()(Axe1 - 1).Nom, False)
         Sup.mSeries.mSeries.Clear()
 
-        Sup.mSeries.mSeries.Add(New MySerie(CoordIndi, CoordIndi.VariablesAttributs(Axe2 - 1).Nom, False))
+        Sup.mSeries.mSeries.Add(New MySerie(CoordIndi, CoordIndi.VariablesAttributs()(Axe2 - 1).Nom, False))
 
 
         Sup.mSeries.mLabel.Clear()
         ' Labels come from the first column of Indi, which is aligned row for row with CoordIndi.
-        Sup.mSeries.mLabel = New MySerie(Indi, Indi.VariablesAttributs(0).Nom, False)
+        Sup.mSeries.mLabel = New MySerie(Indi, Indi.VariablesAttributs()(0).Nom, False)
         ValeurCos2s = New ArrayList
         For XX = 1 To CoordIndi.N
             ValX = CSng(CoordIndi.CellSansClose(XX, Axe1))

@@ -466,7 +466,7 @@ Public Class ClasseAFD
     Private Sub VBCercleDesCorrelations(Optional ByVal Plan As String = "1-2")
         Dim Axe1 As Integer, Axe2 As Integer, i As Integer
         Dim TabGRAPH As New MyGraph, Cercle As MyCercle, XCor As Double, YCor As Double
-        Dim Ligne As MyLigne, PP As MyPoint, LabVar As String, LabCarac As MyLabelTitre
+        Dim Ligne As MyLigne, PP As Graph.MyPoint, LabVar As String, LabCarac As MyLabelTitre
 
         ' Plan must be written as "a-b", with single-digit axis numbers in positions 1 and 3.
         Axe1 = Int(Mid(Plan, 1, 1)) : Axe2 = Int(Mid(Plan, 3, 1))
@@ -505,7 +505,7 @@ Public Class ClasseAFD
             Ligne.Bord.Color1 = Color.Orange
             TabGRAPH.AddItem(Ligne)
             'Création du Point de la Variable
-            PP = New MyPoint
+            PP = New Graph.MyPoint
             PP.Coord1 = New PointF(XCor, YCor)
             PP.Puce.Back.Bord.Color1 = Color.Gold : PP.Puce.Bounds = New Rectangle(-5, -5, 10, 10)
             PP.Groupe = 1
@@ -529,7 +529,7 @@ Public Class ClasseAFD
     Private Sub VBGraphDesIndividus(Optional ByVal Plan As String = "1-2")
         Dim Axe1 As Integer, Axe2 As Integer, i As Integer, Pas As Double, Val As Single, Coeff As Double
         Dim XMin As Double, XMax As Double, YMin As Double, YMax As Double, sXMin As String, sXMAX As String, sYMin As String, sYMAX As String
-        Dim TM As New ClasseMatrice, TabGRAPH As New MyGraph, PP As MyPoint, LabInd As String, LabCarac As MyLabelTitre
+        Dim TM As New ClasseMatrice, TabGRAPH As New MyGraph, PP As Graph.MyPoint, LabInd As String, LabCarac As MyLabelTitre
 
         Axe1 = Int(Mid(Plan, 1, 1)) : Axe2 = Int(Mid(Plan, 3, 1))
         If Axe2 > 2 And Nb <= 2 Then
@@ -567,7 +567,7 @@ Public Class ClasseAFD
         For i = 1 To CoordInd.N
             Dim XInd As Double = CSng(CoordInd.Cell(i, Axe1)), YInd As Double = CSng(CoordInd.Cell(i, Axe2))
             Coeff = CSng(Cos2Ind.Cell(i, Axe1)) + CSng(Cos2Ind.Cell(i, Axe2))
-            PP = New MyPoint
+            PP = New Graph.MyPoint
             PP.Coord1 = New PointF(XInd, YInd)
             PP.Puce.Back.Bord.Color1 = Color.Gold
             ' Coeff is the quality of the point on the plane, between 0 and 1, so the marker is 1
@@ -583,7 +583,7 @@ Public Class ClasseAFD
         For i = 1 To CoordG.N
             Dim XInd As Double = CSng(CoordG.Cell(i, Axe1)), YInd As Double = CSng(CoordG.Cell(i, Axe2))
             Coeff = CSng(Cos2G.Cell(i, Axe1)) + CSng(Cos2G.Cell(i, Axe2))
-            PP = New MyPoint
+            PP = New Graph.MyPoint
             PP.Coord1 = New PointF(XInd, YInd)
             PP.Puce.Back.Bord.Color1 = Color.Gold
             Val = Int(Coeff * 10) + 1

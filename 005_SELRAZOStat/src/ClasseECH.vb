@@ -856,7 +856,7 @@ L0:
         If mDeb = mFin Then SetMinMaxDensite()
         If mDeb <> mFin Then
             X.InitMinMax(mDeb, -0.1, mFin, 1.1)
-            X.Axes()
+            X.Axes(0, 0)
             TitGr = New MyLabelTitre(mTitre)
             TitGr.Texte.MacroTexte = "Répartition: Loi " & mLoi.ToString
             X.AddItem(TitGr)
@@ -897,7 +897,7 @@ L0:
         ' saved.
         If mDeb <> mFin And mMinY <> mMaxY Then
             X.InitMinMax(mDeb, mMinY, mFin, mMaxY)
-            X.Axes()
+            X.Axes(0, 0)
             X.AxeY(1, mMoy)
             TitGr = New MyLabelTitre(mTitre)
             TitGr.Texte.MacroTexte = "Densité: Loi " & mLoi.ToString
@@ -921,7 +921,7 @@ L0:
         Cadr.mBackGround = BackGround
         ' The Y axis tops out at 1.1 times the highest bar; max skips index 0.
         X.InitMinMax(mDeb, 0, mFin, max(Histo) + 0.1 * max(Histo))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Histogramme: Loi " & mLoi.ToString
         X.AddItem(TitGr)
@@ -939,7 +939,7 @@ L0:
             Next
             Bars = New MyBarre
             Bars.Groupe = 1
-            Bars.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+            Bars.TypeBarre = MyBarre.TypeDeBarre.Flat
             Bars.mBack = BackBarres.Clone
             Bars.mBack.Bord.IsBord = True
             Bars.mIsSchema = False
@@ -963,7 +963,7 @@ L0:
             Next
             Dim Bars2 As New MyBarre
             Bars2.Groupe = 1
-            Bars2.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+            Bars2.TypeBarre = MyBarre.TypeDeBarre.Flat
             Bars2.mBack = BackBarres.Clone
             Bars2.mBack.Bord.IsBord = True
             Bars2.mIsSchema = False
@@ -1012,7 +1012,7 @@ L0:
     Private Sub GraphNoyau(ByVal MyGr As MyGraph)
         Dim MySpli As New MySpline, Xz As New ArrayList, Xy As New ArrayList
         MySpli.Groupe = 1
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe2.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Tension = 0
@@ -1042,7 +1042,7 @@ L0:
     Public Sub Densité(ByVal MyGr As MyGraph)
         Dim MySpli As New MySpline, Xz As ArrayList, Xy As ArrayList
         Dim I As Integer, Xi As Single, Pas As Single
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe1.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Groupe = 2
@@ -1081,7 +1081,7 @@ L0:
         Xi = mDeb
         MySpli = New MySpline
         MySpli.Groupe = 3
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe1.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Tension = 0
@@ -1109,7 +1109,7 @@ L0:
     Private Sub BoiteaMoustache(ByVal Fichier As String)
         Dim X As New MyGraph, TitGr As MyLabelTitre
         Dim I As Integer, IB As Integer
-        Dim Bars As MyBarre, Point As MyPoint, Ligne As MyLigne
+        Dim Bars As MyBarre, Point As Graph.MyPoint, Ligne As MyLigne
         Dim Q(3) As Single, Cadr As MyCadre
 
         Q(1) = Quartile(U, 0.25)
@@ -1127,14 +1127,14 @@ L0:
         Cadr.mBack = BackCadre.Clone
         Cadr.mBackGround = BackGround
         X.InitMinMax(-1, Deb1 - 0.1 * (Fin1 - Deb1), 1, Fin1 + 0.1 * (Fin1 - Deb1))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Boîte à Moustaches: Loi " & mLoi.ToString
         X.AddItem(TitGr)
         Bars = New MyBarre
         Bars.Groupe = 1
         Bars.IsEmpile = True
-        Bars.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+        Bars.TypeBarre = MyBarre.TypeDeBarre.Flat
         Bars.mBack = BackBarres.Clone
         Bars.mBack.Bord.IsBord = True
         Bars.mIsSchema = False
@@ -1198,14 +1198,14 @@ L0:
         Ligne.Bord.Color1 = Color.Blue
         X.AddItem(Ligne)
 
-        Point = New MyPoint
+        Point = New Graph.MyPoint
         Point.Puce.Bounds = New Rectangle(-2, -2, 4, 4)
         Point.Puce.Back = BackPuce.Clone
         Point.mIsSchema = False
         Point.Coord1 = New PointF(0, Deb1)
         Point.Groupe = 1
         X.AddItem(Point)
-        Point = New MyPoint
+        Point = New Graph.MyPoint
         Point.Puce.Bounds = New Rectangle(-2, -2, 4, 4)
         Point.Puce.Back = BackPuce.Clone
         Point.mIsSchema = False
@@ -1242,7 +1242,7 @@ L0:
         Cadr.mBack = BackCadre.Clone
         Cadr.mBackGround = BackGround
         X.InitMinMax(mDeb, Repart(1), mFin, Repart(UBound(Repart)))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Fonction de répartition: Loi " & mLoi.ToString
         X.AddItem(TitGr)
@@ -1256,7 +1256,7 @@ L0:
             I = I + 1
         End While
         Spli = New MySpline
-        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         Spli.mBack = BordCourbe2.Clone
         Spli.mBack.Interieur.IsBack = False
         Spli.Groupe = 1
@@ -1347,7 +1347,7 @@ L0:
             End If
             If mDeb >= mFin Then Return Nothing
             MySpli = New MySpline
-            MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+            MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
             MySpli.mBack = BordCourbe1.Clone
             MySpli.mBack.Interieur.IsBack = False
             MySpli.Groupe = 2
@@ -1379,7 +1379,7 @@ L0:
             Cadr.mBackGround = BackGround
             ' Y runs from 0 to 1.1 times the highest density value.
             MyGr.InitMinMax(mDeb, 0, mFin, CSng(MiX + 0.1 * MiX))
-            MyGr.Axes()
+            MyGr.Axes(0, 0)
             MyGr.AddItem(MySpli)
             MyGr.ReDraw(Width, Height)
             Return MyGr.GetBitmap(Width, Height)

@@ -48,7 +48,7 @@ Partial Public Class ClasseKRO
     Private Function Courbe(ByVal Serie As ClasseMatrice, ByVal Deb As Integer, ByVal Fin As Integer, ByVal Bord As MyBackground, ByVal Legende As String, ByVal Groupe As Integer) As MySpline
         Dim Spli As New MySpline, Xx As New ArrayList, Xy As New ArrayList
         Spli.Groupe = Groupe
-        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         Spli.mBack = Bord.Clone
         Spli.mBack.Interieur.IsBack = False
         Spli.Tension = 0
@@ -93,7 +93,7 @@ Partial Public Class ClasseKRO
         G.AddItem(TitGr)
         Dim Bars As New MyBarre
         Bars.Groupe = 1
-        Bars.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+        Bars.TypeBarre = MyBarre.TypeDeBarre.Flat
         Bars.mBack = BackBarres.Clone
         Bars.mBack.Bord.IsBord = True
         Bars.mIsSchema = False
@@ -143,7 +143,7 @@ Partial Public Class ClasseKRO
         TitGr.Texte.MacroTexte = Titre
         G.AddItem(TitGr)
         Spli.Groupe = 1
-        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         Spli.mBack = BordCourbe1.Clone
         Spli.mBack.Interieur.IsBack = False
         Spli.Tension = 0

@@ -427,7 +427,7 @@ Public Sub GrDendo_Table(ByVal ResClassif As MyTable, ByVal NomGraph As String)
         ResCity.AddItem(ilgn)
     Next
 
-    Dim iPoint As New MyPoint
+    Dim iPoint As New Graph.MyPoint
     iPoint.Puce.Back = MyBackgrounds.Instance("BouleRouge")
     Dim Ecartement As Single = 4
 
