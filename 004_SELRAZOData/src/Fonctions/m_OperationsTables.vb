@@ -325,6 +325,7 @@ Public Module m_OperationsTables
                 Dif.RempliTab(var, True)
             Next i
             A.CloseTable()
+            B.CloseTable()
             Dif.RempliFin()
         End If
     End Sub
