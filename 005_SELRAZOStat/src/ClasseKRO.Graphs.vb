@@ -64,7 +64,7 @@ Partial Public Class ClasseKRO
             Xy.Add(Serie.T(i, 1))
         Next
         Spli.mSeries.Clear()
-        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xx)
+        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Datetime, "dd/MM/yyyy", "", Xx)
         Spli.mSeries.mSeries.Add(New MySerie(Legende, MyVariable.TypeDeVariable.Numeric, "0.00", "", Xy))
         Return Spli
     End Function
