@@ -186,7 +186,7 @@ Public Class ClasseREG
             ChDir(RepTemp) : Str = Dir("REG_*.*")
 
             While Str <> vbNullString
-                File.Delete(RepTemp & "\" & Str)
+                File.Delete(IO.Path.Combine(RepTemp, Str))
                 Str = Dir()
             End While
 
@@ -246,7 +246,7 @@ Public Class ClasseREG
             DeltaTemp = Now.Subtract(D)
 
             RaiseEvent InfoLog("")
-            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure REG, le traitement a pris : " + FormatIntervalTemps(DeltaTemp))
+            RaiseEvent InfoLog("NOTE:" & vbTab & "Fin de la procédure REG, le traitement a pris : " + Fonctions.FonctionsStat.FormatIntervalTemps(DeltaTemp))
         Else
             RaiseEvent InfoLog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure REG")
         End If
@@ -273,7 +273,7 @@ Public Class ClasseREG
                 If Indi.N = X.N Then
                     VarSorties.Add(CType(Indi.VariablesAttributs()(0).Clone(), MyVariable))
                 Else
-                    VarSorties.Add("", MyVariable.TypeDeVariable.Numerique, "0", "")
+                    VarSorties.Add("", MyVariable.TypeDeVariable.Numeric, "0", "")
                 End If
 
                 '-------------------------------------------------------
@@ -307,14 +307,14 @@ Public Class ClasseREG
 
                 ' Student t quantile at 0.975 with N - P degrees of freedom gives a two-sided 95 %
                 ' band; with N = 20 and P = 3 it is about 2.11.
-                Precision = CDbl(ProbInv(NomLoiProba.Proba_T, 0.975, X.N - X.P, 0, 30))
+                Precision = CDbl(ProbInv(NomLoiProba.T, 0.975, X.N - X.P, 0, 30))
                 For i = 1 To X.N
                     ' l'indice
                     If Indi.N = X.N Then
                         Str = Indi.CellSansClose(i, 1)
                         If MyVariable.IsTypeNumeric(VarSorties(0).mType) Then
                             If Len(Str) > 0 Then VarSorties(0).Valeur = Str
-                        ElseIf VarSorties(0).mType = MyVariable.TypeDeVariable.Texte Then
+                        ElseIf VarSorties(0).mType = MyVariable.TypeDeVariable.C Then
                             VarSorties(0).Valeur = Str
                         End If
                     Else
@@ -324,7 +324,7 @@ Public Class ClasseREG
                     'La valeur a expliquer
                     VarSorties(1).Valeur = CStr(CDbl(Y.CellSansClose(i, 1)))
 
-                    Str = YHat.CellSansClose(i, 1)
+                    Str = CStr(CelluleNum(YHat.CellSansClose(i, 1)))
                     ' La valeur predite et l'intervalle de confiance 95% 
                     VarSorties(2).Valeur = Str.Replace(".", ",")
                     ' The half-width uses SigReg alone, so every row gets the same band; with
@@ -333,7 +333,7 @@ Public Class ClasseREG
                     VarSorties(4).Valeur = CStr(CDbl(Str) + SigReg * Precision)
 
                     'Valeur des residus et
-                    L = CDbl(ui.CellSansClose(i, 1))
+                    L = CelluleNum(ui.CellSansClose(i, 1))
                     ' Leverage is the hat-matrix diagonal taken as an absolute value; the
                     ' divisions below need it to be below 1.
                     Levier = CDbl(CStr(Math.Abs(CDbl(Hii.CellSansClose(i, 1)))))
@@ -374,7 +374,7 @@ Public Class ClasseREG
             ResEst.NouveauFichier = FicEst
 
             Dim VarSorties As New MyVariables
-            VarSorties.Add("VARIABLE", MyVariable.TypeDeVariable.Texte, "", "Régresseurs", 256)
+            VarSorties.Add("VARIABLE", MyVariable.TypeDeVariable.C, "", "Régresseurs", 256)
 
             c1 = New MyVariable : c1.SetParams("ESTIME", "N", "0.00") : VarSorties.Add(c1)
             Cmp = New MyVariable : Cmp.SetParams("VARIANCE", "N", "0.000") : VarSorties.Add(Cmp)
@@ -384,20 +384,28 @@ Public Class ClasseREG
 
             For i = 1 To X.P
                 VarSorties(0).Valeur = X.NomVar(i)
-                VarSorties(1).Valeur = BHat.CellSansClose(i, 1)
+                VarSorties(1).Valeur = CStr(CelluleNum(BHat.CellSansClose(i, 1)))
                 ' The variance of an estimate is SigReg² times the matching diagonal entry of the
                 ' inverse saved by REG.
                 ST = (SigReg ^ 2) * CDbl(Tabinv.Cell(i, i))
                 VarSorties(2).Valeur = CStr(ST) : VarSorties(3).Valeur = CStr(Math.Sqrt(ST))
-                VarSorties(4).Valeur = CStr(Math.Abs(CDbl(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST))
+                VarSorties(4).Valeur = CStr(Math.Abs(CelluleNum(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST))
                 ' The P value is the complement of ProbT at |t| with N - P degrees of freedom.
-                VarSorties(5).Valeur = CStr(1 - ProbT(Math.Abs(CDbl(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST), X.N - X.P))
+                VarSorties(5).Valeur = CStr(1 - ProbT(Math.Abs(CelluleNum(BHat.CellSansClose(i, 1))) / Math.Sqrt(ST), X.N - X.P))
 
                 ResEst.RempliTab(VarSorties, True)
             Next
             ResEst.RempliFin()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Put_MatDansTable writes a zero as ",", so such a cell of a result table reads back as 0.
+    ''' </summary>
+    Private Shared Function CelluleNum(ByVal Cellule As String) As Double
+        If Cellule = "," Then Return 0
+        Return CDbl(Cellule)
+    End Function
 
     Public Sub FermeREG()
         X.CloseTable() : Xc.CloseTable() : XTemp.CloseTable()
@@ -494,8 +502,8 @@ Suivant:
         Next
 
         'Visu des resultats
-        Dim tbl As New MyVariables : tbl.Add("LISTEVAR", MyVariable.TypeDeVariable.Texte, "", "Liste des régresseurs", 512)
-        tbl.Add("R2", MyVariable.TypeDeVariable.Numerique, "0.000", "") : tbl.Add("SIGMA", MyVariable.TypeDeVariable.Numerique, "0.000", "")
+        Dim tbl As New MyVariables : tbl.Add("LISTEVAR", MyVariable.TypeDeVariable.C, "", "Liste des régresseurs", 512)
+        tbl.Add("R2", MyVariable.TypeDeVariable.Numeric, "0.000", "") : tbl.Add("SIGMA", MyVariable.TypeDeVariable.Numeric, "0.000", "")
 
         ' Model i lists the chosen columns in the order they entered; column 1, present in every
         ' model, is not named.
