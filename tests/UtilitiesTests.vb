@@ -80,6 +80,40 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub GrilleDePucesEditeLaCouleurDUnePuce()
+        DossierVide()
+        ' The bullet scheme dialog's grid: EditingColor may cancel; else the picker's colour, alpha
+        ' as opacity, goes to the bullet's fill and EndEditingColor hands on the edited bullet.
+        Dim Schema As New MySchemaPuce(False)
+        Schema.Add(New MyPuce)
+        Schema.Add(New MyPuce)
+        Dim Grille As New Selrazo.Utilities.Dessin.Colors.PuceGrid With {.Puces = Schema}
+        Dim Fin As Selrazo.Utilities.Dessin.Colors.EditPucesColorCancelEventArgs = Nothing
+        AddHandler Grille.EditingColor, Sub(s, e) e.Cancel = (e.ColorIndex = 0)
+        AddHandler Grille.EndEditingColor, Sub(s, e) Fin = e
+        Dim T As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms
+                                   Dim D = TryCast(F, Cyotek.Windows.Forms.ColorPickerDialog)
+                                   If D IsNot Nothing Then
+                                       D.Color = Color.FromArgb(128, Color.Red)
+                                       D.DialogResult = DialogResult.OK
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        T.Start()
+        Grille.EditColor(0)
+        Assert.Null(Fin)
+        Grille.EditColor(1)
+        T.Stop()
+        Assert.Equal(1, Fin.ColorIndex)
+        Assert.Same(Schema(1), Fin.Puce)
+        Assert.Equal(Color.Red.ToArgb, Color.FromArgb(255, Fin.Puce.Back.Interieur.Col1).ToArgb)
+        Assert.Equal(50, Fin.Puce.Back.Interieur.Opacite)
+    End Sub
+
+    <Fact>
     Public Sub StyleEnregistreDansLesPresetsEtRelu()
         Dim D As String = DossierVide()
         Dim B As New MyBord(False)

@@ -306,7 +306,7 @@ Partial Class SchemaBords
         Me.BordGrid1.Bord = MyBord1
         Me.BordGrid1.CellSize = New System.Drawing.Size(48, 48)
         Me.BordGrid1.Columns = 8
-        Me.BordGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.DoubleClick
+        Me.BordGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Both
         Me.BordGrid1.IsBord = False
         Me.BordGrid1.IsContextMenu = True
         Me.BordGrid1.Location = New System.Drawing.Point(3, 3)

@@ -324,7 +324,7 @@ Partial Class SchemaCouleurs
         Mybackground1.Nom = ""
         Me.ColorGrid1.Color = Mybackground1
         Me.ColorGrid1.Columns = 8
-        Me.ColorGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Advanced
+        Me.ColorGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Both
         Me.ColorGrid1.IsBord = False
         Me.ColorGrid1.Location = New System.Drawing.Point(3, 3)
         Me.ColorGrid1.Name = "ColorGrid1"

@@ -400,7 +400,7 @@ Partial Class SchemaFleches
         '
         Me.FlecheGrid1.CellSize = New System.Drawing.Size(48, 48)
         Me.FlecheGrid1.Columns = 8
-        Me.FlecheGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Inserting
+        Me.FlecheGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Both
         MyFleche1.HauteurCap = 20.0!
         MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.ToiRadiale
         MyInterieur1.BackDegradeSigma = 0.5!

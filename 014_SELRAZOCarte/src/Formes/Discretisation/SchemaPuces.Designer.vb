@@ -361,7 +361,7 @@ Partial Class SchemaPuces
         '
         Me.PuceGrid1.CellSize = New System.Drawing.Size(48, 48)
         Me.PuceGrid1.Columns = 8
-        Me.PuceGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Popup
+        Me.PuceGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Both
         Me.PuceGrid1.IsBord = False
         Me.PuceGrid1.IsContextMenu = True
         Me.PuceGrid1.Location = New System.Drawing.Point(3, 3)
