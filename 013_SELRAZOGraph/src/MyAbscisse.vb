@@ -392,7 +392,7 @@ Public Class MyAbscisse
             For Each rs As String In resources
                 If rs.ToUpper.StartsWith(Thisexe.GetName().Name.ToUpper + "." & GetNameSpace.ToUpper) And rs.ToUpper.EndsWith(".XML") Then
                     Dim rsname As String = rs.Remove(rs.Length - 4, 4)
-                    rsname = rsname.Remove(0, 10 + GetNameSpace.Length)
+                    rsname = rsname.Remove(0, Thisexe.GetName().Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(rsname)
                 End If
             Next
@@ -434,6 +434,16 @@ Public Class MyAbscisse
         Return mylist
     End Function
     Public Shared ImageListeImages As ArrayList
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyAbscisse(N).GetApercu(100, 100))
+        Next
+    End Sub
 
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim myArray As New List(Of Bitmap)
@@ -642,11 +652,11 @@ Public Class MyAbscisse
                 End If
             Next
         End If
-        mSerieBounds.Add(New MySerie("X", MyVariable.TypeDeVariable.Nombre, "0", "", myX))
-        mSerieBounds.Add(New MySerie("Y", MyVariable.TypeDeVariable.Nombre, "0", "", myY))
+        mSerieBounds.Add(New MySerie("X", MyVariable.TypeDeVariable.[Double], "0", "", myX))
+        mSerieBounds.Add(New MySerie("Y", MyVariable.TypeDeVariable.[Double], "0", "", myY))
 
-        mSerieBounds.Add(New MySerie("WIDTH", MyVariable.TypeDeVariable.Nombre, "0", "", myWidth))
-        mSerieBounds.Add(New MySerie("HEIGHT", MyVariable.TypeDeVariable.Nombre, "0", "", myHeight))
+        mSerieBounds.Add(New MySerie("WIDTH", MyVariable.TypeDeVariable.[Double], "0", "", myWidth))
+        mSerieBounds.Add(New MySerie("HEIGHT", MyVariable.TypeDeVariable.[Double], "0", "", myHeight))
 
         g.Restore(g_state)
         mtr.Dispose()

@@ -3,7 +3,7 @@ Imports System.Drawing.Text
 
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports System.Xml.XPath
@@ -487,7 +487,7 @@ Imports System.Xml.XPath
         Select Case Type
             Case IGraphItem.TypeItem.Cadre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyCadreProprietes(CType(Me, MyCadre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mCadre)
                     ' Only the frame asks its parent to redraw; for the other types the caller has
                     ' to refresh.
@@ -496,91 +496,121 @@ Imports System.Xml.XPath
                 End If
             Case IGraphItem.TypeItem.Label
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelProprietes(CType(Me, MyLabel))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mLabel)
                     Return True
                 End If
             Case IGraphItem.TypeItem.LabelAbscisse
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelAbscisseProprietes(CType(Me, MyLabelAbscisse))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mAbscisse)
                     Return True
                 End If
             Case IGraphItem.TypeItem.LabelOrdonnee
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelOrdonneeProprietes(CType(Me, MyLabelOrdonnee))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mOrdonnee)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Titre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLabelTitreProprietes(CType(Me, MyLabelTitre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mTitre)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Pie
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyPieProprietes(CType(Me, MyPie))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mPie)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Slice
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MySliceProprietes(CType(Me, MySlice))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mSlice)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Barre
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyBarreProprietes(CType(Me, MyBarre))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mBarre)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Radar
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyRadarProprietes(CType(Me, MyRadar))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mRadar)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Spline
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MySplineProprietes(CType(Me, MySpline))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mSpline)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Cercle
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyCercleProprietes(CType(Me, MyCercle))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mCercle)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Ligne
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyLigneProprietes(CType(Me, MyLigne))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mLigne)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Point
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyPointProprietes(CType(Me, MyPoint))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mPoint)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Abscisse
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyAbscisseProprietes(CType(Me, MyAbscisse))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mAbscisse)
                     Return True
                 End If
             Case IGraphItem.TypeItem.Ordonnee
                 Dim PropCad As New Selrazo.Graph.Formes.Proprietes.MyOrdonneeProprietes(CType(Me, MyOrdonnee))
-                If PropCad.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If PropCad.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(PropCad.mOrdonnee)
                     Return True
                 End If
 
         End Select
         Return False
+    End Function
+
+    ''' <summary>
+    ''' Preview of the item's style, as MyCadre draws its list: a copy of the item, with the
+    ''' sample series of its type when it holds no values, alone in a W by H graph without margins
+    ''' and fitted to its values. A frame is previewed as the frame of that graph.
+    ''' </summary>
+    Public Function GetApercu(ByVal W As Integer, ByVal H As Integer) As Bitmap
+        Dim Bmp As New Bitmap(Math.Max(W, 1), Math.Max(H, 1))
+        Dim G As Graphics = Graphics.FromImage(Bmp)
+        Dim GrAPH As New MyGraph
+        GrAPH.HasMarge = False
+        If Type = IGraphItem.TypeItem.Cadre Then
+            GrAPH.mItems.GetGraphItem(IGraphItem.TypeItem.Cadre).GetProprietesFrom(Me)
+        Else
+            Dim It As MyGraphItemFactory = CType(Clone(), MyGraphItemFactory)
+            If TypeOf It Is MyGraphItemSerie Then
+                Dim S As MyGraphItemSerie = CType(It, MyGraphItemSerie)
+                If S.mSeries.mX.Count = 0 And S.mSeries.mSeries.Count = 0 Then S.mSeries.SetDefaultSerie(Type)
+                Dim R As RectangleF = S.GetBoundsSeries
+                If R.Width > 0 And R.Height > 0 Then GrAPH.InitMinMax(R.Left - R.Width / 10, R.Top - R.Height / 10, R.Right + R.Width / 10, R.Bottom + R.Height / 10)
+            End If
+            GrAPH.AddItem(It)
+        End If
+        GrAPH.ReDraw(Bmp.Width, Bmp.Height)
+        GrAPH.Draw(G)
+        G.DrawRectangle(Pens.Gray, 0, 0, Bmp.Width - 1, Bmp.Height - 1)
+        G.Dispose()
+        GrAPH.ListeBMP.EffaceImageTemporaires()
+        Return Bmp
     End Function
 
 #Region "Events"
@@ -838,6 +868,109 @@ Imports System.Xml.XPath
             Case Else
         End Select
     End Sub
+
+    ''' <summary>
+    ''' Reads back what WriteBytes writes, from the 100-byte block at Index, and returns the index
+    ''' just past the record.
+    ''' </summary>
+    Public Function GetFromBytes(ByVal B() As Byte, ByVal Index As Integer) As Integer Implements IGraphItem.GetFromBytes
+        Dim I0 As Integer = Index
+        Groupe = BitConverter.ToInt32(B, I0 + 4)
+        Select Case Type
+            Case IGraphItem.TypeItem.Barre
+                CType(Me, MyBarre).mTypeBarre = BitConverter.ToInt16(B, I0 + 8)
+                CType(Me, MyBarre).mWidth = BitConverter.ToSingle(B, I0 + 10)
+                CType(Me, MyBarre).IsEmpile = MyConvert.GetBool(B(I0 + 14))(0)
+            Case IGraphItem.TypeItem.Radar
+                CType(Me, MyRadar).mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                CType(Me, MyRadar).mTypeRadar = B(I0 + 16)
+            Case IGraphItem.TypeItem.Cercle
+                CType(Me, MyCercle).mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+            Case IGraphItem.TypeItem.Pie
+                Dim F() As Boolean = MyConvert.GetBool(B(I0 + 22))
+                With CType(Me, MyPie)
+                    .mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                    .mEpaisseur3D = BitConverter.ToInt16(B, I0 + 16)
+                    .mExtrusion = BitConverter.ToInt16(B, I0 + 18)
+                    .mInclinaison3D = BitConverter.ToInt16(B, I0 + 20)
+                    .Is3D = F(0)
+                    .IsLabelIN = F(1)
+                    .IsLabelPCT = F(2)
+                End With
+            Case IGraphItem.TypeItem.Slice
+                Dim F() As Boolean = MyConvert.GetBool(B(I0 + 22))
+                With CType(Me, MySlice)
+                    .mR = CSng(BitConverter.ToDouble(B, I0 + 8))
+                    .mEpaisseur3D = BitConverter.ToInt16(B, I0 + 16)
+                    .mExtrusion = BitConverter.ToInt16(B, I0 + 18)
+                    .mInclinaison3D = BitConverter.ToInt16(B, I0 + 20)
+                    .Is3D = F(0)
+                    .IsLabelIN = F(1)
+                    .IsLabelPCT = F(2)
+                End With
+            Case IGraphItem.TypeItem.Cadre
+                CType(Me, MyCadre).oParent.MargeGaucheDroite = New Point(BitConverter.ToInt16(B, I0 + 8), BitConverter.ToInt16(B, I0 + 10))
+                CType(Me, MyCadre).oParent.MargeHautBas = New Point(BitConverter.ToInt16(B, I0 + 12), BitConverter.ToInt16(B, I0 + 14))
+            Case IGraphItem.TypeItem.Spline
+                CType(Me, MySpline).Tension = CSng(BitConverter.ToInt32(B, I0 + 8) / 100)
+        End Select
+        Back = MyInterieur.GetFromBytes(B, I0)
+        Bord = MyBord.GetFromBytes(B, I0)
+        Index = I0 + 100
+        If TypeOf Me Is ISerie Then
+            Dim S As ISerie = CType(Me, ISerie)
+            Index = S.Series.GetFromBytes(B, Index)
+            Index = S.PoliceAbscisses.GetFromBytes(B, Index)
+            Index = S.PoliceValeurs.GetFromBytes(B, Index)
+            Dim NomSchema As String = ""
+            Index = GetStringFromBytes(B, Index, NomSchema)
+            S.Schema = New Schemas.MySchemaCouleur(NomSchema)
+            Dim F() As Boolean = MyConvert.GetBool(B(Index))
+            S.IsAbscisseLabel = F(0)
+            S.IsValuesLabel = F(1)
+            S.IsSchema = F(2)
+            Index += 1
+        Else
+            Dim N As Integer = BitConverter.ToInt32(B, Index)
+            Index += 4
+            For i As Integer = 0 To N - 1
+                Dim Pt As New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                If i = 0 Then Coord1 = Pt
+                If i = 1 Then Coord2 = Pt
+                Index += 16
+            Next
+        End If
+        If TypeOf Me Is ILegende Then
+            Index = CType(Me, ISerie).Legende.GetFromBytes(B, Index)
+        End If
+        If TypeOf Me Is IPuceable Then
+            CType(Me, IPuceable).IsPoint = MyConvert.GetBool(B(Index))(0)
+            Index = CType(Me, IPuceable).Puce.GetFromBytes(B, Index + 1)
+        End If
+        If TypeOf Me Is MyLabelTitre Then
+            Index = CType(Me, MyLabelTitre).Texte.GetFromBytes(B, Index)
+        End If
+        If TypeOf Me Is ILabelAxe Then
+            CType(Me, ILabelAxe).RefValue = BitConverter.ToDouble(B, Index)
+            Index += 8
+        End If
+        Select Case Type
+            Case IGraphItem.TypeItem.Radar
+                Coord1 = New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                CType(Me, MyRadar).BackRadar = MyInterieur.GetFromBytes(B, Index + 16)
+                CType(Me, MyRadar).BordRadar = MyBord.GetFromBytes(B, Index + 16)
+                Index += 116
+            Case IGraphItem.TypeItem.Slice, IGraphItem.TypeItem.Pie
+                Coord1 = New PointF(CSng(BitConverter.ToDouble(B, Index)), CSng(BitConverter.ToDouble(B, Index + 8)))
+                Index += 16
+            Case IGraphItem.TypeItem.Cadre
+                CType(Me, MyCadre).Marge = MyConvert.GetBool(B(Index))(0)
+                CType(Me, MyCadre).mBackGround.Interieur = MyInterieur.GetFromBytes(B, Index + 1)
+                CType(Me, MyCadre).mBackGround.Bord = MyBord.GetFromBytes(B, Index + 1)
+                Index += 101
+        End Select
+        Return Index
+    End Function
 
     ''' <summary>
     ''' Reads the WriteStringBytes format: an Int16 character count, then two bytes per UTF-16

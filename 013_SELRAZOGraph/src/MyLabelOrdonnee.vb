@@ -38,7 +38,7 @@ Partial Public Class MyLabelOrdonnee
 
         'Police des ordonnées
         PoliceValeurs = New MyTexte("LabelAxe")
-        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.GAUCHEBAS
+        mPoliceValeurs.mPosText = MyTexte.TypePositionTexte.BasGauche
 
         mRefValue = 0
 
@@ -448,9 +448,7 @@ Partial Public Class MyLabelOrdonnee
                     'Il part dans l'assembly, à partir du répertoire enregistré
                     'dans la variable thisExe.GetName.Name ---> Nom complet de l'assembly
                     Dim IsName As String = object_name.Remove(object_name.Length - 4, 4)
-                    ' GetNameSpace is 15 characters long, so 25 leading characters are removed
-                    ' from the resource name after its ".xml" suffix is dropped.
-                    IsName = IsName.Remove(0, 10 + GetNameSpace.Length)
+                    IsName = IsName.Remove(0, thisExe.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(IsName)
                 End If
             Next
@@ -493,6 +491,16 @@ Partial Public Class MyLabelOrdonnee
         Next
         Return L
     End Function
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyLabelOrdonnee(N).GetApercu(100, 100))
+        Next
+    End Sub
 
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim L As New List(Of Bitmap)

@@ -19,8 +19,8 @@ Imports System.ComponentModel
 		If HasInit Then
 			' Lookup order: the style named in the config, then the built-in "Defaut" resource,
 			' and otherwise the current fresh settings are written out as "Defaut".
-			If NomExist(CONFIG.GRAPH.LabelTitre) Then
-				Dim l As MyLabelTitre = Open(CONFIG.GRAPH.LabelTitre)
+			If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelTitre) Then
+				Dim l As MyLabelTitre = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.LabelTitre)
 				If Not l Is Nothing Then
 					Me.Nom = l.Nom
 					GetProprietesFromOpen(l)
@@ -344,9 +344,9 @@ Imports System.ComponentModel
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-		If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-			If IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-				Dim d As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+		If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+			If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+				Dim d As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 				Dim res() As System.IO.FileInfo
 				' Récupération de tous les fichier .xml
 				res = d.GetFiles("*.xml")
@@ -421,17 +421,14 @@ Imports System.ComponentModel
 			For Each n As String In sc
 				If n.ToUpper.StartsWith(q.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And n.ToUpper().EndsWith(".XML") Then
 					Dim ne As String = n.Remove(n.Length - 4, 4)
-					' Strips the first 10 characters plus the namespace length from the resource
-					' name, which has already lost its 4-character extension. With "Graph.Titre."
-					' (12 characters) that removes 22 characters.
-					ne = ne.Remove(0, 10 + GetNameSpace.Length)
+					ne = ne.Remove(0, q.GetName.Name.Length + 1 + GetNameSpace.Length)
 					Liste.Add(ne)
 				End If
 			Next
 			'Lecture des fichiers du dossier init
-			If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-				If IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-					Dim d As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+			If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+				If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+					Dim d As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
 					Dim res() As System.IO.FileInfo
 					' Récupération de tous les fichier .xml
 					res = d.GetFiles("*.xml")
@@ -461,6 +458,16 @@ Imports System.ComponentModel
 		Next
 		Return NewList
 	End Function
+
+	''' <summary>
+	''' One 100 by 100 preview per style of Liste, in the same order.
+	''' </summary>
+	Private Shared Sub DrawListe()
+	    ImageListeImages = New List(Of Bitmap)
+	    For Each N As String In Liste
+	        ImageListeImages.Add(New MyLabelTitre(N).GetApercu(100, 100))
+	    Next
+	End Sub
 
 	Public Shared Function GetListeImages() As List(Of Drawing.Bitmap)
 		Dim l As New List(Of Drawing.Bitmap)
@@ -674,7 +681,7 @@ Imports System.ComponentModel
 		Dim sz As SizeF = Texte.GetSize
 		' When an automatic position is set, Coord1 is recomputed from the visible clip after
 		' drawing. Rect and later hit tests therefore use the recomputed position.
-		If mTexte.mPosText <> Utilities.Dessin.MyTexte.TypePositionTexte.Aucune Then
+		If mTexte.mPosText <> Utilities.Dessin.MyTexte.TypePositionTexte.Libre Then
 			Coord1 = mTexte.GetPositionTitre(Rectangle.Round(g.VisibleClipBounds))
 		End If
 		' The box is centred on Coord1 plus the offset. For example, Coord1 (200,30), offset (0,5)

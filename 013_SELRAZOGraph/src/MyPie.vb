@@ -40,7 +40,7 @@ Partial Public Class MyPie
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
         MyBase.New()
-        Back.Color1 = Color.Violet
+        Back.Col1 = Color.Violet
         Back.IsDegrade = False
         Bord.Color1 = Color.SteelBlue
         mSeries.SetDefaultSerie(Type)
@@ -48,8 +48,8 @@ Partial Public Class MyPie
         mR = 10
         mIsSchema = True
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Pie) Then
-                Dim G As MyPie = Open(CONFIG.GRAPH.Pie)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Pie) Then
+                Dim G As MyPie = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Pie)
                 If Not G Is Nothing Then
                     Me.Nom = G.Nom
                     Me.GetProprietesFromOpen(G)
@@ -364,8 +364,8 @@ Partial Public Class MyPie
     ''' Name matching is case-insensitive.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim drive As New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim drive As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim infos() As FileInfo
 
             infos = drive.GetFiles("*.xml")
@@ -440,15 +440,15 @@ Partial Public Class MyPie
                 If s.ToUpper.StartsWith(assem.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And s.ToUpper.EndsWith(".XML") Then
                     Dim str1 As String = s.Remove(s.Length - 4, 4)
                     'seulement qu'il veut la partie du milieu
-                    str1 = str1.Remove(0, 10 + GetNameSpace.Length)
+                    str1 = str1.Remove(0, assem.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(str1)
                 End If
             Next
 
             Dim infos() As FileInfo
             'User files
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim drive As New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim drive As New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 infos = drive.GetFiles("*.xml")
                 If infos.Length > 0 Then
                     For Each File As FileInfo In infos
@@ -474,6 +474,16 @@ Partial Public Class MyPie
         Next
         Return L
     End Function
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyPie(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     ''' <summary>
     ''' Clones are returned so callers may dispose them without touching the shared images.
     ''' </summary>
@@ -700,7 +710,7 @@ Partial Public Class MyPie
                             pp.AddLine(B2, B3)
                             ' Only the clone is darkened, so the slice's own background keeps its
                             ' colour for the top face and the legend.
-                            mBack.Interieur.Color1 = MyColor.Assombrir(mBack.Interieur.Color1, 100)
+                            mBack.Interieur.Col1 = MyColor.Assombrir(mBack.Interieur.Col1, 100)
                             mBack.Interieur.Draw(g, pp)
                             ' Excluding the outer wall from the clip stops walls drawn later,
                             ' belonging to other slices, from painting over it.

@@ -61,9 +61,9 @@ Imports Selrazo.Config.Déclarations
         ' "Defaut", and failing both the current state is written out as the user style
         ' "Defaut".
         If HasInit = True Then
-            If NomExist(CONFIG.GRAPH.Point) = True Then
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Point) = True Then
                 Dim P As MyPoint
-                P = Open(CONFIG.GRAPH.Point)
+                P = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Point)
                 If P IsNot Nothing Then
                     Me.Nom = P.Nom
                     GetProprietesFromOpen(P)
@@ -309,7 +309,7 @@ Imports Selrazo.Config.Déclarations
         Dim FileName As String
         Dim fs As FileStream
         Dim sw As StreamWriter
-        FileName = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+        FileName = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
         FileName += ".xml"
         fs = New FileStream(FileName, FileMode.Create)
         sw = New StreamWriter(fs)
@@ -373,7 +373,7 @@ Imports Selrazo.Config.Déclarations
             Pt.Nom = Nom
             Return Pt
         Else
-            Path = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+            Path = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
             Path = Path + ".xml"
             Pt = MyPoint.OpenPath(Path, Nom)
             If Pt IsNot Nothing Then
@@ -422,10 +422,10 @@ Imports Selrazo.Config.Déclarations
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
         ' Matching is case-insensitive on both the namespace prefix and the name. A matching
         ' file that fails to load through OpenPath counts as absent.
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-            If Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+            If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                 Dim DirInfo As DirectoryInfo
-                DirInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                DirInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim SubFiles As FileInfo()
                 SubFiles = DirInfo.GetFiles("*" + ".xml")
 
@@ -439,7 +439,7 @@ Imports Selrazo.Config.Déclarations
                             BaseName = BaseName.Substring(GetNameSpace().Length)
                             If BaseName.ToUpper = Nom.ToUpper Then
                                 Dim FileName As String
-                                FileName = Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
+                                FileName = Config.Fonctions.RenvoiFichier("COULEURS." + GetNameSpace() + Nom, "", False)
                                 FileName = FileName + ".xml"
                                 Dim tx As MyPoint
                                 tx = MyPoint.OpenPath(FileName, Nom)
@@ -512,15 +512,15 @@ Imports Selrazo.Config.Déclarations
                 If (S.ToUpper.StartsWith(current.GetName.Name.ToUpper + "." + GetNameSpace().ToUpper) _
                     And S.ToUpper.EndsWith(".XML")) Then
                     Dim F As String = S.Remove(S.Length - 4, 4)
-                    F = F.Remove(0, 10 + GetNameSpace().Length)
+                    F = F.Remove(0, current.GetName.Name.Length + 1 + GetNameSpace().Length)
                     Liste.Add(F)
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
-                If Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True Then
+                If Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
                     Dim DirInfo As DirectoryInfo
-                    DirInfo = New DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                    DirInfo = New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                     Dim SubFiles As FileInfo()
                     SubFiles = DirInfo.GetFiles("*" + ".xml")
 
@@ -552,6 +552,16 @@ Imports Selrazo.Config.Déclarations
         Next
         Return LC
     End Function
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyPoint(N).GetApercu(100, 100))
+        Next
+    End Sub
 
     Public Shared Function GetListeImages() As System.Collections.Generic.List(Of Bitmap)
         Dim LC As New System.Collections.Generic.List(Of Bitmap)
@@ -677,6 +687,24 @@ Imports Selrazo.Config.Déclarations
     ''' Puce.Back and Puce.Bounds are overwritten for each series and each point. They are saved
     ''' here and restored at the end so the configured style survives drawing.
     ''' </summary>
+    ''' <summary>
+    ''' The label of each point (mLabel, one per value) written at the point, in the values font.
+    ''' </summary>
+    Public Sub DrawValuesLabels(ByVal g As Graphics)
+        Dim GS As System.Drawing.Drawing2D.GraphicsState = g.Save()
+        g.TranslateTransform(RectCentre.Left, RectCentre.Top)
+        For Each kvp As DictionaryEntry In Me.mSeries.mSeries
+            Dim serie As MySerie = kvp.Value
+            If serie.IsNumeric And Me.mSeries.mX.IsNumeric Then
+                For k As Integer = 0 To Math.Min(serie.Count, Me.mSeries.mX.Count) - 1
+                    If serie(k).mIsMissing Or Me.mSeries.mX(k).mIsMissing Then Continue For
+                    Me.PoliceValeurs.Draw(g, Me.mSeries.mLabel.GetLabel(k), CInt(CoordX(CSng(Me.mSeries.mX(k).Valeur))), CInt(CoordY(CSng(serie(k).Valeur))))
+                Next
+            End If
+        Next
+        g.Restore(GS)
+    End Sub
+
     Public Sub DrawPoint(ByVal g As Graphics)
 
         Dim Back As MyBackground

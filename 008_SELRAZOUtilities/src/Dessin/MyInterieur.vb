@@ -174,8 +174,10 @@ Namespace Dessin
 
     ''' <summary>
     ''' True copies the catalogue entry "Defaut"; False keeps the field initialisers, as Clone needs.
+    ''' The icon of the fill starts empty.
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
+        mIcone = New MyBackIcone
         If HasInit Then
             Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item("Defaut")
             If B IsNot Nothing Then
@@ -959,7 +961,7 @@ Namespace Dessin
     Public Overrides Function IsInterne() As Boolean
         If Nom <> "" And IsNamed() Then
             Dim I As InternalEnum = InternalEnum.None
-            [Enum].TryParse(Nom, True, I)
+            If Not [Enum].TryParse(Nom, True, I) Then I = InternalEnum.None
             If I <> InternalEnum.None Then
                 Return True
             End If
