@@ -1,4 +1,5 @@
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Tableaux
 Imports Selrazo.Utilities.ManagerDocking

@@ -9,6 +9,7 @@ Imports Selrazo.cRGF93
 Imports Selrazo.Carte.Fonctions
 Imports Selrazo.Carte.Fonctions.EnregFichiers.GPX
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 
 Imports Selrazo.Carte.Couches.Traces
 Imports Selrazo.Carte.Couches.Graphiques

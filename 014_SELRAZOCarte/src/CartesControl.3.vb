@@ -70,7 +70,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property SelPoint As PointF
+    Public Property SelPoint As PointF Implements Selrazo.Carte.Base.Divers.ICarteControl.SelPoint
         Get
             Return mSelPoint
         End Get
@@ -79,7 +79,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property SizeControl As Size
+    Public Property SizeControl As Size Implements Selrazo.Carte.Base.Divers.ICarteControl.SizeControl
         Get
             Return Me.Size
         End Get
@@ -88,7 +88,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property IsLockZoom As Boolean
+    Public Property IsLockZoom As Boolean Implements Selrazo.Carte.Base.Divers.ICarteControl.IsLockZoom
         Get
             Return mIsLockZoom
         End Get
@@ -106,7 +106,7 @@ Partial Public Class CartesControl
         End Set
     End Property
 
-    Public Property Picture As PictureBox
+    Public Property Picture As PictureBox Implements Selrazo.Carte.Base.Divers.ICarteControl.Picture
         Get
             Return P
         End Get

@@ -54,12 +54,9 @@ Namespace Base
         Public mPolygones As MyGroupesPolygones
         Public mFlux As MyGroupesFlux
         Public mCercles As MyGroupesCercles
-        Public mObjets As MyGroupesObjets
-
-        Public LabelValeur As String
 
 
-        Public mEtiquettes As Couches.MyEtiquettes
+
 
 
         ''' <summary>

@@ -67,14 +67,8 @@ Namespace Base
 
         Public mGraphs As MyGraphs
         Public mRapportStat As MyRapportStatistiques
-        Public mIcones As MyIcones
 
 
-        Public IsBandeauIGN As Boolean
-        Public TexteBandeauIGN As String
-        Public PoliceBandeauIGN As Font
-        Public CouleurBandeauIGN As Color
-        Public OrientationBandeau As Fonctions.Orientation
 
 
 #End Region

@@ -251,34 +251,16 @@ Namespace Base
         <NonSerialisable()> _
         Public IsLock As Boolean
         '=================================================================================
-        Public mDem As MyDEM
-        Public mFiches As List(Of MyFiche)
-        Public mMeridiens As MyMeridiens
-        Public mParalleles As MyParalleles
-        Public mGlobe As MyGlobe
-        Public mCarte3D As MyCarte3D
 
-        Public mCarroyage As MyCarroyage
-        Public mTransform As MyTransforms
 
 
         '=================================================================================
         Public mIsCoucheVisible As Boolean
         Public mLabelCouche As String
-        Public LibelleCarte As String
-        Public IDCarte As String
         ' Niveau de la carte(pour tous les index du niveau)
-        Public NiveauCarte As Fonctions.NiveauCarte
-        Public NiveauDetail As Fonctions.NiveauCarte
-
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Public iAccel As Integer
 
 
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Public BMPFinal As MyBMPCalque
+
         Public IsTailleAuto2 As Boolean
         Public mValueType As Fonctions.TypeValeur
 
@@ -291,15 +273,6 @@ Namespace Base
         <NonSerialized()> _
         <NonSerialisable()> _
         Private m_CurrentSnapshot As Int32
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Private mUndoEnabled As Boolean
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Private mRedoEnabled As Boolean
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Private mLockSnapShot As Boolean
         'Bandeau IGN
         'parametres d'un schema
         Public mSchemaCouleur As String
@@ -308,9 +281,6 @@ Namespace Base
         Public mTypeDeSchema As TypeDeSchemaEnum
 
         'Info d'expiration
-        Public mIsComplet As Boolean
-        Public mIsEvaluation As Boolean
-        Public mIsExpire As Boolean
         'Stat
         Public Stat As Variables.MyStat
         'Info de la carte au moment du decoupage
@@ -319,7 +289,6 @@ Namespace Base
         'Coefficient d'agrandissement entre les bounds et la taille de l'image
         'Indique si la carte est reflechit
         '(-1 si reflechit verticalement)
-        Public IsReflected As Integer
 
         'Projection utilisée dans le cas des SHP (joue sur le repère
         Public mProjection As IProjection
@@ -353,7 +322,6 @@ Namespace Base
 
         'init dans SetContextArray (Cadre a dessiner)
 
-        Public onFiche As MyFiche
 
         <NonSerialized()> _
         <NonSerialisable()> _

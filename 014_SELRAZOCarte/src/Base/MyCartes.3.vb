@@ -97,11 +97,13 @@ Partial Public Class MyCartes
     End Function
 
     Sub New(ByVal UID As String)
-        MyBase.New(UID)
+        Me.New(True)
+        NomCouche = UID
     End Sub
 
     Sub New(pProjection As IProjection)
-        MyBase.New(pProjection)
+        Me.New(True)
+        mProjection = pProjection
 
     End Sub
 

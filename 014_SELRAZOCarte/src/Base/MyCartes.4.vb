@@ -473,6 +473,9 @@ Namespace Base
         Private m_UndoStack As List(Of UndoFile)
         ' Index pour se situer dans la liste
         Private m_CurrentSnapshot As Integer
+        Private mUndoEnabled As Boolean
+        Private mRedoEnabled As Boolean
+        Private mLockSnapShot As Boolean
 
 #End Region
 

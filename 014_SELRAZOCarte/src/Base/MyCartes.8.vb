@@ -1,5 +1,7 @@
 Imports Selrazo.Parseur
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalque = Selrazo.Carte.Base.Divers.MyBMPCalque
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 Imports System.IO
 Imports Selrazo.Carte.Base
 Imports Selrazo.Config

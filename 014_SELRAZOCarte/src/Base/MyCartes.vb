@@ -4,6 +4,8 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports Selrazo.Carte.Couches.Traces
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalque = Selrazo.Carte.Base.Divers.MyBMPCalque
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Couches
 Imports Selrazo.Carte.Couches.Geo
@@ -55,8 +57,42 @@ Partial Public Class MyCartes
     Public mIsUndoRedoPossible As Boolean
     Private mIsAsync As Boolean
 
-    Public mIsochrone As Couches.Isochrones.MyIsochrone
+    Public mIsochrone As Couches.Isochrones.MyIsochrones
     Public mImages As Couches.Images.MyImages
+
+    <NonSerialisable()> Public ListeBMP As MyBMPCalques
+    <NonSerialisable()> Public BMPFinal As MyBMPCalque
+    Public mEtiquettes As Couches.MyEtiquettes
+    Public mObjets As Couches.Objets.MyGroupesObjets
+    Public mIcones As Couches.Icones.MyIcones
+    Public mFiches As List(Of MyFiche)
+    Public onFiche As MyFiche
+    Public mDem As Formats.Externes.MyDEM
+    Public mMeridiens As MyMeridiens
+    Public mParalleles As MyParalleles
+    Public mGlobe As MyGlobe
+    Public mCarte3D As Couches.Carte3D.MyCarte3D
+    Public mCarroyage As Discretisation.MyCarroyage
+    Public mTransform As Transformations.MyTransforms
+
+    Public LabelValeur As String
+    Public LibelleCarte As String
+    Public IDCarte As String
+    Public NiveauCarte As Fonctions.NiveauCarte
+    Public NiveauDetail As Fonctions.NiveauCarte
+    Public IsBandeauIGN As Boolean
+    Public TexteBandeauIGN As String
+    Public PoliceBandeauIGN As Font
+    Public CouleurBandeauIGN As Color
+    Public OrientationBandeau As Fonctions.Orientation
+
+    <NonSerialisable()> Public iAccel As Integer
+    Public mIsComplet As Boolean
+    Public mIsEvaluation As Boolean
+    Public mIsExpire As Boolean
+    Public IsReflected As Integer
+    Public IsTreeQuadLoading As Boolean
+    Private mLockTreeQuadAsync As Boolean
 
 #End Region
 
@@ -64,6 +100,55 @@ Partial Public Class MyCartes
 
     Public Sub New()
         Me.New(True)
+    End Sub
+
+    ''' <summary>
+    ''' Creates the map's furniture and layer lists. With Init False (a clone in the making) the
+    ''' layer list gets no default layers and no handlers: the caller copies its own or calls
+    ''' InitialiseCalques(True).
+    ''' </summary>
+    Public Sub New(ByVal Init As Boolean)
+        MyBase.New()
+        mListeCouches = New MyListeCouches
+        mListeCouches.SetParentCarte(Me)
+        mFileIDs = New SELRAZO.Config.Index.MyRowIDArray
+        mBackGround = New MyCadreBackground
+        mBackGround.Oc = Me
+        mRasters = New MyGroupesRasters
+        mRasters.SetParentCarte(Me)
+        mOpenRaster = New MyOpenRaster
+        mOpenRaster.SetParentCarte(Me)
+        mDockManager = New MyDockManager
+        mDockManager.oC = Me
+        mEchelle = New MyEchelle
+        mEchelle.oC = Me
+        mFlecheNord = New MyFlecheNord
+        mFlecheNord.oC = Me
+        mTableaux = New MyTableaux
+        mTitre2 = New MyTitre2s
+        mEncart = New MyEncarts
+        mEncart.SetParentCarte(Me)
+        mTracesGPS = New MyTracesGPS
+        mGraphiques = New Couches.Graphiques.MyGraphiques
+        mIsochrone = New Couches.Isochrones.MyIsochrones
+        mImages = New Couches.Images.MyImages
+        mEtiquettes = New Couches.MyEtiquettes
+        mObjets = New Couches.Objets.MyGroupesObjets
+        mIcones = New Couches.Icones.MyIcones
+        mFiches = New List(Of MyFiche)
+        onFiche = New MyFiche
+        mMeridiens = New MyMeridiens
+        mParalleles = New MyParalleles
+        mGlobe = New MyGlobe
+        mCarte3D = New Couches.Carte3D.MyCarte3D
+        mCarroyage = New Discretisation.MyCarroyage
+        mTransform = New Transformations.MyTransforms
+        PoliceBandeauIGN = New Font("Arial", 8)
+        CouleurBandeauIGN = Color.Black
+        IsReflected = 1
+        ListeBMP = New MyBMPCalques
+        ListeBMP.SetParent(Me)
+        If Init Then InitialiseCalques(True)
     End Sub
 
     ''' <summary>

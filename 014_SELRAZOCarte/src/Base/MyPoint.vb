@@ -413,11 +413,11 @@ Public Class MyPoint
     ''' </summary>
     Protected Sub New(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
         Me.New()
-        Serialisation.MySerialiseur.SetValues(Me, info)
+        MySerialiseur.SetValues(Me, info)
     End Sub
 
     Public Sub GetObjectData(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-        Serialisation.MySerialiseur.GetValues(Me, info)
+        MySerialiseur.GetValues(Me, info)
     End Sub
 
 End Class

@@ -53,7 +53,7 @@ Partial Public MustInherit Class MyCoucheFactory
     End Sub
 
 
-    Private mOpacite As Integer
+    Protected mOpacite As Integer
 
     ''' <summary>
     ''' Setting propagates the value to each base-layer bitmap present in Carte.ListeBMP. Missing

@@ -15,6 +15,28 @@ Namespace Couches
         Implements Base.Divers.IAttributable
         Implements Base.Divers.IRequetable
 
+        Public mSelectedIDs As MyRowIDArray
+        Public mInterval As Base.Discretisation.MyIntervals
+        Public mValeurIndex As Integer
+        Public mProjection As IProjection
+        Public Stat As Base.Variables.MyStat
+        Private mLengendable As Boolean
+        Private mMaxWidthObjects, mMinWidthObjects As Single
+        Private mLQE, mLQEDraw, mLTE As Hashtable
+        Private mEtiquetteInterval As String
+        Private mGraphs As Diagrammes.MyGraphs
+        Private mIDIndex As Integer
+        Private mIDIndexIndex As MyIndex
+        Private mTaSELRAZO As Selrazo.Data.MyTable
+        Private mLibTaSELRAZO, mNomFicTaSELRAZO, mPathTaSELRAZO As String
+        Private mRapportStat As Rapports.MyRapportStatistiques
+        Private mSchemaBordure, mSchemaCouleur, mSchemaFleche, mSchemaPuce As String
+        Private mTreeQuad As MyQuadTripointIndex(Of IQuadObject)
+        Private mTypeDeSchema As Base.Divers.TypeDeSchemaEnum
+        Private mValueType As Fonctions.TypeValeur
+        Private mVars As Base.Variables.MyVariables
+        Private mDV As Selrazo.Data.Formes.Database.DatabaseDonneeView
+
         ''' <summary>
         ''' The three hashtables are keyed by label ID. LTE holds sort lists, LQEDraw the indexes
         ''' queried while drawing, and LQE the other quad index built per label.
@@ -52,12 +74,12 @@ Namespace Couches
         Public Property Etiquettes() As MyEtiquettes Implements Base.Divers.IEtiquettable.Etiquettes
             Get
                 If Not Carte Is Nothing Then
-                    Return Carte.Etiquettes
+                    Return Carte.mEtiquettes
                 End If
             End Get
             Set(ByVal Value As MyEtiquettes)
                 If Not Carte Is Nothing Then
-                    Carte.Etiquettes = Value
+                    Carte.mEtiquettes = Value
                 End If
             End Set
         End Property

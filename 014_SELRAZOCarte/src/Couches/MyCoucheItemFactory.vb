@@ -34,6 +34,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
     Private mIsMissing As Boolean
     Private mIndexPostionDansFichier As Integer
     Private mGroupes As MyStringArray
+    Public oParent As MyCoucheFactory
     Public Property IsMissing() As Boolean
         Get
             Return mIsMissing

@@ -34,8 +34,6 @@ Public Class MyCarroyage
 
     <NonSerialized(), NonSerialisable()> Private ListeCouleursDiscretes As New ArrayList
 
-    <NonSerialized(), NonSerialisable()> Public Oc As MyCartes
-
     Public mType As MyCarroyage.TypeDeLissage = MyCarroyage.TypeDeLissage.FluideOnePass
 
     Public Sub New()

@@ -15,6 +15,9 @@ Partial Public Class MyCarroyage
 	Public IsAffiche As Boolean=False
 	<NonSerialized()> <NonSerialisable()> Public HCell As New HashtableMyCell
 	<NonSerialized()> <NonSerialisable()> Private ListeCouleursDiscretes As New ArrayList
+	<NonSerialized(), NonSerialisable()> Public Oc As MyCartes
+	Public Sub New()
+	End Sub
 	''' <summary>
 	''' The value is passed as MyLissageCouleurs.TypeDeLissage by its underlying number, so member
 	''' order must match that enum.

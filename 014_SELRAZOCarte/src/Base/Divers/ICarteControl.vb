@@ -59,6 +59,10 @@ Public Interface ICarteControl
     Sub Redo()
     Sub Refresh()
     Property SelectedTrace() As Couches.Traces.MyTraceGPS
+    Property Picture() As PictureBox
+    Property SelPoint() As PointF
+    Property SizeControl() As Size
+    Property IsLockZoom() As Boolean
     Sub Undo()
 End Interface
 

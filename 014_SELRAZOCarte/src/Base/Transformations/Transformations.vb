@@ -100,12 +100,12 @@ Namespace Base.Transformations
 			Me.New()
 			' Must stay paired with GetObjectData: the same item type and flags on both sides, or
 			' saved chains will not read back.
-			Selrazo.Carte.Serialisation.MySerialiseur.SetValues(Me, info, GetType(MyTransform), True, False)
+			MySerialiseur.SetValues(Me, info, GetType(MyTransform), True, False)
 		End Sub
 
 		'implementation of ISerializable
 		Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
-			Selrazo.Carte.Serialisation.MySerialiseur.GetValues(Me, info, GetType(MyTransform), True, False)
+			MySerialiseur.GetValues(Me, info, GetType(MyTransform), True, False)
 		End Sub
 
 	End Class
@@ -196,12 +196,12 @@ Namespace Base.Transformations
 
 		Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
 			Me.New()
-			Selrazo.Carte.Serialisation.MySerialiseur.SetValues(Me, info)
+			MySerialiseur.SetValues(Me, info)
 		End Sub
 
 		'implementation of ISerializable
 		Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
-			Selrazo.Carte.Serialisation.MySerialiseur.GetValues(Me, info)
+			MySerialiseur.GetValues(Me, info)
 		End Sub
 
 	End Class

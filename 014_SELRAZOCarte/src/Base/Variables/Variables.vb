@@ -171,11 +171,11 @@ Namespace Base.Variables
 
         Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
             Me.New()
-            Carte.Serialisation.MySerialiseur.SetValues(CType(Me, Object), info)
+            MySerialiseur.SetValues(CType(Me, Object), info)
         End Sub
 
         Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Carte.Serialisation.MySerialiseur.GetValues(CType(Me, Object), info)
+            MySerialiseur.GetValues(CType(Me, Object), info)
         End Sub
 
     End Class

@@ -726,13 +726,13 @@ Partial Public Class MyEncart
         ' Runs the default constructor first, so the field initialisers create BackEncart and
         ' BackOrigine before the stored values are applied.
         Me.New()
-        Serialisation.MySerialiseur.SetValues(Me, info)
+        MySerialiseur.SetValues(Me, info)
     End Sub
     Public Sub GetObjectData( _
       ByVal info As System.Runtime.Serialization.SerializationInfo, _
       ByVal context As System.Runtime.Serialization.StreamingContext) _
       Implements System.Runtime.Serialization.ISerializable.GetObjectData
-        Serialisation.MySerialiseur.GetValues(Me, info)
+        MySerialiseur.GetValues(Me, info)
     End Sub
 #End Region
 

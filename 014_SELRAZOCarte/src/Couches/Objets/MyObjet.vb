@@ -262,11 +262,11 @@ Namespace Couches.Objets
         Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
             Me.New()
             Dim Obj As Object = Me
-            Serialisation.MySerialiseur.SetValues(Obj, info, GetType(MyObjet), True, False)
+            MySerialiseur.SetValues(Obj, info, GetType(MyObjet), True, False)
         End Sub
 
         Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Serialisation.MySerialiseur.GetValues(Me, info, GetType(MyObjet), True, False)
+            MySerialiseur.GetValues(Me, info, GetType(MyObjet), True, False)
         End Sub
 
     End Class
@@ -537,11 +537,11 @@ Namespace Couches.Objets
         Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
             Me.New()
             Dim Obj As Object = Me
-            Serialisation.MySerialiseur.SetValues(Obj, info)
+            MySerialiseur.SetValues(Obj, info)
         End Sub
 
         Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
-            Serialisation.MySerialiseur.GetValues(Me, info)
+            MySerialiseur.GetValues(Me, info)
         End Sub
 
     End Class

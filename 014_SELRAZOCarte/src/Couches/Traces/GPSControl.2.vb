@@ -35,7 +35,7 @@ Partial Public Class GPSControl
     Implements Selrazo.Carte.Base.Divers.ICarteControl, IBarreSymboleControl
 
 
-    Public Property IsLockZoom() As Boolean
+    Public Property IsLockZoom() As Boolean Implements ICarteControl.IsLockZoom
         Get
             Return mIsLockZoom
         End Get
@@ -43,7 +43,7 @@ Partial Public Class GPSControl
             mIsLockZoom = value
         End Set
     End Property
-    Public Property Picture() As System.Windows.Forms.PictureBox
+    Public Property Picture() As System.Windows.Forms.PictureBox Implements ICarteControl.Picture
         Get
             Return P
         End Get
@@ -51,7 +51,7 @@ Partial Public Class GPSControl
             P = value
         End Set
     End Property
-    Public Property SelPoint() As System.Drawing.PointF
+    Public Property SelPoint() As System.Drawing.PointF Implements ICarteControl.SelPoint
         Get
             Return mSelPoint
         End Get
@@ -59,7 +59,7 @@ Partial Public Class GPSControl
             mSelPoint = value
         End Set
     End Property
-    Public Property SizeControl() As System.Drawing.Size
+    Public Property SizeControl() As System.Drawing.Size Implements ICarteControl.SizeControl
         Get
             Return Size
         End Get
