@@ -15,6 +15,7 @@ Imports Selrazo.Parseur
 Partial Public Class MyCartogram
     Public IsInit As Boolean = False
     Public mCC As CartesControl
+    Public mIA As MyCoucheFactory
     Public LastDisplacement As New ArrayList
     Public mWeight As String
     Public Voisins As New ArrayList

@@ -307,6 +307,16 @@ Namespace Base
             Return GetTransformedParent2(Rapport)
         End Function
 
+        ''' <summary>
+        ''' The copy shown by the zoom window's thumbnail: scaled to fit Width x Height, with all
+        ''' its layers drawn at that size (the thumbnail draws its first tile).
+        ''' </summary>
+        Public Function GetTransformedParentForVignetteZoom(ByVal Width As Integer, ByVal Height As Integer) As ICarte
+            Dim C As ICarte = GetTransformedParent2(Width, Height)
+            C.ReDrawSansBMPFinal(C.GetWidth, C.GetHeight)
+            Return C
+        End Function
+
 
         'le control est actif ou bien il s'agit d'une carte fictive qui ne connait pas de contrôle
 #Region "Gestion de la progress bar"

@@ -675,7 +675,7 @@ Namespace Couches
         End Function
 
         ''' <summary> Ouvre une boite de sélection de variable si la variable Pathtable prend des valeurs fonction et affecte la variable au calque. </summary>
-        Public Sub OuvreValeurFonction(ByVal Path As String, ByVal IndexID As Integer, ByVal Redessine As Boolean)
+        Public Sub OuvreValeurFonction(ByVal Path As String, ByVal IndexID As Integer, ByVal Redessine As Boolean) Implements IAttributable.OuvreValeurFonction
             Dim Tb As New MyTable
             Tb.Fichier = Path
             ' Only a table with attribute variables leads to the dialog.
@@ -702,7 +702,7 @@ Namespace Couches
 
         ''' <summary>Joint la table au calque par son identifiant et applique la variable de valeur.</summary>
         ''' <param name="Path">Chemin de la table à ouvrir.</param>
-        Public Sub OuvreValeur(ByVal Path As String, ByVal iID As Integer, ByVal iVal As Integer, ByVal Redessine As Boolean)
+        Public Sub OuvreValeur(ByVal Path As String, ByVal iID As Integer, ByVal iVal As Integer, ByVal Redessine As Boolean) Implements IAttributable.OuvreValeur
             Dim TbTp As New MyTable
             TbTp.Fichier = Path
 

@@ -25,7 +25,7 @@ Namespace Couches
         Private mLQE, mLQEDraw, mLTE As Hashtable
         Private mEtiquetteInterval As String
         Private mGraphs As Diagrammes.MyGraphs
-        Private mIDIndex As Integer
+        Public mIDIndex As Integer
         Private mIDIndexIndex As MyIndex
         Private mTaSELRAZO As Selrazo.Data.MyTable
         Private mLibTaSELRAZO, mNomFicTaSELRAZO, mPathTaSELRAZO As String

@@ -59,6 +59,8 @@ Public Interface IAttributable
     Sub RedrawIABase()
     Sub RedrawIA()
     Sub RedrawIA(ByVal MovableOnly As Boolean)
+    Sub OuvreValeur(ByVal Path As String, ByVal iID As Integer, ByVal iVal As Integer, ByVal Redessine As Boolean)
+    Sub OuvreValeurFonction(ByVal Path As String, ByVal IndexID As Integer, ByVal Redessine As Boolean)
     Sub AddVariable(ByVal Var As Parseur.MyVariable)
     Sub SetIDVar(ByVal NomVar As String)
     Sub ChangeNomVariable(ByVal OldVar As String, ByVal NewVar As String)

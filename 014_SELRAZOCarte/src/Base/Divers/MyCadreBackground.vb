@@ -317,6 +317,24 @@ Namespace Base.Divers
         End Sub
 
         ''' <summary>
+        ''' Preview of the 3D effect in a W x H box: a sample zone on the map background, with its
+        ''' shadow drawn EpEffect times one pixel further, in ColEffect at OpaciteEffect percent.
+        ''' </summary>
+        Public Sub DrawApercuEffet3D(ByVal g As Graphics, ByVal W As Integer, ByVal H As Integer)
+            Dim Zone As New Rectangle(W \ 4, H \ 4, W \ 2, H \ 2)
+            g.Clear(Color.White)
+            If Is3DEffect Then
+                Using Ombre As New SolidBrush(Color.FromArgb(CInt(255 * OpaciteEffect / 100), ColEffect))
+                    For i As Integer = 1 To EpEffect
+                        g.FillEllipse(Ombre, New Rectangle(Zone.X + i, Zone.Y + i, Zone.Width, Zone.Height))
+                    Next
+                End Using
+            End If
+            g.FillEllipse(Brushes.LightGray, Zone)
+            g.DrawEllipse(Pens.Black, Zone)
+        End Sub
+
+        ''' <summary>
         ''' The path holds the plain CadreDessin rectangle, with no rounded corners.
         ''' </summary>
         Public Function GetRoundedRectPath() As Drawing2D.GraphicsPath

@@ -1773,6 +1773,16 @@ Namespace Couches.Traces
             Return GetTransformedParent2(R)
         End Function
 
+        ''' <summary>
+        ''' The copy shown by the zoom window's thumbnail: scaled to fit Width x Height, with all
+        ''' its layers drawn at that size (the thumbnail draws its first tile).
+        ''' </summary>
+        Public Function GetTransformedParentForVignetteZoom(ByVal Width As Integer, ByVal Height As Integer) As ICarte
+            Dim C As ICarte = GetTransformedParent2(Width, Height)
+            C.ReDrawSansBMPFinal(C.GetWidth, C.GetHeight)
+            Return C
+        End Function
+
         Public Sub onProgressInfoText(ByVal text As String) Implements ICarte.onProgressInfoText
             If Me.mP IsNot Nothing Then
                 Me.mP.ProgressInfoText(text)
