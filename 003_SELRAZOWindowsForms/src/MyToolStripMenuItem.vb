@@ -14,7 +14,7 @@ Public Class MyToolStripMenuItem
         MyBase.New(text, Nothing, onClick, shortcut)
         ImageString = Strbmp
     End Sub
-    Sub New(lang As MyLangueItem, onClick As System.EventHandler, shortcut As System.Windows.Forms.Keys)
+    Sub New(lang As MyLangueItem, Optional onClick As System.EventHandler = Nothing, Optional shortcut As System.Windows.Forms.Keys = Keys.None)
         MyBase.New(lang.ToString, Nothing, onClick, shortcut)
         ImageString = lang.ImageString
         If Not String.IsNullOrEmpty(lang.Key) Then
@@ -40,7 +40,7 @@ Public Class MyToolStripMenuItem
 
 
     End Sub
-    Sub New(ByVal text As String, onClick As System.EventHandler, shortcut As System.Windows.Forms.Keys)
+    Sub New(ByVal text As String, onClick As System.EventHandler, Optional shortcut As System.Windows.Forms.Keys = Keys.None)
         MyBase.New(text, Nothing, onClick, shortcut)
 
     End Sub

@@ -143,8 +143,8 @@ Partial Public Class CartesControl
             Case Fonctions.TypeDeParent.Flux
                 Dim f As New MyFleche(False)
                 f.Interieur.IsBack = True
-                f.Interieur.Color1 = Color.Red
-                f.Interieur.Color2 = Color.Yellow
+                f.Interieur.Col1 = Color.Red
+                f.Interieur.Col2 = Color.Yellow
                 f.Interieur.Opacite = 50
                 f.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.YElliptique
 

@@ -663,11 +663,11 @@ Partial Public Class CartesControl
     Private Function DrawFlecheHorizontale(ByVal g As Graphics, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal IsLeft As Boolean)
         Dim fl As New MyFleche
         If IsLeft Then
-            fl.Interieur.Color1 = Color.SteelBlue
-            fl.Interieur.Color2 = Color.Transparent
+            fl.Interieur.Col1 = Color.SteelBlue
+            fl.Interieur.Col2 = Color.Transparent
         Else
-            fl.Interieur.Color2 = Color.SteelBlue
-            fl.Interieur.Color1 = Color.Transparent
+            fl.Interieur.Col2 = Color.SteelBlue
+            fl.Interieur.Col1 = Color.Transparent
         End If
         fl.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         fl.Interieur.IsDegrade = True
@@ -681,11 +681,11 @@ Partial Public Class CartesControl
     Private Function DrawFlecheVerticale(ByVal g As Graphics, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal IsUp As Boolean)
         Dim fl As New MyFleche
         If IsUp Then
-            fl.Interieur.Color1 = Color.SteelBlue
-            fl.Interieur.Color2 = Color.Transparent
+            fl.Interieur.Col1 = Color.SteelBlue
+            fl.Interieur.Col2 = Color.Transparent
         Else
-            fl.Interieur.Color2 = Color.SteelBlue
-            fl.Interieur.Color1 = Color.Transparent
+            fl.Interieur.Col2 = Color.SteelBlue
+            fl.Interieur.Col1 = Color.Transparent
         End If
         fl.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         fl.Interieur.IsDegrade = True

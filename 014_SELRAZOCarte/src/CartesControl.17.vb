@@ -27,6 +27,16 @@ Imports Selrazo.Windows.Forms
 Imports Selrazo.Editeur
 Imports Selrazo.Carte.Traitements
 Imports Selrazo.Graph
+Imports Selrazo.Parseur.GeoProjections
+Imports Selrazo.Config.Index
+Imports Selrazo.Carte.Formes.Transformations
+Imports Selrazo.Carte.Formes.Dessin.Cartes
+Imports Selrazo.Carte.Formes.Dessin.Points
+Imports Selrazo.Carte.Formes.Dessin.Polygones
+Imports Selrazo.Carte.Formes.Dessin.Cercles
+Imports Selrazo.Carte.Formes.Dessin.Reseaux
+Imports Selrazo.Carte.Formes.Dessin.Flux
+Imports MyCercle = Selrazo.Carte.Couches.MyCercle
 Partial Public Class CartesControl
     Inherits System.Windows.Forms.UserControl
     Implements ICarteControl

@@ -135,6 +135,14 @@ Partial Public Class CartesControl
     '''Afficher les boutons d'un titre sur le control Pbox.
     ''' </summary>
     ''' <param name="Titre">Text des boutons devant être affichés.</param>
+    ''' <summary>
+    ''' Shows the band, or hides it when it is shown: the toolbar menu entries toggle their band.
+    ''' </summary>
+    Public Sub AfficherBarreOutils(ByVal B As Utilities.Symboles.MySymboleButtonBand)
+        B.Visible = Not B.Visible
+        BarresChanged()
+    End Sub
+
     Public Sub AfficherBarreOutils(ByVal Titre As String)
 
         Dim I As Integer
@@ -206,7 +214,7 @@ Partial Public Class CartesControl
         Dim sbr As Utilities.Symboles.MySymboleButtonBand
         For I = 0 To mSymbolesButtonBandXml.Count - 1
             sbr = mSymbolesButtonBandXml.Item(I)
-            If sbr.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ManualFloat Then
+            If sbr.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Zoom Then
                 ' Converts the zoom factor to a percentage for the ManualFloat bands only, e.g.
                 ' 1.5 shows as 150.
                 sbr.SetZoomValue(Me.mCarte.ZoomFactor * 100)
@@ -221,7 +229,7 @@ Partial Public Class CartesControl
         Dim sbr As Utilities.Symboles.MySymboleButtonBand
         For I = 0 To mSymbolesButtonBandXml.Count - 1
             sbr = mSymbolesButtonBandXml.Item(I)
-            If sbr.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ManualFloat Then
+            If sbr.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Zoom Then
                 ' Replaces the value list of the band's first item before the display is synced,
                 ' so each ManualFloat band must hold at least one item.
                 sbr.Item(0).mValueArray = L
@@ -372,9 +380,9 @@ Partial Public Class CartesControl
 
         ' A simple button returns to the main mode. A ManualFloat band zooms straight to the value
         ' it reports.
-        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ButtonSimple Then
+        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Deplacement Then
             PassageModeMain()
-        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ManualFloat Then
+        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Zoom Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Zoom)
             Z.ZoomTo(value, True)
             Z.Dispose()
@@ -384,7 +392,7 @@ Partial Public Class CartesControl
 
     Public Sub SymboleButtonBand_ClickLeft(Sender As Utilities.Symboles.MySymboleButtonBand, value As Double) Handles mSymbolesButtonBandXml.ClickLeft
 
-        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ButtonSimple Then
+        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Deplacement)
             ' Pans by a quarter of the map width, e.g. a width of 800 moves by 200. Left is +X and
             ' right is -X. The MyZoom is created for this one move and disposed at once.
@@ -396,7 +404,7 @@ Partial Public Class CartesControl
 
     Public Sub SymboleButtonBand_ClickRight(Sender As Utilities.Symboles.MySymboleButtonBand, value As Double) Handles mSymbolesButtonBandXml.ClickRight
 
-        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ButtonSimple Then
+        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Deplacement)
             Z.MoveTo(New Point(-mCarte.mWidth / 4, 0), True)
             Z.Dispose()
@@ -406,13 +414,13 @@ Partial Public Class CartesControl
 
     Public Sub SymboleButtonBand_ClickUp(Sender As Utilities.Symboles.MySymboleButtonBand, value As Double) Handles mSymbolesButtonBandXml.ClickUp
 
-        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ButtonSimple Then
+        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Deplacement)
             ' Pans by a quarter of the map height. Up is +Y and down is -Y. On a ManualFloat band
             ' the arrow zooms to the value instead.
             Z.MoveTo(New Point(0, mCarte.mHeight / 4), True)
             Z.Dispose()
-        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ManualFloat Then
+        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Zoom Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Zoom)
             Z.ZoomTo(value, True)
             Z.Dispose()
@@ -422,11 +430,11 @@ Partial Public Class CartesControl
 
     Public Sub SymboleButtonBand_ClickDown(Sender As Utilities.Symboles.MySymboleButtonBand, value As Double) Handles mSymbolesButtonBandXml.ClickDown
 
-        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ButtonSimple Then
+        If Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Deplacement)
             Z.MoveTo(New Point(0, -mCarte.mHeight / 4), True)
             Z.Dispose()
-        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.ManualFloat Then
+        ElseIf Sender.mType = Utilities.Symboles.MySymboleButtonBand.TypeBarres.Zoom Then
             Dim Z As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Zoom)
             Z.ZoomTo(value, True)
             Z.Dispose()

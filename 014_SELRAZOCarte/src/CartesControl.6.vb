@@ -130,7 +130,7 @@ Partial Public Class CartesControl
         P0 = mCarte.GetReelCoordonneesFromPTPBox(0, 0)
         P1 = mCarte.GetReelCoordonneesFromPTPBox(P.Width, P.Height)
         Proj = GeoProjections.Declarations.Projections.ProjByID(1000)
-        Proj.TypeCoord = GeoProjections.IProjection.TypeCoordonnees.LongLat
+        Proj.TypeCoord = GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         P0 = P0.GetTransfromProjection(mCarte.Projection, Proj)
         P1 = P1.GetTransfromProjection(mCarte.Projection, Proj)
         Return New MyRectangleF(P0, P1)

@@ -94,7 +94,7 @@ Partial Public Class CartesControl
                 ' The stored route points are read in projection 1019 with radian coordinates and
                 ' converted to the map projection before being saved.
                 Proj = GeoProjections.Declarations.Projections.ProjByID(1019)
-                Proj.TypeCoord = IProjection.TypeCoordonnees.Radians
+                Proj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 NewReseau.Projection = mCarte.Projection
                 Dim Noeud As Integer = 1
                 Dim LngMaxOri As Integer = 0

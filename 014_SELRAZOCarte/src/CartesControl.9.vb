@@ -677,7 +677,7 @@ Partial Public Class CartesControl
                 For Each r As DictionaryEntry In .Flux
                     f = r.Value
                     Déclarations.CONFIG.CARTE.SchemaCouleurDefautFlux = f.SchemaDeCouleurs
-                    Déclarations.CONFIG.CARTE.FLUXCouleur = f.Back.Interieur.Color1
+                    Déclarations.CONFIG.CARTE.FLUXCouleur = f.Back.Interieur.Col1
                     Déclarations.CONFIG.CARTE.FLUXLargeurMax = CInt(f.Back.Bord.DWidth1)
                     Déclarations.CONFIG.CARTE.FLUXLargeurMin = CInt(f.Back.Bord.DWidth2)
                     Déclarations.CONFIG.CARTE.FLUXEndCap = CInt(f.EndCap)

@@ -206,9 +206,9 @@ Public Class MyCalque
         ' The height is set before drawing so the option lines fit the current expanded state.
         Me.SetHeightFromObject()
         If IsTemp Then
-            e.Graphics.Clear(mBMPCalque.Back.Interieur.Color2)
+            e.Graphics.Clear(mBMPCalque.Back.Interieur.Col2)
             If Not Me.mBMPCalque Is Nothing Then
-                VisibleCheck2.BackColor = mBMPCalque.Back.Interieur.Color2
+                VisibleCheck2.BackColor = mBMPCalque.Back.Interieur.Col2
             End If
         ElseIf IsActive Then
             ' The active row uses a fixed named fill instead of the layer's own background so it
@@ -226,7 +226,7 @@ Public Class MyCalque
             End If
             GP.Dispose()
             If Not Me.mBMPCalque Is Nothing Then
-                VisibleCheck2.BackColor = mBMPCalque.Back.Interieur.Color1
+                VisibleCheck2.BackColor = mBMPCalque.Back.Interieur.Col1
             End If
         End If
         DrawVisible(e.Graphics)
@@ -314,11 +314,11 @@ Public Class MyCalque
             For i As Short = 1 To GetNbOption()
                 Dim mBg As New Utilities.Dessin.MyBackground
                 mBg.Bord.Color1 = Base.MyColor.OpacityColor(Color.LightGray, 60)
-                mBg.Interieur.Color1 = mBMPCalque.Back.Interieur.Color1
+                mBg.Interieur.Col1 = mBMPCalque.Back.Interieur.Col1
                 ' Even-numbered options get the horizontal gradient, odd ones a plain fill, so the
                 ' lines alternate. For example, i = 2 gives 1 = 1.
                 If i / 2 = Int(i / 2) Then
-                    mBg.Interieur.Color2 = mBMPCalque.Back.Interieur.Color2
+                    mBg.Interieur.Col2 = mBMPCalque.Back.Interieur.Col2
                     mBg.Interieur.IsDegrade = True
                     mBg.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Hdeg
                 End If

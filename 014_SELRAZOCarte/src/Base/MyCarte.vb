@@ -90,10 +90,10 @@ Partial Public Class MyCarte
     <Category("Couleurs")> _
     Public Property CouleurInterieure() As System.Drawing.Color
         Get
-            Return Back.Interieur.Color1
+            Return Back.Interieur.Col1
         End Get
         Set(ByVal Couleur As Color)
-            Back.Interieur.Color1 = Couleur
+            Back.Interieur.Col1 = Couleur
         End Set
     End Property
 
@@ -101,10 +101,10 @@ Partial Public Class MyCarte
     <Category("Couleurs")> _
     Public Property CouleurHachures() As System.Drawing.Color
         Get
-            Return Back.Interieur.Color2
+            Return Back.Interieur.Col2
         End Get
         Set(ByVal Couleur As Color)
-            Back.Interieur.Color2 = Couleur
+            Back.Interieur.Col2 = Couleur
         End Set
     End Property
 
@@ -213,10 +213,10 @@ Partial Public Class MyCarte
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics)
         ' "Vierge" means no fill at all, so nothing is drawn.
         If Back.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = Back.Interieur.Color1
+        Dim Cl As Color = Back.Interieur.Col1
         ' A hatched fill uses Color2 as well, so the fill is skipped only when both colours are
         ' transparent.
-        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
         If IsDrawable() Then
@@ -231,8 +231,8 @@ Partial Public Class MyCarte
     End Sub
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal Paths() As Drawing2D.GraphicsPath)
         If Back.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = Back.Interieur.Color1
-        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+        Dim Cl As Color = Back.Interieur.Col1
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
 
@@ -314,8 +314,8 @@ Partial Public Class MyCarte
 
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal B As Utilities.Dessin.MyBackground)
         If B.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = B.Interieur.Color1
-        If Cl.Equals(Color.Transparent) And B.Interieur.Color2.Equals(Color.Transparent) Then
+        Dim Cl As Color = B.Interieur.Col1
+        If Cl.Equals(Color.Transparent) And B.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
 

@@ -247,9 +247,6 @@ Namespace Base
         <NonSerialisable()> _
         Public mP As CartesControl
         '=================================================================================
-        <NonSerialized()> _
-        <NonSerialisable()> _
-        Public IsLock As Boolean
         '=================================================================================
 
 

@@ -158,7 +158,7 @@ Partial Public Class MyCartes
         ' including when there is no projection.
         If Me.Projection Is Nothing Then
             CoeffFactor = New MyTriPoint(1, 1)
-        ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Geographiques Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Local Then
+        ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES Then
             CoeffFactor = New MyTriPoint(100, 100)
         End If
 
@@ -204,7 +204,7 @@ Partial Public Class MyCartes
 
         If Me.Projection Is Nothing Then
             CoeffFactor = New MyTriPoint(1, 1)
-        ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Geographiques Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Local Then
+        ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES Then
             CoeffFactor = New MyTriPoint(100, 100)
         End If
         ' The new index is built in a local variable and assigned only after every item is
@@ -268,7 +268,7 @@ Partial Public Class MyCartes
             End If
             If Me.Projection Is Nothing Then
                 CoeffFactor = New MyTriPoint(1, 1)
-            ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Geographiques Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.Local Then
+            ElseIf Me.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or Me.Projection.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES Then
                 CoeffFactor = New MyTriPoint(100, 100)
             End If
 
@@ -613,8 +613,8 @@ Partial Public Class MyCartes
     Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte Implements Selrazo.Carte.Base.Divers.ICarte.GetCarteMercator
         Dim MercatorCarte As New MyCartes
         MercatorCarte.Projection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
-        MercatorCarte.Projection.Unite = IProjection.UniteLongueur.Degrees
-        MercatorCarte.Projection.TypeCoord = IProjection.TypeCoordonnees.Geographiques
+        MercatorCarte.Projection.AngleUnite = IProjection.UniteAngle.DEGRESDECIMAUX
+        MercatorCarte.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         ' OrigineBounds is the source rectangle after reprojection from ProjSoucre, and the
         ' displayed bounds start equal to it.

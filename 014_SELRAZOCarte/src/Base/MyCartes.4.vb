@@ -604,7 +604,7 @@ Namespace Base
             For Each ON0 In Me
                 ' An icon counts when it is set and either is not the hidden type or its file
                 ' exists on disk.
-                If ON0.Back.Interieur.mIcone.IsIcone AndAlso (Not ON0.Back.Interieur.mIcone.Icone = MyBackIcone.TypeIcone.VCacher Or IO.File.Exists(ON0.Back.Interieur.mIcone.Filename)) Then
+                If ON0.Back.Interieur.mIcone.IsIcone AndAlso (Not ON0.Back.Interieur.mIcone.Icone = MyBackIcone.TypeIcone.Aucune Or IO.File.Exists(ON0.Back.Interieur.mIcone.Filename)) Then
                     Return True
                 End If
 

@@ -87,6 +87,7 @@ Partial Public Class MyCartes
     Public OrientationBandeau As Fonctions.Orientation
 
     <NonSerialisable()> Public iAccel As Integer
+    <NonSerialisable()> Public IsLock As Boolean
     Public mIsComplet As Boolean
     Public mIsEvaluation As Boolean
     Public mIsExpire As Boolean
@@ -143,6 +144,9 @@ Partial Public Class MyCartes
         mCarte3D = New Couches.Carte3D.MyCarte3D
         mCarroyage = New Discretisation.MyCarroyage
         mTransform = New Transformations.MyTransforms
+        mTracesGPS.SetParentCarte(Me, False, False)
+        mZoomFactor = 1
+        BMPFinal = New MyBMPCalque
         PoliceBandeauIGN = New Font("Arial", 8)
         CouleurBandeauIGN = Color.Black
         IsReflected = 1

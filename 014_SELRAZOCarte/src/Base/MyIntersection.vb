@@ -840,7 +840,7 @@ Namespace Base
             If Cs.Projection IsNot Nothing Then
                 Dist = Distance(Pt1, Pt2)
                 Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(Dist, Dist), Cs.Projection.Unite)
-                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.Kilomètres)
+                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.KILOMETRES)
                 Dist = Pt.X
             End If
             ' With Vitesse in kilometres per hour this yields minutes: 30 km at 60 gives 30. A

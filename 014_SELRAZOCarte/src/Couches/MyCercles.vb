@@ -5,6 +5,12 @@ Imports Selrazo.Config
 
 Namespace Couches
     Public Class MyCercles : Inherits MyCoucheFactory : Implements Base.Divers.ICalque
+        Public Width As Integer
+        Public Tension As Single
+        Public mRayonIndex As Integer
+        Public IsRecreerSelrazo As Boolean
+        Public mZoomLimiteSup, mZoomLimiteInf As Double
+        Private IsTreeQuadLoading As Boolean
         Public Sub New()
             MyBase.New()
             Width = 1
@@ -319,7 +325,7 @@ Namespace Couches
         Public Overloads Overrides Sub ReBuildSpatialIndex()
             Dim TailleCase As MyTriPoint = New MyTriPoint(1, 1)
             If oC IsNot Nothing AndAlso oC.Projection Is Nothing = False Then
-                If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLambert Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLongLat Then
+                If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                     TailleCase = New MyTriPoint(100, 100)
                 End If
             End If
@@ -342,7 +348,7 @@ Namespace Couches
         Public Overloads Sub ReBuildSpatialIndexAsync()
             Dim TailleCase As MyTriPoint = New MyTriPoint(1, 1)
             If oC IsNot Nothing AndAlso oC.Projection Is Nothing = False Then
-                If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLambert Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLongLat Then
+                If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                     TailleCase = New MyTriPoint(100, 100)
                 End If
             End If
@@ -389,7 +395,7 @@ Namespace Couches
             Else
                 Dim TailleCase As MyTriPoint = New MyTriPoint(1, 1)
                 If oC IsNot Nothing AndAlso oC.Projection Is Nothing = False Then
-                    If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLambert Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.TypeLongLat Then
+                    If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                         TailleCase = New MyTriPoint(100, 100)
                     End If
                 End If
@@ -1282,7 +1288,7 @@ Namespace Couches
         Public Function HasIcones() As Boolean
             Dim C As MyCercle
             For Each C In Me
-                If C.Back.Interieur.mIcone.IsIcone AndAlso (C.Back.Interieur.mIcone.Icone <> MyBackIcone.TypeIcone.Aucun Or IO.File.Exists(C.Back.Interieur.mIcone.Filename)) Then
+                If C.Back.Interieur.mIcone.IsIcone AndAlso (C.Back.Interieur.mIcone.Icone <> MyBackIcone.TypeIcone.Aucune Or IO.File.Exists(C.Back.Interieur.mIcone.Filename)) Then
                     Return True
                 End If
             Next
@@ -1431,9 +1437,9 @@ Namespace Couches
             R = New RectangleF(0, 0, W - 4, H)
             Select Case Index
                 Case 0
-                    Symboles.MySymbole.DrawMIS(G, "Disque", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Disque", True, R)
                 Case 1
-                    Symboles.MySymbole.DrawMIS(G, "Loupe", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Loupe", True, R)
                 Case 2
                     Dim gp2 As Drawing.Drawing2D.GraphicsPath
                     gp2 = New Drawing.Drawing2D.GraphicsPath
@@ -1447,17 +1453,17 @@ Namespace Couches
                     Back.Bord.Draw(G, gp2, False)
                     gp2.Dispose()
                 Case 4
-                    Symboles.MySymbole.DrawMIS(G, "Texte", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Texte", True, R)
                 Case 5
-                    Symboles.MySymbole.DrawMIS(G, "Barres3D", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Barres3D", True, R)
                 Case 6
-                    Symboles.MySymbole.DrawMIS(G, "Discretisation", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Discretisation", True, R)
                 Case 7
-                    Symboles.MySymbole.DrawMIS(G, "Legende", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Legende", True, R)
                 Case 8
-                    Symboles.MySymbole.DrawMIS(G, "Disquette", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Disquette", True, R)
                 Case 9
-                    Symboles.MySymbole.DrawMIS(G, "Tri", True, R)
+                    Config.Symboles.MySymbole.DrawMIS(G, "Tri", True, R)
             End Select
             G.Dispose()
             Return B

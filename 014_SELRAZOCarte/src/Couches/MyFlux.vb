@@ -711,7 +711,7 @@ Namespace Couches
             Dim RectRef As New MyTriPoint(1, 1)
             ' RectRef is 100 × 100 for metric or longitude coordinates and 1 × 1 otherwise. The
             ' same rule is repeated at each index build.
-            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Longitude) Then RectRef = New MyTriPoint(100, 100)
+            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then RectRef = New MyTriPoint(100, 100)
             Me.TreeQuadIndex = New MyQuadTripointIndex(Of IQuadObject)(RectRef, 0, True) 'Initialisation de l'index spatial mis à jour et mis à jour toute seule
             Me.OpenPTS()
             For i As Integer = 0 To Me.Count - 1
@@ -732,7 +732,7 @@ Namespace Couches
         Private IsTreeQuadLoading As Boolean = False
         Public Sub ReBuildSpatialIndexAsync()
             Dim RectRef As New MyTriPoint(1, 1)
-            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Longitude) Then RectRef = New MyTriPoint(100, 100)
+            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then RectRef = New MyTriPoint(100, 100)
             ' This flag stops ReBuildSpatialIndex(Cs, …) from starting another build while this
             ' one runs. TreeQuadIndex is replaced only after every item is inserted. If any item
             ' throws, the previous index stays and the flag is cleared.
@@ -781,7 +781,7 @@ Namespace Couches
             Dim LstFlu As List(Of IQuadObject)
 
             Dim RectRef As New MyTriPoint(1, 1)
-            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Longitude) Then RectRef = New MyTriPoint(100, 100)
+            If Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing AndAlso (Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or Me.oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then RectRef = New MyTriPoint(100, 100)
             Dim TreeQ As New MyQuadTripointIndex(Of IQuadObject)(RectRef, 0, True) 'Initialisation de l'index spatial mis à jour et mis à jour toute seule
             ' The new tree keeps only the flows that the old index returns for VisibleReelBounds.
             ' Afterwards, a query outside those bounds finds nothing until a full rebuild is done.

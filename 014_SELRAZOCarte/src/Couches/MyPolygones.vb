@@ -260,7 +260,7 @@ Public Class MyPolygones
         Dim UL As New Parseur.GeoProjections.MyTriPoint(1, 1)
         ' The first index argument is 100x100 for Lambert2 or LatLong projections and 1x1
         ' otherwise.
-        If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Lambert2 Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LatLong) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
+        If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
         TreeQuadIndex = New Parseur.GeoProjections.MyQuadTripointIndex(Of Parseur.GeoProjections.IQuadObject)(UL, 0, True)
         Dim B As Boolean = IsOpenPTS
         If B = False Then
@@ -292,7 +292,7 @@ Public Class MyPolygones
     ''' </summary>
     Public Sub ReBuildSpatialIndexAsync()
         Dim UL As New Parseur.GeoProjections.MyTriPoint(1, 1)
-        If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Lambert2 Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LatLong) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
+        If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
         ' While this is True, the overload taking a map will not start another build.
         IsTreeQuadLoading = True
         Dim QuadIndex As New Parseur.GeoProjections.MyQuadTripointIndex(Of Parseur.GeoProjections.IQuadObject)(UL, 0, True)
@@ -336,7 +336,7 @@ Public Class MyPolygones
             End If
         Else
             Dim UL As New Parseur.GeoProjections.MyTriPoint(1, 1)
-            If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Lambert2 Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LatLong) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
+            If oC IsNot Nothing AndAlso oC.Projection IsNot Nothing AndAlso (oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then UL = New Parseur.GeoProjections.MyTriPoint(100, 100)
             Dim QuadIndex As New Parseur.GeoProjections.MyQuadTripointIndex(Of Parseur.GeoProjections.IQuadObject)(UL, 0, True)
             Dim VisibleQuad As List(Of Parseur.GeoProjections.IQuadObject) = TreeQuadIndex.Query(VisibleReelBounds)
             Dim B As Boolean = IsOpenPTS

@@ -374,7 +374,7 @@ Partial Public Class MyPolygone
         ' A "Vierge" style, or both colours transparent, means there is nothing to paint.
         If Back.Interieur.Nom = "Vierge" Then Exit Sub
         Dim b As Boolean
-        If Back.Interieur.Color1.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then Exit Sub
+        If Back.Interieur.Col1.Equals(Color.Transparent) And Back.Interieur.Col2.Equals(Color.Transparent) Then Exit Sub
         b = False
         ' A bullet, when set, is drawn at the centre of the largest ring in place of the fill.
         If Not PuceSchema Is Nothing Then

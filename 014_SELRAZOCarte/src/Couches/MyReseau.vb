@@ -884,7 +884,7 @@ Namespace Couches
             If Me.EtiquetteA.Texte <> "" Then
                 Pts01(0) = PtA
                 Pts01(1) = PtB
-                B0 = New SolidBrush(Me.EtiquetteA.BackTexte.Interieur.Color1)
+                B0 = New SolidBrush(Me.EtiquetteA.BackTexte.Interieur.Col1)
                 Call DrawFleche(g, 1, Pts01, AAC, B0)
                 B0.Dispose()
             End If
@@ -894,7 +894,7 @@ Namespace Couches
             If Me.EtiquetteB.Texte <> "" Then
                 Pts11(0) = PtB
                 Pts11(1) = PtA
-                B1 = New SolidBrush(EtiquetteB.BackTexte.Interieur.Color1)
+                B1 = New SolidBrush(EtiquetteB.BackTexte.Interieur.Col1)
                 Call DrawFleche(g, 1, Pts11, AAC, B1)
                 B1.Dispose()
             End If

@@ -35,8 +35,8 @@ Public Class MyReseaux
         Back = New MyBackground(False)
         Back.Bord.mIsBord = True
         TypeDeSchema = TypeDeSchemaEnum.Bordures
-        EtiquetteA.BackTexte.Interieur.Color1 = Color.Green
-        EtiquetteB.BackTexte.Interieur.Color1 = Color.Red
+        EtiquetteA.BackTexte.Interieur.Col1 = Color.Green
+        EtiquetteB.BackTexte.Interieur.Col1 = Color.Red
         SetLegendeType()
     End Sub
 
@@ -291,7 +291,7 @@ Fin:
     Public Overrides Sub ReBuildSpatialIndex()
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
@@ -323,7 +323,7 @@ Fin:
     Public Sub ReBuildSpatialIndexAsync()
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
@@ -372,7 +372,7 @@ Fin:
         End If
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If

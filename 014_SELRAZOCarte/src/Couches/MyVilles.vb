@@ -299,7 +299,7 @@ Namespace Couches
         Public Overrides Sub ReBuildSpatialIndex()
             Dim P As New MyTriPoint(1, 1)
             If Not oC Is Nothing AndAlso Not (oC.Projection Is Nothing) AndAlso _
-                 (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LongitudeLatitudeRadian) Then
+                 (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then
                 P = New MyTriPoint(100, 100)
             End If
             TreeQuadIndex = New MyQuadTripointIndex(Of IQuadObject)(P, 0, True)
@@ -318,7 +318,7 @@ Namespace Couches
         Public Sub ReBuildSpatialIndexAsync()
             Dim P As New MyTriPoint(1, 1)
             If Not oC Is Nothing AndAlso Not (oC.Projection Is Nothing) AndAlso _
-                (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LongitudeLatitudeRadian) Then
+                (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then
                 P = New MyTriPoint(100, 100)
             End If
             Me.IsTreeQuadLoading = True
@@ -353,7 +353,7 @@ Namespace Couches
             Else
                 Dim P As New MyTriPoint(1, 1)
                 If Not oC Is Nothing AndAlso Not (oC.Projection Is Nothing) AndAlso _
-                    (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Metrique Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LongitudeLatitudeRadian) Then
+                    (oC.Projection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES) Then
                     P = New MyTriPoint(100, 100)
                 End If
                 Dim TreeQuadIndexTempo As New MyQuadTripointIndex(Of IQuadObject)(P, 0, True)
@@ -583,7 +583,7 @@ Namespace Couches
                 Return False
             End If
             Dim mProjWGS84 As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
-            mProjWGS84.TypeCoord = IProjection.TypeCoordonnees.LongitudeLatitude
+            mProjWGS84.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             ' The stored routes are reused only when there is exactly one per leg (Count - 1) and
             ' no recalculation was asked for; any other count forces a full recalculation.
             If IsRecalcul Or Not Me.oC.CarteControl.mSelPointsCheminLonLat.Count = Me.Count - 1 Then

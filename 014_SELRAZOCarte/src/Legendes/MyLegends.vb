@@ -692,8 +692,8 @@ Namespace Legendes
         ''' Orientation and Tri read by the tests below. Positions are copied only for Libre, and
         ''' ranks only when sorting by rank or variable.
         ''' </summary>
-        Public Function SetProprietes() As Boolean
-            Dim F As New Selrazo.Carte.Formes.Proprietes.LegendesProprietes(Nothing, Me)
+        Public Function SetProprietes(Optional ByVal Inter As Base.Discretisation.MyIntervals = Nothing) As Boolean
+            Dim F As New Selrazo.Carte.Formes.Proprietes.LegendesProprietes(Inter, Me)
             If F.ShowDialog = DialogResult.OK Then
                 GetProprietesFromObjets(F.mLegend)
 

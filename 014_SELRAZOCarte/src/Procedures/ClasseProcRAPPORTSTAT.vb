@@ -288,8 +288,8 @@ Namespace Procedures
                 i.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.None
             End Try
             i.TypeHachure = Op.Args("STYLEHACHURE").GetStyleHachure(HatchStyle.BackwardDiagonal)
-            i.Color1 = Op.Args("COLOR1").GetColor(Color.White)
-            i.Color2 = Op.Args("COLOR2").GetColor(Color.LightSkyBlue)
+            i.Col1 = Op.Args("COLOR1").GetColor(Color.White)
+            i.Col2 = Op.Args("COLOR2").GetColor(Color.LightSkyBlue)
             ' ISVIDE inverts the flag: its presence means no background fill.
             i.IsBack = Not (Op.Args("ISVIDE").IsInit())
             i.IsDegrade = Op.Args("ISDEGRADE").IsInit()

@@ -49,7 +49,7 @@ Partial Public Class MyCarroyage
 	Private Sub CreeTableauCouleursDiscretes()
 		Me.ListeCouleursDiscretes.Clear()
 		For i As Integer = 0 To Oc.Intervals.Count - 1
-			Me.ListeCouleursDiscretes.Add(Oc.Intervals.mLegends(i).mLeg.Back.Interieur.Color1)
+			Me.ListeCouleursDiscretes.Add(Oc.Intervals.mLegends(i).mLeg.Back.Interieur.Col1)
 		Next
 	End Sub
 	Public Sub ClearGrille()
@@ -144,7 +144,7 @@ Partial Public Class MyCarroyage
 				Dim Rf As MyRectangleF = CType(C, MyCarte).mPts.GetBounds
 				If Rf.Contains(Pt) Then
 					If C.mPts.Contains(Pt) Then
-						Return CType(C, MyCarte).Back.Interieur.Color1
+						Return CType(C, MyCarte).Back.Interieur.Col1
 					End If
 				End If
 			Next

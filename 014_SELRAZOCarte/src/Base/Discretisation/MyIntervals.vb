@@ -26,6 +26,14 @@ Public Class MyIntervals
     Public mGraphLegend As New MyGraphLegend
 
     ''' <summary>
+    ''' The legend dialog for these classes: the legend takes the settings kept on OK, the chart
+    ''' legend and the missing-value class are edited by the dialog itself.
+    ''' </summary>
+    Public Function SetLegende() As Boolean
+        Return mLegends.SetProprietes(Me)
+    End Function
+
+    ''' <summary>
     ''' Source series. Classes are rebuilt from it whenever the bounds are set.
     ''' </summary>
     Public Tableau() As Double

@@ -7,7 +7,6 @@ Namespace Base.Discretisation
     ''' 1.
     ''' </summary>
     Public Class MyLissageCouleurs
-        Public mCarte As MyCartes
         Private CL As New CarteLimitroves
         Private ListeCouleursDiscretes As New ArrayList
 

@@ -2,6 +2,7 @@ Imports Selrazo.Parseur
 
 Namespace Base.Discretisation
 Partial Public Class MyLissageCouleurs
+    Public mCarte As MyCartes
     Private CL As New CarteLimitroves()
     Private ListeCouleursDiscretes As New ArrayList()
     Public mTypeRayon As RayonLissage = RayonLissage.VoisinsImmediats
@@ -63,7 +64,7 @@ Partial Public Class MyLissageCouleurs
         ListeCouleursDiscretes.Clear()
         For i As Integer = 0 To mCarte.Intervals.Count - 1
             ' Class colour i comes from interval i, in interval order.
-            ListeCouleursDiscretes.Add(mCarte.Intervals.mLegends(i).mLeg.Back.Interieur.Color1)
+            ListeCouleursDiscretes.Add(mCarte.Intervals.mLegends(i).mLeg.Back.Interieur.Col1)
         Next
     End Sub
     Private Sub SetCouleurs()
@@ -74,7 +75,7 @@ Partial Public Class MyLissageCouleurs
         ' only if some other zone is its neighbour.
         For Each Dico In CL
             CarteLimit = Dico.Value
-            mCarte.Item(CStr(Dico.Key)).Back.Interieur.Color1 = CarteLimit.NouvelleCouleur
+            mCarte.Item(CStr(Dico.Key)).Back.Interieur.Col1 = CarteLimit.NouvelleCouleur
         Next
     End Sub
     Private Sub CalculeCouleurs()
@@ -191,8 +192,8 @@ Partial Public Class MyLissageCouleurs
                     'Si l'intersection de la maxibox des deux cartes n'est pas vide,alors, alors c'est qu'il y a un croisement entre les points majeurs des deux cartes
                     'Tester chacun des points de C
                     'Si un point est commun avec un point de Cc, alors les cartes sont limitrophes
-                    Dim p1 As Geoprojections.MyTriPointArray = C1.mPointsMajeur()
-                    Dim p2 As Geoprojections.MyTriPointArray = C2.mPointsMajeur()
+                    Dim p1 As Geoprojections.MyTriPointArray = C1.mPointsMajeur
+                    Dim p2 As Geoprojections.MyTriPointArray = C2.mPointsMajeur
 
                     For i1 As Integer = 0 To p1.Length - 1
                         For i2 As Integer = 0 To p2.Length - 1
@@ -203,8 +204,8 @@ Partial Public Class MyLissageCouleurs
                     Next
                 End If
             Case RayonLissage.Rayon
-                Dim r1 As Geoprojections.MyRectangleF = C1.mBoundsMajeur()
-                Dim r2 As Geoprojections.MyRectangleF = C2.mBoundsMajeur()
+                Dim r1 As Geoprojections.MyRectangleF = C1.mBoundsMajeur
+                Dim r2 As Geoprojections.MyRectangleF = C2.mBoundsMajeur
                 ' Distance is measured between bounding-box centres and must be strictly below
                 ' Rayon. Centres at (0,0) and (30,40) are 50 apart, which is not below the default
                 ' of 50.

@@ -49,8 +49,8 @@ Namespace Base.Divers
         ''' </summary>
         Sub New()
 
-            mBack.Interieur.Color1 = Déclarations.CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = Déclarations.CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Col1 = Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Col2 = Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal

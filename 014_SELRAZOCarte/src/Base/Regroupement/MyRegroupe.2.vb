@@ -11,12 +11,6 @@ Imports SELRAZO.Carte.Couches.Segments
 
 Namespace Base.Regroupement
 Public Class MyRegroupe
-    Public OldCS As Carte.MyCartes
-    Public OldCSToRegroupe As Carte.MyCartes
-    Public NewCS As Carte.MyCartes
-    Public OldPS As SELRAZO.Carte.Couches.Polygones.MyPolygones
-    Public OldPSToRegroupe As SELRAZO.Carte.Couches.Polygones.MyPolygones
-    Public NewPS As SELRAZO.Carte.Couches.Polygones.MyPolygones
 
     Public Prefixe As String
     Public IsConnexe As Boolean = False

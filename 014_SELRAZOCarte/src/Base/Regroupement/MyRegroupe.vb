@@ -10,6 +10,9 @@ Imports Selrazo.Carte.Base.Outils
 Namespace Base.Regroupement
     Partial Public Class MyRegroupe
 
+        Public OldCS, OldCSToRegroupe, NewCS As MyCartes
+        Public OldPS, OldPSToRegroupe, NewPS As Couches.MyPolygones
+
         Public Prefixe As String
         ''' <summary>
         ''' IsCreated turns True only after a successful Execute_Carte or Execute_Poly. IsWithSave
@@ -35,7 +38,7 @@ Namespace Base.Regroupement
         Public Sub New(ByVal Cs As MyCartes, ByVal SelectedIDs As Config.Index.MyRowIDArray, ByVal RegroupeZonesEnUneSeule As Boolean)
             'REGROUPEMENT DE ZONES ET TRANSFO EN UNE SEULE OU DE ZONE RESTANTES
             OldCS = Cs
-            OldCSToRegroupe = New Carte.MyCartes
+            OldCSToRegroupe = New MyCartes
             ' The merge list holds clones; Execute_Carte removes the items from Cs by their
             ' identifiers.
             For k As Integer = 0 To SelectedIDs.Count - 1
@@ -185,7 +188,7 @@ Namespace Base.Regroupement
         ''' polygons when both lists are set.
         ''' </summary>
         Private Function GetArrayBounds() As HashtableMyRectangleF
-            Dim C As Carte.MyCarte, Bnds As MyRectangleF, P As Couches.MyPolygone, BndsP As MyRectangleF
+            Dim C As MyCarte, Bnds As MyRectangleF, P As Couches.MyPolygone, BndsP As MyRectangleF
             Dim ArrayBounds As New HashtableMyRectangleF
             If OldCSToRegroupe IsNot Nothing Then
                 For j As Integer = 0 To OldCSToRegroupe.Count - 1
@@ -799,8 +802,8 @@ Namespace Base.Regroupement
         ''' Regroupe des zones connexes avec une même liste de Tabs: Reconstruit la liste des Tabs en enlevant ainsi les limitrophes
         ''' </summary>
         Private Sub Regroupe_Zones_Connexes()
-            Dim SS As New MySegments, Tabs As Carte.MyTabs
-            For Each C As Carte.MyCarte In OldCSToRegroupe
+            Dim SS As New MySegments, Tabs As MyTabs
+            For Each C As MyCarte In OldCSToRegroupe
                 SS.AddBrute(C.mPts, C.Identifiant)
             Next
 
@@ -830,7 +833,7 @@ Namespace Base.Regroupement
         ''' Same as Regroupe_Zones_Connexes, for polygons.
         ''' </summary>
         Private Sub Regroupe_Zones_Connexes_Polys()
-            Dim SS As New MySegments, Tabs As Carte.MyTabs
+            Dim SS As New MySegments, Tabs As MyTabs
             For Each P As MyPolygone In OldPSToRegroupe
                 SS.AddBrute(P.mPts, P.Identifiant)
             Next
@@ -861,7 +864,7 @@ Namespace Base.Regroupement
             NewCS = OldCS
             OldCS.IsLock = False
             Dim OldIDCSToRegroupe As New ArrayList
-            For Each C As Carte.MyCarte In OldCSToRegroupe
+            For Each C As MyCarte In OldCSToRegroupe
                 OldIDCSToRegroupe.Add(C.Identifiant)
             Next
 

@@ -99,8 +99,8 @@ Partial Public Class MyGlobe
 
     Public Sub New()
         Back.Bord.Color1 = Color.Black
-        Back.Interieur.Color1 = Color.White
-        Back.Interieur.Color2 = Color.AliceBlue
+        Back.Interieur.Col1 = Color.White
+        Back.Interieur.Col2 = Color.AliceBlue
         Back.Interieur.IsDegrade = True
         Back.Interieur.BackDegrade = IInterieur.TypeDegrade.HorizontalCentre
     End Sub

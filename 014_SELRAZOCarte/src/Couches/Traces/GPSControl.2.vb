@@ -72,6 +72,14 @@ Partial Public Class GPSControl
         InitBoutonsXML()
     End Sub
 
+    ''' <summary>
+    ''' Shows the band, or hides it when it is shown: the toolbar menu entries toggle their band.
+    ''' </summary>
+    Public Sub AfficherBarreOutils(ByVal B As MySymboleButtonBand)
+        B.Visible = Not B.Visible
+        BarresChanged()
+    End Sub
+
     Public Sub AfficherBarreOutils(ByVal Titre As String)
         ' Only the first band whose Text equals Titre exactly (case-sensitive) is shown; with no
         ' match, nothing happens.
@@ -105,7 +113,7 @@ Partial Public Class GPSControl
         Dim B As MySymboleButtonBand
         For i = 0 To mSymbolesButtonBandXml.Count - 1
             B = mSymbolesButtonBandXml(i)
-            If B.mType = MySymboleButtonBand.TypeBarres.BarreGraduee Then
+            If B.mType = MySymboleButtonBand.TypeBarres.Zoom Then
                 ' ZoomFactor is passed as a percentage: a factor of 1.5 sets the graduated bar to
                 ' 150.
                 B.SetZoomValue(mCarte.ZoomFactor * 100)
@@ -117,7 +125,7 @@ Partial Public Class GPSControl
         Dim B As MySymboleButtonBand
         For i = 0 To mSymbolesButtonBandXml.Count - 1
             B = mSymbolesButtonBandXml(i)
-            If B.mType = MySymboleButtonBand.TypeBarres.BarreGraduee Then
+            If B.mType = MySymboleButtonBand.TypeBarres.Zoom Then
                 ' The graduation list is replaced before SetZoomValue, so the value is placed
                 ' against the new list.
                 B(0).mValueArray = L
@@ -146,7 +154,7 @@ Partial Public Class GPSControl
             Case 20
                 Echelle()
             Case 63
-                Dim Fenetre As New Formes.Configuration.Library
+                Dim Fenetre As New Global.SELRAZO.Windows.Forms.Library
                 Fenetre.ShowDialog()
             Case 64
                 Dim Fenetre As New EditeurActionPersonnalisee("")
@@ -164,9 +172,9 @@ Partial Public Class GPSControl
         onCompile(Code, False, False)
     End Sub
     Public Sub SymboleButtonBand_Click(ByVal Sender As MySymboleButtonBand, ByVal value As Double) Handles mSymbolesButtonBandXml.Click
-        If Sender.mType = MySymboleButtonBand.TypeBarres.BarreGPS Then
+        If Sender.mType = MySymboleButtonBand.TypeBarres.Deplacement Then
             PassageModeMain()
-        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.BarreGraduee Then
+        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.Zoom Then
             ' Each MyZoom is used for one move or zoom and disposed right after.
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Zoom)
             mZoom.ZoomTo(value, True)
@@ -174,7 +182,7 @@ Partial Public Class GPSControl
         End If
     End Sub
     Public Sub SymboleButtonBand_ClickLeft(ByVal Sender As MySymboleButtonBand, ByVal value As Double) Handles mSymbolesButtonBandXml.ClickLeft
-        If Sender.mType = MySymboleButtonBand.TypeBarres.BarreGPS Then
+        If Sender.mType = MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Deplacement)
             ' The pan is a quarter of the map: with mWidth 800, the shift is 200 pixels.
             mZoom.MoveTo(New Point(mCarte.mWidth / 4, 0), True)
@@ -182,29 +190,29 @@ Partial Public Class GPSControl
         End If
     End Sub
     Public Sub SymboleButtonBand_ClickRight(ByVal Sender As MySymboleButtonBand, ByVal value As Double) Handles mSymbolesButtonBandXml.ClickRight
-        If Sender.mType = MySymboleButtonBand.TypeBarres.BarreGPS Then
+        If Sender.mType = MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Deplacement)
             mZoom.MoveTo(New Point(-mCarte.mWidth / 4, 0), True)
             mZoom.Dispose()
         End If
     End Sub
     Public Sub SymboleButtonBand_ClickUp(ByVal Sender As MySymboleButtonBand, ByVal value As Double) Handles mSymbolesButtonBandXml.ClickUp
-        If Sender.mType = MySymboleButtonBand.TypeBarres.BarreGPS Then
+        If Sender.mType = MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Deplacement)
             mZoom.MoveTo(New Point(0, mCarte.mHeight / 4), True)
             mZoom.Dispose()
-        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.BarreGraduee Then
+        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.Zoom Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Zoom)
             mZoom.ZoomTo(value, True)
             mZoom.Dispose()
         End If
     End Sub
     Public Sub SymboleButtonBand_ClickDown(ByVal Sender As MySymboleButtonBand, ByVal value As Double) Handles mSymbolesButtonBandXml.ClickDown
-        If Sender.mType = MySymboleButtonBand.TypeBarres.BarreGPS Then
+        If Sender.mType = MySymboleButtonBand.TypeBarres.Deplacement Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Deplacement)
             mZoom.MoveTo(New Point(0, -mCarte.mHeight / 4), True)
             mZoom.Dispose()
-        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.BarreGraduee Then
+        ElseIf Sender.mType = MySymboleButtonBand.TypeBarres.Zoom Then
             Dim mZoom As New MyZoom(Me, MyZoom.ModeEnum.Zoom)
             mZoom.ZoomTo(value, True)
             mZoom.Dispose()
@@ -324,7 +332,7 @@ Partial Public Class GPSControl
         ' other than Entreprise or Evaluation counts as expired.
         If mCarte Is Nothing Then Return
 
-        If Déclarations.AccesModuleGPS = Déclarations.TypeAcces.Entreprise Then
+        If Déclarations.AccesModuleGPS = Déclarations.TypeAcces.Complet Then
             mCarte.mIsComplet = True
             mCarte.mIsExpire = False
             mCarte.mIsEvaluation = False
@@ -351,10 +359,10 @@ Partial Public Class GPSControl
     Friend Function IsExpire(ByVal CheckComplet As Boolean) As Boolean
         ' A True result means the action is refused, and the licence message has already been
         ' sent. With CheckComplet only Entreprise passes; without it, Evaluation passes too.
-        If CheckComplet And Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Entreprise Then
+        If CheckComplet And Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Complet Then
             MyLicenceGPSProvider.SendMessageLicence(CheckComplet, Déclarations.AccesModuleGPS)
             Return True
-        ElseIf Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Entreprise And Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Evaluation Then
+        ElseIf Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Complet And Déclarations.AccesModuleGPS <> Déclarations.TypeAcces.Evaluation Then
             MyLicenceGPSProvider.SendMessageLicence(CheckComplet, Déclarations.AccesModuleGPS)
             Return True
         Else
@@ -574,7 +582,7 @@ Partial Public Class GPSControl
         T = mCarte.GetReelCoordonneesFromPTPBox(0, 0)
         t2 = mCarte.GetReelCoordonneesFromPTPBox(P.Width, P.Height)
         projLang = Projections.ProjByID(1000)
-        projLang.TypeCoord = IProjection.TypeCoordonnees.Long_Lat
+        projLang.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T = T.GetTransfromProjection(mCarte.mProjection, projLang)
         t2 = t2.GetTransfromProjection(mCarte.mProjection, projLang)
 

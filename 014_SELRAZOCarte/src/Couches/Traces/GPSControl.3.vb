@@ -820,7 +820,7 @@ Namespace Couches.Traces
         Private Sub DrawSelPoint(ByVal g As Graphics)
             'dessiner un point jaune sur la trace GPS
             Dim onPointGPS As New Selrazo.Utilities.Dessin.MyPuce
-            onPointGPS.Back.Interieur.Color1 = Color.Red
+            onPointGPS.Back.Interieur.Col1 = Color.Red
             onPointGPS.Back.Interieur.IsDegrade = True
             onPointGPS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Spherique
             onPointGPS.Back.Interieur.IsBack = True
@@ -834,7 +834,7 @@ Namespace Couches.Traces
                 ' An 8 px disc is centred on the projected point.
                 Dim rec As New Rectangle(ptG.X - 4, ptG.Y - 4, 8, 8)
                 ' The fill colour set above is replaced here before the disc is drawn.
-                onPointGPS.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+                onPointGPS.Back.Interieur.Col1 = Color.LightGoldenrodYellow
                 onPointGPS.Back.Interieur.DrawDisque(g, rec)
 
                 onPointGPS.Back.Bord.DrawDisque(g, rec)

@@ -268,11 +268,11 @@ Partial Public Class GPSControl
         ' Swapping Color1 and Color2 reverses which end of the arrow is opaque, so the two arrows
         ' of a pair fade in mirrored directions.
         If IsLeft Then
-            Fleche.Interieur.Color1 = Color.SteelBlue
-            Fleche.Interieur.Color2 = Color.Transparent
+            Fleche.Interieur.Col1 = Color.SteelBlue
+            Fleche.Interieur.Col2 = Color.Transparent
         Else
-            Fleche.Interieur.Color2 = Color.SteelBlue
-            Fleche.Interieur.Color1 = Color.Transparent
+            Fleche.Interieur.Col2 = Color.SteelBlue
+            Fleche.Interieur.Col1 = Color.Transparent
         End If
         Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Droite
         Fleche.Interieur.IsDegrade = True
@@ -290,11 +290,11 @@ Partial Public Class GPSControl
     Private Function DrawFlecheVerticale(ByVal g As Graphics, x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer, ByVal IsUp As Boolean)
         Dim Fleche As New Utilities.Dessin.MyFleche
         If IsUp Then
-            Fleche.Interieur.Color1 = Color.SteelBlue
-            Fleche.Interieur.Color2 = Color.Transparent
+            Fleche.Interieur.Col1 = Color.SteelBlue
+            Fleche.Interieur.Col2 = Color.Transparent
         Else
-            Fleche.Interieur.Color2 = Color.SteelBlue
-            Fleche.Interieur.Color1 = Color.Transparent
+            Fleche.Interieur.Col2 = Color.SteelBlue
+            Fleche.Interieur.Col1 = Color.Transparent
         End If
         Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Descendant
         Fleche.Interieur.IsDegrade = True

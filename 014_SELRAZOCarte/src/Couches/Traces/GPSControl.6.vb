@@ -505,7 +505,7 @@ Partial Public Class GPSControl
         ProjSource = mCarte.mProjection
         ' The destination is EPSG 4326, expressed in degrees rather than radians.
         ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Degres
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjTrans.ProjectionSource = ProjSource
         ProjTrans.ProjectionDestination = ProjDest
         Try
@@ -526,7 +526,7 @@ Partial Public Class GPSControl
         Dim ProjTrans As New MyProjectionTransform
         Dim ProjSource, ProjDest As IProjection
         ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Degres
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSource = mCarte.mProjection
         ' This is the reverse of GetLongLat: EPSG 4326 in degrees is the source and the map
         ' projection is the destination. The same (0, 0) result stands for no projection or a

@@ -335,7 +335,7 @@ Partial Public Class GPSControl
         ' coordinates. Y is stored as Lat1 and X as Lon1.
         Dim pPos As MyTriPoint = mCarte.GetReelCoordonneesFromPTPBox(mCarte.GetWidth / 2, mCarte.GetHeight / 2)
         Dim mProj As IProjection = Projections.ProjByID(1019)
-        mProj.TypeCoord = IProjection.TypeCoordonnees.Angulaire
+        mProj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         pPos = pPos.GetTransfromProjection(mCarte.mProjection, mProj)
         Selrazo.Config.Déclarations.CONFIG.CARTE.Lat1 = pPos.Y
         Selrazo.Config.Déclarations.CONFIG.CARTE.Lon1 = pPos.X

@@ -46,8 +46,8 @@ Namespace Couches.Traces
 
 
         Public Sub New()
-            mBack.Interieur.Color1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Col1 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.H

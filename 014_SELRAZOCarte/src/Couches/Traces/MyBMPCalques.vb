@@ -37,6 +37,9 @@ Namespace Couches.Traces
         Public Shared TailleDalleX As Integer = 800
         Public Shared TailleDalleY As Integer = 600
 
+        Public Sub New()
+        End Sub
+
         ' -----------------------------------------------------------------
         '     Ajout de l'event AddCalqueEvent et RemoveCalqueEvent (version 3.0.31)
         '     (ajouts d'une réference croisée sur l'instance Overlay et Calques pour activer le Zoom total)

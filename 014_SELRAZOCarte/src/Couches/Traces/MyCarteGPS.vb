@@ -86,6 +86,44 @@ Namespace Couches.Traces
 
         Public mFileIDs As Selrazo.Config.Index.MyRowIDArray
         Public mP As GPSControl
+        Public ListeBMP As MyBMPCalques
+
+        Public Sub New()
+            Me.New(True)
+        End Sub
+
+        ''' <summary>
+        ''' Creates the map's parts. With Init False (a clone in the making) the layer list gets no
+        ''' handlers: the caller copies its own list or calls InitialiseCalques(True).
+        ''' </summary>
+        Public Sub New(ByVal Init As Boolean)
+            mFileIDs = New Selrazo.Config.Index.MyRowIDArray
+            mBackGround = New MyCadreBackground
+            mBackGround.Oc = Me
+            mOpenRaster = New MyOpenRaster
+            mOpenRaster.SetParentCarte(Me)
+            mEncart = New MyEncarts
+            mEncart.SetParentCarte(Me)
+            mTitre2 = New MyTitre2s
+            mEchelle = New Geo.MyEchelle
+            mEchelle.oC = Me
+            mFlecheNord = New Geo.MyFlecheNord
+            mFlecheNord.oC = Me
+            mTableaux = New MyTableaux
+            mDockManager = New MyDockManager
+            mDockManager.oC = Me
+            mRasters = New MyGroupesRasters
+            mRasters.SetParentCarte(Me)
+            mTransform = New MyTransforms
+            mTracesGPS = New MyTracesGPS
+            mTracesGPS.oC = Me
+            mTranslateDeplacement = New MyTriPoint
+            mZoomFactor = 1
+            BMPFinal = New MyBMPCalque
+            ListeBMP = New MyBMPCalques
+            ListeBMP.SetParent(Me)
+            If Init Then InitialiseCalques(True)
+        End Sub
         Public IsLock As Boolean
 
         Private mIsAsync As Boolean
@@ -218,9 +256,9 @@ Namespace Couches.Traces
                 Dim UAngle As IProjection.UniteAngle
                 Dim TCoord As IProjection.TypeCoordonnees
                 Dim ProjID As Integer = -1
-                Dim ULongueur As IProjection.UniteLongueur = IProjection.UniteLongueur.DEGREE
-                UAngle = IProjection.UniteAngle.DEGREE
-                TCoord = IProjection.TypeCoordonnees.PROJETEE
+                Dim ULongueur As IProjection.UniteLongueur = IProjection.UniteLongueur.METRES
+                UAngle = IProjection.UniteAngle.DEGRESDECIMAUX
+                TCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD
                 ItP = Iter.Current.Select("ProjID")
                 ItP.MoveNext()
                 ProjID = Integer.Parse(ItP.Current.Value)
@@ -973,8 +1011,8 @@ Namespace Couches.Traces
         Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte Implements ICarte.GetCarteMercator
             Dim C As New MyCarteGPS
             C.mProjection = Projections.ProjByID(1019)
-            C.mProjection.Unite = IProjection.UniteLongueur.DEGREE
-            C.mProjection.TypeCoord = IProjection.TypeCoordonnees.GEOGRAPHIQUE
+            C.mProjection.AngleUnite = IProjection.UniteAngle.DEGRESDECIMAUX
+            C.mProjection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             C.OrigineBounds = CType(ROrigineBounds.Clone().ToMyTripointArray.GetTransfromProjection(ProjSoucre, C.mProjection).Bounds, MyRectangleF)
             C.Bounds = CType(C.OrigineBounds.Clone(), MyRectangleF)
             C.mOpenRaster.SetParentCarte(C)

@@ -43,10 +43,10 @@ Namespace Couches.Traces
         ''' </summary>
         Public Sub New()
             mProjectionSource = Declarations.Projections.ProjByID(1000)
-            mProjectionSource.TypeCoord = IProjection.TypeCoordonnees.DEG_DEC
+            mProjectionSource.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             mProjection = Declarations.Projections.ProjByID(6)
-            mProjection.TypeCoord = IProjection.TypeCoordonnees.METRES
-            mProjection.Unite = IProjection.UniteLongueur.KILOMETRE
+            mProjection.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD
+            mProjection.Unite = IProjection.UniteLongueur.KILOMETRES
 
             mGraphs.oP = Me
             mGraphs.Add(VAR_DISTANCE, VAR_ALTITUDE_LISSEE)
@@ -119,7 +119,7 @@ Namespace Couches.Traces
             tfin = GetIntervalleSerieMaximum(sert2, ideb, ifin)
             Dim dinter As Double = GetIntervalleDistance(ideb, ifin)
             Dim ttotinter As Double = 0
-            If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+            If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                 ttotinter = dinter / v * 3600
             ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                 ttotinter = dinter / v
@@ -135,7 +135,7 @@ Namespace Couches.Traces
                     ' With kilometres and v in km/h, inter / v is hours and * 3600 gives seconds:
                     ' 3 km at 12 km/h is 0.25 h, or 900 s. With metres, v is taken as m/s. Any
                     ' other unit leaves dif at 0.
-                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                         dif = inter / v * 3600
                     ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                         dif = inter / v
@@ -549,7 +549,7 @@ Namespace Couches.Traces
             v = GetIntervalleDistance(ideb, ifin)
             Dim vm As Double = 0
             If ttot > 0 Then
-                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                     vm = v / (ttot / 3600)
                 ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                     vm = v / (ttot)
@@ -783,7 +783,7 @@ Namespace Couches.Traces
                 ' 3600) to give km/h; with metres it gives m/s.
                 dtot = GetIntervalleDistance(j1, j2)
                 If di > 0 Then
-                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                         vi = dtot / (di / 3600)
                     ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                         vi = dtot / (di)
@@ -1093,7 +1093,7 @@ Namespace Couches.Traces
                     Dim t1 As Date = st(0).mValeur
 
                     Dim temps = t2.Subtract(t1)
-                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                    If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                         ' 36000000000 ticks make one hour, so 12 km in 1.5 h (54000000000 ticks)
                         ' gives 8 km/h. Zero elapsed time gives Infinity or NaN from the Double
                         ' division.
@@ -1283,7 +1283,7 @@ Namespace Couches.Traces
                 If vitesse IsNot Nothing Then InfosPositionVitesse.Vitesse = vitesse(index).Valeur
                 If temps IsNot Nothing Then InfosPositionVitesse.Temps = temps(index).Valeur
                 ' Unit of the time value shown: hours with kilometres, seconds with metres.
-                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                     InfosPositionVitesse.Unite = "h"
                 ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                     InfosPositionVitesse.Unite = "s"
@@ -1299,7 +1299,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Function GetUniteVitesse() As String
             If mProjection IsNot Nothing Then
-                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                     Return "km/h"
                 ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                     Return "m/s"
@@ -1314,7 +1314,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Function GetUnite() As String
             If mProjection IsNot Nothing Then
-                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRE Then
+                If mProjection.Unite = IProjection.UniteLongueur.KILOMETRES Then
                     Return "km"
                 ElseIf mProjection.Unite = IProjection.UniteLongueur.metres Then
                     Return "m"
@@ -1415,7 +1415,7 @@ Namespace Couches.Traces
                             ' truncation: with 5 colours, 60% gives Int(0.6 × 4) = 2.
                             pc = (dvar - vm) / (vmx - vm)
                             cb = sc(Int((pc * (sc.Count - 1))))
-                            b2.Color1 = cb.Interieur.Color1
+                            b2.Color1 = cb.Interieur.Col1
                             b2.mType = Config.IBord.TypeBordure.Plein
                             b2.DrawLine(g, Pts(dp - 1).X, Pts(dp - 1).Y, Pts(dp).X, Pts(dp).Y)
                         Next

@@ -207,7 +207,7 @@ Public Class SchemaBords
                 ' Only as many styles as the colour set holds are recoloured and set to Trait;
                 ' with 5 styles and 3 colours, styles 3 and 4 keep their look.
                 If j < col.Count Then
-                    mSchemas(j).Color1 = col(j).Interieur.Color1
+                    mSchemas(j).Color1 = col(j).Interieur.Col1
                     mSchemas(j).mType = Selrazo.Config.IBord.TypeBordure.Trait
 
                 End If

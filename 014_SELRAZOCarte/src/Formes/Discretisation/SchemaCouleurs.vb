@@ -61,7 +61,7 @@ Partial Public Class SchemaCouleurs
     ''' </summary>
     Private Sub MyToolStripColors1_BordChanged(ByVal sender As Object, ByVal e As Utilities.Dessin.Colors.EditColorCancelEventArgs) Handles MyToolStripColors1.BordChanged
         For i As Integer = 0 To mSchemas.Count - 1
-            mSchemas.Item(i).Bord.Color1 = e.Color.Interieur.Color1
+            mSchemas.Item(i).Bord.Color1 = e.Color.Interieur.Col1
         Next
         InitColors()
     End Sub

@@ -406,8 +406,8 @@ Partial Class SchemaFleches
         MyInterieur1.BackDegradeSigma = 0.5!
         MyInterieur1.BackDegradeVitesse = 0.5!
         MyInterieur1.Centre = New System.Drawing.Point(50, 50)
-        MyInterieur1.Color1 = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        MyInterieur1.Color2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
+        MyInterieur1.Col1 = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        MyInterieur1.Col2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
         MyInterieur1.IsBack = True
         MyInterieur1.IsDegrade = False
         MyInterieur1.IsHachure = False

@@ -371,8 +371,8 @@ Partial Class SchemaPuces
         MyInterieur2.BackDegradeSigma = 0.5!
         MyInterieur2.BackDegradeVitesse = 0.5!
         MyInterieur2.Centre = New System.Drawing.Point(50, 50)
-        MyInterieur2.Color1 = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        MyInterieur2.Color2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
+        MyInterieur2.Col1 = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        MyInterieur2.Col2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
         MyInterieur2.IsBack = True
         MyInterieur2.IsDegrade = False
         MyInterieur2.IsHachure = False

@@ -61,7 +61,7 @@ Public Class SchemaPuces
         Dim i As Integer
         For i = 0 To mSchemas.Count - 1
             ' Only the border's first colour changes; each symbol keeps its fill.
-            mSchemas(i).Back.Bord.Color1 = e.Color.Interieur.Color1
+            mSchemas(i).Back.Bord.Color1 = e.Color.Interieur.Col1
         Next
         InitColors()
     End Sub

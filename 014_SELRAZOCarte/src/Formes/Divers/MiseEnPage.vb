@@ -624,7 +624,7 @@ Partial Public Class MiseEnPage
         Dim F As StringFormat = New StringFormat
         F.Alignment = StringAlignment.Center
         F.LineAlignment = StringAlignment.Center
-        Dim T As Color = Carte.Base.MyColor.OpacityColor(Titre(Index).mT.BackTexte.Interieur.Color1, 50)
+        Dim T As Color = Carte.Base.MyColor.OpacityColor(Titre(Index).mT.BackTexte.Interieur.Col1, 50)
         Dim CR3 As RectangleF
         CR3 = New RectangleF(10 + CInt(Titre(Index).Centre.X / Rapport1) - S2.Width / 2, 10 + CInt(Titre(Index).Centre.Y / Rapport1) - S2.Height / 2, S2.Width, S2.Height)
         Titre(Index).mT.Back.Interieur.DrawRectangle(g, Rectangle.Round(CR3))

@@ -50,7 +50,7 @@ Public Class SetOrderLegende : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
                 Dim LV As New ListViewItem(i.ToString)
                 LV.SubItems.Add(Arrays(i))
                 LV.SubItems.Add(Leg.GetTexte)
-                LV.BackColor = Leg.mLeg.Back.Interieur.Color1
+                LV.BackColor = Leg.mLeg.Back.Interieur.Col1
                 ListVar.Items.Add(LV)
             End If
         Next
@@ -113,7 +113,7 @@ Public Class SetOrderLegende : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
             Dim Itm As ListViewItem = ListVar.Items(i)
             If Itm.Selected Then
                 Dim Leg As MyLegend = mLs.ItemByPosition(CInt(Itm.Text))
-                Itm.BackColor = Leg.mLeg.Back.Interieur.Color1
+                Itm.BackColor = Leg.mLeg.Back.Interieur.Col1
             End If
         Next
     End Sub

@@ -153,7 +153,7 @@ Public Class Selection
         If CF Is Nothing Then Exit Sub
         ' The border takes only the colour and opacity of the picked interior, and IsBord turns
         ' the border on.
-        CF.Bord.Color1 = e.Color.Interieur.Color1
+        CF.Bord.Color1 = e.Color.Interieur.Col1
         CF.Bord.Opacite = e.Color.Interieur.Opacite
         CF.Bord.IsBord = True
         ' With a selection only the selected items change; with none, every item of the layer

@@ -269,7 +269,7 @@ Public Class Stats
             RS.Size = GetSizeRapport()
             RS.IsHisto = False
             RS.mBackground.Interieur.Opacite = 20
-            RS.mBackground.Interieur.Color1 = Color.LightGray
+            RS.mBackground.Interieur.Col1 = Color.LightGray
             RS.mBackground.Bord.IsBord = True
             RS.mBackground.Bord.Color1 = Color.Orange
             RS.Fichier = mIR.TableSELRAZO.Fichier

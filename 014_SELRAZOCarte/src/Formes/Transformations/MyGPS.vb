@@ -81,7 +81,7 @@ Public Class MyGPS
                 ' so the current point sits above the saved ones.
                 Dim Rect As New Rectangle(Pt.X - 4, Pt.Y - 4, 8, 8)
                 ' The colour is set on each pass because the same MyPuce is turned green below.
-                MyPuce.Back.Interieur.Color1 = System.Drawing.Color.Blue
+                MyPuce.Back.Interieur.Col1 = System.Drawing.Color.Blue
                 MyPuce.Back.Interieur.DrawDisque(g, Rect)
                 MyPuce.Back.Bord.DrawDisque(g, Rect)
             Next
@@ -93,7 +93,7 @@ Public Class MyGPS
         If P.X > 0 And P.Y > 0 Then
             Dim R As System.Drawing.Rectangle
             R = New Rectangle(P.X - 5, P.Y - 5, 10, 10)
-            MyPuce.Back.Interieur.Color1 = Color.Green
+            MyPuce.Back.Interieur.Col1 = Color.Green
             MyPuce.Back.Interieur.DrawDisque(g, R)
             MyPuce.Back.Bord.DrawDisque(g, R)
         End If

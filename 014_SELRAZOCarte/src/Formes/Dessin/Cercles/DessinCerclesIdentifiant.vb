@@ -256,7 +256,7 @@ Partial Public Class DessinCerclesIdentifiant
 
     Private Sub DrawPoints(ByVal g As Graphics)
         Dim MyP As New MyPuce
-        MyP.Back.Interieur.Color1 = Color.Red
+        MyP.Back.Interieur.Col1 = Color.Red
         MyP.Back.Interieur.IsDegrade = True
         MyP.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         MyP.Back.Interieur.IsBack = True
@@ -291,13 +291,13 @@ Partial Public Class DessinCerclesIdentifiant
 
                 ' MyP is reused, so the preview circle is drawn at 30 opacity first, and opacity
                 ' is then reset to 100 for the centre marker.
-                MyP.Back.Interieur.Color1 = Color.LightGreen
+                MyP.Back.Interieur.Col1 = Color.LightGreen
                 MyP.Back.Interieur.Opacite = 30
                 MyP.Back.Interieur.DrawDisque(g, MyRectangleSelection)
                 MyP.Back.Bord.DrawDisque(g, MyRectangleSelection)
             End If
 
-            MyP.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            MyP.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             MyP.Back.Interieur.Opacite = 100
 
             MyP.Back.Interieur.DrawDisque(g, PtRect)

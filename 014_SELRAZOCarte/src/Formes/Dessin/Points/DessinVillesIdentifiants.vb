@@ -223,7 +223,7 @@ Namespace Formes.Dessin.Points
                 Dim RcI As New Rectangle(R.X - 5, R.Y - 5, 10, 10)
                 ' Set after the loop, so only the selected point gets this colour. MP is created
                 ' again on each paint.
-                MP.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+                MP.Back.Interieur.Col1 = Color.LightGoldenrodYellow
                 MP.Back.Interieur.DrawDisque(g, RcI)
                 MP.Back.Bord.DrawDisque(g, RcI)
             End If
