@@ -2,6 +2,7 @@ Namespace Formes.Dessin.Cartes
 Public Class DessinZonesProprietes
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Public Lock As Boolean = True
+    Public mCarte As Selrazo.Carte.Base.MyCartes
     Public mBack As New Selrazo.Utilities.Dessin.MyBackground(False)
     Public HasEtiquetteChanged As Boolean = False
 

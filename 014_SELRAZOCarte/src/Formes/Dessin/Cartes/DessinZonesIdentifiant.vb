@@ -11,6 +11,7 @@ Namespace Formes.Dessin.Cartes
 Public Class DessinZonesIdentifiant
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Private mCC As CartesControl
+    Private mPolys As MyCartes
     Friend mPoly As MyCarte
     Private mSelPoints As MyTriPointArray = New MyTriPointArray
     Private mSelectedIndex As ArrayList = New ArrayList
@@ -181,6 +182,35 @@ Public Class DessinZonesIdentifiant
         Next
         mCC.P.Invalidate()
         Mode = ModeEnum.SelectedPoints
+    End Sub
+
+    ''' <summary>
+    ''' The drag starts at (x, y): the offset mTranslate is measured from there.
+    ''' </summary>
+    Public Sub DefinitionDeplacementDebut(ByVal x As Integer, ByVal y As Integer)
+        mCC.mPoint = New Point(x, y)
+        mTranslate = Point.Empty
+    End Sub
+
+    Public Sub DefinitionDeplacementEnCours(ByVal x As Integer, ByVal y As Integer)
+        mTranslate = New Point(x - mCC.mPoint.X, y - mCC.mPoint.Y)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle is anchored at (x, y); the map control draws mTempRectSelection.
+    ''' </summary>
+    Public Sub DefinitionSelectionRectangleDebut(ByVal x As Integer, ByVal y As Integer)
+        mCC.mPoint = New Point(x, y)
+        mCC.mTempRectSelection = New RectangleF(x, y, 0, 0)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle runs from the anchor to (x, y) in any direction, and the points inside it
+    ''' become the selection.
+    ''' </summary>
+    Public Sub DefinitionSelectionRectangleEnCours(ByVal x As Integer, ByVal y As Integer)
+        mCC.mTempRectSelection = RectangleF.FromLTRB(Math.Min(x, mCC.mPoint.X), Math.Min(y, mCC.mPoint.Y), Math.Max(x, mCC.mPoint.X), Math.Max(y, mCC.mPoint.Y))
+        SetSelection()
     End Sub
 
     ''' <summary>
@@ -452,10 +482,10 @@ Public Class DessinZonesIdentifiant
     End Sub
 
     Private Sub DrawAllPoints(ByVal g As Graphics)
-        Dim PS As New MyPuce
-        PS.Back.Interieur.Color1 = Color.LightSalmon
+        Dim PS As New Selrazo.Utilities.Dessin.MyPuce
+        PS.Back.Interieur.Col1 = Color.LightSalmon
         PS.Back.Interieur.IsDegrade = True
-        PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Diagonale1
+        PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         PS.Back.Interieur.IsBack = True
         PS.Back.Bord.Color1 = Color.Brown
         PS.Back.Bord.IsBord = True
@@ -472,10 +502,10 @@ Public Class DessinZonesIdentifiant
 
     Private Sub DrawPolyPoints(ByVal g As Graphics)
         If mPolysPoints IsNot Nothing Then
-            Dim PS As New MyPuce
-            PS.Back.Interieur.Color1 = Color.SkyBlue
+            Dim PS As New Selrazo.Utilities.Dessin.MyPuce
+            PS.Back.Interieur.Col1 = Color.SkyBlue
             PS.Back.Interieur.IsDegrade = True
-            PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Diagonale1
+            PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
             PS.Back.Interieur.IsBack = True
             PS.Back.Bord.Color1 = Color.Brown
             PS.Back.Bord.IsBord = True
@@ -496,10 +526,10 @@ Public Class DessinZonesIdentifiant
     End Sub
 
     Private Sub DrawPoints(ByVal g As Graphics)
-        Dim PS As New MyPuce
-        PS.Back.Interieur.Color1 = Color.Red
+        Dim PS As New Selrazo.Utilities.Dessin.MyPuce
+        PS.Back.Interieur.Col1 = Color.Red
         PS.Back.Interieur.IsDegrade = True
-        PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Diagonale1
+        PS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         PS.Back.Interieur.IsBack = True
         PS.Back.Bord.Color1 = Color.Orange
         PS.Back.Bord.IsBord = True
@@ -511,11 +541,11 @@ Public Class DessinZonesIdentifiant
                 ' The first point is drawn pale turquoise and the last red, so the start and end
                 ' of the ring can be told apart. A segment joins each point to the one before it.
                 If i = 0 Then
-                    PS.Back.Interieur.Color1 = Color.PaleTurquoise
+                    PS.Back.Interieur.Col1 = Color.PaleTurquoise
                 ElseIf i = mSelPoints.Count - 1 Then
-                    PS.Back.Interieur.Color1 = Color.Red
+                    PS.Back.Interieur.Col1 = Color.Red
                 Else
-                    PS.Back.Interieur.Color1 = Color.Blue
+                    PS.Back.Interieur.Col1 = Color.Blue
                 End If
                 PS.Back.Interieur.DrawDisque(g, R)
                 PS.Back.Bord.DrawDisque(g, R)
@@ -539,7 +569,7 @@ Public Class DessinZonesIdentifiant
                         R.Offset(mTranslate)
                     End If
                 End If
-                PS.Back.Interieur.Color1 = Color.Red
+                PS.Back.Interieur.Col1 = Color.Red
                 PS.Back.Interieur.IsDegrade = False
                 PS.Back.Interieur.DrawDisque(g, R)
                 PS.Back.Bord.DrawDisque(g, R)
@@ -550,7 +580,7 @@ Public Class DessinZonesIdentifiant
         If mSelPoint IsNot Nothing Then
             Dim P As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(mSelPoint)
             Dim R As Rectangle = New Rectangle(P.X - 5, P.Y - 5, 10, 10)
-            PS.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            PS.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             PS.Back.Interieur.DrawDisque(g, R)
             PS.Back.Bord.DrawDisque(g, R)
         End If
@@ -564,7 +594,7 @@ Public Class DessinZonesIdentifiant
                 Dim Pt As MyTriPoint = mSelPoints(IndexPointAfter)
                 Dim P As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                 Dim R As Rectangle = New Rectangle(P.X - 8, P.Y - 8, 16, 16)
-                PS.Back.Interieur.Color1 = Color.Purple
+                PS.Back.Interieur.Col1 = Color.Purple
                 PS.Back.Interieur.DrawDisque(g, R)
                 PS.Back.Bord.DrawDisque(g, R)
             End If
@@ -572,7 +602,7 @@ Public Class DessinZonesIdentifiant
                 Dim Pt As MyTriPoint = mSelPoints(IndexPointBefore)
                 Dim P As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                 Dim R As Rectangle = New Rectangle(P.X - 8, P.Y - 8, 16, 16)
-                PS.Back.Interieur.Color1 = Color.Green
+                PS.Back.Interieur.Col1 = Color.Green
                 PS.Back.Interieur.DrawDisque(g, R)
                 PS.Back.Bord.DrawDisque(g, R)
             End If
@@ -582,7 +612,7 @@ Public Class DessinZonesIdentifiant
                 Dim Pt As MyTriPoint = mSelPoints(IndexPointBefore)
                 Dim P As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                 Dim R As Rectangle = New Rectangle(P.X - 8, P.Y - 8, 16, 16)
-                PS.Back.Interieur.Color1 = Color.Green
+                PS.Back.Interieur.Col1 = Color.Green
                 PS.Back.Interieur.DrawDisque(g, R)
                 PS.Back.Bord.DrawDisque(g, R)
             End If
@@ -718,6 +748,77 @@ Public Class DessinZonesIdentifiant
         mPolys.ReDrawIA() 'Applique tout avant d'enregistrer
         mCC.mCarte.RedrawBMPFinal()
         mCC.onFinProgress()
+        mCC.P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Every toolbar button comes here; its designer Tag names the action.
+    ''' </summary>
+    Private Sub HoverGradientButton4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim NewMode As ModeEnum = Mode
+        Select Case CType(sender, Control).Tag.ToString
+            Case "C_CHARGER"
+                IsAllPoints = True
+                mAllPoints = mCC.mCarte.GetAllPoints()
+            Case "C_DECHARGER"
+                mAllPoints.Clear()
+                IsAllPoints = False
+            Case "C_NORMAL"
+                NewMode = ModeEnum.Aucun
+            Case "C_DESSIN"
+                NewMode = ModeEnum.DessinEnCours
+            Case "C_INSERTAV", "C_INSERTAP"
+                ' Inserting needs a segment, so at least 2 points.
+                If mSelPoints.Count > 1 Then
+                    NewMode = If(CType(sender, Control).Tag.ToString = "C_INSERTAV", ModeEnum.InsererPointBefore1, ModeEnum.InsererPointAfter1)
+                Else
+                    DÉCLARATIONS.LANGMESSAGES.GetAvertissement("Carte.153")
+                End If
+            Case "C_DEPLACER"
+                If mSelPoints.Count > 0 Then
+                    NewMode = ModeEnum.Deplacer1
+                Else
+                    DÉCLARATIONS.LANGMESSAGES.GetAvertissement("Carte.154")
+                End If
+            Case "C_SUPPRPT"
+                NewMode = ModeEnum.SupprimePoint
+            Case "C_RECT"
+                mSelectedIndex.Clear()
+                NewMode = ModeEnum.RectangleSelection
+            Case "C_DEPLACERSEL"
+                If mSelectedIndex.Count > 0 Then NewMode = ModeEnum.DeplacerSelection
+            Case "C_SUPPRSEL"
+                SupprimerSelection()
+            Case "C_SUPPRZONE"
+                ' Removes the active zone; a shape left with no zone leaves the map.
+                If mPoly IsNot Nothing AndAlso mPoly.mPts.ZoneExiste(ActiveZone.ToString) Then
+                    mPoly.mPts.Remove(ActiveZone.ToString)
+                    If mPoly.mPts.Count = 0 Then
+                        mPolys.Remove(mPoly.Identifiant, True)
+                        mPoly = Nothing
+                    Else
+                        mPoly.Bounds = mPoly.mPts.GetBounds()
+                    End If
+                    mSelPoints.Clear()
+                    mPolys.ReBuildSpatialIndex()
+                    ReInitLID()
+                    Redraw()
+                End If
+            Case "C_FINALISER"
+                Finalisation()
+        End Select
+        If NewMode <> Mode Then
+            Mode = NewMode
+            ' Normal mode gives the map its own mouse handling back.
+            If Mode = ModeEnum.Aucun Then
+                mCC.P.Cursor = Cursors.Default
+                RemoveHandlers()
+            Else
+                mCC.P.Cursor = Cursors.Cross
+                SetHandlers()
+            End If
+        End If
+        AfficheMode()
         mCC.P.Invalidate()
     End Sub
 

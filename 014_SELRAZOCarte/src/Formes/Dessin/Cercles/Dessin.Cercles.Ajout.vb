@@ -2,6 +2,8 @@ Namespace Formes.Dessin.Cercles
 Public Class AddGroupe
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
+    Private mRs As Selrazo.Carte.Couches.MyListeCouches
+
     Public Sub New(ByVal Rs As Selrazo.Carte.Couches.MyListeCouches)
         Call MyBase.New()
         'Cet appel est requis par le Concepteur Windows Form

@@ -6,6 +6,8 @@ Namespace Formes.Dessin.Cercles
 Public Class ChoixRayonCercles
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Private mCC As CartesControl
+    Private mCarte As Selrazo.Carte.Base.MyCartes
+    Private Cs As Selrazo.Carte.Couches.MyCercles
     Private VR As Selrazo.Parseur.MyVariable
     Private ArraySelection As ArrayList
 

@@ -15,6 +15,7 @@ Partial Public Class DessinCerclesIdentifiant
     Dim oParent As DessinCercles
 
     Dim mCC As CartesControl
+    Friend mCercles As Selrazo.Carte.Couches.MyCercles
 
     Dim IsModif As Boolean = False
 
@@ -153,7 +154,7 @@ Partial Public Class DessinCerclesIdentifiant
             ' GetReelCoordonnees, so the two directions stay consistent.
             Dim MyProjDest As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjDest.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             PR.ProjectionSource = MyProjSrc
             PR.ProjectionDestination = MyProjDest
@@ -235,7 +236,7 @@ Partial Public Class DessinCerclesIdentifiant
 
         ' The layer needs a parent map before RedrawIABase can draw, so it is attached on first
         ' use.
-        If mCercles.oC Is Nothing Then
+        If mCercles.Carte Is Nothing Then
             mCercles.SetParentCarte(mCC.mCarte)
         End If
 
@@ -256,7 +257,7 @@ Partial Public Class DessinCerclesIdentifiant
 
     Private Sub DrawPoints(ByVal g As Graphics)
         Dim MyP As New MyPuce
-        MyP.Back.Interieur.Color1 = Color.Red
+        MyP.Back.Interieur.Col1 = Color.Red
         MyP.Back.Interieur.IsDegrade = True
         MyP.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         MyP.Back.Interieur.IsBack = True
@@ -291,13 +292,13 @@ Partial Public Class DessinCerclesIdentifiant
 
                 ' MyP is reused, so the preview circle is drawn at 30 opacity first, and opacity
                 ' is then reset to 100 for the centre marker.
-                MyP.Back.Interieur.Color1 = Color.LightGreen
+                MyP.Back.Interieur.Col1 = Color.LightGreen
                 MyP.Back.Interieur.Opacite = 30
                 MyP.Back.Interieur.DrawDisque(g, MyRectangleSelection)
                 MyP.Back.Bord.DrawDisque(g, MyRectangleSelection)
             End If
 
-            MyP.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            MyP.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             MyP.Back.Interieur.Opacite = 100
 
             MyP.Back.Interieur.DrawDisque(g, PtRect)
@@ -474,7 +475,7 @@ Partial Public Class DessinCerclesIdentifiant
 
             Dim MyProjSrc As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Dim MyProjDest As IProjection = mCC.mCarte.Projection
 
@@ -529,7 +530,7 @@ Partial Public Class DessinCerclesIdentifiant
 
             Dim MyProjSrc As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Dim MyProjDest As IProjection = mCC.mCarte.Projection
 

@@ -10,7 +10,6 @@ Namespace Formes.Dessin.Cercles
 
         Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
         Public Lock As Boolean = False
-        Public mCarte As MyCartes
         Public mCercles As Couches.Cercles.MyCercles
         Public mBounds As MyRectangleF
         Public HasPositionEtiquetteChanged As Boolean = False

@@ -11,6 +11,8 @@ Partial Public Class DessinCerclesProprietes : Inherits Selrazo.Windows.Forms.My
     'Buffer servant lors de l'initialisation de l'IHM (la première modif est ic,i pas déclenchement des évènements)
     'Evite que la première modif qui se produit lors de l'init ne déclenche les événements de modifications
     Public Lock As Boolean = False
+    Public mCercles As MyCercles
+    Public mCarte As MyCartes
     Public mBounds As MyRectangleF
     Public HasPositionEtiquetteChanged As Boolean = False
 
@@ -88,6 +90,17 @@ Partial Public Class DessinCerclesProprietes : Inherits Selrazo.Windows.Forms.My
 
 #End Region
 
+
+    ''' <summary>
+    ''' The preview shows one circle in the layer's fill and border.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mCercles Is Nothing Then Exit Sub
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+        Dim R As New RectangleF(PApercu.Width / 2 - 60, PApercu.Height / 2 - 60, 120, 120)
+        mCercles.Back.Interieur.DrawDisque(e.Graphics, R)
+        mCercles.Back.Bord.DrawDisque(e.Graphics, R)
+    End Sub
 
     Private Sub LabelCouche_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LabelCouche.TextChanged
         If Lock = True Then Exit Sub

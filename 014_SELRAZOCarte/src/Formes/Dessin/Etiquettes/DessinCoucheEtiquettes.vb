@@ -100,11 +100,11 @@ Public Class DessinCoucheEtiquettes
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ' DialogResult is set only when valid, so an invalid layer keeps the dialog open.
-        If Me.IsValide Then Me.DialogResult = Windows.Forms.DialogResult.OK
+        If Me.IsValide Then Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
     Private Sub ParentDEST_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ParentDEST.SelectedIndexChanged

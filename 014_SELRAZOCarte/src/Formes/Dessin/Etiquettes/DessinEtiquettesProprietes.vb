@@ -125,7 +125,7 @@ Public Class DessinEtiquettesProprietes
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If mVs Is Nothing Then Exit Sub
         Dim Frm As New Data.AssistPHRASE(mVs)
-        If Frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If Frm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Filtre.Text = Frm.GetSyntaxe
         End If
         Frm.Close()
@@ -203,10 +203,10 @@ Public Class DessinEtiquettesProprietes
         If OriPosition.Equals(Position) = False Then
             HasPositionChanged = True
         End If
-        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
 End Class

@@ -5,6 +5,8 @@ Namespace Formes.Dessin.Flux
 Partial Public Class AddGroupe
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
+    Private mRs As Couches.MyListeCouches
+
     ''' <summary>
     ''' Rs is read by IsValide, so it must not be Nothing.
     ''' </summary>

@@ -26,6 +26,7 @@ Partial Public Class DessinFlux
     ''' </summary>
     Private mCC As CartesControl
     Private mAppliForm
+    Private mFlux As MyListeCouches
     Public Sub New(ByVal Appliform As Object, ByVal CC As CartesControl)
 
         ' Cet appel est requis par le Concepteur Windows Form.

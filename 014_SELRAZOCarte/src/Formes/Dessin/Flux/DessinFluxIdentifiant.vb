@@ -5,6 +5,9 @@ Partial Public Class DessinFluxIdentifiant
     Private oParent As DessinFlux
     Private mCC As CartesControl
     Friend mFlu As Selrazo.Carte.Couches.MyFlu
+    Friend mFlux As Selrazo.Carte.Couches.MyFlux
+    Private IAOri As Selrazo.Carte.Couches.MyCoucheFactory
+    Private IADest As Selrazo.Carte.Couches.MyCoucheFactory
     Private IndexOri As Integer = -1
     Private IndexDest As Integer = -1
     Private mSelPoints As New Selrazo.Parseur.GeoProjections.MyTriPointArray
@@ -248,9 +251,9 @@ Partial Public Class DessinFluxIdentifiant
     Private Sub DrawFluxPoints( g As Graphics )
         If mFluxPoints Is Nothing Then Exit Sub
         Dim mPuce As New Selrazo.Utilities.Dessin.MyPuce
-        mPuce.Back.Interieur.Color1 = Color.SkyBlue
+        mPuce.Back.Interieur.Col1 = Color.SkyBlue
         mPuce.Back.Interieur.IsDegrade = True
-        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Degrade
+        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Horizontal
         mPuce.Back.Interieur.IsBack = True
         mPuce.Back.Bord.Color1 = Color.Brown
         mPuce.Back.Bord.IsBord = True
@@ -276,9 +279,9 @@ Partial Public Class DessinFluxIdentifiant
     End Sub
     Private Sub DrawPoints( g As Graphics )
         Dim mPuce As New Selrazo.Utilities.Dessin.MyPuce
-        mPuce.Back.Interieur.Color1 = Color.Red
+        mPuce.Back.Interieur.Col1 = Color.Red
         mPuce.Back.Interieur.IsDegrade = True
-        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Degrade
+        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Horizontal
         mPuce.Back.Interieur.IsBack = True
         mPuce.Back.Bord.Color1 = Color.Orange
         mPuce.Back.Bord.IsBord = True
@@ -293,11 +296,11 @@ Partial Public Class DessinFluxIdentifiant
                 ' The first point is pale turquoise, the last is red and the middle points are
                 ' blue. A single point takes the first colour.
                 If i = 0 Then
-                    mPuce.Back.Interieur.Color1 = Color.PaleTurquoise
+                    mPuce.Back.Interieur.Col1 = Color.PaleTurquoise
                 ElseIf i = mSelPoints.Count - 1 Then
-                    mPuce.Back.Interieur.Color1 = Color.Red
+                    mPuce.Back.Interieur.Col1 = Color.Red
                 Else
-                    mPuce.Back.Interieur.Color1 = Color.Blue
+                    mPuce.Back.Interieur.Col1 = Color.Blue
                 End If
                 mPuce.Back.Interieur.DrawDisque( g , RRect )
                 mPuce.Back.Bord.DrawDisque( g , RRect )
@@ -316,7 +319,7 @@ Partial Public Class DessinFluxIdentifiant
             ' The hovered point is drawn larger (8×8) so that it stays visible over the selected
             ' points.
             Dim RRect As New Rectangle( CType( ptg.X - 4 , Integer ) , CType( ptg.Y - 4 , Integer ) , 8 , 8 )
-            mPuce.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            mPuce.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             mPuce.Back.Interieur.DrawDisque( g , RRect )
             mPuce.Back.Bord.DrawDisque( g , RRect )
         End If

@@ -13,6 +13,7 @@ Public Class DessinFluxIdentifiantsChemin
     Private oParent As DessinFlux
     Private mCC As CartesControl
     Friend mFlu As MyFlu
+    Friend mFlux As MyFlux
     Private IsModif As Boolean = False
     Private ActiveZone As Integer = 0
 
@@ -461,7 +462,7 @@ Public Class DessinFluxIdentifiantsChemin
     End Sub
 
     Private Sub DrawFluxPoints(ByVal g As Graphics)
-        Dim PU As New MyPuce() : PU.Back.Interieur.Color1 = Color.SkyBlue : PU.Back.Interieur.IsDegrade = True : PU.Back.Interieur.BackDegrade = 1
+        Dim PU As New Selrazo.Utilities.Dessin.MyPuce() : PU.Back.Interieur.Col1 = Color.SkyBlue : PU.Back.Interieur.IsDegrade = True : PU.Back.Interieur.BackDegrade = 1
         PU.Back.Interieur.IsBack = True : PU.Back.Bord.Color1 = Color.Brown : PU.Back.Bord.IsBord = True
 
         If mFluxPoints.Count > 0 Then
@@ -477,7 +478,7 @@ Public Class DessinFluxIdentifiantsChemin
     End Sub
 
     Private Sub DrawPoints(ByVal g As Graphics)
-        Dim PU As New MyPuce : PU.Back.Interieur.Color1 = Color.Red : PU.Back.Interieur.IsDegrade = True
+        Dim PU As New Selrazo.Utilities.Dessin.MyPuce : PU.Back.Interieur.Col1 = Color.Red : PU.Back.Interieur.IsDegrade = True
         PU.Back.Interieur.BackDegrade = 1 : PU.Back.Interieur.IsBack = True : PU.Back.Bord.Color1 = Color.Orange : PU.Back.Bord.IsBord = True
         If mSelPoints.Count > 0 Then
             Dim pt As MyTriPoint
@@ -488,11 +489,11 @@ Public Class DessinFluxIdentifiantsChemin
                 ' The first point is pale turquoise, the last red and the others blue. Each point
                 ' from the second on is joined to the one before it.
                 If i = 0 Then
-                    PU.Back.Interieur.Color1 = Color.PaleTurquoise
+                    PU.Back.Interieur.Col1 = Color.PaleTurquoise
                 ElseIf i = mSelPoints.Count - 1 Then
-                    PU.Back.Interieur.Color1 = Color.Red
+                    PU.Back.Interieur.Col1 = Color.Red
                 Else
-                    PU.Back.Interieur.Color1 = Color.Blue
+                    PU.Back.Interieur.Col1 = Color.Blue
                 End If
                 PU.Back.Interieur.DrawDisque(g, rec) : PU.Back.Bord.DrawDisque(g, rec)
                 If i > 0 Then
@@ -504,7 +505,7 @@ Public Class DessinFluxIdentifiantsChemin
         End If
         If mSelPoint.X > 0 And mSelPoint.Y > 0 Then
             Dim rec As New System.Drawing.Rectangle(mSelPoint.X - 5, mSelPoint.Y - 5, 10, 10)
-            PU.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            PU.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             PU.Back.Interieur.DrawDisque(g, rec) : PU.Back.Bord.DrawDisque(g, rec)
         End If
 
@@ -516,14 +517,14 @@ Public Class DessinFluxIdentifiantsChemin
                     Dim ptAfter As MyTriPoint = mSelPoints(IndexPointAfter)
                     Dim pAfter As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(ptAfter)
                     Dim rec As New System.Drawing.Rectangle(pAfter.X - 8, pAfter.Y - 8, 16, 16)
-                    PU.Back.Interieur.Color1 = Color.Purple
+                    PU.Back.Interieur.Col1 = Color.Purple
                     PU.Back.Interieur.DrawDisque(g, rec) : PU.Back.Bord.DrawDisque(g, rec)
                 End If
                 If IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
                     Dim ptBefore As MyTriPoint = mSelPoints(IndexPointBefore)
                     Dim pBefore As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(ptBefore)
                     Dim rec As New System.Drawing.Rectangle(pBefore.X - 8, pBefore.Y - 8, 16, 16)
-                    PU.Back.Interieur.Color1 = Color.Green
+                    PU.Back.Interieur.Col1 = Color.Green
                     PU.Back.Interieur.DrawDisque(g, rec) : PU.Back.Bord.DrawDisque(g, rec)
                 End If
             End If
@@ -534,7 +535,7 @@ Public Class DessinFluxIdentifiantsChemin
                 Dim ptBefore As MyTriPoint = mSelPoints(IndexPointBefore)
                 Dim pBefore As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(ptBefore)
                 Dim rec As New System.Drawing.Rectangle(pBefore.X - 8, pBefore.Y - 8, 16, 16)
-                PU.Back.Interieur.Color1 = Color.Green
+                PU.Back.Interieur.Col1 = Color.Green
                 PU.Back.Interieur.DrawDisque(g, rec) : PU.Back.Bord.DrawDisque(g, rec)
             End If
         End If

@@ -5,7 +5,8 @@ Imports Selrazo.Carte.Formes
 Imports Selrazo.Utilities.Dessin
 Imports System.Drawing
 Imports Selrazo.Parseur
-Imports Selrazo.Carte.Geometrie
+Imports Selrazo.Config.Geometrie
+Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Geocodage
 Imports Selrazo.Data
 Imports System.Math
@@ -23,6 +24,8 @@ Public Class DessinFluxProprietes
     ''' handlers that write into mFlux. Load clears it once the controls are filled.
     ''' </summary>
     Public Lock As Boolean = True
+    Public mCarte As MyCartes
+    Public mFlux As MyFlux
 
     Public Sub New(ByVal Carte As MyCartes, ByVal Fs As MyFlux)
         MyBase.New()
@@ -117,7 +120,7 @@ Public Class DessinFluxProprietes
         Dim C As New PointF(20, PApercu.Height - 50)
         Dim D As New PointF(PApercu.Width - 20, PApercu.Height - 50)
 
-        If mFlux.Fleche.TypeFleche = TypeLigneEnum.Oblique Or mFlux.Fleche.TypeFleche = TypeLigneEnum.Courbe Then
+        If mFlux.Fleche.TypeFleche = TypeLigneEnum.CourbeBizaute Or mFlux.Fleche.TypeFleche = TypeLigneEnum.CourbeNormale Then
             ' The control point is the chord midpoint pushed sideways by Tension % of the half
             ' chord, along (U.Y, -U.X). With the 216 x 189 preview, A (20,50) and B (196,169) give
             ' M (108,109.5) and U (-88,-59.5). A tension of 50 gives (78.25,153.5).

@@ -9,6 +9,7 @@ Namespace Formes.Dessin.Points
 Partial Public Class Barycentre
     Inherits MyToolBoxStyle
     Dim mCC As CartesControl
+    Dim Vs As MyVilles
 
     Public Sub New(ByVal Appliform As Object, ByVal CC As CartesControl, ByVal Vs As MyVilles)
 
@@ -68,6 +69,32 @@ Partial Public Class Barycentre
         dY = (Bounds.Y + Yi * (Bounds.Height))
         GetPosition = New PointF(CSng(dx), CSng(dY))
     End Function
+
+    ''' <summary>
+    ''' The barycentre of the points, each weighted by its value of the variable chosen in VPoids
+    ''' (weight 1 when none is chosen), is marked on the map; AddPt then adds it to the layer.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim lVariables As MyVariables = Vs.TableSELRAZO.VariablesAttributs
+        Dim Sx, Sy, Sp As Double
+        Vs.OpenPTS()
+        For i As Integer = 0 To Vs.Count - 1
+            Dim V As MyVille = Vs.Item(i)
+            Dim p As Double = 1
+            If lVariables.Variable(VPoids.Text) IsNot Nothing Then
+                lVariables.SetValues(Vs.TableSELRAZO.RecupLigneTexte(V.IndexPostionDansFichier))
+                p = lVariables.Variable(VPoids.Text).GetDouble
+            End If
+            Sx += p * V.Coord.X : Sy += p * V.Coord.Y : Sp += p
+        Next
+        If Sp = 0 Then Exit Sub
+        Bary = New MyTriPoint(Sx / Sp, Sy / Sp)
+        BaryPCT = New PointF(CSng(Bary.X), CSng(Bary.Y))
+        mCC.mSelSommets.Clear()
+        mCC.mSelSommets.Add(mCC.mCarte.GetPTPBoxFromReelCoordonnees(Bary))
+        mCC.P.Invalidate()
+        AddPt.Visible = True
+    End Sub
 
     Private Sub AddPt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddPt.Click
         Dim A As String(), Element As MyVille

@@ -9,6 +9,7 @@ Namespace Formes.Dessin.Points
 
         ' Carte courante
         Private mCC As CartesControl
+        Private mVilles As Couches.MyListeCouches
 
         ' Evènement de compilation
         Public Event Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)

@@ -6,6 +6,7 @@ Namespace Formes.Dessin.Points
 
         Private oParent As DessinVilles
         Private mCC As CartesControl
+        Friend mVilles As MyVilles
         Private IsModif As Boolean = False
         Private ActiveZone As Integer = 0
         ''' <summary>
@@ -122,7 +123,7 @@ Namespace Formes.Dessin.Points
                 Dim PS As Parseur.GeoProjections.MyTriPoint = Parseur.GeoProjections.MyDISTANCE.ConversionDistancesEntree(mSelPoint, mCC.mCarte.Projection.Unite)
                 Dim PG As Parseur.GeoProjections.IProjection = mCC.mCarte.Projection
                 Dim PL As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat
+                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 Dim MPT1 As New Parseur.GeoProjections.MyProjectionTransform
                 MPT1.ProjectionSource = PG
                 MPT1.ProjectionDestination = PL
@@ -223,7 +224,7 @@ Namespace Formes.Dessin.Points
                 Dim RcI As New Rectangle(R.X - 5, R.Y - 5, 10, 10)
                 ' Set after the loop, so only the selected point gets this colour. MP is created
                 ' again on each paint.
-                MP.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+                MP.Back.Interieur.Col1 = Color.LightGoldenrodYellow
                 MP.Back.Interieur.DrawDisque(g, RcI)
                 MP.Back.Bord.DrawDisque(g, RcI)
             End If
@@ -340,7 +341,7 @@ Namespace Formes.Dessin.Points
                 Dim PS As New Parseur.GeoProjections.MyTriPoint(DX, DY)
                 Dim PD As Parseur.GeoProjections.IProjection = mCC.mCarte.Projection
                 Dim PL As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat
+                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 Dim MPT1 As New Parseur.GeoProjections.MyProjectionTransform
                 MPT1.ProjectionSource = PL
                 MPT1.ProjectionDestination = PD
@@ -374,7 +375,7 @@ Namespace Formes.Dessin.Points
                 Dim PS As New Parseur.GeoProjections.MyTriPoint(DX, DY)
                 Dim PD As Parseur.GeoProjections.IProjection = mCC.mCarte.Projection
                 Dim PL As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat
+                PL.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 Dim MPT1 As New Parseur.GeoProjections.MyProjectionTransform
                 MPT1.ProjectionSource = PL
                 MPT1.ProjectionDestination = PD

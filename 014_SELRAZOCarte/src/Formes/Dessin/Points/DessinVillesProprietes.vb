@@ -9,6 +9,8 @@ Namespace Formes.Dessin.Points
 Public Class DessinVillesProprietes
 
     Public Lock As Boolean = False
+    Public mCarte As MyCartes
+    Public mVilles As MyVilles
     Public mBounds As GeoProjections.MyRectangleF
     Public HasPositionEtiquetteChanged As Boolean = False
 
@@ -44,11 +46,11 @@ Public Class DessinVillesProprietes
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Setting DialogResult closes the form when shown with ShowDialog.
-        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Fermer.Click
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
     Private Sub DessinReseauxProprietes_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

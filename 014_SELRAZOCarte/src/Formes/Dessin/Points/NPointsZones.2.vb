@@ -14,8 +14,6 @@ Public Class NPointsZones
     Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
 
     Dim mCC As CartesControl
-    Dim mCarte As MyCartes
-    Dim Vs As MyVilles
     Public Sub New(ByVal CC As CartesControl, ByVal Vs As MyVilles)
         ' Cet appel est requis par le Concepteur Windows Forms.
         InitializeComponent()

@@ -16,6 +16,8 @@ Namespace Formes.Dessin.Points
 Public Class NPointsZones
     Inherits MyToolBoxStyle
     Private mCC As CartesControl
+    Dim mCarte As MyCartes
+    Dim Vs As MyVilles
     Private VAdd As MyVariable
     Private ActivePolygones As ICoucheMSH
 

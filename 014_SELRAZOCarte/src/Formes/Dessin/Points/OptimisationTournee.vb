@@ -12,6 +12,7 @@ Public Class OptimisationTournee
     Inherits MyToolBoxStyle
 
     Dim mCC As CartesControl
+    Dim mVilles As MyVilles
     Private mTsp As Selrazo.Geocodage.Tsp.Tsp
     Dim TspResult As TspEventArgs
     Private mAPI As MyNetRouteMatrixFactory.TypeGeocodeAPI = MyNetRouteMatrixFactory.TypeGeocodeAPI.GOOGLE
@@ -281,7 +282,7 @@ Public Class OptimisationTournee
             Dim Point As New MyTriPointArray
             Dim PointTransForme As New MyTriPointArray
             Dim p As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-            p.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.DEGRES
+            p.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             ' Point and PointTransForme receive the same MyTriPoint instances, converted to
             ' degrees through projection 1000.
             For i As Integer = 0 To mVilles.Count - 1
@@ -371,7 +372,7 @@ Public Class OptimisationTournee
             ' starting from city 0.
             Dim nextPoint As Integer = TspResult.BestTour.Item(0).Connection1
             Dim p As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-            p.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.DEGRES
+            p.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             ' The previous legs, times, distances and nodes are cleared, so the lists hold only
             ' this tour's legs, in order.
             ClearAdresses()

@@ -3,6 +3,8 @@ Public Class PointsVersCercles
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
     Private mCC As CartesControl
+    Private mCarte As Base.MyCartes
+    Private Vs As Carte.Couches.MyVilles
     Private VAdd As Parseur.MyVariable
 
     Sub New(ByVal CC As CartesControl, Vs As Carte.Couches.MyVilles)

@@ -10,8 +10,10 @@ Public Class PotentielPoints
     Inherits Windows.Forms.MyToolBoxStyle
 #Region "Initialisation"
     Private mCC As CartesControl
-    Private mUnite As Parseur.GeoProjections.IProjection.UniteLongueur = Parseur.GeoProjections.IProjection.UniteLongueur.Mettre
+    Private mUnite As Parseur.GeoProjections.IProjection.UniteLongueur = Parseur.GeoProjections.IProjection.UniteLongueur.METRES
     Private VAdd As Parseur.MyVariable
+    Private IA As Carte.Couches.MyCoucheFactory
+    Private IASource As Carte.Couches.MyCoucheFactory
 
     Sub New(ByVal CC As CartesControl, ByVal IASource As Carte.Couches.MyCoucheFactory)
         InitializeComponent()

@@ -9,6 +9,7 @@ Public Class DessinPolygones
 #Region "Variables"
     Private mCC As CartesControl
     Private mAppliForm As Object
+    Private mPolys As MyListeCouches
     Public Sub New(ByVal Appliform As Object, ByVal CC As CartesControl)
         MyBase.New()
 
@@ -161,7 +162,7 @@ Public Class DessinPolygones
             Dim frm As New DessinPolygonesProprietes(mCC.mCarte, mPolys.Item(SelGR.Text))
             Me.Visible = False
             If frm.ShowDialog() = DialogResult.OK Then
-                mPolys.Item(SelGR.Text).GetProprietesFromPolygones(frm.mPolys)
+                mPolys.Item(SelGR.Text).ToPolygones.GetProprietesFromPolygones(frm.mPolys)
                 frm.mPolys.Dispose()
                 Redraw()
             End If

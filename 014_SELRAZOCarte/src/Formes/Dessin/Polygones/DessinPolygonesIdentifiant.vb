@@ -31,6 +31,7 @@ Public Class DessinPolygonesIdentifiant
     Private oParent As Polygones.DessinPolygones
     Private mCC As CartesControl
     Friend mPoly As MyPolygone
+    Friend mPolys As MyPolygones
     ''' <summary>
     ''' Working vertex list of the zone being drawn, in map coordinates, in drawing order.
     ''' </summary>
@@ -281,6 +282,35 @@ Public Class DessinPolygonesIdentifiant
         mCC.P.Invalidate()
         Mode = ModeEnum.SelectedPoints
 
+    End Sub
+
+    ''' <summary>
+    ''' The drag starts at (x, y): the offset mTranslate is measured from there.
+    ''' </summary>
+    Public Sub DefinitionDeplacementDebut(ByVal x As Integer, ByVal y As Integer)
+        mCC.mPoint = New Point(x, y)
+        mTranslate = Point.Empty
+    End Sub
+
+    Public Sub DefinitionDeplacementEnCours(ByVal x As Integer, ByVal y As Integer)
+        mTranslate = New Point(x - mCC.mPoint.X, y - mCC.mPoint.Y)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle is anchored at (x, y); the map control draws mTempRectSelection.
+    ''' </summary>
+    Public Sub DefinitionSelectionRectangleDebut(ByVal x As Integer, ByVal y As Integer)
+        mCC.mPoint = New Point(x, y)
+        mCC.mTempRectSelection = New RectangleF(x, y, 0, 0)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle runs from the anchor to (x, y) in any direction, and the vertices inside it
+    ''' become the selection.
+    ''' </summary>
+    Public Sub DefinitionSelectionRectangleEnCours(ByVal x As Integer, ByVal y As Integer)
+        mCC.mTempRectSelection = RectangleF.FromLTRB(Math.Min(x, mCC.mPoint.X), Math.Min(y, mCC.mPoint.Y), Math.Max(x, mCC.mPoint.X), Math.Max(y, mCC.mPoint.Y))
+        SetSelection()
     End Sub
 
     Private Sub SetSelection()
@@ -577,8 +607,8 @@ Public Class DessinPolygonesIdentifiant
     End Sub
 
     Private Sub DrawAllPoints(ByVal g As Graphics)
-        Dim puce As New MyPuce
-        puce.Back.Interieur.Color1 = Color.LightSalmon
+        Dim puce As New Selrazo.Utilities.Dessin.MyPuce
+        puce.Back.Interieur.Col1 = Color.LightSalmon
         puce.Back.Interieur.IsDegrade = True
         puce.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         puce.Back.Interieur.IsBack = True
@@ -601,8 +631,8 @@ Public Class DessinPolygonesIdentifiant
     ''' </summary>
     Private Sub DrawPolyPoints(ByVal g As Graphics)
         If mPolysPoints IsNot Nothing Then
-            Dim puce As New MyPuce
-            puce.Back.Interieur.Color1 = Color.SkyBlue
+            Dim puce As New Selrazo.Utilities.Dessin.MyPuce
+            puce.Back.Interieur.Col1 = Color.SkyBlue
             puce.Back.Interieur.IsDegrade = True
             puce.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
             puce.Back.Interieur.IsBack = True
@@ -624,8 +654,8 @@ Public Class DessinPolygonesIdentifiant
         End If
     End Sub
     Private Sub DrawPoints(ByVal g As Graphics)
-        Dim puce As New MyPuce
-        puce.Back.Interieur.Color1 = Color.Red
+        Dim puce As New Selrazo.Utilities.Dessin.MyPuce
+        puce.Back.Interieur.Col1 = Color.Red
         puce.Back.Interieur.IsDegrade = True
         puce.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         puce.Back.Interieur.IsBack = True
@@ -639,11 +669,11 @@ Public Class DessinPolygonesIdentifiant
                 ' The first vertex is PaleTurquoise and the last is red, so the drawing direction
                 ' can be seen.
                 If i = 0 Then
-                    puce.Back.Interieur.Color1 = Color.PaleTurquoise
+                    puce.Back.Interieur.Col1 = Color.PaleTurquoise
                 ElseIf i = Me.mSelPoints.Count - 1 Then
-                    puce.Back.Interieur.Color1 = Color.Red
+                    puce.Back.Interieur.Col1 = Color.Red
                 Else
-                    puce.Back.Interieur.Color1 = Color.Blue
+                    puce.Back.Interieur.Col1 = Color.Blue
                 End If
                 puce.Back.Interieur.DrawDisque(g, rect)
                 puce.Back.Bord.DrawDisque(g, rect)
@@ -670,7 +700,7 @@ Public Class DessinPolygonesIdentifiant
                         rect.Offset(mTranslate)
                     End If
                 End If
-                puce.Back.Interieur.Color1 = Color.Red
+                puce.Back.Interieur.Col1 = Color.Red
                 puce.Back.Interieur.IsDegrade = False
                 puce.Back.Interieur.DrawDisque(g, rect)
                 puce.Back.Bord.DrawDisque(g, rect)
@@ -685,7 +715,7 @@ Public Class DessinPolygonesIdentifiant
         If mSelPoint IsNot Nothing Then
             Dim To_Draw As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(mSelPoint)
             Dim rect As New Rectangle(CInt(To_Draw.X - 5), CInt(To_Draw.Y - 5), 10, 10)
-            puce.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            puce.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             puce.Back.Interieur.DrawDisque(g, rect)
             puce.Back.Bord.DrawDisque(g, rect)
         End If
@@ -698,7 +728,7 @@ Public Class DessinPolygonesIdentifiant
                     Dim Pt As MyTriPoint = Me.mSelPoints(IndexPointAfter)
                     Dim To_Draw As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                     Dim rect As New Rectangle(CInt(To_Draw.X - 8), CInt(To_Draw.Y - 8), 16, 16)
-                    puce.Back.Interieur.Color1 = Color.Purple
+                    puce.Back.Interieur.Col1 = Color.Purple
                     puce.Back.Interieur.DrawDisque(g, rect)
                     puce.Back.Bord.DrawDisque(g, rect)
                 End If
@@ -706,7 +736,7 @@ Public Class DessinPolygonesIdentifiant
                     Dim Pt As MyTriPoint = Me.mSelPoints(IndexPointBefore)
                     Dim To_Draw As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                     Dim rect As New Rectangle(CInt(To_Draw.X - 8), CInt(To_Draw.Y - 8), 16, 16)
-                    puce.Back.Interieur.Color1 = Color.Green
+                    puce.Back.Interieur.Col1 = Color.Green
                     puce.Back.Interieur.DrawDisque(g, rect)
                     puce.Back.Bord.DrawDisque(g, rect)
                 End If
@@ -717,7 +747,7 @@ Public Class DessinPolygonesIdentifiant
                 Dim Pt As MyTriPoint = Me.mSelPoints(IndexPointBefore)
                 Dim To_Draw As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(Pt)
                 Dim rect As New Rectangle(CInt(To_Draw.X - 8), CInt(To_Draw.Y - 8), 16, 16)
-                puce.Back.Interieur.Color1 = Color.Green
+                puce.Back.Interieur.Col1 = Color.Green
                 puce.Back.Interieur.DrawDisque(g, rect)
                 puce.Back.Bord.DrawDisque(g, rect)
             End If
@@ -872,6 +902,77 @@ Public Class DessinPolygonesIdentifiant
         mCC.onFinProgress()
         mCC.P.Invalidate()
     End Sub
+    ''' <summary>
+    ''' Every toolbar button comes here; its designer Tag names the action.
+    ''' </summary>
+    Private Sub HoverGradientButton4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim NewMode As ModeEnum = Mode
+        Select Case CType(sender, Control).Tag.ToString
+            Case "C_CHARGER"
+                IsAllPoints = True
+                mAllPoints = mCC.mCarte.GetAllPoints()
+            Case "C_DECHARGER"
+                mAllPoints.Clear()
+                IsAllPoints = False
+            Case "C_NORMAL"
+                NewMode = ModeEnum.Aucun
+            Case "C_DESSIN"
+                NewMode = ModeEnum.DessinEnCours
+            Case "C_INSERTAV", "C_INSERTAP"
+                ' Inserting needs a segment, so at least 2 points.
+                If mSelPoints.Count > 1 Then
+                    NewMode = If(CType(sender, Control).Tag.ToString = "C_INSERTAV", ModeEnum.InsererPointBefore1, ModeEnum.InsererPointAfter1)
+                Else
+                    LANGMESSAGES.GetAvertissement("Carte.153")
+                End If
+            Case "C_DEPLACER"
+                If mSelPoints.Count > 0 Then
+                    NewMode = ModeEnum.Deplacer1
+                Else
+                    LANGMESSAGES.GetAvertissement("Carte.154")
+                End If
+            Case "C_SUPPRPT"
+                NewMode = ModeEnum.SupprimePoint
+            Case "C_RECT"
+                mSelectedIndex.Clear()
+                NewMode = ModeEnum.RectangleSelection
+            Case "C_DEPLACERSEL"
+                If mSelectedIndex.Count > 0 Then NewMode = ModeEnum.DeplacerSelection
+            Case "C_SUPPRSEL"
+                SupprimerSelection()
+            Case "C_SUPPRZONE"
+                ' Removes the active zone; a polygon left with no zone leaves the layer.
+                If mPoly IsNot Nothing AndAlso mPoly.mPts.ZoneExiste(ActiveZone.ToString) Then
+                    mPoly.mPts.Remove(ActiveZone.ToString)
+                    If mPoly.mPts.Count = 0 Then
+                        mPolys.Remove(mPoly.Identifiant)
+                        mPoly = Nothing
+                    Else
+                        mPoly.RecalculBounds()
+                    End If
+                    mSelPoints.Clear()
+                    mPolys.ReBuildSpatialIndex()
+                    ReInitLID()
+                    Redraw()
+                End If
+            Case "C_FINALISER"
+                Finalisation()
+        End Select
+        If NewMode <> Mode Then
+            Mode = NewMode
+            ' Normal mode gives the map its own mouse handling back.
+            If Mode = ModeEnum.Aucun Then
+                mCC.P.Cursor = Cursors.Default
+                RemoveHandlers()
+            Else
+                mCC.P.Cursor = Cursors.Cross
+                SetHandlers()
+            End If
+        End If
+        AfficheMode()
+        mCC.P.Invalidate()
+    End Sub
+
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         If Appliquer() Then
             ' Finalisation leaves mPoly set only when it wrote nothing, so this catches an

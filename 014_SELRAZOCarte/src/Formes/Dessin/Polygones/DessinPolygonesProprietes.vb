@@ -7,7 +7,7 @@ Public Class DessinPolygonesProprietes
     Private mCarte As MyCartes
 
     Public Lock As Boolean = False
-    Private mPolys As MyPolygones
+    Public mPolys As MyPolygones
 
     Public HasPositionEtiquetteChanged As Boolean = False
 

@@ -144,6 +144,48 @@ Public Class DessinPolygonesScinder
         End If
     End Sub
 
+    ''' <summary>
+    ''' The map keeps painting, as it draws the cut in DecoupePolygones mode, while its mouse
+    ''' handling gives way to this window's.
+    ''' </summary>
+    Private Sub SetHandlers()
+        If IsHandled = False Then
+            mCC.RemoveHandlers()
+            AddHandler mCC.P.Paint, AddressOf mCC.P_Paint
+            AddHandler mCC.P.MouseDown, AddressOf P_MouseDown
+            AddHandler mCC.P.MouseUp, AddressOf P_MouseUp
+            IsHandled = True
+        End If
+    End Sub
+
+    Private Sub RemoveHandlers()
+        If IsHandled Then
+            RemoveHandler mCC.P.Paint, AddressOf mCC.P_Paint
+            RemoveHandler mCC.P.MouseDown, AddressOf P_MouseDown
+            RemoveHandler mCC.P.MouseUp, AddressOf P_MouseUp
+            mCC.SetHandlers()
+            IsHandled = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The drawn line and the preview halves are dropped, and the map returns to normal mode.
+    ''' </summary>
+    Private Sub Fermeture()
+        RemoveHandlers()
+        mCC.mSelPoints.Clear()
+        If mCC.mDecoupePath1 IsNot Nothing Then
+            mCC.mDecoupePath1.Dispose()
+            mCC.mDecoupePath1 = Nothing
+        End If
+        If mCC.mDecoupePath2 IsNot Nothing Then
+            mCC.mDecoupePath2.Dispose()
+            mCC.mDecoupePath2 = Nothing
+        End If
+        mCC.Mode = ModificationMode.Normal
+        mCC.P.Invalidate()
+    End Sub
+
     Private Function Appliquer() As Boolean
         ' Validation with messages shown. On success, Button2_Click saves and closes the window.
         If IsValide(True) Then
@@ -477,6 +519,27 @@ Public Class DessinPolygonesScinder
             Return ""
         End If
     End Function
+    ''' <summary>
+    ''' Writes the split layer to Pref.msh; its table Pref.selrazo already holds the split rows.
+    ''' </summary>
+    Friend Sub EnregistrerPolysGroupeSous(ByVal Pref As String, ByVal Ps As Selrazo.Carte.Couches.MyPolygones)
+        Dim CV As New Formats.MSH.MyMIGtoMSH
+        CV.Save(Pref, Ps, mCC.mCarte.Projection, mCC.mCarte.OrigineBounds, False, Ps.IsOpenPTS)
+        Ps.FichierSourceMSH = Pref & ".msh"
+        Ps.TableSELRAZO.Fichier = Pref & ".selrazo"
+    End Sub
+
+    ''' <summary>
+    ''' Writes the split map background to Pref.msh; its table Pref.selrazo already holds the split
+    ''' rows, so it is made the map's table before the save, which would otherwise copy the old one.
+    ''' </summary>
+    Friend Sub EnregistrerCartesSous(ByVal Pref As String)
+        mCC.mCarte.TableSELRAZO.Fichier = Pref & ".selrazo"
+        Dim CV As New Formats.MSH.MyMIGtoMSH
+        CV.Save(Pref, mCC.mCarte, mCC.mCarte.IsOpenPTS)
+        mCC.mCarte.FichierSourceMSH = Pref & ".msh"
+    End Sub
+
     Private Sub CreerCartes()
         Dim Pref As String = ""
 

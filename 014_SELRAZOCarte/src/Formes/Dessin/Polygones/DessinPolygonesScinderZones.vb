@@ -193,6 +193,26 @@ Namespace Formes.Dessin.Polygones
 
         End Sub
 
+        ''' <summary>
+        ''' The map keeps painting, as it draws the two parts in DecoupePolygones mode, while its
+        ''' mouse handling is held off until this window closes.
+        ''' </summary>
+        Private Sub SetHandlers()
+            If IsHandled = False Then
+                mCC.RemoveHandlers()
+                AddHandler mCC.P.Paint, AddressOf mCC.P_Paint
+                IsHandled = True
+            End If
+        End Sub
+
+        Private Sub RemoveHandlers()
+            If IsHandled Then
+                RemoveHandler mCC.P.Paint, AddressOf mCC.P_Paint
+                mCC.SetHandlers()
+                IsHandled = False
+            End If
+        End Sub
+
         Private Function Appliquer() As Boolean
             If Me.IsValide(True) Then
                 Return True
@@ -413,6 +433,27 @@ Namespace Formes.Dessin.Polygones
                 Return ""
             End If
         End Function
+
+        ''' <summary>
+        ''' Writes the split layer to Pref.msh; its table Pref.selrazo already holds the split rows.
+        ''' </summary>
+        Friend Sub EnregistrerPolysGroupeSous(ByVal Pref As String, ByVal Ps As Selrazo.Carte.Couches.MyPolygones)
+            Dim CV As New Formats.MSH.MyMIGtoMSH
+            CV.Save(Pref, Ps, mCC.mCarte.Projection, mCC.mCarte.OrigineBounds, False, Ps.IsOpenPTS)
+            Ps.FichierSourceMSH = Pref & ".msh"
+            Ps.TableSELRAZO.Fichier = Pref & ".selrazo"
+        End Sub
+
+        ''' <summary>
+        ''' Writes the split map background to Pref.msh; its table Pref.selrazo already holds the split
+        ''' rows, so it is made the map's table before the save, which would otherwise copy the old one.
+        ''' </summary>
+        Friend Sub EnregistrerCartesSous(ByVal Pref As String)
+            mCC.mCarte.TableSELRAZO.Fichier = Pref & ".selrazo"
+            Dim CV As New Formats.MSH.MyMIGtoMSH
+            CV.Save(Pref, mCC.mCarte, mCC.mCarte.IsOpenPTS)
+            mCC.mCarte.FichierSourceMSH = Pref & ".msh"
+        End Sub
 
         Private Sub CreerCartes()
             Dim Pref As String = ""

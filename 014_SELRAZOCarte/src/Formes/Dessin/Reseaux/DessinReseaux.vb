@@ -14,6 +14,7 @@ Partial Public Class DessinReseaux
 
     Dim mCC As CartesControl
     Dim mAppliForm As Object
+    Dim mReseaux As Couches.MyListeCouches
 
     Public Sub New(ByVal Appliform As Object, ByVal CC As CartesControl)
         MyBase.New()

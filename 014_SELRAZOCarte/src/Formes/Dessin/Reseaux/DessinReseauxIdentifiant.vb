@@ -429,9 +429,9 @@ Public Class DessinReseauxIdentifiant
 
     Private Sub DrawAllPoints(ByVal g As Drawing.Graphics)
         Dim P As New Utilities.Dessin.MyPuce()
-        P.Back.Interieur.Color1 = Drawing.Color.LightSalmon
+        P.Back.Interieur.Col1 = Drawing.Color.LightSalmon
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Brown
         P.Back.Bord.IsBord = True
@@ -451,9 +451,9 @@ Public Class DessinReseauxIdentifiant
     Private Sub DrawReseauxPoints(ByVal g As Drawing.Graphics)
         If mReseauxPoints Is Nothing Then Return
         Dim P As New Utilities.Dessin.MyPuce()
-        P.Back.Interieur.Color1 = Drawing.Color.SkyBlue
+        P.Back.Interieur.Col1 = Drawing.Color.SkyBlue
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Brown
         P.Back.Bord.IsBord = True
@@ -479,9 +479,9 @@ Public Class DessinReseauxIdentifiant
     Private Sub DrawPoints(ByVal g As Drawing.Graphics)
 
         Dim P As New Utilities.Dessin.MyPuce()
-        P.Back.Interieur.Color1 = Drawing.Color.Red
+        P.Back.Interieur.Col1 = Drawing.Color.Red
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Orange
         P.Back.Bord.IsBord = True
@@ -494,11 +494,11 @@ Public Class DessinReseauxIdentifiant
                 ' The first point is turquoise and the last is red, so the direction of the line
                 ' can be seen. With a single point, it is drawn as the first.
                 If I = 0 Then
-                    P.Back.Interieur.Color1 = Drawing.Color.PaleTurquoise
+                    P.Back.Interieur.Col1 = Drawing.Color.PaleTurquoise
                 ElseIf I = mSelPoints.Count - 1 Then
-                    P.Back.Interieur.Color1 = Drawing.Color.Red
+                    P.Back.Interieur.Col1 = Drawing.Color.Red
                 Else
-                    P.Back.Interieur.Color1 = Drawing.Color.Blue
+                    P.Back.Interieur.Col1 = Drawing.Color.Blue
                 End If
                 P.Back.Interieur.DrawDisque(g, Rect)
                 P.Back.Bord.DrawDisque(g, Rect)
@@ -514,7 +514,7 @@ Public Class DessinReseauxIdentifiant
         If mSelPoint IsNot Nothing Then
             Dim Pt As Drawing.PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(mSelPoint)
             Dim Rect As New Drawing.Rectangle(Pt.X - 4, Pt.Y - 4, 8, 8)
-            P.Back.Interieur.Color1 = Drawing.Color.LightGoldenrodYellow
+            P.Back.Interieur.Col1 = Drawing.Color.LightGoldenrodYellow
             P.Back.Interieur.DrawDisque(g, Rect)
             P.Back.Bord.DrawDisque(g, Rect)
         End If
@@ -527,7 +527,7 @@ Public Class DessinReseauxIdentifiant
                     Dim SelPt As MyTriPoint = mSelPoints.Item(IndexPointAfter)
                     Dim Pt As Drawing.PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(SelPt)
                     Dim Rect As New Drawing.Rectangle(Pt.X - 8, Pt.Y - 8, 16, 16)
-                    P.Back.Interieur.Color1 = Drawing.Color.Purple
+                    P.Back.Interieur.Col1 = Drawing.Color.Purple
                     P.Back.Interieur.DrawDisque(g, Rect)
                     P.Back.Bord.DrawDisque(g, Rect)
                 End If
@@ -535,7 +535,7 @@ Public Class DessinReseauxIdentifiant
                     Dim SelPt As MyTriPoint = mSelPoints.Item(IndexPointBefore)
                     Dim Pt As Drawing.PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(SelPt)
                     Dim Rect As New Drawing.Rectangle(Pt.X - 8, Pt.Y - 8, 16, 16)
-                    P.Back.Interieur.Color1 = Drawing.Color.Green
+                    P.Back.Interieur.Col1 = Drawing.Color.Green
                     P.Back.Interieur.DrawDisque(g, Rect)
                     P.Back.Bord.DrawDisque(g, Rect)
                 End If
@@ -547,7 +547,7 @@ Public Class DessinReseauxIdentifiant
                 Dim SelPt As MyTriPoint = mSelPoints.Item(IndexPointBefore)
                 Dim Pt As Drawing.PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(SelPt)
                 Dim Rect As New Drawing.Rectangle(Pt.X - 8, Pt.Y - 8, 16, 16)
-                P.Back.Interieur.Color1 = Drawing.Color.Green
+                P.Back.Interieur.Col1 = Drawing.Color.Green
                 P.Back.Interieur.DrawDisque(g, Rect)
                 P.Back.Bord.DrawDisque(g, Rect)
             End If

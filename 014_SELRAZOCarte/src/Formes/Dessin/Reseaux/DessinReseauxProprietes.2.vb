@@ -7,8 +7,6 @@ Namespace Formes.Dessin.Reseaux
 
         Public Lock As Boolean = False
 
-        Public mCarte As MyCartes
-        Public mReseaux As MyReseaux
 
         Public Sub New(ByVal Cs As MyCartes, ByVal mR As MyReseaux)
             ' Cet appel est requis par le Concepteur Windows Form.

@@ -10,6 +10,8 @@ Namespace Formes.Dessin.Reseaux
 Partial Public Class DessinReseauxProprietes
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Public Lock As Boolean = False
+    Public mCarte As MyCartes
+    Public mReseaux As MyReseaux
     Public Sub New(ByVal Cs As MyCartes, ByVal mR As MyReseaux)
         ' Cet appel est requis par le concepteur.
         InitializeComponent()
@@ -50,10 +52,20 @@ Partial Public Class DessinReseauxProprietes
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         mReseaux.Trait.SetBordureSimple()
+        PApercu.Invalidate()
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         mReseaux.SetZoomProprietes()
+    End Sub
+
+    ''' <summary>
+    ''' The preview shows a broken line in the layer's line style.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mReseaux Is Nothing Then Exit Sub
+        e.Graphics.SmoothingMode = SmoothingMode.HighQuality
+        mReseaux.Trait.Draw(e.Graphics, New PointF() {New PointF(20, PApercu.Height - 30), New PointF(PApercu.Width / 2, 30), New PointF(PApercu.Width - 20, PApercu.Height - 30)}, False)
     End Sub
 
     Private Sub LabelCouche_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelCouche.TextChanged

@@ -304,11 +304,11 @@ Partial Public Class DessinTraces
             mTrace.mListeMarks.Draw(G, Me.mCarte.Projection, AddressOf GetReelCoordonneesFromPTPBox, AddressOf GetPTPBoxFromReelCoordonnees)
 
             PuceSurvol.Back.Bord.IsBord = True
-            PuceSurvol.Back.Interieur.Color1 = Color.PaleTurquoise
+            PuceSurvol.Back.Interieur.Col1 = Color.PaleTurquoise
             ' The start point is drawn in pale turquoise and the end point in red. The trace must
             ' hold at least one point, or indexing mPTSPTP fails.
             Me.PuceSurvol.Draw(G, mPTSPTP(0).X, mPTSPTP(0).Y)
-            PuceSurvol.Back.Interieur.Color1 = Color.Red
+            PuceSurvol.Back.Interieur.Col1 = Color.Red
             Me.PuceSurvol.Draw(G, mPTSPTP(mPTSPTP.Length - 1).X, mPTSPTP(mPTSPTP.Length - 1).Y)
 
             G.Dispose()

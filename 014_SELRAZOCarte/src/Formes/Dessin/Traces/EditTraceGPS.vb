@@ -433,7 +433,7 @@ Namespace Formes.Dessin.Traces
             End With
             If mSelPoints.Count > 0 Then
                 mBack.Back.Bord.IsBord = True
-                mBack.Back.Interieur.Color1 = Color.PaleTurquoise
+                mBack.Back.Interieur.Col1 = Color.PaleTurquoise
                 Dim pt As PointF
                 pt = GetPTPBoxFromReelCoordonnees(mSelPoints(0))
                 mBack.Draw(g, pt.X, pt.Y)
@@ -441,14 +441,14 @@ Namespace Formes.Dessin.Traces
             If mSelPoints.Count > 0 Then
                 Dim pt As PointF
                 pt = GetPTPBoxFromReelCoordonnees(mSelPoints(mSelPoints.Count - 1))
-                mBack.Back.Interieur.Color1 = Color.Red
+                mBack.Back.Interieur.Col1 = Color.Red
                 mBack.Draw(g, pt.X, pt.Y)
             End If
 
             If mSelPoint IsNot Nothing Then
                 mBack.Bounds = New Rectangle(-4, -4, 8, 8)
                 Dim pt As PointF = GetPTPBoxFromReelCoordonnees(mSelPoint)
-                mBack.Back.Interieur.Color1 = System.Drawing.Color.LightGoldenrodYellow
+                mBack.Back.Interieur.Col1 = System.Drawing.Color.LightGoldenrodYellow
                 mBack.Draw(g, pt.X, pt.Y)
             End If
 
@@ -464,7 +464,7 @@ Namespace Formes.Dessin.Traces
                         Dim p1 As MyTriPoint = mSelPoints(IndexPointAfter)
                         Dim pt1 As PointF = GetPTPBoxFromReelCoordonnees(p1)
                         Dim recpt1 As New Rectangle(pt1.X - 4, pt1.Y - 4, 8, 8)
-                        mBack.Back.Interieur.Color1 = System.Drawing.Color.Purple
+                        mBack.Back.Interieur.Col1 = System.Drawing.Color.Purple
                         mBack.Back.Interieur.DrawDisque(g, recpt1)
                         mBack.Back.Bord.DrawDisque(g, recpt1)
                     End If
@@ -472,7 +472,7 @@ Namespace Formes.Dessin.Traces
                         Dim p1 As MyTriPoint = mSelPoints(IndexPointBefore)
                         Dim pt1 As PointF = GetPTPBoxFromReelCoordonnees(p1)
                         Dim recpt1 As New Rectangle(pt1.X - 4, pt1.Y - 4, 8, 8)
-                        mBack.Back.Interieur.Color1 = System.Drawing.Color.Green
+                        mBack.Back.Interieur.Col1 = System.Drawing.Color.Green
                         mBack.Back.Interieur.DrawDisque(g, recpt1)
                         mBack.Back.Bord.DrawDisque(g, recpt1)
                     End If
@@ -485,7 +485,7 @@ Namespace Formes.Dessin.Traces
                     Dim p1 As MyTriPoint = mSelPoints(IndexPointBefore)
                     Dim pt1 As PointF = GetPTPBoxFromReelCoordonnees(p1)
                     Dim recpt1 As New Rectangle(pt1.X - 4, pt1.Y - 4, 8, 8)
-                    mBack.Back.Interieur.Color1 = System.Drawing.Color.Green
+                    mBack.Back.Interieur.Col1 = System.Drawing.Color.Green
                     mBack.Back.Interieur.DrawDisque(g, recpt1)
                     mBack.Back.Bord.DrawDisque(g, recpt1)
                 End If

@@ -286,7 +286,7 @@ Public Class ProfilTraceGPS
     Private Sub DrawPoints(ByVal g As Graphics)
         Dim Puce As New Utilities.Dessin.MyPuce
 
-        Puce.Back.Interieur.Color1 = Color.Red
+        Puce.Back.Interieur.Col1 = Color.Red
         Puce.Back.Interieur.IsDegrade = True
         Puce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Radial
         Puce.Back.Interieur.IsBack = True
@@ -295,7 +295,7 @@ Public Class ProfilTraceGPS
         If Not mSelPoint Is Nothing Then
             Dim Pt2 As PointF = GetPTPBoxFromReelCoordonnees(mSelPoint)
             Dim T As New Rectangle(Pt2.X - 4, Pt2.Y - 4, 8, 8)
-            Puce.Back.Interieur.Color1 = Color.LightGoldenrodYellow
+            Puce.Back.Interieur.Col1 = Color.LightGoldenrodYellow
             Puce.Back.Interieur.DrawDisque(g, T)
             Puce.Back.Bord.DrawDisque(g, T)
         End If
@@ -327,7 +327,7 @@ Public Class ProfilTraceGPS
     Private Sub RedrawThread()
         Dim Puce As New Utilities.Dessin.MyPuce
 
-        Puce.Back.Interieur.Color1 = Color.Red
+        Puce.Back.Interieur.Col1 = Color.Red
         Puce.Back.Interieur.IsDegrade = True
         Puce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Radial
         Puce.Back.Interieur.IsBack = True
