@@ -15,6 +15,7 @@ Partial Public Class DessinCerclesIdentifiant
     Dim oParent As DessinCercles
 
     Dim mCC As CartesControl
+    Friend mCercles As Selrazo.Carte.Couches.MyCercles
 
     Dim IsModif As Boolean = False
 
@@ -153,7 +154,7 @@ Partial Public Class DessinCerclesIdentifiant
             ' GetReelCoordonnees, so the two directions stay consistent.
             Dim MyProjDest As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjDest.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             PR.ProjectionSource = MyProjSrc
             PR.ProjectionDestination = MyProjDest
@@ -235,7 +236,7 @@ Partial Public Class DessinCerclesIdentifiant
 
         ' The layer needs a parent map before RedrawIABase can draw, so it is attached on first
         ' use.
-        If mCercles.oC Is Nothing Then
+        If mCercles.Carte Is Nothing Then
             mCercles.SetParentCarte(mCC.mCarte)
         End If
 
@@ -474,7 +475,7 @@ Partial Public Class DessinCerclesIdentifiant
 
             Dim MyProjSrc As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Dim MyProjDest As IProjection = mCC.mCarte.Projection
 
@@ -529,7 +530,7 @@ Partial Public Class DessinCerclesIdentifiant
 
             Dim MyProjSrc As IProjection = Declarations.Projections.ProjByID(1000)
 
-            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.NonSpecifie
+            MyProjSrc.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Dim MyProjDest As IProjection = mCC.mCarte.Projection
 

@@ -5,6 +5,9 @@ Partial Public Class DessinFluxIdentifiant
     Private oParent As DessinFlux
     Private mCC As CartesControl
     Friend mFlu As Selrazo.Carte.Couches.MyFlu
+    Friend mFlux As Selrazo.Carte.Couches.MyFlux
+    Private IAOri As Selrazo.Carte.Couches.MyCoucheFactory
+    Private IADest As Selrazo.Carte.Couches.MyCoucheFactory
     Private IndexOri As Integer = -1
     Private IndexDest As Integer = -1
     Private mSelPoints As New Selrazo.Parseur.GeoProjections.MyTriPointArray
@@ -250,7 +253,7 @@ Partial Public Class DessinFluxIdentifiant
         Dim mPuce As New Selrazo.Utilities.Dessin.MyPuce
         mPuce.Back.Interieur.Col1 = Color.SkyBlue
         mPuce.Back.Interieur.IsDegrade = True
-        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Degrade
+        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Horizontal
         mPuce.Back.Interieur.IsBack = True
         mPuce.Back.Bord.Color1 = Color.Brown
         mPuce.Back.Bord.IsBord = True
@@ -278,7 +281,7 @@ Partial Public Class DessinFluxIdentifiant
         Dim mPuce As New Selrazo.Utilities.Dessin.MyPuce
         mPuce.Back.Interieur.Col1 = Color.Red
         mPuce.Back.Interieur.IsDegrade = True
-        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Degrade
+        mPuce.Back.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Horizontal
         mPuce.Back.Interieur.IsBack = True
         mPuce.Back.Bord.Color1 = Color.Orange
         mPuce.Back.Bord.IsBord = True

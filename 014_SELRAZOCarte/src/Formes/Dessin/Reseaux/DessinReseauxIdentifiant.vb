@@ -431,7 +431,7 @@ Public Class DessinReseauxIdentifiant
         Dim P As New Utilities.Dessin.MyPuce()
         P.Back.Interieur.Col1 = Drawing.Color.LightSalmon
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Brown
         P.Back.Bord.IsBord = True
@@ -453,7 +453,7 @@ Public Class DessinReseauxIdentifiant
         Dim P As New Utilities.Dessin.MyPuce()
         P.Back.Interieur.Col1 = Drawing.Color.SkyBlue
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Brown
         P.Back.Bord.IsBord = True
@@ -481,7 +481,7 @@ Public Class DessinReseauxIdentifiant
         Dim P As New Utilities.Dessin.MyPuce()
         P.Back.Interieur.Col1 = Drawing.Color.Red
         P.Back.Interieur.IsDegrade = True
-        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.RadialDegrade
+        P.Back.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Radial
         P.Back.Interieur.IsBack = True
         P.Back.Bord.Color1 = Drawing.Color.Orange
         P.Back.Bord.IsBord = True
