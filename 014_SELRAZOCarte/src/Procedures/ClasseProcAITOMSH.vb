@@ -43,7 +43,7 @@ Namespace Procedures
 
             ' The destination may be a library name; it is swapped for that library's path when
             ' the name exists in CONFIG.GENERAL.mLibs.
-            FicAI = Fonctions.RenvoiFichier(FicAI, ".selrazo", False)
+            FicAI = Config.Fonctions.RenvoiFichier(FicAI, ".selrazo", False)
 
             If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(RepMSH) Then RepMSH = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(RepMSH)
 

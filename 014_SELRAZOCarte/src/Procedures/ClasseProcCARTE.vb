@@ -584,7 +584,7 @@ Namespace Procedures
                     If GC.TableSELRAZO IsNot Nothing Then
                         Dim Vs As Parseur.MyVariables = GC.TableSELRAZO.VariablesAttributs
                         If Vs.VariableExiste(v1.ToUpper) Then
-                            If MyFichier.IsIDVar(GC.TableSELRAZO.Fichier, Vs.IndiceVariable(v1.ToUpper)) Then
+                            If Base.MyFichier.IsIDVar(GC.TableSELRAZO.Fichier, Vs.IndiceVariable(v1.ToUpper)) Then
                                 GC.SetIDVar(v1)
                             Else
                                 Throw New MyErreurException("La variable " & v1 & " ne peut pas être définie comme identifiant car elle possède des doublons", Op)
@@ -628,7 +628,7 @@ Namespace Procedures
             ' The join key is looked up in upper case. The key must be unique in the joined table,
             ' otherwise the run stops.
             If Table.VariablesAttributs.VariableExiste(ID.ToUpper) Then
-                If MyFichier.IsIDVar(tableFic, Table.VariablesAttributs.IndiceVariable(ID.ToUpper)) Then
+                If Base.MyFichier.IsIDVar(tableFic, Table.VariablesAttributs.IndiceVariable(ID.ToUpper)) Then
                     ' The map is selected in the panel before the join. The join target itself
                     ' still comes from CARTE, POLYGONE and the other target arguments.
                     mCC.SetPanelObjet(Fonctions.TypeDeParent.Carte, "")
@@ -666,9 +666,9 @@ Namespace Procedures
             Dim TA As New MyTable
             TA.Fichier = Table
 
-            MyFichier.SetHandle(mCC)
-            MyFichier.JointureGaucheID(GC, TA, VarOrigineNom, ID, True)
-            MyFichier.RemoveHandle(mCC)
+            Base.MyFichier.SetHandle(mCC)
+            Base.MyFichier.JointureGaucheID(GC, TA, VarOrigineNom, ID, True)
+            Base.MyFichier.RemoveHandle(mCC)
             GC.TableSELRAZO.Fichier = GC.TableSELRAZO.Fichier
             GC.Variables.Dispose()
             GC.Variables.AddImport(GC.TableSELRAZO.VariablesAttributs)
@@ -1590,7 +1590,7 @@ Namespace Procedures
                         ' An ID that is not in the projection list stops the run. NOTRANSFORM
                         ' turns off the transform flag passed to MyProjette.Projection.
                         idProj = Op.Args("ID").GetInteger(-1)
-                        If Declarations.Projections.ProjByID(idProj) IsNot Nothing Then
+                        If Parseur.GeoProjections.Declarations.Projections.ProjByID(idProj) IsNot Nothing Then
                             MyProjette.Projection(mCC, idProj, unitLongueur, unitangle, unitCoordonnees, Not Op.Args("NOTRANSFORM").IsInit, False)
                         Else
                             Throw New MyErreurException("L'identifiant de projection " & idProj.ToString & " n'est pas valide.", Op)

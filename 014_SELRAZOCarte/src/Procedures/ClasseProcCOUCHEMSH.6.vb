@@ -113,7 +113,7 @@ Implements System.IDisposable
                     Me.IA.Variables.Variable(StrVAR).IsSupplementaire = False
                     ' TypeGraph is a single value on the layer's Graphs, so the last SET option
                     ' run decides the diagram type for the whole layer.
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Disques
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Disques
                 Else
                     'Ici dans les autres cas
                     Dim mLmax As Single, mHmax As Single
@@ -133,7 +133,7 @@ Implements System.IDisposable
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
                     ' The diagram type is set before SetDiagrammesVar so that the call sees the
                     ' new type.
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Disques
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Disques
                     Me.IA.SetDiagrammesVar(StrVAR, True, False)
                 End If
                 If Op.IsMessages = True Then Me.onInfoLog(Op.GetMessages)
@@ -171,7 +171,7 @@ Implements System.IDisposable
                 If Op.Args("MASQUER").IsInit = True Then
                     Me.IA.Variables.Variable(StrVAR).IsVariableSupplementaire = False
                     Me.IA.Variables.Variable(StrVAR).IsSupplementaire = False
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Batons
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Batons
                 Else
                     'Ici dans les autres cas
                     Dim mLmax As Single, mHmax As Single
@@ -185,7 +185,7 @@ Implements System.IDisposable
                     End If
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Batons
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Batons
                     Me.IA.SetDiagrammesVar(StrVAR, True, False)
                 End If
                 If Op.IsMessages = True Then Me.onInfoLog(Op.GetMessages)
@@ -226,7 +226,7 @@ Implements System.IDisposable
                 If Op.Args("MASQUER").IsInit = True Then
                     Me.IA.Variables.Variable(StrVAR).IsVariableSupplementaire = False
                     Me.IA.Variables.Variable(StrVAR).IsSupplementaire = False
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Symboles
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Symboles
                 Else
                     'Ici dans les autres cas
                     Dim mLmax As Single, mHmax As Single
@@ -236,12 +236,12 @@ Implements System.IDisposable
                     ' missing file therefore leaves them changed but skips SetDiagrammesVar.
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Symboles
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Symboles
                     'La variable est elle en mode SYMBOLES; il faut alors renseigné la propriété Symbole
                     If Op.Args("SYMBOLE").IsInit = True Then
                         Dim StrSym As String = Op.Args("SYMBOLE").GetString("")
                         ' A name given without an extension is resolved with the "mis" extension.
-                        StrSym = Fonctions.RenvoiFichier(StrSym, "mis", False)
+                        StrSym = Config.Fonctions.RenvoiFichier(StrSym, "mis", False)
                         If System.IO.File.Exists(StrSym) = True Then
                             Me.IA.Variables.Variable(StrVAR).mSymbol = Selrazo.Utilities.Symboles.MySymbole.Open(StrSym)
                         Else
@@ -287,7 +287,7 @@ Implements System.IDisposable
                 If Op.Args("MASQUER").IsInit = True Then
                     Me.IA.Variables.Variable(StrVAR).IsVariableSupplementaire = False
                     Me.IA.Variables.Variable(StrVAR).IsSupplementaire = False
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Secteurs
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Secteurs
                 Else
                     'Ici dans les autres cas
                     Dim mLmax As Single, mHmax As Single
@@ -301,7 +301,7 @@ Implements System.IDisposable
                     End If
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.Secteurs
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.Secteurs
                     Me.IA.SetDiagrammesVar(StrVAR, True, False)
                 End If
                 If Op.IsMessages = True Then Me.onInfoLog(Op.GetMessages)
@@ -339,7 +339,7 @@ Implements System.IDisposable
                 If Op.Args("MASQUER").IsInit = True Then
                     Me.IA.Variables.Variable(StrVAR).IsVariableSupplementaire = False
                     Me.IA.Variables.Variable(StrVAR).IsSupplementaire = False
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.SecteursAffrontes
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.SecteursAffrontes
                 Else
                     'Ici dans les autres cas
                     Dim mLmax As Single, mHmax As Single
@@ -350,7 +350,7 @@ Implements System.IDisposable
                     Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, Me.IA.Variables.Variable(StrVAR).mBack, True)
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
-                    IA.Graphs.TypeGraph = MyGraphs.TypeDiagramme.SecteursAffrontes
+                    IA.Graphs.TypeGraph = Couches.Diagrammes.MyGraphs.TypeDiagramme.SecteursAffrontes
                     Me.IA.SetDiagrammesVar(StrVAR, True, False)
                 End If
                 If Op.IsMessages = True Then Me.onInfoLog(Op.GetMessages)
@@ -382,8 +382,8 @@ Implements System.IDisposable
             Dim mTitreID As Integer
             Try
 
-                StrFichier = Fonctions.RenvoiFichier(Op.Args("FICHIER").GetString(""), "xml", False)
-                StrTextePredefini = Fonctions.RenvoiFichier(Op.Args("FICHIERTXT").GetString(""), ".selrazo", False)
+                StrFichier = Config.Fonctions.RenvoiFichier(Op.Args("FICHIER").GetString(""), "xml", False)
+                StrTextePredefini = Config.Fonctions.RenvoiFichier(Op.Args("FICHIERTXT").GetString(""), ".selrazo", False)
                 mTitreID = Op.Args("TITREID").GetInteger(-1)
 
                 'POSITION
@@ -510,7 +510,7 @@ Implements System.IDisposable
                 If Op.Args("SAVEAS").IsInit Then
                     ' Saving happens after the add or update, so the XML holds the final
                     ' properties.
-                    mT.SaveXML(Fonctions.RenvoiFichier(Op.Args("SAVEAS").GetString(""), "xml", False))
+                    mT.SaveXML(Config.Fonctions.RenvoiFichier(Op.Args("SAVEAS").GetString(""), "xml", False))
                 End If
 
             Catch ex As Exception
@@ -556,7 +556,7 @@ Implements System.IDisposable
         If Op.IsInit Then
 
             Try
-                Dim StrFichier As String = Fonctions.RenvoiFichier(Op.Args("FICHIER").GetString(""), ".selrazo", False)
+                Dim StrFichier As String = Config.Fonctions.RenvoiFichier(Op.Args("FICHIER").GetString(""), ".selrazo", False)
                 ' The defaults are white as the transparent colour, opacity 100, position (0, 0)
                 ' and size 400 x 300.
                 Dim mTransparent As Color = Op.Args("COLORTRANSPARENT").GetColor(Color.White)

@@ -20,6 +20,11 @@ Partial Public Class ClasseProcCOUCHEMSH
     ''' </summary>
     Private mCC As CartesControl
     Private mP As MyProc
+    ''' <summary>
+    ''' The current layer that layer options act on. OUVRE and SELECT set it, and SUPPRIMER
+    ''' and OPENRASTERS clear it.
+    ''' </summary>
+    Private IA As MyCoucheFactory
 
     Private IsSelection As Boolean
 
@@ -334,9 +339,9 @@ Partial Public Class ClasseProcCOUCHEMSH
             Dim NewID As String = MyTable.VariablesAttributs.GetFreeName("ID")
             NomLibrairie = Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(MyTable.Fichier)
             ' The handle is set only for the duration of the column creation.
-            MyFichier.SetHandle(mCC)
-            MyFichier.CreateIDVar(NomLibrairie, NomLibrairie, NewID)
-            MyFichier.RemoveHandle(mCC)
+            Base.MyFichier.SetHandle(mCC)
+            Base.MyFichier.CreateIDVar(NomLibrairie, NomLibrairie, NewID)
+            Base.MyFichier.RemoveHandle(mCC)
             ' The file is set again so the variables read next include the new column.
             MyTable.Fichier = MyTable.Fichier
             Variables = MyTable.VariablesAttributs

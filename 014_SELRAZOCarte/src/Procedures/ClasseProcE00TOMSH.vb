@@ -39,7 +39,7 @@ Namespace Procedures
             Dim TempsExec As TimeSpan = Now.Subtract(DateCMD)
 
             onInfoLog("")
-            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc E00TOMSH, le traitement a pris : " & Selrazo.Carte.Procedures.Fonctions.FormatIntervalTemps(TempsExec))
+            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc E00TOMSH, le traitement a pris : " & Fonctions.FormatIntervalTemps(TempsExec))
             onInfoLog("")
 
         End Sub

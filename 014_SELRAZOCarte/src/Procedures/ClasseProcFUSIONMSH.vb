@@ -42,7 +42,7 @@ Namespace Procedures
 
             Dim TempsExec As TimeSpan = Now.Subtract(DateCMD)
             onInfoLog("")
-            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc FUSIONMSH, le traitement a pris : " & Selrazo.Carte.Procedures.Fonctions.FormatIntervalTemps(TempsExec))
+            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc FUSIONMSH, le traitement a pris : " & Fonctions.FormatIntervalTemps(TempsExec))
             onInfoLog("")
         End Sub
 

@@ -257,7 +257,7 @@ Namespace Procedures
 
             Dim TempsExec As TimeSpan = Now.Subtract(DateCMD)
             onInfoLog("")
-            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc GOOGLEMAPJS, le traitement a pris : " & Selrazo.Carte.Procedures.Fonctions.FormatIntervalTemps(TempsExec))
+            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc GOOGLEMAPJS, le traitement a pris : " & Fonctions.FormatIntervalTemps(TempsExec))
             onInfoLog("")
         End Sub
 

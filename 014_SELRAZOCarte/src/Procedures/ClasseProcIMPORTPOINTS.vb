@@ -147,9 +147,9 @@ Public Class ClasseProcIMPORTPOINTS
                     tc = 1
                 End Try
                 id = Op.Args("ID").GetInteger(-1)
-                If Not (Declarations.Projections.ProjByID(id) Is Nothing) Then
+                If Not (Parseur.GeoProjections.Declarations.Projections.ProjByID(id) Is Nothing) Then
                     ' Units are set on the clone, not on the entry returned by ProjByID.
-                    Pr = DirectCast(Declarations.Projections.ProjByID(id).Clone, IProjection)
+                    Pr = DirectCast(Parseur.GeoProjections.Declarations.Projections.ProjByID(id).Clone, IProjection)
                     Pr.AngleUnite = unit
                     Pr.Unite = unitl
                     Pr.TypeCoord = tc

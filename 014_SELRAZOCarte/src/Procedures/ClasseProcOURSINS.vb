@@ -74,9 +74,9 @@ Partial Public Class ClasseProcOURSINS
                     ' chosen and an ID column is generated under that name.
                     ID = Table.VariablesAttributs.GetFreeName("_IDFLUX")
                     ' The handle is set only for the duration of CreateIDVar.
-                    MyFichier.SetHandle(mCC)
-                    MyFichier.CreateIDVar(Me.Table, "TEMP._FLUXID", ID)
-                    MyFichier.RemoveHandle(mCC)
+                    Base.MyFichier.SetHandle(mCC)
+                    Base.MyFichier.CreateIDVar(Me.Table, "TEMP._FLUXID", ID)
+                    Base.MyFichier.RemoveHandle(mCC)
                     If IO.File.Exists(RenvoiFichier("TEMP._FLUXID", ".selrazo")) Then
                         ' The open table is closed before the generated copy overwrites its file.
                         ' If TEMP._FLUXID was not produced, the table file is left unchanged even
@@ -84,7 +84,7 @@ Partial Public Class ClasseProcOURSINS
                         Table.CloseTable()
                         IO.File.Copy(RenvoiFichier("TEMP._FLUXID", ".selrazo"), Me.Table, True)
                     End If
-                ElseIf Not MyFichier.IsIDVar(Me.Table, Table.VariablesAttributs.IndiceVariable(ID)) Then
+                ElseIf Not Base.MyFichier.IsIDVar(Me.Table, Table.VariablesAttributs.IndiceVariable(ID)) Then
                     Throw New MyErreurException("La variable " & ID & " possède des doublons. Elle ne peut pas être définie comme identifiant !", P.Item("IDFLUX"))
                 End If
                 ' The mere presence of NOREDRAW suppresses the final redraw.

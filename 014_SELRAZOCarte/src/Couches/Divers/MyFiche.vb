@@ -303,7 +303,7 @@ Namespace Couches.Divers
 
                 SB.Append(mTexte.GetXML(False, niveau + 1, False))
                 If mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing Then
-                    MyXML.SetBalise(SB, niveau + 1, "PathCouche", MyXML.GetXMLString(Fonctions.Get_Librairie_Dot_Nom_FromFile(mIA.TableSELRAZO.Fichier)))
+                    MyXML.SetBalise(SB, niveau + 1, "PathCouche", MyXML.GetXMLString(Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(mIA.TableSELRAZO.Fichier)))
                     MyXML.SetBalise(SB, niveau + 1, "Index", mIndexPosition.ToString)
                 End If
 

@@ -210,7 +210,7 @@ Namespace Couches.Graphiques
             If Nav.MoveNext Then Size = MyXML.GetSizeFromXML(Nav.Current.Value)
 
             Nav = It.Current.Select("Fichier")
-            If Nav.MoveNext Then Me.Fichier = Fonctions.RenvoiFichier(Nav.Current.Value, ".mmg", False)
+            If Nav.MoveNext Then Me.Fichier = Config.Fonctions.RenvoiFichier(Nav.Current.Value, ".mmg", False)
 
             'Cree le fichier a partir du XML s'il n'existe pas
             If Not IO.File.Exists(Me.Fichier) Then
@@ -248,7 +248,7 @@ Namespace Couches.Graphiques
             MyXML.SetBaliseColor(St, niveau + 1, "CouleurTransparent", Me.CouleurTransparent)
             MyXML.SetBalise(St, niveau + 1, "Position", MyXML.GetXMLPoint(Position))
             MyXML.SetBalise(St, niveau + 1, "Size", MyXML.GetXMLSize(Size))
-            MyXML.SetBalise(St, niveau + 1, "Fichier", Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Fichier))
+            MyXML.SetBalise(St, niveau + 1, "Fichier", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Fichier))
             If mGR IsNot Nothing Then St.Append(mGR.GetXML(False, niveau + 1, True))
             MyXML.SetBaliseFerme(St, niveau, "Graphique")
 

@@ -356,7 +356,7 @@ Namespace Couches.Isochrones
         B.Add(New MyBorneValue(Stats.Max(Valeurs) + 1.0, 0.0))
         MyBornes.Instance.Add("ISOCHRONES", B)
 
-        Dim Pr2 As GeoProjections.IProjection = Declarations.Projections.ProjByID(1019)
+        Dim Pr2 As GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
         Pr2.TypeCoord = GeoProjections.IProjection.TypeCoordonnees.Degre
 
         Dim IG As MyNetIsolineFactory = MyNetIsolineFactory.GetInstance(Geocodage.MyNetGeocodeFactory.TypeGeocodeAPI.MAPQUEST)

@@ -138,7 +138,7 @@ Partial Public Class MyMSH
         Dim mSR As IO.BinaryReader
         Dim TabByte() As Byte
 
-        If MyFichier.WaitForFile(Path) Then
+        If Base.MyFichier.WaitForFile(Path) Then
 
             mFS = New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             mFS.Seek(0, IO.SeekOrigin.Begin)
@@ -168,7 +168,7 @@ Partial Public Class MyMSH
             If TabShapeSELRAZO IsNot Nothing Then
                 ' GetIDVar gives the identifier column. A database table with exactly one primary
                 ' key column replaces it with that column.
-                IDIndex = MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
+                IDIndex = Base.MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
                 IsSELRAZO = True
 
                 If TabShapeSELRAZO.IsDataBaseTable Then
