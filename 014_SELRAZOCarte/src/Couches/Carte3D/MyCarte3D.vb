@@ -21,6 +21,13 @@ Namespace Couches.Carte3D
     ''' Not serialised; SetOrderDraw rebuilds it on every Draw.
     ''' </summary>
     <NonSerialized()> <NonSerialisable()> Private TOrderDraw() As Integer
+    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
+    ''' <summary>
+    ''' Working copy of oC's shapes, lifted and rotated by Draw; SetParentCarte makes it.
+    ''' </summary>
+    <NonSerialized()> <NonSerialisable()> Public mCarte As MyCartes
+
+
     Public mPositionRelative As New System.Drawing.Point
 
     Public Sub New()
@@ -119,12 +126,12 @@ Namespace Couches.Carte3D
     End Sub
 
     Public Sub Redraw()
-        Dim Nom As String = GCM("REPRESENTATION 3D")
+        Dim Nom As String = "REPRESENTATION 3D"
         If IsAffiche Then
             If oC.ListeBMP.Contains(Nom) = False Then
                 oC.ListeBMP.Add(Nom, New MyBMPCalque(True, Me))
             End If
-            oC.onProgressInfoText(GCM("Dessin de la représentation 3D"))
+            oC.onProgressInfoText("Dessin de la représentation 3D")
 
             Dim ni As Integer = MyBMPCalques.GetNbImages(oC.mWidth, oC.mHeight)
             ' One bitmap per tile; tile i is saved under index i - 1.
@@ -134,7 +141,7 @@ Namespace Couches.Carte3D
 
                 Dim bmp As Bitmap
                 bmp = New Bitmap(R.Width, R.Height)
-                oC.onProgressInfoText(GCM("Dessin de la représentation 3D " & i.ToString))
+                oC.onProgressInfoText("Dessin de la représentation 3D " & i.ToString)
                 bmp.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = True
                 Dim g As Graphics = Graphics.FromImage(bmp)
@@ -165,6 +172,8 @@ Namespace Couches.Carte3D
 
     Public Sub SetParentCarte(ByVal Cs As MyCartes)
         oC = Cs
+        mCarte = Cs.CloneSansSpatialIndex
+
     End Sub
 
     ''' <summary>

@@ -21,6 +21,7 @@ Partial Public Class MyGlobe
     ''' it is turned on through the options.
     ''' </summary>
     Public IsAffiche As Boolean = False
+    <Base.NonSerialisable()> Private oC As Base.MyCartes
     ''' <summary>
     ''' Public fields skip the property checks below. Clone and GetProprietesFrom copy these fields
     ''' directly, so no range check or min/max reordering happens there. The defaults cover the

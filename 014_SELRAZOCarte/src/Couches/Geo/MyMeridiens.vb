@@ -15,6 +15,7 @@ Partial Public Class MyMeridiens
     Implements Base.Divers.ICalque
 
     Public IsAffiche As Boolean = False
+    <Base.NonSerialisable()> Private oC As Base.MyCartes
     ''' <summary>
     ''' The defaults draw a line every 10° from -180 to 180 (37 meridians), each running from
     ''' parallel -90 to 90.

@@ -17,6 +17,7 @@ Partial Public Class MyParalleles
     Implements Base.Divers.ICalque
 
     Public IsAffiche As Boolean = False
+    <Base.NonSerialisable()> Private oC As Base.MyCartes
     Public mPas As Single = 10
     ''' <summary>
     ''' The defaults draw a parallel every 10° from -90 to 90 (19 lines). mMinLatitude and

@@ -255,7 +255,9 @@ Partial Public Class MyAItoMSH
     Private IndiceLecture As Integer = 0
 
     Public AICouche As MyAICouche
+    Public Cs As MyCartes
     Public NbObjets As Integer = 0
+
     Public Bounds As RectangleF
     Public CBounds As RectangleF
     Public Rapport, Translate As PointF

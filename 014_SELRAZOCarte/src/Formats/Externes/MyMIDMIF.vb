@@ -71,7 +71,9 @@ Namespace Formats.Externes
         Public GRReseaux As String
         Public GRPolys As String
         Public IsNewCarte As Boolean = False
+        Public Cs As Base.MyCartes
         Public RacineMSH As String
+
 
         Public Sub New(ByVal PathMIF As String, ByVal PathMSH As String)
             ' PathMSH must contain a "." or Substring throws.

@@ -53,6 +53,8 @@ Partial Public Class MyMIFtoMSH
   Public GRReseaux As String
   Public GRPolys As String
   Public IsNewCarte As Boolean = False
+  Public Cs As MyCartes
+
   Public RacineMSH As String
 
 #End Region

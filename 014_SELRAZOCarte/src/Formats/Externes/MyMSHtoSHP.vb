@@ -33,6 +33,8 @@ Partial Public Class MyMSHtoSHP
     Public Bounds As MyRectangleF
     Public CBounds As MyRectangleF
     Public IsNewCarte As Boolean = False
+    Public Cs As MyCartes
+
     Public RacineSHP As String
     Public RacineMSH As String
     Public FSSHP As FileStream

@@ -79,6 +79,9 @@ Partial Public Class MyMSH
     Public GRCouche As String
 
     Public IsNewCarte As Boolean = False
+    Public Cs As MyCartes
+    Public IA As MyCoucheFactory
+
 
     ''' <summary>
     ''' Orientation is stored first because the readers consult it while loading.
