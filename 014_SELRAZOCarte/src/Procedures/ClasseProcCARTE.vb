@@ -1273,9 +1273,9 @@ Namespace Procedures
 
                     V = vars.Variable(varNom)
 
-                    V.mBack.Interieur.Color1 = Op.Args("COLOR").GetColor(Color.Navy)
+                    V.mBack.Interieur.Col1 = Op.Args("COLOR").GetColor(Color.Navy)
                     V.mBack.Bord.Color1 = Op.Args("BORDERCOLOR").GetColor(Color.Black)
-                    V.mBack.Interieur.Color2 = Op.Args("HATCHCOLOR").GetColor(Color.Black)
+                    V.mBack.Interieur.Col2 = Op.Args("HATCHCOLOR").GetColor(Color.Black)
                     V.mBack.Interieur.TypeHachure = Op.Args("STYLEHACHURE").GetStyleHachure(Drawing2D.HatchStyle.BackwardDiagonal)
                     V.HauteurMax = Op.Args("HAUTEURMAX").GetInteger(500) / 10000 'diviser par 10000 pour contrer multiplication
                     V.LargeurMax = Op.Args("LARGEURMAX").GetInteger(500) / 10000 'diviser par 10000 pour contrer multiplication
@@ -1520,8 +1520,8 @@ Namespace Procedures
                     End If
 
                     ' Each style argument that is not given keeps the layer's current value.
-                    coucheFlux.Back.Interieur.Color1 = Op.Args("COLOR").GetColor(coucheFlux.Back.Interieur.Color1)
-                    coucheFlux.Back.Interieur.Color2 = Op.Args("BORDERCOLOR").GetColor(coucheFlux.Back.Interieur.Color2)
+                    coucheFlux.Back.Interieur.Col1 = Op.Args("COLOR").GetColor(coucheFlux.Back.Interieur.Col1)
+                    coucheFlux.Back.Interieur.Col2 = Op.Args("BORDERCOLOR").GetColor(coucheFlux.Back.Interieur.Col2)
                     coucheFlux.Back.Interieur.Opacite = Op.Args("OPACITE").GetInteger(coucheFlux.Back.Interieur.Opacite)
                     coucheFlux.Back.Bord.DWidth1 = Op.Args("LARGEURMAX").GetInteger(coucheFlux.Back.Bord.DWidth1)
                     coucheFlux.Back.Bord.DWidth2 = Op.Args("LARGEURMIN").GetInteger(coucheFlux.Back.Bord.DWidth2)

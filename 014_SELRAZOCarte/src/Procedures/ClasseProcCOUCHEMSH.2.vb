@@ -215,9 +215,9 @@ Partial Public Class ClasseProcCOUCHEMSH
         If Op.IsInit Then
             Try
                 Dim IDProj As Integer
-                Dim IDUnite As GeoProjections.IProjection.UniteAngle = GeoProjections.IProjection.UniteAngle.DEGRES
+                Dim IDUnite As GeoProjections.IProjection.UniteAngle = GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                 Dim UniteFichier As GeoProjections.IProjection.UniteLongueur = GeoProjections.IProjection.UniteLongueur.METRES
-                Dim TypeCOORD As GeoProjections.IProjection.TypeCoordonnees = GeoProjections.IProjection.TypeCoordonnees.UTM
+                Dim TypeCOORD As GeoProjections.IProjection.TypeCoordonnees = GeoProjections.IProjection.TypeCoordonnees.PROJECTION_EST_NORD
 
                 If Op.Args.Item("ID").IsInit Then
                     'On essaye de decouper la valeur de L'UNITE D'ANGLE
@@ -226,7 +226,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                         ' COORDONNEES keeps UTM, but an unparseable one becomes GEOGRAPHIQUE.
                         IDUnite = System.Enum.Parse(GetType(GeoProjections.IProjection.UniteAngle), Op.Args.Item("ANGLE").GetString(IDUnite.ToString))
                     Catch ex As Exception
-                        IDUnite = GeoProjections.IProjection.UniteAngle.DEGRES
+                        IDUnite = GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                     End Try
 
                     'On essaye de decouper la valeur de L'UNITE
@@ -240,7 +240,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                     Try
                         TypeCOORD = System.Enum.Parse(GetType(GeoProjections.IProjection.TypeCoordonnees), Op.Args.Item("COORDONNEES").GetString(TypeCOORD.ToString))
                     Catch ex As Exception
-                        TypeCOORD = GeoProjections.IProjection.TypeCoordonnees.GEOGRAPHIQUE
+                        TypeCOORD = GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                     End Try
 
                     'On fixe la projection pour la Carte

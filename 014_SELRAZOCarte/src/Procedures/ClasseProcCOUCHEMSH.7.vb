@@ -435,7 +435,7 @@ Namespace Procedures
                         Dim MyProjectionCarte As New MyProjectionTransform
                         MyProjection = mCC.mCarte.Projection
                         MyProjectionSource = GeoProjections.Declarations.Projections.ProjByID(1000)
-                        MyProjectionSource.TypeCoord = IProjection.TypeCoordonnees.DegresMinutesSecondes
+                        MyProjectionSource.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                         MyProjectionCarte.ProjectionSource = MyProjectionSource
                         MyProjectionCarte.ProjectionDestination = MyProjection
                         Try

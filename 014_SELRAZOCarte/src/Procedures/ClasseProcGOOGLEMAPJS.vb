@@ -176,7 +176,7 @@ Namespace Procedures
                                     ' Fill colour comes from the interior and stroke colour from
                                     ' the border, each built as "#" followed by GetHexa of R, G
                                     ' and B.
-                                    Dim cLF As String = "#" & Fonctions.GetHexa(Ca.Back.Interieur.Color1.R) & Fonctions.GetHexa(Ca.Back.Interieur.Color1.G) & Fonctions.GetHexa(Ca.Back.Interieur.Color1.B)
+                                    Dim cLF As String = "#" & Fonctions.GetHexa(Ca.Back.Interieur.Col1.R) & Fonctions.GetHexa(Ca.Back.Interieur.Col1.G) & Fonctions.GetHexa(Ca.Back.Interieur.Col1.B)
                                     Dim cLB As String = "#" & Fonctions.GetHexa(Ca.Back.Bord.Color1.R) & Fonctions.GetHexa(Ca.Back.Bord.Color1.G) & Fonctions.GetHexa(Ca.Back.Bord.Color1.B)
 
                                     DataStr += ControlChars.Tab & NomVarPolg & " = new google.maps.Polygon({" & ControlChars.CrLf

@@ -143,7 +143,7 @@ Partial Public Class ClasseProcOURSINS
             ' this instance without COLOR or WIDTH reuses them.
             Col = Op.Args("COLOR").GetColor(Col)
             Width = Op.Args("WIDTH").GetInteger(Width)
-            A.Back.Interieur.Color1 = Col
+            A.Back.Interieur.Col1 = Col
             A.Back.Bord.DWidth1 = Width
             A.ChangeProprietesItemsBordures()
             A.ChangeProprietesItemsInterieur()

@@ -285,11 +285,11 @@ Namespace Procedures
                 ' gives None.
                 i.BackDegrade = CType(System.Enum.Parse(GetType(Fonctions.TypeDegrade), Op.Args("DEGRADE").Texte), Selrazo.Config.IInterieur.TypeDegrade)
             Catch ex As Exception
-                i.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.None
+                i.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Aucun
             End Try
             i.TypeHachure = Op.Args("STYLEHACHURE").GetStyleHachure(HatchStyle.BackwardDiagonal)
-            i.Color1 = Op.Args("COLOR1").GetColor(Color.White)
-            i.Color2 = Op.Args("COLOR2").GetColor(Color.LightSkyBlue)
+            i.Col1 = Op.Args("COLOR1").GetColor(Color.White)
+            i.Col2 = Op.Args("COLOR2").GetColor(Color.LightSkyBlue)
             ' ISVIDE inverts the flag: its presence means no background fill.
             i.IsBack = Not (Op.Args("ISVIDE").IsInit())
             i.IsDegrade = Op.Args("ISDEGRADE").IsInit()
@@ -305,10 +305,10 @@ Namespace Procedures
         Private Function GetBackGroundBord(ByVal Op As Selrazo.Config.MyOption, ByVal Prefix As String) As Selrazo.Utilities.Dessin.MyBord
             Dim B As New Selrazo.Utilities.Dessin.MyBord
             Try
-                ' A missing or unknown TYPE gives an empty (Vide) border.
+                ' A missing or unknown TYPE gives the default border type.
                 B.mType = CType(System.Enum.Parse(GetType(Selrazo.Config.IBord.TypeBordure), Op.Args(Prefix & "TYPE").Texte), Selrazo.Config.IBord.TypeBordure)
             Catch ex As Exception
-                B.mType = Selrazo.Config.IBord.TypeBordure.Vide
+                B.mType = Selrazo.Config.IBord.TypeBordure.Defaut
             End Try
             B.DWidth1 = Op.Args(Prefix & "WIDTH1").GetInteger(1)
             B.DWidth2 = Op.Args(Prefix & "WIDTH2").GetInteger(1)

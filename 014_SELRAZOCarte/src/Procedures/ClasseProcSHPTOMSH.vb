@@ -72,7 +72,7 @@ Namespace Procedures
                     ' accepts numeric text, even for values no member defines.
                     Dim UA As Selrazo.Parseur.GeoProjections.IProjection.UniteAngle = Nothing
                     Dim UL As Selrazo.Parseur.GeoProjections.IProjection.UniteLongueur = Nothing
-                    Dim TC As Selrazo.Parseur.GeoProjections.IProjection.TypeCoordonnees = Parseur.GeoProjections.IProjection.TypeCoordonnees.Rectangulaire
+                    Dim TC As Selrazo.Parseur.GeoProjections.IProjection.TypeCoordonnees = Parseur.GeoProjections.IProjection.TypeCoordonnees.CARTESIENNES
 
                     ' Without ID nothing is changed, and ANGLE, UNITE and COORDONNEES are ignored.
                     If Op.Args("ID").IsInit Then
@@ -80,7 +80,7 @@ Namespace Procedures
                         Try
                             UA = CType([Enum].Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Op.Args("ANGLE").GetString(UA.ToString)), Parseur.GeoProjections.IProjection.UniteAngle)
                         Catch ex As Exception
-                            UA = Parseur.GeoProjections.IProjection.UniteAngle.Degres
+                            UA = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                         End Try
                         Try
 
@@ -92,7 +92,7 @@ Namespace Procedures
 
                             TC = CType([Enum].Parse(GetType(Parseur.GeoProjections.IProjection.TypeCoordonnees), Op.Args("COORDONNEES").GetString(TC.ToString)), Parseur.GeoProjections.IProjection.TypeCoordonnees)
                         Catch ex As Exception
-                            TC = Parseur.GeoProjections.IProjection.TypeCoordonnees.Rectangulaire
+                            TC = Parseur.GeoProjections.IProjection.TypeCoordonnees.CARTESIENNES
                         End Try
 
                         ' A missing or non-integer ID gives -1. An ID unknown to ProjByID keeps

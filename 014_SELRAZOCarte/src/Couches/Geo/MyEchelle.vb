@@ -169,9 +169,9 @@ Public Class MyEchelle
             Dim ID As Integer = -1
             ' This local shadows the Unit field, so the value read here only sets the projection's
             ' unit and not the scale's own.
-            Dim Unit As IProjection.UniteLongueur = IProjection.UniteLongueur._Pixel
-            Dim AngleUnit As IProjection.UniteAngle = IProjection.UniteAngle.Degre
-            Dim TypeCoord As IProjection.TypeCoordonnees = IProjection.TypeCoordonnees.XY
+            Dim Unit As IProjection.UniteLongueur = IProjection.UniteLongueur.METRES
+            Dim AngleUnit As IProjection.UniteAngle = IProjection.UniteAngle.DEGRESDECIMAUX
+            Dim TypeCoord As IProjection.TypeCoordonnees = IProjection.TypeCoordonnees.CARTESIENNES
 
             Its2 = Its.Current.Select("ProjID")
             Its2.MoveNext()

@@ -570,7 +570,7 @@ Public Class MyFlecheNord
             oProjC.TypeCoord = Me.oC.Projection.TypeCoord
             oProjC.Unite = Me.oC.Projection.Unite
             oProjC.AngleUnite = Me.oC.Projection.AngleUnite
-            oProjC.TypeCoord = IProjection.TypeCoordonnees.GRAPH
+            oProjC.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
             oProjDest = oC.Projection.Clone
 
@@ -604,7 +604,7 @@ Public Class MyFlecheNord
         Dim mPT As New MyProjectionTransform
         mProjSrc = Me.Carte.Projection
         mProjDest = Declarations.Projections.ProjByID(1000)
-        mProjDest.TypeCoord = IProjection.TypeCoordonnees.GRAPH
+        mProjDest.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
         Return Pt.GetTransfromProjection(mProjSrc, mProjDest)
     End Function

@@ -100,10 +100,10 @@ Partial Public Class MyGlobe
 
     Public Sub New()
         Back.Bord.Color1 = Color.Black
-        Back.Interieur.Color1 = Color.White
-        Back.Interieur.Color2 = Color.AliceBlue
+        Back.Interieur.Col1 = Color.White
+        Back.Interieur.Col2 = Color.AliceBlue
         Back.Interieur.IsDegrade = True
-        Back.Interieur.BackDegrade = IInterieur.TypeDegrade.HorizontalCentre
+        Back.Interieur.BackDegrade = IInterieur.TypeDegrade.CentreHorizontal
     End Sub
 
     ''' <summary>
@@ -147,7 +147,7 @@ Partial Public Class MyGlobe
 
         ' Forced to geographic after TypeCoord was copied, so the bounds are always read as
         ' longitude and latitude.
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Géographique
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         ProjSrc = oC.Projection.Clone()
 

@@ -108,7 +108,7 @@ Partial Public Class MyMeridiens
 
         ' Forced to geographic so Lon and Lat are read as angles. Point flow is ProjDest to
         ' ProjSrc.
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Géographique
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         ProjSrc = oC.Projection.Clone()
 

@@ -109,7 +109,7 @@ Partial Public Class MyParalleles
 
         ' Forced to geographic so the points are read as angles. Point flow is ProjDest to
         ' ProjSrc.
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Géographique
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         ProjSrc = oC.Projection.Clone()
 

@@ -76,6 +76,16 @@ Namespace Couches.Isochrones
         Public Sub New(V As Double)
             Me.Valeur = V
         End Sub
+        Public Function Clone() As Object
+            Dim C As New MyCell(Valeur)
+            C.Position = Position
+            C.Niveau = Niveau
+            C.Back = CType(Back.Clone, MyInterieur)
+            C.IsSameAsVoisin = IsSameAsVoisin
+            C.Visited = Visited
+            C.Removed = Removed
+            Return C
+        End Function
     End Class
 
     ''' <summary>
@@ -88,6 +98,15 @@ Namespace Couches.Isochrones
     <NonSerialized()> <NonSerialisable()> Public AllVitessesReseau As New ArrayList
     <NonSerialized()> <NonSerialisable()> Public AllPointsReseauAll As New MyTriPointArray
     <NonSerialized()> <NonSerialisable()> Public AllIndexReseauAll As New ArrayList
+    <NonSerialized()> <NonSerialisable()> Public Oc As MyCartes
+    <NonSerialized()> <NonSerialisable()> Public mCoucheOri As MyVilles
+    <NonSerialized()> <NonSerialisable()> Public mReseau As MyReseaux
+    <NonSerialized()> <NonSerialisable()> Public mPolys As MyPolygones
+    ''' <summary>
+    ''' The target zones: the map itself or one of its polygon layers.
+    ''' </summary>
+    <NonSerialized()> <NonSerialisable()> Public mPolysCible As MyCoucheFactory
+
 
     Public ID As String
     Public FichierPolygones As String = ""
@@ -345,7 +364,7 @@ Namespace Couches.Isochrones
         Dim Valeurs(Ss.Length) As Double
         Valeurs(0) = 0.0
         Dim B As New MyBorne(False)
-        B.TypeIntervalle = MyBorne.TypeIntervalleEnum.Fermeture_Superieure
+        B.TypeIntervalle = MyBorne.TypeIntervalleEnum.Valeur
         B.Add(New MyBorneValue(0.0, 0.0))
         For ib As Int32 = 0 To Ss.Length - 1
             Valeurs(ib + 1) = Double.Parse(Ss(ib))
@@ -357,7 +376,7 @@ Namespace Couches.Isochrones
         MyBornes.Instance.Add("ISOCHRONES", B)
 
         Dim Pr2 As GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
-        Pr2.TypeCoord = GeoProjections.IProjection.TypeCoordonnees.Degre
+        Pr2.TypeCoord = GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         Dim IG As MyNetIsolineFactory = MyNetIsolineFactory.GetInstance(Geocodage.MyNetGeocodeFactory.TypeGeocodeAPI.MAPQUEST)
         Dim iPoids As Int32 = -1
@@ -894,7 +913,57 @@ Namespace Couches.Isochrones
         Me.Oc.Invalidate()
 
     End Sub
+    ''' <summary>
+    ''' The cells of one level, under their "x,y" keys.
+    ''' </summary>
+    Public Function GetHCell(Niveau As Int32) As HashtableMyCell
+        Dim H As New HashtableMyCell
+        For Each Ent As DictionaryEntry In Me.HCell
+            If CType(Ent.Value, MyCell).Niveau = Niveau Then H.Add(CStr(Ent.Key), CType(Ent.Value, MyCell))
+        Next
+        Return H
+    End Function
+    ''' <summary>
+    ''' One polygon of mPolys for a level: its border cells (those not IsSameAsVoisin), walked from
+    ''' neighbour to nearest neighbour, cleaned by NettoyeContour and taken back to map coordinates.
+    ''' </summary>
+    Public Sub CreatePolygones(Niveau As Int32)
+        Dim HCellNiveau As HashtableMyCell = Me.GetHCell(Niveau)
+        Dim Bord As New List(Of MyCell)
+        For Each Ent As DictionaryEntry In HCellNiveau
+            If Not CType(Ent.Value, MyCell).IsSameAsVoisin Then Bord.Add(CType(Ent.Value, MyCell))
+        Next
+        If Bord.Count < 3 Then Exit Sub
+        Dim Contour As New ArrayList
+        Dim C As MyCell = Bord(0)
+        Bord.RemoveAt(0)
+        Contour.Add(C)
+        While Bord.Count > 0
+            Dim iMin As Int32 = 0
+            Dim dMin As Double = Double.MaxValue
+            For i As Int32 = 0 To Bord.Count - 1
+                Dim d As Double = (Bord(i).Position.X - C.Position.X) ^ 2 + (Bord(i).Position.Y - C.Position.Y) ^ 2
+                If d < dMin Then dMin = d : iMin = i
+            Next
+            C = Bord(iMin)
+            Bord.RemoveAt(iMin)
+            Contour.Add(C)
+        End While
+        Contour = NettoyeContour(Contour, HCellNiveau)
+        Dim mPoly As New MyPolygone
+        mPoly.ParentCarte = Me.Oc
+        mPoly.Parent = Me.mPolys
+        mPoly.Identifiant = "Item " & Me.mPolys.Count.ToString
+        mPoly.IsDessine = True
+        mPoly.Categorie = Niveau.ToString
+        For Each Cell As MyCell In Contour
+            mPoly.mPts("1").AddPointSansRedim(Oc.GetReelCoordonneesFromPTPBox(New PointF(Cell.Position.X, Cell.Position.Y)), -1, False)
+        Next
+        mPoly.mPts("1").CalculCentre()
+        mPolys.Add(mPoly)
+    End Sub
     Private Sub AddVariablesPolygones()
+
         Dim mMaxi As String
 
         With CType(Me.mPolys, MyCoucheFactory)

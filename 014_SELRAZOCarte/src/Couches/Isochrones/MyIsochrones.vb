@@ -11,6 +11,8 @@ Namespace Couches.Isochrones
     Inherits CollectionBase
     Implements ICloneable, IDisposable, ISerializable
 
+    <NonSerialized()> <NonSerialisable()> Private oC As MyCartes
+
     Public Sub New()
     End Sub
 

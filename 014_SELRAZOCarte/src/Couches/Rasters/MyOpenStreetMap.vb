@@ -187,7 +187,7 @@ Namespace Couches.Rasters
             Dim ptrans As New MyProjectionTransform
             Dim pro As IProjection = oC.Projection
             Dim proLongLat As IProjection = Projections.ProjByID(1019).Clone
-            proLongLat.TypeCoord = IProjection.TypeCoordonnees.LONGITUDE_LATITUDE
+            proLongLat.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             ' The long/lat side takes the map projection's unit, so both sides of the transform
             ' share it.
             proLongLat.Unite = pro.Unite
@@ -206,7 +206,7 @@ Namespace Couches.Rasters
             Dim ptIn As New MyTriPoint(Coord.X, Coord.Y)
             Dim ptrans As New MyProjectionTransform
             Dim proLongLat As IProjection = Projections.ProjByID(1019).Clone
-            proLongLat.TypeCoord = IProjection.TypeCoordonnees.LONGITUDE_LATITUDE
+            proLongLat.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             Dim pro As IProjection = oC.Projection
             proLongLat.Unite = pro.Unite
             ptrans.ProjectionSource = proLongLat

@@ -759,8 +759,8 @@ Public Class MyRaster
                     ' MAP points are WGS 84 degrees, so the extent is converted from there into
                     ' the raster's projection.
                     Dim SD As Selrazo.Parseur.GeoProjections.IProjection = Selrazo.Parseur.GeoProjections.Declarations.Projections.Item("WGS_84")
-                    SD.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Cartesien
-                    SD.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degrés
+                    SD.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.CARTESIENNES
+                    SD.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                     Dim SS As Selrazo.Parseur.GeoProjections.IProjection
                     SS = mProjection
                     oMyProjectionTransform.ProjectionSource = SD

@@ -500,7 +500,7 @@ Partial Public Class MyDijkstra
                 ' take points. X then carries the length, converted from the map's unit into
                 ' metres.
                 Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(D, D), Rs.Carte.Projection.Unite)
-                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.M_)
+                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.METRES)
                 D = Pt.X
                 Valeur = D
                 IsValeur = True

@@ -498,7 +498,7 @@ Public Class MyTitre2
                     mT.Back.Interieur.DrawDisque(g, R)
                 Case MyTexte.TypeBackground.Rectangle
                     mT.Back.Interieur.DrawRectangle(g, R)
-                Case MyTexte.TypeBackground.Square
+                Case MyTexte.TypeBackground.Cercle
                     mT.Back.Interieur.DrawDisque(g, R2)
             End Select
         End If
@@ -514,7 +514,7 @@ Public Class MyTitre2
                     mT.Back.Bord.DrawDisque(g, R)
                 Case MyTexte.TypeBackground.Rectangle
                     mT.Back.Bord.DrawRectangle(g, R)
-                Case MyTexte.TypeBackground.Square
+                Case MyTexte.TypeBackground.Cercle
                     mT.Back.Bord.DrawDisque(g, R2)
             End Select
         End If

@@ -462,10 +462,10 @@ Partial Public Class MyMSH
 
             ' Fill colours are RGB triplets at bytes 69-71 and 72-74. Flags 2 and 3 make either
             ' colour transparent.
-            X.Color1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
-            X.Color2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
-            If TabBool(2) Then X.Color1 = Drawing.Color.Transparent
-            If TabBool(3) Then X.Color2 = Drawing.Color.Transparent
+            X.Col1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
+            X.Col2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
+            If TabBool(2) Then X.Col1 = Drawing.Color.Transparent
+            If TabBool(3) Then X.Col2 = Drawing.Color.Transparent
             X.IsHachure = TabBool(4)
             X.IsDegrade = TabBool(5)
             X.BackDegrade = CType(B(75), IInterieur.TypeDegrade)
