@@ -34,7 +34,150 @@ Namespace Couches.Zoom
         Public Enum ModeEnum As Integer
             Zoom = 1
             Deplacement = 2
+            ' A zoom that keeps the centre of the view: ZoomTo already does so, with the zoom preview.
+            Centre = Zoom
         End Enum
+
+        ' Steps of the preview animation, one a timer tick.
+        Private Const NbPas As Integer = 10
+
+        ''' <summary>
+        ''' One zoom or move on the map or GPS control CC. Mode chooses the preview shown while the
+        ''' map is redrawn: the old picture scaled towards the new view (Zoom) or slid (Deplacement).
+        ''' A zoom is refused while the control is locked by another one.
+        ''' </summary>
+        Public Sub New(ByVal CC As Base.Divers.ICarteControl, ByVal Mode As ModeEnum)
+            mCC = CC
+            mMode = Mode
+            mRedrawFinished = True
+            mIsOkToZoom = CC IsNot Nothing AndAlso Not CC.IsLockZoom
+            mTimer = New System.Windows.Forms.Timer With {.Interval = 30}
+        End Sub
+
+        ''' <summary>
+        ''' Zooms to Pct percent (100 is the fitted map) centred on the point x, y given in map
+        ''' coordinates, or in degrees of longitude and latitude when IsLongLat.
+        ''' </summary>
+        Public Sub ZoomToReel(ByVal x As Double, ByVal y As Double, ByVal Pct As Double, ByVal IsLongLat As Boolean, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing OrElse Pct <= 0.0 OrElse Not mIsOkToZoom Then
+                FinOperation()
+                Exit Sub
+            End If
+            If mCC.IsExpire(False) Then
+                FinOperation()
+                Exit Sub
+            End If
+            Dim Centre As New MyTriPoint(x, y)
+            If IsLongLat AndAlso mCC.Carte.Projection IsNot Nothing Then
+                Dim T As New MyProjectionTransform
+                Dim LongLat As IProjection = CType(Projections.ProjByID(1000).Clone, IProjection)
+                LongLat.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+                T.ProjectionSource = LongLat
+                T.ProjectionDestination = mCC.Carte.Projection
+                Centre = T.Transform(Centre)
+            End If
+            Dim OldFactor As Double = mCC.Carte.ZoomFactor
+            If OldFactor <= 0.0 Then OldFactor = 1.0
+            Dim PtCentre As PointF = mCC.Carte.GetPTPBoxFromReelCoordonnees(Centre)
+            mZoomRapportDeb = OldFactor
+            mZoomRapportFin = Pct / 100.0
+            mZoomRapport = 0.0
+            mZoomRapportPas = (mZoomRapportFin - mZoomRapportDeb) / NbPas
+            mPointDeb = New Point(CInt(mCC.Picture.Width / 2.0), CInt(mCC.Picture.Height / 2.0))
+            mPointFin = Point.Round(PtCentre)
+            If Redessine Then PrepareApercu()
+            mCC.Carte.ChangeRapportSansRedraw(mZoomRapportFin / OldFactor, False, False)
+            PositionneDirect(Centre.X, Centre.Y, False)
+            mCC.onZoomChanged()
+            LanceRedraw(Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Moves the view so that the point x, y (map coordinates) comes to its centre.
+        ''' </summary>
+        Public Sub Positionne(ByVal x As Double, ByVal y As Double, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing Then Exit Sub
+            Dim Pt As PointF = mCC.Carte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(x, y))
+            MoveTo(New Point(CInt(mCC.Picture.Width / 2.0 - Pt.X), CInt(mCC.Picture.Height / 2.0 - Pt.Y)), Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Slides the map by Delta pixels: a positive X moves its content to the right.
+        ''' </summary>
+        Public Sub MoveTo(ByVal Delta As Point, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing OrElse Not mIsOkToZoom Then
+                FinOperation()
+                Exit Sub
+            End If
+            If mCC.IsExpire(False) Then
+                FinOperation()
+                Exit Sub
+            End If
+            mPointDeb = New Point(CInt(mCC.Picture.Width / 2.0), CInt(mCC.Picture.Height / 2.0))
+            mPointFin = New Point(mPointDeb.X - Delta.X, mPointDeb.Y - Delta.Y)
+            If Redessine Then PrepareApercu()
+            mCC.Carte.TranslateSansRedraw(Delta.X, Delta.Y)
+            LanceRedraw(Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Keeps the picture as it is before the change and hooks the preview on the control.
+        ''' </summary>
+        Private Sub PrepareApercu()
+            mVisibleClipbounds = New Rectangle(0, 0, Math.Max(1, mCC.Picture.Width), Math.Max(1, mCC.Picture.Height))
+            If OriginalBMP IsNot Nothing Then OriginalBMP.Dispose()
+            OriginalBMP = New Bitmap(mVisibleClipbounds.Width, mVisibleClipbounds.Height)
+            Using g As Graphics = Graphics.FromImage(OriginalBMP)
+                mCC.Carte.Draw(g)
+            End Using
+            mDelta = New PointF(0, 0)
+            mDeltaPas = New PointF(CSng((mPointFin.X - mPointDeb.X) / NbPas), CSng((mPointFin.Y - mPointDeb.Y) / NbPas))
+        End Sub
+
+        ''' <summary>
+        ''' Without Redessine only the map's transform has changed. Otherwise the map is redrawn on
+        ''' a thread while the timer animates the preview; Dispose waits for both to end.
+        ''' </summary>
+        Private Sub LanceRedraw(ByVal Redessine As Boolean)
+            If Not Redessine Then
+                FinOperation()
+                Exit Sub
+            End If
+            mOperationEnCours = True
+            mRedrawFinished = False
+            mCC.IsLockZoom = True
+            mCC.IsLockProgress = True
+            SetHandlers()
+            mTimer.Start()
+            Th = New Thread(AddressOf RedrawThread)
+            Th.Start()
+        End Sub
+
+        Private Sub FinOperation()
+            mOperationEnCours = False
+            mRedrawFinished = True
+        End Sub
+
+        ''' <summary>
+        ''' One step of the preview: the scale and the shift move a tenth of the way to the new view.
+        ''' Once the redraw is over and the steps are done, the preview ends.
+        ''' </summary>
+        Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mTimer.Tick
+            Dim Fini As Boolean = True
+            If Math.Abs(mZoomRapport) < Math.Abs(mZoomRapportFin - mZoomRapportDeb) And mMode = ModeEnum.Zoom Then
+                mZoomRapport += mZoomRapportPas
+                Fini = False
+            End If
+            If Math.Abs(mDelta.X) < Math.Abs(mPointFin.X - mPointDeb.X) Or Math.Abs(mDelta.Y) < Math.Abs(mPointFin.Y - mPointDeb.Y) Then
+                mDelta = New PointF(mDelta.X + mDeltaPas.X, mDelta.Y + mDeltaPas.Y)
+                Fini = False
+            End If
+            If Fini And mRedrawFinished Then
+                mTimer.Stop()
+                mOperationEnCours = False
+            End If
+            If mCC IsNot Nothing Then mCC.Picture.Invalidate()
+        End Sub
 
         Private mMode As ModeEnum
 

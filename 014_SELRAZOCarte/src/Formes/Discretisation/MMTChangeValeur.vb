@@ -27,6 +27,7 @@ Public Class MMTChangeValeur
     Private Lock As Boolean = True
     Private mVar As MyVariable
     Dim mCC As CartesControl
+    Dim mIA As MyCoucheFactory
     Public Event ChangeValeur(ByVal NomVar As String)
     Public Sub New(ByVal CC As CartesControl, ByVal IA As MyCoucheFactory)
         MyBase.New()

@@ -11,6 +11,7 @@ Public Class MMTChangeValeurBords
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 #Region " Form initialisation "
     Private mCC As CartesControl
+    Private mIA As Selrazo.Carte.Couches.MyCoucheFactory
     ''' <summary>
     ''' Change valeur
     ''' </summary>
@@ -160,15 +161,15 @@ Public Class MMTChangeValeurBords
         If Lock Then Exit Sub
         ' Only names present in the border catalogue are accepted. The layer receives the result
         ' of Clone, not the catalogue entry itself.
-        If Dessin.MyBords.Instance.ContainsKey(SchBords.Text) Then
-            mIA.Bord = Dessin.MyBords.Instance.Item(SchBords.Text).Clone
+        If Global.SELRAZO.Utilities.Dessin.MyBords.Instance.ContainsKey(SchBords.Text) Then
+            mIA.Bord = Global.SELRAZO.Utilities.Dessin.MyBords.Instance.Item(SchBords.Text).Clone
             mIA.ChangeProprietesItems()
             SetvariableAnalyse()
         End If
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         If mIA Is Nothing Then Exit Sub
-        Dim ref As Dessin.MyBord = mIA.Bord
+        Dim ref As Global.SELRAZO.Utilities.Dessin.MyBord = mIA.Bord
         ' The border list is refilled under Lock. Otherwise the refill would fire
         ' SchBords_SelectedIndexChanged, which would replace the border just edited with a clone
         ' from the catalogue.
@@ -323,15 +324,15 @@ Public Class MMTChangeValeurBords
     Public Sub InitListeBornes()
         ' "Defaut" is used when the layer has no intervals.
         Dim defaut As String = "Defaut"
-        Dim lst As List(Of String) = Dessin.MyBornes.Instance.ToStrings
-        Dim Images As List(Of System.Drawing.Bitmap) = Dessin.MyBornes.Instance.Images
+        Dim lst As List(Of String) = Global.SELRAZO.Utilities.Dessin.MyBornes.Instance.ToStrings
+        Dim Images As List(Of System.Drawing.Bitmap) = Global.SELRAZO.Utilities.Dessin.MyBornes.Instance.Images
         If Not mIA.Intervals Is Nothing Then defaut = mIA.Intervals.mBornes
         SchBornes.Initialize(lst, Images, defaut)
     End Sub
     Private Sub SchBornes_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SchBornes.SelectedIndexChanged
         If mIA Is Nothing Then Exit Sub
         If Lock Then Exit Sub
-        If Dessin.MyBornes.Instance.ContainsKey(SchBornes.Text) Then
+        If Global.SELRAZO.Utilities.Dessin.MyBornes.Instance.ContainsKey(SchBornes.Text) Then
             ' The bounds name is stored even when no variable is selected. Classes are recomputed
             ' only for a numeric variable that is not treated as discrete.
             mIA.Intervals.mBornes = SchBornes.Text
@@ -442,8 +443,8 @@ Public Class MMTChangeValeurBords
 
     End Sub
     Public Sub InitListeBords(ByVal Defaut As String)
-        Dim lst As List(Of String) = Dessin.MyBords.Instance.ToStrings()
-        Dim Images As List(Of System.Drawing.Bitmap) = Dessin.MyBords.Instance.Images
+        Dim lst As List(Of String) = Global.SELRAZO.Utilities.Dessin.MyBords.Instance.ToStrings()
+        Dim Images As List(Of System.Drawing.Bitmap) = Global.SELRAZO.Utilities.Dessin.MyBords.Instance.Images
         SchBords.Initialize(lst, Images, Defaut)
     End Sub
     Public Sub InitListeEtiquettes()

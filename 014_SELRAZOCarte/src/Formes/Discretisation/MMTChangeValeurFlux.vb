@@ -109,15 +109,15 @@ Public Class MMTChangeValeurFlux
             ' Only the two label schema types need a label layer, so only they show the layer
             ' list.
             Select Case Me.mIA.TypeDeSchema
-                Case Divers.TypeDeSchemaEnum.FondEtiquettes
+                Case Base.Divers.TypeDeSchemaEnum.FondEtiquettes
                     Me.IsFondEtiquette.Checked = True
                     Me.ListeEtiquettes.Visible = True
                     Me.LabelEtiquettes.Visible = True
-                Case Divers.TypeDeSchemaEnum.TexteEtiquettes
+                Case Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
                     Me.IsTexteEtiquette.Checked = True
                     Me.ListeEtiquettes.Visible = True
                     Me.LabelEtiquettes.Visible = True
-                Case Divers.TypeDeSchemaEnum.Fleches
+                Case Base.Divers.TypeDeSchemaEnum.Fleches
                     Me.IsFleche.Checked = True
             End Select
 
@@ -314,7 +314,7 @@ Public Class MMTChangeValeurFlux
             IsDiscrete.Visible = True
         End If
         ' Only label schemas use a label layer, so only they copy its name to the layer.
-        If mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.TexteEtiquettes Then
+        If mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
             mIA.EtiquetteInterval = CStr(ListeEtiquettes.SelectedItem)
         End If
         Tri.Visible = True
@@ -400,11 +400,11 @@ Public Class MMTChangeValeurFlux
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         If mIA Is Nothing Then Exit Sub
         Select Case mIA.TypeDeSchema
-            Case Divers.TypeDeSchemaEnum.FondEtiquettes, Divers.TypeDeSchemaEnum.TexteEtiquettes
+            Case Base.Divers.TypeDeSchemaEnum.FondEtiquettes, Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
                 Dim M As New SchemaCouleurs(mCC)
                 M.ShowDialog()
                 M.Close()
-            Case Divers.TypeDeSchemaEnum.Fleches
+            Case Base.Divers.TypeDeSchemaEnum.Fleches
                 Dim M As New SchemaFleches(mCC)
                 M.ShowDialog()
                 M.Close()
@@ -422,12 +422,12 @@ Public Class MMTChangeValeurFlux
         If mIA Is Nothing Then Exit Sub
         If Lock Then Exit Sub
         Select Case mIA.TypeDeSchema
-            Case Divers.TypeDeSchemaEnum.FondEtiquettes, Divers.TypeDeSchemaEnum.TexteEtiquettes
+            Case Base.Divers.TypeDeSchemaEnum.FondEtiquettes, Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
 
                 mIA.SchemaDeCouleurs = SchCoul.Text
                 mIA.OuvreSchemaCouleur(mIA.SchemaDeCouleurs, True, IsInvCol.Checked)
 
-            Case Divers.TypeDeSchemaEnum.Fleches
+            Case Base.Divers.TypeDeSchemaEnum.Fleches
                 mIA.SchemaDeFleches = SchCoul.Text
                 mIA.OuvreSchemaFleche(mIA.SchemaDeFleches, True, IsInvCol.Checked)
         End Select
@@ -449,11 +449,11 @@ Public Class MMTChangeValeurFlux
                     ' in upper case, so changing those captions breaks the selection.
                     Select Case CType(RB.Text, String).ToUpper
                         Case "FOND ETIQUETTES"
-                            mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.FondEtiquettes
+                            mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.FondEtiquettes
                             ListeEtiquettes.Visible = True
                             LabelEtiquettes.Visible = True
                         Case "TEXTE ETIQUETTES"
-                            mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.TexteEtiquettes
+                            mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
                             ListeEtiquettes.Visible = True
                             LabelEtiquettes.Visible = True
 
@@ -469,7 +469,7 @@ Public Class MMTChangeValeurFlux
                     End If
                     mIA.OuvreSchemaCouleur(mIA.SchemaDeCouleurs, True, IsInvCol.Checked)
                 Case "ISFLECHE"
-                    mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.Fleches
+                    mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.Fleches
                     If mIA.Intervals.Count > 0 Then
                         If mIA.ValueType = Fonctions.TypeValeur.Numerique Then
                             mIA.AppliquerIntervallesSansRedraw()
@@ -497,11 +497,11 @@ Public Class MMTChangeValeurFlux
         Dim Images As List(Of Bitmap)
         Dim Defaut As String
         Select Case mIA.TypeDeSchema
-            Case Divers.TypeDeSchemaEnum.FondEtiquettes, Divers.TypeDeSchemaEnum.TexteEtiquettes
+            Case Base.Divers.TypeDeSchemaEnum.FondEtiquettes, Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
                 Keys = MySchemaCouleurs.Instance.ToStrings
                 Images = MySchemaCouleurs.Instance.Images
                 Defaut = mIA.SchemaDeCouleurs
-            Case Divers.TypeDeSchemaEnum.Fleches
+            Case Base.Divers.TypeDeSchemaEnum.Fleches
                 Keys = MySchemaFleches.Instance.ToStrings
                 Images = MySchemaFleches.Instance.Images
                 Defaut = mIA.SchemaDeFleches
@@ -536,7 +536,7 @@ Public Class MMTChangeValeurFlux
 
     Private Sub ListeEtiquettes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListeEtiquettes.SelectedIndexChanged
         If IsLock Then Exit Sub
-        If mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Divers.TypeDeSchemaEnum.TexteEtiquettes Then
+        If mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
             ' The analysis on the previous label layer is cleared before EtiquetteInterval is
             ' overwritten, because the call needs the old name.
             mIA.ClearAnalyseEtiquettes(mIA.EtiquetteInterval, False)

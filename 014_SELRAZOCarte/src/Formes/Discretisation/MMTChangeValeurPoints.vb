@@ -14,6 +14,7 @@ Public Class MMTChangeValeurPoints
   Private Lock As Boolean = True
   Private mVar As MyVariable
   Private mCC As CartesControl
+  Private mIA As Selrazo.Carte.Couches.MyCoucheFactory
   Public Event ChangeValeur(ByVal NomVar As String)
 
 

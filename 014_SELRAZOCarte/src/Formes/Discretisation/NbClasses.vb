@@ -11,6 +11,7 @@ Public Class NbClasses
     Dim mCC As CartesControl
     Dim mVecteurValeurs() As Double 
     Dim mIntervals As MyIntervals
+    Dim mIA As Couches.MyCoucheFactory
 
     Private mSchemaC As String = "Defaut"  'Schéma de couleurs personnalisé de l'objet parent
     Private mSchemaP As String = "Defaut" 'Schéma de puces personnalisé de l'objet parent
@@ -107,12 +108,12 @@ Public Class NbClasses
         VCollec.Add((Me.V10), , , )
         AddHandlerV()
         Me.Stat.AddValue(mVecteurValeurs)
-        Me.Min.Text = Math.Round(Me.Stat.Min(), 6).ToString
-        Me.Max.Text = Math.Round(Me.Stat.Max(), 6).ToString
-        Me.N.Text = Math.Round(Me.Stat.N(), 6).ToString
-        Me.Var.Text = Math.Round(Me.Stat.Variance(), 6).ToString
-        Me.Et.Text = Math.Round(Me.Stat.Std(), 6).ToString
-        Me.Moy.Text = Math.Round(Me.Stat.Moyenne(), 6).ToString
+        Me.Min.Text = Math.Round(Me.Stat.Min, 6).ToString
+        Me.Max.Text = Math.Round(Me.Stat.Max, 6).ToString
+        Me.N.Text = Math.Round(Me.Stat.N, 6).ToString
+        Me.Var.Text = Math.Round(Me.Stat.Variance, 6).ToString
+        Me.Et.Text = Math.Round(Me.Stat.Std, 6).ToString
+        Me.Moy.Text = Math.Round(Me.Stat.Moyenne, 6).ToString
 
         'On initialise les radios boutons en fonction de l'objet parent
         RadioButton1.Visible = False
@@ -216,13 +217,13 @@ Public Class NbClasses
             'Déclaration de la liste de bornes
             mBornes = MyBornes.Instance.Item(bornes).Clone
             'Le type de bornes : Valeur ou Percentile
-            IsValeur.Checked = mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Value
+            IsValeur.Checked = mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Valeur
             'Chargement des bornes par rapport à la dizaine              
             mBornes_NbClassesChanged(mBornes.Count - 1)
             ' Count - 1 above is the class count: 6 bounds give 5 classes. Percentile sets fill
             ' the Q column; value sets fill V and, with RAuto, also the percentiles derived from
             ' the sample.
-            If mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.Quartile Then
+            If mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT Then
                 mBornes_QuartileChanged(mBornes.GetBornes)
             Else
                 mBornes_ValeursChanged(mBornes.GetBornes) 
@@ -307,6 +308,48 @@ Public Class NbClasses
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Paints box P0 to P10 with the fill of the colour scheme that its class takes, indexed as
+    ''' PPaintPuces indexes the symbols (page offset, inverted order).
+    ''' </summary>
+    Private Sub PPaintCouleurs(sender As Object, e As System.Windows.Forms.PaintEventArgs)
+        Dim p As System.Windows.Forms.PictureBox = CType(sender, System.Windows.Forms.PictureBox)
+        Dim I As Integer = p.Name.Replace("P", "")
+        Dim J As Integer = CInt(Dizaine.Value * 10)
+        Dim IJ As Integer = J + I
+        If IsInvCol.Checked Then IJ = mCouleursSchema.Count - 1 - J - I
+        e.Graphics.FillRectangle(Brushes.Transparent, New Rectangle(0, 0, p.Width, p.Height))
+        If J + I >= mCouleursSchema.Count OrElse IJ < 0 Then Exit Sub
+        Dim B As MyBackground = mCouleursSchema.Item(IJ)
+        If B Is Nothing Then Exit Sub
+        Using Path As New Drawing2D.GraphicsPath
+            Path.AddRectangle(New Rectangle(1, 1, p.Width - 3, p.Height - 3))
+            Try
+                B.Draw(e.Graphics, Path, True)
+            Catch ex As Exception
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Paints box P0 to P10 with a stroke of the border scheme's border for its class.
+    ''' </summary>
+    Private Sub PPaintBordures(sender As Object, e As System.Windows.Forms.PaintEventArgs)
+        Dim p As System.Windows.Forms.PictureBox = CType(sender, System.Windows.Forms.PictureBox)
+        Dim I As Integer = p.Name.Replace("P", "")
+        Dim J As Integer = CInt(Dizaine.Value * 10)
+        Dim IJ As Integer = J + I
+        If IsInvCol.Checked Then IJ = mBorduresSchema.Count - 1 - J - I
+        e.Graphics.FillRectangle(Brushes.Transparent, New Rectangle(0, 0, p.Width, p.Height))
+        If J + I >= mBorduresSchema.Count OrElse IJ < 0 Then Exit Sub
+        Dim B As MyBord = mBorduresSchema.Item(IJ)
+        If B Is Nothing Then Exit Sub
+        Try
+            B.DrawLine(e.Graphics, 2, p.Height / 2, p.Width - 2, p.Height / 2)
+        Catch ex As Exception
+        End Try
     End Sub
 #End Region
 
@@ -417,7 +460,7 @@ Public Class NbClasses
             Dim S2 As String = CStr(J)
             ' The caption numbers classes from 1: page 1 reads "Intervalles de 11 à 20".
             GroupBox1.Text = "Intervalles de " & S1 & " à " & S2
-            If mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Quartile Then
+            If mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.PCT Then
                 mBornes_QuartileChanged(mBornes.GetBornes)
             Else
                 mBornes_QuartileChanged(mBornes.GetBornesVAL(mVecteurValeurs))
@@ -475,10 +518,10 @@ Public Class NbClasses
         If Lock Then Exit Sub
         ' Only the bound type changes; the numbers in the fields are not converted.
         If IsValeur.Checked Then
-            mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Value
+            mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Valeur
 
         Else
-            mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Quartile
+            mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.PCT
         End If
     End Sub
 
@@ -574,7 +617,7 @@ Public Class NbClasses
         Dim BTempPerso0() As Double
         ' Bounds are checked in the order returned. Equal neighbours pass and only a decrease
         ' fails, so zero or one bound always passes.
-        If mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.Quartile Then
+        If mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.PCT Then
             BTempPerso0 = mBornes.GetBornes
         Else
             BTempPerso0 = mBornes.GetBornesVAL(mVecteurValeurs)
@@ -673,7 +716,7 @@ Public Class NbClasses
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim I As Integer
         mBornes.Clear()
-        mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.Quartile
+        mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT
         ' Lock keeps IsValeur_CheckedChanged from running while the box is synced with the type
         ' already set.
         Lock = True : IsValeur.Checked = False : Lock = False
@@ -718,7 +761,7 @@ Public Class NbClasses
                 End If
 
                 mBornes.Clear()
-                mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.Value
+                mBornes.TypeIntervalle = MyBorne.TypeIntervalleEnum.Valeur
                 Lock = True : IsValeur.Checked = True : Lock = False
                 ' N classes need N + 1 bounds, hence 0 To N.
                 For I = 0 To N

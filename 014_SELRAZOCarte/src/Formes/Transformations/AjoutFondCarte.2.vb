@@ -3,8 +3,6 @@ Public Class AjoutFondCarte
     Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
     Private mCC As CartesControl
 
-    Private CsToAddOri As Carte.Base.MyCartes
-    Private CsToAddEnCours As Carte.Base.MyCartes
 
     Friend Mode As ModeEnum = ModeEnum.Aucun
     Private Lock As Boolean = True

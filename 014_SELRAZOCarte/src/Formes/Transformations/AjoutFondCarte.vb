@@ -19,6 +19,8 @@ Partial Public Class AjoutFondCarte
         LibreSansProportions = 4
     End Enum
     Private mCC As CartesControl
+    Private CsToAddOri As MyCartes
+    Private CsToAddEnCours As MyCartes
 
     Friend Mode As ModeEnum = ModeEnum.Position
     ''' <summary>
@@ -489,6 +491,20 @@ Partial Public Class AjoutFondCarte
         End Try
     End Function
 
+    ''' <summary>
+    ''' Starts a drag of the added map's frame: a handle under the mouse gives the corner or centre
+    ''' that DeplacementCoinCSTOADDEnCours moves; elsewhere inside the frame the whole frame moves.
+    ''' </summary>
+    Public Sub DefinitionDeplacementCSTOADDDebut(ByVal x As Short, ByVal y As Short)
+        Dim tdb As TypeDeBordObjet = Me.IsOnBorderCSTOADD(x, y)
+        If tdb <> TypeDeBordObjet.NullePart Then
+            mModeDUPLIQUEES = [Enum].Parse(GetType(ModeDeplacementDupliquees), tdb.ToString)
+        ElseIf Me.IsOnCSTOADD(x, y) Then
+            mModeDUPLIQUEES = ModeDeplacementDupliquees.Milieu
+        Else
+            mModeDUPLIQUEES = ModeDeplacementDupliquees.Normal
+        End If
+    End Sub
     Public Function DefinitionDeplacementCSTOADDFin()
         mCC.P.Invalidate()
     End Function
