@@ -241,7 +241,7 @@ L0:
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure DENSITE, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure DENSITE, vous devez initialiser les options LOI et SORTIES")
         End If
@@ -355,13 +355,13 @@ L0:
             ChDir(Selrazo.Config.Déclarations.RepTemp)
             Y = Dir("ECH_*.*")
             While Not (Y = "")
-                Kill(Selrazo.Config.Déclarations.RepTemp & "\" & Y)
+                Kill(IO.Path.Combine(Selrazo.Config.Déclarations.RepTemp, Y))
                 Y = Dir()
             End While
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure ECHANTILLON, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         ElseIf L.IsInit Then
             ' GENERE must be present when no TABLE is given; its value is not read.
             If Not (L.Args("GENERE").IsInit) Then
@@ -412,13 +412,13 @@ L0:
             Dim zz As String
             zz = Dir("ECH_*.*")
             While Not (zz = "")
-                Kill(Selrazo.Config.Déclarations.RepTemp & "\" & zz)
+                Kill(IO.Path.Combine(Selrazo.Config.Déclarations.RepTemp, zz))
                 zz = Dir()
             End While
             Duree = System.DateTime.Now.Subtract(T0)
             onInfolog("")
             onInfolog("NOTE:" & vbTab & "Fin de la procédure ECHANTILLON, le traitement a pris : " & _
-                FormatIntervalTemps(Duree))
+                Fonctions.FonctionsStat.FormatIntervalTemps(Duree))
         Else
             onInfolog("ERREUR:" & vbTab & "Vérifiez la synthaxe de la procédure ECHANTILLON, vous devez initialiser les options TABLE et LOI ou LOI")
         End If
@@ -577,10 +577,10 @@ L0:
         Dim I As Integer
         Dim X As New MyVariables, VX As New MyVariable, VRe As New MyVariable
         VX.Nom = "X"
-        VX.mType = MyVariable.TypeDeVariable.NUM
+        VX.mType = MyVariable.TypeDeVariable.Numeric
         VX.mFormat = "0.000"
         VRe.Nom = "REPARTITION"
-        VRe.mType = MyVariable.TypeDeVariable.NUM
+        VRe.mType = MyVariable.TypeDeVariable.Numeric
         VRe.mFormat = "0.000"
         X.Add(VX)
         X.Add(VRe)
@@ -684,7 +684,7 @@ L0:
                     I = I + 1
                     Bino = Bino + Hi
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
-                ElseIf I = mNbCl And U(J) > mFin Then
+                ElseIf I = mNbCl And U(J) >= mFin Then
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
                     If mDeb > U(1) Then
                         Histo(1) = 0
@@ -715,7 +715,7 @@ L0:
                     Bino = mTClasses(I)
                     Hi = mTClasses(I) - mTClasses(I - 1)
                     Histo(I) = Histo(I) + 1 / (mN * Hi)
-                ElseIf I = UBound(mTClasses) And U(J) > mFin Then
+                ElseIf I = UBound(mTClasses) And U(J) >= mFin Then
                     ' In this branch all remaining observations, from J to mN, are added to
                     ' the last class at once.
                     Histo(I) = Histo(I) + (mN - J + 1) / (mN * Hi)
@@ -856,7 +856,7 @@ L0:
         If mDeb = mFin Then SetMinMaxDensite()
         If mDeb <> mFin Then
             X.InitMinMax(mDeb, -0.1, mFin, 1.1)
-            X.Axes()
+            X.Axes(0, 0)
             TitGr = New MyLabelTitre(mTitre)
             TitGr.Texte.MacroTexte = "Répartition: Loi " & mLoi.ToString
             X.AddItem(TitGr)
@@ -897,7 +897,7 @@ L0:
         ' saved.
         If mDeb <> mFin And mMinY <> mMaxY Then
             X.InitMinMax(mDeb, mMinY, mFin, mMaxY)
-            X.Axes()
+            X.Axes(0, 0)
             X.AxeY(1, mMoy)
             TitGr = New MyLabelTitre(mTitre)
             TitGr.Texte.MacroTexte = "Densité: Loi " & mLoi.ToString
@@ -921,7 +921,7 @@ L0:
         Cadr.mBackGround = BackGround
         ' The Y axis tops out at 1.1 times the highest bar; max skips index 0.
         X.InitMinMax(mDeb, 0, mFin, max(Histo) + 0.1 * max(Histo))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Histogramme: Loi " & mLoi.ToString
         X.AddItem(TitGr)
@@ -939,15 +939,15 @@ L0:
             Next
             Bars = New MyBarre
             Bars.Groupe = 1
-            Bars.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+            Bars.TypeBarre = MyBarre.TypeDeBarre.Flat
             Bars.mBack = BackBarres.Clone
             Bars.mBack.Bord.IsBord = True
             Bars.mIsSchema = False
             Bars.Width = pas
             Bars.mSeries.Clear()
-            Bars.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xs)
-            Bars.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xx))
-            Bars.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.REEL, "0", "", Pas2)
+            Bars.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xs)
+            Bars.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xx))
+            Bars.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.Numeric, "0", "", Pas2)
             Bars.mIsAbscisseLabel = False
             Bars.mIsValuesLabel = False
             X.AddItem(Bars)
@@ -963,7 +963,7 @@ L0:
             Next
             Dim Bars2 As New MyBarre
             Bars2.Groupe = 1
-            Bars2.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+            Bars2.TypeBarre = MyBarre.TypeDeBarre.Flat
             Bars2.mBack = BackBarres.Clone
             Bars2.mBack.Bord.IsBord = True
             Bars2.mIsSchema = False
@@ -971,9 +971,9 @@ L0:
             Bars2.mIsValuesLabel = False
             Bars2.Width = pas
             Bars2.mSeries.Clear()
-            Bars2.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xy)
-            Bars2.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xx2))
-            Bars2.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.REEL, "0", "", Pas2)
+            Bars2.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xy)
+            Bars2.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xx2))
+            Bars2.mSeries.mBounds = New MySerie("WIDTH", MyVariable.TypeDeVariable.Numeric, "0", "", Pas2)
             X.AddItem(Bars2)
 
         End If
@@ -990,7 +990,7 @@ L0:
         Xz.Add(Quartile(U, 0.5))
         Xz.Add(Quartile(U, 0.75))
         Xz.Add(Quartile(U, 0.95))
-        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
+        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
         X.AddItem(Ord)
 
         X.AddLabel(Quartile(U, 0.25), 0, "25%=" & Format(Quartile(U, 0.25), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
@@ -1012,7 +1012,7 @@ L0:
     Private Sub GraphNoyau(ByVal MyGr As MyGraph)
         Dim MySpli As New MySpline, Xz As New ArrayList, Xy As New ArrayList
         MySpli.Groupe = 1
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe2.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Tension = 0
@@ -1035,14 +1035,14 @@ L0:
             End If
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
     Public Sub Densité(ByVal MyGr As MyGraph)
         Dim MySpli As New MySpline, Xz As ArrayList, Xy As ArrayList
         Dim I As Integer, Xi As Single, Pas As Single
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe1.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Groupe = 2
@@ -1068,8 +1068,8 @@ L0:
             Xi = Xi + Pas
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
     Public Sub Repartition(ByVal MyGr As MyGraph)
@@ -1081,7 +1081,7 @@ L0:
         Xi = mDeb
         MySpli = New MySpline
         MySpli.Groupe = 3
-        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         MySpli.mBack = BordCourbe1.Clone
         MySpli.mBack.Interieur.IsBack = False
         MySpli.Tension = 0
@@ -1101,15 +1101,15 @@ L0:
             Xi = Xi + Pas
         Next
         MySpli.mSeries.Clear()
-        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+        MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         MyGr.AddItem(MySpli)
     End Sub
 
     Private Sub BoiteaMoustache(ByVal Fichier As String)
         Dim X As New MyGraph, TitGr As MyLabelTitre
         Dim I As Integer, IB As Integer
-        Dim Bars As MyBarre, Point As MyPoint, Ligne As MyLigne
+        Dim Bars As MyBarre, Point As Graph.MyPoint, Ligne As MyLigne
         Dim Q(3) As Single, Cadr As MyCadre
 
         Q(1) = Quartile(U, 0.25)
@@ -1127,14 +1127,14 @@ L0:
         Cadr.mBack = BackCadre.Clone
         Cadr.mBackGround = BackGround
         X.InitMinMax(-1, Deb1 - 0.1 * (Fin1 - Deb1), 1, Fin1 + 0.1 * (Fin1 - Deb1))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Boîte à Moustaches: Loi " & mLoi.ToString
         X.AddItem(TitGr)
         Bars = New MyBarre
         Bars.Groupe = 1
         Bars.IsEmpile = True
-        Bars.TypeBarre = MyBarre.TypeDeBarre.BarreEmpilee
+        Bars.TypeBarre = MyBarre.TypeDeBarre.Flat
         Bars.mBack = BackBarres.Clone
         Bars.mBack.Bord.IsBord = True
         Bars.mIsSchema = False
@@ -1198,14 +1198,14 @@ L0:
         Ligne.Bord.Color1 = Color.Blue
         X.AddItem(Ligne)
 
-        Point = New MyPoint
+        Point = New Graph.MyPoint
         Point.Puce.Bounds = New Rectangle(-2, -2, 4, 4)
         Point.Puce.Back = BackPuce.Clone
         Point.mIsSchema = False
         Point.Coord1 = New PointF(0, Deb1)
         Point.Groupe = 1
         X.AddItem(Point)
-        Point = New MyPoint
+        Point = New Graph.MyPoint
         Point.Puce.Bounds = New Rectangle(-2, -2, 4, 4)
         Point.Puce.Back = BackPuce.Clone
         Point.mIsSchema = False
@@ -1242,7 +1242,7 @@ L0:
         Cadr.mBack = BackCadre.Clone
         Cadr.mBackGround = BackGround
         X.InitMinMax(mDeb, Repart(1), mFin, Repart(UBound(Repart)))
-        X.Axes()
+        X.Axes(0, 0)
         TitGr = New MyLabelTitre(mTitre)
         TitGr.Texte.MacroTexte = "Fonction de répartition: Loi " & mLoi.ToString
         X.AddItem(TitGr)
@@ -1256,7 +1256,7 @@ L0:
             I = I + 1
         End While
         Spli = New MySpline
-        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+        Spli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         Spli.mBack = BordCourbe2.Clone
         Spli.mBack.Interieur.IsBack = False
         Spli.Groupe = 1
@@ -1284,9 +1284,9 @@ L0:
             If I > U.Length - 1 Then Exit While
         End While
         Spli.mSeries.mX.Clear()
-        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xx)
+        Spli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xx)
         Spli.mSeries.mSeries.Clear()
-        Spli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+        Spli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
         X.AddItem(Spli)
         X.AddLabel(Quartile(U, 0.05), 0, "5%=" & Format(Quartile(U, 0.05), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
         Dim Xz As New ArrayList
@@ -1300,7 +1300,7 @@ L0:
         Xz.Add(Quartile(U, 0.5))
         Xz.Add(Quartile(U, 0.75))
         Xz.Add(Quartile(U, 0.95))
-        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
+        Ord.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
         X.AddItem(Ord)
         X.AddLabel(Quartile(U, 0.25), 0, "25%=" & Format(Quartile(U, 0.25), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
         X.AddLabel(Quartile(U, 0.5), 0, "50%=" & Format(Quartile(U, 0.5), "0.00"), "", Color.Brown, 2S, "Arial", 10S, 1S, 0S, Color.Transparent, 0)
@@ -1347,7 +1347,7 @@ L0:
             End If
             If mDeb >= mFin Then Return Nothing
             MySpli = New MySpline
-            MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Segment
+            MySpli.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
             MySpli.mBack = BordCourbe1.Clone
             MySpli.mBack.Interieur.IsBack = False
             MySpli.Groupe = 2
@@ -1371,15 +1371,15 @@ L0:
                 Xi = Xi + Pas
             Next
             MySpli.mSeries.Clear()
-            MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.REEL, "0", "", Xz)
-            MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.REEL, "0", "", Xy))
+            MySpli.mSeries.mX = New MySerie("X", MyVariable.TypeDeVariable.Numeric, "0", "", Xz)
+            MySpli.mSeries.mSeries.Add(New MySerie("Y", MyVariable.TypeDeVariable.Numeric, "0", "", Xy))
             MyGr.Clear()
             Cadr = MyGr.mItems.GetGraphItem(IGraphItem.TypeItem.CADRE)
             Cadr.mBack = BackCadre.Clone
             Cadr.mBackGround = BackGround
             ' Y runs from 0 to 1.1 times the highest density value.
             MyGr.InitMinMax(mDeb, 0, mFin, CSng(MiX + 0.1 * MiX))
-            MyGr.Axes()
+            MyGr.Axes(0, 0)
             MyGr.AddItem(MySpli)
             MyGr.ReDraw(Width, Height)
             Return MyGr.GetBitmap(Width, Height)
