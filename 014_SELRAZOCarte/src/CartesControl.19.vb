@@ -74,7 +74,7 @@ Partial Public Class CartesControl
             Exit Sub
         End If
 
-        If LANGMESSAGES.GetOuiNon("Carte.18") = Windows.Forms.DialogResult.Yes Then
+        If LANGMESSAGES.GetOuiNon("Carte.18") = System.Windows.Forms.DialogResult.Yes Then
             Dim MSHSource As String
             Dim MyRegroupement As MyRegroupe
 
@@ -249,7 +249,7 @@ Partial Public Class CartesControl
 
         Me.P.Cursor = Cursors.Default
 
-        If Déclarations.LANGMESSAGES.GetOuiNon("Carte.60") = Windows.Forms.DialogResult.Yes Then
+        If Déclarations.LANGMESSAGES.GetOuiNon("Carte.60") = System.Windows.Forms.DialogResult.Yes Then
 
             R = mCarte.OrigineBounds
             Rc = mCarte.Bounds
@@ -415,7 +415,7 @@ Partial Public Class CartesControl
                     End If
                     mMode = ModificationMode.Normal
                 Else
-                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = Windows.Forms.DialogResult.Yes Then
+                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = System.Windows.Forms.DialogResult.Yes Then
                         Me.OpenLoadPoints()
                     End If
                     mMode = ModificationMode.Normal
@@ -523,7 +523,7 @@ Partial Public Class CartesControl
                     End If
                     mMode = ModificationMode.Normal
                 Else
-                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = Windows.Forms.DialogResult.Yes Then
+                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = System.Windows.Forms.DialogResult.Yes Then
                         Me.OpenLoadPoints()
                     End If
                     mMode = ModificationMode.Normal

@@ -71,6 +71,12 @@ End Interface
 Public Interface ICoucheItemMSH
     Inherits Base.Divers.IItemDiscretisable
 
+    Property Parent() As MyCoucheFactory
+    Property Identifiant() As String
+    Property IndexPostionDansFichier() As Integer
+    Property IsMissing() As Boolean
+    Property IsOpenPTS() As Boolean
+    Property Valeur() As String
     Sub SetIDIndex(ByVal Index As Integer)
     Function GetTexte(ByVal St As String) As String
     Function GetVars() As Base.Variables.MyVariables

@@ -35,7 +35,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
     Private mIndexPostionDansFichier As Integer
     Private mGroupes As MyStringArray
     Public oParent As MyCoucheFactory
-    Public Property IsMissing() As Boolean
+    Public Property IsMissing() As Boolean Implements ICoucheItemMSH.IsMissing
         Get
             Return mIsMissing
         End Get
@@ -55,7 +55,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
 
 #Region "PARENT"
 
-    Public Property Parent() As MyCoucheFactory
+    Public Property Parent() As MyCoucheFactory Implements ICoucheItemMSH.Parent
         Get
             Return oParent
         End Get
@@ -150,7 +150,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
 
     Public MustOverride Sub DrawLegende(ByVal g As System.Drawing.Graphics, ByVal R As System.Drawing.RectangleF) Implements ICoucheItemMSH.DrawLegende
 
-    Public Property Valeur() As String
+    Public Property Valeur() As String Implements ICoucheItemMSH.Valeur
         Get
             Return mValeur
         End Get
@@ -180,7 +180,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
 
     Public MustOverride Function GetPositionCarte() As System.Drawing.Point
 
-    Public Property IndexPostionDansFichier() As Integer
+    Public Property IndexPostionDansFichier() As Integer Implements ICoucheItemMSH.IndexPostionDansFichier
         Get
             Return mIndexPostionDansFichier
         End Get
@@ -197,7 +197,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
         End Get
     End Property
 
-    Public Overridable Property IsOpenPTS() As Boolean
+    Public Overridable Property IsOpenPTS() As Boolean Implements ICoucheItemMSH.IsOpenPTS
         Get
             Return mIsOpenPTS
         End Get
@@ -228,7 +228,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
     End Property
 
     Private mCategorie As String
-    Public Property Categorie() As String
+    Public Property Categorie() As String Implements Base.Divers.IItemDiscretisable.Categorie
         Get
             Return mCategorie
         End Get
@@ -237,7 +237,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
         End Set
     End Property
     Private mEtiquettes As MyEtiquettes
-    Public Property Etiquettes() As MyEtiquettes
+    Public Property Etiquettes() As MyEtiquettes Implements Base.Divers.IItemDiscretisable.Etiquettes
         Get
             Return mEtiquettes
         End Get
@@ -246,7 +246,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
         End Set
     End Property
     Private mID As String
-    Public Property Identifiant() As String
+    Public Property Identifiant() As String Implements ICoucheItemMSH.Identifiant
         Get
             Return mID
         End Get

@@ -67,7 +67,7 @@ Namespace Couches
 
 			MMT = New MMTChoixValeur
 
-			If MMT.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+			If MMT.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
 				Exit Sub
 			End If
 
@@ -159,7 +159,7 @@ Namespace Couches
 			End If
 
 			CarteProp = New MMTChoixByVars(Me.TableSELRAZO.VariablesAttributs)
-			If CarteProp.ShowDialog = Windows.Forms.DialogResult.OK Then
+			If CarteProp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
 				Dim selVar As String = CType(CarteProp, MMTChoixByVars).ByVars
 				Dim pathfilename As String

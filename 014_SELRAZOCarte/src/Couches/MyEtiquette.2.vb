@@ -126,8 +126,6 @@ Public Class MyEtiquette
     ''' This is not serialized, so after deserialization it stays Nothing until the map sets it
     ''' again. The subclasses need it to find their parent by layer name.
     ''' </summary>
-    <NonSerialized()> _
-    Private oC As SELRAZO.Carte.Base.MyCartes
     Public Property oCartes() As SELRAZO.Carte.Base.MyCartes
         Get
             Return Me.oC

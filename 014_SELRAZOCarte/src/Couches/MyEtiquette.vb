@@ -42,6 +42,7 @@ Public Class MyEtiquette
     Public mIsFusionFond As Boolean = False
 
     Public mParentObjet As Selrazo.Carte.Base.Divers.IEtiquettable
+    Private oC As SELRAZO.Carte.Base.MyCartes
 
     Sub SetXML(ByVal It As XPathNodeIterator)
 
@@ -476,7 +477,7 @@ Public Class MyEtiquette
     End Function
     Public Function SetOpacite() As Boolean Implements IEtiquettes.SetOpacite
         Dim D As New Selrazo.Carte.Formes.Proprietes.SetOpacite(Me)
-        If D.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If D.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' The value goes through the Opacite property so that the cached bitmap is updated as
             ' well.
             Opacite = D.Opacite.Value
@@ -556,7 +557,7 @@ Public Class MyEtiquette
         Dim D As New Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesProprietes(Me, Vars)
         ' The dialog edits D.mEtiquette, and its settings are copied back only on OK. The position
         ' is applied only if the dialog reports that it changed.
-        If D.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If D.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             GetProprietesFromSansTexte(CType(D.mEtiquette, MyEtiquette))
             If D.HasPositionChanged Then PositionRelative = D.Position
             D.Close()

@@ -21,7 +21,6 @@ Public Class MyEtiquettes
     Implements ICloneable
 #End Region
 #Region "Propriétés"
-    <NonSerialized()> Public oC As MyCartes
 #End Region
 #Region "Collection"
     ''' <summary>

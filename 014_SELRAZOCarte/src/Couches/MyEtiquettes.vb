@@ -5,6 +5,7 @@ Namespace Couches
     Partial Public Class MyEtiquettes
         Inherits DictionaryBase
         Implements System.ICloneable
+        Public oC As Base.MyCartes
 
         Public Property Item(ByVal Cle As String) As IEtiquettes
             Get

@@ -556,6 +556,7 @@ End Class
 Partial Public Class MyPuce
     Implements System.ICloneable, ISerializable, IClipBoardable
     Public mPuce As New Utilities.Dessin.MyPuce(False)
+    <NonSerialized()> <Base.NonSerialisable()> Public oC As Base.MyCartes
 
 #Region " Fonctions XML "
     Public Sub SetXML(ByVal It As XPathNodeIterator)

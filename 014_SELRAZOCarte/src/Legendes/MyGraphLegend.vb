@@ -161,7 +161,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
         F = New GraphEditeur(Me.MyGr)
 
-        If F.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If F.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
             ' Reuse the editor's file when it exists, otherwise take a new temp file. The saved
             ' file is what SetGraph reloads later instead of rebuilding.

@@ -8,5 +8,7 @@ Public Interface IItemDiscretisable
     Inherits IQuadObject
 
     Sub SetCategorie(ByVal Value As String, ByVal IsMissing As Boolean)
+    Property Categorie() As String
+    Property Etiquettes() As Couches.MyEtiquettes
 End Interface
 End Namespace

@@ -36,7 +36,6 @@ Namespace Base.Divers
     Public mIsExpended As Boolean = False
     Public mOpacite As Integer = 100
     Public moB As Object
-    Public oC As MyCartes
     Public mBack As MyPathBackground = New MyPathBackground(False)
     Public mRedrawChanged As Boolean = True
     Public mHandled As Boolean = False

@@ -26,6 +26,7 @@ Namespace Base.Divers
 
 #Region "propriétés de classe"
         Public mNom As String
+        Public oC As MyCartes
         Public mLabel As String
         Public Fichier As New ArrayList
         Public IsFile As New MyBooleanArray

@@ -599,7 +599,7 @@ Namespace Base.Divers
         End Sub
         Public Function SetProprietes() As Boolean
             Dim lf As New Formes.Proprietes.DockManagerProprietes(Me)
-            If lf.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If lf.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 GetProprietesFrom(lf.mGroup)
                 RedrawAll()
                 oC.RedrawBMPFinal()

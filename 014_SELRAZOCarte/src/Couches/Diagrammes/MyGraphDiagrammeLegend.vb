@@ -326,7 +326,7 @@ Namespace Couches.Diagrammes
 
             Dim F As New Formes.Proprietes.LegendesDiagrammes(Me)
 
-            If F.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If F.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
                 ' Only these four settings are copied back from the dialog's copy when it returns
                 ' OK. The dialog is closed on both paths.

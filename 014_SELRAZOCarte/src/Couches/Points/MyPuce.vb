@@ -13,8 +13,6 @@ Public Class MyPuce
         Implements System.ICloneable
         Implements SELRAZO.Utilities.Dessin.IClipBoardable
         Public mPuce As Utilities.Dessin.MyPuce
-        <NonSerialized()> <Base.NonSerialisable()> _
-        Public oC As Base.MyCartes
         Public Sub New()
             mPuce = New Utilities.Dessin.MyPuce(False)
         End Sub

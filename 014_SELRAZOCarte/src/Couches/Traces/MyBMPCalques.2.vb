@@ -41,7 +41,6 @@ Namespace Couches.Traces
         ''' Not kept through serialization; SetParent sets it on the collection and on all its
         ''' layers.
         ''' </summary>
-        <NonSerialized()> Public oC As MyCarteGPS
 
         Public Sub New()
         End Sub

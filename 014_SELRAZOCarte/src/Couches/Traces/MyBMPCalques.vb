@@ -51,6 +51,7 @@ Namespace Couches.Traces
         '     OrderDraw, pour connaitre l'ordre de dessin
         ' -----------------------------------------------------------------
         Private mOrderDraw As New List(Of String)
+        <NonSerialized()> Public oC As MyCarteGPS
         ''' <summary>
         ''' The setter accepts any list. Names matching no key are skipped by drawing and by GetXML.
         ''' </summary>

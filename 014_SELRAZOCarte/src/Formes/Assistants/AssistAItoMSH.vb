@@ -9,14 +9,14 @@ Public Class AssistAItoMSH
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim FD As New Selrazo.Windows.Forms.Librairies.OpenFile
         FD.Filter = "Fichier AI (*.ai)|*.ai"
-        If FD.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             FSource.Text = FD.FileName
         End If
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         FD.SelectedPath = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
-        If FD.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If FD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             RDest.Text = FD.SelectedPath
             ' Only a confirmed choice updates the remembered folder. Cancelling leaves both it and
             ' RDest unchanged.
@@ -26,7 +26,7 @@ Public Class AssistAItoMSH
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ' Closing reports OK whether or not a script was run.
-        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click

@@ -153,7 +153,7 @@ Partial Public Class SchemaCouleurs
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
@@ -184,7 +184,7 @@ Partial Public Class SchemaCouleurs
                 mCoucheFactory.OuvreSchemaCouleur(SchCoul.Text, True, False)
                 mCC.GenereSyntaxeSCHEMACOULEUR(mCoucheFactory, False)
             End If
-            DialogResult = Windows.Forms.DialogResult.OK
+            DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
     Private Sub InitColors()
