@@ -457,7 +457,7 @@ Partial Public Class CartesControl
 
                 ' The 10x10 marker is drawn after the disc so it stays on top.
                 Dim RectPuce As Rectangle = New Rectangle(r.X - 5, r.Y - 5, 10, 10)
-                Dim Puce As New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
+                Dim Puce As New Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
                 Puce.DrawPuce(g, RectPuce)
 
             Next
@@ -663,7 +663,7 @@ Partial Public Class CartesControl
                     it.ToReseau.Draw(g, Back.Bord)
                 Case Fonctions.TypeDeParent.Point
 
-                    Dim mPuce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
+                    Dim mPuce As Utilities.Dessin.MyPuce = New Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
 
                     ' The marker bounds are scaled by the same ratio so the marker keeps its
                     ' screen size under the map transform.

@@ -80,7 +80,7 @@ Partial Public Class CartesControl
                 Next
             Case Fonctions.TypeDeParent.Point
                 Dim v As MyVille
-                Dim ir As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+                Dim ir As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
                 MyScaleF = mCarte.GetTransformRapportTrait
                 ' The selection chip is scaled by the same ratio; CInt rounds, so an 8-pixel
                 ' side at 0.5 becomes 4.
@@ -318,7 +318,7 @@ Partial Public Class CartesControl
     End Sub
 
     Private Sub DrawSelectedChemin(ByVal g As Graphics)
-        Dim pi As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+        Dim pi As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
         ' mSelPointsChemin holds screen coordinates and must not be Nothing; n points give n -
         ' 1 orange segments.
         If mSelPointsChemin.Count > 0 Then
@@ -344,7 +344,7 @@ Partial Public Class CartesControl
         Dim r2 As PointF
         Dim r3 As PointF
         Dim rinter As Rectangle
-        Dim pi As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+        Dim pi As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
         ' mSelPoints holds real coordinates, converted to screen for each chip and for the
         ' segment back to the previous point.
@@ -408,13 +408,13 @@ Partial Public Class CartesControl
     Private Sub DrawSommets(ByVal g As Graphics)
         Dim r As PointF
         Dim i As Integer
-        Dim pi As MyPuce
+        Dim pi As Utilities.Dessin.MyPuce
         Dim r1 As Rectangle
 
         ' mSelSommets and mSelSommetsDest must not be Nothing and hold boxed PointF in screen
         ' coordinates; any other item type makes CType throw.
         If mSelSommets.Count > 0 Then
-            pi = New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+            pi = New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
             For i = 0 To mSelSommets.Count - 1
                 r = CType(mSelSommets.Item(i), PointF)
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)
@@ -424,7 +424,7 @@ Partial Public Class CartesControl
         End If
 
         If mSelSommetsDest.Count > 0 Then
-            pi = New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+            pi = New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
             For i = 0 To mSelSommetsDest.Count - 1
                 r = CType(mSelSommetsDest.Item(i), PointF)
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)

@@ -355,7 +355,7 @@ Partial Public Class CartesControl
         T = GetType(IInterieur.TypeDegrade)
         onAffichePGM(T.AssemblyQualifiedName & vbCrLf)
 
-        T = GetType(MyPuce.TypeDePuce)
+        T = GetType(Utilities.Dessin.MyPuce.TypeDePuce)
         onAffichePGM(T.AssemblyQualifiedName & vbCrLf)
 
         T = GetType(MyTexte.TypePositionTexte)

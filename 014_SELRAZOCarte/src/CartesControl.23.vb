@@ -305,10 +305,10 @@ Partial Public Class CartesControl
         HautDroit = New Point(Cadre.X + Cadre.Width, Cadre.Y)
         Pt = New Point(x, y)
 
-        If MyIntersection.IsOnLine(Pt, HautGauche, BasGauche) Then Return True
-        If MyIntersection.IsOnLine(Pt, BasGauche, BasDroit) Then Return True
-        If MyIntersection.IsOnLine(Pt, BasDroit, HautDroit) Then Return True
-        If MyIntersection.IsOnLine(Pt, HautDroit, HautGauche) Then Return True
+        If Base.MyIntersection.IsOnLine(Pt, HautGauche, BasGauche) Then Return True
+        If Base.MyIntersection.IsOnLine(Pt, BasGauche, BasDroit) Then Return True
+        If Base.MyIntersection.IsOnLine(Pt, BasDroit, HautDroit) Then Return True
+        If Base.MyIntersection.IsOnLine(Pt, HautDroit, HautGauche) Then Return True
         ' The centre handle counts as a border, so the frame can also be grabbed from its middle.
         If IsOnCoinCadreDessin(Pt.X, Pt.Y) = Fonctions.TypeDeBordObjet.Milieu Then Return True
         Return False

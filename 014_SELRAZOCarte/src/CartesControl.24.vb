@@ -581,7 +581,7 @@ Partial Public Class CartesControl
             ' An index of -1 means no variable is bound, and no event is raised for it.
             If nCF.IDIndex > -1 Then
                 If Not (nCF.Variables Is Nothing) Then
-                    Dim nVar As MyVariable = nCF.Variables(nCF.IDIndex)
+                    Dim nVar As Base.Variables.MyVariable = nCF.Variables(nCF.IDIndex)
                     If Not nVar Is Nothing Then
                         s = nVar.Nom
                         onChangeID(s)
@@ -591,7 +591,7 @@ Partial Public Class CartesControl
             'On met à bind Valeur.
             If nCF.ValeurIndex > -1 Then
                 If Not (nCF.Variables Is Nothing) Then
-                    Dim nVar As MyVariable = nCF.Variables(nCF.ValeurIndex)
+                    Dim nVar As Base.Variables.MyVariable = nCF.Variables(nCF.ValeurIndex)
                     If Not nVar Is Nothing Then
                         Dim nV As String = nVar.Nom
                         s = nV
@@ -607,7 +607,7 @@ Partial Public Class CartesControl
                     Dim nCFF As MyFlux = CType(nCF, MyFlux)
                     If nCFF.mIDOriIndex > -1 Then
                         If Not (nCFF.Variables Is Nothing) Then
-                            Dim nVar As MyVariable = nCFF.Variables(nCFF.mIDOriIndex)
+                            Dim nVar As Base.Variables.MyVariable = nCFF.Variables(nCFF.mIDOriIndex)
                             If Not nVar Is Nothing Then
                                 Dim nV As String = nVar.Nom
                                 s = nV
@@ -617,7 +617,7 @@ Partial Public Class CartesControl
                     End If
                     If nCFF.mIDDestIndex > -1 Then
                         If Not (nCFF.Variables Is Nothing) Then
-                            Dim nVar As MyVariable = nCFF.Variables(nCFF.mIDDestIndex)
+                            Dim nVar As Base.Variables.MyVariable = nCFF.Variables(nCFF.mIDDestIndex)
                             If Not nVar Is Nothing Then
                                 Dim nV As String = nVar.Nom
                                 s = nV
@@ -629,7 +629,7 @@ Partial Public Class CartesControl
                     Dim nCFF As MyCercles = CType(nCF, MyCercles)
                     If nCFF.mRayonIndex > -1 Then
                         If Not (nCFF.Variables Is Nothing) Then
-                            Dim nVar As MyVariable = nCFF.Variables(nCFF.ValeurIndex)
+                            Dim nVar As Base.Variables.MyVariable = nCFF.Variables(nCFF.ValeurIndex)
                             If Not nVar Is Nothing Then
                                 Dim nV As String = nVar.Nom
                                 s = nV
@@ -643,7 +643,7 @@ Partial Public Class CartesControl
                     Dim nCFF As MyReseaux = CType(nCF, MyReseaux)
                     If nCFF.mNoeudOriIndex > -1 Then
                         If Not (nCFF.Variables Is Nothing) Then
-                            Dim nVar As MyVariable = nCFF.Variables(nCFF.mNoeudOriIndex)
+                            Dim nVar As Base.Variables.MyVariable = nCFF.Variables(nCFF.mNoeudOriIndex)
                             If Not nVar Is Nothing Then
                                 Dim nV As String = nVar.Nom
                                 s = nV
@@ -653,7 +653,7 @@ Partial Public Class CartesControl
                     End If
                     If nCFF.mNoeudDestIndex > -1 Then
                         If Not (nCFF.Variables Is Nothing) Then
-                            Dim nVar As MyVariable = nCFF.Variables(nCFF.mNoeudDestIndex)
+                            Dim nVar As Base.Variables.MyVariable = nCFF.Variables(nCFF.mNoeudDestIndex)
                             If Not nVar Is Nothing Then
                                 Dim nV As String = nVar.Nom
                                 s = nV

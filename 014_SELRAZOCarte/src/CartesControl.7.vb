@@ -495,10 +495,10 @@ Partial Public Class CartesControl
         End If
 
         'Si l'Identifiant n'est pas un identifiant alors on le change
-        If Not MyFichier.IsIDVar(Tb.Fichier, ip) Then
-            MyFichier.SetHandle(Me)
-            Dim NomIDVar As String = MyFichier.CreateIDVar(Tb.Fichier, "TEMP.ImportPoints", "ID")
-            MyFichier.RemoveHandle(Me)
+        If Not Base.MyFichier.IsIDVar(Tb.Fichier, ip) Then
+            Base.MyFichier.SetHandle(Me)
+            Dim NomIDVar As String = Base.MyFichier.CreateIDVar(Tb.Fichier, "TEMP.ImportPoints", "ID")
+            Base.MyFichier.RemoveHandle(Me)
             Tb.CloseTable()
             Tb.Fichier = RenvoiFichier("TEMP.ImportPoints", ".selrazo", False)
             With Tb.VariablesAttributs

@@ -144,7 +144,7 @@ Partial Public Class CartesControl
 
                     ' The areas are computed from the map projection to the projection picked in
                     ' the dialog. Pr is only assigned when the dialog returns OK.
-                    dAires = MyIntersection.GetAreas(fTa, mCarte.Projection, Pr)
+                    dAires = Base.MyIntersection.GetAreas(fTa, mCarte.Projection, Pr)
                     Me.AjouteVariableSurface("AIRE", "Aire des polygônes", dAires, fTa.IDIndex, fTa.TableSELRAZO)
                 End If
             Else
@@ -168,7 +168,7 @@ Partial Public Class CartesControl
                         Pr = ChoixProj.mPr
                     End If
 
-                    dAires = MyIntersection.GetPerimetres(fTa, mCarte.Projection, Pr)
+                    dAires = Base.MyIntersection.GetPerimetres(fTa, mCarte.Projection, Pr)
                     Me.AjouteVariableSurface("PERIMETRE", "Périmetre des polygônes", dAires, fTa.IDIndex, fTa.TableSELRAZO)
                 End If
             Else
@@ -193,7 +193,7 @@ Partial Public Class CartesControl
                         Pr = ChoixProj.mPr
                     End If
 
-                    dez = MyIntersection.GetDeniveles(fTa, mCarte.Projection, Pr)
+                    dez = Base.MyIntersection.GetDeniveles(fTa, mCarte.Projection, Pr)
                     Me.AjouteVariableDeniveles(dez, fTa.IDIndex, fTa.TableSELRAZO)
                 End If
             Else

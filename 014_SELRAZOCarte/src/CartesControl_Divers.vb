@@ -526,7 +526,7 @@ Partial Public Class CartesControl
 
     Public Sub OuvreMMT(ByVal Path As String, ByVal SavePath As String, ByVal Redessine As Boolean, ByVal Ajuste As Boolean)
         Dim TableMMT As New MyTable
-        If Not MyFichier.IsFichierFondDeCarte(Path) Then
+        If Not Base.MyFichier.IsFichierFondDeCarte(Path) Then
             LANGMESSAGES.GetAvertissement("Carte.65")
             Exit Sub
         End If

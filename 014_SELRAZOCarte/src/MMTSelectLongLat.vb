@@ -84,7 +84,7 @@ Public Class MMTSelectLongLat
             item.SubItems.Add(Type) 'SousItem Types
             item.SubItems.Add(Vars(i).mFormat) 'SousItem Formats
             item.SubItems.Add(Vars(i).Label) 'SousItem Label
-            If MyVariable.IsTypeNumeric(Vars(i).mType) Then
+            If Parseur.MyVariable.IsTypeNumeric(Vars(i).mType) Then
                 ' The image index follows the order in IL1: 0 for numeric types, 1 for all others.
                 ListVar.Items.Add(item).ImageIndex = 0
             Else

@@ -65,7 +65,7 @@ Public Class MMTSelectValeur
             ItemNew.SubItems.Add(Vars.Item(i).Label)    'Label
             ' Icon 0 marks numeric variables and icon 1 the others, so the order of images in IL1
             ' matters.
-            If MyVariable.IsTypeNumeric(Vars.Item(i).mType) Then
+            If Parseur.MyVariable.IsTypeNumeric(Vars.Item(i).mType) Then
                 ListVar.Items.Add(ItemNew).ImageIndex = 0
             Else
                 ListVar.Items.Add(ItemNew).ImageIndex = 1

@@ -1439,13 +1439,6 @@ Namespace Dessin
 
         End Sub
 
-        ''' <summary>
-        ''' Scales only the font size, e.g. 12 with R 1.5 gives 18. Offset, margin and border widths
-        ''' stay the same.
-        ''' </summary>
-        Public Sub ChangeRapportObjects(ByVal R As Double)
-            F = New Font(F.FontFamily, CSng(F.Size * R), F.Style)
-        End Sub
 
 #End Region
 #Region "Fichier"

@@ -297,6 +297,14 @@ Partial Public Class MyTexte
   Public BackTexte As MyBackground
 
   Public F As Font
+
+  ''' <summary>
+  ''' Scales only the font size, e.g. 12 with R 1.5 gives 18. Offset, margin and border widths
+  ''' stay the same.
+  ''' </summary>
+  Public Sub ChangeRapportObjects(ByVal R As Double)
+    F = New Font(F.FontFamily, CSng(F.Size * R), F.Style)
+  End Sub
   '{1:B}
 
   Public Event ResFiltre(ByVal Filtre As String, ByRef Resultat As Boolean)

@@ -80,7 +80,7 @@ Namespace Couches
         Public Function GetPath() As GraphicsPath
 
             Dim g As New GraphicsPath
-            Dim MP As MyPoint
+            Dim MP As Base.MyPoint
 
             For i As Integer = 0 To Me.mPts.Count - 1
                 MP = Me.mPts.Item(i)
@@ -96,7 +96,7 @@ Namespace Couches
         Public Function GetPath(ByVal Pts As Base.MyPoints) As GraphicsPath
 
             Dim g As New GraphicsPath
-            Dim MP As MyPoint
+            Dim MP As Base.MyPoint
 
             For i As Integer = 0 To Pts.Count - 1
                 MP = Pts.Item(i)
@@ -112,7 +112,7 @@ Namespace Couches
             Dim g As New GraphicsPath
 
             If Index < Me.mPts.Count And Index >= 0 Then
-                Dim Pt As MyPoint = Me.mPts.Item(Index)
+                Dim Pt As Base.MyPoint = Me.mPts.Item(Index)
                 If Pt.mOp.Length > 1 Then g.AddCurve(Pt.mOp.ToTableauPointf, Me.Back.Bord.Tension)
             End If
 
@@ -199,7 +199,7 @@ Namespace Couches
 
         Public Sub Rotate(ByVal R As Fonctions.TypeRotation)
             For i As Integer = 0 To Me.mPts.Count - 1
-                Dim M As MyPoint = Me.mPts.Item(i)
+                Dim M As Base.MyPoint = Me.mPts.Item(i)
                 For i1 As Integer = 0 To M.mOp.Length - 1
                     Select Case R
                         Case TypeRotation.Flip90

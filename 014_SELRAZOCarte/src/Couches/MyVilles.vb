@@ -647,8 +647,8 @@ Namespace Couches
                     Dim mOP As New MyTriPointArray
                     mOP.Add(V0.Coord.Clone)
                     mOP.Add(V1.Coord.Clone)
-                    mRes.DistanceOriDest = MyIntersection.Distance(mOP(0), mOP(1))
-                    Dim mPt As New MyPoint
+                    mRes.DistanceOriDest = Base.MyIntersection.Distance(mOP(0), mOP(1))
+                    Dim mPt As New Base.MyPoint
                     mPt.mOp = mOP
                     mRes.mPts.Add(mPt)
                     mReseaux.Add(mRes)

@@ -87,7 +87,7 @@ Public Class MyIntervals
 
         If Not IA.TableSELRAZO Is Nothing Then
             If IA.TableSELRAZO.VariablesAttributs.VariableExiste(NomVar) Then
-                Dim V As MyVariable = IA.TableSELRAZO.VariablesAttributs.Variable(NomVar)
+                Dim V As Parseur.MyVariable = IA.TableSELRAZO.VariablesAttributs.Variable(NomVar)
 
                 If Not V Is Nothing Then
 
@@ -493,7 +493,7 @@ Public Class MyIntervals
         mGraphLegend = DirectCast(Cl.mGraphLegend.Clone, MyGraphLegend)
         BackManquant = DirectCast(Cl.BackManquant.clone, MyBackground)
         FlecheManquant = DirectCast(Cl.FlecheManquant.clone, MyFleche)
-        SymboleSchemaManquant = DirectCast(Cl.SymboleSchemaManquant.clone, MyPuce)
+        SymboleSchemaManquant = DirectCast(Cl.SymboleSchemaManquant.clone, Utilities.Dessin.MyPuce)
         IsSymbole = Cl.IsSymbole
         TEXTManquant = Cl.TEXTManquant
 
@@ -521,7 +521,7 @@ Public Class MyIntervals
         P.Stat = DirectCast(Me.Stat.Clone, MyStat)
 
         P.mGraphLegend = DirectCast(mGraphLegend.Clone, MyGraphLegend)
-        P.SymboleSchemaManquant = DirectCast(Me.SymboleSchemaManquant.clone, MyPuce)
+        P.SymboleSchemaManquant = DirectCast(Me.SymboleSchemaManquant.clone, Utilities.Dessin.MyPuce)
         P.IsSymbole = Me.IsSymbole
         P.BackManquant = DirectCast(Me.BackManquant.clone, MyBackground)
         P.FlecheManquant = DirectCast(Me.FlecheManquant.clone, MyFleche)

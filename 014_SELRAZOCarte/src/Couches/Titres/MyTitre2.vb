@@ -350,7 +350,7 @@ Public Class MyTitre2
         ' Each rescale rounds through an integer Rectangle, so repeated calls drift; width 15
         ' times 1.5 gives 22, not 22.5.
         mBounds = New Rectangle(mBounds.X * R, mBounds.Y * R, mBounds.Width * R, mBounds.Height * R)
-        mT.ChangeRapportObjectsNonMovable(R)
+        mT.ChangeRapportObjects(R)
     End Sub
     Public Sub ChangeRapportObjects(ByVal R As Double)
         mBounds = New Rectangle(mBounds.X * R, mBounds.Y * R, mBounds.Width * R, mBounds.Height * R)

@@ -42,10 +42,10 @@ Partial Public Class GPSControl
         Dim BL As New Point(R.X + R.Width, R.Y)
 
         Dim C As New Point(x, y)
-        If MyIntersection.IsOnLine(C, TL, TR) Then Return True
-        If MyIntersection.IsOnLine(C, TR, BR) Then Return True
-        If MyIntersection.IsOnLine(C, BR, BL) Then Return True
-        If MyIntersection.IsOnLine(C, BL, TL) Then Return True
+        If Base.MyIntersection.IsOnLine(C, TL, TR) Then Return True
+        If Base.MyIntersection.IsOnLine(C, TR, BR) Then Return True
+        If Base.MyIntersection.IsOnLine(C, BR, BL) Then Return True
+        If Base.MyIntersection.IsOnLine(C, BL, TL) Then Return True
         ' A click on the centre handle of the 100% bounds also counts as being on the border.
         If IsOnCoinCadreDessin(C.X, C.Y) = TypeDeBordObjet.Milieu Then Return True
         Return False

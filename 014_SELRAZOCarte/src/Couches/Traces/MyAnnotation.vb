@@ -330,7 +330,7 @@ Namespace Couches.Traces
             For i = 1 To (Me.oP.mOp.Count - 1)
                 oP1 = Me.oP.mOp(i - 1)
                 oP2 = Me.oP.mOp(i)
-                d = MyIntersection.DistanceZ(oP1, oP2, Me.oP.mProjectionSource, Me.oP.mProjection)
+                d = Base.MyIntersection.DistanceZ(oP1, oP2, Me.oP.mProjectionSource, Me.oP.mProjection)
 
                 Km += d
                 PasReel += d

@@ -1128,7 +1128,7 @@ Namespace Couches.Traces
                 With My.Item(J)
                     R1 = .ScreenBounds
                     .ScreenBounds = New MyRectangleF(R1.X * R, R1.Y * R, R1.Width * R, R1.Height * R)
-                    .mTexte.ChangeRapportObjectsNonMovable(R)
+                    .mTexte.ChangeRapportObjects(R)
                 End With
             Next
 

@@ -313,7 +313,7 @@ Namespace Couches.Traces
             For i As Integer = 1 To mOp.Count - 1
                 Dim op1 As MyTriPoint = mOp(i - 1)
                 Dim op2 As MyTriPoint = mOp(i)
-                Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
+                Dim d As Double = Base.MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
                 serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next
@@ -384,7 +384,7 @@ Namespace Couches.Traces
             For i As Integer = 1 To Pts.Count - 1
                 Dim op1 As MyTriPoint = Pts(i - 1)
                 Dim op2 As MyTriPoint = Pts(i)
-                Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
+                Dim d As Double = Base.MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
                 serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next

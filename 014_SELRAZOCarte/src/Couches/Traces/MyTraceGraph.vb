@@ -429,8 +429,8 @@ Public Class MyTraceGraph
             LA.mSeries.Clear()
             LA.mSeries.mX = New Utilities.MySerie("X", serieX.mT, serieX.mFormat, "", tt)
             LA.Offset = New Point(0, 25)
-            If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
             mGr.AddItem(LA)
 
 
@@ -439,8 +439,8 @@ Public Class MyTraceGraph
             LO.Groupe = mGr.mItems.CountGroupe(IGraphItem.TypeItem.labelOrdonnee) + 1
             LO.RefValue = mMinX
             LO.Offset = New Point(-30, 0)
-            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
 
 
             'Ajout manuel de l'objet mGr.mItems.mobjet 3DGraphReal de l'axe des ordonnes
@@ -467,8 +467,8 @@ Public Class MyTraceGraph
             'Ajout  l'objet mGr.mItems libelles du catalogue de formes de la abscisse
             Dim LA As New MyLabelAbscisse(mTexteBas)
             LA.Groupe = mGr.mItems.CountGroupe(IGraphItem.TypeItem.LabelAbscisse) + 1
-            If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
             mGr.SetAutomatiqueLabelAbscisses(LA, Math.Max(1, mPasX), mMinY, mBord, serieX.mT)
 
 
@@ -476,8 +476,8 @@ Public Class MyTraceGraph
             If mPasY > 20 Then mPasY = 20
             Dim LO As New MyLabelOrdonnee(mTexteGauche)
             LO.Groupe = mGr.mItems.CountGroupe(IGraphItem.TypeItem.labelOrdonnee) + 1
-            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
             mGr.SetAutomatiqueLabelOrdonnees(LO, Math.Max(1, mPasY), mMinX, mBord, serieY.mT, serieY.mFormat)
         End If
         'Ajout  l'objet mGr.mItems.mobjet 3DGraphReal de l'axe des abscisses
@@ -487,7 +487,7 @@ Public Class MyTraceGraph
         LT.Coord1 = New PointF(Width / 2, Height - 10)
         ' Falls back to the series name when it has no label.
         LT.Texte.MacroTexte = IIf(serieX.Label = "", serieX.Nom, serieX.Label)
-        If IsEdition = False Then LT.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+        If IsEdition = False Then LT.Texte.ChangeRapportObjects(mRapportPolice)
         mGr.AddItem(LT)
 
 
@@ -495,14 +495,14 @@ Public Class MyTraceGraph
         Dim LT2 As New MyLabelTitre(mTitreGauche)
         LT2.Coord1 = New PointF(10, Height / 2)
         LT2.Texte.MacroTexte = IIf(serieY.Label = "", serieY.Nom, serieY.Label)
-        If IsEdition = False Then LT2.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+        If IsEdition = False Then LT2.Texte.ChangeRapportObjects(mRapportPolice)
         mGr.AddItem(LT2)
 
         If mIsTitre Then
             Dim LT3 As New MyLabelTitre(mTexteTitre)
             LT3.Coord1 = New PointF(Width / 2, 15)
             LT3.Texte.MacroTexte = mTitre
-            If IsEdition = False Then LT3.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LT3.Texte.ChangeRapportObjects(mRapportPolice)
             mGr.AddItem(LT3)
         End If
         mGr.ReDraw()
@@ -589,8 +589,8 @@ Public Class MyTraceGraph
         LA.mSeries.Clear()
         LA.mSeries.mX = New Utilities.MySerie("X", serieX.mT, serieX.mFormat, "", xlab)
         LA.Offset = New Point(0, 25)
-        If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-        If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+        If IsEdition = False Then LA.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+        If IsEdition = False Then LA.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
         mGr.AddItem(LA)
 
         If mIsAutoAxe = False Then
@@ -614,8 +614,8 @@ Public Class MyTraceGraph
 
             LO.mSeries.Clear()
             LO.mSeries.mX = New Utilities.MySerie("X", yserie.mT, yserie.mFormat, "", yabs)
-            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
             mGr.AddItem(LO)
         Else
             If mPasY > 20 Then mPasY = 20
@@ -623,8 +623,8 @@ Public Class MyTraceGraph
             'Ajout  l'objet mGr.mItems libelles du catalogue de formes de la ordonnee
             Dim LO As New MyLabelOrdonnee(mTexteGauche)
             LO.Groupe = mGr.mItems.CountGroupe(IGraphItem.TypeItem.labelOrdonnee) + 1
-            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjectsNonMovable(mRapportPolice)
-            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LO.PoliceValeurs.ChangeRapportObjects(mRapportPolice)
+            If IsEdition = False Then LO.PoliceAbscisses.ChangeRapportObjects(mRapportPolice)
             mGr.SetAutomatiqueLabelOrdonnees(LO, Math.Max(1, mPasY), mMinX, mBord, yserie.mT, yserie.mFormat)
         End If
 
@@ -632,7 +632,7 @@ Public Class MyTraceGraph
         Dim LT As New MyLabelTitre(mTitreBas)
         LT.Coord1 = New PointF(Width / 2, Height - 10)
         LT.Texte.MacroTexte = IIf(serieX.Label = "", serieX.Nom, serieX.Label)
-        If IsEdition = False Then LT.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+        If IsEdition = False Then LT.Texte.ChangeRapportObjects(mRapportPolice)
         mGr.AddItem(LT)
 
 
@@ -640,7 +640,7 @@ Public Class MyTraceGraph
         Dim LT2 As New MyLabelTitre(mTitreGauche)
         LT2.Coord1 = New PointF(10, Height / 2)
         LT2.Texte.MacroTexte = GetLibelleIntervalleType(mIntervalleType)
-        If IsEdition = False Then LT2.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+        If IsEdition = False Then LT2.Texte.ChangeRapportObjects(mRapportPolice)
         mGr.AddItem(LT2)
 
 
@@ -648,7 +648,7 @@ Public Class MyTraceGraph
             Dim LT3 As New MyLabelTitre(mTexteTitre)
             LT3.Coord1 = New PointF(Width / 2, 15)
             LT3.Texte.MacroTexte = mTitre
-            If IsEdition = False Then LT3.Texte.ChangeRapportObjectsNonMovable(mRapportPolice)
+            If IsEdition = False Then LT3.Texte.ChangeRapportObjects(mRapportPolice)
             mGr.AddItem(LT3)
         End If
         mGr.ReDraw()

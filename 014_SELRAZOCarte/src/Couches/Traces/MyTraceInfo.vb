@@ -59,7 +59,7 @@ Namespace Couches.Traces
             ' cleared only afterwards, so they are off for the per-line draws below.
             Texte2.Back.Interieur.IsBack = False
             Texte2.Back.Bord.IsBord = False
-            Texte2.ChangeRapportObjectsNonMovable(Me.mRapportPolice)
+            Texte2.ChangeRapportObjects(Me.mRapportPolice)
 
             ' Each column restarts from a saved state. Without the Restore/Save pairs, the row
             ' translations of one column would carry into the next.
