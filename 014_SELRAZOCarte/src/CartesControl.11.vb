@@ -352,7 +352,7 @@ Partial Public Class CartesControl
             For i = 0 To mSelPoints.Count - 1
                 r = mCarte.GetPTPBoxFromReelCoordonnees(mSelPoints(i))
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)
-                pi.Back.Interieur.Color1 = Color.Blue
+                pi.Back.Interieur.Col1 = Color.Blue
                 pi.Back.Interieur.DrawDisque(g, r1)
                 pi.Back.Bord.DrawDisque(g, r1)
                 If i > 0 Then
@@ -369,14 +369,14 @@ Partial Public Class CartesControl
             rinter = New Rectangle(CInt(r3.X - 5), CInt(r3.Y - 5), 10, 10)
             ' The shared chip is turned green only after the blue points, so the two colours
             ' never mix.
-            pi.Back.Interieur.Color1 = Color.Green
+            pi.Back.Interieur.Col1 = Color.Green
             pi.Back.Interieur.DrawDisque(g, rinter)
             pi.Back.Bord.DrawDisque(g, rinter)
         End If
 
         If mDecoupePath1 IsNot Nothing Then
             Dim _mi As Integer
-            Dim br As New SolidBrush(MyColor.OpacityColor(Color.OrangeRed, 50))
+            Dim br As New SolidBrush(Base.MyColor.OpacityColor(Color.OrangeRed, 50))
             ' PathPoints returns a copy of the path's points, so converting them to screen
             ' coordinates in place leaves mDecoupePath1 itself in real coordinates.
             Dim pts As PointF() = mDecoupePath1.PathPoints
@@ -391,7 +391,7 @@ Partial Public Class CartesControl
         End If
         If mDecoupePath2 IsNot Nothing Then
             Dim _mi As Integer
-            Dim br As New SolidBrush(MyColor.OpacityColor(Color.Blue, 50))
+            Dim br As New SolidBrush(Base.MyColor.OpacityColor(Color.Blue, 50))
             ' As above, only the copy of mDecoupePath2's points is converted; the stored path
             ' keeps its real coordinates.
             Dim pts As PointF() = mDecoupePath2.PathPoints

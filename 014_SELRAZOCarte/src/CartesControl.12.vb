@@ -703,7 +703,7 @@ Partial Public Class CartesControl
     ''' </summary>
     Private Sub DrawPanDock(ByVal g As Graphics)
         If Not IsPucesFlottantes Then Exit Sub
-        Dim mBCopy As MyBackground
+        Dim mBCopy As Utilities.Dessin.MyBackground
         Dim Symbole1 As MySymbole = MySymbole.Open("AncrageBasDroite", True)
         Dim Symbole2 As MySymbole = MySymbole.Open("AncrageBasGauche", True)
         Dim Symbole3 As MySymbole = MySymbole.Open("AncrageHautGauche", True)
@@ -746,7 +746,7 @@ Partial Public Class CartesControl
         'Test de la position pour savoir s'il faut afficher une zone
         Dim X As Integer = mPointDock.X
         Dim Y As Integer = mPointDock.Y
-        mBCopy = New MyBackground("Vert30")
+        mBCopy = New Utilities.Dessin.MyBackground("Vert30")
         ' The border is cloned before it is recoloured, so the highlighted target keeps the
         ' original "Vert30" border while the preview zone gets the gray 5-wide border set below.
         BCopy = mBCopy.Bord.Clone

@@ -161,7 +161,7 @@ Partial Public Class CartesControl
         Dim MNS6 As EventHandler = AddressOf MenuSelRegrouper_Click
         Dim MNS As New Selrazo.Windows.Forms.MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.Context.Select.1"), CType(Nothing, EventHandler), Keys.None)
 
-        MyMenuManager.SetItemsMenuSELECTIONDonnees(MNS.DropDownItems)
+        MenuCarte.MyMenuManager.SetItemsMenuSELECTIONDonnees(MNS.DropDownItems)
         Dim MNQ As New Selrazo.Windows.Forms.MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.Context.Select.2"), CType(Nothing, EventHandler), Keys.None)
         Dim MNQL As New Selrazo.Windows.Forms.MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.Context.Select.2.1"),
                                                        MNQS, Keys.None)

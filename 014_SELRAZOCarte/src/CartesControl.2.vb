@@ -248,7 +248,7 @@ Partial Public Class CartesControl
                 OuvreMSH(tmp, "", True)
             Else
                 'Chargement manuel
-                MyMenuManager.MenuOuvreMSH()
+                MenuCarte.MyMenuManager.MenuOuvreMSH()
             End If
         ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsRaster Then
             'Ouverture du raster par défaut
@@ -263,7 +263,7 @@ Partial Public Class CartesControl
             OuvreOpenStreetMap(z, [Long], Lat, OpenStreet, True)
         Else
             'Chargement manuel
-            MyMenuManager.MenuOuvreMSH()
+            MenuCarte.MyMenuManager.MenuOuvreMSH()
         End If
     End Sub
 

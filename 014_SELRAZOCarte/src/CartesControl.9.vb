@@ -615,7 +615,7 @@ Partial Public Class CartesControl
                 ' saved as its top-left corner: centre 150 and width 100 give a left value of 100.
                 If .Intervals.Count > 0 Then
                     Dim mLegends As MyLegends = .Intervals.mLegends
-                    Dim mLegend As MyLegend = mLegends.Item(0)
+                    Dim mLegend As Legendes.MyLegend = mLegends.Item(0)
                     ''Graph
                     Déclarations.CONFIG.CARTE.LegIsGraphVisible = .Intervals.mGraphLegend.IsAffiche
 

@@ -61,19 +61,19 @@ Namespace Base
                 End If
             End If
             'Si on charge la carte
-            Dim V As MyVariables
+            Dim V As Base.Variables.MyVariables
             ' Reloading keeps the user's settings: the old variables are cloned, the list is
             ' rebuilt from the table's attributes, and the old properties are applied onto the new
             ' list.
             If Variables IsNot Nothing Then
                 V = Variables.Clone
-                Variables = New MyVariables
+                Variables = New Base.Variables.MyVariables
                 Variables.AddImport(TableSELRAZO.VariablesAttributs)
                 Variables.SetProprietes(V)
                 V.Dispose()
             Else
                 'Si c'est une nouvelle carte
-                Variables = New MyVariables
+                Variables = New Base.Variables.MyVariables
                 Variables.AddImport(TableSELRAZO.VariablesAttributs)
             End If
             'Ici on force les index à ne pas exister car il ne faut pas les reconstruire

@@ -146,10 +146,10 @@ Namespace Base
         End Function
 
         Public Shared Function IsLimitrofPoints(ByVal Pts1 As MyPoint, ByVal Pts2 As MyPoint) As Boolean
-            Dim M As MySegments
-            M.Add(Pts1.mOp, "A", False)
-            M.Add(Pts2.mOp, "B", True)
-            Return M.HasLimitrof
+            Dim A As New Parseur.GeoProjections.MySegments, B As New Parseur.GeoProjections.MySegments
+            A.Add(Pts1.mOp, "A")
+            B.Add(Pts2.mOp, "B")
+            Return A.GetNbConnexion(B) > 0
         End Function
 
         ''' <summary>

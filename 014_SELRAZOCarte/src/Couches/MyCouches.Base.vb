@@ -304,7 +304,7 @@ Namespace Couches
 				Me.PathTableSELRAZO = Me.TableSELRAZO.Fichier
 				Me.SetLibrairieEtNom()
 
-				oClone.Variables = New MyVariables
+				oClone.Variables = New Base.Variables.MyVariables
 				oClone.Variables.AddImport(oClone.TableSELRAZO.VariablesAttributs)
 				oClone.Variables.SetProprietes(Me.Variables)
 

@@ -166,7 +166,7 @@ Namespace Couches
             Dim mIsOnObject As Boolean = False
 
             'Recuperation des coordonnees du polygone
-            Dim mOpi As MyPoints = Me.mPts.Clone
+            Dim mOpi As Base.MyPoints = Me.mPts.Clone
 
             'Simplification du polygone
             For i As Integer = 0 To mOpi.Count - 1

@@ -32,7 +32,7 @@ Public Class MyReseaux
     ''' item.
     ''' </summary>
     Public Sub New()
-        Back = New MyBackground(False)
+        Back = New Utilities.Dessin.MyBackground(False)
         Back.Bord.mIsBord = True
         TypeDeSchema = TypeDeSchemaEnum.Bordures
         EtiquetteA.BackTexte.Interieur.Col1 = Color.Green

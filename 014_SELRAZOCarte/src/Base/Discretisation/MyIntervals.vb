@@ -240,7 +240,7 @@ Public Class MyIntervals
     ''' </summary>
     Public Overloads Sub Add(ByVal Lig As MyInterval, ByVal NewLegend As Boolean)
         If NewLegend Then
-            Dim L As New MyLegend
+            Dim L As New Legendes.MyLegend
             L.Stat = Lig.Stat
             L.Categorie = Lig.Categorie
             L.TexteOrigine = Lig.Categorie
@@ -267,7 +267,7 @@ Public Class MyIntervals
         If Lig.Categorie <> Nothing Then
             ' Duplicate categories are ignored, keeping one class per distinct value.
             If Not Me.CategorieExiste(Lig.Categorie) Then
-                Dim L As New MyLegend
+                Dim L As New Legendes.MyLegend
                 L.Stat = Lig.Stat
                 L.Categorie = Lig.Categorie
                 L.TexteOrigine = Lig.Categorie

@@ -133,7 +133,7 @@ Public Interface ICarte
     Sub onFinProgress()
     Sub onInitialiseProgressBar(ByVal Count As Integer)
     Sub SaveCalque(ByVal B As Bitmap, ByVal Calque As String, ByVal i As Integer)
-    Sub RedrawBMPFinal(ByVal nImages As Integer)
+    Overloads Sub RedrawBMPFinal(ByVal nImages As Integer)
 
 
     ''' <summary>

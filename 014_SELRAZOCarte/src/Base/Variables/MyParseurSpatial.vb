@@ -453,11 +453,11 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                     i = sntA.P
                 Case 517
                     'MakeLibrary
-                    If vps.Count = 1 Then rVal = -CInt(MakeLibrary(vps(0)))
+                    If vps.Count = 1 Then rVal = -CInt(Parseur.Fonctions.FonctionsDivers.MakeLibrary(vps(0)))
                     i = sntA.P
                 Case 518
                     'RemoveLibrary
-                    If vps.Count = 1 Then rVal = -CInt(RemoveLibrary(vps(0)))
+                    If vps.Count = 1 Then rVal = -CInt(Parseur.Fonctions.FonctionsDivers.RemoveLibrary(vps(0)))
                     i = sntA.P
 
                     'les statistiques

@@ -231,11 +231,11 @@ Partial Public Class GPSControl
             Dim x1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lon1
             Dim y1 As Double = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Lat1
             Dim z As Integer
-            Dim bType As MyOpenStreetMap.TileTypeEnum
+            Dim bType As Couches.Rasters.MyOpenStreetMap.TileTypeEnum
             z = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.zLevel
             ' The name match ignores case. A value that names no TileTypeEnum member makes
             ' Enum.Parse throw, and the default map is not opened.
-            bType = [Enum].Parse(GetType(MyOpenStreetMap.TileTypeEnum), Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster, True)
+            bType = [Enum].Parse(GetType(Couches.Rasters.MyOpenStreetMap.TileTypeEnum), Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.OpenRaster, True)
             Me.OuvreOpenStreetMap(z, x1, y1, bType, True)
         End If
         RecuperationCurseurs()
