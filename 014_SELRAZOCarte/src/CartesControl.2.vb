@@ -571,12 +571,12 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then Exit Sub
         ' The three flags are set together so exactly one is True. Any access level not listed
         ' below is treated as expired.
-        If AccesCynorel = Déclarations.TypeAcces.LibFull _
-                Or AccesCynorel = Déclarations.TypeAcces.DevFull Then
+        If AccesCynorel = Déclarations.TypeAcces.Complet _
+                Or AccesCynorel = Déclarations.TypeAcces.CompletLimite Then
             mCarte.mIsComplet = True
             mCarte.mIsExpire = False
             mCarte.mIsEvaluation = False
-        ElseIf AccesCynorel = Déclarations.TypeAcces.LibDemo Then
+        ElseIf AccesCynorel = Déclarations.TypeAcces.Evaluation Then
             mCarte.mIsComplet = False
             mCarte.mIsEvaluation = True
             mCarte.mIsExpire = False
@@ -616,13 +616,13 @@ Partial Public Class CartesControl
 
     'Interface ICarteControl
     Friend Function IsExpire(ByVal CheckComplet As Boolean) As Boolean Implements ICarteControl.IsExpire
-        ' With CheckComplet, only LibFull passes. Without it, LibFull or LibDemo pass. Every other
-        ' level, DevFull included, sends the licence message and returns True.
-        If CheckComplet And Not (AccesCynorel = Déclarations.TypeAcces.LibFull) Then
+        ' With CheckComplet, only Complet passes. Without it, Complet or Evaluation pass. Every other
+        ' level, CompletLimite included, sends the licence message and returns True.
+        If CheckComplet And Not (AccesCynorel = Déclarations.TypeAcces.Complet) Then
             MyLicenceProvider.SendMessageLicence(CheckComplet, AccesCynorel)
             Return True
-        ElseIf Not (AccesCynorel = Déclarations.TypeAcces.LibFull _
-                    Or AccesCynorel = Déclarations.TypeAcces.LibDemo) Then
+        ElseIf Not (AccesCynorel = Déclarations.TypeAcces.Complet _
+                    Or AccesCynorel = Déclarations.TypeAcces.Evaluation) Then
             MyLicenceProvider.SendMessageLicence(CheckComplet, AccesCynorel)
 
             Return True

@@ -319,7 +319,7 @@ Partial Public Class CartesControl
     Public Sub DefinitionDeplacementEtiquetteEnCours(ByVal x As Int16, ByVal y As Int16)
         Try
             P.Cursor = Cursors.SizeAll
-            mSelEtiq.mT.mPosText = MyTexte.TypePositionTexte.Center
+            mSelEtiq.mT.mPosText = MyTexte.TypePositionTexte.Centre
             ' The position is the pointer minus the anchor. For example, a pointer at (120,80)
             ' and an anchor at (100,50) give (20,30).
             mSelEtiq.PositionRelative = New Point(x - mSelEtiq.PositionTemporaire.X, y - mSelEtiq.PositionTemporaire.Y)

@@ -3,6 +3,13 @@ Imports System.Drawing
 Namespace Geometrie
 Public Class MyGeometry
 
+    'Entrée: deux points V1 et V2
+    'Sortie: l'angle (en radians) du vecteur V1V2
+    Public Shared Function GetAngleDroite(ByVal V1 As PointF, ByVal V2 As PointF) As Double
+        Dim myVect As New MyVector2D(V1, V2)
+        Return (myVect.GetAngle())
+    End Function
+
     ''' <summary>
     ''' Returns, in degrees and negated, the angle turned from the first ray to the second. The
     ''' result is in (-360, 360) and is not normalized.

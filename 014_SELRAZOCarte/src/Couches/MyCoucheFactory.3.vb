@@ -601,7 +601,7 @@ Namespace Couches
             If MySchemaPuces.Instance.ContainsKey(NomSchema) Then
                 Dim S As MySchemaPuce = MySchemaPuces.Instance(NomSchema)
                 If S IsNot Nothing Then
-                    Dim R As New MyPuce
+                    Dim R As New Utilities.Dessin.MyPuce
                     ' The default symbol for classes beyond the scheme is a new MyPuce, or the
                     ' layer's own symbol when one is set. It is cloned per class so the classes do
                     ' not share one instance.
@@ -617,14 +617,14 @@ Namespace Couches
                                 ' Empty scheme entries are skipped, so those classes keep the
                                 ' symbol they already had.
                                 If Not S(i) Is Nothing Then
-                                    Me.Intervals.mLegends.Item(S.Count - 1 - i).mSymbole = CType(S.Item(i).Clone, MyPuce)
+                                    Me.Intervals.mLegends.Item(S.Count - 1 - i).mSymbole = CType(S.Item(i).Clone, Utilities.Dessin.MyPuce)
                                     Intervals.mLegends(S.Count - 1 - i).IsSymbole = True
                                 End If
                             End If
                         Else
                             If Intervals.mLegends.Count > i Then
                                 If Not S(i) Is Nothing Then
-                                    Me.Intervals.mLegends.Item(i).mSymbole = CType(S.Item(i).Clone, MyPuce)
+                                    Me.Intervals.mLegends.Item(i).mSymbole = CType(S.Item(i).Clone, Utilities.Dessin.MyPuce)
                                     Intervals.mLegends(i).IsSymbole = True
                                 End If
                             End If
@@ -641,11 +641,11 @@ Namespace Couches
                         'la légende contient plus de bords que le schéma
                         For j = S.Count To Intervals.Count - 1
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - j - 1).mSymbole = CType(R.Clone, MyPuce)
+                                Intervals.mLegends.Item(Intervals.Count - j - 1).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
                                 Intervals.mLegends(Intervals.Count - j - 1).IsSymbole = True
 
                             Else
-                                Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, MyPuce)
+                                Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
                                 Intervals.mLegends(j).IsSymbole = True
                             End If
                         Next
@@ -679,7 +679,7 @@ Namespace Couches
             If Index >= 0 And Index < f.Count Then
                 Dim S As MySchemaPuce = MySchemaPuces.Instance.Item(f.Item(Index))
                 If S Is Nothing Then Exit Sub
-                Dim R As New MyPuce
+                Dim R As New Utilities.Dessin.MyPuce
                 If Puce IsNot Nothing Then R = Puce.mPuce
 
                 Intervals.IsSymbole = True
@@ -688,7 +688,7 @@ Namespace Couches
                 For i = 0 To S.Count - 1
                     If Intervals.mLegends.Count > i Then
                         If Not S(i) Is Nothing Then
-                            Me.Intervals.mLegends.Item(i).mSymbole = CType(S.Item(i).Clone, MyPuce)
+                            Me.Intervals.mLegends.Item(i).mSymbole = CType(S.Item(i).Clone, Utilities.Dessin.MyPuce)
                             Intervals.mLegends(i).IsSymbole = True
                         End If
                     End If
@@ -700,7 +700,7 @@ Namespace Couches
                     'la légende contient plus de bords que le schéma
                     Dim j As Integer
                     For j = S.Count To Intervals.Count - 1
-                        Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, MyPuce)
+                        Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
                         Intervals.mLegends(j).IsSymbole = True
 
                     Next

@@ -93,10 +93,10 @@ Namespace Couches
                             ItemCouche.Back = CType(Me.Back.Clone, MyBackground)
                         End If
                         If Not Me.Intervals.SymboleSchemaManquant Is Nothing Then
-                            ItemCouche.PuceSchema = CType(Me.Intervals.SymboleSchemaManquant.Clone, MyPuce)
+                            ItemCouche.PuceSchema = CType(Me.Intervals.SymboleSchemaManquant.Clone, Utilities.Dessin.MyPuce)
 
                         Else
-                            ItemCouche.PuceSchema = New MyPuce
+                            ItemCouche.PuceSchema = New Utilities.Dessin.MyPuce
                         End If
 
                         If Not MyEtiq Is Nothing Then
@@ -176,9 +176,9 @@ Namespace Couches
                                 End If
 
                                 If Not Me.Intervals.mLegends.Item(i).mSymbole Is Nothing Then
-                                    ItemCouche.PuceSchema = CType(Me.Intervals.mLegends.Item(i).mSymbole.Clone, MyPuce)
+                                    ItemCouche.PuceSchema = CType(Me.Intervals.mLegends.Item(i).mSymbole.Clone, Utilities.Dessin.MyPuce)
                                 Else
-                                    ItemCouche.PuceSchema = New MyPuce
+                                    ItemCouche.PuceSchema = New Utilities.Dessin.MyPuce
                                 End If
 #End Region
                             ElseIf Me.TypeDeSchema = TypeDeSchemaEnum.Fleches Then
@@ -345,13 +345,13 @@ Namespace Couches
                             End If
 
                             If Not Me.Intervals.mLegends.Item(i).mSymbole Is Nothing Then
-                                itm.PuceSchema = CType(Me.Intervals.mLegends.Item(i).mSymbole.Clone, MyPuce)
+                                itm.PuceSchema = CType(Me.Intervals.mLegends.Item(i).mSymbole.Clone, Utilities.Dessin.MyPuce)
                             Else
                                 ' Set when any category lacks a symbol. Only then do missing items
                                 ' receive SymboleSchemaManquant further down; otherwise they get a
                                 ' plain new MyPuce.
                                 NeedCreateSymbole = True
-                                itm.PuceSchema = New MyPuce
+                                itm.PuceSchema = New Utilities.Dessin.MyPuce
                                 If Not Me.Puce Is Nothing Then
                                     itm.PuceSchema.GetProprietesFromPuce(Me.Puce.mPuce)
                                 End If
@@ -435,10 +435,10 @@ Namespace Couches
                         If Not Me.Back Is Nothing Then
                             ItemCouche.Back = CType(Me.Back.Clone, MyBackground)
                         End If
-                        ItemCouche.PuceSchema = New MyPuce
+                        ItemCouche.PuceSchema = New Utilities.Dessin.MyPuce
                         If NeedCreateSymbole Then
                             If Not Intervals.SymboleSchemaManquant Is Nothing Then
-                                ItemCouche.PuceSchema = CType(Intervals.SymboleSchemaManquant.Clone, MyPuce)
+                                ItemCouche.PuceSchema = CType(Intervals.SymboleSchemaManquant.Clone, Utilities.Dessin.MyPuce)
                             End If
                         End If
                     ElseIf Me.TypeDeSchema = TypeDeSchemaEnum.Fleches Then

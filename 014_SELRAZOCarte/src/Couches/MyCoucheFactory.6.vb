@@ -119,7 +119,7 @@ Partial Public MustInherit Class MyCoucheFactory
 #Region "variables"
 
     'La couche est elle visible ou non ?
-    Private mIsCoucheVisible As Boolean
+    Friend mIsCoucheVisible As Boolean
 
 #End Region
 

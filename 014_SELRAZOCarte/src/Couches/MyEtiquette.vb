@@ -634,7 +634,7 @@ Public Class MyEtiquette
             Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
             Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
             mT.SetBoundsFusion(New Rectangle(x + PositionRelative.X + rMax.X, y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
             ' The translation is applied between Save and Restore so that it does not leak into
@@ -758,7 +758,7 @@ Public Class MyEtiquette
         Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
         Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-        mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+        mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
         mT.SetBoundsFusion(New Rectangle(x + PositionRelative.X + rMax.X, y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
         Dim R As RectangleF = New RectangleF(-Max.Width / 2, -Max.Height / 2, Max.Width, Max.Height)
@@ -872,7 +872,7 @@ Public Class MyEtiquette
             Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
             Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
             mT.SetBoundsFusion(New Rectangle(PositionTemporaire.X + PositionRelative.X + rMax.X, PositionTemporaire.Y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
             Dim GS As Drawing2D.GraphicsState = g.Save

@@ -6,8 +6,22 @@ Namespace Couches
         Inherits DictionaryBase
         Implements System.ICloneable
         Public oC As Base.MyCartes
+        Private mGrapheVisibles As New HashSet(Of String)
 
-        Public Property Item(ByVal Cle As String) As IEtiquettes
+        ''' <summary>
+        ''' Whether label ID of this item was drawn on the layer's last label pass (DrawEtiquettes
+        ''' clears it on every item, then sets it on the items its index returns).
+        ''' </summary>
+        Public Property IsGrapheVisible(ByVal ID As String) As Boolean
+            Get
+                Return mGrapheVisibles.Contains(ID.ToUpper)
+            End Get
+            Set(ByVal value As Boolean)
+                If value Then mGrapheVisibles.Add(ID.ToUpper) Else mGrapheVisibles.Remove(ID.ToUpper)
+            End Set
+        End Property
+
+        Default Public Property Item(ByVal Cle As String) As IEtiquettes
             Get
                 If Cle = "" Then Return Nothing
                 If CleExiste(Cle) Then
@@ -21,7 +35,7 @@ Namespace Couches
             End Set
         End Property
 
-        Public Property Item(ByVal index As Integer) As IEtiquettes
+        Default Public Property Item(ByVal index As Integer) As IEtiquettes
             Get
                 'ne pas utiliser keys ou item car par ordre alphabétique!
                 Dim i As Integer = 0

@@ -1,6 +1,6 @@
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Carte.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Base.Variables
 
@@ -36,12 +36,12 @@ Partial Public Class MyFlu
 
     Public Sub CalculBordures(ByVal Largeur As Single)
         Select Case DirectCast(Fleche, MyFleche).TypeFleche
-            Case TypeLigneEnum.Bizaute, TypeLigneEnum.DoubleBizaute
+            Case TypeLigneEnum.DroiteBizaute, TypeLigneEnum.CourbeBizaute
                 CalculBorduresBizaute(Largeur)
         End Select
     End Sub
     ''' <summary>
-    ''' Only Bizaute and DoubleBizaute arrows get side outlines. With fewer than two points in mOp,
+    ''' Only DroiteBizaute and CourbeBizaute arrows get side outlines. With fewer than two points in mOp,
     ''' mOp1 and mOp2 stay as they were.
     ''' </summary>
     Public Sub CalculBorduresBizaute(ByVal Largeur As Single)
@@ -79,6 +79,24 @@ Partial Public Class MyFlu
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' Node Index of the two side outlines: mOp shifted by PtToAdd on one side (mOp1) and by its
+    ''' opposite on the other (mOp2).
+    ''' </summary>
+    Private Sub SetPointsFromAdd(ByVal Index As Integer, ByVal PtToAdd As PointF)
+        mOp1(Index) = New PointF(mOp(Index).X + PtToAdd.X, mOp(Index).Y + PtToAdd.Y)
+        mOp2(Index) = New PointF(mOp(Index).X - PtToAdd.X, mOp(Index).Y - PtToAdd.Y)
+    End Sub
+    ''' <summary>
+    ''' A copy of Pts whose last point is pulled back along the last segment by the arrow tip
+    ''' (GetBoutFinToAdd), so the outline stops where the tip begins.
+    ''' </summary>
+    Private Function Truncate(ByVal Pts() As PointF, ByVal Epaisseur As Integer) As PointF()
+        Dim R() As PointF = CType(Pts.Clone, PointF())
+        Dim Bout As PointF = GetBoutFinToAdd(Pts, Epaisseur)
+        R(R.Length - 1) = New PointF(R(R.Length - 1).X - Bout.X, R(R.Length - 1).Y - Bout.Y)
+        Return R
+    End Function
     Private Function GetPtToAdd(ByVal Angle As Double, ByVal Largeur As Single) As PointF
         ' This is a vector of length Largeur turned +90° from the direction Angle. For example,
         ' angle 0 with Largeur 4 gives (0, 4).
@@ -524,7 +542,7 @@ Partial Public Class MyFlu
             End If
         End If
         Select Case Fle.TypeFleche
-            Case TypeLigneEnum.Courbe
+            Case TypeLigneEnum.CourbeNormale
                 'Simple
                 ReDim mOp(2)
                 ' mOp keeps the control points of the last drawing for CalculBordures. A curve arc
@@ -535,12 +553,12 @@ Partial Public Class MyFlu
                 Arc = New MyArc(mOp(0), mOp(1), mOp(2))
                 Pts = Arc.GetPointsArc(100)
                 Fle.DrawFleche(g, Epaisseur, Pts, Cap)
-            Case TypeLigneEnum.Ligne
+            Case TypeLigneEnum.DroiteNormale
                 ReDim mOp(1)
                 mOp(0) = PtOri
                 mOp(1) = PtDest
                 Fle.DrawFleche(g, Epaisseur, mOp, Cap)
-            Case TypeLigneEnum.DoubleBizaute
+            Case TypeLigneEnum.CourbeBizaute
                 ReDim mOp(2)
                 mOp(0) = PtOri
                 mOp(1) = GetPointMilieu(Fle, PtOri, PtDest).ToPointF
@@ -548,7 +566,7 @@ Partial Public Class MyFlu
                 Arc = New MyArc(mOp(0), mOp(1), mOp(2))
                 Pts = Arc.GetPointsArc(100)
                 Fle.DrawFleche(g, Epaisseur, Pts, Cap)
-            Case TypeLigneEnum.Bizaute
+            Case TypeLigneEnum.DroiteBizaute
                 ReDim mOp(1)
                 mOp(0) = PtOri
                 mOp(1) = PtDest
@@ -629,7 +647,7 @@ Partial Public Class MyFlu
                 ' below. Both steps must stay paired.
                 Eti.F = Global.Selrazo.Config.Déclarations.CONFIG.CARTE.GetFontExport(Eti.F)
                 Eti.EpObjet = 0
-                If Eti.PosText = MyTexte.TypePositionTexte.Chemin Then
+                If Eti.PosText = MyTexte.TypePositionTexte.Reseaux Then
                     Eti.Draw(g, Path)
                 Else
                     Eti.Draw(g, CInt(PtBouton.X), CInt(PtBouton.Y))
@@ -757,7 +775,7 @@ Partial Public Class MyFlu
                     End If
                 End If
 
-                If (FL.TypeFleche = TypeLigneEnum.DoubleBizaute) Or (FL.TypeFleche = TypeLigneEnum.Courbe) Then
+                If (FL.TypeFleche = TypeLigneEnum.CourbeBizaute) Or (FL.TypeFleche = TypeLigneEnum.CourbeNormale) Then
                     Pts.Add(GetPointMilieu(FL, PtOri.ToPointF(), PtDest.ToPointF()))
                 End If
             End If

@@ -1320,7 +1320,7 @@ Public Class MyPolygones
     ''' </summary>
     Public Function HasIcones() As Boolean
         For Each P As MyPolygone In Me
-            If P.Back.Interieur.mIcone.IsIcone AndAlso (Not P.Back.Interieur.mIcone.Icone = Utilities.Dessin.MyBackIcone.TypeIcone.None Or IO.File.Exists(P.Back.Interieur.mIcone.Filename)) Then Return True
+            If P.Back.Interieur.mIcone.IsIcone AndAlso (Not P.Back.Interieur.mIcone.Icone = Utilities.Dessin.MyBackIcone.TypeIcone.Aucune Or IO.File.Exists(P.Back.Interieur.mIcone.Filename)) Then Return True
         Next
     End Function
 

@@ -5,7 +5,7 @@ Imports Selrazo.Carte.Formats.MSH
 Imports System.Drawing.Drawing2D
 Imports System.IO
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Carte.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Carte.Fonctions
 

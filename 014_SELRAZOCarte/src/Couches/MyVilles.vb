@@ -20,7 +20,8 @@ Namespace Couches
     Public Class MyVilles
         Inherits MyCoucheFactory
         Implements Base.Divers.ICalque
-        Protected mIs3D As Boolean = False
+        Friend mIs3D As Boolean = False
+        Public IsTreeQuadLoading As Boolean
         Public IsRecreerSelrazo As Boolean = False
         Protected mPathEcw As String
         Protected mPathEcwCalib As String
@@ -1227,9 +1228,9 @@ Namespace Couches
         End Sub
         Public Function HasIcones() As Boolean
             For Each V As MyVille In Me
-                ' A point counts when its icon is of a type other than Symbole, or when the file
+                ' A point counts when its icon is of a type other than Aucune, or when the file
                 ' of its icon exists.
-                If V.Puce.mPuce.Back.Interieur.mIcone.IsIcone AndAlso ((Not (V.Puce.mPuce.Back.Interieur.mIcone.Icone = Dessin.MyBackIcone.TypeIcone.Symbole)) Or IO.File.Exists(V.Puce.mPuce.Back.Interieur.mIcone.Filename)) Then Return True
+                If V.Puce.mPuce.Back.Interieur.mIcone.IsIcone AndAlso ((Not (V.Puce.mPuce.Back.Interieur.mIcone.Icone = Dessin.MyBackIcone.TypeIcone.Aucune)) Or IO.File.Exists(V.Puce.mPuce.Back.Interieur.mIcone.Filename)) Then Return True
             Next
         End Function
 #End Region

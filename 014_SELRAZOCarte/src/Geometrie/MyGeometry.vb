@@ -7,13 +7,6 @@ Namespace Geometrie
 
         End Sub
 
-        'Entrée: deux points V1 et V2
-        'Sortie: l'angle (en radians) du vecteur V1V2
-        Public Shared Function GetAngleDroite(ByVal V1 As PointF, ByVal V2 As PointF) As Double
-            Dim myVect As New MyVector2D(V1, V2)
-            Return (myVect.GetAngle())
-        End Function
-
         'Entrée: 3 points
         'Sortie: l'angle complet entre les vecteurs V0V1 et V0V2.
         Public Shared Function GetAngleBetween3Points(ByVal v0v1Org As PointF, ByVal V0Dest As PointF, ByVal V1Dest As PointF) As Double

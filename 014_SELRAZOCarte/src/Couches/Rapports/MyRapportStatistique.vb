@@ -897,6 +897,8 @@ Namespace Couches.Rapports
 
                 Return R
             End Function
+            Public Sub New()
+            End Sub
             Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
                 Me.New()
                 MySerialiseur.SetValues(Me, info)
