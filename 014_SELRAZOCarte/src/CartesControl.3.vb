@@ -331,7 +331,7 @@ Partial Public Class CartesControl
             Case 62 'Projeter Coordonnées
                 AfficherProjections()
             Case 63 'Configurarion
-                Dim F As New Formes.Configuration.Library
+                Dim F As New Global.SELRAZO.Windows.Forms.Library
                 F.ShowDialog()
             Case 64 'Editeur de Macro
                 Dim F As New Utilities.Symboles.EditeurActionPersonnalisee("")

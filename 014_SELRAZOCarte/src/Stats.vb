@@ -90,6 +90,65 @@ Module Stats
         Next I
 
     End Sub
+    ''' <summary>
+    ''' Returns cumulative fraction bounds, symmetric about 0.5. n+1 bounds define n classes. Any
+    ''' other profile returns Nothing.
+    ''' </summary>
+    Public Function GetProfilIntervalles(ByVal P As Base.Discretisation.MyIntervals.ProfilIntervalle) As Double()
+
+
+        Select Case P
+            Case Base.Discretisation.MyIntervals.ProfilIntervalle.Q7
+                Dim Ta(7) As Double
+                Ta(0) = 0
+                Ta(1) = 0.05
+                Ta(2) = 0.15
+                Ta(3) = 0.35
+                Ta(4) = 0.65
+                Ta(5) = 0.85
+                Ta(6) = 0.95
+                ' The top bound is above 1, so a fraction of exactly 1 still falls below it.
+                Ta(7) = 1.01
+
+                Return Ta
+
+            Case Base.Discretisation.MyIntervals.ProfilIntervalle.Q6
+                Dim Ta(6) As Double
+                Ta(0) = 0
+                Ta(1) = 0.05
+                Ta(2) = 0.25
+                Ta(3) = 0.5
+                Ta(4) = 0.75
+                Ta(5) = 0.95
+                Ta(6) = 1.01
+
+                Return Ta
+
+            Case Base.Discretisation.MyIntervals.ProfilIntervalle.Q5
+                Dim Ta(5) As Double
+                Ta(0) = 0
+                Ta(1) = 0.1
+                Ta(2) = 0.3
+                Ta(3) = 0.7
+                Ta(4) = 0.9
+                Ta(5) = 1.01
+
+                Return Ta
+
+
+            Case Base.Discretisation.MyIntervals.ProfilIntervalle.Q4
+                Dim Ta(4) As Double
+                Ta(0) = 0
+                Ta(1) = 0.2
+                Ta(2) = 0.5
+                Ta(3) = 0.8
+                Ta(4) = 1.01
+
+                Return Ta
+
+        End Select
+
+    End Function
     Public Function Max(ByVal Ta() As Double) As Double
         Dim I As Integer
         ' Ta must hold at least one element, since Ta(0) seeds the result.

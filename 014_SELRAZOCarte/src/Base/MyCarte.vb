@@ -550,7 +550,7 @@ Partial Public Class MyCarte
                 ' Tolerance is one tenth of the larger side of the outline, e.g. 50 for a 500x200
                 ' outline. Hit-testing works on this coarse shape, so clicks near the edge can
                 ' land on either side.
-                Dim DistanceReduction As Double = Max(r.Width, r.Height) / 10
+                Dim DistanceReduction As Double = Math.Max(r.Width, r.Height) / 10
 
                 Dim D_P As New Selrazo.Parseur.GeoProjections.MyDouglasPeuker(MyArrayOp, DistanceReduction)
                 D_P.Execute()
@@ -700,9 +700,9 @@ Partial Public Class MyCarte
             Dim Rbg As New Rectangle(Pt2.X + 4, CInt(Pt2.Y + Sz.Height - 1), CInt(Sz.Width - 2), 8)
             Dim R2bg As New Rectangle(CInt(Pt2.X + Sz.Width - 1), Pt2.Y + 4, 8, CInt(Sz.Height - 2))
             Dim Rcbg As New Rectangle(CInt(Pt2.X + Sz.Width + 1), CInt(Pt2.Y + Sz.Height + 1), 6, 6)
-            Dim LGbg As New LinearGradientBrush(Rbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Vertical)
-            Dim L2Gbg As New LinearGradientBrush(R2bg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Horizontal)
-            Dim LCGbg As New LinearGradientBrush(Rcbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 10), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.ForwardDiagonal)
+            Dim LGbg As New Drawing2D.LinearGradientBrush(Rbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.Vertical)
+            Dim L2Gbg As New Drawing2D.LinearGradientBrush(R2bg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.Horizontal)
+            Dim LCGbg As New Drawing2D.LinearGradientBrush(Rcbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 10), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.ForwardDiagonal)
             g.FillRectangle(LGbg, Rbg)
             g.FillRectangle(L2Gbg, R2bg)
             g.FillRectangle(LCGbg, Rcbg)

@@ -111,6 +111,15 @@ Namespace Base
         End Sub
 
         ''' <summary>
+        ''' Writes the zones to Path (.msh, with its .selrazo beside it); IsOpenPTS tells whether the
+        ''' zones' points are already loaded.
+        ''' </summary>
+        Public Overloads Sub SauverMSH(ByVal Path As String, ByVal IsOpenPTS As Boolean)
+            Dim CV As New Formats.MSH.MyMIGtoMSH
+            CV.Save(IO.Path.ChangeExtension(Path, Nothing), Me, IsOpenPTS)
+        End Sub
+
+        ''' <summary>
         ''' Saves the selected items of the map, with their attribute rows, as Pref.msh and
         ''' Pref.selrazo (the same steps as a layer's selection save).
         ''' </summary>

@@ -608,7 +608,7 @@ Namespace Base
         ''' </summary>
         Public Function HasSymboles() As Boolean
 
-            If Me.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.Puces Then
+            If Me.TypeDeSchema = Divers.TypeDeSchemaEnum.Puces Then
                 For Idx As Integer = 0 To Me.Count - 1
                     Dim cc As MyCarte = CType(Me.Item(Idx), MyCarte)
                     If Not cc.PuceSchema Is Nothing Then

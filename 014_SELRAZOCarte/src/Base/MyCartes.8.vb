@@ -231,7 +231,7 @@ Partial Public Class MyCartes
             ' The layer must be registered before SaveCalque is called, because SaveCalque ignores
             ' unknown names.
             If Not ListeBMP.Contains(CleCalq) Then
-               ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+               ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
             End If
 
             Me.onProgressInfoText("Dessin du groupe d'objets :" & Cle)
@@ -311,7 +311,7 @@ Partial Public Class MyCartes
       CleCalq = "GRAPHIQUE " & Cle.ToUpper
 
       If Not ListeBMP.Contains(CleCalq) Then
-         ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+         ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
       End If
 
       Me.onProgressInfoText("Dessin du graphique :" & Cle)
@@ -395,7 +395,7 @@ Partial Public Class MyCartes
       CleCalq = "TABLEAU " & Cle.ToUpper
 
       If Not ListeBMP.Contains(CleCalq) Then
-         ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+         ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
       End If
 
       Me.onProgressInfoText("Dessin du tableau :" & Cle)
@@ -471,7 +471,7 @@ Partial Public Class MyCartes
 
          CleCalq = "RAPPORT STATISTIQUE " & Cle.ToUpper
          If Not ListeBMP.Contains(CleCalq) Then
-            ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+            ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
          End If
 
          Me.onProgressInfoText("Dessin du rapport :" & Cle)
@@ -557,7 +557,7 @@ Partial Public Class MyCartes
             CleCalq = "ICONES " & Cle.ToUpper
 
             If Not ListeBMP.Contains(CleCalq) Then
-               ListeBMP.Add(CleCalq, New MyBMPCalque(True))
+               ListeBMP.Add(CleCalq, New MyBMPCalque(True, Nothing))
             End If
 
             Me.onProgressInfoText("Dessin des icônes " & Cle)
@@ -613,7 +613,7 @@ Partial Public Class MyCartes
                         Case TypeDeParent.Carte
 
                            For Each UneCarte As MyCarte In Me
-                              Dim path As Drawing2D.GraphicsPath = UneCarte.GetPath
+                              Dim path As Drawing2D.GraphicsPath() = UneCarte.GetPath
 
                               Dim boundsMaj As Parseur.GeoProjections.MyRectangleF = UneCarte.GetBoundsMajeur(path)
 
@@ -728,7 +728,7 @@ Partial Public Class MyCartes
       If X = True And mIcones.IsLegend Then
          Dim cleCalqLGE As String = "LEGENDE DES ICONES"
          If Not ListeBMP.Contains(cleCalqLGE) Then
-            ListeBMP.Add(cleCalqLGE, New MyBMPCalque(False))
+            ListeBMP.Add(cleCalqLGE, New MyBMPCalque(False, Nothing))
          End If
 
          Me.onProgressInfoText("Dessin des légendes des icônes")

@@ -201,7 +201,7 @@ Namespace Base
             ' Classification is only reapplied when a value column is selected.
             If MyNewLayer.ValeurIndex > -1 Then
                 'premier cas : on est en column : c'est le plus facile
-                Dim MyVariable As Parseur.MyVariable = MyNewLayer.TableSELRAZO.VariablesAttributs(MyNewLayer.ValeurIndex)
+                Dim MyVariable As Parseur.MyVariable = MyNewLayer.TableSELRAZO.VariablesAttributs()(MyNewLayer.ValeurIndex)
                 ' If the variable exists in the table, categories or intervals are recomputed
                 ' without redrawing. Otherwise the index is set from this map's ValeurIndex
                 ' instead.

@@ -189,7 +189,7 @@ Partial Public Class MyCartes
     ''' matches the encoding declared in the header GetXML adds.
     ''' </summary>
     Public Sub SaveXML(ByVal Path As String) Implements Selrazo.Carte.Base.Divers.ICarte.SaveXML
-        Path = Fonctions.RenvoiFichier(Path, "", False)
+        Path = Config.Fonctions.RenvoiFichier(Path, "", False)
         Dim Fso As New FileStream(Path, FileMode.Create)
         Dim Sw As New StreamWriter(Fso)
         Sw.Write(Me.GetXML(True, 0))
@@ -272,7 +272,7 @@ Partial Public Class MyCartes
     ''' Root is prefixed to "/Carte". An empty Root selects the document element, and each matching
     ''' Carte is applied in turn.
     ''' </summary>
-    Public Sub SetXML(ByVal xPathDoc As XPathDocument, ByVal Root As String)
+    Public Overloads Sub SetXML(ByVal xPathDoc As XPathDocument, ByVal Root As String)
         Dim xNav As XPathNavigator
         Dim xPathIterator As XPathNodeIterator
 
@@ -284,7 +284,7 @@ Partial Public Class MyCartes
         Loop
     End Sub
 
-    Public Sub SetXMLStyle(ByVal xPathDoc As XPathDocument, ByVal Root As String)
+    Public Overloads Sub SetXMLStyle(ByVal xPathDoc As XPathDocument, ByVal Root As String)
         Dim xNav As XPathNavigator
         Dim xPathIterator As XPathNodeIterator
 
@@ -295,6 +295,110 @@ Partial Public Class MyCartes
             Me.SetXMLStyle(xPathIterator)
         Loop
     End Sub
+
+    ''' <summary>
+    ''' Reads one Carte element as GetXML writes it: size, bounds, background, projection, drawing
+    ''' frame, the zones' own layer (its Couche element), the layer list, the furniture and the
+    ''' cards. Legends and layer bitmaps are read by SetOpenXML.
+    ''' </summary>
+    Public Overrides Sub SetXML(ByVal It As XPathNodeIterator)
+        Dim I As XPathNodeIterator
+        I = It.Current.Select("Width")
+        If I.MoveNext Then mWidth = Integer.Parse(I.Current.Value)
+        I = It.Current.Select("Height")
+        If I.MoveNext Then mHeight = Integer.Parse(I.Current.Value)
+        OrigineBounds = GetXMLRectangle(It, "OrigineBounds")
+        Bounds = GetXMLRectangle(It, "Bounds")
+        I = It.Current.Select("ArrierePlan")
+        If I.MoveNext Then mBackGround.SetXML(I)
+        I = It.Current.Select("Projection")
+        If I.MoveNext Then
+            Dim P As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(Integer.Parse(I.Current.SelectSingleNode("ProjID").Value))
+            If P IsNot Nothing Then
+                P = CType(P.Clone, IProjection)
+                P.TypeCoord = CType([Enum].Parse(GetType(IProjection.TypeCoordonnees), I.Current.SelectSingleNode("Coordonnees").Value), IProjection.TypeCoordonnees)
+                P.Unite = CType([Enum].Parse(GetType(IProjection.UniteLongueur), I.Current.SelectSingleNode("Unite").Value), IProjection.UniteLongueur)
+                P.AngleUnite = CType([Enum].Parse(GetType(IProjection.UniteAngle), I.Current.SelectSingleNode("Angle").Value), IProjection.UniteAngle)
+                mProjection = P
+            End If
+        End If
+        I = It.Current.Select("CadreX")
+        If I.MoveNext Then
+            mCadreDessin = New Rectangle(I.Current.ValueAsInt, It.Current.SelectSingleNode("CadreY").ValueAsInt, It.Current.SelectSingleNode("CadreWidth").ValueAsInt, It.Current.SelectSingleNode("CadreHeight").ValueAsInt)
+        End If
+        I = It.Current.Select("Couche")
+        If I.MoveNext Then MyBase.SetXML(I)
+        mListeCouches.Clear()
+        I = It.Current.Select("Couches")
+        If I.MoveNext Then mListeCouches.SetXML(I)
+        mTracesGPS.SetParentCarte(Me, False, False)
+        mTracesGPS.SetXML(It)
+        mTitre2.Clear()
+        I = It.Current.Select("Titres")
+        If I.MoveNext Then mTitre2.SetXML(I)
+        I = It.Current.Select("Graphiques")
+        If I.MoveNext Then mGraphiques.SetXML(I)
+        mTableaux.Clear()
+        I = It.Current.Select("Tableaux")
+        If I.MoveNext Then mTableaux.SetXML(I)
+        mEncart.SetParentCarte(Me)
+        I = It.Current.Select("Encarts")
+        If I.MoveNext Then mEncart.SetXML(I)
+        I = It.Current.Select("Images")
+        If I.MoveNext Then mImages.SetXML(I)
+        mIsochrone.SetParentCarte(Me)
+        I = It.Current.Select("Isochrones")
+        If I.MoveNext Then mIsochrone.SetXML(I)
+        I = It.Current.Select("OpenRasters")
+        If I.MoveNext Then mOpenRaster.SetXML(I)
+        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXML(It)
+        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXML(It)
+        I = It.Current.Select("Fiche")
+        If I.MoveNext Then onFiche.SetXML(I)
+        mFiches.Clear()
+        I = It.Current.Select("Fiches/Fiche")
+        While I.MoveNext
+            Dim F As New MyFiche
+            F.SetXML(I)
+            AddFiche(F, False)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Applies the style part of a Carte element: the layers' and furniture's looks; geometry,
+    ''' data and projection stay as they are.
+    ''' </summary>
+    Public Overloads Sub SetXMLStyle(ByVal It As XPathNodeIterator)
+        Dim I As XPathNodeIterator
+        I = It.Current.Select("ArrierePlan")
+        If I.MoveNext Then mBackGround.SetXML(I)
+        I = It.Current.Select("Couche")
+        If I.MoveNext Then MyBase.SetXMLStyle(I)
+        I = It.Current.Select("Couches")
+        If I.MoveNext Then mListeCouches.SetXMLStyle(I)
+        I = It.Current.Select("Titres")
+        If I.MoveNext Then mTitre2.SetXMLStyle(I)
+        I = It.Current.Select("Tableaux")
+        If I.MoveNext Then mTableaux.SetXMLStyle(I)
+        I = It.Current.Select("Encarts")
+        If I.MoveNext Then mEncart.SetXMLStyle(I)
+        I = It.Current.Select("Images")
+        If I.MoveNext Then mImages.SetXMLStyle(I)
+        I = It.Current.Select("Isochrones")
+        If I.MoveNext Then mIsochrone.SetXMLStyle(I)
+        I = It.Current.Select("OpenRasters")
+        If I.MoveNext Then mOpenRaster.SetXMLStyle(I)
+        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXMLStyle(It)
+        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXMLStyle(It)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle GetXML writes as Name & "X", "Y", "Width" and "Height" (current culture).
+    ''' </summary>
+    Private Shared Function GetXMLRectangle(ByVal It As XPathNodeIterator, ByVal Name As String) As MyRectangleF
+        Return New MyRectangleF(Double.Parse(It.Current.SelectSingleNode(Name & "X").Value), Double.Parse(It.Current.SelectSingleNode(Name & "Y").Value),
+                                Double.Parse(It.Current.SelectSingleNode(Name & "Width").Value), Double.Parse(It.Current.SelectSingleNode(Name & "Height").Value))
+    End Function
 
     ''' <summary>
     ''' niveau is the indent depth. Each child element is written one level deeper than Carte.

@@ -604,7 +604,7 @@ Namespace Couches
             ' repeated below because the user may decline or cancel.
             If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(IO.Path.GetDirectoryName(PathTableSELRAZO)) Then
                 If LANGMESSAGES.GetOuiNon("Carte.118", "PATH", IO.Path.GetDirectoryName(PathTableSELRAZO)) = System.Windows.Forms.DialogResult.Yes Then
-                    With New Formes.Configuration.Library(IO.Path.GetDirectoryName(PathTableSELRAZO))
+                    With New Global.SELRAZO.Windows.Forms.Library(IO.Path.GetDirectoryName(PathTableSELRAZO))
                         .ShowDialog()
                     End With
                 End If

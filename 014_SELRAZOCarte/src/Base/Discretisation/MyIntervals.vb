@@ -330,10 +330,10 @@ Public Class MyIntervals
         Dim B(), V() As Double
         ' B and V swap roles depending on the bounds type. V gives VraiMin/VraiMax and the range
         ' used to pick values, and B gives Q1/Q2.
-        If BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Val Then
+        If BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Valeur Then
             B = BTest.GetBornes()
             V = BTest.GetBornesVAL(Me.Tableau)
-        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Frq Then
+        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT Then
             V = BTest.GetBornes()
             B = BTest.GetBornesVAL(Me.Tableau)
         End If

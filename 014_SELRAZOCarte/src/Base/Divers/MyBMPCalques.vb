@@ -146,7 +146,7 @@ Namespace Base.Divers
             'Chargement commun
             For Each p As DictionaryEntry In Me
                 If Not OrderDrawTemp.Contains(CStr(p.Key)) Then
-                    If p.Key = Calque_CADRE Then
+                    If p.Key = "CADRE" Then
                         OrderDraw(OrderDraw.Count - 1) = CStr(p.Key)
                     End If
                 End If

@@ -183,7 +183,7 @@ Namespace Base.Divers
         End Sub
 #End Region
         Public Sub New()
-            mOrderDraw = New MyRowIDArray(Me.GetType, "mOrderDraw")
+            mOrderDraw = New MyRowIDArray
             mListeDrawDelegate = New List(Of DrawCallbackDelegate)
             mListeActionAfter = New List(Of ActionDelegate)
             mListeActionBefore = New List(Of ActionDelegate)

@@ -97,7 +97,7 @@ Public Class MyPrint
         If Cs Is Nothing Then Return Nothing
         mCarte = Cs
         If Not Cs.Picture Is Nothing Then
-            If Cs.IsExpire Then
+            If Cs.IsExpire(True) Then
                 Return Nothing
             End If
         End If
@@ -124,7 +124,7 @@ Public Class MyPrint
         If Cs Is Nothing Then Return
         mCarte = Cs
         If mCarte Is Nothing Then Return
-        If mCarte.IsExpire Then Return
+        If mCarte.IsExpire(True) Then Return
         Dim mfrmNbPrint As NbPrint = New NbPrint(Me)
         mfrmNbPrint.mModePrint = NbPrint.ModePrint.Impression
         If mfrmNbPrint.ShowDialog = DialogResult.OK Then
@@ -150,7 +150,7 @@ Public Class MyPrint
         ' The size limit below is checked only when IsMessage is True.
         If mCarte.IsExpire(False) Then Return
         If (mCarte.GetWidth > 800 Or mCarte.GetHeight > 600) And IsMessage Then
-            If mCarte.IsExpire Then
+            If mCarte.IsExpire(True) Then
                 MsgBox("Vous ne pouvez pas imprimer de carte de taille supérieure au format A4 avec votre version.", MsgBoxStyle.Exclamation, "Version limitée")
                 Return
             End If

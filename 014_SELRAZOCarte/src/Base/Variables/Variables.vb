@@ -529,7 +529,7 @@ Namespace Base.Variables
                 H += "HMax = " & CInt(HauteurMax).ToString & " "
                 H += "HMin = " & CInt(HauteurMin).ToString & " "
                 If mSymbol IsNot Nothing Then
-                    H += "Symbole = '" & Fonctions.Get_Librairie_Dot_Nom_FromFile(mSymbol.Fichier) & "'"
+                    H += "Symbole = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(mSymbol.Fichier) & "'"
                 Else
                     H += mBack.GetSyntaxeCOUCHEMSH("BORD")
                 End If
