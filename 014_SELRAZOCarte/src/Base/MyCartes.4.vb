@@ -247,6 +247,13 @@ Namespace Base
             ReBuildSpatialIndex()
         End Sub
 
+        ''' <summary>
+        ''' Moves the 3D view of the map by x, y pixels; the zones stay where they are.
+        ''' </summary>
+        Public Sub Translate3DSansRedraw(ByVal x As Double, ByVal y As Double)
+            mCarte3D.mPositionRelative = New Point(CInt(mCarte3D.mPositionRelative.X + x), CInt(mCarte3D.mPositionRelative.Y + y))
+        End Sub
+
         Public Sub Translate3D(ByVal x As Double, ByVal y As Double)
             Translate3DSansRedraw(x, y)
             ReDrawMovable(CarteControl.Width, CarteControl.Height, True, False)

@@ -750,8 +750,8 @@ Partial Public Class MyCartes
 
 #Region "MSH"
 
-    Public Sub AddMSH(ByVal Lig As MyCoucheItemFactory, ByVal TestSuppression As Boolean, ByVal SetProp As Boolean)
-
+    Public Shadows Sub AddMSH(ByVal Lig As MyCoucheItemFactory, ByVal TestSuppression As Boolean, ByVal SetProp As Boolean)
+        MyBase.AddMSH(Lig, TestSuppression, SetProp)
     End Sub
 
 

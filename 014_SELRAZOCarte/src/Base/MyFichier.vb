@@ -123,7 +123,7 @@ Public Class MyFichier
         Dim PathSELRAZO As String
         Dim PathMSH As String
         Dim PathFirstMSH As String
-        Dim Projection As MapInfo.MyMapInfoProjection
+        Dim Projection As MyCartes
 
         If Paths.Count < 2 Then Exit Sub
         If IsValidePathMSHorSELRAZO(PathOUT) = False Then Exit Sub
@@ -151,11 +151,10 @@ Public Class MyFichier
         End Try
         Dim ShapeEnum As Formats.MSH.MyMSHInfo.ShapesEnum = Formats.MSH.MyMSHInfo.ShapesEnum.Aucun
         ShapeEnum = msh0.Shape
-        Projection = New MapInfo.MyMapInfoProjection
+        Projection = New MyCartes
 
         ' The origin comes from the first file's bounds only, and every file is loaded against it.
-        Projection.Origine = New MyBounds
-        Projection.Origine = msh0.Bounds
+        Projection.OrigineBounds = msh0.Bounds
 
         ' Starts at 0, so the first file is loaded into the projection as well as read for its
         ' info. Missing files are skipped silently, but a load error stops the whole merge.
@@ -164,7 +163,7 @@ Public Class MyFichier
             If System.IO.File.Exists(PathFirstMSH) = True Then
                 Dim msh As New Formats.MSH.MyMSH
                 Try
-                    msh.Lance(Projection, PathFirstMSH)
+                    msh.Lance(Projection, PathFirstMSH, "FUSION" & i)
                 Catch ex As Exception
                     Déclarations.LANGMESSAGES.GetAvertissement(ex.Message)
                     Exit Sub
@@ -218,7 +217,7 @@ Public Class MyFichier
                     Next
                     Exporteur = New Formats.MSH.MyMIGtoMSH
 
-                    Exporteur.Save(PathMSH, MasterVille, Projection.Origine, False)
+                    Exporteur.Save(PathMSH, MasterVille, Projection.Projection, Projection.OrigineBounds, False)
                 End If
 
 
@@ -256,7 +255,7 @@ Public Class MyFichier
                         End If
                     Next
                     Exporteur = New Formats.MSH.MyMIGtoMSH
-                    Exporteur.Save(PathMSH, Master, Projection.Origine, False, True)
+                    Exporteur.Save(PathMSH, Master, Projection.Projection, Projection.OrigineBounds, False, True)
                     For Each vDE As DictionaryEntry In Projection.Reseaux
                         Dim VilleDE As DictionaryEntry = vDE
                         Dim Reseaux As Couches.MyReseaux = VilleDE.Value
@@ -297,7 +296,7 @@ Public Class MyFichier
                         End If
                     Next
                     Exporteur = New Formats.MSH.MyMIGtoMSH
-                    Exporteur.Save(PathMSH, Master, Projection.Origine, False, True)
+                    Exporteur.Save(PathMSH, Master, Projection.Projection, Projection.OrigineBounds, False, True)
                     For Each vDE As DictionaryEntry In Projection.Polygones
                         Dim VilleDE As DictionaryEntry = vDE
                         Dim Polygone As Couches.MyPolygones = VilleDE.Value
@@ -367,7 +366,7 @@ Public Class MyFichier
                 TempKey.ColumnIDs = TempColl
 
                 Dim TempOrders As New MyOrderValueArray
-                TempOrders.Add(MyIndexValue.SortOrder.ORDER_ASC)
+                TempOrders.Add(MyIndexValue.SortOrder.Asc)
                 TempKey.Orders = TempOrders
 
                 Return TempKey.IsUniqueKeySingleColumn(True)
@@ -531,7 +530,7 @@ Public Class MyFichier
 
 
                 Dim TempOrders As New MyOrderValueArray
-                TempOrders.Add(MyIndexValue.SortOrder.ORDER_ASC)
+                TempOrders.Add(MyIndexValue.SortOrder.Asc)
 
                 DB.Indexs.Add(DB, KeyName, DB.Indexs.GetFreeID, mTA.ID_OBJECT, TempColl, TempOrders, False)
 
@@ -549,7 +548,7 @@ Public Class MyFichier
                 Ta2.Fichier = TempFile
                 IsTempTable = True
                 DB.AttacheTablePourTraitementTemporaire(Ta2, TempTA)
-                mTA = DB.Tables(TempTA)
+                mTA = DB(TempTA)
 
                 KeyName = DB.Indexs.GetFreeKeyName(TempTA)
 
@@ -558,7 +557,7 @@ Public Class MyFichier
 
 
                 Dim TempOrders As New MyOrderValueArray
-                TempOrders.Add(MyIndexValue.SortOrder.ORDER_ASC)
+                TempOrders.Add(MyIndexValue.SortOrder.Asc)
 
                 DB.Indexs.Add(DB, KeyName, DB.Indexs.GetFreeID, mTA.ID_OBJECT, TempColl, TempOrders, False)
 

@@ -612,7 +612,7 @@ Partial Public MustInherit Class MyCoucheFactory
         ArrayIDsSelection = GetArrayFichierIndexSelection()
         If ArrayIDsSelection.Count <= 0 Then Exit Sub
 
-        Dim SelVar As New ValeurCategorielle
+        Dim SelVar As New Formes.Variables.ValeurCategorielle
         If SelVar.ShowDialog() = DialogResult.OK Then
             If Me.ValueType = Fonctions.TypeValeur.Numerique Or Me.ValeurIndex > -1 Then
                 Me.Intervals.Clear()

@@ -519,8 +519,9 @@ Namespace Couches
             End If
             ' The backup only serves to detect a change of relative position.
             Dim backup As MyEtiquette = myEti.Clone()
-            Dim EtiquettesModify As New MyEtiquetteSetFactory(myEti)
+            Dim EtiquettesModify As New DessinEtiquettesProprietes(myEti, TableVars)
             If EtiquettesModify.ShowDialog = DialogResult.OK Then
+                myEti = CType(EtiquettesModify.mEtiquette, MyEtiquette)
                 Dim HasPositionRelativeChanged As Boolean = False
                 If Not myEti.PositionRelative.Equals(backup.PositionRelative) Then
                     HasPositionRelativeChanged = True

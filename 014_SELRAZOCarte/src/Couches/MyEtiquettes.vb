@@ -189,7 +189,7 @@ Namespace Couches
                             ' only one level.
                             If Not IsItem Then
                                 For i As Integer = 0 To entry2.Value.Count - 1
-                                    Dim Couche As Carte.Base.Divers.IMyCoucheItemFactory = entry2.Value.Item(i)
+                                    Dim Couche As MyCoucheItemFactory = entry2.Value.Item(i)
                                     Couche.Etiquettes.GetParentObjetFrom(Cs, True)
                                 Next
                             End If

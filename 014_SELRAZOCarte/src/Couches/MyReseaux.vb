@@ -492,7 +492,7 @@ Fin:
         Return R
     End Function
     Public Overrides Function SetZoomProprietes() As Boolean
-        Dim R As New ZoomProprietes(Me)
+        Dim R As New Formes.Proprietes.ZoomProprietes(Me)
         If R.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ZoomLimiteSup = R.ZoomSup.Value
             ZoomLimiteInf = R.ZoomInf.Value

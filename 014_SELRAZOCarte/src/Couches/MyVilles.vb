@@ -456,7 +456,7 @@ Namespace Couches
         ''' The zoom limits change only when the dialog is confirmed.
         ''' </summary>
         Public Overrides Function SetZoomProprietes() As Boolean
-            Dim C As New ZoomProprietes(Me)
+            Dim C As New Formes.Proprietes.ZoomProprietes(Me)
             If C.ShowDialog = DialogResult.OK Then
                 Me.ZoomLimiteSup = C.ZoomSup.Value
                 Me.ZoomLimiteInf = C.ZoomInf.Value

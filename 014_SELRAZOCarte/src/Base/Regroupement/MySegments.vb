@@ -626,14 +626,14 @@ Public Class MySegmentIndexValue
         T.Add(New MyTriPoint) '/ Point de départ
         T.Add(s) '/ Segment pour avoir un repère
         TOrder = New MyOrderValueArray
-        TOrder.Add(i:=Enum_DataType.Object)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
 
     Public Sub New(ByVal pt As MyTriPoint, ByVal S As MySegment, ByVal Order As MyOrderValueArray)
         T.Add(pt)
         T.Add(S)
         TOrder = New MyOrderValueArray
-        TOrder.Add(i:=Enum_DataType.Object)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
 
     Public Overrides ReadOnly Property Item(ByVal i As Integer) As Object
@@ -825,13 +825,13 @@ Public Class MySegmentIndexValueSeul
         Dim s As New MySegment("ID", New MyTriPoint, New MyTriPoint)
         T.Add(s) '/ Segment pour avoir un repère
         TOrder = New MyOrderValueArray
-        TOrder.Add(i:=Enum_DataType.Object)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
 
     Public Sub New(ByVal S As MySegment, ByVal Order As MyOrderValueArray)
         T.Add(S)
         TOrder = New MyOrderValueArray
-        TOrder.Add(i:=Enum_DataType.Object)
+        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
     End Sub
 
     Public Overrides ReadOnly Property Item(ByVal i As Integer) As Object

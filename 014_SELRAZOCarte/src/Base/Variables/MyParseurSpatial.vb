@@ -21,6 +21,10 @@ Public Class MyParseurSpatial
 
     '---------------------------------------------------------------------------------------------------------------
     Friend mIndexID As Integer
+    Friend Cs As Selrazo.Carte.Base.MyCartes
+    Friend Ps As Couches.MyPolygones
+    Friend Rs As Couches.MyReseaux
+    Friend Vs As Couches.MyVilles
 
     Dim IsPolygones As Boolean = False
     Dim IsReseaux As Boolean = False

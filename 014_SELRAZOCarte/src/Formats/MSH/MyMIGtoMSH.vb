@@ -1345,6 +1345,27 @@ Namespace Formats.MSH
             CloseFiles(False, IsSelrazo)
         End Sub
 
+        ''' <summary>
+        ''' Writes a point layer: each point becomes a one-point item, saved with the Point code.
+        ''' </summary>
+        Public Sub Save(ByVal Path As String, ByVal Vs As Carte.Couches.MyVilles, ByVal ProjCarte As IProjection, ByVal OrigineBounds As MyRectangleF, ByVal IsSelrazo As Boolean)
+            Dim TaPolygones As New Carte.Base.MyCartes
+            TaPolygones.Projection = ProjCarte
+            For Each V As Carte.Couches.MyVille In Vs
+                Dim Pt As New Carte.Base.MyPoint
+                Pt.AddPoint(V.Coord, False)
+                Dim Pol As New Carte.Base.MyCarte
+                Pol.Identifiant = V.Identifiant
+                Pol.mPts = New Carte.Base.MyPoints
+                Pol.mPts.Add(Pt)
+                TaPolygones.Add(Pol, False)
+            Next
+            TaPolygones.SetOrigineBounds()
+            Save(Path, TaPolygones, ShapesEnum.Point, IsSelrazo)
+            TaPolygones.Dispose()
+            CloseFiles(False, IsSelrazo)
+        End Sub
+
         Public Sub Save(ByVal Path As String, ByVal Rs As Carte.Couches.MyReseaux, ByVal ProjCarte As IProjection, ByVal OrigineBounds As MyRectangleF, ByVal IsSelrazo As Boolean, ByVal IsOpenPTS As Boolean)
             If (IsOpenPTS = False) Then Rs.OpenPTS()
             Dim TaPolygones As New Carte.Base.MyCartes
