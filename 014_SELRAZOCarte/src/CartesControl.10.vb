@@ -360,10 +360,10 @@ Partial Public Class CartesControl
 
         For i = 0 To mSymbolesButtonBandXml.Count - 1
 
-            If mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreHorizontaleFin _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreVerticaleGauche _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreVerticaleDroite _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.Logo Then
+            If mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
+            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
+            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
+            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML Then
 
                 mSymbolesButtonBandXml(i).Draw(g)
 

@@ -146,7 +146,7 @@ Partial Public Class CartesControl
                 f.Interieur.Col1 = Color.Red
                 f.Interieur.Col2 = Color.Yellow
                 f.Interieur.Opacite = 50
-                f.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.YElliptique
+                f.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Radial
 
                 MyScaleF = mCarte.GetTransformRapportTrait
                 ' The highlight arrow is 6 units times the stroke ratio, so 12 at a ratio of

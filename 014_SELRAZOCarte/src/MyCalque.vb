@@ -320,7 +320,7 @@ Public Class MyCalque
                 If i / 2 = Int(i / 2) Then
                     mBg.Interieur.Col2 = mBMPCalque.Back.Interieur.Col2
                     mBg.Interieur.IsDegrade = True
-                    mBg.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Hdeg
+                    mBg.Interieur.BackDegrade = Config.IInterieur.TypeDegrade.Horizontal
                 End If
                 Dim RFond As RectangleF
                 ' Option i takes a 16-pixel line under the header, from x = 65 to the right edge.

@@ -822,7 +822,7 @@ Namespace Couches.Traces
             Dim onPointGPS As New Selrazo.Utilities.Dessin.MyPuce
             onPointGPS.Back.Interieur.Col1 = Color.Red
             onPointGPS.Back.Interieur.IsDegrade = True
-            onPointGPS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Spherique
+            onPointGPS.Back.Interieur.BackDegrade = IInterieur.TypeDegrade.Radial
             onPointGPS.Back.Interieur.IsBack = True
             onPointGPS.Back.Bord.Color1 = Color.Orange
             onPointGPS.Back.Bord.IsBord = True

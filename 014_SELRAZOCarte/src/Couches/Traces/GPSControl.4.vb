@@ -274,7 +274,7 @@ Partial Public Class GPSControl
             Fleche.Interieur.Col2 = Color.SteelBlue
             Fleche.Interieur.Col1 = Color.Transparent
         End If
-        Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Droite
+        Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         Fleche.Interieur.IsDegrade = True
         Fleche.Interieur.Opacite = 100
 
@@ -296,7 +296,7 @@ Partial Public Class GPSControl
             Fleche.Interieur.Col2 = Color.SteelBlue
             Fleche.Interieur.Col1 = Color.Transparent
         End If
-        Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Descendant
+        Fleche.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         Fleche.Interieur.IsDegrade = True
         Fleche.Interieur.Opacite = 100
 
@@ -374,7 +374,7 @@ Partial Public Class GPSControl
         Dim i As Integer
         For i = 0 To Me.mSymbolesButtonBandXml.Count - 1
             ' Toolbar-type bands are skipped, and every other band draws itself.
-            If mSymbolesButtonBandXml(i).mType = MySymboleButtonBand.TypeBarres.Toolbar Then Continue For
+            If mSymbolesButtonBandXml(i).mType = MySymboleButtonBand.TypeBarres.XML Then Continue For
             mSymbolesButtonBandXml(i).Draw(g)
         Next
     End Sub

@@ -504,7 +504,7 @@ Partial Public Class GPSControl
         Dim ProjSource, ProjDest As IProjection
         ProjSource = mCarte.mProjection
         ' The destination is EPSG 4326, expressed in degrees rather than radians.
-        ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
+        ProjDest = GeoProjections.Declarations.Projections.ProjByID(1000)
         ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjTrans.ProjectionSource = ProjSource
         ProjTrans.ProjectionDestination = ProjDest
@@ -525,7 +525,7 @@ Partial Public Class GPSControl
         PtSource = New MyTriPoint(Coord.X, Coord.Y)
         Dim ProjTrans As New MyProjectionTransform
         Dim ProjSource, ProjDest As IProjection
-        ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
+        ProjDest = GeoProjections.Declarations.Projections.ProjByID(1000)
         ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSource = mCarte.mProjection
         ' This is the reverse of GetLongLat: EPSG 4326 in degrees is the source and the map

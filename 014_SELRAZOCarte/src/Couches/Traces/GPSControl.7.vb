@@ -598,7 +598,6 @@ Partial Public Class GPSControl
             ' map whose OrigineBounds width is 2000 gives 0.1 × 2000 = 200 units.
             myFactorPixel = myDistancePixel / mCarte.Bounds.Width 'Recup Facteur largeur px et facteur largeur reel
             a = myFactorPixel * mCarte.OrigineBounds.Width
-            myDistancePixel = CType((a / mCarte.mProjection.ScaleX), Single)
 
             Dim Maj As New MyTriPoint(a, a)
             a = Maj.X

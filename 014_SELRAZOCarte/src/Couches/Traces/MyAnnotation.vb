@@ -408,7 +408,7 @@ Namespace Couches.Traces
                 ' MyCarteGPS, no layer is added here.
                 If Not oP.oParent.oC.BmpListe.Contains(NomCalque) Then
                     If TypeOf oP.oParent.oC Is MyCartes Then
-                        oP.oParent.oC.BmpListe.Add(NomCalque, New Divers.MyBMPCalque(True, Me))
+                        oP.oParent.oC.BmpListe.Add(NomCalque, New Base.Divers.MyBMPCalque(True, Me))
                     ElseIf TypeOf oP.oParent.oC Is MyCarteGPS Then
                         oP.oParent.oC.BmpListe.Add(NomCalque, New MyBMPCalque(True, Me))
                     End If
@@ -536,6 +536,20 @@ Namespace Couches.Traces
             Me.mTexte = it.mTexte
             Me.mPuce = it.mPuce
             Me.mPositionRelative = it.mOffset
+        End Sub
+
+        ''' <summary>
+        ''' Draws the mark at its trace point, taken into ProjDest and then into pixels by
+        ''' GetPTPBoxFromReel.
+        ''' </summary>
+        Public Sub Draw(ByVal g As Graphics, ByVal ProjDest As IProjection, ByVal GetReelFromPTPBox As GetReelCoordonneesFromPTPBox, ByVal GetPTPBoxFromReel As GetPTPBoxFromReelCoordonnees)
+            If Not IsAffiche OrElse oParent Is Nothing OrElse oParent.oP Is Nothing Then Exit Sub
+            Dim Trace As MyTraceGPS = oParent.oP
+            If mIndex < 0 OrElse mIndex >= Trace.mOp.Count Then Exit Sub
+            Dim Pts As New MyTriPointArray
+            Pts.Add(Trace.mOp(mIndex))
+            Dim Pt As PointF = GetPTPBoxFromReel(Pts.GetTransfromProjection(Trace.mProjectionSource, ProjDest)(0))
+            Draw(g, Trace, CInt(Pt.X), CInt(Pt.Y))
         End Sub
 
         ''' <summary>

@@ -50,7 +50,7 @@ Namespace Couches.Traces
             mBack.Interieur.Col2 = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.H
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         End Sub
 
         Public Sub New(ByVal Movable As Boolean, ByVal oB As Object)

@@ -28,7 +28,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Shared Function getAltitude(ByVal longitude As Double, ByVal latitude As Double) As Double
             Dim Altitude As Double = 0
-            Dim g = Geocodage.MyNetElevationFactory.GetInstance(Geocodage.MyNetElevationFactory.TypeGeocodeAPI.GoogleElevation)
+            Dim g = Geocodage.MyNetElevationFactory.GetInstance(Geocodage.MyNetElevationFactory.TypeGeocodeAPI.GOOGLE)
             g.ChercheAltitude(longitude, latitude)
             If g.IsOK Then
                 Altitude = g.Height
@@ -1416,7 +1416,7 @@ Namespace Couches.Traces
                             pc = (dvar - vm) / (vmx - vm)
                             cb = sc(Int((pc * (sc.Count - 1))))
                             b2.Color1 = cb.Interieur.Col1
-                            b2.mType = Config.IBord.TypeBordure.Plein
+                            b2.mType = Config.IBord.TypeBordure.RouteSimple
                             b2.DrawLine(g, Pts(dp - 1).X, Pts(dp - 1).Y, Pts(dp).X, Pts(dp).Y)
                         Next
                         Dim Mp As New Utilities.Dessin.MyPuce

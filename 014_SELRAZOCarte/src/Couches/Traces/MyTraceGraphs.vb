@@ -20,7 +20,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public mOrderDraw As Selrazo.Config.Index.MyRowIDArray
         Public mIsAutoAxe As Boolean
-        Public mAncre As Selrazo.Carte.Base.Divers.AncreEnum = Selrazo.Carte.Base.Divers.AncreEnum.TopLeft
+        Public mAncre As Selrazo.Carte.Base.Divers.AncreEnum = Selrazo.Carte.Base.Divers.AncreEnum.HautGauche
 
         Default Public Overloads Property Item(ByVal ID As String) As MyTraceGraph
             Get
