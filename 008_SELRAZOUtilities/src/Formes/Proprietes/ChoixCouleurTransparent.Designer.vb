@@ -16,7 +16,7 @@ Partial Class ChoixCouleurTransparent
     Friend WithEvents Button4 As Selrazo.Windows.Forms.Button
     Friend WithEvents Fermer As Selrazo.Windows.Forms.Button
     Friend WithEvents Im As System.Windows.Forms.PictureBox
-    Friend WithEvents P As System.Windows.Forms.PictureBox
+    Public WithEvents P As System.Windows.Forms.PictureBox
     Friend WithEvents Label14 As System.Windows.Forms.Label
     'REQUIRED BY THE WINDOWS FORM DESIGNER
     Private components As IContainer

@@ -27,7 +27,6 @@ Public Class DiagrammeVSUP
 
 #Region "Declarations"
 
-    Public mCarte As MyCartes
     Public mTypeDiag As String
     Public mTypeDensite As String
     Public Semi As New SemiPts

@@ -18,6 +18,8 @@ Namespace Formes.Dessin.Diagrammes
 ''' </summary>
 Public Class DiagrammeVSUP
     Public oldEtiquette As String
+    Public mCarte As MyCartes
+    Public IA As MyCoucheFactory
     Public oldType As MyGraphs.TypeDiagramme
     Private mGrDep As MyGraphItemFactory
     Private LSup As String = ""
@@ -321,6 +323,33 @@ Public Class DiagrammeVSUP
                 Me.PApercu.Invalidate()
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' With free positioning, the diagram caught in MouseDown follows the cursor. Its position is
+    ''' kept relative to the preview centre, as IsOnDiagramme reads it, on the layer's variable and
+    ''' on the previewed one.
+    ''' </summary>
+    Private Sub PApercu_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Me.mGrDep Is Nothing OrElse e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        Dim P As New Point(CInt(e.X - Me.PApercu.Width / 2), CInt(e.Y - Me.PApercu.Height / 2))
+        Me.mGrDep.Var.PositionLibre = P
+        Me.IA.Variables.Variable(Me.mGrDep.Var.Nom).PositionLibre = P
+        Me.PApercu.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Puts every moved diagram back at its first position.
+    ''' </summary>
+    Private Sub Button8_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.IA.Variables Is Nothing Then Exit Sub
+        For i As Integer = 0 To Me.IA.Variables.Count - 1
+            Me.IA.Variables(i).PositionLibre = Point.Empty
+        Next
+        For i As Integer = 0 To Me.IA.Graphs.Vars.Count - 1
+            Me.IA.Graphs.Vars(i).PositionLibre = Point.Empty
+        Next
+        Me.PApercu.Invalidate()
     End Sub
 
     Private Sub PApercu_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PApercu.MouseUp

@@ -184,6 +184,15 @@ Partial Public Class DessinEncart
         mEncart.ScreenBounds = New MyRectangleF(X.Value, Y.Value, L.Value, H.Value)
         mCC.Picture.Invalidate()
     End Sub
+    ''' <summary>
+    ''' MX and MY give the margin between the inset and its caption.
+    ''' </summary>
+    Private Sub MX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If IsLock Then Exit Sub
+        If mEncart Is Nothing Then Exit Sub
+        mEncart.mMarge = New Size(MX.Value, MY.Value)
+        mCC.Picture.Invalidate()
+    End Sub
     Private Sub RGR_TextChanged(sender As Object, e As System.EventArgs) Handles RGR.TextChanged
         If IsLock Then Exit Sub
         If mEncart Is Nothing Then Exit Sub
@@ -250,6 +259,52 @@ Partial Public Class DessinEncart
         ' the text is not a member name, TryParse writes the enum's zero value back.
         [Enum].TryParse(Of MyEncart.TypeBackground)(LForme.Text, mEncart.Forme)
         [Enum].TryParse(Of MyTexte.TypePositionTexte)(Position.Text, mEncart.mPositionTexte)
+        mCC.Picture.Invalidate()
+    End Sub
+    ''' <summary>
+    ''' In the bounds modes a drag draws the rectangle from mPoint to mPoint2; the release applies
+    ''' the click or the rectangle to the mode's part of the inset.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        mPoint = e.Location
+        mPoint2 = e.Location
+    End Sub
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mCC.AfficheDonnesPanel(mCC.Carte, e.X, e.Y)
+        If e.Button = MouseButtons.Left Then
+            mPoint2 = e.Location
+            mCC.Picture.Invalidate()
+        End If
+    End Sub
+    Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        mPoint2 = e.Location
+        Dim W As Double = mEncart.ScreenBounds.Width
+        Dim Ht As Double = mEncart.ScreenBounds.Height
+        Select Case Mode
+            Case ModeEnum.PositionOrigine
+                ' The click is the centre of the duplicated area.
+                mEncart.Centre = mCC.Carte.GetReelCoordonneesFromPTPBox(New PointF(e.X, e.Y))
+            Case ModeEnum.PositionDestination
+                ' The inset keeps its size and is centred on the click.
+                mEncart.ScreenBounds = New MyRectangleF(e.X - W / 2, e.Y - Ht / 2, W, Ht)
+            Case ModeEnum.BoundsOrigine
+                ' The rectangle is the duplicated area: its centre and the ratio of the inset's
+                ' width to its width.
+                If mPoint.X <> mPoint2.X And mPoint.Y <> mPoint2.Y Then
+                    mEncart.Centre = mCC.Carte.GetReelCoordonneesFromPTPBox(New PointF((mPoint.X + mPoint2.X) / 2, (mPoint.Y + mPoint2.Y) / 2))
+                    mEncart.mRapport = W / Abs(mPoint2.X - mPoint.X)
+                End If
+            Case ModeEnum.BoundsDestination
+                GestionBoundsDestinationFin()
+        End Select
+        mEncart.OrigineScreenBounds = mEncart.GetScreenRectangleOrigine
+        IsLock = True
+        ReinitEncart()
+        IsLock = False
+        mPoint = New Point
+        mPoint2 = New Point
         mCC.Picture.Invalidate()
     End Sub
     Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)

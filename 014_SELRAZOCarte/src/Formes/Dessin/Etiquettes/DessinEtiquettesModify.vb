@@ -10,6 +10,7 @@ Partial Public Class DessinEtiquettesModify
 	Public HasChange As Boolean = False
 	Private mRedraw As Boolean = False
 	Private mSelectedIDs As Selrazo.Config.Index.MyRowIDArray
+	Private mCouche As Carte.Couches.MyCoucheFactory
     Public mEtiquettes As Carte.Couches.MyEtiquettes
 
 	''' <summary>
@@ -200,6 +201,19 @@ Partial Public Class DessinEtiquettesModify
 
 	Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Me.DialogResult = DialogResult.Cancel
+	End Sub
+
+	''' <summary>
+	''' The preview shows the selected label at the centre of P.
+	''' </summary>
+	Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+		If mEtiquettes Is Nothing OrElse CL.SelectedItem Is Nothing Then Exit Sub
+		Dim obj As Carte.Couches.MyEtiquette = mEtiquettes(CL.SelectedItem)
+		If obj Is Nothing Then Exit Sub
+		Dim t As Carte.Couches.MyEtiquette = obj.Clone
+		t.PositionRelative = New Point(0, 0)
+		t.Texte = obj.MacroTexte
+		t.Draw(e.Graphics, P.Width / 2, P.Height / 2)
 	End Sub
 
 	Public Sub InitListeTexte(ByVal Defaut As String)

@@ -301,7 +301,7 @@ Namespace Formes.Dessin.Icones
             If F.Extension.ToUpper = ".ICO" Then
             Else
                 bmp = New Drawing.Bitmap(Ico.Fichier)
-                Dim Dlg As New ChoixCouleurTransparent(bmp, Me.PTrans.BackColor)
+                Dim Dlg As New Selrazo.Utilities.Formes.Proprietes.ChoixCouleurTransparent(bmp, Me.PTrans.BackColor)
                 Dim res As Int32 = CInt(Dlg.ShowDialog)
                 ' Any result other than None (0) copies the colour picked in the dialog.
                 If res <> 0 Then

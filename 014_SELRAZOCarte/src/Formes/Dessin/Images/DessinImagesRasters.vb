@@ -29,6 +29,38 @@ Partial Public Class DessinImagesRasters
     Friend IsHandled As Boolean
     Private Lock As Boolean
 
+    Public Sub New(ByVal Appliform As Object, ByVal CC As Selrazo.Carte.Base.Divers.ICarteControl)
+        InitializeComponent()
+        Me.Appliform = Appliform
+        mCC = CC
+        mPts = New ArrayList
+        mPtsRef = New Parseur.GeoProjections.MyTriPointArray
+        P.mPts = mPts
+        Me.TopMost = True
+        Me.Owner = Appliform
+    End Sub
+
+    ''' <summary>
+    ''' Georeferences the image of an existing raster: its control points are edited in place, so
+    ''' Button5 saves them through SaveMIR.
+    ''' </summary>
+    Public Sub New(ByVal oP As Selrazo.Windows.Forms.MyToolBoxStyle, ByVal Appliform As Object, ByVal CC As Selrazo.Carte.Base.Divers.ICarteControl, ByVal Raster As Selrazo.Carte.Couches.Rasters.MyRaster)
+        Me.New(Appliform, CC)
+        oParent = oP
+        mRaster = Raster
+        If mRaster IsNot Nothing AndAlso mRaster.ImageFile IsNot Nothing AndAlso mRaster.ImageFile.Exists Then
+            Path.Text = mRaster.ImageFile.FullName
+            mImage = New Bitmap(Path.Text)
+            P.Image = mImage
+            TailleX.Text = mImage.Width
+            TailleY.Text = mImage.Height
+            mPts = mRaster.PtsREF
+            mPtsRef = mRaster.Pts
+            P.mPts = mPts
+            If mRaster.mProjection IsNot Nothing Then Me.Projection = mRaster.mProjection
+        End If
+    End Sub
+
     Private Sub DessinCoordonnees_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.SetHandlers()
     End Sub
@@ -188,11 +220,11 @@ Partial Public Class DessinImagesRasters
                     Dim prd As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
                     ' The target projection is switched to degrees before transforming, so the
                     ' boxes show longitude and latitude rather than the map's own coordinates.
-                    prd.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
+                    prd.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                     Dim Pt2 As Parseur.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
                     XDest.Text = Pt2.X.ToString
                     YDest.Text = Pt2.Y.ToString
-                ElseIf mCC.Carte.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre Then
+                ElseIf mCC.Carte.Projection.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                     XDest.Text = Pt.X.ToString
                     YDest.Text = Pt.Y.ToString
                 Else
@@ -217,6 +249,71 @@ Partial Public Class DessinImagesRasters
 
     Private Sub PCarte_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Me.mCC.AfficheDonnesPanel(Me.mCC.Carte, e.X, e.Y)
+    End Sub
+
+    ''' <summary>
+    ''' A click on the image sets the image point of the pair being defined.
+    ''' </summary>
+    Private Sub P_SetCoordonnees(ByVal Pt As System.Drawing.Point) Handles P.SetCoordonnees
+        If mImage Is Nothing Then Exit Sub
+        PtEnCours = New PointF(Pt.X, Pt.Y)
+        P.PtEnCours = PtEnCours
+        XOri.Text = Pt.X.ToString
+        YOri.Text = Pt.Y.ToString
+        P.Invalidate()
+        If Me.msg.Checked Then
+            If PtRefEnCours IsNot Nothing AndAlso PtRefEnCours.X <> 0 And PtRefEnCours.Y <> 0 Then
+                MsgBox("Vous pouvez désormais ajouter le point à la liste des points de référence.", MsgBoxStyle.Information, "Géoréférencement")
+            Else
+                MsgBox("Vous devez maintenant définir un point de correspondance sur la carte.", MsgBoxStyle.Information, "Géoréférencement")
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The image point and the map point defined are added as a pair, and a new pair can start.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If PtEnCours.X = 0 Or PtEnCours.Y = 0 Or PtRefEnCours Is Nothing Then
+            MsgBox("Vous devez définir un point sur l'image et son point de correspondance sur la carte, réessayez.", MsgBoxStyle.Information, "Géoréférencement")
+            Exit Sub
+        End If
+        mPts.Add(PtEnCours)
+        mPtsRef.Add(PtRefEnCours.Clone)
+        PtEnCours = New PointF
+        P.PtEnCours = PtEnCours
+        PtRefEnCours = Nothing
+        P.Invalidate()
+        mCC.Picture.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the last pair from both lists.
+    ''' </summary>
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        If mPts.Count = 0 Then Exit Sub
+        mPts.RemoveAt(mPts.Count - 1)
+        mPtsRef.RemoveAt(mPtsRef.Count - 1)
+        P.Invalidate()
+        mCC.Picture.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The point list, where pairs can be deleted; on OK the lists take its content.
+    ''' </summary>
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+        Dim L As New ListePoints(mPts, mPtsRef)
+        If L.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+            mPts.Clear()
+            mPts.AddRange(L.mPts)
+            mPtsRef.Clear()
+            For i As Integer = 0 To L.mPtsRef.Count - 1
+                mPtsRef.Add(L.mPtsRef(i))
+            Next
+            P.Invalidate()
+            mCC.Picture.Invalidate()
+        End If
+        L.Close()
     End Sub
 
     Private Sub P_ChangeCoordonnees(ByVal Pt As System.Drawing.Point) Handles P.ChangeCoordonnees
@@ -259,7 +356,7 @@ Partial Public Class DessinImagesRasters
     End Sub
 
     Function CreeMIRFile(ByVal Path As String)
-        Dim FileName As String = Path.Substring(Path.LastIndexOf("\") + 1)
+        Dim FileName As String = IO.Path.GetFileName(Path)
         ' The reference file sits beside the image with the extension replaced by .mir, and it is
         ' overwritten if present.
         Dim f As New IO.FileStream(Path.Substring(0, Path.LastIndexOf(".")) & ".mir", IO.FileMode.Create)
@@ -332,7 +429,7 @@ Partial Public Class DessinImagesRasters
                     Dim Pt2 As New PointF(x, y)
                     Dim Pt As New Parseur.GeoProjections.MyTriPoint(Pt2)
                     Dim pr As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-                    pr.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LongLat_Degre
+                    pr.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                     Dim prd As Parseur.GeoProjections.IProjection = mCC.Carte.Projection
                     Dim Ptd As Parseur.GeoProjections.MyTriPoint = Pt.GetTransfromProjection(pr, prd)
                     ' A transformed point with a zero coordinate is not kept, and the previous
@@ -483,7 +580,7 @@ Partial Public Class DessinImagesRasters
     End Function
 
     Function CreeMIRFile(ByVal Path As String, ByVal i As Integer, ByVal j As Integer)
-        Dim FileName As String = Path.Substring(Path.LastIndexOf("\") + 1)
+        Dim FileName As String = IO.Path.GetFileName(Path)
 
         Dim BRef As RectangleF = Me.GetBounds()
         Dim Pas As SizeF = Me.GetPasXY()

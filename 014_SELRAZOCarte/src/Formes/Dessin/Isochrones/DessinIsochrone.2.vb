@@ -18,7 +18,6 @@ Public Class DessinIsochrone
     Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
 
 #Region "Déclarations"
-    Dim oC As SELRAZO.Carte.Base.MyCartes
     Friend mIso As SELRAZO.Carte.Couches.Isochrones.MyIsochrone
     Dim IsLock As Boolean = True
 #End Region

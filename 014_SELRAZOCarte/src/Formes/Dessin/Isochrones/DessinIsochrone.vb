@@ -16,6 +16,7 @@ Public Class DessinIsochrone
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
     Friend mIso As MyIsochrone 'Couche sur lequel on travaille
+    Dim oC As SELRAZO.Carte.Base.MyCartes
 
     Private IsLock As Boolean = True
 

@@ -35,12 +35,12 @@ Public Class PointsVersCercles
         For i As Integer = 0 To Vars.Count - 1
             ' Only non-string variables can give a radius. The first one is preselected, and the
             ' box stays empty if there are none.
-            If Not Vars.Item2(i).mType = Parseur.GeneralVariable.ModaliteVariable.String Then
+            If Not Vars(i).mType = Parseur.MyVariable.TypeDeVariable.C Then
                 If Not Add Then
-                    VVPoids = Vars.Item2(i).Nom
+                    VVPoids = Vars(i).Nom
                     Add = True
                 End If
-                VPoids.Items.Add(Vars.Item2(i).Nom)
+                VPoids.Items.Add(Vars(i).Nom)
             End If
         Next
         If Not VVPoids = "" Then VPoids.Text = VVPoids

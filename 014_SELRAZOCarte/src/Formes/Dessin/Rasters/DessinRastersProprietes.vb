@@ -73,7 +73,7 @@ Public Class DessinRastersProprietes
         Dim b As New Bitmap(mRaster.ImageFile.FullName)
         ' This local oP hides the parent field here; the ReinitProprietes call below still reaches
         ' the field.
-        Dim oP As New ChoixCouleurTransparent(b, PTrans.BackColor)
+        Dim oP As New Selrazo.Utilities.Formes.Proprietes.ChoixCouleurTransparent(b, PTrans.BackColor)
         If oP.ShowDialog <> DialogResult.None Then
             PTrans.BackColor = oP.P.BackColor
         End If
