@@ -508,7 +508,7 @@ Public Class MyFlecheNord
 
         Dim P As PointF
 
-        dist = MyIntersection.Distance(Position, Pt)
+        dist = Base.MyIntersection.Distance(Position, Pt)
 
         Ratio = dist / Hauteur
 

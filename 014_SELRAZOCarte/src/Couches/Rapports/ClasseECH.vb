@@ -192,17 +192,17 @@ Namespace Couches.Rapports
             ' Uniforme, Gumbel and Cauchy ignore mP1 and mP2; a law without a case leaves 0 in its
             ' slot.
             Select Case mLoi
-                Case Selrazo.Stat.NomLoiProba.Uniforme
+                Case Selrazo.Stat.NomLoiProba.UNIF
                     Stat.TVal(i) = RanUni()
                 Case Selrazo.Stat.NomLoiProba.Normale
                     Stat.TVal(i) = RanNor(mP1, mP2)
-                Case Selrazo.Stat.NomLoiProba.Student
+                Case Selrazo.Stat.NomLoiProba.T
                     Stat.TVal(i) = RanT(mP1)
-                Case Selrazo.Stat.NomLoiProba.Fisher
+                Case Selrazo.Stat.NomLoiProba.F
                     Stat.TVal(i) = RanF(mP1, mP2)
                 Case Selrazo.Stat.NomLoiProba.Khi2
                     Stat.TVal(i) = RanKhi2(mP1)
-                Case Selrazo.Stat.NomLoiProba.Exponentielle
+                Case Selrazo.Stat.NomLoiProba.EXPO
                     Stat.TVal(i) = RanExpo(mP1)
                 Case Selrazo.Stat.NomLoiProba.LogNormale
                     Stat.TVal(i) = RanLogNor(mP1, mP2)
@@ -218,11 +218,11 @@ Namespace Couches.Rapports
                     Stat.TVal(i) = RanGamma(mP1)
                 Case Selrazo.Stat.NomLoiProba.Cauchy
                     Stat.TVal(i) = RanCauchy()
-                Case Selrazo.Stat.NomLoiProba.Uniforme_Disc
+                Case Selrazo.Stat.NomLoiProba.UNID
                     Stat.TVal(i) = RanUnid(mP1)
-                Case Selrazo.Stat.NomLoiProba.Bernouilli_Disc
+                Case Selrazo.Stat.NomLoiProba.BERNOUILLI
                     Stat.TVal(i) = RanBernouilli(mP1)
-                Case Selrazo.Stat.NomLoiProba.Binomiale_Disc
+                Case Selrazo.Stat.NomLoiProba.BINOMIALE
                     Stat.TVal(i) = RanBinom(mP1, mP2)
 
             End Select
@@ -237,8 +237,8 @@ Namespace Couches.Rapports
         RepartitionEchantillon()
         Histogramme(mNbCl)
         Noyau()
-        VBGraph(TypeGraphEchantillon.Repartition, New Size(200, 200), New MyRapportBoxPlot.MyParamGraph)
-        VBGraph(TypeGraphEchantillon.BoiteMoustache, New Size(200, 200), New MyRapportBoxPlot.MyParamGraph)
+        VBGraph(TypeGraphEchantillon.Fonction_De_Répartition, New Size(200, 200), New MyRapportBoxPlot.MyParamGraph)
+        VBGraph(TypeGraphEchantillon.Boite_a_Moustaches, New Size(200, 200), New MyRapportBoxPlot.MyParamGraph)
         VBGraph(TypeGraphEchantillon.Histogramme, New Size(200, 200), New MyRapportBoxPlot.MyParamGraph)
     End Sub
     Sub TriDouble(ByRef U() As Double)
@@ -298,8 +298,8 @@ Namespace Couches.Rapports
         If Stat.TVal(mN - 1) > mMoy + 3 * Sqrt(mVar) Then mFin = mMoy + 3 * Sqrt(mVar)
         ' For Fisher the upper bound becomes median + 3 × median, whatever the standard-deviation
         ' clip gave. A median of 1.2 gives mFin = 4.8.
-        If mLoi = NomLoiProba.Fisher Then mFin = Quartile(Stat.TVal, 0.5) + 3 * Stats.Quartile(Stat.TVal, 0.5)
-        If mLoi = NomLoiProba.Student Or mLoi = NomLoiProba.Normale Then
+        If mLoi = NomLoiProba.F Then mFin = Quartile(Stat.TVal, 0.5) + 3 * Stats.Quartile(Stat.TVal, 0.5)
+        If mLoi = NomLoiProba.T Or mLoi = NomLoiProba.Normale Then
             ' For Student and Normale the bounds are clipped further, on each side separately:
             ' mDeb to at least mean − 3 × (Q2 − Q1), mFin to at most mean + 3 × (Q3 − Q2).
             If mDeb < mMoy - 3 * (Stats.Quartile(Stat.TVal, 0.5) - Stats.Quartile(Stat.TVal, 0.25)) Then mDeb = mMoy - 3 * (Stats.Quartile(Stat.TVal, 0.5) - Stats.Quartile(Stat.TVal, 0.25))
@@ -458,9 +458,9 @@ Namespace Couches.Rapports
 
         Select Case mLoi
             ' Closed-form distribution for these laws. Laws not listed here return 0.
-            Case Selrazo.Stat.NomLoiProba.Uniforme, Selrazo.Stat.NomLoiProba.Exponentielle, Selrazo.Stat.NomLoiProba.Gumbel, Selrazo.Stat.NomLoiProba.Normale, Selrazo.Stat.NomLoiProba.Weibull, Selrazo.Stat.NomLoiProba.Cauchy
+            Case Selrazo.Stat.NomLoiProba.UNIF, Selrazo.Stat.NomLoiProba.EXPO, Selrazo.Stat.NomLoiProba.Gumbel, Selrazo.Stat.NomLoiProba.Normale, Selrazo.Stat.NomLoiProba.Weibull, Selrazo.Stat.NomLoiProba.Cauchy
                 Res = FonctionsDeRépart(xi, mLoi, mP1, mP2)
-            Case Selrazo.Stat.NomLoiProba.Binomiale_Disc
+            Case Selrazo.Stat.NomLoiProba.BINOMIALE
                 ' For the binomial, a value below mP1 is taken from its mirror about mP1, 2·mP1 −
                 ' xi.
                 If xi >= Val(mP1) Then
@@ -468,9 +468,9 @@ Namespace Couches.Rapports
                 Else
                     Res = (1 - ProbN(2 * mP1 - xi, mP1, mP2))
                 End If
-            Case Selrazo.Stat.NomLoiProba.Fisher
+            Case Selrazo.Stat.NomLoiProba.F
                 Res = (ProbF(xi, mP1, mP2))
-            Case Selrazo.Stat.NomLoiProba.Student
+            Case Selrazo.Stat.NomLoiProba.T
                 ' For Student, negative arguments use the symmetry about 0.
                 If xi >= 0 Then
 
@@ -489,14 +489,14 @@ Namespace Couches.Rapports
         GrTyp = GTyp
         ' Any exception while drawing returns Nothing instead of a bitmap, as does an unknown
         ' chart type.
-        If GTyp = TypeGraphEchantillon.Repartition Then
+        If GTyp = TypeGraphEchantillon.Fonction_De_Répartition Then
             Try
                 Return GraphRepart(S, GrParams)
             Catch ex As Exception
                 Return Nothing
             End Try
 
-        ElseIf GTyp = TypeGraphEchantillon.BoiteMoustache Then
+        ElseIf GTyp = TypeGraphEchantillon.Boite_a_Moustaches Then
             Try
                 Return BoiteaMoustache(S, GrParams)
             Catch ex As Exception
@@ -628,7 +628,7 @@ Namespace Couches.Rapports
         mFin = Stat.TVal(mN - 1)
         If Stat.TVal(mN - 1) > mMoy + 3 * Sqrt(mVar) Then mFin = mMoy + 3 * Sqrt(mVar)
         ' Same Fisher rule as in Histogramme: the upper bound is four times the sample median.
-        If mLoi = NomLoiProba.Fisher Then mFin = Stats.Quartile(Stat.TVal, 0.5) + 3 * Quartile(Stat.TVal, 0.5)
+        If mLoi = NomLoiProba.F Then mFin = Stats.Quartile(Stat.TVal, 0.5) + 3 * Quartile(Stat.TVal, 0.5)
         MyGr.Clear()
         C = New MyCadre(MyGr, GrParams.Cadre)
         MyGr.Cadre(C)
@@ -691,7 +691,7 @@ Namespace Couches.Rapports
         Dim z As ArrayList
         Dim Bar As MyBarre
         Dim L As MyLigne
-        Dim Po As MyPoint
+        Dim Po As Graph.MyPoint
         Dim Bm As Bitmap
         Dim CA As MyCadre
         Dim V1, V2 As Single
@@ -855,7 +855,7 @@ Namespace Couches.Rapports
         L.mSeries.mSeries.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", z))
 
         MyGr.AddItem(L)
-        Po = New MyPoint
+        Po = New Graph.MyPoint
         X.Clear()
         z.Clear()
         If GrParams.IsVerticaleBox Then
@@ -886,7 +886,7 @@ Namespace Couches.Rapports
         Po.Groupe = 1
         Po.Puce.Bounds = New Rectangle(-5, -5, 10, 10)
 
-        Po.Puce.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Losange
+        Po.Puce.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Diamant
 
         Po.mSeries.Clear()
         Po.mSeries.mX = New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", X)
@@ -894,20 +894,20 @@ Namespace Couches.Rapports
         MyGr.AddItem(Po)
         If GrParams.IsText Then
             If GrParams.IsVerticaleBox = True Then
-                MyGr.AddLabel(0, q(2), "Q2= " & Format(q(2), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(0, q(1), "Q1= " & Format(q(1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(0, q(3), "Q3= " & Format(q(3), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
+                MyGr.AddLabel(0, q(2), "Q2= " & Format(q(2), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(0, q(1), "Q1= " & Format(q(1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(0, q(3), "Q3= " & Format(q(3), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
                 ' The Max and Min labels show the true extremes but sit at V2 and V1, which may be
                 ' clipped.
-                MyGr.AddLabel(0, V2, "Max= " & Format(Stat.TVal(mN - 1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(0, V1, "Min= " & Format(Stat.TVal(0), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
+                MyGr.AddLabel(0, V2, "Max= " & Format(Stat.TVal(mN - 1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(0, V1, "Min= " & Format(Stat.TVal(0), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
             Else
-                MyGr.AddLabel(q(2), 0, "Q2= " & Format(q(2), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
+                MyGr.AddLabel(q(2), 0, "Q2= " & Format(q(2), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
 
-                MyGr.AddLabel(q(1), 0, "Q1= " & Format(q(1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(q(3), 0, "Q3= " & Format(q(3), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(V2, 0, "Max= " & Format(Stat.TVal(mN - 1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
-                MyGr.AddLabel(V1, 0, "Min= " & Format(Stat.TVal(0), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F)
+                MyGr.AddLabel(q(1), 0, "Q1= " & Format(q(1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(q(3), 0, "Q3= " & Format(q(3), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(V2, 0, "Max= " & Format(Stat.TVal(mN - 1), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
+                MyGr.AddLabel(V1, 0, "Min= " & Format(Stat.TVal(0), GrParams.FormatValeur), "", GrParams.CouleurPolice, 1, GrParams.F, Color.Transparent, 0)
 
             End If
         End If
@@ -932,7 +932,7 @@ Namespace Couches.Rapports
                 If IsNumeric(S) Then
                     Dim Valeur As Double = CDbl(S)
                     MyGr.AxeY(0, Valeur)
-                    If GRParams.IsText Then MyGr.AddLabel(CSng(Valeur), 0, Format(Valeur, GRParams.FormatValeur), "", GRParams.CouleurPolice, 2, GRParams.F.Name, GRParams.F.Size, CShort(GRParams.F.Bold), CShort(GRParams.F.Italic))
+                    If GRParams.IsText Then MyGr.AddLabel(CSng(Valeur), 0, Format(Valeur, GRParams.FormatValeur), "", GRParams.CouleurPolice, 2, GRParams.F.Name, GRParams.F.Size, CShort(GRParams.F.Bold), CShort(GRParams.F.Italic), Color.Transparent, 0)
                 End If
             End If
         Next
@@ -950,7 +950,7 @@ Namespace Couches.Rapports
         Sp.Bord.Color1 = Color.Orange
         Sp.mBack.Interieur.IsBack = False
         Sp.Tension = 0.5
-        Sp.TypeCourbe = MySpline.TypeDeCourbeEnum.CosSin
+        Sp.TypeCourbe = MySpline.TypeDeCourbeEnum.Courbe
         Sp.mIsSchema = False
         Sp.mIsPoint = False
         X = New ArrayList

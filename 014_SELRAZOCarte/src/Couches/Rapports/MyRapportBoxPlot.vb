@@ -299,6 +299,20 @@ Namespace Couches.Rapports
         End Class
         Public mParams As MyParamGraph
 
+        ''' <summary>
+        ''' Each chart starts at 200 x 200, the size ClasseECH draws its own charts at.
+        ''' </summary>
+        Public Sub New()
+            mParams = New MyParamGraph
+            SizeHisto = New Size(200, 200)
+            SizeRepart = New Size(200, 200)
+            SizeMoustache = New Size(200, 200)
+        End Sub
+        Public Sub New(ByVal S As MyStat, ByVal Redessine As Boolean)
+            Me.New()
+            SetStat(S, Redessine)
+        End Sub
+
 
         ''' <summary>
         ''' Pass Redessine = False to swap the sample without rebuilding the images, for example
@@ -348,10 +362,10 @@ Namespace Couches.Rapports
         ''' </summary>
         Public Sub Draw(ByVal g As Graphics, ByVal Center As Point, ByVal GrType As Selrazo.Stat.TypeGraphEchantillon)
             Select Case GrType
-                Case Selrazo.Stat.TypeGraphEchantillon.Moustache
+                Case Selrazo.Stat.TypeGraphEchantillon.Boite_a_Moustaches
 
                     DrawMoustache(g, Center)
-                Case Selrazo.Stat.TypeGraphEchantillon.Repartition
+                Case Selrazo.Stat.TypeGraphEchantillon.Fonction_De_Répartition
 
                     DrawRepart(g, Center)
                 Case Selrazo.Stat.TypeGraphEchantillon.Histogramme
@@ -412,8 +426,8 @@ Namespace Couches.Rapports
                 CLE.RefaitRepart()
 
                 mBMPHisto = CLE.VBGraph(Selrazo.Stat.TypeGraphEchantillon.Histogramme, SizeHisto, mParams)
-                mBMPRepart = CLE.VBGraph(Selrazo.Stat.TypeGraphEchantillon.Repartition, SizeRepart, mParams)
-                mBMPMoustache = CLE.VBGraph(Selrazo.Stat.TypeGraphEchantillon.Moustache, SizeMoustache, mParams)
+                mBMPRepart = CLE.VBGraph(Selrazo.Stat.TypeGraphEchantillon.Fonction_De_Répartition, SizeRepart, mParams)
+                mBMPMoustache = CLE.VBGraph(Selrazo.Stat.TypeGraphEchantillon.Boite_a_Moustaches, SizeMoustache, mParams)
 
             End If
         End Sub

@@ -256,11 +256,11 @@ Namespace Couches.Rapports
 
                 Dim TaSELRAZO As New MyTable
                 TaSELRAZO.Fichier = Fichier
-                Dim VsI As MyVariables = TaSELRAZO.VariablesAttributs
+                Dim VsI As Parseur.MyVariables = TaSELRAZO.VariablesAttributs
 
                 If VsI.VariableExiste(Var) Then
-                    V = DirectCast(VsI.Variable(Var).Clone, MyVariable)
-                    If MyVariable.IsTypeNumeric(V.mType) Then
+                    V = DirectCast(VsI.Variable(Var).Clone, Parseur.MyVariable)
+                    If Parseur.MyVariable.IsTypeNumeric(V.mType) Then
 
                         VarIndex = VsI.IndiceVariable(V.Nom)
                         ' Stat is emptied only once the column is found and is numeric. A missing
@@ -324,7 +324,7 @@ Namespace Couches.Rapports
             ' becomes "(3)" on the first row and "3" on the next.
             If FiltreValue.StartsWith("(") And FiltreValue.EndsWith(")") Then FiltreValue = FiltreValue.Substring(1, FiltreValue.Length - 2)
 
-            Dim V As MyVariables = TaSELRAZO.VariablesAttributs
+            Dim V As Parseur.MyVariables = TaSELRAZO.VariablesAttributs
 
             If V.VariableExiste(FiltreVar) Then ' si c'est une variable
 
@@ -332,9 +332,9 @@ Namespace Couches.Rapports
                 V.SetValues(St)
                 Dim iV As Integer = V.IndiceVariable(FiltreVar)
                 Dim ValV As Object = St(iV)
-                Dim F As MyVariable = V.Variable(FiltreVar)
+                Dim F As Parseur.MyVariable = V.Variable(FiltreVar)
                 Dim ValF As Object
-                If F.mType = MyVariable.TypeDeVariable.C Then
+                If F.mType = Parseur.MyVariable.TypeDeVariable.C Then
                     ValF = FiltreValue
                 Else
                     If FiltreOp.ToUpper <> "IN" Then
@@ -370,7 +370,7 @@ Namespace Couches.Rapports
                         ' The list is split on commas before dots are turned into commas, so
                         ' decimals in an IN list are written with dots: "1.5,2" gives 1.5 and 2.
                         Dim St2() As String = FiltreValue.Split(",")
-                        If F.mType = MyVariable.TypeDeVariable.C Then
+                        If F.mType = Parseur.MyVariable.TypeDeVariable.C Then
                             ' Text values must match exactly. A space after a comma stays in the
                             ' element, so "a, b" matches "a" and " b".
                             For I As Integer = 0 To St2.Length - 1
@@ -446,9 +446,9 @@ Namespace Couches.Rapports
                 Vs.SetValues(St)
                 Dim iV As Integer = Vs.IndiceVariable(FiltreVar)
                 Dim ValV As Object = St(iV)
-                Dim F As MyVariable = Vs.Variable(FiltreVar)
+                Dim F As Parseur.MyVariable = Vs.Variable(FiltreVar)
                 Dim ValF As Object
-                If F.mType = MyVariable.TypeDeVariable.C Then
+                If F.mType = Parseur.MyVariable.TypeDeVariable.C Then
                     ValF = FiltreValue
                 Else
                     If FiltreOp.ToUpper <> "IN" Then
@@ -476,7 +476,7 @@ Namespace Couches.Rapports
                         If ValV <> ValF Then Return True
                     Case "IN"
                         Dim St2() As String = FiltreValue.Split(",")
-                        If F.mType = MyVariable.TypeDeVariable.C Then
+                        If F.mType = Parseur.MyVariable.TypeDeVariable.C Then
                             For I As Integer = 0 To St2.Length - 1
                                 ValF = St2(I)
                                 If ValV = ValF Then Return True
@@ -566,9 +566,9 @@ Namespace Couches.Rapports
         ''' </summary>
         Public Sub DrawGraphs(ByVal g As Graphics, ByVal Center As Point)
             If mGraphs IsNot Nothing Then
-                If IsHisto Then mGraphs.Draw(g, Center, TypeGraphEchantillon.Histo)
-                If IsRepart Then mGraphs.Draw(g, Center, TypeGraphEchantillon.Repart)
-                If IsMoustache Then mGraphs.Draw(g, Center, TypeGraphEchantillon.BoxPlot)
+                If IsHisto Then mGraphs.Draw(g, Center, TypeGraphEchantillon.Histogramme)
+                If IsRepart Then mGraphs.Draw(g, Center, TypeGraphEchantillon.Fonction_De_Répartition)
+                If IsMoustache Then mGraphs.Draw(g, Center, TypeGraphEchantillon.Boite_a_Moustaches)
             End If
         End Sub
 
@@ -620,7 +620,7 @@ Namespace Couches.Rapports
             R.Fichier = Me.Fichier
             R.VarIndex = Me.VarIndex
             R.Var = Me.Var
-            If V IsNot Nothing Then R.V = DirectCast(V.Clone, MyVariable)
+            If V IsNot Nothing Then R.V = DirectCast(V.Clone, Parseur.MyVariable)
             R.mBackground = Me.mBackground
             R.Stat = Me.Stat.Clone
             R.Position = Me.Position
@@ -785,6 +785,41 @@ Namespace Couches.Rapports
             Public mBack As MyBackground
 #End Region
 
+            Public Sub New()
+                F = New Font("Arial", 8)
+                ColNom = Color.Black
+                mBack = New MyBackground
+            End Sub
+
+            ''' <summary>
+            ''' Texte is expanded from MacroTexte on every paint. Bounds takes the measured text
+            ''' size, placed around the anchor as mTypPositionRelative says, then the background,
+            ''' its border and the text are drawn.
+            ''' </summary>
+            Public Sub Draw(ByVal g As Graphics, ByVal Center As Point, ByVal oRs As MyRapportStatistique)
+                Texte = GetTexte(MacroTexte, oRs)
+                If Texte Is Nothing Then Exit Sub
+                Dim S As Size = Size.Ceiling(g.MeasureString(Texte, F))
+                Select Case mTypPositionRelative
+                    Case TypePositionRelative.TopLeft
+                        Bounds = New Rectangle(0, 0, S.Width, S.Height)
+                    Case TypePositionRelative.TopRight
+                        Bounds = New Rectangle(-S.Width, 0, S.Width, S.Height)
+                    Case TypePositionRelative.Top
+                        Bounds = New Rectangle(-S.Width \ 2, 0, S.Width, S.Height)
+                    Case Else
+                        Bounds = New Rectangle(-S.Width \ 2, -S.Height \ 2, S.Width, S.Height)
+                End Select
+                Dim R As Rectangle = GetBounds(Center)
+                mBack.Interieur.DrawRectangle(g, R)
+                mBack.Bord.DrawRectangle(g, R)
+                Using B As New SolidBrush(ColNom), SF As New StringFormat
+                    SF.Alignment = Aligne
+                    g.DrawString(Texte, F, B, R, SF)
+                End Using
+            End Sub
+
+
 
             Public Sub SetProprietesTo(ByRef R As MyItem)
                 R.MacroTexte = Me.MacroTexte
@@ -813,7 +848,7 @@ Namespace Couches.Rapports
                 St &= " Texte = '" & MyCodeFonctions.SetEchappement(MacroTexte) & "'"
                 ' Only a named colour is written, so a custom colour comes back as the nearest
                 ' named one when the script is replayed.
-                St &= " TextColor = " & MyColor.GetNearestNamedColor(ColNom).Name
+                St &= " TextColor = " & Base.MyColor.GetNearestNamedColor(ColNom).Name
                 St &= " NomPolice = '" & F.Name & "'"
                 St &= " TaillePolice = " & F.Size.ToString
                 St &= " StylePolice = " & F.Style.ToString

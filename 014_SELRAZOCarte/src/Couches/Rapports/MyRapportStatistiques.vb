@@ -12,6 +12,7 @@ Namespace Couches.Rapports
         ''' <summary>
         ''' Not serialized. After deserialization it stays Nothing until SetParentCarte is called.
         ''' </summary>
+        <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
         <NonSerialized()> <NonSerialisable()> Public oIR As IRapportable
 
         Public Sub New()

@@ -495,7 +495,7 @@ Partial Public Class MyDijkstra
                 ' In all-points mode the weight is the straight length between the segment's two
                 ' coordinates, ignoring the table columns.
                 Dim D As Double
-                D = MyIntersection.Distance(CoordA, CoordB)
+                D = Base.MyIntersection.Distance(CoordA, CoordB)
                 ' The length is passed as both X and Y of a point because the conversion routines
                 ' take points. X then carries the length, converted from the map's unit into
                 ' metres.

@@ -479,7 +479,7 @@ Namespace Formats.Externes
             For i As Integer = 0 To Numparts - 1
                 TabParts(i) = BitConverter.ToInt32(B, 44 + 4 * i)
             Next
-            Dim lePoly As MyPoints = New MyPoints()
+            Dim lePoly As Base.MyPoints = New Base.MyPoints()
             Dim Numid As Integer = 0
             Dim Index As Integer = 0
             ' Me.Index holds the byte offset of the first point, while the local Index counts
@@ -499,7 +499,7 @@ Namespace Formats.Externes
                 Dim Y As Double = BitConverter.ToDouble(B, Me.Index + 8 + i * 16)
                 lePoly(Index.ToString()).AddPoint(X, Y, False)
             Next
-            For Each pt As MyPoint In lePoly
+            For Each pt As Base.MyPoint In lePoly
                 pt.CalculCentre()
             Next
             Me.Index = Me.Index + NumPoints * 16
@@ -518,7 +518,7 @@ Namespace Formats.Externes
                 TabParts(i) = BitConverter.ToInt32(B, 44 + 4 * i)
             Next
             Dim Numid As Integer = 0
-            Dim lePoly As MyPoints = New MyPoints()
+            Dim lePoly As Base.MyPoints = New Base.MyPoints()
             Dim Index As Integer = 0
             Me.Index = 44 + Numparts * 4
             For i As Integer = 0 To NumPoints - 1
@@ -531,7 +531,7 @@ Namespace Formats.Externes
                 Dim Y As Double = BitConverter.ToDouble(B, Me.Index + 8 + i * 16)
                 lePoly(Index.ToString()).AddPoint(X, Y, False)
             Next
-            For Each pt As MyPoint In lePoly
+            For Each pt As Base.MyPoint In lePoly
                 pt.CalculCentre()
             Next
             MSH.WritePts(lePoly)

@@ -509,7 +509,7 @@ Partial Public Class MyMSH
         Dim I As Integer, VI As Integer
         Dim NOV1 As Integer ' On utilise NOV1 pour le nombre de pts dans le trou ;)
         Dim V As Double, V2 As Double
-        Dim Pt As MyPoint
+        Dim Pt As Base.MyPoint
         Dim Nb As Integer
         Dim VT1 As Integer = BitConverter.ToInt32(B, Pos + 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, Pos + 40) '20
@@ -1175,7 +1175,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1238,7 +1238,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1261,7 +1261,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1330,7 +1330,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1350,7 +1350,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double, V3 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1418,7 +1418,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1566,7 +1566,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1617,7 +1617,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1843,7 +1843,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Carte
                 Dim C As Selrazo.Carte.Base.MyCartes = IA
                 Dim CE As MyCarte
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim V0 As Integer
                 Dim Pt As MyTriPoint
@@ -1869,7 +1869,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Polygone
                 Dim C As Selrazo.Carte.Couches.MyPolygones = IA
                 Dim CE As Selrazo.Carte.Couches.MyPolygone
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim Pt As MyTriPoint
 
