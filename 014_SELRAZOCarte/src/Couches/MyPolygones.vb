@@ -3,7 +3,7 @@ Public Class MyPolygones
     Inherits MyCoucheFactory
     Implements Base.Divers.ICalque, Base.Divers.IDrawable
 
-    Private IsRecreerSelrazo As Boolean = False
+    Public IsRecreerSelrazo As Boolean = False
 
     ''' <summary>
     ''' A new layer starts with a 2-pixel black border.

@@ -11,7 +11,7 @@ Namespace Couches.Isochrones
     Inherits CollectionBase
     Implements ICloneable, IDisposable, ISerializable
 
-    <NonSerialized()> <NonSerialisable()> Private oC As MyCartes
+    <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
 
     Public Sub New()
     End Sub

@@ -78,7 +78,12 @@ Public Class DiagrammeVSUP
         If Me.IA.Variables Is Nothing Then Exit Sub
         Dim mVars As MyVariables = Me.IA.Variables.GetVarsSupPotentielles
         If mVars.Count = 0 Then Exit Sub
-        Me.MyListe.Open(mVars)
+        ' The check list shows the parser's variable collection; the layer's variables are its items.
+        Dim L As New Parseur.MyVariables
+        For i As Integer = 0 To mVars.Count - 1
+            L.Add(mVars(i))
+        Next
+        Me.MyListe.Open(L)
         For i As Integer = 0 To mVars.Count - 1
             ' If any supplementary variable has free positioning, the box is checked. This raises
             ' IsPositionLibre_CheckedChanged, which then sets free positioning on every variable
@@ -285,7 +290,7 @@ Public Class DiagrammeVSUP
                             Me.IA.Graphs.Vars(i).mBack = mSchma(i)
                         End If
                     End If
-                    Me.IA.Graphs(Me.IA.Graphs.Vars(i).Nom).Var.Valeur = maxi.ToString
+                    Me.IA.Graphs.Item(Me.IA.Graphs.Vars(i).Nom).Var.Valeur = maxi.ToString
                 End If
             Next
         Next

@@ -209,6 +209,32 @@ Namespace Formes.Dessin.Images
 
 #Region "FORMS - Ajoute les Handles uniquement lorsque le controle est ouvert"
 
+		''' <summary>
+		''' The map keeps painting (it draws the image being edited) while its mouse and keys go to
+		''' this window.
+		''' </summary>
+		Private Sub SetHandlers()
+			If IsHandled Or mCC Is Nothing Then Exit Sub
+			mCC.RemoveHandlers()
+			AddHandler mCC.P.Paint, AddressOf mCC.P_Paint
+			AddHandler mCC.P.MouseDown, AddressOf P_MouseDown
+			AddHandler mCC.P.MouseUp, AddressOf P_MouseUp
+			AddHandler mCC.P.MouseMove, AddressOf P_MouseMove
+			AddHandler mCC.KeyUp, AddressOf CartesControl_KeyUp
+			IsHandled = True
+		End Sub
+
+		Private Sub RemoveHandlers()
+			If Not IsHandled Then Exit Sub
+			RemoveHandler mCC.P.Paint, AddressOf mCC.P_Paint
+			RemoveHandler mCC.P.MouseDown, AddressOf P_MouseDown
+			RemoveHandler mCC.P.MouseUp, AddressOf P_MouseUp
+			RemoveHandler mCC.P.MouseMove, AddressOf P_MouseMove
+			RemoveHandler mCC.KeyUp, AddressOf CartesControl_KeyUp
+			mCC.SetHandlers()
+			IsHandled = False
+		End Sub
+
 		' Supprimé par MDICartes car vérifie s'il y a un formulaire ouvert
 		Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 			If IsNewCarte = True Then Exit Sub
@@ -363,6 +389,23 @@ Namespace Formes.Dessin.Images
 				DefinitionDeplacementIMAGEFin()
 			End Try
 		End Function
+
+		''' <summary>
+		''' A click on an image starts its edit: a copy (mCC.onImage) follows the mouse, and the
+		''' handle under the pointer, a corner or the centre, says whether it is resized or moved.
+		''' </summary>
+		Public Sub DefinitionDeplacementIMAGEDebut(ByVal x As Integer, ByVal y As Integer)
+			If IsNewCarte = True Then Exit Sub
+			Dim Im As Carte.Couches.Images.MyImage = mImages.GetImage(x, y)
+			If Im Is Nothing Then Exit Sub
+			If mCC.onImage IsNot Nothing AndAlso mCC.onImage.Calque <> Im.Calque Then TermineDeplacementIMAGE()
+			If mCC.onImage Is Nothing Then
+				mCC.onImage = CType(Im.Clone, Carte.Couches.Images.MyImage)
+				Mode = ModeEnum.ModifieImage
+			End If
+			Fonctions.mModeIMAGE = CType(IsOnBorderIMAGE(x, y), Fonctions.ModeDeplacementImage)
+			mCC.P.Invalidate()
+		End Sub
 
 		''' <summary>
 		''' Copies the dragged bounds into the stored image with the same Calque. Edit mode stays

@@ -44,6 +44,26 @@ Partial Public Class DessinRapportModeles
 
     End Sub
 
+    ''' <summary>
+    ''' The chosen model is loaded and drawn, on the sample U, into the preview bitmap mB.
+    ''' </summary>
+    Private Sub OuvreRapport()
+        If Not mSelRapp Is Nothing Then mSelRapp.Dispose()
+        mSelRapp = Nothing
+        If Not mB Is Nothing Then mB.Dispose()
+        mB = Nothing
+        Dim F As String = System.IO.Path.Combine(Rep.Text, ListeGR.Text & ".rapp")
+        If Not System.IO.File.Exists(F) Then Exit Sub
+        mSelRapp = Selrazo.Carte.Serialisation.MyOuverture.LoadRAPPORT(F)
+        If mSelRapp Is Nothing Then Exit Sub
+        mSelRapp.SetStat(U)
+        mSelRapp.Position = New Point(Dispo.Width \ 2, Dispo.Height \ 2)
+        mB = New System.Drawing.Bitmap(Dispo.Width, Dispo.Height)
+        Dim g As Graphics = Graphics.FromImage(mB)
+        mSelRapp.Draw(g)
+        g.Dispose()
+    End Sub
+
     Private Sub Dispo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Dispo.Paint
         If Not mB Is Nothing Then
             e.Graphics.DrawImage(mB, 0, 0)

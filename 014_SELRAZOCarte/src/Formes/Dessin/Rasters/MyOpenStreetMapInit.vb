@@ -44,7 +44,7 @@ Public Class MyOpenStreetMapInit
                                      typeFond = TileTypeEnum.MapQuestSatellite) Then
             If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey <> Me.ApiKey.Text Then
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.MapQuestApiKey = Me.ApiKey.Text
-                Configuration.MyCONFIG.Save()
+                Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
 
@@ -57,12 +57,12 @@ Public Class MyOpenStreetMapInit
             If Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID <> Me.ApiKey.Text Or Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode <> Me.ApiCode.Text Then
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID = Me.ApiKey.Text
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode = Me.ApiCode.Text
-                Configuration.MyCONFIG.Save()
+                Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
         ' This always runs, so the proxy fields written above are persisted even when no key
         ' changed.
-        Configuration.MyCONFIG.Save()
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         Me.DialogResult = DialogResult.OK
     End Sub
 
@@ -87,7 +87,7 @@ Public Class MyOpenStreetMapInit
         ' The settings are saved only if the test succeeds. On failure, CONFIG still holds the
         ' typed values until the application exits.
         If MyTelechargement.TestConnexionInternet(True) Then
-            Configuration.MyCONFIG.Save()
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         End If
     End Sub
 
