@@ -53,6 +53,18 @@ Partial Public Class DessinTraces
 
 #Region " Initialisation "
 
+    Public Sub New(ByVal CC As Selrazo.Carte.Base.Divers.ICarteControl)
+        InitializeComponent()
+        mCC = CC
+        mTraces = CC.Carte.TraceGPS
+        mSelIndex = -1
+        mBack = New MyInterieur
+        PuceSurvol = New Utilities.Dessin.MyPuce(True)
+        Puce3 = New Utilities.Dessin.MyPuce(True)
+        ' The redraw thread waits for Load to have run Init.
+        LockLoad = True
+    End Sub
+
     Private Sub DessinReseaux_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Init()
         LockLoad = False
@@ -135,16 +147,16 @@ Partial Public Class DessinTraces
             Else
                 Me.CadreBounds = New MyRectangleF(Me.P.Width * (1 - mRatio) / 2, -Me.P.Height * 0.05, Me.P.Width * mRatio, Me.P.Height)
             End If
-            Me.mCarte = mTrace.oC.GetCarteMercator(Me.OrigineBounds, mTrace.oC.Projection, mTileType)
+            Me.mCarte = mTrace.oParent.oC.GetCarteMercator(Me.OrigineBounds, mTrace.oParent.oC.Projection, mTileType)
 
         Else
             ' With no trace, the default bounds are converted from projection 1000 in radians to
             ' projection 1019 in metres before the frame is fitted.
             Dim mProjLB As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-            mProjLB.TypeCoord = IProjection.TypeCoordonnees.Radian
+            mProjLB.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Dim mProjWM2 As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
-            mProjWM2.TypeCoord = IProjection.TypeCoordonnees.Metrique
+            mProjWM2.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD
 
             Me.OrigineBounds = DefaultOrigineBounds.Clone.ToMyTripointArray.GetTransfromProjection(mProjLB, mProjWM2).Bounds
             Me.OrigineBoundsSaved = Me.OrigineBounds.Clone
@@ -206,6 +218,17 @@ Partial Public Class DessinTraces
             Return New PointF(mX, mY)
         End If
 
+    End Function
+    ''' <summary>
+    ''' Inverse of GetPTPBoxFromReelCoordonnees: the map point under pixel (x, y) of P, the drag
+    ''' offset included in Main mode.
+    ''' </summary>
+    Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint
+        Dim mPT As New Point(0, 0)
+        If Me.Mode = ModeEnum.Main AndAlso mPointP2.Equals(mPointP2_2) = False Then mPT = New Point(mPointP2_2.X - mPointP2.X, mPointP2_2.Y - mPointP2.Y)
+        Dim mX As Double = Me.mCarte.OrigineBounds.Left + (x - mPT.X - Me.CadreBounds.Left) * Me.mCarte.OrigineBounds.Width / Me.CadreBounds.Width
+        Dim mY As Double = Me.mCarte.OrigineBounds.Bottom - (y - mPT.Y - Me.CadreBounds.Top) * Me.mCarte.OrigineBounds.Height / Me.CadreBounds.Height
+        Return New MyTriPoint(mX, mY)
     End Function
     Public Function GetTransformMatrix() As Drawing2D.Matrix
 
@@ -360,6 +383,42 @@ Partial Public Class DessinTraces
         RedrawMAP()
     End Sub
 
+
+    ''' <summary>
+    ''' In Main mode a left drag pans the map; in the zoom modes a click zooms about the point
+    ''' clicked, which becomes the centre; the wheel zooms the same way in any mode.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseDown
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        Me.mPointP2 = e.Location
+        Me.mPointP2_2 = e.Location
+    End Sub
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseMove
+        If Me.Mode = ModeEnum.Main AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
+            Me.mPointP2_2 = e.Location
+            Me.P.Invalidate()
+        End If
+    End Sub
+    Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        Select Case Me.Mode
+            Case ModeEnum.Main
+                If Not Me.mPointP2.Equals(Me.mPointP2_2) Then TranslatePoints(New Point(Me.mPointP2_2.X - Me.mPointP2.X, Me.mPointP2_2.Y - Me.mPointP2.Y), True)
+            Case ModeEnum.ZoomPlus
+                ZoomPlus()
+            Case ModeEnum.ZoomMoins
+                ZoomMoins()
+        End Select
+    End Sub
+    Private Sub P_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseWheel
+        Me.mPointP2 = e.Location
+        Me.mPointP2_2 = e.Location
+        If e.Delta > 0 Then
+            ZoomPlus()
+        ElseIf e.Delta < 0 Then
+            ZoomMoins()
+        End If
+    End Sub
 
     Private Sub HoverGradientButton4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverGradientButton4.Click, HoverGradientButton6.Click, HoverGradientButton5.Click, HoverGradientButton3.Click, HoverGradientButton2.Click
         Dim mButton As Windows.Forms.HoverGradientButton = sender

@@ -100,6 +100,23 @@ Namespace Formes.Dessin.Traces
 #Region " Form "
 
         ''' <summary>
+        ''' The window edits a copy of Trace; the caller takes it back through GetProprieteFrom.
+        ''' </summary>
+        Public Sub New(ByVal Trace As MyTraceGPS)
+            InitializeComponent()
+            mTrace = CType(Trace.Clone, MyTraceGPS)
+            mTrace.InvalidateSub = AddressOf P2.Invalidate
+            mSelPoints = New MyTriPointArray
+            mPuce = New MyPuce(True)
+            Puce2 = New MyPuce(True)
+            Puce3 = New MyPuce(True)
+            mBack = New MyInterieur
+            IndexPointBefore = -1
+            IndexPointAfter = -1
+            Lock = True
+        End Sub
+
+        ''' <summary>
         ''' Clears InvalidateSub so the trace no longer calls back into this disposed form.
         ''' </summary>
         Private Sub EditTraceGPS_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
@@ -177,9 +194,9 @@ Namespace Formes.Dessin.Traces
                 Dim proj1, proj2 As IProjection
 
                 proj1 = Declarations.Projections.ProjByID(1000)
-                proj1.TypeCoord = proj1.TypeCoord.Métrique
+                proj1.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 proj2 = Declarations.Projections.ProjByID(1019)
-                proj2.TypeCoord = proj1.TypeCoord.Réelle
+                proj2.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD
                 OrigineBounds = DefaultOrigineBounds.Clone.ToMyTripointArray.GetTransfromProjection(proj1, proj2).Bounds
                 Dim ratio#, ratioEcran#, bcoef#
                 ratio = OrigineBounds.Width / OrigineBounds.Height
@@ -260,6 +277,17 @@ Namespace Formes.Dessin.Traces
                 Return New PointF(ptx, pty)
             End If
 
+        End Function
+        ''' <summary>
+        ''' Inverse of GetPTPBoxFromReelCoordonnees: the map point under pixel (x, y) of P2, the drag
+        ''' offset included in Main mode.
+        ''' </summary>
+        Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint
+            Dim ptTotalDecallage As New Point(0, 0)
+            If Mode = ModeEnum.Main AndAlso mPointP2.Equals(mPointP2_2) = False Then ptTotalDecallage = New Point(mPointP2_2.X - mPointP2.X, mPointP2_2.Y - mPointP2.Y)
+            Dim ptx# = mCarte.OrigineBounds.Left + (x - ptTotalDecallage.X - CadreBounds.Left) * mCarte.OrigineBounds.Width / CadreBounds.Width
+            Dim pty# = mCarte.OrigineBounds.Bottom - (y - ptTotalDecallage.Y - CadreBounds.Top) * mCarte.OrigineBounds.Height / CadreBounds.Height
+            Return New MyTriPoint(ptx, pty)
         End Function
         ''' <summary>
         ''' The same mapping as a matrix. Every step uses Append, so the order shift, flip Y, scale,
@@ -633,6 +661,129 @@ Namespace Formes.Dessin.Traces
             RedrawMAP()
 
 
+        End Sub
+#End Region
+
+#Region " Souris "
+        ''' <summary>
+        ''' A left drag pans in Main mode; a click zooms in the zoom modes, and otherwise applies
+        ''' the editing mode to the point under the pointer; the wheel zooms about the pointer.
+        ''' </summary>
+        Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseDown
+            If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+            mPointP2 = e.Location
+            mPointP2_2 = e.Location
+        End Sub
+
+        ''' <summary>
+        ''' Hovering a point shows its position figures; a point being moved follows the pointer.
+        ''' </summary>
+        Private Sub P2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseMove
+            If mCarte Is Nothing Then Exit Sub
+            If Mode = ModeEnum.Main AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
+                mPointP2_2 = e.Location
+            ElseIf Mode = ModeEnum.Deplacer2 AndAlso IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
+                mSelPoints(IndexPointBefore) = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+            Else
+                Dim i As Integer = GetSelPointIndex(e.X, e.Y)
+                If i > -1 Then
+                    mSelPoint = mSelPoints(i)
+                    If i < mTrace.mAttributeSeries.Count Then SetInfoParcours(i)
+                Else
+                    mSelPoint = Nothing
+                End If
+            End If
+            P2.Invalidate()
+        End Sub
+
+        Private Sub P2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseUp
+            If e.Button <> System.Windows.Forms.MouseButtons.Left OrElse mCarte Is Nothing Then Exit Sub
+            Dim i As Integer = GetSelPointIndex(e.X, e.Y)
+            Dim Pt As MyTriPoint = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+            Select Case Mode
+                Case ModeEnum.Main
+                    If Not mPointP2.Equals(mPointP2_2) Then TranslatePoints(New Point(mPointP2_2.X - mPointP2.X, mPointP2_2.Y - mPointP2.Y), True)
+                Case ModeEnum.ZoomPlus
+                    ZoomPlus()
+                Case ModeEnum.ZoomMoins
+                    ZoomMoins()
+                Case ModeEnum.DessinEnCours
+                    ' A new point ends the trace; its attribute row is added at the same index.
+                    mSelPoints.Add(Pt)
+                    mTrace.mAttributeSeries.AddRow(Pt.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource))
+                    mTrace.SetAttributsData(mSelPoints.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource))
+                    RedrawMAP()
+                Case ModeEnum.SupprimePoint
+                    If i > -1 Then
+                        RemoveSelPoint(e.X, e.Y)
+                        RedrawMAP()
+                    End If
+                Case ModeEnum.Deplacer1
+                    If i > -1 Then
+                        IndexPointBefore = i
+                        Mode = ModeEnum.Deplacer2
+                    End If
+                Case ModeEnum.Deplacer2
+                    If IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
+                        mSelPoints(IndexPointBefore) = Pt
+                        mTrace.SetAttributsData(mSelPoints.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource))
+                    End If
+                    Mode = ModeEnum.Deplacer1
+                    RedrawMAP()
+                Case ModeEnum.InsererPointBefore1
+                    ' The new point goes between the clicked point and the one before it.
+                    If i > 0 Then
+                        IndexPointBefore = i - 1
+                        IndexPointAfter = i
+                        Mode = ModeEnum.InsererPointBefore2
+                    ElseIf i = 0 Then
+                        Déclarations.LANGMESSAGES.GetAvertissement("Carte.152")
+                    End If
+                Case ModeEnum.InsererPointAfter1
+                    ' The new point goes between the clicked point and the one after it.
+                    If i > -1 AndAlso i < mSelPoints.Count - 1 Then
+                        IndexPointBefore = i
+                        IndexPointAfter = i + 1
+                        Mode = ModeEnum.InsererPointAfter2
+                    ElseIf i > -1 Then
+                        Déclarations.LANGMESSAGES.GetAvertissement("Carte.151")
+                    End If
+                Case ModeEnum.InsererPointBefore2, ModeEnum.InsererPointAfter2
+                    Insert(Pt)
+                    Mode = If(Mode = ModeEnum.InsererPointBefore2, ModeEnum.InsererPointBefore1, ModeEnum.InsererPointAfter1)
+                    RedrawMAP()
+                Case ModeEnum.Annotation
+                    ' A click on a point sets a mark there, or removes the mark it has.
+                    If i > -1 Then
+                        If mTrace.mListeMarks.Count = 0 Then
+                            Dim NewMarks As New MyAnnotations
+                            NewMarks.oP = mTrace
+                            mTrace.mListeMarks.Add(NewMarks)
+                        End If
+                        Dim Marks As MyAnnotations = mTrace.mListeMarks(0)
+                        If Marks.IsMark(i) Then
+                            Marks.Remove(Marks.GetMark(i))
+                        Else
+                            Dim M As New MyAnnotation
+                            M.GetProprietesFrom(Marks)
+                            M.mIndex = i
+                            Marks.Add(M)
+                        End If
+                        RedrawMAP()
+                    End If
+            End Select
+            AfficheMode()
+            P2.Invalidate()
+        End Sub
+
+        Private Sub P2_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseWheel
+            mPointP2 = e.Location
+            mPointP2_2 = e.Location
+            If e.Delta > 0 Then
+                ZoomPlus()
+            ElseIf e.Delta < 0 Then
+                ZoomMoins()
+            End If
         End Sub
 #End Region
 

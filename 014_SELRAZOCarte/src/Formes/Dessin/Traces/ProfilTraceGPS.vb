@@ -48,6 +48,18 @@ Public Class ProfilTraceGPS
 
 
     ''' <summary>
+    ''' The window works on a copy of Trace; the caller takes it back through GetProprieteFrom.
+    ''' </summary>
+    Public Sub New(ByVal Trace As MyTraceGPS)
+        InitializeComponent()
+        mTrace = CType(Trace.Clone, MyTraceGPS)
+        mTrace.InvalidateSub = AddressOf P.Invalidate
+        mSelPoints = New Parseur.GeoProjections.MyTriPointArray
+        mRefresh = AddressOf RefreshInfos
+        Lock = True
+    End Sub
+
+    ''' <summary>
     ''' Removes the handlers added in Load, disposes the map and detaches this form from the trace.
     ''' </summary>
     Private Sub ProfilTraceGPS_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
@@ -191,6 +203,18 @@ Public Class ProfilTraceGPS
         Return New PointF(X, Y)
     End Function
 
+
+    ''' <summary>
+    ''' Inverse of GetPTPBoxFromReelCoordonnees: the map point under pixel (x, y) of P2, the drag
+    ''' offset included in Main mode.
+    ''' </summary>
+    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As Parseur.GeoProjections.MyTriPoint
+        Dim T As New Point(0, 0)
+        If Mode = ModeEnum.Main AndAlso Not mPointP2.Equals(mPointP2_2) Then T = New Point(mPointP2_2.X - mPointP2.X, mPointP2_2.Y - mPointP2.Y)
+        Dim X1 As Double = mCarte.OrigineBounds.Left + (x - T.X - CadreBounds.Left) * mCarte.OrigineBounds.Width / CadreBounds.Width
+        Dim Y1 As Double = mCarte.OrigineBounds.Bottom - (y - T.Y - CadreBounds.Top) * mCarte.OrigineBounds.Height / CadreBounds.Height
+        Return New Parseur.GeoProjections.MyTriPoint(X1, Y1)
+    End Function
 
     Public Function GetTransformMatrix() As Drawing2D.Matrix
         Dim M As New Drawing2D.Matrix
@@ -449,6 +473,65 @@ Public Class ProfilTraceGPS
 
         P2.Invalidate()
     End Sub
+    ''' <summary>
+    ''' The pointer's place along the chart picks the trace point whose figures are shown and
+    ''' which is marked on the chart and on the map.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Lock OrElse mActiveGraph Is Nothing OrElse mActiveGraph.mGr Is Nothing OrElse mSelPoints.Count = 0 Then Exit Sub
+        Dim i As Integer = mTrace.GetIndexFromGraphPosition(mActiveGraph, e.X, e.Y)
+        If i < 0 OrElse i >= mSelPoints.Count OrElse i >= mTrace.mOp.Count Then Exit Sub
+        mPointDist = e.Location
+        mTrace.mSelIndex = i
+        StartTh(e.X, e.Y)
+    End Sub
+
+    ''' <summary>
+    ''' Leaving the chart clears the position shown on it and on the map.
+    ''' </summary>
+    Private Sub P_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles P.MouseLeave
+        mPointDist = Point.Empty
+        mSelPoint = Nothing
+        P.Invalidate()
+        P2.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' A left drag pans the map in Main mode; a click zooms about the point clicked in the zoom
+    ''' modes; the wheel zooms about the pointer.
+    ''' </summary>
+    Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseDown
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        mPointP2 = e.Location
+        mPointP2_2 = e.Location
+    End Sub
+    Private Sub P2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseMove
+        If Mode = ModeEnum.Main AndAlso e.Button = MouseButtons.Left Then
+            mPointP2_2 = e.Location
+            P2.Invalidate()
+        End If
+    End Sub
+    Private Sub P2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        Select Case Mode
+            Case ModeEnum.Main
+                If Not mPointP2.Equals(mPointP2_2) Then TranslatePoints(New Point(mPointP2_2.X - mPointP2.X, mPointP2_2.Y - mPointP2.Y), True)
+            Case ModeEnum.ZoomPlus
+                ZoomPlus()
+            Case ModeEnum.ZoomMoins
+                ZoomMoins()
+        End Select
+    End Sub
+    Private Sub P2_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseWheel
+        mPointP2 = e.Location
+        mPointP2_2 = e.Location
+        If e.Delta > 0 Then
+            ZoomPlus()
+        ElseIf e.Delta < 0 Then
+            ZoomMoins()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Shades the chart from the left margin up to mPointDist.X and draws a vertical cursor line
     ''' there. MargeHautBas.X is used as the top margin and MargeHautBas.Y as the bottom margin.
