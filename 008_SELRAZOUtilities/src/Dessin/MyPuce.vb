@@ -35,6 +35,18 @@ Public Sub New()
 Me.New(False)
  
 End Sub
+  ''' <summary>
+  ''' The catalogue entry Nom, as MyBackground(Nom) gives a named fill; the catalogue's Item answers
+  ''' an unknown name with its first entry.
+  ''' </summary>
+  Public Sub New(ByVal Nom As String)
+      Me.New(False)
+      Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom)
+      If B IsNot Nothing Then
+          Me.Nom = B.Nom
+          GetProprietesFrom(B)
+      End If
+  End Sub
  ''' <summary>
  ''' The match against KnownColor names ignores case. On no match it returns False and leaves the
  ''' colour unchanged. sColor must not be Nothing.

@@ -30,10 +30,19 @@ Public Class AllureGPS
         AddHandler P.MouseUp, AddressOf P_MouseUp
     End Sub
 
+    ''' <summary>
+    ''' The paces are set on a copy of Trace; the caller takes its attributes back on OK.
+    ''' </summary>
+    Public Sub New(ByVal Trace As MyTraceGPS)
+        Me.New()
+        mTrace = CType(Trace.Clone, MyTraceGPS)
+        Lock = True
+    End Sub
+
     Private Sub MarkTraceGPS_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MarkTraceGPS_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MarkTraceGPS_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The DISTANCE series must hold at least one point. The default interval runs from 0 to
         ' its last value, the full length of the track.
         Dim lSerieDistance As MySerie = mTrace.mAttributeSeries("DISTANCE")
@@ -188,6 +197,37 @@ Public Class AllureGPS
         DistanceFin.Text = DistanceDeb.Text
         mFinDist = mDebDist
         Lock = False
+    End Sub
+
+    ''' <summary>
+    ''' A left drag on the profile sets the distance interval from mP1 to mP2; without a button
+    ''' the figures of the point under the pointer are shown.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.Left OrElse mGraph Is Nothing Then Return
+        mP1 = e.Location
+        mP2 = e.Location
+    End Sub
+
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Lock OrElse mGraph Is Nothing OrElse mGraph.mGr Is Nothing Then Return
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
+            mP2 = e.Location
+            SetBornes()
+            P.Invalidate()
+            P2.Invalidate()
+        Else
+            SetInfoParcours(mTrace.GetIndexFromGraphPosition(mGraph, e.X, e.Y))
+        End If
+    End Sub
+
+    Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.Left OrElse mGraph Is Nothing Then Return
+        mP2 = e.Location
+        SetBornes()
+        ' The start and end times follow the new bounds.
+        DistanceDeb_TextChanged(Nothing, Nothing)
+        P2.Invalidate()
     End Sub
 
     Private Sub P_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles P.MouseLeave

@@ -34,6 +34,17 @@ Public Class GraphTraceGPS
 		AddHandler P.MouseUp, AddressOf P_MouseUp
 	End Sub
 
+	''' <summary>
+	''' Graph is one of Trace's graphs, edited in place; IsNew asks for the duplicate check.
+	''' </summary>
+	Public Sub New(ByVal Trace As MyTraceGPS, ByVal Graph As MyTraceGraph, ByVal IsNew As Boolean)
+		Me.New()
+		mTrace = Trace
+		mGraph = Graph
+		IsNewGraph = IsNew
+		Lock = True
+	End Sub
+
 	Private Sub GraphTraceGPS_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
 		If mBMPGraph IsNot Nothing Then mBMPGraph.Dispose()
 	End Sub
@@ -89,8 +100,8 @@ Public Class GraphTraceGPS
 		BH.Text = mGraph.Bounds.Height.ToString
 		IsAffiche.Checked = mGraph.IsAffiche
 		IsAutoAxe.Checked = mGraph.mIsAutoAxe
-		FY.Text = mGraph.oP.mAttributeSeries.Item(mGraph.mVarY).mFormat
-		FX.Text = mGraph.oP.mAttributeSeries.Item(mGraph.mVarX).mFormat
+		FY.Text = mGraph.oP.mAttributeSeries(mGraph.mVarY).mFormat
+		FX.Text = mGraph.oP.mAttributeSeries(mGraph.mVarX).mFormat
 		FX.Enabled = False
 		FY.Enabled = False
 		If mGraph.SerieX.IsDate Then
@@ -392,6 +403,43 @@ Public Class GraphTraceGPS
 				oP.Dispose()
 			End If
 		End If
+	End Sub
+	''' <summary>
+	''' Without a button the pointer's distance is marked on the graph; a left drag draws the
+	''' rectangle RBounds, whose range becomes the axes' minimum and maximum on release.
+	''' </summary>
+	Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+		If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+		mP1 = e.Location
+		mP2 = e.Location
+		RBounds = Rectangle.Empty
+	End Sub
+	Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+		If e.Button = System.Windows.Forms.MouseButtons.Left Then
+			mP2 = e.Location
+			RBounds = Rectangle.FromLTRB(Math.Min(mP1.X, mP2.X), Math.Min(mP1.Y, mP2.Y), Math.Max(mP1.X, mP2.X), Math.Max(mP1.Y, mP2.Y))
+		Else
+			mPointDist = e.Location
+		End If
+		P.Invalidate()
+	End Sub
+	Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+		If e.Button <> System.Windows.Forms.MouseButtons.Left OrElse mGraph.mGr Is Nothing Then Exit Sub
+		If RBounds.Width > 0 And RBounds.Height > 0 Then
+			Dim BasGauche As PointF = mGraph.GetReelleCoordonnesFromGraph(RBounds.Left, RBounds.Bottom)
+			Dim HautDroit As PointF = mGraph.GetReelleCoordonnesFromGraph(RBounds.Right, RBounds.Top)
+			MinX.Text = Math.Min(BasGauche.X, HautDroit.X).ToString
+			MaxX.Text = Math.Max(BasGauche.X, HautDroit.X).ToString
+			MinY.Text = Math.Min(BasGauche.Y, HautDroit.Y).ToString
+			MaxY.Text = Math.Max(BasGauche.Y, HautDroit.Y).ToString
+			RefreshGraph()
+		End If
+		RBounds = Rectangle.Empty
+		P.Invalidate()
+	End Sub
+	Private Sub P_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+		mPointDist = Point.Empty
+		P.Invalidate()
 	End Sub
 	Dim RBounds As Rectangle
 	Public mPointDist As Point

@@ -123,6 +123,24 @@ Partial Public Class MarkProprietes
         mMark.Draw(e.Graphics, mTrace, CInt(P.Width / 2), CInt(P.Height / 2))
     End Sub
 
+    ''' <summary>
+    ''' The spinners give the note's offset from its point.
+    ''' </summary>
+    Private Sub OffsetY_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Lock Then Exit Sub
+        mMark.mPositionRelative = New Point(CInt(OffsetX.Value), CInt(OffsetY.Value))
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' A left drag in the preview places the note relative to its point, drawn at the centre.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Lock OrElse e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        OffsetX.Value = Math.Max(OffsetX.Minimum, Math.Min(OffsetX.Maximum, CDec(e.X - P.Width \ 2)))
+        OffsetY.Value = Math.Max(OffsetY.Minimum, Math.Min(OffsetY.Maximum, CDec(e.Y - P.Height \ 2)))
+    End Sub
+
     Private Sub ListeMacro_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListeMacro.SelectedIndexChanged
         If Lock Then Return
         If ListeMacro.SelectedIndex > 0 Then

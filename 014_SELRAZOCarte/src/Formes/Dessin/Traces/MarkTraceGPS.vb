@@ -148,7 +148,7 @@ Public Class MarkTraceGPS
   End Sub
 
   Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
-    Dim PC As New MyPuce(mMarks.mPuce)
+    Dim PC As New Selrazo.Utilities.Dessin.MyPuce(mMarks.mPuce)
     If PC Is Nothing Then Exit Sub
     If PC.SetProprietes = False Then Exit Sub
     mMarks.mPuce = PC.Nom
@@ -245,6 +245,16 @@ Public Class MarkTraceGPS
     For i As Integer = 0 To mMarks.Count - 1
       mMarks(i).mMacrotexte = mMarks.mMacroTexte
     Next
+    P.Invalidate()
+  End Sub
+
+  ''' <summary>
+  ''' The spinners give the common offset of the notes from their points; Button4 applies it to
+  ''' every note.
+  ''' </summary>
+  Private Sub OffsetY_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    If Lock Then Return
+    mMarks.mOffset = New Point(CInt(OffsetX.Value), CInt(OffsetY.Value))
     P.Invalidate()
   End Sub
 
