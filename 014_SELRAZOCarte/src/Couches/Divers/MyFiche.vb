@@ -38,6 +38,10 @@ Namespace Couches.Divers
         Public Text As String
         Private mTimer As Timer
         Public mCC As CartesControl
+        ''' <summary>
+        ''' The layer whose item mIndexPosition the card describes; the origin line points at it.
+        ''' </summary>
+        Public mIA As MyCoucheFactory
         Public mIndexPosition As Integer
         Private mIsOnLink As Boolean
         Public mIsOn As Boolean
@@ -108,6 +112,26 @@ Namespace Couches.Divers
 #Region "Constructeurs"
         Public Sub New()
             Me.New(True)
+        End Sub
+
+        ''' <summary>
+        ''' IsInit True starts the display timer and takes the card preset named by
+        ''' CONFIG.CARTE.Fiches when it exists. False keeps the plain defaults; loading uses it.
+        ''' </summary>
+        Public Sub New(ByVal IsInit As Boolean)
+            mTexte = New MyTexte(False)
+            mSize = New Size(200, 120)
+            mMargePhoto = New Point(5, 5)
+            mSizePhoto = New Size(64, 64)
+            IsActive = True
+            If IsInit Then
+                InitTimer()
+                Dim Defaut As String = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Fiches
+                If Defaut <> "" AndAlso NomExist(Defaut) Then
+                    Dim F As MyFiche = Open(Defaut)
+                    If F IsNot Nothing Then GetProprietesFrom(F, False)
+                End If
+            End If
         End Sub
 
         Public Sub InitTimer()
@@ -494,6 +518,56 @@ Namespace Couches.Divers
             Return ""
         End Function
 
+        ''' <summary>
+        ''' The card presets: those embedded as Selrazo.Carte.Fiche.NAME.xml, then the files
+        ''' Fiche.NAME.xml of the COULEURS library. Each gets a preview showing its name.
+        ''' </summary>
+        Public Shared Function GetListe(ByVal Reinit As Boolean) As List(Of String)
+            If Reinit Or Liste Is Nothing Then
+                Liste = New List(Of String)
+                ListeAssembly = New MyBooleanArray
+                ListeObjet = New ArrayList
+                ImageListeImages = New List(Of Bitmap)
+                Const Prefixe As String = "Selrazo.Carte.Fiche."
+                For Each R As String In System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceNames
+                    If R.StartsWith(Prefixe, StringComparison.OrdinalIgnoreCase) And R.ToUpper.EndsWith(".XML") Then
+                        Liste.Add(R.Substring(Prefixe.Length, R.Length - Prefixe.Length - 4))
+                        ListeAssembly.Add(True)
+                    End If
+                Next
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                    For Each FI As FileInfo In New DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")).GetFiles("*.xml")
+                        If FI.Name.ToUpper.StartsWith("FICHE.") Then
+                            Dim N As String = FI.Name.Substring(6, FI.Name.LastIndexOf(".") - 6)
+                            If Not Liste.Contains(N) Then
+                                Liste.Add(N)
+                                ListeAssembly.Add(False)
+                            End If
+                        End If
+                    Next
+                End If
+                For I As Integer = 0 To Liste.Count - 1
+                    Dim F As MyFiche
+                    If ListeAssembly(I) Then
+                        F = Open(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(Prefixe & Liste(I) & ".xml"), Liste(I))
+                    Else
+                        F = OpenPath(RenvoiFichier("COULEURS.Fiche." & Liste(I), "", False) & ".xml", Liste(I))
+                    End If
+                    If F IsNot Nothing Then
+                        F.Nom = Liste(I)
+                        ListeObjet.Add(F)
+                    End If
+                    Dim Image As New Bitmap(200, 32)
+                    Using G As Graphics = Graphics.FromImage(Image)
+                        G.DrawRectangle(Pens.Gray, 0, 0, 199, 31)
+                        G.DrawString(Liste(I), SystemFonts.DefaultFont, Brushes.Black, 4, 8)
+                    End Using
+                    ImageListeImages.Add(Image)
+                Next
+            End If
+            Return New List(Of String)(Liste)
+        End Function
+
         Public Shared Function GetListeImages() As List(Of Bitmap)
             Dim TB As List(Of Bitmap)
             Dim I As Integer
@@ -654,6 +728,57 @@ Namespace Couches.Divers
             Mode = ModeDeplacement.Aucun
         End Sub
 
+        ''' <summary>
+        ''' Follows the mouse over the card: the hover flags, the bar drag, and the end of the
+        ''' hover through SetHover.
+        ''' </summary>
+        Private Sub onMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+            If Mode = ModeDeplacement.Barre Then
+                mPosition.Offset(e.X - mPoint.X, e.Y - mPoint.Y)
+                mPoint = e.Location
+                mCC.RefreshBarres()
+                Exit Sub
+            End If
+            mIsOnBarre = IsOnBarrePourDeplacement(e.X, e.Y) Or IsOnBarre(e.X, e.Y)
+            mIsOn = IsOnToolBar(e.X, e.Y)
+            mIsOnCroix = IsOnCroix(e.X, e.Y)
+            mIsOnEpingle = IsOnEpin(e.X, e.Y)
+            mIsOnLink = IsOnLink(e.X, e.Y)
+            SetHover(e.X, e.Y)
+            mCC.RefreshBarres()
+        End Sub
+
+        Private Sub onMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            If e.Button = MouseButtons.Left And IsOnBarrePourDeplacement(e.X, e.Y) And Not mIsOnCroix And Not mIsOnEpingle Then
+                Mode = ModeDeplacement.Barre
+                mPoint = e.Location
+            ElseIf e.Button = MouseButtons.Right And mIsOn Then
+                ContexteMenu()
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The card follows the mouse on the map picture while it is hovered; IsHandle keeps the
+        ''' handlers from being attached twice.
+        ''' </summary>
+        Public Sub SetHandlers()
+            If IsHandle Or mCC Is Nothing Then Exit Sub
+            AddHandler mCC.P.MouseMove, AddressOf onMouseMove
+            AddHandler mCC.P.MouseDown, AddressOf onMouseDown
+            AddHandler mCC.P.MouseUp, AddressOf onMouseUp
+            AddHandler mCC.P.MouseLeave, AddressOf onMouseLeave
+            IsHandle = True
+        End Sub
+
+        Public Sub RemoveHandlers()
+            If Not IsHandle Or mCC Is Nothing Then Exit Sub
+            RemoveHandler mCC.P.MouseMove, AddressOf onMouseMove
+            RemoveHandler mCC.P.MouseDown, AddressOf onMouseDown
+            RemoveHandler mCC.P.MouseUp, AddressOf onMouseUp
+            RemoveHandler mCC.P.MouseLeave, AddressOf onMouseLeave
+            IsHandle = False
+        End Sub
+
         Private Sub onMouseLeave(ByVal sender As Object, ByVal e As EventArgs)
             If Mode = ModeDeplacement.Barre Then Exit Sub
             SetHover(0, 0)
@@ -799,7 +924,51 @@ Namespace Couches.Divers
             End If
         End Sub
 
+        Private Sub DrawOnEpingle(ByVal g As Graphics, ByVal R As RectangleF)
+            If mIsOnEpingle Then
+                g.DrawRectangle(SystemPens.ActiveCaptionText, R.X, R.Y, R.Width, R.Height)
+            End If
+            Using PenEpingle As New Pen(SystemColors.ActiveCaptionText, 2)
+                g.DrawEllipse(PenEpingle, R.X + R.Width * 0.3F, R.Y + R.Height * 0.15F, R.Width * 0.4F, R.Height * 0.4F)
+                g.DrawLine(PenEpingle, R.X + R.Width / 2, R.Y + R.Height * 0.55F, R.X + R.Width / 2, R.Y + R.Height * 0.9F)
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' The card: its background, the photo at mMargePhoto, the text beside it, the underlined
+        ''' link at the bottom (RLink, relative to the card), the origin line and the border. With
+        ''' IsBarre the title bar is drawn too.
+        ''' </summary>
+        Public Sub Draw(ByVal g As Graphics, ByVal IsBarre As Boolean)
+            If mTexte Is Nothing Then Exit Sub
+            Dim R As New Rectangle(mPosition, mSize)
+            mTexte.Back.Interieur.DrawRectangle(g, R)
+            mTexte.Back.Bord.DrawRectangle(g, R)
+            Dim XTexte As Integer = R.X + mMargePhoto.X
+            Dim Photo As String = mTexte.GetTexte(mPhoto)
+            If Photo <> "" AndAlso File.Exists(Photo) Then
+                If mVignette Is Nothing Then mVignette = New Bitmap(Image.FromFile(Photo), mSizePhoto)
+                g.DrawImage(mVignette, R.X + mMargePhoto.X, R.Y + mMargePhoto.Y)
+                XTexte += mSizePhoto.Width + mMargePhoto.X
+            End If
+            Dim Hlien As Integer = 0
+            If HasLink() Then
+                Dim SL As SizeF = GetLinkSize(g)
+                Hlien = CInt(SL.Height)
+                RLink = New Rectangle(XTexte - R.X, mSize.Height - Hlien - mMargePhoto.Y, CInt(SL.Width), Hlien)
+                Using AF As New Font(mTexte.F.FontFamily, mTexte.F.Size, FontStyle.Underline)
+                    g.DrawString(mTexte.GetTexte(mLinkText), AF, Brushes.Blue, RLink.X + R.X, RLink.Y + R.Y)
+                End Using
+            End If
+            mTexte.Texte = mTexte.GetTexte(mMacroTexte)
+            mTexte.DrawTexte(g, New Rectangle(XTexte, R.Y + mMargePhoto.Y, R.Right - XTexte - mMargePhoto.X, R.Height - 2 * mMargePhoto.Y - Hlien))
+            DrawLigneOrigine(g, R)
+            DrawBorder(g, R)
+            If IsBarre Then DrawBarre(g)
+        End Sub
+
         Private Sub DrawLigneOrigine(ByVal g As Graphics, ByVal R As Rectangle)
+
             If mOriginePosition Is Nothing Then Exit Sub
             If mIsOnBarre Or mIsOn Or IsInListe Then
                 If mIA IsNot Nothing Then

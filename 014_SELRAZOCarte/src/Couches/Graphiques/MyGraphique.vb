@@ -8,8 +8,11 @@ Namespace Couches.Graphiques
         Inherits System.Collections.CollectionBase
         Implements ICloneable, IDisposable
 
+        Public oC As MyCartes
+
         Public Sub New()
             MyBase.New()
+
         End Sub
 
         'Lecture dU XML

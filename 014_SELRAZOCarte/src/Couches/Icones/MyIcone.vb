@@ -237,7 +237,7 @@ Namespace Couches.Icones
                 Select Case v.Variable(FiltreVar).mType
                     ' Date variables keep both sides as text, so they are compared as strings, not
                     ' as dates.
-                    Case Parseur.MyVariable.TypeDeVariable.[Date]
+                    Case Parseur.MyVariable.TypeDeVariable.Datetime
                         Vfiltre = FiltreValue
                     Case Else
                         If IsNumeric(FiltreValue) Then

@@ -7,7 +7,9 @@ Namespace Couches.Icones
         Implements ICloneable, IDisposable
 
         'propriétés 
+        Public oC As MyCartes
         Public mLegend As New MyLegends
+
         Public IsLegend As Boolean
         Public IsDrawOnlyIntersect As Boolean           'Si true dessine seulement les icones dans l'emprise du calque
 

@@ -9,7 +9,10 @@ Namespace Couches.Objets
         Implements ICloneable
         Implements ISerializable
 
+        <NonSerialized()> <NonSerialisable()> Public oC As MyCartes
+
         Public Sub New()
+
         End Sub
 
         ''' <summary>

@@ -300,6 +300,7 @@ Namespace Couches.Objets
         Public EndCap As Drawing2D.LineCap = Drawing2D.LineCap.NoAnchor
         Public LineJoin As System.Drawing.Drawing2D.LineJoin = System.Drawing.Drawing2D.LineJoin.Round
         Public DashCap As System.Drawing.Drawing2D.DashCap = System.Drawing.Drawing2D.DashCap.Round
+        <NonSerialized(), NonSerialisable()> Public oC As MyCartes
 
         ''' <summary>
         ''' mType defaults to 0, so renumbering this enum changes the default shape.
@@ -403,6 +404,63 @@ Namespace Couches.Objets
         Public Sub AddPoint(ByVal Pt As Point)
             AddPoint(New PointF(Pt.X, Pt.Y))
         End Sub
+
+        Public Sub AddPoint(ByVal Pt As PointF)
+            If IsNothing(mOp) Then
+                ReDim mOp(0)
+            Else
+                ReDim Preserve mOp(mOp.Length)
+            End If
+            mOp(mOp.Length - 1) = Pt
+        End Sub
+
+        ''' <summary>
+        ''' Scales the points and the box about the origin.
+        ''' </summary>
+        Sub ChangeRapport(ByVal R As Single)
+            Rect = New Rectangle(CInt(Rect.X * R), CInt(Rect.Y * R), CInt(Rect.Width * R), CInt(Rect.Height * R))
+            If IsNothing(mOp) Then Exit Sub
+            For i As Integer = 0 To mOp.Length - 1
+                mOp(i) = New PointF(mOp(i).X * R, mOp(i).Y * R)
+            Next
+        End Sub
+
+        Sub Translate(ByVal x As Single, ByVal y As Single)
+            Rect.Offset(CInt(x), CInt(y))
+            If IsNothing(mOp) Then Exit Sub
+            For i As Integer = 0 To mOp.Length - 1
+                mOp(i) = New PointF(mOp(i).X + x, mOp(i).Y + y)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The turns and mirrors of MyPoint.Rotate within a W x H area, applied to the points and
+        ''' to the two corners of the box.
+        ''' </summary>
+        Sub Rotate(ByVal R As Fonctions.TypeRotation, ByVal W As Integer, ByVal H As Integer)
+            Dim A As PointF = Tourne(Rect.Location, R, W, H)
+            Dim B As PointF = Tourne(New PointF(Rect.Right, Rect.Bottom), R, W, H)
+            Rect = Rectangle.Round(RectangleF.FromLTRB(Math.Min(A.X, B.X), Math.Min(A.Y, B.Y), Math.Max(A.X, B.X), Math.Max(A.Y, B.Y)))
+            If IsNothing(mOp) Then Exit Sub
+            For i As Integer = 0 To mOp.Length - 1
+                mOp(i) = Tourne(mOp(i), R, W, H)
+            Next
+        End Sub
+
+        Private Shared Function Tourne(ByVal P As PointF, ByVal R As Fonctions.TypeRotation, ByVal W As Integer, ByVal H As Integer) As PointF
+            Select Case R
+                Case Fonctions.TypeRotation.Flip90
+                    Return New PointF(CSng(W / 2 + (P.Y - H / 2)), CSng(H / 2 + (P.X - W / 2)))
+                Case Fonctions.TypeRotation.Flip180
+                    Return New PointF(W - P.X, H - P.Y)
+                Case Fonctions.TypeRotation.ReflectionVerticale, Fonctions.TypeRotation.RetourneY
+                    Return New PointF(P.X, H - P.Y)
+                Case Fonctions.TypeRotation.ReflectionHorizontale
+                    Return New PointF(W - P.X, P.Y)
+            End Select
+            Return P
+        End Function
+
 
         ''' <summary>
         ''' New points are appended after the existing ones. With 3 old and 2 new points, indexes 3

@@ -891,6 +891,8 @@ Partial Public Class MyDijkstra
     Public IsAllPoints As Boolean = False
     Public IsVitesse As Boolean = False
     Public IsInit As Boolean = False
+    Public oRs As MyReseaux
+
 
     Public Sub New(ByVal R As DistanceMatrixResults, ByVal lSommet As MyTriPointArray)
         IsInit = True

@@ -564,6 +564,8 @@ Partial Public Class MyFordFulkerson
     Public V1 As MyVariable
     Public V2 As MyVariable
     Public IsInit As Boolean = False
+    Public oRs As MyReseaux
+
 
     ''' <summary>
     ''' Both the origin and the destination node variables must be defined. Otherwise only a message
@@ -898,7 +900,7 @@ Partial Public Class MyFordFulkerson
                     V = C.GetCapaciteResiduelle(S.PreviousNoeud)
                     Premier = False
                 Else
-                    V = Min(V, C.GetCapaciteResiduelle(S.PreviousNoeud))
+                    V = Math.Min(V, C.GetCapaciteResiduelle(S.PreviousNoeud))
                 End If
             ElseIf S.Sens = MySommet.SensMarque.Moins And S.Etat = MySommet.EtatEnum.Visited Then
                 Dim C As MyArete = mAretes.GetArete(S.PreviousNoeud, S.Noeud)
@@ -906,7 +908,7 @@ Partial Public Class MyFordFulkerson
                     V = C.ValeurFlot(S.Noeud)
                     Premier = False
                 Else
-                    V = Min(V, C.ValeurFlot(S.Noeud))
+                    V = Math.Min(V, C.ValeurFlot(S.Noeud))
                 End If
             End If
             If S.PreviousNoeud <> "" Then
