@@ -34,13 +34,143 @@ Namespace Couches.Zoom
         Public Enum ModeEnum As Integer
             Zoom = 1
             Deplacement = 2
+            ''' <summary>
+            ''' A zoom about the centre of the view, as ZoomTo does.
+            ''' </summary>
+            Centre = 3
         End Enum
+
+        ''' <summary>
+        ''' Number of timer steps the preview takes to reach the new view.
+        ''' </summary>
+        Private Const NbPas As Integer = 8
+        Private mNbPas As Integer
 
         Private mMode As ModeEnum
 
         Private mVisibleClipbounds As Rectangle
 
         Public Event DessinFinished()
+
+        ''' <summary>
+        ''' The control is locked for zooming until Dispose; a control already locked by another
+        ''' zoom makes this one do nothing.
+        ''' </summary>
+        Public Sub New(ByVal CC As Base.Divers.ICarteControl, ByVal Mode As ModeEnum)
+            mCC = CC
+            mMode = Mode
+            mRedrawFinished = True
+            mIsOkToZoom = CC IsNot Nothing AndAlso CC.Carte IsNot Nothing AndAlso Not CC.IsLockZoom
+            If mIsOkToZoom Then CC.IsLockZoom = True
+            mTimer = New System.Windows.Forms.Timer
+            mTimer.Interval = 40
+        End Sub
+
+        ''' <summary>
+        ''' Centres the view on (x, y) at pct percent. With IsLongLat the point is a longitude and
+        ''' latitude in degrees, taken into the map's projection first.
+        ''' </summary>
+        Public Sub ZoomToReel(ByVal x As Double, ByVal y As Double, ByVal pct As Double, ByVal IsLongLat As Boolean, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing OrElse Not mIsOkToZoom OrElse pct <= 0.0 Then
+                mOperationEnCours = False
+                mRedrawFinished = True
+                Exit Sub
+            End If
+            Dim Pt As New MyTriPoint(x, y)
+            If IsLongLat AndAlso mCC.Carte.Projection IsNot Nothing Then
+                Dim T As New MyProjectionTransform
+                Dim Source As IProjection = CType(Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, IProjection)
+                Source.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+                T.ProjectionSource = Source
+                T.ProjectionDestination = mCC.Carte.Projection
+
+                Pt = T.Transform(Pt)
+            End If
+            Dim R As Double = pct / 100.0 / mCC.Carte.ZoomFactor
+            Dim Pdeb As PointF = mCC.Carte.GetPTPBoxFromReelCoordonnees(Pt)
+            mPointDeb = Point.Round(Pdeb)
+            mZoomRapportDeb = 1.0
+            mZoomRapportFin = R
+            mZoomRapport = 0.0
+            mZoomRapportPas = (R - 1.0) / NbPas
+            mDelta = New PointF(CSng(mCC.Picture.Width / 2.0 - Pdeb.X), CSng(mCC.Picture.Height / 2.0 - Pdeb.Y))
+            mDeltaPas = New PointF(-mDelta.X / NbPas, -mDelta.Y / NbPas)
+            If mMode = ModeEnum.Deplacement Then mMode = ModeEnum.Zoom
+            mCC.Carte.ChangeRapportSansRedraw(R, False, False)
+            PositionneDirect(Pt.X, Pt.Y, False)
+            mCC.onZoomChanged()
+            Lance(Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Pans the view by D pixels (right and down are positive), with a sliding preview.
+        ''' </summary>
+        Public Sub MoveTo(ByVal D As Point, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing OrElse Not mIsOkToZoom OrElse mCC.IsExpire(False) Then
+                mOperationEnCours = False
+                mRedrawFinished = True
+                Exit Sub
+            End If
+            mMode = ModeEnum.Deplacement
+            mPointDeb = Point.Empty
+            mPointFin = Point.Empty
+            mDelta = PointF.Empty
+            mDeltaPas = New PointF(-D.X / CSng(NbPas), -D.Y / CSng(NbPas))
+            mCC.Carte.TranslateSansRedraw(D.X, D.Y)
+            Lance(Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Brings the map point (x, y) to the centre of the view.
+        ''' </summary>
+        Public Sub Positionne(ByVal x As Double, ByVal y As Double, ByVal Redessine As Boolean)
+            If mCC Is Nothing OrElse mCC.Carte Is Nothing Then Exit Sub
+            Dim P As PointF = mCC.Carte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(x, y))
+            MoveTo(New Point(CInt(mCC.Picture.Width / 2.0 - P.X), CInt(mCC.Picture.Height / 2.0 - P.Y)), Redessine)
+        End Sub
+
+        ''' <summary>
+        ''' Without Redessine the caller redraws. Otherwise the map is redrawn on a thread while the
+        ''' timer animates the old image towards the new view; Dispose waits for both.
+        ''' </summary>
+        Private Sub Lance(ByVal Redessine As Boolean)
+            If Not Redessine Then
+                mOperationEnCours = False
+                mRedrawFinished = True
+                Exit Sub
+            End If
+            mRedrawFinished = False
+            mOperationEnCours = True
+            Try
+                OriginalBMP = New Bitmap(mCC.Picture.Width, mCC.Picture.Height)
+                mCC.Picture.DrawToBitmap(OriginalBMP, New Rectangle(0, 0, OriginalBMP.Width, OriginalBMP.Height))
+                mVisibleClipbounds = New Rectangle(0, 0, OriginalBMP.Width, OriginalBMP.Height)
+                mNbPas = NbPas
+                SetHandlers()
+                mTimer.Start()
+            Catch ex As Exception
+                mOperationEnCours = False
+            End Try
+            Th = New Thread(AddressOf RedrawThread)
+            Th.Start()
+        End Sub
+
+        ''' <summary>
+        ''' One step of the preview; once the redraw is done the timer stops and the operation
+        ''' ends even when the picture is not painted.
+        ''' </summary>
+        Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mTimer.Tick
+            If mRedrawFinished Then
+                mTimer.Stop()
+                mOperationEnCours = False
+            ElseIf mNbPas > 0 Then
+                mNbPas -= 1
+                mZoomRapport += mZoomRapportPas
+                mDelta = New PointF(mDelta.X + mDeltaPas.X, mDelta.Y + mDeltaPas.Y)
+            End If
+            If mCC IsNot Nothing Then mCC.Picture.Invalidate()
+        End Sub
+
 
         ''' <summary>
         ''' IsHandle guards against subscribing onPaint twice. Any symbol-bar handlers are dropped
