@@ -17,7 +17,6 @@ Public Class Automate2
 
     Private Interrupt As Boolean
     Private IsLock As Boolean
-    Private mCs As SELRAZO.Carte.Base.MyCartes
     Private mCC As CartesControl
     Private IsApplique As Boolean
     Public ImageFilename As String

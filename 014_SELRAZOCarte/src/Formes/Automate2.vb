@@ -10,6 +10,9 @@ Partial Public Class Automate2
     Private IsLock As Boolean
     Private idCarte As String = "CARTE"
     Private mCC As CartesControl
+    Private mCs As SELRAZO.Carte.Base.MyCartes
+    Private mCouches As Carte.Couches.MyListeCouches
+    Private mSelectedCouches As Carte.Couches.MyCoucheFactory
     Private IsApplique As Boolean
     Public ImageFilename As String
 #End Region

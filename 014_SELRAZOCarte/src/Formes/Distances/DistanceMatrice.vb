@@ -82,7 +82,7 @@ Partial Public Class DistanceMatrice
             If ParentO.TableSELRAZO Is Nothing Then Return False
 
             ' Distances between the layer's own addresses, using the columns picked in GrAdresse.
-            MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
+            Base.MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
         ElseIf RLoc.Checked Then
 
 
@@ -93,7 +93,7 @@ Partial Public Class DistanceMatrice
             If ParentO.TableSELRAZO Is Nothing Then Return False
             ' The typed address in GrLoc comes first as the single start point, then the layer
             ' columns from GrAdresse.
-            MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, Adresse.Text, CP.Text, Ville.Text, Pays.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
+            Base.MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, Adresse.Text, CP.Text, Ville.Text, Pays.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
 
 
         Else
@@ -104,7 +104,7 @@ Partial Public Class DistanceMatrice
             If Chp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 Pr = Chp.mPr
             End If
-            MyIntersection.SetMatriceDistance(mCarte, Fichier.Text, ParentO, ParentD, mCarte.Projection, Pr)
+            Base.MyIntersection.SetMatriceDistance(mCarte, Fichier.Text, ParentO, ParentD, mCarte.Projection, Pr)
         End If
 
 

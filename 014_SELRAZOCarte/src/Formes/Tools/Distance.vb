@@ -69,7 +69,7 @@ Public Class Distance
             For i As Integer = 1 To ICarteControl.DistancePts.Count - 1
                 Dim tp1 As MyTriPoint = ICarteControl.DistancePts(i - 1)
                 Dim tp2 As MyTriPoint = ICarteControl.DistancePts(i)
-                d = MyIntersection.DistanceZ(tp1, tp2, ICarteControl.Carte.Projection, mPDest)
+                d = Base.MyIntersection.DistanceZ(tp1, tp2, ICarteControl.Carte.Projection, mPDest)
                 cumul += d
             Next
 
@@ -93,7 +93,7 @@ Public Class Distance
             Dim TpPrec As MyTriPoint = ICarteControl.DistancePts(ICarteControl.DistancePts.Count - 1)
             ' This is a live preview from the last fixed point to the cursor. The cursor point is
             ' not added to the list.
-            d = MyIntersection.DistanceZ(lTp, TpPrec, ICarteControl.Carte.Projection, mPDest)
+            d = Base.MyIntersection.DistanceZ(lTp, TpPrec, ICarteControl.Carte.Projection, mPDest)
             If ICarteControl.Carte.Projection Is Nothing Then
                 Dist.Text = Strings.Format(d, Me.Format.Text)
             Else

@@ -104,12 +104,12 @@ Public Class Stats
 			Dim Nvar As String
 			Dim Typ As String
 			Nvar = Vars(i).Nom
-			If MyVariable.IsTypeNumeric(Vars(i).mType) Then
+			If Parseur.MyVariable.IsTypeNumeric(Vars(i).mType) Then
 				NvoItem = New ListViewItem(Nvar)
 				If Nvar = ColID Then
 					NvoItem.ForeColor = Color.Red
 				End If
-				Typ = CType(Vars(i).mType, MyVariable.VariableType).ToString
+				Typ = CType(Vars(i).mType, Parseur.MyVariable.VariableType).ToString
 				NvoItem.SubItems.Add(Typ)
 				NvoItem.SubItems.Add(Vars(i).mFormat)
 				NvoItem.SubItems.Add(Vars(i).Label)
@@ -127,7 +127,7 @@ Public Class Stats
 		VarIndexActif = Index
         Dim Echantillon As New ArrayList
 		Dim ValStat As MyStat
-		Dim v As MyVariable = Vars(Index)
+		Dim v As Parseur.MyVariable = Vars(Index)
 		Dim X As Integer
 		For X = 1 To mTA.N
 			Dim Exp As String() = mTA.RecupLigneTexte(X)
@@ -185,8 +185,8 @@ Public Class Stats
         Dim SelectedVariable As String
         ' The previous choice is kept by name, since the same attribute may sit at another index
         ' in the new table.
-        Dim v As MyVariable = Vars.Item(VarIndexActif)
-        If v IsNot Nothing AndAlso MyVariable.IsTypeNumeric(v.mType) Then
+        Dim v As Parseur.MyVariable = Vars.Item(VarIndexActif)
+        If v IsNot Nothing AndAlso Parseur.MyVariable.IsTypeNumeric(v.mType) Then
             SelectedVariable = v.Nom
         End If
 

@@ -48,11 +48,11 @@ Public Class FlecheNord
         Button3.Invalidate()
 
         Button2.IsBack = True
-        Button2.Back = CType(mFlecheNord.mBack.Clone, SELRAZO.Config.IBackground)
+        Button2.Back = CType(mFlecheNord.mTexte.Back.Clone, SELRAZO.Config.IBackground)
         Button2.Invalidate()
 
         Button6.IsBord = True
-        Button6.Bord = CType(mFlecheNord.mBack.Bord.Clone, IBord)
+        Button6.Bord = CType(mFlecheNord.mTexte.Back.Bord.Clone, IBord)
         Button6.Invalidate()
 
         Button4.IsBack = True
@@ -101,9 +101,9 @@ Public Class FlecheNord
         [Enum].TryParse(Ancrage.Text, True, mFlecheNord.mAncre)
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Dim Dlg As New DessinTexteSimpleProprietes(mFlecheNord.mTexte)
+        Dim Dlg As New TexteSimple(mFlecheNord.mTexte, False, False)
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            mFlecheNord.mTexte = CType(Dlg.mTexte.Clone, MyTexteSimple)
+            mFlecheNord.mTexte = CType(Dlg.mTexte.Clone, MyTexte)
             Button3.IsTexte = True
             Button3.Texte = CType(mFlecheNord.mTexte.Clone, ITexte)
             Button3.Invalidate()
@@ -111,31 +111,31 @@ Public Class FlecheNord
         End If
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
-        Dim Dlg As New BordReseau(mFlecheNord.mBack.Bord)
+        Dim Dlg As New BordReseau(mFlecheNord.mTexte.Back.Bord)
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            mFlecheNord.mBack.Bord = CType(Dlg.mBord.Clone, MyBordReseau)
+            mFlecheNord.mTexte.Back.Bord = CType(Dlg.mBord.Clone, MyBord)
             Button6.IsBord = True
-            Button6.Bord = CType(mFlecheNord.mBack.Bord.Clone, IBord)
+            Button6.Bord = CType(mFlecheNord.mTexte.Back.Bord.Clone, IBord)
             Button6.Invalidate()
             PApercu.Invalidate()
         End If
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim Dlg As New BackZones(mFlecheNord.mBack.Back)
+        Dim Dlg As New BackZones(mFlecheNord.mTexte.Back.Interieur)
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' Only the fill is kept here. The border of mBack is edited on its own through
             ' Button6.
-            mFlecheNord.mBack.Back = CType(Dlg.mBack.Back.Clone, MyBackPathInterieur)
+            mFlecheNord.mTexte.Back.Interieur = CType(Dlg.mBack.Interieur.Clone, MyInterieur)
             Button2.IsBack = True
-            Button2.Back = CType(mFlecheNord.mBack.Clone, SELRAZO.Config.IBackground)
+            Button2.Back = CType(mFlecheNord.mTexte.Back.Clone, SELRAZO.Config.IBackground)
             Button2.Invalidate()
             PApercu.Invalidate()
         End If
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Dim Dlg As New BackZones(mFlecheNord.mCol2.Back)
+        Dim Dlg As New BackZones(mFlecheNord.mCol2.Interieur)
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            mFlecheNord.mCol2.Back = CType(Dlg.mBack.Back.Clone, MyBackPathInterieur)
+            mFlecheNord.mCol2.Interieur = CType(Dlg.mBack.Interieur.Clone, MyInterieur)
             Button4.IsBack = True
             Button4.Back = CType(mFlecheNord.mCol2.Clone, SELRAZO.Config.IBackground)
             Button4.Invalidate()
@@ -143,9 +143,9 @@ Public Class FlecheNord
         End If
     End Sub
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim Dlg As New BackZones(mFlecheNord.mCol1.Back)
+        Dim Dlg As New BackZones(mFlecheNord.mCol1.Interieur)
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            mFlecheNord.mCol1.Back = CType(Dlg.mBack.Back.Clone, MyBackPathInterieur)
+            mFlecheNord.mCol1.Interieur = CType(Dlg.mBack.Interieur.Clone, MyInterieur)
             Button5.IsBack = True
             Button5.Back = CType(mFlecheNord.mCol1.Clone, SELRAZO.Config.IBackground)
             Button5.Invalidate()
@@ -157,8 +157,8 @@ Public Class FlecheNord
         If Dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' One border dialog sets both arrow colours. Each gets its own clone, so the two never
             ' share an instance. The dialog opens with mCol1's border.
-            mFlecheNord.mCol2.Bord = CType(Dlg.mBord.Clone, MyBordReseau)
-            mFlecheNord.mCol1.Bord = CType(Dlg.mBord.Clone, MyBordReseau)
+            mFlecheNord.mCol2.Bord = CType(Dlg.mBord.Clone, MyBord)
+            mFlecheNord.mCol1.Bord = CType(Dlg.mBord.Clone, MyBord)
             Button7.IsBord = True
             Button7.Bord = CType(mFlecheNord.mCol1.Bord.Clone, IBord)
             Button7.Invalidate()

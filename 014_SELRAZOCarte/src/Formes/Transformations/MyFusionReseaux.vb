@@ -16,6 +16,7 @@ Namespace Formes.Transformations
 ''' </summary>
 Public Class MyFusionReseaux
     Public CC As CartesControl
+    Public Cs As MyReseaux
     ''' <summary>
     ''' Clones of C1's parts as loaded; used to build mCadreOp1 and the view extent.
     ''' </summary>
@@ -154,8 +155,8 @@ Public Class MyFusionReseaux
                 For IndexVoisin As Integer = 0 To mVoisins.Count - 1
                     Dim mVoisin As MyReseau = mVoisins.Item(IndexVoisin)
                     If Not mCarteNV Is mVoisin Then
-                        For Each Pt1 As MyPoint In mCarteNV.mPts
-                            For Each Pt2 As MyPoint In mVoisin.mPts
+                        For Each Pt1 As Base.MyPoint In mCarteNV.mPts
+                            For Each Pt2 As Base.MyPoint In mVoisin.mPts
                                 If Pt2.mOp.IsVoisin(Pt1.mOp) Then
                                     mVoisinsNonVisibles.Add(IndexCarteNonVisible)
                                     IsVoisinTrouve = True
@@ -270,11 +271,11 @@ Public Class MyFusionReseaux
         NewC2.Identifiant = Cs.GetFreeID(mC1.Identifiant)
         NewC2.IsDessine = True
         Cs.AddIfNotExist(NewC2)
-        Dim NP1 As New MyPoint
+        Dim NP1 As New Base.MyPoint
         NP1.mOp = NewOP1
         NP1.mZone = "0"
         NewC1.mPts.Add(NP1)
-        Dim NP2 As New MyPoint
+        Dim NP2 As New Base.MyPoint
         NP2.mOp = NewOP2
         NP2.mZone = "0"
         NewC2.mPts.Add(NP2)
@@ -302,7 +303,7 @@ Public Class MyFusionReseaux
         ' Marks every network to be drawn, then writes the geometry under the same prefix as the
         ' table.
         Cs.SetDessine(True)
-        Me.EnregistrerReseauxGroupeSous(Pref, Cs)
+        Cs.SauverMSH(Pref & ".msh")
         Return True
     End Function
 
@@ -410,7 +411,7 @@ Public Class MyFusionReseaux
                 For index2 As Integer = 0 To mCadreOp2(index1).Count - 1
                     Dim OpO As MyTriPointArray = mCadreOp2(index1)(index2).Clone
                     OpO.CalculBounds()
-                    Dim NP As New MyPoint
+                    Dim NP As New Base.MyPoint
                     NP.mOp = New MyTriPointArray
                     NP.Center = OpO.Centroid.Clone
                     OpO.CalculBounds()
@@ -425,7 +426,7 @@ Public Class MyFusionReseaux
                 For index2 As Integer = 0 To mCadreOp3(index0).Count - 1
                     Dim OpO As MyTriPointArray = mCadreOp3(index0)(index2).Clone
                     OpO.CalculBounds()
-                    Dim NP As New MyPoint
+                    Dim NP As New Base.MyPoint
                     NP.mOp = New MyTriPointArray
                     NP.Center = OpO.Centroid.Clone
                     OpO.CalculBounds()
@@ -795,7 +796,7 @@ Public Class MyFusionReseaux
                 Dim mPt_ As List(Of MyTriPoint) = GetOtherPointsExact(mPt)
                 If mPt_.Count > 0 Then
                     Dim R As New Rectangle(mPt.X - 2 * zoom, mPt.Y - 2 * zoom, 4 * zoom, 4 * zoom)
-                    Dim P As MyPuce
+                    Dim P As Utilities.Dessin.MyPuce
                     If mPt_.Count = 1 Then
                         P = Puce2
                     Else
@@ -827,14 +828,14 @@ Public Class MyFusionReseaux
                     If IndexPointAfter > -1 AndAlso IndexPointAfter < Me.mSelPoints.Count Then
                         Dim Pt As MyTriPoint = mSelPoints.Item(IndexPointAfter)
                         Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                        Dim P As MyPuce = Puce3
+                        Dim P As Utilities.Dessin.MyPuce = Puce3
                         P.Back.Interieur.DrawDisque(g, mR)
                         P.Back.Bord.DrawDisque(g, mR)
                     End If
                     If IndexPointBefore > -1 AndAlso IndexPointBefore < Me.mSelPoints.Count Then
                         Dim Pt As MyTriPoint = mSelPoints.Item(IndexPointBefore)
                         Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                        Dim P As MyPuce = Puce2
+                        Dim P As Utilities.Dessin.MyPuce = Puce2
                         P.Back.Interieur.DrawDisque(g, mR)
                         P.Back.Bord.DrawDisque(g, mR)
                     End If
@@ -845,7 +846,7 @@ Public Class MyFusionReseaux
                     If IndexPointBefore < Me.mSelPoints.Count Then
                         Dim Pt As MyTriPoint = mSelPoints.Item(IndexPointBefore)
                         Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                        Dim P As MyPuce = Puce1
+                        Dim P As Utilities.Dessin.MyPuce = Puce1
                         If Not Me.mIsOnPointSimultane Is Nothing Then
                             If Me.mIsOnPointSimultane.Count = 1 Then
                                 P = Puce2
@@ -864,7 +865,7 @@ Public Class MyFusionReseaux
                     If IndexPointBefore < Me.mSelPoints.Count Then
                         Dim Pt As MyTriPoint = Me.mSelPoints.Item(IndexPointBefore)
                         Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                        Dim P As MyPuce = Puce3
+                        Dim P As Utilities.Dessin.MyPuce = Puce3
                         P.Back.Interieur.DrawDisque(g, mR)
                         P.Back.Bord.DrawDisque(g, mR)
                     End If
@@ -875,7 +876,7 @@ Public Class MyFusionReseaux
                     If IndexPointBefore < Me.mSelPoints.Count Then
                         Dim Pt As MyTriPoint = Me.mSelPoints.Item(IndexPointBefore)
                         Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                        Dim P As MyPuce = Puce3
+                        Dim P As Utilities.Dessin.MyPuce = Puce3
                         P.Back.Interieur.DrawDisque(g, mR)
                         P.Back.Bord.DrawDisque(g, mR)
                     End If
@@ -886,7 +887,7 @@ Public Class MyFusionReseaux
             For index2 As Integer = 0 To mPtsIsoles.Count - 1
                 Dim Pt As MyTriPoint = mPtsIsoles.Item(index2)
                 Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-                Dim P As MyPuce = Puce3
+                Dim P As Utilities.Dessin.MyPuce = Puce3
                 P.Back.Interieur.DrawDisque(g, mR)
                 P.Back.Bord.DrawDisque(g, mR)
             Next
@@ -895,14 +896,14 @@ Public Class MyFusionReseaux
         If Not mSelPoint Is Nothing Then
             Dim Pt As MyTriPoint = mSelPoint
             Dim mR As New Rectangle(Pt.X - 4 * zoom, Pt.Y - 4 * zoom, 8 * zoom, 8 * zoom)
-            Dim P As MyPuce = Puce3
+            Dim P As Utilities.Dessin.MyPuce = Puce3
             P.Back.Interieur.DrawDisque(g, mR)
             P.Back.Bord.DrawDisque(g, mR)
         End If
         If Not mSelPoint2 Is Nothing Then
             Dim Pt As MyTriPoint = mSelPoint2
             Dim mR As New Rectangle(Pt.X - 8 * zoom, Pt.Y - 8 * zoom, 16 * zoom, 16 * zoom)
-            Dim P As MyPuce = Puce2
+            Dim P As Utilities.Dessin.MyPuce = Puce2
             P.Back.Interieur.DrawDisque(g, mR)
             P.Back.Bord.DrawDisque(g, mR)
         End If

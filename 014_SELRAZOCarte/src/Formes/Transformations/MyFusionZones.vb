@@ -177,7 +177,7 @@ Public Class MyFusionZones
             For i2 = 0 To mVoisins.Count - 1
                 Dim mC2 As MyCarte = mVoisins(i2)
                 If Not mCarte Is mC2 Then
-                    Dim mPts As MyPoints = mCarte.mPts
+                    Dim mPts As Base.MyPoints = mCarte.mPts
                     For i3 = 0 To mPts.Count - 1
                         Dim mOp3 As MyTriPointArray = mPts(i3).mOp
                         For i4 = 0 To mC2.mPts.Count - 1
@@ -219,7 +219,7 @@ SUITE:
                     Dim mOp As MyTriPointArray = mCadreOp2(i1)(i2).Clone
                     If mOp(mOp.Count - 1).Equals(mOp(0)) = False Then mOp.Add(mOp(0).Clone)
                     mOp.CalculBounds()
-                    Dim mPt As New MyPoint
+                    Dim mPt As New Base.MyPoint
                     mPt.mOp = New MyTriPointArray()
                     mPt.Center = mOp.Centroid.Clone
                     mOp.CalculBounds()
@@ -235,7 +235,7 @@ SUITE:
                     Dim mOp As MyTriPointArray = mCadreOp3(i1)(i2).Clone
                     If mOp(mOp.Count - 1).Equals(mOp(0)) = False Then mOp.Add(mOp(0).Clone)
                     mOp.CalculBounds()
-                    Dim mPt As New MyPoint
+                    Dim mPt As New Base.MyPoint
                     mPt.mOp = New MyTriPointArray()
                     mPt.Center = mOp.Centroid.Clone
                     mOp.CalculBounds()
@@ -611,7 +611,7 @@ SUITE:
                 Dim mPts_O As List(Of MyTriPoint) = GetOtherPointsExact(pt)
                 If mPts_O.Count > 0 Then
                     Dim rect As Rectangle = New Rectangle(pt.X - 2 * Rap, pt.Y - 2 * Rap, 4 * Rap, 4 * Rap)
-                    Dim Puce As MyPuce
+                    Dim Puce As Utilities.Dessin.MyPuce
                     If mPts_O.Count = 1 Then
                         Puce = Puce2
                     Else
@@ -635,7 +635,7 @@ SUITE:
         Dim M As Drawing2D.Matrix = GetTransformMatrix()
         g.Transform = M
 
-        Dim Puce As MyPuce
+        Dim Puce As Utilities.Dessin.MyPuce
         Dim Rap As Single = GetTransformRapportTrait()
         'Dessiné le point précédent
         If Not mSelPoints Is Nothing Then

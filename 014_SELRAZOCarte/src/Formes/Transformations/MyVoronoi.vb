@@ -208,7 +208,7 @@ Public Class MyVoronoi
                     If Polys.Count <> 0 Then
                         ' The zone is clipped only against the one polygon recorded for its point,
                         ' not against every polygon.
-                        Dim mp As ArrayList = MyIntersection.IntersectArray(zone, Polys(PolyIndex(X)))
+                        Dim mp As ArrayList = Selrazo.Parseur.GeoProjections.MyIntersection.IntersectArray(zone, Polys(PolyIndex(X)))
 
                         ' If the intersection returns nothing, the zone is kept unclipped.
                         If mp Is Nothing Then

@@ -73,7 +73,7 @@ Public Class ProfilTrack
             Dim Pt2 As MyTriPoint = mOpSource(i)
             ' X is cumulative. For segment lengths 100 and 250, the X values are 0, 100 and 350,
             ' in the unit of mPDest.
-            Distance += MyIntersection.DistanceZ(Pt1, Pt2, Me.CC.mCarte.Projection, mPDest)
+            Distance += Base.MyIntersection.DistanceZ(Pt1, Pt2, Me.CC.mCarte.Projection, mPDest)
             mOpDistance.AddSansBounds(New MyTriPoint(Distance, mOpSource(i).Z))
         Next
         ' Points after the first are added with AddSansBounds, so bounds are computed once here,

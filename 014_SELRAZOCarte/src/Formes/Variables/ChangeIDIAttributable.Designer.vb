@@ -21,7 +21,7 @@ Partial Class ChangeIDIAttributable
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(ChangeIDIAttributable))
         Me.Fermer = New Selrazo.Windows.Forms.Button(Me.components)
         Me.Label3 = New System.Windows.Forms.Label
-        Me.MyListe = New MyListeVariableCheckCtrl
+        Me.MyListe = New Selrazo.Parseur.Formes.MyListeVariableCheckCtrl
         Me.Button3 = New Selrazo.Windows.Forms.Button(Me.components)
         Me.PanelControls.SuspendLayout()
         Me.SuspendLayout()

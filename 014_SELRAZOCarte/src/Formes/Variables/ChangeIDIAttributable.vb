@@ -7,6 +7,7 @@ Public Class ChangeIDIAttributable
 
 #Region "Variables propres"
     Public mVar As MyVariable
+    Private mIA As Couches.MyCoucheFactory
     ''' <summary>
     ''' Starts True so CheckChanged is ignored while the list is filled and the current identifier
     ''' is checked on load.

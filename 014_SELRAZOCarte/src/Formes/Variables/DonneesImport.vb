@@ -137,7 +137,7 @@ Partial Public Class DonneesImport
 
     Private Sub OuvreDonneesIA()
         DCarte.OuvreDonnees(mIA.TableSELRAZO.Fichier)
-        DCarte.IsFond() = True
+        DCarte.IsFond = True
         ' An IDIndex of -1 means the layer has no identifier, so no column is marked in DCarte.
         If mIA.IDIndex <> -1 Then
             Dim V As MyVariable = mIA.TableSELRAZO.VariablesAttributs.Item(mIA.IDIndex)
@@ -163,6 +163,39 @@ Partial Public Class DonneesImport
 
     Private Sub SelectColonneCarte(ByVal NomVar As String)
         mCC.SetIDVar(NomVar)
+    End Sub
+
+    ''' <summary>
+    ''' Builds the two grids, fills them, then lets column picks choose the identifiers: the
+    ''' layer's on the left, the file's on the right (recorded when the grid accepts it as
+    ''' identifier, or through the aggregate prompt).
+    ''' </summary>
+    Private Sub DonneesPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        InitialiseDC()
+        InitDonnees(False)
+        AddHandler DCarte.SelectedColonne, AddressOf SelectColonneCarte
+        AddHandler DExcel.ChangeID, AddressOf SetIdExcel
+        If IsAutoIdent Then AddHandler DExcel.SelectedColonne, AddressOf SelectColonneDonnees
+    End Sub
+
+    Private Sub DonneesPanel_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        DExcel.Close()
+        DCarte.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the layer's data and the table to import. With IsNouveauFichier only the table to
+    ''' import changes: the identifier chosen for the previous one is forgotten.
+    ''' </summary>
+    Private Sub InitDonnees(ByVal IsNouveauFichier As Boolean)
+        If IsNouveauFichier Then
+            DExcel.Close()
+            mNomVar = ""
+            IsAgrege = False
+        ElseIf mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing Then
+            OuvreDonneesIA()
+        End If
+        If IO.File.Exists(mFic) Then DExcel.OuvreDonnees(mFic)
     End Sub
 
     ''' <summary>
@@ -262,9 +295,9 @@ Partial Public Class DonneesImport
                 ' DefinirIdentifiant(False) failed. In that case the values go through
                 ' OuvreValeurFonction instead of OuvreValeur.
                 If IsAgrege Then
-                    mIA.OuvreValeurFonction(mFic, IDVAR, 0, False)
+                    mIA.OuvreValeurFonction(mFic, IDVAR, False)
                 Else
-                    mIA.OuvreValeur(mFic, IDVAR, -1, 0, False)
+                    mIA.OuvreValeur(mFic, IDVAR, -1, False)
                 End If
                 OuvreDonneesIA()
                 'suite de la routine mPanelDC_GroupeChanged

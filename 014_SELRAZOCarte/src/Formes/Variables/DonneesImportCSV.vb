@@ -10,6 +10,7 @@ Namespace Formes.Variables
         Inherits MyToolBoxStyle
 
         Dim mCC As CartesControl
+        Dim mIA As Base.Divers.IAttributable
         Dim mFicCSV As String
         Dim mFicSELRAZO As String
         Dim mBdd As MyDataAccessDBase
@@ -139,7 +140,7 @@ Namespace Formes.Variables
             Me.DCarte.OuvreDonnees(mIA.TableSELRAZO.Fichier)
             Me.DCarte.IsFond = True
             If mIA.IDIndex <> -1 Then
-                Dim VA As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+                Dim VA As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
                 If VA IsNot Nothing Then
                     Me.DCarte.SetID(VA.Nom)
                 End If
@@ -212,6 +213,42 @@ Namespace Formes.Variables
             mCC.SetIDVar(NomVar)
 
         End Sub
+
+        ''' <summary>
+        ''' Builds the two grids, converts the CSV and fills them, then lets column picks choose the
+        ''' identifiers: the layer's on the left, the CSV's on the right.
+        ''' </summary>
+        Private Sub DonneesPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+            Me.InitialiseDC()
+            Me.InitDonnees(False)
+            AddHandler Me.DCarte.SelectedColonne, AddressOf Me.SelectColonneCarte
+            AddHandler Me.DCSV.ChangeID, AddressOf Me.SetIdExcel
+            If IsAutoIdent Then AddHandler Me.DCSV.SelectedColonne, AddressOf Me.SelectColonneDonnees
+        End Sub
+
+        Private Sub DonneesPanel_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+            Me.CloseDCSV()
+            Me.DCarte.Close()
+        End Sub
+
+        Private Sub CloseDCSV()
+            Me.DCSV.Close()
+        End Sub
+
+        ''' <summary>
+        ''' Converts the CSV into a table and shows it beside the layer's data. With
+        ''' IsNouveauFichier only the CSV side changes: its identifier is chosen again.
+        ''' </summary>
+        Private Sub InitDonnees(ByVal IsNouveauFichier As Boolean)
+            If IsNouveauFichier Then
+                mNomVar = ""
+                IsAgrege = False
+            ElseIf mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing Then
+                Me.OuvreDonneesIA()
+            End If
+            Me.InitClasseCSV()
+            If IO.File.Exists(mFicSELRAZO) Then Me.DCSV.OuvreDonnees(mFicSELRAZO)
+        End Sub
         ''' <summary>
         ''' A join needs the temporary table, a layer identifier (IDIndex &gt; -1), a chosen column,
         ''' and that column present in a non-empty imported table. Only the last two failures show a
@@ -219,7 +256,7 @@ Namespace Formes.Variables
         ''' </summary>
         Private Function IsValide() As Boolean
             If IO.File.Exists(mFicSELRAZO) AndAlso mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing AndAlso mIA.IDIndex > -1 Then
-                Dim VAMIG As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+                Dim VAMIG As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
                 If VAMIG IsNot Nothing Then
                     If mNomVar <> "" Then
                         Dim T As New MyTable
@@ -245,7 +282,7 @@ Namespace Formes.Variables
         ''' </summary>
         ''' <remarks></remarks>
         Private Function SetTypes() As Boolean
-            Dim VSelrazo As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+            Dim VSelrazo As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
             If VSelrazo IsNot Nothing Then
                 If mNomVar <> "" Then
                     Dim T As New MyTable

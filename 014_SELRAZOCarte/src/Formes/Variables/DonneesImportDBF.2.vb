@@ -13,7 +13,6 @@ Public Class DonneesImportDBF
     Private mFicDBF As String
     Private mFicSELRAZO As String
     Private mBdd As MyDataAccessDBase
-    Private mIA As IAttributable
     Private mNomVar As String = ""
 
     Private IsLock As Boolean = True

@@ -9,6 +9,7 @@ Public Class DonneesImportDBF
 
     'Contrôles de données
   Private mCC As CartesControl
+  Private mIA As Base.Divers.IAttributable
     'fichier où se trouvent les données
   Private mFicDBF As String
     'fichier où se trouvent les données
@@ -131,7 +132,7 @@ Public Class DonneesImportDBF
     'defini la variable IDVAR comme Colonne Identifiante
 
     If mIA.IDIndex <> -1 Then
-      Dim v As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+      Dim v As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
       If v IsNot Nothing Then
         DCarte.SetID(v.Nom)
       End If
@@ -177,13 +178,46 @@ Public Class DonneesImportDBF
     mCC.SetIDVar(NomVar)
   End Sub
 
+  ''' <summary>
+  ''' Builds the two grids, converts the DBF file and fills them, then lets column picks choose
+  ''' the identifiers: the layer's on the left, the DBF's on the right.
+  ''' </summary>
+  Private Sub DonneesPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    InitialiseDC()
+    InitDonnees(False)
+    AddHandler DCarte.SelectedColonne, AddressOf SelectColonneCarte
+    AddHandler DDBF.ChangeID, AddressOf SetIdExcel
+    If IsAutoIdent Then AddHandler DDBF.SelectedColonne, AddressOf SelectColonneDonnees
+  End Sub
+
+  Private Sub DonneesPanel_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    DDBF.Close()
+    DCarte.Close()
+  End Sub
+
+  ''' <summary>
+  ''' Converts the DBF file into a table and shows it beside the layer's data. With
+  ''' IsNouveauFichier only the DBF side changes: its identifier is chosen again.
+  ''' </summary>
+  Private Sub InitDonnees(ByVal IsNouveauFichier As Boolean)
+    If IsNouveauFichier Then
+      DDBF.Close()
+      mNomVar = ""
+      IsAgrege = False
+    ElseIf mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing Then
+      OuvreDonneesIA()
+    End If
+    InitClasseDBF()
+    If IO.File.Exists(mFicSELRAZO) Then DDBF.OuvreDonnees(mFicSELRAZO)
+  End Sub
+
   Private Function IsValide() As Boolean
     If IO.File.Exists(mFicSELRAZO) Then
 
       If mIA IsNot Nothing AndAlso _
          mIA.TableSELRAZO IsNot Nothing AndAlso _
          mIA.IDIndex > -1 Then
-        Dim v As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+        Dim v As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
         If v IsNot Nothing Then
           If mNomVar <> "" Then
 
@@ -215,7 +249,7 @@ Public Class DonneesImportDBF
     ''' </summary>
     ''' <remarks></remarks>
   Private Function SetTypes() As Boolean
-    Dim v1 As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
+    Dim v1 As MyVariable = mIA.TableSELRAZO.VariablesAttributs()(mIA.IDIndex)
     If v1 IsNot Nothing Then
       If mNomVar <> "" Then
       'creer une table
@@ -233,8 +267,8 @@ Public Class DonneesImportDBF
             Dim sr As New System.IO.StreamReader(s)
             Dim code As String = sr.ReadToEnd
             sr.Close()
-            code = code.Replace("##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
-            code = code.Replace("##SORTIE##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
+            code = code.Replace("##SOURCE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
+            code = code.Replace("##SORTIE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
             code = code.Replace("##VAR##", mNomVar)
             code = code.Replace("##TYPE##", v1.mType.ToString)
             ' Numeric types take a Format and no Longueur; other types take a Longueur and no

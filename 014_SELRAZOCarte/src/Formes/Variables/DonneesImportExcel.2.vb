@@ -4,7 +4,6 @@ Namespace Formes.Variables
 Partial Public Class DonneesImportExcel
     Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
 
-    Dim mIA As SELRAZO.Carte.Base.Divers.IAttributable
 
     Public Sub New(ByVal CC As CartesControl, ByVal Fic As String)
         InitializeComponent()

@@ -8,6 +8,7 @@ Public Class DonneesImportExcel
 
 #Region "Declarations"
     Private mCC As CartesControl
+    Private mIA As Base.Divers.IAttributable
     Private mFicExcel As String
     Private mFicSELRAZO As String
     Private mBdd As Data.Access.MyDataAccessExcel
@@ -175,6 +176,42 @@ Public Class DonneesImportExcel
         mCC.SetIDVar(NomVar)
     End Sub
 
+    ''' <summary>
+    ''' Builds the two grids, converts the workbook's sheet and fills them, then lets column picks
+    ''' choose the identifiers and sheet changes take effect.
+    ''' </summary>
+    Private Sub DonneesPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        InitialiseDC()
+        InitDonnees(True)
+        AddHandler DCarte.SelectedColonne, AddressOf SelectColonneCarte
+        AddHandler DExcel.ChangeID, AddressOf SetIdExcel
+        If IsAutoIdent Then AddHandler DExcel.SelectedColonne, AddressOf SelectColonneDonnees
+    End Sub
+
+    Private Sub DonneesPanel_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        CloseDExcel()
+        DCarte.Close()
+    End Sub
+
+    Private Sub CloseDExcel()
+        DExcel.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the layer's data and the sheet's table. IsNouveauClasseur runs the import assistant
+    ''' on the workbook and lists its sheets; otherwise the sheet already converted is shown.
+    ''' </summary>
+    Private Sub InitDonnees(ByVal IsNouveauClasseur As Boolean)
+        IsLock = True
+        CloseDExcel()
+        mNomVar = ""
+        IsAgrege = False
+        If mIA IsNot Nothing AndAlso mIA.TableSELRAZO IsNot Nothing Then OuvreDonneesIA()
+        If IsNouveauClasseur Then InitClasseExcel()
+        If File.Exists(mFicSELRAZO) Then DExcel.OuvreDonnees(mFicSELRAZO)
+        IsLock = False
+    End Sub
+
 #Region "Jointure"
     ''' <summary>
     ''' Only a missing column name (Carte.124), or a column that is absent or in an empty table
@@ -212,7 +249,7 @@ Public Class DonneesImportExcel
     ''' are the same file, so the column is converted in place.
     ''' </summary>
     Private Function SetTypes() As Boolean
-        Dim XX As MyVariable = CType(mIA.TableSELRAZO.Variables.Item(mIA.IDIndex), MyVariable)
+        Dim XX As MyVariable = CType(mIA.TableSELRAZO.VariablesAttributs.Item(mIA.IDIndex), MyVariable)
         If Not XX Is Nothing Then
             If Not mNomVar = "" Then
                 Dim t2 As New MyTable
@@ -228,8 +265,8 @@ Public Class DonneesImportExcel
                         text = New StreamReader(str)
                         Dim sMat As String = text.ReadToEnd
                         text.Close()
-                        sMat = sMat.Replace("##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
-                        sMat = sMat.Replace("##SORTIE##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
+                        sMat = sMat.Replace("##SOURCE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
+                        sMat = sMat.Replace("##SORTIE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(mFicSELRAZO))
                         sMat = sMat.Replace("##VAR##", mNomVar)
                         sMat = sMat.Replace("##TYPE##", XX.mType.ToString)
 
@@ -276,7 +313,7 @@ Public Class DonneesImportExcel
                 End If
 
                 OuvreDonneesIA()
-                mCC.mPanelDC_GroupeChanged(mCC.CoucheSelectedName, False)
+                mCC.mPanelDC_GroupeChanged(mIA.TypeParent.ToString, False)
                 mCC.DCBind()
                 mCC.mPanelDC.IsLoadPoints = False
             End If

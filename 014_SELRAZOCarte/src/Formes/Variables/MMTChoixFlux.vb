@@ -14,6 +14,7 @@ Public Class MMTChoixFlux
     ''' Set only when Finish is pressed; a cancelled wizard leaves them Nothing.
     ''' </summary>
     Public ID, IDOri, IDDest, Valeur As String
+    Private mCarte As MyCartes
 
     Public Sub New(ByVal Cs As MyCartes)
         MyBase.New()
@@ -80,9 +81,9 @@ Public Class MMTChoixFlux
                 MmtOuvre1.Left = CInt((Width - MmtOuvre1.Width) / 2)
                 MmtOuvre1.Top = 0
                 If MmtOuvre1.IsFichierSELRAZO Then
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Gauche_OkSuivant_Fermer
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
                 Else
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.FLECHE_GAUCHE_ANNULER_FLECHE
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
                 End If
                 MmtOuvre1.Visible = True
                 MmtSelectFlux1.Visible = False
@@ -91,7 +92,7 @@ Public Class MMTChoixFlux
                 MmtSelectFlux1.Left = CInt((Width - MmtSelectFlux1.Width) / 2)
                 MmtSelectFlux1.Top = 0
 
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Boutons_precedent_Annuler_ok
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
                 MmtSelectFlux1.Visible = True
                 MmtOuvre1.Visible = False
 
@@ -107,10 +108,10 @@ Public Class MMTChoixFlux
     Private Sub NotOKForSuivant() Handles MmtSelectFlux1.NotOKForSuivant, MmtOuvre1.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.FLECHE_GAUCHE_ANNULER_FLECHE
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
 
             Case EtapeEnum.SelectVariables
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Boutons_precedent_Annuler_ok
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
         End Select
     End Sub
 #End Region
@@ -120,10 +121,10 @@ Public Class MMTChoixFlux
         Select Case Etape
 
             Case EtapeEnum.OuvreMMT
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Gauche_OkSuivant_Fermer
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
 
             Case EtapeEnum.SelectVariables
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Boutons_precedent_Annuler_Fin
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End Select
     End Sub
 #End Region

@@ -50,9 +50,9 @@ Public Class MMTChoixLongLat
                 Me.MmtOuvre1.Left = CType((Me.Width - Me.MmtOuvre1.Width) / 2, Integer)
                 Me.MmtOuvre1.Top = 0
                 If Me.MmtOuvre1.IsFichierSELRAZO() Then
-                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.OK_Fin
+                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
                 Else
-                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant
+                    MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
                 End If
                 Me.MmtOuvre1.Visible = True
                 Me.MmtSelectLL.Visible = False
@@ -60,7 +60,7 @@ Public Class MMTChoixLongLat
                 Me.Height = Me.MmtSelectLL.Height + Me.MmtBoutons1.Height + 20
                 Me.MmtSelectLL.Left = CType((Me.Width - Me.MmtSelectLL.Width) / 2, Integer)
                 Me.MmtSelectLL.Top = 0
-                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.OK_PrecedentSuivant
+                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinKO
                 Me.MmtSelectLL.Visible = True
                 Me.MmtOuvre1.Visible = False
         End Select
@@ -69,17 +69,17 @@ Public Class MMTChoixLongLat
     Private Sub NotOKForSuivant() Handles MmtOuvre1.NotOKForSuivant, MmtSelectLL.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.Suivant
+                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
             Case EtapeEnum.SelectVariables
-                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.OK_PrecedentSuivant
+                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinKO
         End Select
     End Sub
     Private Sub OKForSuivant() Handles MmtSelectLL.OKForSuivant, MmtOuvre1.OKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.OK_Fin
+                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
             Case EtapeEnum.SelectVariables
-                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.OK_PrecedentFin
+                Me.MmtBoutons1.State = Selrazo.Data.MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End Select
     End Sub
 
@@ -110,12 +110,7 @@ Public Class MMTChoixLongLat
                 Dim mVars As Selrazo.Parseur.MyVariables = mTable.VariablesAttributs
                 ' The table is closed at once because only the variable list is needed here.
                 mTable.CloseTable()
-                Dim Vars As New Selrazo.Carte.Base.Variables.MyVariables
-                ' Variables are re-added as the type that MmtSelectLL.Variables takes.
-                For i As Integer = 0 To mVars.Count - 1
-                    Vars.AddImport(mVars(i))
-                Next
-                Me.MmtSelectLL.Variables = Vars
+                Me.MmtSelectLL.Variables = mVars
             Catch ex As Exception
                 Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement(ex.Message)
                 ' Decrementing here cancels the increment below, so the wizard stays on step 1

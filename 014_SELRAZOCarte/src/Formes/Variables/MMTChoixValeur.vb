@@ -66,9 +66,9 @@ Public Class MMTChoixValeur
                 Me.MmtOuvre1.Left = (Me.Width - Me.MmtOuvre1.Width) / 2
                 Me.MmtOuvre1.Top = 0
                 If Me.MmtOuvre1.IsFichierSELRAZO Then
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Suivant
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
                 Else
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantDesactive
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
                 End If
                 Me.MmtOuvre1.Visible = True
                 Me.MmtSelectValeur1.Visible = False
@@ -78,7 +78,7 @@ Public Class MMTChoixValeur
                 Me.MmtSelectValeur1.Left = (Me.Width - Me.MmtSelectValeur1.Width) / 2
                 Me.MmtSelectValeur1.Top = 0
                 ' Fin stays disabled until the selection control raises OKForSuivant.
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.FinDesactive
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
                 Me.MmtSelectValeur1.Visible = True
                 Me.MmtOuvre1.Visible = False
         End Select
@@ -91,18 +91,18 @@ Public Class MMTChoixValeur
     Private Sub NotOKForSuivant() Handles MmtSelectValeur1.NotOKForSuivant, MmtOuvre1.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantDesactive
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.FinDesactive
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
         End Select
     End Sub
 
     Private Sub OKForSuivant() Handles MmtSelectValeur1.OKForSuivant, MmtOuvre1.OKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.Suivant
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.Fin
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End Select
     End Sub
 
@@ -137,12 +137,8 @@ Public Class MMTChoixValeur
                 MyTab.Fichier = Me.MmtOuvre1.Fichier
                 Dim Variables As Selrazo.Parseur.MyVariables = MyTab.VariablesAttributs
                 MyTab.CloseTable()
-                Dim MyVars As New Base.Variables.MyVariables
                 ' An empty table gives the selection control an empty list.
-                For i As Integer = 0 To Variables.Count - 1
-                    MyVars.AddImport(Variables(i))
-                Next
-                Me.MmtSelectValeur1.Variables = MyVars
+                Me.MmtSelectValeur1.Variables = Variables
             Catch ex As Exception
                 LANGMESSAGES.GetAvertissement(ex.Message)
                 Etape -= 1

@@ -71,9 +71,9 @@ Public Class MMTChoixXYID
                 Me.MmtOuvre1.Left = (Me.Width - Me.MmtOuvre1.Width) / 2
                 Me.MmtOuvre1.Top = 0
                 If Me.MmtOuvre1.IsFichierSELRAZO Then
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Suivant
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
                 Else
-                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantDesactive
+                    Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
                 End If
                 Me.MmtOuvre1.Visible = True
                 Me.MmtSelectXY.Visible = False
@@ -82,7 +82,7 @@ Public Class MMTChoixXYID
                 Me.Height = Me.MmtSelectXY.Height + MmtBoutons1.Height + 20
                 Me.MmtSelectXY.Left = (Me.Width - Me.MmtSelectXY.Width) / 2
                 Me.MmtSelectXY.Top = 0
-                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.FinDesactive
+                Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
                 Me.MmtSelectXY.Visible = True
                 Me.MmtOuvre1.Visible = False
         End Select
@@ -95,18 +95,18 @@ Public Class MMTChoixXYID
     Private Sub NotOKForSuivant() Handles MmtSelectXY.NotOKForSuivant, MmtOuvre1.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantDesactive
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantKOPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.FinDesactive
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinKO
         End Select
     End Sub
 
     Private Sub OKForSuivant() Handles MmtSelectXY.OKForSuivant, MmtOuvre1.OKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMMT
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.Suivant
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.SuivantOKPrecedentKO
             Case EtapeEnum.SelectVariables
-                MmtBoutons1.State = MMTBoutons.TypeDeBarre.Fin
+                MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End Select
     End Sub
 
@@ -165,7 +165,7 @@ Public Class MMTChoixXYID
 
         'Check si x et y ok pour envoi du bouton suivant
         If Me.MmtSelectXY.TX.Text <> "" And Me.MmtSelectXY.TY.Text <> "" AndAlso Me.MmtSelectXY.IsOKForSuivant = "" Then
-            Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.Fin
+            Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End If
     End Sub
 End Class
