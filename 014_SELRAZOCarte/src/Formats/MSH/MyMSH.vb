@@ -79,6 +79,9 @@ Partial Public Class MyMSH
     Public GRCouche As String
 
     Public IsNewCarte As Boolean = False
+    Public Cs As MyCartes
+    Public IA As MyCoucheFactory
+
 
     ''' <summary>
     ''' Orientation is stored first because the readers consult it while loading.
@@ -138,7 +141,7 @@ Partial Public Class MyMSH
         Dim mSR As IO.BinaryReader
         Dim TabByte() As Byte
 
-        If MyFichier.WaitForFile(Path) Then
+        If Base.MyFichier.WaitForFile(Path) Then
 
             mFS = New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             mFS.Seek(0, IO.SeekOrigin.Begin)
@@ -168,7 +171,7 @@ Partial Public Class MyMSH
             If TabShapeSELRAZO IsNot Nothing Then
                 ' GetIDVar gives the identifier column. A database table with exactly one primary
                 ' key column replaces it with that column.
-                IDIndex = MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
+                IDIndex = Base.MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
                 IsSELRAZO = True
 
                 If TabShapeSELRAZO.IsDataBaseTable Then
@@ -459,10 +462,10 @@ Partial Public Class MyMSH
 
             ' Fill colours are RGB triplets at bytes 69-71 and 72-74. Flags 2 and 3 make either
             ' colour transparent.
-            X.Color1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
-            X.Color2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
-            If TabBool(2) Then X.Color1 = Drawing.Color.Transparent
-            If TabBool(3) Then X.Color2 = Drawing.Color.Transparent
+            X.Col1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
+            X.Col2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
+            If TabBool(2) Then X.Col1 = Drawing.Color.Transparent
+            If TabBool(3) Then X.Col2 = Drawing.Color.Transparent
             X.IsHachure = TabBool(4)
             X.IsDegrade = TabBool(5)
             X.BackDegrade = CType(B(75), IInterieur.TypeDegrade)
@@ -506,7 +509,7 @@ Partial Public Class MyMSH
         Dim I As Integer, VI As Integer
         Dim NOV1 As Integer ' On utilise NOV1 pour le nombre de pts dans le trou ;)
         Dim V As Double, V2 As Double
-        Dim Pt As MyPoint
+        Dim Pt As Base.MyPoint
         Dim Nb As Integer
         Dim VT1 As Integer = BitConverter.ToInt32(B, Pos + 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, Pos + 40) '20
@@ -1172,7 +1175,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1235,7 +1238,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1258,7 +1261,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1327,7 +1330,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1347,7 +1350,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double, V3 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1415,7 +1418,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1563,7 +1566,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1614,7 +1617,7 @@ Partial Public Class MyMSH
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1840,7 +1843,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Carte
                 Dim C As Selrazo.Carte.Base.MyCartes = IA
                 Dim CE As MyCarte
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim V0 As Integer
                 Dim Pt As MyTriPoint
@@ -1866,7 +1869,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Polygone
                 Dim C As Selrazo.Carte.Couches.MyPolygones = IA
                 Dim CE As Selrazo.Carte.Couches.MyPolygone
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim Pt As MyTriPoint
 
