@@ -87,7 +87,7 @@ Public Class MyIntervals
 
         If Not IA.TableSELRAZO Is Nothing Then
             If IA.TableSELRAZO.VariablesAttributs.VariableExiste(NomVar) Then
-                Dim V As MyVariable = IA.TableSELRAZO.VariablesAttributs.Variable(NomVar)
+                Dim V As Parseur.MyVariable = IA.TableSELRAZO.VariablesAttributs.Variable(NomVar)
 
                 If Not V Is Nothing Then
 
@@ -240,7 +240,7 @@ Public Class MyIntervals
     ''' </summary>
     Public Overloads Sub Add(ByVal Lig As MyInterval, ByVal NewLegend As Boolean)
         If NewLegend Then
-            Dim L As New MyLegend
+            Dim L As New Legendes.MyLegend
             L.Stat = Lig.Stat
             L.Categorie = Lig.Categorie
             L.TexteOrigine = Lig.Categorie
@@ -267,7 +267,7 @@ Public Class MyIntervals
         If Lig.Categorie <> Nothing Then
             ' Duplicate categories are ignored, keeping one class per distinct value.
             If Not Me.CategorieExiste(Lig.Categorie) Then
-                Dim L As New MyLegend
+                Dim L As New Legendes.MyLegend
                 L.Stat = Lig.Stat
                 L.Categorie = Lig.Categorie
                 L.TexteOrigine = Lig.Categorie
@@ -493,7 +493,7 @@ Public Class MyIntervals
         mGraphLegend = DirectCast(Cl.mGraphLegend.Clone, MyGraphLegend)
         BackManquant = DirectCast(Cl.BackManquant.clone, MyBackground)
         FlecheManquant = DirectCast(Cl.FlecheManquant.clone, MyFleche)
-        SymboleSchemaManquant = DirectCast(Cl.SymboleSchemaManquant.clone, MyPuce)
+        SymboleSchemaManquant = DirectCast(Cl.SymboleSchemaManquant.clone, Utilities.Dessin.MyPuce)
         IsSymbole = Cl.IsSymbole
         TEXTManquant = Cl.TEXTManquant
 
@@ -521,7 +521,7 @@ Public Class MyIntervals
         P.Stat = DirectCast(Me.Stat.Clone, MyStat)
 
         P.mGraphLegend = DirectCast(mGraphLegend.Clone, MyGraphLegend)
-        P.SymboleSchemaManquant = DirectCast(Me.SymboleSchemaManquant.clone, MyPuce)
+        P.SymboleSchemaManquant = DirectCast(Me.SymboleSchemaManquant.clone, Utilities.Dessin.MyPuce)
         P.IsSymbole = Me.IsSymbole
         P.BackManquant = DirectCast(Me.BackManquant.clone, MyBackground)
         P.FlecheManquant = DirectCast(Me.FlecheManquant.clone, MyFleche)
