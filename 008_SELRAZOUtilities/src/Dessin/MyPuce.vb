@@ -36,13 +36,13 @@ Me.New(False)
  
 End Sub
   ''' <summary>
-  ''' The catalogue entry Nom, as MyBackground(Nom) gives a named fill; the catalogue's Item answers
-  ''' an unknown name with its first entry.
+  ''' The catalogue entry Nom, as MyBackground(Nom) gives a named fill; an unknown name keeps the
+  ''' empty starting values.
   ''' </summary>
   Public Sub New(ByVal Nom As String)
       Me.New(False)
-      Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom)
-      If B IsNot Nothing Then
+      If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+          Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom)
           Me.Nom = B.Nom
           GetProprietesFrom(B)
       End If

@@ -932,8 +932,6 @@ Namespace Couches.Rapports
 
                 Return R
             End Function
-            Public Sub New()
-            End Sub
             Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
                 Me.New()
                 MySerialiseur.SetValues(Me, info)

@@ -145,23 +145,23 @@ Public Class DessinCoucheEtiquettes
             Case Fonctions.TypeDeParent.Carte
 
             Case Fonctions.TypeDeParent.Point
-                For Each Ville In mCarte.mVilles
+                For Each Ville In mCarte.Points
                     GRDest.Items.Add(Ville.Key)
                 Next
             Case Fonctions.TypeDeParent.Flux
-                For Each Flux In mCarte.mFlux
+                For Each Flux In mCarte.Flux
                     GRDest.Items.Add(Flux.Key)
                 Next
             Case Fonctions.TypeDeParent.Polygone
-                For Each Polygone In mCarte.mPolygones
+                For Each Polygone In mCarte.Polygones
                     GRDest.Items.Add(Polygone.Key)
                 Next
             Case Fonctions.TypeDeParent.Reseau
-                For Each Reseau In mCarte.mReseaux
+                For Each Reseau In mCarte.Reseaux
                     GRDest.Items.Add(Reseau.Key)
                 Next
             Case Fonctions.TypeDeParent.Cercle
-                For Each Cercle In mCarte.mCercles
+                For Each Cercle In mCarte.Cercles
                     GRDest.Items.Add(Cercle.Key)
                 Next
         End Select
@@ -179,19 +179,19 @@ Public Class DessinCoucheEtiquettes
                 MyParent = mCarte
             Case Fonctions.TypeDeParent.Point
 
-                MyParent = mCarte.mVilles(GRDest.Text)
+                MyParent = mCarte.Points(GRDest.Text)
             Case Fonctions.TypeDeParent.Flux
 
-                MyParent = mCarte.mFlux(GRDest.Text)
+                MyParent = mCarte.Flux(GRDest.Text)
             Case Fonctions.TypeDeParent.Polygone
 
-                MyParent = mCarte.mPolygones(GRDest.Text)
+                MyParent = mCarte.Polygones(GRDest.Text)
             Case Fonctions.TypeDeParent.Reseau
 
-                MyParent = mCarte.mReseaux(GRDest.Text)
+                MyParent = mCarte.Reseaux(GRDest.Text)
             Case Fonctions.TypeDeParent.Cercle
 
-                MyParent = mCarte.mCercles(GRDest.Text)
+                MyParent = mCarte.Cercles(GRDest.Text)
         End Select
         ' An unmatched type or a lookup that returns Nothing leaves mEtiquette unchanged.
         If MyParent Is Nothing Then Exit Sub
