@@ -198,6 +198,18 @@ Public Class DessinEtiquettesProprietes
             PApercu.Invalidate()
         End If
     End Sub
+    ''' <summary>
+    ''' The label's relative position is edited in its own window, on this label; that window
+    ''' writes it as it goes, so a cancel puts the first one back.
+    ''' </summary>
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+        Dim Ori As Point = mEtiquette.PositionRelative
+        Dim F As New PositionRelativeEtiquettes(mEtiquette)
+        If F.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then mEtiquette.PositionRelative = Ori
+        F.Close()
+        Position = mEtiquette.PositionRelative
+        PApercu.Invalidate()
+    End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' HasPositionChanged is only ever set here, never cleared.
         If OriPosition.Equals(Position) = False Then
