@@ -38,7 +38,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                     Dim lTypeParent As Fonctions.TypeDeParent = IA.TypeParent
                     If lTypeParent = TypeDeParent.Carte Then
                         'supprimer tous les objets de la carte
-                        mCC.mCarte.RemoveAllItems()
+                        mCC.mCarte.RemoveAllItems(False)
                         IA = Nothing
                         IsSelection = False
                         mCC.ClearSelected(True)
@@ -67,8 +67,8 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
             ' Clearing an analysis is refused while a selection is active.
             If IsSelection = False Then
                 'supprimer l'analyse
-                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval)
-                IA.ClearValeurs()
+                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval, False)
+                IA.ClearValeurs(False)
             Else
                 'on ne peut pas redessiner une sélection
                 Throw New MyErreurException("vous ne pouvez pas supprimer d'analyse sur une selection.", Op)
@@ -114,7 +114,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                     ' unchanged.
                     IA.Opacite = Op.Args("OPACITE").GetInteger(IA.Opacite)
                     IA.LabelCouche = Op.Args("LABEL").GetString(IA.LabelCouche)
-                    IA.DataBind()
+                    IA.DataBind(False)
                     ' The attribute table is closed only after DataBind has run.
                     If IA.TableSELRAZO IsNot Nothing Then
                         IA.TableSELRAZO.CloseTable()
@@ -149,7 +149,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 Else
                     IA.Opacite = Op.Args("OPACITE").GetInteger(IA.Opacite)
                     IA.LabelCouche = Op.Args("LABEL").GetString(IA.LabelCouche)
-                    IA.DataBind()
+                    IA.DataBind(False)
                     ' Unlike GestionSELECT, this resets IsSelection after binding. Later commands
                     ' then act on the whole layer even when SelectedIDs is not empty.
                     IsSelection = False
@@ -226,7 +226,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
 
                     ' With no attribute table, SETID does nothing and raises no error.
                     If IA.TableSELRAZO IsNot Nothing Then
-                        Dim vars As MyVariables = IA.TableSELRAZO.VariablesAttributs
+                        Dim vars As Parseur.MyVariables = IA.TableSELRAZO.VariablesAttributs
                         ' Lookups use the upper-case name; SetIDVar below receives the name as
                         ' typed.
                         If vars.VariableExiste(p_var.ToUpper) Then
@@ -385,7 +385,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 End If
 
                 ' INVERSE is a presence flag; its value is not read.
-                IA.OuvreSchemaCouleur(p_mdp, , Op.Args("INVERSE").IsInit)
+                IA.OuvreSchemaCouleur(p_mdp, False, Op.Args("INVERSE").IsInit)
 
             End If
         End If
@@ -439,7 +439,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 Else
                     Throw New MyAttentionException("L'argument SCHEMA est requis !", Op)
                 End If
-                IA.OuvreSchemaPuce(p_mdp, , Op.Args("INVERSE").IsInit)
+                IA.OuvreSchemaPuce(p_mdp, False, Op.Args("INVERSE").IsInit)
 
             End If
         End If
@@ -497,7 +497,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 Else
                     Throw New MyAttentionException("L'argument SCHEMA est requis !", Op)
                 End If
-                IA.OuvreSchemaFleche(p_mdp, , Op.Args("INVERSE").IsInit)
+                IA.OuvreSchemaFleche(p_mdp, False, Op.Args("INVERSE").IsInit)
             End If
         End If
     End Sub
@@ -552,7 +552,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 Else
                     Throw New MyAttentionException("L'argument SCHEMA est requis !", Op)
                 End If
-                IA.OuvreSchemaBordure(p_mdp, , Op.Args("INVERSE").IsInit)
+                IA.OuvreSchemaBordure(p_mdp, False, Op.Args("INVERSE").IsInit)
             End If
         End If
     End Sub
@@ -584,8 +584,8 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
 
             'clear ancienne analyse
             If Op.Args("SUPPRIMER").IsInit Then
-                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval)
-                IA.ClearValeurs()
+                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval, False)
+                IA.ClearValeurs(False)
             End If
 
             Dim p_var As String = ""
@@ -611,14 +611,14 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                             ' The previous label's analysis is cleared only when switching to a
                             ' different, non-empty label id.
                             If IA.EtiquetteInterval <> p_etiquette.ID And IA.EtiquetteInterval <> "" Then
-                                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval)
+                                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval, False)
                             End If
                             IA.EtiquetteInterval = p_etiquette.ID
                         End If
                     End If
                     ' Values are cleared before the new variable is set, so none from the previous
                     ' variable remain.
-                    IA.ClearValeurs()
+                    IA.ClearValeurs(False)
                     Dim p_isnum As Boolean = Parseur.MyVariable.IsTypeNumeric(var.mType)
                     If Not p_isnum Then
                         IA.ValueType = Fonctions.TypeValeur.Categorielle
@@ -635,9 +635,9 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                     ' Categorical variables go to SetCategorieVar and numeric ones to
                     ' SetValeurVar, both with the upper-case name.
                     If IA.ValueType = Fonctions.TypeValeur.Categorielle Then
-                        IA.SetCategorieVar(p_var.ToUpper)
+                        IA.SetCategorieVar(p_var.ToUpper, False, False)
                     Else
-                        IA.SetValeurVar(p_var.ToUpper)
+                        IA.SetValeurVar(p_var.ToUpper, False, False)
                     End If
 
                     ' The scheme arguments are optional here; unknown names fall back to DEFAUT
@@ -649,7 +649,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                             onInfoLogATTENTION("Le schéma de couleurs " & mdp & " n'existe pas. le schéma DEFAUT est utilisé par défaut.")
                             mdp = "DEFAUT"
                         End If
-                        IA.OuvreSchemaCouleur(mdp, , Op.Args("INVERSE").IsInit)
+                        IA.OuvreSchemaCouleur(mdp, False, Op.Args("INVERSE").IsInit)
                     End If
                     If Op.Args("SCHEMAPUCES").IsInit Then
                         Dim mdp As String
@@ -658,7 +658,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                             onInfoLogATTENTION("Le schéma de symboles " & mdp & " n'existe pas. le schéma DEFAUT est utilisé par défaut.")
                             mdp = "DEFAUT"
                         End If
-                        IA.OuvreSchemaPuce(mdp, , Op.Args("INVERSE").IsInit)
+                        IA.OuvreSchemaPuce(mdp, False, Op.Args("INVERSE").IsInit)
                     End If
                 Else
                     Throw New MyAttentionException("La variable " & p_var & " n'existe pas dans la table " & IA.TableSELRAZO.Fichier, Op)
@@ -694,9 +694,9 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 If Op.Args("SUPPRIMER").IsInit Then
                     ' Label analysis is cleared only when a label id is set.
                     If IA.EtiquetteInterval <> "" Then
-                        IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval)
+                        IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval, False)
                     End If
-                    IA.ClearValeurs()
+                    IA.ClearValeurs(False)
                 End If
                 'test de l'existence de la variable dans la table
 
@@ -707,16 +707,16 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                         Dim p_etiquette As MyEtiquette = mCC.mCarte.mEtiquettes.Item(Op.Args("ETIQUETTES").GetString)
                         If p_etiquette.ParentObjet Is IA Then
                             If IA.EtiquetteInterval <> p_etiquette.ID And IA.EtiquetteInterval <> "" Then
-                                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval)
+                                IA.ClearAnalyseEtiquettes(IA.EtiquetteInterval, False)
                             End If
                             IA.EtiquetteInterval = p_etiquette.ID
                         End If
                     End If
-                    IA.ClearValeurs()
+                    IA.ClearValeurs(False)
 
                     Dim p_type As String = Op.Args("TYPE").GetString(IA.TypeDeSchema.ToString)
                     Call [Enum].TryParse(p_type, IA.TypeDeSchema)
-                    IA.SetCategorieVar(p_var.ToUpper)
+                    IA.SetCategorieVar(p_var.ToUpper, False, False)
 
                     If Op.Args("SCHEMACOULEURS").IsInit Then
                         Dim mdp As String
@@ -725,7 +725,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                             onInfoLogATTENTION("Le schéma de couleurs " & mdp & " n'existe pas. le schéma DEFAUT est utilisé par défaut.")
                             mdp = "DEFAUT"
                         End If
-                        IA.OuvreSchemaCouleur(mdp, , Op.Args("INVERSE").IsInit)
+                        IA.OuvreSchemaCouleur(mdp, False, Op.Args("INVERSE").IsInit)
                     End If
                     If Op.Args("SCHEMAPUCES").IsInit Then
                         Dim mdp As String
@@ -734,7 +734,7 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                             onInfoLogATTENTION("Le schéma de symboles " & mdp & " n'existe pas. le schéma DEFAUT est utilisé par défaut.")
                             mdp = "DEFAUT"
                         End If
-                        IA.OuvreSchemaPuce(mdp, , Op.Args("INVERSE").IsInit)
+                        IA.OuvreSchemaPuce(mdp, False, Op.Args("INVERSE").IsInit)
                     End If
                 Else
                     Throw New MyAttentionException("La variable " & p_var & " n'existe pas dans la table " & IA.TableSELRAZO.Fichier, Op)

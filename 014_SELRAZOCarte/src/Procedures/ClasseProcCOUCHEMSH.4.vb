@@ -47,7 +47,7 @@ Partial Public Class ClasseProcCOUCHEMSH
         If Op.Args("APPID").IsInit Or Op.Args("APPCODE").IsInit Then
             Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID = Op.Args("APPID").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiID)
             Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode = Op.Args("APPCODE").GetString(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.HereApiCode)
-            MyCONFIG.Save()
+            Config.Configuration.MyCONFIG.Save()
         End If
 
         Dim mIso As MyIsochrone
@@ -227,9 +227,9 @@ Partial Public Class ClasseProcCOUCHEMSH
                             lst.Add(kvp.Value)
                         Next
 
-                        For Each mE In lst
-                            If mE.ParentObjet IsNot Nothing Then
-                                mE.ParentObjet.RemoveEtiquettes(mE.mNom)
+                        For Each Eti0 As MyEtiquette In lst
+                            If Eti0.ParentObjet IsNot Nothing Then
+                                Eti0.ParentObjet.RemoveEtiquettes(Eti0.mNom)
                             End If
                         Next
 

@@ -127,7 +127,7 @@ Implements System.IDisposable
                     If Me.IA.Variables.Variable(StrVAR).mBack IsNot Nothing Then
                         Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, Me.IA.Variables.Variable(StrVAR).mBack, True)
                     Else
-                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, True)
+                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, New MyBackground, True)
                     End If
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
@@ -181,7 +181,7 @@ Implements System.IDisposable
                     If Me.IA.Variables.Variable(StrVAR).mBack IsNot Nothing Then
                         Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, Me.IA.Variables.Variable(StrVAR).mBack, True)
                     Else
-                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, True)
+                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, New MyBackground, True)
                     End If
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax
@@ -297,7 +297,7 @@ Implements System.IDisposable
                     If Me.IA.Variables.Variable(StrVAR).mBack IsNot Nothing Then
                         Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, Me.IA.Variables.Variable(StrVAR).mBack, True)
                     Else
-                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, True)
+                        Me.IA.Variables.Variable(StrVAR).mBack = MyBackground.GetFromOption(Op, New MyBackground, True)
                     End If
                     Me.IA.Variables.Variable(StrVAR).LargeurMax = mLmax
                     Me.IA.Variables.Variable(StrVAR).HauteurMax = mHmax

@@ -197,8 +197,9 @@ Namespace Couches.Carte3D
             For Each p As MyPoint In Carte_Clone.mPts
                 p.CalculCentre()
             Next
-            Dim R As MyRectangleF
+            Dim R As MyPoint
             R = Carte_Clone.mPts.GetMajeurPoints
+
             Tableau(I) = R.Center.Y
             I += 1
         Next

@@ -34,6 +34,47 @@ Namespace Couches.Diagrammes
         Private mListeSize As List(Of Size)
         Private mSizeGraph As Size
 
+        ''' <summary>
+        ''' A new legend of the diagrams G, listing their minimum, mean and maximum.
+        ''' </summary>
+        Public Sub New(ByVal G As MyGraphs)
+            mGraphs = G
+            mListeSize = New List(Of Size)
+            mTexte = New MyTexte
+            mListeValeurs = "&min;&moyenne;&max"
+            mMarge = New Size(5, 5)
+        End Sub
+
+        ''' <summary>
+        ''' SizeGraph holds the symbols laid out as Draw places them (nested on one baseline, or
+        ''' stacked with 5 px gaps, or bars side by side), the leader lines and the widest label.
+        ''' SetListeSize must have run on the same values.
+        ''' </summary>
+        Private Sub SetSizeGraph(ByVal A As ArrayList)
+            Dim Format As String = Me.mFormat
+            If Format = "" Then Format = GetFormat()
+            If Format = "" Then Format = "0"
+            Dim T As Size = GetHauteurTexte(A, Format)
+            Dim W, H As Integer
+            If Me.Parent.TypeGraph = MyGraphs.TypeDiagramme.Batons Then
+                W = A.Count * Me.Parent.LargeurMax + 41
+                H = Me.Parent.HauteurMax + 5
+            ElseIf Me.IsImbrique Then
+                W = Me.Parent.HauteurMax + 21
+                For Each S As Size In Me.mListeSize
+                    H = Math.Max(H, S.Height + 5)
+                Next
+            Else
+                W = Me.Parent.HauteurMax + 21
+                H = 5
+                For Each S As Size In Me.mListeSize
+                    H += S.Height + 5
+                    If Me.Parent.TypeGraph = MyGraphs.TypeDiagramme.SecteursAffrontes Then H -= S.Height \ 2
+                Next
+            End If
+            Me.SizeGraph = New Size(W + T.Width, Math.Max(H, T.Height))
+        End Sub
+
         Sub SetXML(ByVal It As XPathNodeIterator)
 
             Dim ex As XPathNodeIterator
@@ -833,7 +874,7 @@ Namespace Couches.Diagrammes
 
             index = Me.Parent.Vars.IndiceVariable(Me.Var.Nom)
 
-            Ecart = Me.Parent.Item(Me.Var)
+            Ecart = Me.Parent(Me.Var)
             LargeurMax = Me.LargeurMax * Me.Parent.Vars.Count
             ' The bars of all variables form one group centred on x, and this variable's bar is
             ' offset by its index. Example: 3 variables, width 10, index 1 and x = 100 give 100 -
@@ -856,7 +897,7 @@ Namespace Couches.Diagrammes
 
             index = Me.Parent.Vars.IndiceVariable(Me.Var.Nom)
 
-            Ecart = Me.Parent.Item(Me.Var)
+            Ecart = Me.Parent(Me.Var)
             LargeurMax = Me.LargeurMax * Me.Parent.Vars.Count
             x = x - LargeurMax / 2 * Va + index * Me.LargeurMax * Va
             R = New Rectangle(x, y, Me.Var.LargeurMax * Va, Ecart * Va)

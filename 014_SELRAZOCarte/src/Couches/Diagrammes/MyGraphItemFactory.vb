@@ -174,6 +174,18 @@ Namespace Couches.Diagrammes
         End Sub
 
 
+        ''' <summary>
+        ''' Draws the diagram at (x, y), which becomes its temporary position.
+        ''' </summary>
+        Public Sub Draw(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+            Me.mPositionTemporaire = New Point(x, y)
+            Me.Draw(g)
+        End Sub
+
+        Public Sub DrawDesign(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+            Me.DrawDesignSuite(g, x + Me.mPositionRelative.X, y + Me.mPositionRelative.Y)
+        End Sub
+
         Public Sub Draw(ByVal g As Graphics)
             Dim Indice As Integer = Me.Parent.Vars.IndiceVariable(Me.Var.Nom)
 

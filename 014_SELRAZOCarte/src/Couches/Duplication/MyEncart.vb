@@ -49,7 +49,7 @@ Partial Public Class MyEncart
         ' Centre must be built here, before CentreX and CentreY are reused below to hold BoundsX
         ' and BoundsY. If BoundsX or BoundsY is absent, the centre value read above becomes the
         ' rectangle's corner.
-        Centre = New MyTriPoint(CentreX, CentreY)
+        Centre = New Parseur.GeoProjections.MyTriPoint(CentreX, CentreY)
 
         Dim BoundsWidth, BoundsHeight As Double
         Its = It.Current.Select("BoundsX")
@@ -61,7 +61,7 @@ Partial Public Class MyEncart
         Its = It.Current.Select("BoundsHeight")
         If Its.MoveNext Then BoundsHeight = Double.Parse(Its.Current.Value)
 
-        ScreenBounds = New MyRectangleF(CentreX, CentreY, BoundsWidth, BoundsHeight)
+        ScreenBounds = New Parseur.GeoProjections.MyRectangleF(CentreX, CentreY, BoundsWidth, BoundsHeight)
 
         Its = It.Current.Select("Destination/IsVisible")
         ' Boolean.Parse and Enum.Parse below throw on invalid text, unlike the TryParse calls
@@ -227,11 +227,11 @@ Partial Public Class MyEncart
         Select Case mAncre
             Case AncreEnum.Haut, AncreEnum.Bas
                 If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then
-                    ScreenBounds = New MyRectangleF(ScreenBounds.X, ScreenBounds.Y, ScreenBounds.Width / 3, ScreenBounds.Height)
+                    ScreenBounds = New Parseur.GeoProjections.MyRectangleF(ScreenBounds.X, ScreenBounds.Y, ScreenBounds.Width / 3, ScreenBounds.Height)
                 End If
             Case AncreEnum.Gauche, AncreEnum.Droite
                 If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then
-                    ScreenBounds = New MyRectangleF(ScreenBounds.X, ScreenBounds.Y, ScreenBounds.Width, ScreenBounds.Height / 3)
+                    ScreenBounds = New Parseur.GeoProjections.MyRectangleF(ScreenBounds.X, ScreenBounds.Y, ScreenBounds.Width, ScreenBounds.Height / 3)
                 End If
         End Select
         mAncre = A
@@ -520,7 +520,7 @@ Partial Public Class MyEncart
         CsTransformed.BmpListe.Dispose()
         CsTransformed.BmpListe.SetParent(CsTransformed)
         OrigineScreenBounds = GetScreenRectangleOrigine()
-        Dim br As MyRectangleF = oC.GetReelBoundsFromPTPBox(OrigineScreenBounds)
+        Dim br As Parseur.GeoProjections.MyRectangleF = oC.GetReelBoundsFromPTPBox(OrigineScreenBounds)
         If TypeOf CsTransformed Is MyCartes Then CType(CsTransformed, MyCartes).GetTreeQuadIndex(oC)
 
         CsTransformed.ReDrawMovable(oC.GetWidth, oC.GetHeight, False, False)
@@ -718,6 +718,16 @@ Partial Public Class MyEncart
     End Function
 
 #End Region
+
+    ''' <summary>
+    ''' A new inset shows the map at its own scale around the origin, with the default text.
+    ''' </summary>
+    Public Sub New()
+        Centre = New Parseur.GeoProjections.MyTriPoint(0, 0)
+        ScreenBounds = New Parseur.GeoProjections.MyRectangleF(0, 0, 0, 0)
+        mRapport = 1
+        mTexte = New MyTexte
+    End Sub
 
 #Region "Sérialisation"
     Protected Sub New( _

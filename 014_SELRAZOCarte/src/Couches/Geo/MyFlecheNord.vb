@@ -768,7 +768,7 @@ Public Class MyFlecheNord
             End If
 
         Else
-            GetAvertissement("Carte.150")
+            Config.LANGMESSAGES.GetAvertissement("Carte.150")
         End If
 
         Return False
