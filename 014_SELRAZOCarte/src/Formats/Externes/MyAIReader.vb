@@ -166,6 +166,53 @@ Partial Public Class MyAIReader
         End Sub
 
     End Class
+    ''' <summary>
+    ''' Reads one layer, from the line after its begin tag to its end tag: the name of its "(Name)
+    ''' Ln" line, the objects (one a "%AI3_Note:ID" header), the longest identifier, the bounds of
+    ''' every "x y m|l|c" point and the line range the converter reads again. A layer whose first
+    ''' object has a single point holds points, one whose first object is filled or closed
+    ''' (f, F, b, B, s) holds polygons, any other holds networks.
+    ''' </summary>
+    Private Sub GetLayer()
+        Dim C As New MyAICouche
+        Dim MM As New MyMINMAX
+        Dim NbPts As Integer = 0
+        C.IndexDeb = IndiceLecture
+        C.LayerName = "Calque" & (AICouches.Count + 1).ToString
+        Dim Ligne As String = GetLigne()
+        While Ligne IsNot Nothing AndAlso Not Ligne.ToUpper.StartsWith(BaliseENDLAYER)
+            Dim L As String = Ligne.Trim
+            If L.EndsWith(" Ln") And L.StartsWith("(") And L.LastIndexOf(")") > 1 Then
+                C.LayerName = Config.Fonctions.GetValideNomFichier(L.Substring(1, L.LastIndexOf(")") - 1))
+            ElseIf L.ToUpper.StartsWith(BaliseOBJET) Then
+                C.NbObjets += 1
+                NbPts = 0
+                If L.Contains(":") Then C.LongueurID = Math.Max(C.LongueurID, L.Substring(L.IndexOf(":") + 1).Length)
+            ElseIf C.NbObjets > 0 Then
+                Dim ss() As String = L.Split(" "c)
+                If ss.Length >= 3 AndAlso (ss(ss.Length - 1) = "m" Or ss(ss.Length - 1) = "l" Or ss(ss.Length - 1) = "c") Then
+                    Dim x, y As Double
+                    If Double.TryParse(ss(ss.Length - 3), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, x) And Double.TryParse(ss(ss.Length - 2), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, y) Then
+                        MM.SetMinMax(x, y)
+                        NbPts += 1
+                    End If
+                ElseIf C.Shape = MyAICouche.ShapesEnum.Aucun And ss.Length = 1 And "fFbBsS".Contains(L) And L.Length = 1 Then
+                    If NbPts = 1 Then
+                        C.Shape = MyAICouche.ShapesEnum.Point
+                    ElseIf L = "S" Then
+                        C.Shape = MyAICouche.ShapesEnum.Reseau
+                    Else
+                        C.Shape = MyAICouche.ShapesEnum.Polygone
+                    End If
+                End If
+            End If
+            Ligne = GetLigne()
+        End While
+        C.IndexFin = IndiceLecture
+        C.Bounds = New RectangleF(CSng(MM.X), CSng(MM.Y), CSng(MM.Width), CSng(MM.Height))
+        If C.NbObjets > 0 Then AICouches.Add(C)
+    End Sub
+
     Public Function GetLigne() As String
         ' Returns Nothing at end of stream, and the line count still goes up.
         GetLigne = FReadAI.ReadLine

@@ -517,6 +517,119 @@ Partial Public Class MyMGP
     End Function
 
     ''' <summary>
+    ''' Reads back the tracks SaveAs writes in MGP: identifier, name, drawing and user settings,
+    ''' projections, info box, annotations and the points with their time, altitude and heart
+    ''' rate. The graphs are rebuilt from the trace as a loaded GPX trace gets them. Adds each
+    ''' track to mTraces; the return value is always Nothing.
+    ''' </summary>
+    Public Shared Function LoadMGPTrace(ByVal sFile As String) As String
+        Dim xdoc As XDocument = GetGpxDoc(sFile)
+        Dim ns As XNamespace = GetMGPNameSpace()
+        Dim Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim Val = Function(P As XElement, Nom As String) As String
+                      Dim E As XElement = If(P Is Nothing, Nothing, P.Element(ns + Nom))
+                      Return If(E Is Nothing, "", E.Value)
+                  End Function
+        Dim Num = Function(S As String) As Double
+                      Dim D As Double
+                      Double.TryParse(S, Globalization.NumberStyles.Float, Inv, D)
+                      Return D
+                  End Function
+        Dim i As Integer = 0
+        For Each Tk As XElement In xdoc.Descendants(ns + "Track")
+            Dim xTrace As New Couches.Traces.MyTraceGPS
+            xTrace.ID = Val(Tk, "Id")
+            xTrace.mLibelle = Val(Tk, "Libelle")
+            xTrace.mFileGPX = sFile
+            xTrace.mLap = i
+            i += 1
+            Dim Pa As XElement = Tk.Element(ns + "Parametres")
+            If Pa IsNot Nothing Then
+                xTrace.mMinIntervalleTemps = CInt(Num(Val(Pa, "IntervalleTemps")))
+                xTrace.mMinIntervalleDistance = CInt(Num(Val(Pa, "IntervalleDistance")))
+                xTrace.mMinIntervalleDistanceAltitude = CInt(Num(Val(Pa, "IntervalleDistanceAltitude")))
+                xTrace.mTrait = Val(Pa, "Trait")
+                Boolean.TryParse(Val(Pa, "IsSchema"), xTrace.mIsSchema)
+                xTrace.mSchema = Val(Pa, "Schema")
+                xTrace.mVarSchema = Val(Pa, "VarSchema")
+            End If
+            Dim Us As XElement = Tk.Element(ns + "User")
+            If Us IsNot Nothing Then
+                xTrace.mParams.mLibelle = Val(Us, "Libelle")
+                xTrace.mParams.mObservation = Val(Us, "Observation")
+                xTrace.mParams.mUser = Val(Us, "Nom")
+                xTrace.mParams.mPoids = CSng(Num(Val(Us, "Poids")))
+                xTrace.mParams.mTaille = CInt(Num(Val(Us, "Taille")))
+                Date.TryParse(Val(Us, "Date"), Inv, Globalization.DateTimeStyles.None, xTrace.mParams.mDate)
+                [Enum].TryParse(Val(Us, "Activite"), xTrace.mParams.mActivite)
+            End If
+            For Each Nom As String In {"ProjecionSource", "Projecion"}
+                Dim Pr As XElement = Tk.Element(ns + Nom)
+                If Pr Is Nothing Then Continue For
+                Dim P As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(CShort(Num(Val(Pr, "Id"))))
+                If P Is Nothing Then Continue For
+                P = CType(P.Clone, Parseur.GeoProjections.IProjection)
+                [Enum].TryParse(Val(Pr, "Unite"), P.Unite)
+                [Enum].TryParse(Val(Pr, "Angle"), P.AngleUnite)
+                If Nom = "Projecion" Then xTrace.mProjection = P Else xTrace.mProjectionSource = P
+            Next
+            Dim Inf As XElement = Tk.Element(ns + "Infos")
+            If Inf IsNot Nothing Then
+                Dim Bo As XElement = Inf.Element(ns + "Bounds")
+                xTrace.mInfos.mBounds = New Rectangle(CInt(Num(Val(Bo, "X"))), CInt(Num(Val(Bo, "Y"))), CInt(Num(Val(Bo, "Width"))), CInt(Num(Val(Bo, "Height"))))
+                xTrace.mInfos.mTexte = Val(Inf, "Texte")
+                Boolean.TryParse(Val(Inf, "IsParcours"), xTrace.mInfos.IsParcours)
+                Boolean.TryParse(Val(Inf, "IsVitesse"), xTrace.mInfos.IsVitesse)
+                Boolean.TryParse(Val(Inf, "IsAffiche"), xTrace.mInfos.IsAffiche)
+            End If
+
+            Dim ADEG As New ArrayList
+            Dim ATPS As New ArrayList
+            Dim AT As New ArrayList
+            For Each Pt As XElement In Tk.Elements(ns + "Point")
+                Dim Alt As Double = Num(CStr(Pt.Attribute("Altitude")))
+                xTrace.mOp.AddSansBounds(New Parseur.GeoProjections.MyTriPoint(Num(CStr(Pt.Attribute("Longitude"))), Num(CStr(Pt.Attribute("Latitude"))), Alt))
+                Dim Tps As DateTime
+                If Not DateTime.TryParse(CStr(Pt.Attribute("Heure")), Tps) Then Tps = DateTime.Now
+                ADEG.Add(Alt)
+                ATPS.Add(Tps)
+                AT.Add(Num(CStr(Pt.Attribute("FrequenceCardiaque"))))
+            Next
+            xTrace.mAttributeSeries = New Couches.Traces.MyTraceAttributes(ADEG, ATPS, AT)
+            xTrace.mOp.CalculBounds()
+
+            Dim LA As XElement = Tk.Element(ns + "ListeAnnotations")
+            If LA IsNot Nothing Then
+                For Each Gr As XElement In LA.Elements(ns + "Annotations")
+                    Dim Marks As New Couches.Traces.MyAnnotations
+                    Marks.mCalque = xTrace.mListeMarks.GetFreeCalque
+                    For Each An As XElement In Gr.Elements(ns + "Annotation")
+                        Dim M As New Couches.Traces.MyAnnotation
+                        M.mIndex = CInt(Num(CStr(An.Attribute("Index"))))
+                        M.mMacrotexte = Val(An, "Texte")
+                        M.mFormat = Val(An, "Format")
+                        M.mFormatTemps = Val(An, "FormatTemps")
+                        Boolean.TryParse(Val(An, "IsUnite"), M.mIsUnite)
+                        M.mTexte = Val(An, "Police")
+                        M.mPuce = Val(An, "Puce")
+                        Dim PR As XElement = An.Element(ns + "PositionRelative")
+                        M.mPositionRelative = New Point(CInt(Num(Val(PR, "X"))), CInt(Num(Val(PR, "Y"))))
+                        Marks.Add(M)
+                    Next
+                    xTrace.mListeMarks.Add(Marks)
+                Next
+                xTrace.mListeMarks.SetParent(xTrace)
+            End If
+
+            If xTrace.mOp.Count > 0 Then
+                xTrace.mGraphs.SetParent(xTrace, True)
+                mTraces.Add(xTrace, False, True)
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
     ''' Adds one trace per FITLOG Track to mTraces; the return value is always Nothing.
     ''' </summary>
     Public Shared Function LoadFITLOGTrace(ByVal sFile As String) As String
@@ -647,15 +760,15 @@ Partial Public Class MyMGP
                                                 Select New MyTCXTrackSegment() With {
                                                    .Time = If(trseg.Element(xGpxNamespace + "Time") IsNot Nothing, trseg.Element(xGpxNamespace + "Time").Value, Nothing),
                                                    .Elevation = If(trseg.Element(xGpxNamespace + "AltitudeMeters") IsNot Nothing, trseg.Element(xGpxNamespace + "AltitudeMeters").Value, Nothing),
-                                                   .HeartRate = If(trseg.Element(xGpxNamespace + "HeartRateBpm") IsNot Nothing, From pos In trseg.Descendants(xGpxNamespace + "HeartRateBpm")
+                                                   .HeartRate = If(trseg.Element(xGpxNamespace + "HeartRateBpm") IsNot Nothing, (From pos In trseg.Descendants(xGpxNamespace + "HeartRateBpm")
                                                                                                                      Select New MyTCXHeart() With {
                                                                                                                         .Value = pos.Element(xGpxNamespace + "Value").Value
-                                                                                                                      }, Nothing),
-                                                  .Pos = If(trseg.Element(xGpxNamespace + "Position") IsNot Nothing, From pos In trseg.Descendants(xGpxNamespace + "Position")
+                                                                                                                      }), Nothing),
+                                                  .Pos = If(trseg.Element(xGpxNamespace + "Position") IsNot Nothing, (From pos In trseg.Descendants(xGpxNamespace + "Position")
                                                                                                                      Select New MyTCXPosition() With {
                                                                                                                         .Latitude = pos.Element(xGpxNamespace + "LatitudeDegrees").Value,
                                                                                                                         .Longitude = pos.Element(xGpxNamespace + "LongitudeDegrees").Value
-                                                                                                                      }, Nothing)
+                                                                                                                      }), Nothing)
                                                 }
                                      }
                                 }

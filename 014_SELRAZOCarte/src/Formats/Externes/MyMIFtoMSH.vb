@@ -283,6 +283,38 @@ Partial Public Class MyMIFtoMSH
 
   End Sub
 
+  ''' <summary>
+  ''' Bounds of every coordinate after the DATA line: the "X Y" lines of regions and polylines and
+  ''' the coordinates on Point and Line lines. The MIF reader is closed at the end.
+  ''' </summary>
+  Private Sub GetBounds()
+    Dim MinX, MinY As Double, MaxX, MaxY As Double
+    MinX = Double.MaxValue : MinY = Double.MaxValue : MaxX = Double.MinValue : MaxY = Double.MinValue
+    Dim IsData As Boolean = False
+    Dim St As String = FReadMif.ReadLine
+    While St IsNot Nothing
+      Dim Str() As String = St.Trim.Split(New Char() {" "c, vbTab(0)}, StringSplitOptions.RemoveEmptyEntries)
+      If Not IsData Then
+        IsData = St.Trim.ToUpper = "DATA"
+      ElseIf Str.Length > 0 Then
+        Dim Deb As Integer = If(Str(0).ToUpper = "POINT" Or Str(0).ToUpper = "LINE", 1, 0)
+        If Deb = 1 Or Str.Length = 2 Then
+          For k As Integer = Deb To Str.Length - 2 Step 2
+            Dim X, Y As Double
+            If Double.TryParse(Str(k), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, X) And Double.TryParse(Str(k + 1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Y) Then
+              MinX = Math.Min(MinX, X) : MaxX = Math.Max(MaxX, X)
+              MinY = Math.Min(MinY, Y) : MaxY = Math.Max(MaxY, Y)
+            End If
+          Next
+        End If
+      End If
+      St = FReadMif.ReadLine
+    End While
+    FReadMif.Close()
+    FSMif.Close()
+    If MinX <= MaxX Then Bounds = New RectangleF(CSng(MinX), CSng(MinY), CSng(MaxX - MinX), CSng(MaxY - MinY))
+  End Sub
+
   Public Sub TraiteBytes()
 
 

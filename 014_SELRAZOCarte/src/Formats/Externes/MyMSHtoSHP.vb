@@ -65,7 +65,7 @@ Partial Public Class MyMSHtoSHP
         Dim FI As New FileInfo(String.Concat(RacineMSH, ".selrazo"))
 
         If FI.Attributes = FileAttributes.Normal Then
-            Dim D As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBF)
+            Dim D As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBASES)
             Dim Tbl As New MyTable()
 
             Tbl.Fichier = String.Concat(RacineMSH, ".selrazo")

@@ -98,7 +98,7 @@ Namespace Formats.Externes
                 IO.File.SetAttributes(mRep & mName & ".dbf", FileAttributes.Normal)
             End If
             FD = New IO.FileInfo(mRep & mName & ".dbf")
-            Dim DBA As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBASE)
+            Dim DBA As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBASES)
             DBA.Base = (mRep & mName & ".dbf")
 
             DBA.RequeteSql(mRep & mName & ".dbf")

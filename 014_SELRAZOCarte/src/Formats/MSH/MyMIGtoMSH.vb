@@ -307,6 +307,55 @@ Namespace Formats.MSH
         End Sub
 
         ''' <summary>
+        ''' The header MyMSH reads back: version (0), point height, width and type (18, 20, 22),
+        ''' projection code, angle unit, unit and coordinate type (24, 26-28), fill and border flags
+        ''' (29, 30), shape (32), bounds (36-67), fill (69-77) and border (80-99). The files are
+        ''' Rep\Name.msh and .msx; with IsSelrazo the attribute table Rep\Name.selrazo is started
+        ''' from Vars.
+        ''' </summary>
+        Private Sub SetHEADERS(ByVal Rep As String, ByVal Name As String, ByVal Interieur As MyInterieur, ByVal Bord As MyBord, ByVal OrigineBounds As MyRectangleF, ByVal Projection As IProjection, ByVal Vars As MyVariables, ByVal IsSelrazo As Boolean)
+            Dim H(99) As Byte
+            Me.FSMSH = New IO.FileStream(IO.Path.Combine(Rep, Name) & ".msh", FileMode.Create, FileAccess.Write)
+            Me.FSMSX = New IO.FileStream(IO.Path.Combine(Rep, Name) & ".msx", FileMode.Create, FileAccess.Write)
+            If Vars IsNot Nothing Then Me.Vars = Vars
+            If IsSelrazo Then Me.TableSELRAZO.NouveauFichier = IO.Path.Combine(Rep, Name) & ".selrazo"
+            Me.FWMSH = New BinaryWriter(Me.FSMSH)
+            Me.FWMSX = New BinaryWriter(Me.FSMSX)
+
+            SetByte(H, 0, BitConverter.GetBytes(Config.Déclarations.CONFIG.GENERAL.Version))
+            SetByte(H, 18, BitConverter.GetBytes(Me.HauteurPoints))
+            SetByte(H, 20, BitConverter.GetBytes(Me.LargeurPoints))
+            H(22) = Me.TypePoint
+            If Projection IsNot Nothing Then
+                SetByte(H, 24, BitConverter.GetBytes(Projection.ProjID))
+                H(26) = CByte(Projection.AngleUnite)
+                H(27) = CByte(Projection.Unite)
+                H(28) = CByte(Projection.TypeCoord)
+            End If
+            If Interieur IsNot Nothing Then
+                H(29) = Config.Formats.MSH.MyConvert.BoolToByte(New Boolean() {True, Interieur.IsBack, Interieur.Col1 = Color.Transparent, Interieur.Col2 = Color.Transparent, Interieur.IsHachure, Interieur.IsDegrade})
+                SetByte(H, 69, New Byte() {Interieur.Col1.R, Interieur.Col1.G, Interieur.Col1.B, Interieur.Col2.R, Interieur.Col2.G, Interieur.Col2.B, CByte(Interieur.BackDegrade), CByte(Interieur.TypeHachure), CByte(Interieur.Opacite)})
+            End If
+            If Bord IsNot Nothing Then
+                H(30) = Config.Formats.MSH.MyConvert.BoolToByte(New Boolean() {True, Bord.IsBord})
+                SetByte(H, 80, New Byte() {Bord.Color1.R, Bord.Color1.G, Bord.Color1.B, Bord.Color2.R, Bord.Color2.G, Bord.Color2.B})
+                SetByte(H, 86, BitConverter.GetBytes(CShort(Bord.DWidth1)))
+                SetByte(H, 88, BitConverter.GetBytes(CShort(Bord.DWidth2)))
+                SetByte(H, 90, BitConverter.GetBytes(CShort(Bord.Espace1)))
+                SetByte(H, 92, BitConverter.GetBytes(CShort(Bord.Espace2)))
+                SetByte(H, 94, BitConverter.GetBytes(CShort(Bord.EspaceDot)))
+                SetByte(H, 96, BitConverter.GetBytes(CShort(Bord.LongueurDot)))
+                H(98) = CByte(Bord.Pointille)
+                H(99) = CByte(Bord.mType)
+            End If
+            SetByte(H, 32, BitConverter.GetBytes(CInt(Me.Shape)))
+            If OrigineBounds IsNot Nothing Then SetBoundsHeader(H, OrigineBounds)
+
+            FWMSH.Write(H)
+            Me.PosItem = 100
+        End Sub
+
+        ''' <summary>
         ''' Polygon record layout: shape code (4 bytes), 32 exclusion flags (1 byte each), part
         ''' count (4), total point count (4), one start index per part (4 each), then X and Y as
         ''' doubles for every point. Rings are written in their stored order, with no reorientation.
@@ -1341,6 +1390,27 @@ Namespace Formats.MSH
             TaPolygones.SetOrigineBounds()
             ' These circles are written with the Cercle code, giving 36-byte records.
             Save(Path, TaPolygones, ShapesEnum.Cercle, IsSelrazo)
+            TaPolygones.Dispose()
+            CloseFiles(False, IsSelrazo)
+        End Sub
+
+        ''' <summary>
+        ''' One 20-byte point record per town, at its map position, with the layer's bullet size.
+        ''' </summary>
+        Public Sub Save(ByVal Path As String, ByVal Vs As Carte.Couches.MyVilles, ByVal ProjCarte As IProjection, ByVal OrigineBounds As MyRectangleF, ByVal IsSelrazo As Boolean)
+            Dim TaPolygones As New Carte.Base.MyCartes
+            TaPolygones.Projection = ProjCarte
+            TaPolygones.Back = Vs.Puce.mPuce.Back
+            Me.LargeurPoints = CShort(Vs.Puce.mPuce.Bounds.Width)
+            Me.HauteurPoints = CShort(Vs.Puce.mPuce.Bounds.Height)
+            For Each V As Carte.Couches.MyVille In Vs
+                Dim Pol As New Carte.Base.MyCarte
+                Pol.Identifiant = V.Identifiant
+                Pol.mPts("0").AddPoint(V.GetPosition, False)
+                TaPolygones.Add(Pol, False)
+            Next
+            TaPolygones.SetOrigineBounds()
+            Save(Path, TaPolygones, ShapesEnum.Point, IsSelrazo)
             TaPolygones.Dispose()
             CloseFiles(False, IsSelrazo)
         End Sub

@@ -301,10 +301,10 @@ Partial Public Class MyMSH
                 Dim C As New Selrazo.Carte.Base.MyCarte
                 C.Identifiant = "Cadre"
                 ' Five points, the last repeating the first, close the frame ring.
-                C.mPts("0").AddPoint(Bounds.Left, Bounds.Top)
-                C.mPts("0").AddPoint(Bounds.Right, Bounds.Top)
-                C.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom)
-                C.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom)
+                C.mPts("0").AddPoint(Bounds.Left, Bounds.Top, False)
+                C.mPts("0").AddPoint(Bounds.Right, Bounds.Top, False)
+                C.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom, False)
+                C.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom, False)
                 C.mPts("0").AddPoint(Bounds.Left, Bounds.Top, True)
                 Cs.Add(C)
 
@@ -455,7 +455,7 @@ Partial Public Class MyMSH
         Dim X As New Utilities.Dessin.MyInterieur
         ' TabBool(0) says whether the fill fields below are present; when it is false, a default
         ' MyInterieur is kept.
-        Dim TabBool() As Boolean = MyConvert.GetBool(B(29))
+        Dim TabBool() As Boolean = Config.Formats.MSH.MyConvert.GetBool(B(29))
 
         If TabBool(0) Then
             X.IsBack = TabBool(1) ' Padding (TabBool(0)) sert a avoir le changement sur le padding
@@ -483,7 +483,7 @@ Partial Public Class MyMSH
 
         ' Border flags are at byte 30. The border fields run from byte 80 to byte 99, the last
         ' header byte.
-        TabBool = MyConvert.GetBool(B(30))
+        TabBool = Config.Formats.MSH.MyConvert.GetBool(B(30))
 
         If TabBool(0) Then
             X.IsBord = TabBool(1) ' Padding (TabBool(0)) sert a avoir le changement sur le padding
@@ -581,7 +581,7 @@ Partial Public Class MyMSH
                     V2 = Bounds.Bottom - (V2 - Bounds.Y)
                 End If
             End If
-            C.mPts(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            C.mPts(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
             C.IsOpenPTS = True
             Cmpt += 1
         Next
@@ -682,7 +682,7 @@ Partial Public Class MyMSH
         ' are read later, on demand, through GetPoints.
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbPolys += 1
         Return Index
 
@@ -750,7 +750,7 @@ Partial Public Class MyMSH
         ' As for polygons, line coordinates are skipped here and read on demand through GetPoints.
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbReseaux += 1
         Return Index
     End Function
@@ -819,7 +819,7 @@ Partial Public Class MyMSH
         ' The skip is 24 bytes per point here, for X, Y and Z.
         Index = Index + VT2 * 24
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbReseaux += 1
 
         Return Index
@@ -915,7 +915,7 @@ Partial Public Class MyMSH
 
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbFlux += 1
         Return Index
     End Function
@@ -995,7 +995,7 @@ Partial Public Class MyMSH
 
         C.Coord = New MyTriPoint(V, V2)
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 16
         NbVilles += 1
@@ -1073,7 +1073,7 @@ Partial Public Class MyMSH
 
         C.Coord = New MyTriPoint(V, V2, V3)
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 24
         NbVilles += 1
@@ -1161,7 +1161,7 @@ Partial Public Class MyMSH
         C.Coord = New MyTriPoint((X + X2) / 2, (Y + Y2) / 2, R)
         C.Rayon = R
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 32
         NbCercles += 1
@@ -1233,7 +1233,7 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
@@ -1325,7 +1325,7 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
@@ -1413,7 +1413,7 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(New MyTriPoint(V, V2, V3), Cmpt)
+            Points(VI.ToString).AddPointSansRedim(New MyTriPoint(V, V2, V3), Cmpt, False)
 
             Cmpt += 1
         Next
@@ -1612,7 +1612,7 @@ Partial Public Class MyMSH
                 End If
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
@@ -1856,7 +1856,7 @@ Partial Public Class MyMSH
                             Pt = PE.mOp(V0)
                             V(1).Valeur = Pt.X.ToString
                             V(2).Valeur = Pt.Y.ToString
-                            M.RempliTab(V)
+                            M.RempliTab(V, True)
 
                         Next
                     Next
@@ -1882,7 +1882,7 @@ Partial Public Class MyMSH
                             Pt = PE.mOp(I)
                             V(1).Valeur = Pt.X.ToString
                             V(2).Valeur = Pt.Y.ToString
-                            M.RempliTab(V)
+                            M.RempliTab(V, True)
 
                         Next
                     Next
