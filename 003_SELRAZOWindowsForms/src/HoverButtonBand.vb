@@ -32,6 +32,14 @@ Public Class HoverButtonBand
         Return B
     End Function
 
+    ''' <summary>
+    ''' Adds a button of the band's height whose action is Tag; the tool window that owns the band
+    ''' gives it its tooltip and icon from Tag afterwards.
+    ''' </summary>
+    Public Function AddBoutonBand(ByVal Tag As String) As HoverGradientButton
+        Return AddBoutonBand("", 26, Tag, "")
+    End Function
+
     Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
         MyBase.OnLayout(levent)
         If Not AutoArrange Then Return

@@ -162,6 +162,106 @@ Partial Public Class MyMenuManager
         End Select
     End Sub
 
+    Private Shared Sub MenuFichierSave_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ' Indices 0 to 6 match the seven entries added in SetMenuFichierSave.
+        Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
+            Case 0 : MenuEnregistreCARTE()
+            Case 1
+                If mCC.mCarte Is Nothing Then Exit Sub
+                Dim F As New Formes.Divers.ExportImage(mCC.mCarte, Formes.Divers.ExportImage.SaveType.All)
+                F.ShowDialog()
+            Case 2 : MenuSaveMSH()
+            Case 3 : MenuSauverFondDeCarteSELRAZO()
+            Case 4 : MenuSauverTableAttributs()
+            Case 5 : MenuEnregistreImage()
+            Case 6
+                Dim CF As Couches.MyCoucheFactory = mCC.GetCoucheFactorySelected()
+                If CF Is Nothing Then Exit Sub
+                If CF.SelectedIDs.Count = 0 Then
+                    LANGMESSAGES.GetAvertissement("Carte.2")
+                Else
+                    CF.SauverMSHSelection()
+                End If
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Copies the active layer's attribute table under the name chosen; the layer keeps its own.
+    ''' </summary>
+    Public Shared Sub MenuSauverTableAttributs()
+        Dim CF As Couches.MyCoucheFactory = mCC.GetCoucheFactorySelected()
+        If CF Is Nothing OrElse CF.TableSELRAZO Is Nothing Then Exit Sub
+        Dim SF As New SaveFile
+        SF.Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If SF.ShowDialog = DialogResult.OK AndAlso SF.FileName.ToLower <> CF.TableSELRAZO.Fichier.ToLower Then
+            IO.File.Copy(CF.TableSELRAZO.Fichier, SF.FileName, True)
+        End If
+    End Sub
+
+    Private Shared Sub MenuFichierFondCarte_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ' Indices 0 to 4 match the five entries added in SetMenuFichierFondCarte.
+        Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
+            Case 0 : MenuAjouterFondDeCarteMSH()
+            Case 1
+                Dim [OF] As New OpenFile
+                [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+                If [OF].ShowDialog = DialogResult.OK AndAlso IO.File.Exists([OF].FileName) Then mCC.AjouterFondDeCarteMMT([OF].FileName)
+            Case 2 : MenuAjouterVillesMMT(True)
+            Case 3
+                ' The selected items of the active layer become a base map of their own, added
+                ' to the map.
+                Dim CF As Couches.MyCoucheFactory = mCC.GetCoucheFactorySelected()
+                If CF Is Nothing Then Exit Sub
+                If CF.SelectedIDs.Count = 0 Then
+                    LANGMESSAGES.GetAvertissement("Carte.2")
+                    Exit Sub
+                End If
+                Dim SF As New SaveFile
+                SF.Filter = LANGMESSAGES.GetStringByNumber("Filtre.2")
+                SF.IsValideNameCouche = True
+                If SF.ShowDialog = DialogResult.OK Then
+                    Dim Pref As String = Selrazo.Config.Fonctions.GetFullPathWithOutExtension(SF.FileName)
+                    CF.SauverMSHSelection(Pref)
+                    MenuAjouteMSH(Pref & ".msh")
+                End If
+            Case 4 : mCC.GestionCouches()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Entries 0 to 3 open the wizards that turn a Shape, MapInfo, E00 or Illustrator file into a
+    ''' base map; their script is run by the program. 4 makes a base map from a table of ID, X and
+    ''' Y columns, 5 opens an elevation model.
+    ''' </summary>
+    Private Shared Sub MenuFichierExterne_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim F As Form = Nothing
+        Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
+            Case 0
+                Dim A0 As New Formes.Assistants.AssistSHPTOMSH
+                AddHandler A0.Compile, AddressOf onCompile
+                AddHandler A0.AffichePGM, AddressOf onAffichePGM
+                F = A0
+            Case 1
+                Dim A1 As New Formes.Assistants.AssistMIFTOMSH
+                AddHandler A1.Compile, AddressOf onCompile
+                AddHandler A1.AffichePGM, AddressOf onAffichePGM
+                F = A1
+            Case 2
+                Dim A2 As New Formes.Assistants.AssistE00toMSH
+                AddHandler A2.Compile, AddressOf onCompile
+                AddHandler A2.AffichePGM, AddressOf onAffichePGM
+                F = A2
+            Case 3
+                Dim A3 As New Formes.Assistants.AssistAItoMSH
+                AddHandler A3.Compile, AddressOf onCompile
+                AddHandler A3.AffichePGM, AddressOf onAffichePGM
+                F = A3
+            Case 4 : MenuOuvreMMT()
+            Case 5 : mCC.OuvreDEM()
+        End Select
+        If F IsNot Nothing Then F.ShowDialog()
+    End Sub
+
     'Ouverture Directe d'un fichier MSH
     Public Shared Function MenuOuvreMSHDirect() As Carte.Couches.MyCoucheFactory
         Dim [OF] As New OpenFile
@@ -170,7 +270,7 @@ Partial Public Class MyMenuManager
         ' A cancelled dialog returns Nothing, and so does a confirmed one whose load yields
         ' nothing. Callers must handle Nothing either way.
         If [OF].ShowDialog = DialogResult.OK Then
-            retour = CarteControl.OuvreMSH([OF].FileName, , False)
+            retour = CarteControl.OuvreMSH([OF].FileName, "", False)
             Return retour
         End If
         Return Nothing
@@ -291,10 +391,14 @@ Partial Public Class MyMenuManager
         If IO.File.Exists(Path) Then mCC.OuvreValeurFonction(Path, True)
     End Sub
 
+    Public Shared Sub MenuOuvreValeursResidusMMT()
+        Dim [OF] As New OpenFile
+        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If [OF].ShowDialog = DialogResult.OK Then MenuOuvreValeursResidusMMT([OF].FileName)
+    End Sub
+
     Public Shared Sub MenuOuvreValeursResidusMMT(ByVal Path As String)
-        ' An existing path leads to no action in this method. Only the existence check runs.
-        If IO.File.Exists(Path) Then
-        End If
+        If IO.File.Exists(Path) Then mCC.OuvreValeursResidusMMT(Path)
     End Sub
 
     'Ouverture d'un ou de plusieurs fichier CARTE
@@ -449,6 +553,67 @@ Partial Public Class MyMenuManager
         Dim [OF] As New OpenFile
         [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.21")
         If [OF].ShowDialog = DialogResult.OK Then AssistantImportDBFDirect([OF].FileName, IsCarte)
+    End Sub
+
+    ''' <summary>
+    ''' A missing file is ignored. With IsCarte the file is joined to the active layer of the map
+    ''' control; otherwise, or with no control, it opens in the import window of the data part.
+    ''' </summary>
+    Public Shared Sub AssistantImportExcelDirect(ByVal Path As String, ByVal IsCarte As Boolean)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If IsCarte AndAlso mCC IsNot Nothing Then
+            Dim F As New Formes.Variables.DonneesImportExcel(mCC, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Global.SELRAZO.Data.Formes.Variables.DonneesImportExcel(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    Public Shared Sub AssistantImportCSVDirect(ByVal Path As String, ByVal IsCarte As Boolean)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If IsCarte AndAlso mCC IsNot Nothing Then
+            Dim F As New Formes.Variables.DonneesImportCSV(mCC, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Global.SELRAZO.Data.Formes.Variables.DonneesImportCSV(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    Public Shared Sub AssistantImportDBFDirect(ByVal Path As String, ByVal IsCarte As Boolean)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If IsCarte AndAlso mCC IsNot Nothing Then
+            Dim F As New Formes.Variables.DonneesImportDBF(mCC, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Global.SELRAZO.Data.Formes.Variables.DonneesImportDBF(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Opens the export wizard on the table at Path; the script it writes is run and shown as the
+    ''' map's other scripts are.
+    ''' </summary>
+    Public Shared Sub AssistantExporter(ByVal Path As String)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        Dim A As New Global.SELRAZO.Data.AssistEXPORTER(Path)
+        AddHandler A.Compile, AddressOf onCompile
+        AddHandler A.AffichePGM, AddressOf onAffichePGM
+        A.ShowDialog()
+    End Sub
+
+    Protected Shared Sub onCompile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
+        If mCC IsNot Nothing Then mCC.onCompile(Code, Silent, Forced)
+    End Sub
+
+    ''' <summary>
+    ''' The wizards of this menu hand over their script alone: it is run as a script typed by the
+    ''' user is, with its messages shown.
+    ''' </summary>
+    Protected Shared Sub onCompile(ByVal Code As String)
+        onCompile(Code, False, True)
     End Sub
 
     ''' <summary>
@@ -1411,11 +1576,11 @@ Partial Public Class MyMenuManager
         ' filled below.
         mi2.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.3.1"), Nothing, Keys.None)) 'Définir Attributs rapides
         mi2.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.3.2"), d, Keys.None)) 'Définir Attributs rapides
-        ' One entry is created per button band loaded when the menu is built, except control bars.
+        ' One entry is created per button band loaded when the menu is built, except the button catalogue.
         ' Bands added later do not appear. An empty band list leaves the submenu empty.
         For n As Integer = 0 To mCC.mSymbolesButtonBandXml.Count - 1
             Dim sbb As Symboles.MySymboleButtonBand = mCC.mSymbolesButtonBandXml(n)
-            If sbb.mType <> Symboles.MySymboleButtonBand.TypeBarres.BarreControle Then
+            If sbb.mType <> Symboles.MySymboleButtonBand.TypeBarres.Sample Then
                 ' The entry text is the band's Text. MenuAffichageBarresOutils_Click looks the bar
                 ' up by that text, so renaming the entry breaks the lookup.
                 DirectCast(mi2.DropDownItems(0), MyToolStripMenuItem).DropDownItems.Add(New MyToolStripMenuItem(sbb.Text, e, Keys.None))
@@ -1457,6 +1622,29 @@ Partial Public Class MyMenuManager
         miOutils.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.12"), a, Keys.None)) 'Exporter Image
         miOutils.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.13"), a, Keys.None)) 'Exporter Carte
         '###########################
+    End Sub
+
+    ''' <summary>
+    ''' The first-level entries of the Tools menu; 0 to 5 only open their submenus and 6 and 12
+    ''' are separators.
+    ''' </summary>
+    Private Shared Sub MenuOutil_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
+            Case 7
+                ' The map as drawn goes to the clipboard as a bitmap; a failure leaves it as it was.
+                Try
+                    If mCC.mCarte IsNot Nothing Then Clipboard.SetDataObject(mCC.mCarte.GetBitmap(True))
+                Catch ex As Exception
+                End Try
+            Case 8 : mCC.Undo()
+            Case 9 : mCC.Redo()
+            Case 10
+                If mCC.mCarte IsNot Nothing Then mCC.mCarte.ReDraw()
+                mCC.Refresh()
+            Case 11 : mCC.AjusterRapport()
+            Case 13 : MenuEnregistreImage()
+            Case 14 : MenuEnregistreCARTE()
+        End Select
     End Sub
 
     Public Shared Sub SetMenuModeSelection(ByVal mi As ToolStripItemCollection)
@@ -1722,6 +1910,79 @@ Partial Public Class MyMenuManager
         miDon.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.10.7"), a, Keys.None))
         miDon.DropDownItems.Add(New ToolStripSeparator)
         miDon.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.10.8"), a, Keys.None))
+    End Sub
+
+    Private Shared Sub MenuDonnees_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ' The indices count the separators at 1, 7 and 9.
+        Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
+            Case 0 : mCC.AfficherPanelDonnees()
+            Case 2 : AssistantImportExcelDirect(True)
+            Case 3 : AssistantImportCSVDirect(True)
+            Case 4 : AssistantImportDBFDirect(True)
+            Case 5
+                Dim R As New Global.SELRAZO.Data.AssistREQ
+                AddHandler R.Compile, AddressOf onCompile
+                AddHandler R.AffichePGM, AddressOf onAffichePGM
+                R.ShowDialog()
+            Case 6
+                ' The table opens in the program's data window.
+                Dim [OF] As New OpenFile
+                [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+                If [OF].ShowDialog = DialogResult.OK AndAlso IO.File.Exists([OF].FileName) Then mCC.onOuvreDonnees([OF].FileName)
+            Case 8
+                Dim CF As Couches.MyCoucheFactory = mCC.GetCoucheFactorySelected()
+                If CF IsNot Nothing AndAlso CF.TableSELRAZO IsNot Nothing Then AssistantExporter(CF.TableSELRAZO.Fichier)
+            Case 10 : mCC.ChangerDeVariableDAnalyse()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The attribute table menu of the map window: the commands of the map's data grid, at the
+    ''' positions its own context menu gives them (so MenuDonneesAttributs_Click and
+    ''' ReinitMenuAttributs find theirs), then the data and layer panels at 12 to 15.
+    ''' </summary>
+    Public Shared Sub SetMenuAttributs(ByVal miAttrib As ToolStripMenuItem, ByVal CC As CartesControl)
+        mCC = CC
+        Dim a As New EventHandler(AddressOf MenuAttributsDonnees_Click)
+        Dim b As New EventHandler(AddressOf MenuAttributsVariable_Click)
+        Dim c As New EventHandler(AddressOf MenuDonneesAttributs_Click)
+        With miAttrib.DropDownItems
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.1.2"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.1.2.2"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.1.3"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.1.4"), a, Keys.None))
+            .Add(New ToolStripSeparator)
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.1"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.2.1"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.2.2"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.2"), c, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.2.3"), a, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Donnees.Context.3"), Nothing, Keys.None))
+            .Add(New ToolStripSeparator)
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.3.12"), c, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.2"), c, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.3"), c, Keys.None))
+            .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.8.1"), c, Keys.None))
+        End With
+        ' The selected column's commands, at the indices the grid's MenuVariable_Click reads: 10
+        ' and 11 are named after the layer kind by ReinitMenuAttributs.
+        With DirectCast(miAttrib.DropDownItems(10), MyToolStripMenuItem).DropDownItems
+            For Each Id As String In New String() {"Donnees.Context.3.1", "Donnees.Context.3.2", "", "Donnees.Context.3.3", "Donnees.Context.3.4", "Donnees.Context.3.9", "Donnees.Context.3.6", "Donnees.Context.3.7", "Donnees.Context.3.8", "Donnees.Context.3.10", "Donnees.Context.3.11", "Donnees.Context.3.12"}
+                If Id = "" Then
+                    .Add(New ToolStripSeparator)
+                Else
+                    .Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber(Id), b, Keys.None))
+                End If
+            Next
+        End With
+    End Sub
+
+    Private Shared Sub MenuAttributsDonnees_Click(ByVal sender As Object, ByVal e As EventArgs)
+        mCC.mDC.MenuDonnees_Click(sender, e)
+    End Sub
+
+    Private Shared Sub MenuAttributsVariable_Click(ByVal sender As Object, ByVal e As EventArgs)
+        mCC.mDC.MenuVariable_Click(sender, e)
     End Sub
 
     Public Shared Function GetBarreBoutonsXML() As Symboles.MySymboleButtonBandArray

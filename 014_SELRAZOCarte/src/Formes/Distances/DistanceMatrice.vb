@@ -13,6 +13,7 @@ Partial Public Class DistanceMatrice
     ''' Starts True and is cleared only at the end of Load, once both parent lists hold their items.
     ''' </summary>
     Public Lock As Boolean = True
+    Private mCarte As MyCartes
 
 
 #Region "Initialisations"
@@ -185,7 +186,7 @@ Partial Public Class DistanceMatrice
 
 
                     For i As Integer = 0 To ParentO.TableSELRAZO.VariablesAttributs.Count - 1
-                        Dim Var As Selrazo.Parseur.MyVariable = ParentO.TableSELRAZO.VariablesAttributs(i)
+                        Dim Var As Selrazo.Parseur.MyVariable = ParentO.TableSELRAZO.VariablesAttributs()(i)
                         TAdresse.Items.Add(Var.Nom)
                         TCP.Items.Add(Var.Nom)
                         TVille.Items.Add(Var.Nom)

@@ -115,7 +115,7 @@ Partial Class ConfigCarteBack
         '
         Me.SurvolBord.Config = "CARTE"
         Me.SurvolBord.ConfigProperty = "SelectionBord"
-        Me.SurvolBord.ListeLabel = "Survol des bords"
+        Me.SurvolBord.LabelTexte = "Survol des bords"
         Me.SurvolBord.ListeType = "BORD"
         Me.SurvolBord.Location = New System.Drawing.Point(6, 73)
         Me.SurvolBord.Name = "SurvolBord"
@@ -126,7 +126,7 @@ Partial Class ConfigCarteBack
         '
         Me.SurvolPuce.Config = "CARTE"
         Me.SurvolPuce.ConfigProperty = "SurvolPuce"
-        Me.SurvolPuce.ListeLabel = "Survol des points"
+        Me.SurvolPuce.LabelTexte = "Survol des points"
         Me.SurvolPuce.ListeType = "PUCE"
         Me.SurvolPuce.Location = New System.Drawing.Point(6, 46)
         Me.SurvolPuce.Name = "SurvolPuce"
@@ -137,7 +137,7 @@ Partial Class ConfigCarteBack
         '
         Me.SurvolBack.Config = "CARTE"
         Me.SurvolBack.ConfigProperty = "SurvolBack"
-        Me.SurvolBack.ListeLabel = "Survol des zones"
+        Me.SurvolBack.LabelTexte = "Survol des zones"
         Me.SurvolBack.ListeType = "BACKGROUND"
         Me.SurvolBack.Location = New System.Drawing.Point(6, 19)
         Me.SurvolBack.Name = "SurvolBack"
@@ -148,7 +148,7 @@ Partial Class ConfigCarteBack
         '
         Me.SelectionBord.Config = "CARTE"
         Me.SelectionBord.ConfigProperty = "SelectionBord"
-        Me.SelectionBord.ListeLabel = "Sélection des bords"
+        Me.SelectionBord.LabelTexte = "Sélection des bords"
         Me.SelectionBord.ListeType = "BORD"
         Me.SelectionBord.Location = New System.Drawing.Point(6, 73)
         Me.SelectionBord.Name = "SelectionBord"
@@ -171,7 +171,7 @@ Partial Class ConfigCarteBack
         '
         Me.SelectionPuce.Config = "CARTE"
         Me.SelectionPuce.ConfigProperty = "SelectionPuce"
-        Me.SelectionPuce.ListeLabel = "Sélection des points"
+        Me.SelectionPuce.LabelTexte = "Sélection des points"
         Me.SelectionPuce.ListeType = "PUCE"
         Me.SelectionPuce.Location = New System.Drawing.Point(6, 46)
         Me.SelectionPuce.Name = "SelectionPuce"
@@ -182,7 +182,7 @@ Partial Class ConfigCarteBack
         '
         Me.SelectionBack.Config = "CARTE"
         Me.SelectionBack.ConfigProperty = "SelectionBack"
-        Me.SelectionBack.ListeLabel = "Sélection des zones"
+        Me.SelectionBack.LabelTexte = "Sélection des zones"
         Me.SelectionBack.ListeType = "BACKGROUND"
         Me.SelectionBack.Location = New System.Drawing.Point(6, 19)
         Me.SelectionBack.Name = "SelectionBack"
@@ -213,7 +213,7 @@ Partial Class ConfigCarteBack
         '
         Me.Legende.Config = "CARTE"
         Me.Legende.ConfigProperty = "Legende"
-        Me.Legende.ListeLabel = "Légendes"
+        Me.Legende.LabelTexte = "Légendes"
         Me.Legende.ListeType = "LEGENDE"
         Me.Legende.Location = New System.Drawing.Point(6, 287)
         Me.Legende.Name = "Legende"
@@ -224,7 +224,7 @@ Partial Class ConfigCarteBack
         '
         Me.SchemaCouleurDefaut.Config = "CARTE"
         Me.SchemaCouleurDefaut.ConfigProperty = "SchemaCouleurDefaut"
-        Me.SchemaCouleurDefaut.ListeLabel = "Schéma de couleurs"
+        Me.SchemaCouleurDefaut.LabelTexte = "Schéma de couleurs"
         Me.SchemaCouleurDefaut.ListeType = "SCHEMA"
         Me.SchemaCouleurDefaut.Location = New System.Drawing.Point(6, 127)
         Me.SchemaCouleurDefaut.Name = "SchemaCouleurDefaut"
@@ -235,7 +235,7 @@ Partial Class ConfigCarteBack
         '
         Me.BackMissing.Config = "CARTE"
         Me.BackMissing.ConfigProperty = "BackMissing"
-        Me.BackMissing.ListeLabel = "Données manquantes"
+        Me.BackMissing.LabelTexte = "Données manquantes"
         Me.BackMissing.ListeType = "BACKGROUND"
         Me.BackMissing.Location = New System.Drawing.Point(6, 260)
         Me.BackMissing.Name = "BackMissing"
@@ -246,7 +246,7 @@ Partial Class ConfigCarteBack
         '
         Me.BackArrierePlan.Config = "CARTE"
         Me.BackArrierePlan.ConfigProperty = "BackArrierePlan"
-        Me.BackArrierePlan.ListeLabel = "Arrière plan"
+        Me.BackArrierePlan.LabelTexte = "Arrière plan"
         Me.BackArrierePlan.ListeType = "BACKGROUND"
         Me.BackArrierePlan.Location = New System.Drawing.Point(6, 233)
         Me.BackArrierePlan.Name = "BackArrierePlan"
@@ -257,7 +257,7 @@ Partial Class ConfigCarteBack
         '
         Me.BackCadre.Config = "CARTE"
         Me.BackCadre.ConfigProperty = "BackCadre"
-        Me.BackCadre.ListeLabel = "Cadre"
+        Me.BackCadre.LabelTexte = "Cadre"
         Me.BackCadre.ListeType = "BACKGROUND"
         Me.BackCadre.Location = New System.Drawing.Point(6, 206)
         Me.BackCadre.Name = "BackCadre"
@@ -268,7 +268,7 @@ Partial Class ConfigCarteBack
         '
         Me.DefautPolygone.Config = "CARTE"
         Me.DefautPolygone.ConfigProperty = "DefautPolygone"
-        Me.DefautPolygone.ListeLabel = "Polygones"
+        Me.DefautPolygone.LabelTexte = "Polygones"
         Me.DefautPolygone.ListeType = "BACKGROUND"
         Me.DefautPolygone.Location = New System.Drawing.Point(6, 46)
         Me.DefautPolygone.Name = "DefautPolygone"
@@ -279,7 +279,7 @@ Partial Class ConfigCarteBack
         '
         Me.DefautBord.Config = "CARTE"
         Me.DefautBord.ConfigProperty = "DefautBord"
-        Me.DefautBord.ListeLabel = "Reseaux"
+        Me.DefautBord.LabelTexte = "Reseaux"
         Me.DefautBord.ListeType = "BORD"
         Me.DefautBord.Location = New System.Drawing.Point(6, 100)
         Me.DefautBord.Name = "DefautBord"
@@ -290,7 +290,7 @@ Partial Class ConfigCarteBack
         '
         Me.DefautPuce.Config = "CARTE"
         Me.DefautPuce.ConfigProperty = "DefautPuce"
-        Me.DefautPuce.ListeLabel = "Points"
+        Me.DefautPuce.LabelTexte = "Points"
         Me.DefautPuce.ListeType = "PUCE"
         Me.DefautPuce.Location = New System.Drawing.Point(6, 73)
         Me.DefautPuce.Name = "DefautPuce"
@@ -301,7 +301,7 @@ Partial Class ConfigCarteBack
         '
         Me.DefautZone.Config = "CARTE"
         Me.DefautZone.ConfigProperty = "DefautZone"
-        Me.DefautZone.ListeLabel = "Zones"
+        Me.DefautZone.LabelTexte = "Zones"
         Me.DefautZone.ListeType = "BACKGROUND"
         Me.DefautZone.Location = New System.Drawing.Point(6, 19)
         Me.DefautZone.Name = "DefautZone"
@@ -323,7 +323,7 @@ Partial Class ConfigCarteBack
         '
         Me.Titre.Config = "CARTE"
         Me.Titre.ConfigProperty = "Titre"
-        Me.Titre.ListeLabel = "Titres"
+        Me.Titre.LabelTexte = "Titres"
         Me.Titre.ListeType = "TEXTE"
         Me.Titre.Location = New System.Drawing.Point(6, 46)
         Me.Titre.Name = "Titre"
@@ -334,7 +334,7 @@ Partial Class ConfigCarteBack
         '
         Me.Etiquette.Config = "CARTE"
         Me.Etiquette.ConfigProperty = "Etiquette"
-        Me.Etiquette.ListeLabel = "Etiquettes"
+        Me.Etiquette.LabelTexte = "Etiquettes"
         Me.Etiquette.ListeType = "TEXTE"
         Me.Etiquette.Location = New System.Drawing.Point(6, 19)
         Me.Etiquette.Name = "Etiquette"
@@ -345,7 +345,7 @@ Partial Class ConfigCarteBack
         '
         Me.SchemaPucesDefaut.Config = "CARTE"
         Me.SchemaPucesDefaut.ConfigProperty = "SchemaPuceDefaut"
-        Me.SchemaPucesDefaut.ListeLabel = "Schéma de puces"
+        Me.SchemaPucesDefaut.LabelTexte = "Schéma de puces"
         Me.SchemaPucesDefaut.ListeType = "SCHEMAPUCES"
         Me.SchemaPucesDefaut.Location = New System.Drawing.Point(6, 154)
         Me.SchemaPucesDefaut.Name = "SchemaPucesDefaut"
@@ -356,7 +356,7 @@ Partial Class ConfigCarteBack
         '
         Me.SchemaBordureDefaut.Config = "CARTE"
         Me.SchemaBordureDefaut.ConfigProperty = "SchemaBordureDefaut"
-        Me.SchemaBordureDefaut.ListeLabel = "Schéma de bordures"
+        Me.SchemaBordureDefaut.LabelTexte = "Schéma de bordures"
         Me.SchemaBordureDefaut.ListeType = "SCHEMABORD"
         Me.SchemaBordureDefaut.Location = New System.Drawing.Point(6, 179)
         Me.SchemaBordureDefaut.Name = "SchemaBordureDefaut"

@@ -13,11 +13,11 @@ Public Class ParamSauvegarde
         MyBase.New()
         InitializeComponent()
         mCarte = Cs
-        If Not mCarte.TaSELRAZO Is Nothing AndAlso IO.File.Exists(mCarte.TaSELRAZO.Fichier) Then
+        If Not mCarte.TableSELRAZO Is Nothing AndAlso IO.File.Exists(mCarte.TableSELRAZO.Fichier) Then
             ' Keeps the full path minus its extension, e.g. "C:\Cartes\Nord.selrazo" gives
             ' "C:\Cartes\Nord", so the three sibling files can be rebuilt from it. It is left
             ' unset when there is no table or its file is missing.
-            OrigineFile = mCarte.TaSELRAZO.Fichier.Substring(0, mCarte.TaSELRAZO.Fichier.LastIndexOf("."))
+            OrigineFile = mCarte.TableSELRAZO.Fichier.Substring(0, mCarte.TableSELRAZO.Fichier.LastIndexOf("."))
         End If
     End Sub
     Private Function SauveFond() As Boolean
@@ -51,9 +51,9 @@ Public Class ParamSauvegarde
                     End If
                     ' The old table is closed before being replaced, and the map then refers to
                     ' the copied .selrazo.
-                    mCarte.TaSELRAZO.CloseTable()
-                    mCarte.TaSELRAZO = New SELRAZO.Data.MyTable
-                    mCarte.TaSELRAZO.Fichier = Fic & ".selrazo"
+                    mCarte.TableSELRAZO.CloseTable()
+                    mCarte.TableSELRAZO = New SELRAZO.Data.MyTable
+                    mCarte.TableSELRAZO.Fichier = Fic & ".selrazo"
                     Return True
                 Else
                     If MsgBox("Vous n'avez pas choisi de fichier pour sauvegarder vos données, voulez-vous continuer ?", MsgBoxStyle.YesNo, "Attention") = MsgBoxResult.Yes Then

@@ -17,8 +17,8 @@ Partial Public Class GroupeFiltre
     Private Sub MMTListeVariablesPolygones_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
         ' If the map has no variables, the list stays empty.
-        If mCarte.Vars Is Nothing = False Then
-            Me.Vars = mCarte.Vars.Clone
+        If mCarte.Variables Is Nothing = False Then
+            Me.Variables = mCarte.Variables.Clone
             ListeVariables()
         End If
 
@@ -65,7 +65,7 @@ Partial Public Class GroupeFiltre
         Me.ListVar.Columns.Add("Format", 50, HorizontalAlignment.Left)
         Me.ListVar.Columns.Add("Label", 150, HorizontalAlignment.Left)
 
-        If mCarte.mIDIndex > -1 Then NomZone = mCarte.TaSELRAZO.mVariables(mCarte.mIDIndex).Nom
+        If mCarte.mIDIndex > -1 Then NomZone = mCarte.TableSELRAZO.mVariables(mCarte.mIDIndex).Nom
         For I = 0 To Me.Vars.Count - 1
             NomVar = Me.Vars(I).Nom
             CurrentItem = New ListViewItem(NomVar)
@@ -93,8 +93,8 @@ Partial Public Class GroupeFiltre
         Dim Z As MyCarte
 
         'Si le groupe de zones existe déjà, on le retire des zones
-        If mCarte.Count > 0 And mCarte.TaSELRAZO Is Nothing = False Then
-            If mCarte.Vars.VariableExiste(Me.VAR.Text) Then
+        If mCarte.Count > 0 And mCarte.TableSELRAZO Is Nothing = False Then
+            If mCarte.Variables.VariableExiste(Me.VAR.Text) Then
                 If mCarte.GRExiste(Me.NomGr.Text) Then
                     For Each Z In mCarte
                         If Z.mGroupes.Contains(Me.NomGr.Text) Then
@@ -103,13 +103,13 @@ Partial Public Class GroupeFiltre
                     Next
                 End If
 
-                ColonneV = mCarte.Vars.IndiceVariable(Me.VAR.Text)
+                ColonneV = mCarte.Variables.IndiceVariable(Me.VAR.Text)
                 v = Me.Vars.Variable(Me.VAR.Text)
                 For I = 0 To mCarte.Count - 1
                     Z = mCarte.Item(I)
                     ' The table column is the variable's index in mCarte.Vars plus one, so that
                     ' index must stay in step with the table's column order.
-                    T = mCarte.TaSELRAZO.Cell(Z.IndexPostionDansFichier, ColonneV + 1)
+                    T = mCarte.TableSELRAZO.Cell(Z.IndexPostionDansFichier, ColonneV + 1)
                     If FiltreOK(T, v.mType) Then
                         Z.mGroupes.Add(Me.NomGr.Text)
                     End If

@@ -55,10 +55,10 @@ Public Class FondFiltre
     End Sub
 
     Private Sub MMTListeVariablesPolygones_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Me.mCarte.Vars IsNot Nothing Then
+        If Me.mCarte.Variables IsNot Nothing Then
             ' The list is built from a clone of the map's variables; when mCarte.Vars is Nothing
             ' the list stays empty.
-            Me.Vars = Me.mCarte.Vars.Clone
+            Me.Vars = Me.mCarte.Variables.Clone
             ListeVariables()
         End If
 
@@ -127,7 +127,7 @@ Public Class FondFiltre
 
         Dim NomIdVar As String = ""
         If Me.mCarte.mIDIndex > -1 Then
-            NomIdVar = Me.mCarte.TaSELRAZO.mVariables.Item(Me.mCarte.mIDIndex).Nom
+            NomIdVar = Me.mCarte.TableSELRAZO.mVariables.Item(Me.mCarte.mIDIndex).Nom
         End If
 
         For i = 0 To Me.Vars.Count - 1
@@ -159,14 +159,14 @@ Public Class FondFiltre
         Dim IndiceVar As Integer
         Dim Isic As Integer
         Dim Valeurs As ArrayList
-        If Me.mCarte.Count > 0 And Me.mCarte.TaSELRAZO IsNot Nothing Then
-            If Me.mCarte.Vars.VariableExiste(V.Nom) Then
+        If Me.mCarte.Count > 0 And Me.mCarte.TableSELRAZO IsNot Nothing Then
+            If Me.mCarte.Variables.VariableExiste(V.Nom) Then
                 Dim C As MyCarte
-                IndiceVar = Me.mCarte.Vars.IndiceVariable(V.Nom)
+                IndiceVar = Me.mCarte.Variables.IndiceVariable(V.Nom)
                 Valeurs = New ArrayList
                 For Isic = 0 To Me.mCarte.Count - 1
                     C = Me.mCarte.Item(Isic)
-                    Dim Vbis As String = Me.mCarte.TaSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
+                    Dim Vbis As String = Me.mCarte.TableSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
                     ' Any repeated value, an empty one included, means the variable cannot serve
                     ' as an ID.
                     If Valeurs.Contains(Vbis) Then
@@ -184,16 +184,16 @@ Public Class FondFiltre
     Private Function SetIDVar(ByVal V As SELRAZO.Carte.Base.Variables.MyVariable) As Boolean
         Dim IndiceVar As Integer
         Dim Isic As Integer
-        If Me.mCarte.Count > 0 And Me.mCarte.TaSELRAZO IsNot Nothing Then
-            If Me.mCarte.Vars.VariableExiste(V.Nom) Then
+        If Me.mCarte.Count > 0 And Me.mCarte.TableSELRAZO IsNot Nothing Then
+            If Me.mCarte.Variables.VariableExiste(V.Nom) Then
                 Dim C As MyCarte
-                IndiceVar = Me.mCarte.Vars.IndiceVariable(V.Nom)
+                IndiceVar = Me.mCarte.Variables.IndiceVariable(V.Nom)
                 ' The ID index is set first, then each area takes its own cell value as ID.
                 Me.mCarte.SetIDIndex(IndiceVar)
                 For Isic = 0 To Me.mCarte.Count - 1
                     C = Me.mCarte.Item(Isic)
-                    Dim Vbis As String = Me.mCarte.TaSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
-                    Me.mCarte.Item(Isic).ID = Vbis
+                    Dim Vbis As String = Me.mCarte.TableSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
+                    Me.mCarte.Item(Isic).Identifiant = Vbis
                 Next
             End If
         End If
@@ -213,8 +213,8 @@ Public Class FondFiltre
     ''' unknown to the map, or the file name has no dot after its first character.
     ''' </summary>
     Private Function SauveFond()
-        If Me.mCarte.Count > 0 And Me.mCarte.TaSELRAZO IsNot Nothing Then
-            If Me.mCarte.Vars.VariableExiste(Me.VAR.Text) Then
+        If Me.mCarte.Count > 0 And Me.mCarte.TableSELRAZO IsNot Nothing Then
+            If Me.mCarte.Variables.VariableExiste(Me.VAR.Text) Then
                 If Me.Fic.Text.IndexOf(".") > 0 Then
                     ' Strips the last extension: "C:\a.b\zone.msh" gives "C:\a.b\zone", and the
                     ' table goes to "C:\a.b\zone.selrazo".
@@ -222,22 +222,22 @@ Public Class FondFiltre
                     Dim i As Integer
                     Dim TaSELRAZO As New Data.MyTable
                     TaSELRAZO.NouveauFichier = RepertoireDest & ".selrazo"
-                    TaSELRAZO.InitTab(Me.mCarte.TaSELRAZO.VariablesAttributs)
+                    TaSELRAZO.InitTab(Me.mCarte.TableSELRAZO.VariablesAttributs)
                     Dim Cs As New mycartes
-                    Dim IndiceVar As Integer = Me.mCarte.Vars.IndiceVariable(Me.VAR.Text)
+                    Dim IndiceVar As Integer = Me.mCarte.Variables.IndiceVariable(Me.VAR.Text)
                     ' The index comes from the map's variables, but the type used by the filter
                     ' comes from the dialog's clone.
                     Dim V As SELRAZO.Carte.Base.Variables.MyVariable = Me.Vars.Variable(Me.VAR.Text)
-                    Dim Parseur As SELRAZO.Parseur.MyVariables = Me.mCarte.TaSELRAZO.VariablesAttributs
+                    Dim Parseur As SELRAZO.Parseur.MyVariables = Me.mCarte.TableSELRAZO.VariablesAttributs
 
                     ' With equal encodings the raw line is copied as is; otherwise the line is
                     ' read as text and written again through the attribute parser.
-                    If Me.mCarte.TaSELRAZO.EncodeIN.Equals(TaSELRAZO.EncodeOUT) Then
+                    If Me.mCarte.TableSELRAZO.EncodeIN.Equals(TaSELRAZO.EncodeOUT) Then
                         For i = 0 To Me.mCarte.Count - 1
                             Dim C As MyCarte = CType(Me.mCarte.Item(i).Clone, MyCarte)
                             ' The table column is one past the variable index; keep the +1 in step
                             ' with IndiceVariable here and in IsIDVar and SetIDVar.
-                            Dim o As String = Me.mCarte.TaSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
+                            Dim o As String = Me.mCarte.TableSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
                             If Me.FiltreOK(o, V.mType) Then
                                 Dim j, k As Integer
                                 For j = 0 To C.mPts.Count - 1
@@ -248,13 +248,13 @@ Public Class FondFiltre
                                     Next
                                 Next
                                 Cs.Add(C, False)
-                                TaSELRAZO.RempliBrut(Me.mCarte.TaSELRAZO.RecupLigne(C.IndexPostionDansFichier))
+                                TaSELRAZO.RempliBrut(Me.mCarte.TableSELRAZO.RecupLigne(C.IndexPostionDansFichier))
                             End If
                         Next
                     Else
                         For i = 0 To Me.mCarte.Count - 1
                             Dim C As MyCarte = CType(Me.mCarte.Item(i).Clone, MyCarte)
-                            Dim o As String = Me.mCarte.TaSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
+                            Dim o As String = Me.mCarte.TableSELRAZO.Cell(C.IndexPostionDansFichier, IndiceVar + 1)
                             If Me.FiltreOK(o, V.mType) Then
                                 Dim j, k As Integer
                                 For j = 0 To C.mPts.Count - 1
@@ -265,7 +265,7 @@ Public Class FondFiltre
                                     Next
                                 Next
                                 Cs.Add(C, False)
-                                Dim TValues() As String = Me.mCarte.TaSELRAZO.RecupLigneTexte(C.IndexPostionDansFichier)
+                                Dim TValues() As String = Me.mCarte.TableSELRAZO.RecupLigneTexte(C.IndexPostionDansFichier)
                                 Parseur.SetValues(TValues)
                                 TaSELRAZO.RempliTab(Parseur, True)
                             End If
@@ -286,13 +286,13 @@ Public Class FondFiltre
         If Cs Is Nothing Then Exit Sub
         If Cs.Count = 0 Then Exit Sub
         Dim Source As New MyMSH
-        If Me.mCarte.TaSELRAZO Is Nothing Then
+        If Me.mCarte.TableSELRAZO Is Nothing Then
             Exit Sub
         End If
-        If Not File.Exists(Me.mCarte.TaSELRAZO.Fichier) Then
+        If Not File.Exists(Me.mCarte.TableSELRAZO.Fichier) Then
             Exit Sub
         End If
-        Dim myFile As New FileInfo(Me.mCarte.TaSELRAZO.Fichier)
+        Dim myFile As New FileInfo(Me.mCarte.TableSELRAZO.Fichier)
         ' The source outline must sit beside the table with the same base name:
         ' "D:\data\com.selrazo" gives "D:\data\com.msh".
         Dim FileSrc As String = myFile.DirectoryName & "\" & myFile.Name.Substring(0, myFile.Name.LastIndexOf(".")) & ".msh"
@@ -315,7 +315,7 @@ Public Class FondFiltre
         Try
             ' The writer gets the path without its extension; failures are only shown in a message
             ' box.
-            DEST.Save(Path.Substring(0, Path.LastIndexOf(".")), Cs, Cs.OrigineBounds, MyMIGtoMSH.ShapesEnum.Polygon, False)
+            DEST.Save(Path.Substring(0, Path.LastIndexOf(".")), Cs, MyMIGtoMSH.ShapesEnum.Polygon, False)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "Avertissement")
         End Try

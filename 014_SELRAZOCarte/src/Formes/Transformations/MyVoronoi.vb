@@ -9,6 +9,7 @@ Public Class MyVoronoi
     Inherits MyToolBoxStyle
 
     Public CC As CartesControl
+    Private mVs As Selrazo.Carte.Couches.MyVilles
 
     Public Sub New(ByVal Cs As CartesControl, ByVal Vs As Selrazo.Carte.Couches.MyVilles)
 
