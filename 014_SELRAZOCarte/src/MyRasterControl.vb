@@ -153,6 +153,38 @@ Partial Public Class MyRasterControl
 
 #Region "Méthodes privées"
 
+		''' <summary>
+		''' The control starts at zoom 1, panning with the left button, and takes the moves, the
+		''' wheel and the press that starts a pan.
+		''' </summary>
+		Public Sub New()
+			InitializeComponent()
+			m_ZoomFactor = 1.0
+			m_MouseButtons = MouseButtons.Left
+			mPts = New ArrayList
+			AddHandler MouseMove, AddressOf ImageViewer_MouseMove
+			AddHandler MouseWheel, AddressOf ImageViewer_MouseWheel
+			AddHandler MouseDown, AddressOf ImageViewer_MouseDown
+		End Sub
+
+		''' <summary>
+		''' A press is where a pan starts; it also gives the control the focus the wheel needs.
+		''' </summary>
+		Private Sub ImageViewer_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+			m_PanStartPoint = e.Location
+			Focus()
+		End Sub
+
+		''' <summary>
+		''' The part of the image from Origin, at the zoom, fills the control.
+		''' </summary>
+		Private Sub DrawImage(ByVal g As Graphics)
+			If m_OriginalImage Is Nothing Then Exit Sub
+			SrcRect = New Rectangle(m_Origin.X, m_Origin.Y, CInt(ClientSize.Width / m_ZoomFactor), CInt(ClientSize.Height / m_ZoomFactor))
+			DestRect = New Rectangle(0, 0, ClientSize.Width, ClientSize.Height)
+			g.DrawImage(m_OriginalImage, DestRect, SrcRect, GraphicsUnit.Pixel)
+		End Sub
+
 		'Dessine les Points
 		Private Sub DrawPoints(ByVal g As Graphics)
 			Dim penR As New Pen(Color.Red)
