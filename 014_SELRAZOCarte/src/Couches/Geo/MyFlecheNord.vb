@@ -508,7 +508,7 @@ Public Class MyFlecheNord
 
         Dim P As PointF
 
-        dist = MyIntersection.Distance(Position, Pt)
+        dist = Base.MyIntersection.Distance(Position, Pt)
 
         Ratio = dist / Hauteur
 
@@ -768,7 +768,7 @@ Public Class MyFlecheNord
             End If
 
         Else
-            GetAvertissement("Carte.150")
+            Config.LANGMESSAGES.GetAvertissement("Carte.150")
         End If
 
         Return False

@@ -18,6 +18,8 @@ Namespace Formes.Dessin.Diagrammes
 ''' </summary>
 Public Class DiagrammeVSUP
     Public oldEtiquette As String
+    Public mCarte As MyCartes
+    Public IA As MyCoucheFactory
     Public oldType As MyGraphs.TypeDiagramme
     Private mGrDep As MyGraphItemFactory
     Private LSup As String = ""
@@ -76,7 +78,12 @@ Public Class DiagrammeVSUP
         If Me.IA.Variables Is Nothing Then Exit Sub
         Dim mVars As MyVariables = Me.IA.Variables.GetVarsSupPotentielles
         If mVars.Count = 0 Then Exit Sub
-        Me.MyListe.Open(mVars)
+        ' The check list shows the parser's variable collection; the layer's variables are its items.
+        Dim L As New Parseur.MyVariables
+        For i As Integer = 0 To mVars.Count - 1
+            L.Add(mVars(i))
+        Next
+        Me.MyListe.Open(L)
         For i As Integer = 0 To mVars.Count - 1
             ' If any supplementary variable has free positioning, the box is checked. This raises
             ' IsPositionLibre_CheckedChanged, which then sets free positioning on every variable
@@ -283,7 +290,7 @@ Public Class DiagrammeVSUP
                             Me.IA.Graphs.Vars(i).mBack = mSchma(i)
                         End If
                     End If
-                    Me.IA.Graphs(Me.IA.Graphs.Vars(i).Nom).Var.Valeur = maxi.ToString
+                    Me.IA.Graphs.Item(Me.IA.Graphs.Vars(i).Nom).Var.Valeur = maxi.ToString
                 End If
             Next
         Next
@@ -321,6 +328,33 @@ Public Class DiagrammeVSUP
                 Me.PApercu.Invalidate()
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' With free positioning, the diagram caught in MouseDown follows the cursor. Its position is
+    ''' kept relative to the preview centre, as IsOnDiagramme reads it, on the layer's variable and
+    ''' on the previewed one.
+    ''' </summary>
+    Private Sub PApercu_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Me.mGrDep Is Nothing OrElse e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        Dim P As New Point(CInt(e.X - Me.PApercu.Width / 2), CInt(e.Y - Me.PApercu.Height / 2))
+        Me.mGrDep.Var.PositionLibre = P
+        Me.IA.Variables.Variable(Me.mGrDep.Var.Nom).PositionLibre = P
+        Me.PApercu.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Puts every moved diagram back at its first position.
+    ''' </summary>
+    Private Sub Button8_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.IA.Variables Is Nothing Then Exit Sub
+        For i As Integer = 0 To Me.IA.Variables.Count - 1
+            Me.IA.Variables(i).PositionLibre = Point.Empty
+        Next
+        For i As Integer = 0 To Me.IA.Graphs.Vars.Count - 1
+            Me.IA.Graphs.Vars(i).PositionLibre = Point.Empty
+        Next
+        Me.PApercu.Invalidate()
     End Sub
 
     Private Sub PApercu_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PApercu.MouseUp
