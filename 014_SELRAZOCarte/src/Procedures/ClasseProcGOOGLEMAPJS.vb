@@ -33,6 +33,10 @@ Namespace Procedures
         ''' </summary>
         Private mCC As CartesControl
         Private mP As MyProc
+        ''' <summary>
+        ''' The selected layer whose polygons are written.
+        ''' </summary>
+        Private IA As Couches.MyCoucheFactory
 
         Public Sub New(ByVal Gr As CartesControl)
             mCC = Gr

@@ -33,6 +33,10 @@ Partial Public Class ClasseProcOURSINS
     Private NomCoucheDest As String
 
     Private IsRedraw As Boolean
+    ''' <summary>
+    ''' The flow layer OuvreOursins builds; the options act on it.
+    ''' </summary>
+    Private IA As MyCoucheFactory
 
     Public Event Infolog(ByVal Info As String)
     Public Event Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
