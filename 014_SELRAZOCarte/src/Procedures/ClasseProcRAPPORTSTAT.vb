@@ -126,9 +126,9 @@ Namespace Procedures
             ' presence flags: leaving them out resets them to False rather than keeping the
             ' previous value.
             Rapp.mGraphs.mParams.NbClasses = Op.Args("NBCLASSES").GetInteger(Rapp.mGraphs.mParams.NbClasses)
-            Rapp.mGraphs.mParams.IsCouleurTransparent = Op.Args("ISTRANSPARENT").IsInit()
-            Rapp.mGraphs.mParams.IsText = Op.Args("ISTEXT").IsInit()
-            If Op.Args("ISTEXT").IsInit() Then
+            Rapp.mGraphs.mParams.IsCouleurTransparent = Op.Args("ISTRANSPARENT").IsInit
+            Rapp.mGraphs.mParams.IsText = Op.Args("ISTEXT").IsInit
+            If Op.Args("ISTEXT").IsInit Then
                 Dim f As Font
                 Dim nomPolice As String = Op.Args("NOMPOLICE").GetString(Rapp.mGraphs.mParams.F.Name)
                 ' CInt rounds to the nearest even integer, so a current size of 10.5 falls back to
@@ -140,9 +140,100 @@ Namespace Procedures
                 Rapp.mGraphs.mParams.FormatValeur = Op.Args("FORMAT").GetString(Rapp.mGraphs.mParams.FormatValeur)
                 Rapp.mGraphs.mParams.CouleurPolice = Op.Args("COLORTEXT").GetColor(Rapp.mGraphs.mParams.CouleurPolice)
             End If
-            If Op.Args("LISTEHREF").IsInit() Then
+            If Op.Args("LISTEHREF").IsInit Then
                 ' Commas become semicolons, so "a,b" is stored as "a;b".
                 Rapp.mGraphs.mParams.ListeHRef = Op.Args("LISTEHREF").GetString(Rapp.mGraphs.mParams.ListeHRef).Replace(",", ";")
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' RAPPORT AJOUTER [ID = name] makes a new report on the target (the map when no SELECT
+        ''' ran) and opens it; an existing ID is opened instead; RAPPORT SUPPRIMER ID = name removes
+        ''' one. A new report without ID takes the first free name "Rapport n".
+        ''' </summary>
+        Private Sub GestionRAPPORT(ByVal Op As Selrazo.Config.MyOption)
+            If mCC.mCarte Is Nothing Then Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas créer de rapport.", Op)
+            If IR Is Nothing Then IR = mCC.mCarte
+            Dim Nom As String = Op.Args("ID").GetString("")
+            If Op.Args("SUPPRIMER").IsInit Then
+                IR.RapportStatistiques.Remove(Nom)
+                Rapp = Nothing
+                Exit Sub
+            End If
+            If Nom <> "" AndAlso IR.RapportStatistiques.RapportExiste(Nom) Then
+                Rapp = IR.RapportStatistiques(Nom)
+            Else
+                If Nom = "" Then
+                    Dim n As Integer = 1
+                    While IR.RapportStatistiques.RapportExiste("Rapport " & n.ToString)
+                        n += 1
+                    End While
+                    Nom = "Rapport " & n.ToString
+                End If
+                Rapp = New MyRapportStatistique
+                Rapp.ID = Nom
+                IR.RapportStatistiques.Add(Rapp)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' ITEM AJOUTER ID = name TEXTE = '...' with the colour, font, offset X Y from the report
+        ''' centre, anchor and background of the text; an existing ID is changed, ITEM SUPPRIMER ID
+        ''' = name removes it. Arguments left out keep the item's values.
+        ''' </summary>
+        Private Sub GestionITEM(ByVal Op As Selrazo.Config.MyOption)
+            If Rapp Is Nothing Then Throw New MyErreurException("Aucun rapport n'est ouvert.", Op)
+            Dim Nom As String = Op.Args("ID").GetString("")
+            If Op.Args("SUPPRIMER").IsInit Then
+                Rapp.Items.Remove(Nom)
+                Exit Sub
+            End If
+            Dim It As MyRapportStatistique.MyItem
+            If Nom <> "" AndAlso Rapp.Items.ItemExiste(Nom) Then
+                It = Rapp.Items(Nom)
+            Else
+                It = New MyRapportStatistique.MyItem
+                It.ID = If(Nom = "", "Item " & (Rapp.Items.Count + 1).ToString, Nom)
+                Rapp.Items.Add(It)
+            End If
+            If Op.Args("TEXTE").IsInit Then It.MacroTexte = Op.Args("TEXTE").GetString("")
+            It.ColNom = Op.Args("TEXTCOLOR").GetColor(It.ColNom)
+            It.F = New Font(Op.Args("NOMPOLICE").GetString(It.F.Name), CSng(Op.Args("TAILLEPOLICE").GetNumber(It.F.Size)), Op.Args("STYLEPOLICE").GetStylePolice(It.F.Style))
+            It.Relative = New Point(Op.Args("X").GetInteger(It.Relative.X), Op.Args("Y").GetInteger(It.Relative.Y))
+            If Op.Args("ANCRAGE").IsInit Then [Enum].TryParse(Op.Args("ANCRAGE").GetString(""), True, It.mTypPositionRelative)
+            It.mBack = MyBackground.GetFromOption(Op, It.mBack, True)
+        End Sub
+
+        ''' <summary>
+        ''' POSITION X = Y = WIDTH = HEIGHT = : the centre and size of the report panel.
+        ''' </summary>
+        Private Sub GestionPOSITION(ByVal Op As Selrazo.Config.MyOption)
+            If Rapp Is Nothing Then Throw New MyErreurException("Aucun rapport n'est ouvert.", Op)
+            Rapp.Position = New Point(Op.Args("X").GetInteger(Rapp.Position.X), Op.Args("Y").GetInteger(Rapp.Position.Y))
+            Rapp.Size = New Size(Op.Args("WIDTH").GetInteger(Rapp.Size.Width), Op.Args("HEIGHT").GetInteger(Rapp.Size.Height))
+        End Sub
+
+        ''' <summary>
+        ''' GRAPHIQUE HISTOGRAMME | REPARTITION | MOUSTACHE X = Y = WIDTH = HEIGHT = : shows that
+        ''' chart of the report at the offset X Y from its centre, at the given size.
+        ''' </summary>
+        Private Sub GestionGRAPHIQUE(ByVal Op As Selrazo.Config.MyOption)
+            If Rapp Is Nothing Then Throw New MyErreurException("Aucun rapport n'est ouvert.", Op)
+            Dim G As MyRapportBoxPlot = Rapp.mGraphs
+            If Op.Args("HISTOGRAMME").IsInit Then
+                Rapp.IsHisto = True
+                G.CentreHisto = New Point(Op.Args("X").GetInteger(G.CentreHisto.X), Op.Args("Y").GetInteger(G.CentreHisto.Y))
+                G.SizeHisto = New Size(Op.Args("WIDTH").GetInteger(G.SizeHisto.Width), Op.Args("HEIGHT").GetInteger(G.SizeHisto.Height))
+            ElseIf Op.Args("REPARTITION").IsInit Then
+                Rapp.IsRepart = True
+                G.CentreRepart = New Point(Op.Args("X").GetInteger(G.CentreRepart.X), Op.Args("Y").GetInteger(G.CentreRepart.Y))
+                G.SizeRepart = New Size(Op.Args("WIDTH").GetInteger(G.SizeRepart.Width), Op.Args("HEIGHT").GetInteger(G.SizeRepart.Height))
+            ElseIf Op.Args("MOUSTACHE").IsInit Then
+                Rapp.IsMoustache = True
+                G.CentreMoustache = New Point(Op.Args("X").GetInteger(G.CentreMoustache.X), Op.Args("Y").GetInteger(G.CentreMoustache.Y))
+                G.SizeMoustache = New Size(Op.Args("WIDTH").GetInteger(G.SizeMoustache.Width), Op.Args("HEIGHT").GetInteger(G.SizeMoustache.Height))
+            Else
+                Throw New MyAttentionException("L'option GRAPHIQUE attend HISTOGRAMME, REPARTITION ou MOUSTACHE.", Op)
             End If
         End Sub
 
@@ -291,9 +382,9 @@ Namespace Procedures
             i.Col1 = Op.Args("COLOR1").GetColor(Color.White)
             i.Col2 = Op.Args("COLOR2").GetColor(Color.LightSkyBlue)
             ' ISVIDE inverts the flag: its presence means no background fill.
-            i.IsBack = Not (Op.Args("ISVIDE").IsInit())
-            i.IsDegrade = Op.Args("ISDEGRADE").IsInit()
-            i.IsHachure = Op.Args("ISHACHURE").IsInit()
+            i.IsBack = Not (Op.Args("ISVIDE").IsInit)
+            i.IsDegrade = Op.Args("ISDEGRADE").IsInit
+            i.IsHachure = Op.Args("ISHACHURE").IsInit
             i.Opacite = Op.Args("OPACITE").GetInteger(100)
             Return i
         End Function
@@ -317,7 +408,7 @@ Namespace Procedures
             B.Espace1 = Op.Args(Prefix & "ESPACE1").GetInteger(2)
             B.Espace2 = Op.Args(Prefix & "ESPACE2").GetInteger(2)
             B.EspaceDot = Op.Args(Prefix & "ESPACEDOT").GetInteger(2)
-            B.IsBord = Op.Args("ISBORD").IsInit()
+            B.IsBord = Op.Args("ISBORD").IsInit
             B.Opacite = Op.Args(Prefix & "OPACITE").GetInteger(100)
             B.LongueurDot = Op.Args(Prefix & "LONGDOT").GetInteger(4)
             Return B
