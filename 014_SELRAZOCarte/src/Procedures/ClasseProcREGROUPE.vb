@@ -203,6 +203,109 @@ Namespace Procedures
             onInfoLog("")
         End Sub
 
+        ''' <summary>
+        ''' Groups the zones of IA by their value of Var. CREEGROUPE (IsGroupe) merges each group
+        ''' into one zone and writes the new base map Prefix (.msh, .msx and a .selrazo whose ID
+        ''' and Var columns hold the group's value). CREEFOND (IsFond) writes one base map per
+        ''' value, Prefix_value, with the zones and table rows of that group.
+        ''' </summary>
+        Private Sub CreeGroupeFromVariable(ByVal IA As Couches.MyCoucheFactory, ByVal Var As String, ByVal IsGroupe As Boolean, ByVal IsFond As Boolean, ByVal Prefix As String)
+            If Prefix = "" Or Not (IsGroupe Or IsFond) Then Exit Sub
+            Dim Table As MyTable = IA.TableSELRAZO
+            Dim Vars As Parseur.MyVariables = Table.VariablesAttributs
+            Dim NumVar As Integer = Vars.IndiceVariable(Var)
+            ' The groups keep the order of the first zone of each value.
+            Dim Groupes As New List(Of String)
+            Dim Membres As New Dictionary(Of String, List(Of Base.MyCarte))
+            Dim Lignes As New Dictionary(Of String, List(Of String()))
+            For index As Integer = 0 To IA.Count - 1
+                Dim It As MyCoucheItemFactory = IA(index)
+                If It Is Nothing Then Continue For
+                Dim L() As String = Table.RecupLigneTexte(It.IndexPostionDansFichier)
+                Dim Valeur As String = L(NumVar)
+                If Not Membres.ContainsKey(Valeur) Then
+                    Groupes.Add(Valeur)
+                    Membres.Add(Valeur, New List(Of Base.MyCarte))
+                    Lignes.Add(Valeur, New List(Of String()))
+                End If
+                It.OpenPTS()
+                Dim C As New Base.MyCarte
+                C.Identifiant = It.Identifiant
+                If TypeOf It Is Base.MyCarte Then
+                    C.mPts = CType(It, Base.MyCarte).mPts.Clone
+                Else
+                    C.mPts = CType(It, MyPolygone).mPts.Clone
+                End If
+                Membres(Valeur).Add(C)
+                Lignes(Valeur).Add(L)
+            Next
+            Table.CloseTable()
+
+            Dim MIG As New MyMIGtoMSH
+            If IsGroupe Then
+                Dim NewCs As New Base.MyCartes
+                NewCs.Projection = IA.Projection
+                NewCs.Back = IA.Back
+                For g As Integer = 0 To Groupes.Count - 1
+                    mCC.onAfficheRegroupe(mCC.mCarte, 1, "Regroupement de " & Var & " = " & Groupes(g), Base.Divers.ModeDonneesPanel.Normal, Groupes.Count - g)
+                    Dim Grp As New Base.MyCartes
+                    Dim AReg As New Base.MyCartes
+                    For Each C As Base.MyCarte In Membres(Groupes(g))
+                        Grp.Add(C.Clone, False)
+                        AReg.Add(C.Clone, False)
+                    Next
+                    Dim Z As Base.MyCarte
+                    If AReg.Count > 1 Then
+                        Z = New Base.Regroupement.MyRegroupe().GetExecute(Grp, AReg)(0)
+                    Else
+                        Z = Grp(0)
+                    End If
+                    Z.Identifiant = Groupes(g)
+                    NewCs.Add(Z, False)
+                Next
+                NewCs.SetOrigineBounds()
+                MIG.SaveSansSELRAZO(Prefix & ".msh", NewCs, True)
+                Dim T As New MyTable
+                T.NouveauFichier = Prefix & ".selrazo"
+                Dim V As New Parseur.MyVariables
+                V.Add("ID", Parseur.MyVariable.TypeDeVariable.C, "", "Identifiant des polygônes", 64)
+                V.Add(CType(Vars.Variable(Var).Clone, Parseur.MyVariable))
+                T.InitTab(V)
+                For Each Valeur As String In Groupes
+                    V.SetValues(New String() {Valeur, Valeur})
+                    T.RempliTab(V, True)
+                Next
+                T.RempliFin()
+                T.CloseTable()
+                onInfoLog("NOTE:" & vbTab & Groupes.Count.ToString & " zones regroupées par " & Var & " dans " & Prefix & ".msh")
+            End If
+            If IsFond Then
+                For Each Valeur As String In Groupes
+                    Dim Nom As String = Prefix & "_" & Selrazo.Config.Fonctions.GetValideNomFichier(Valeur)
+                    Dim NewCs As New Base.MyCartes
+                    NewCs.Projection = IA.Projection
+                    NewCs.Back = IA.Back
+                    For Each C As Base.MyCarte In Membres(Valeur)
+                        NewCs.Add(C, False)
+                    Next
+                    NewCs.SetOrigineBounds()
+                    MIG = New MyMIGtoMSH
+                    MIG.SaveSansSELRAZO(Nom & ".msh", NewCs, True)
+                    Dim T As New MyTable
+                    T.NouveauFichier = Nom & ".selrazo"
+                    Dim V As Parseur.MyVariables = CType(Vars.Clone, Parseur.MyVariables)
+                    T.InitTab(V)
+                    For Each L As String() In Lignes(Valeur)
+                        V.SetValues(L)
+                        T.RempliTab(V, True)
+                    Next
+                    T.RempliFin()
+                    T.CloseTable()
+                    onInfoLog("NOTE:" & vbTab & "Fond de carte " & Nom & ".msh créé (" & Var & " = " & Valeur & ")")
+                Next
+            End If
+        End Sub
+
         Public Sub onAfficheRegroupe(ByVal Sender As Base.Divers.ICarte, ByVal Index As Short, ByVal Text As String, ByVal Mode As Base.Divers.ModeDonneesPanel, ByVal NbZones As Integer)
             ' Lines are logged only when more than one zone is involved. A blank line follows
             ' index 3.
