@@ -491,5 +491,42 @@ Public Class MyTitreLegend
         n.ParentBounds = ParentBounds
         Return n
     End Function
+
+    ''' <summary>
+    ''' Draws the title for the legend frame R: centred inside, outside or on its top or bottom
+    ''' edge, or turned along its left edge, as mTitrePos says. S keeps the title's size (the
+    ''' legend's layout reads it), PT where it was drawn and ParentBounds the frame.
+    ''' </summary>
+    Public Sub Draw(ByVal g As Graphics, ByVal R As Rectangle)
+        ParentBounds = R
+        mTexte.Texte = mTexte.GetTexte(mTexte.MacroTexte)
+        If mTexte.Texte = "" Then Exit Sub
+        S = mTexte.GetSize(g)
+        Dim W As Integer = CInt(Math.Ceiling(S.Width))
+        Dim H As Integer = CInt(Math.Ceiling(S.Height))
+        Dim X As Integer = R.X + (R.Width - W) \ 2
+        Dim Y As Integer
+        Select Case mTitrePos
+            Case TitrePosition.InBas : Y = R.Bottom - H - 5
+            Case TitrePosition.OutHaut : Y = R.Y - H - 5
+            Case TitrePosition.OutBas : Y = R.Bottom + 5
+            Case TitrePosition.OnHaut : Y = R.Y - H \ 2
+            Case TitrePosition.OnBas : Y = R.Bottom - H \ 2
+            Case TitrePosition.InVerticalGauche, TitrePosition.OutVerticalGauche
+                ' Read from bottom to top, along the left edge.
+                X = If(mTitrePos = TitrePosition.InVerticalGauche, R.X + 5, R.X - H - 5)
+                Y = R.Y + (R.Height + W) \ 2
+                PT = New PointF(X, Y)
+                Dim Gs As Drawing2D.GraphicsState = g.Save()
+                g.TranslateTransform(X, Y)
+                g.RotateTransform(-90)
+                mTexte.DrawTexte(g, New Rectangle(0, 0, W, H))
+                g.Restore(Gs)
+                Exit Sub
+            Case Else : Y = R.Y + 5
+        End Select
+        PT = New PointF(X, Y)
+        mTexte.DrawTexte(g, New Rectangle(X, Y, W, H))
+    End Sub
 End Class
 End Namespace

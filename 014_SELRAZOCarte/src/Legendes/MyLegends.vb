@@ -1027,7 +1027,8 @@ Namespace Legendes
 
             'Titre
             Titre.mTexte.MacroTexte = GetTexteGlobal()
-            Titre.mTexte.GetSize(g)
+            Titre.mTexte.Texte = Titre.mTexte.GetTexte(Titre.mTexte.MacroTexte)
+            Titre.S = Titre.mTexte.GetSize(g)
             X = 0
             Y = 0
             If Titre.mTitrePos = MyTitreLegend.TitrePosition.InHaut Then

@@ -168,6 +168,22 @@ Partial Public Class MySchemaCouleurControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' Draws each colour of the scheme in the row IsOnSchema tests for it; the swatch last
+    ''' hovered is framed.
+    ''' </summary>
+    Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mS Is Nothing Then Exit Sub
+        For i As Integer = 0 To mS.Count - 1
+            Dim r As New Rectangle(10, 5 + i * 25, Me.Width - 50, 20)
+            Using gp As New Drawing2D.GraphicsPath
+                gp.AddRectangle(r)
+                mS(i).Draw(e.Graphics, gp, True)
+            End Using
+            If mS(i) Is onS Then e.Graphics.DrawRectangle(Pens.Navy, Rectangle.Inflate(r, 2, 2))
+        Next
+    End Sub
+
 #Region " Opacité "
 
 #End Region

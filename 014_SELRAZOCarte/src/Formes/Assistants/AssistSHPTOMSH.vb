@@ -25,7 +25,7 @@ Namespace Formes.Assistants
             ' Default projection is ID 1000 with metric coordinates, shown right away so the
             ' labels are never blank.
             mProjection = Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
-            mProjection.TypeCoord = IProjection.TypeCoordonnees.Métrique
+            mProjection.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
             SetProjection()
             'Add any initialization after the InitializeComponent() call
 

@@ -9,6 +9,7 @@ Public Class FusionMSH
     Private iSelectedOUT As Integer = -1
     Public TP As FonctionS.TypeDeParent = global.Selrazo.Carte.FonctionS.TypeDeParent.Aucun
     Private A As New ArrayList
+    Private mIC As Couches.MyListeCouches
     ''' <summary>
     ''' B is public so the caller can read the merge list after OK.
     ''' </summary>

@@ -302,7 +302,7 @@ Partial Class SchemaBords
         MyBord1.Opacite = 100
         MyBord1.Pointille = System.Drawing.Drawing2D.DashCap.Flat
         MyBord1.Tension = 0
-        MyBord1.Type = Selrazo.Config.IBord.TypeBordure.Trait
+        MyBord1.Type = Selrazo.Config.IBord.TypeBordure.RouteSimple
         Me.BordGrid1.Bord = MyBord1
         Me.BordGrid1.CellSize = New System.Drawing.Size(48, 48)
         Me.BordGrid1.Columns = 8

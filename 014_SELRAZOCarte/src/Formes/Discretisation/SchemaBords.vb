@@ -208,7 +208,7 @@ Public Class SchemaBords
                 ' with 5 styles and 3 colours, styles 3 and 4 keep their look.
                 If j < col.Count Then
                     mSchemas(j).Color1 = col(j).Interieur.Col1
-                    mSchemas(j).mType = Selrazo.Config.IBord.TypeBordure.Trait
+                    mSchemas(j).mType = Selrazo.Config.IBord.TypeBordure.RouteSimple
 
                 End If
             Next

@@ -291,7 +291,7 @@ Partial Class SchemaCouleurs
         'ColorGrid1
         '
         Me.ColorGrid1.CellSize = New System.Drawing.Size(48, 48)
-        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.SimpleHaut
+        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Vertical
         MyInterieur1.BackDegradeSigma = 0.5!
         MyInterieur1.BackDegradeVitesse = 0.5!
         MyInterieur1.Centre = New System.Drawing.Point(50, 50)
@@ -317,7 +317,7 @@ Partial Class SchemaCouleurs
         Mybord1.Opacite = 100
         Mybord1.Pointille = System.Drawing.Drawing2D.DashCap.Flat
         Mybord1.Tension = 0
-        Mybord1.Type = Selrazo.Config.IBord.TypeBordure.Simple
+        Mybord1.Type = Selrazo.Config.IBord.TypeBordure.RouteSimple
         Mybackground1.Bord = Mybord1
         Mybackground1.Bordure = Mybord1
         Mybackground1.Interieur = MyInterieur1

@@ -210,7 +210,7 @@ Partial Public Class SchemaCouleurs
     End Sub
 
     Public Sub GetColors()
-        mSchemas = CType(Selrazo.Utilities.MyInstanceFactory.Instance(Utilities.MyInstanceFactory.TypeXMLObject.schema).Item(SchCoul.Text).Clone, Selrazo.Utilities.Schemas.MySchemaCouleur)
+        mSchemas = CType(Selrazo.Utilities.MyInstanceFactory.Instance(Utilities.MyInstanceFactory.TypeXMLObject.SchemaCouleurs).Item(SchCoul.Text).Clone, Selrazo.Utilities.Schemas.MySchemaCouleur)
 
         If mSchemas IsNot Nothing Then
             ' A NumericUpDown raises ValueChanged only when the value actually changes, so the

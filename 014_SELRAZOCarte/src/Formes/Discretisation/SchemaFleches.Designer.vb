@@ -402,7 +402,7 @@ Partial Class SchemaFleches
         Me.FlecheGrid1.Columns = 8
         Me.FlecheGrid1.EditMode = Selrazo.Utilities.Dessin.Colors.ColorEditingMode.Inserting
         MyFleche1.HauteurCap = 20.0!
-        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.ToiRadiale
+        MyInterieur1.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Radial
         MyInterieur1.BackDegradeSigma = 0.5!
         MyInterieur1.BackDegradeVitesse = 0.5!
         MyInterieur1.Centre = New System.Drawing.Point(50, 50)
@@ -420,7 +420,7 @@ Partial Class SchemaFleches
         MyFleche1.Nom = Nothing
         MyFleche1.Retrait = 10.0!
         MyFleche1.Tension = CType(100, Byte)
-        MyFleche1.TypeFleche = Selrazo.Utilities.Dessin.TypeLigneEnum.Curve
+        MyFleche1.TypeFleche = Selrazo.Utilities.Dessin.TypeLigneEnum.CourbeNormale
         MyFleche1.Width = 2.0!
         Me.FlecheGrid1.Fleche = MyFleche1
         Me.FlecheGrid1.IsBord = False

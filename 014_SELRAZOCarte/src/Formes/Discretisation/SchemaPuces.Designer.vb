@@ -393,7 +393,7 @@ Partial Class SchemaPuces
         MyBord3.Opacite = 100
         MyBord3.Pointille = System.Drawing.Drawing2D.DashCap.Flat
         MyBord3.Tension = 0.0!
-        MyBord3.Type = Selrazo.Config.IBord.TypeBordure.simple
+        MyBord3.Type = Selrazo.Config.IBord.TypeBordure.RouteSimple
         MyBackground2.Bord = MyBord3
         MyBackground2.Bordure = MyBord3
         MyBackground2.Interieur = MyInterieur2
@@ -402,7 +402,7 @@ Partial Class SchemaPuces
         MyPuce1.Bounds = CType(resources.GetObject("MyPuce1.Bounds"), System.Drawing.RectangleF)
         MyPuce1.IsSymbol = False
         MyPuce1.Nom = Nothing
-        MyPuce1.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Cercle
+        MyPuce1.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Disque
         MyPuce1.Symbol = Nothing
         Me.PuceGrid1.Puce = MyPuce1
         Me.PuceGrid1.ShowCustomColors = False

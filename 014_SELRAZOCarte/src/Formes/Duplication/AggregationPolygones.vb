@@ -10,6 +10,7 @@ Public Class AggregationPolygones
     Public Event Compile(ByVal Code As String, Silent As Boolean, Forced As Boolean)
     Public Event AffichePGM(ByVal Code As String)
     Public Event VisualiserPGM(ByVal Code As Object)
+    Private IA As MyCoucheFactory
 
     Sub New(ByVal IA As MyCoucheFactory)
 
@@ -72,11 +73,11 @@ Public Class AggregationPolygones
             Res = Res.Replace("##IATEMP##", "")
         Else
             Res = Res.Replace("##ISFILTRE##", "1")
-            Res = Res.Replace("##IAFOND##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
+            Res = Res.Replace("##IAFOND##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
             ' With a filter, the filtered layer is written to a free temporary .msh, and _Courante
             ' now points there, so ##SOURCE## below reads that file instead of the base map.
             _Courante = Fonctions.GetFreeFile("TEMP", "Regroupe", ".msh")
-            Res = Res.Replace("##IATEMP##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
+            Res = Res.Replace("##IATEMP##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
             Res = Res.Replace("##FILTRE##", MyCodeFonctions.SetEchappement(Filtre.Text))
         End If
 
@@ -85,7 +86,7 @@ Public Class AggregationPolygones
         Keep = MyKeepVars.GetListeVSSelectionnees
         Stat = MyStatVars.GetListeVSSelectionnees
 
-        Res = Res.Replace("##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
+        Res = Res.Replace("##SOURCE##", Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(_Courante))
         ' The grouping variable also fills ##SORT## below, so grouping and sorting always use the
         ' same field.
         Res = Res.Replace("##GROUPBY##", Liste.Text)
@@ -177,7 +178,7 @@ Public Class AggregationPolygones
         If X.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' An invalid path only shows a warning and leaves FDest unchanged.
             If Base.MyFichier.IsValidePathMSHorSELRAZO(X.FileName) Then
-                FDest.Text = Fonctions.Get_Librairie_Dot_Nom_FromFile(X.FileName)
+                FDest.Text = Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(X.FileName)
             Else
                 Config.LANGMESSAGES.GetAvertissement("Carte.57")
             End If

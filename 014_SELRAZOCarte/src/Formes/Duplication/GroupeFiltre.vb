@@ -18,7 +18,7 @@ Partial Public Class GroupeFiltre
 
         ' If the map has no variables, the list stays empty.
         If mCarte.Variables Is Nothing = False Then
-            Me.Variables = mCarte.Variables.Clone
+            Me.Vars = mCarte.Variables.Clone
             ListeVariables()
         End If
 
@@ -97,8 +97,8 @@ Partial Public Class GroupeFiltre
             If mCarte.Variables.VariableExiste(Me.VAR.Text) Then
                 If mCarte.GRExiste(Me.NomGr.Text) Then
                     For Each Z In mCarte
-                        If Z.mGroupes.Contains(Me.NomGr.Text) Then
-                            Z.mGroupes.Remove(Me.NomGr.Text)
+                        If Z.Groupes.Contains(Me.NomGr.Text) Then
+                            Z.Groupes.Remove(Me.NomGr.Text)
                         End If
                     Next
                 End If
@@ -111,7 +111,7 @@ Partial Public Class GroupeFiltre
                     ' index must stay in step with the table's column order.
                     T = mCarte.TableSELRAZO.Cell(Z.IndexPostionDansFichier, ColonneV + 1)
                     If FiltreOK(T, v.mType) Then
-                        Z.mGroupes.Add(Me.NomGr.Text)
+                        Z.Groupes.Add(Me.NomGr.Text)
                     End If
                 Next
                 Me.Info.Text = "Le groupe de zones " & Me.NomGr.Text & " est créé"

@@ -14,6 +14,7 @@ Public Class GroupeVariable
     Public Event Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
     Public Event AffichePGM(ByVal Code As String)
     Public Event VisualiserPGM(ByVal Code As Object)
+    Private IA As Selrazo.Carte.Couches.MyCoucheFactory
 
 
     Public Sub New(ByVal IA As Selrazo.Carte.Couches.MyCoucheFactory)

@@ -44,7 +44,7 @@ Public Class GroupesZones
         LZ.Items.Clear()
 
         For Each UneCarte In mCC.mCarte
-            LZ.Items.Add(UneCarte.ID)
+            LZ.Items.Add(UneCarte.Identifiant)
         Next
 
         LZ.Text = LZ.Items.Item(0)
@@ -61,8 +61,8 @@ Public Class GroupesZones
                     If mCC.mCarte.IDExiste(AToAdd.Item(C)) Then
                         M = mCC.mCarte.Item(AToAdd.Item(C))
                         If GrToAdd <> "" Then
-                            If Not M.mGroupes.Contains(GrToAdd) Then
-                                M.mGroupes.Add(GrToAdd)
+                            If Not M.Groupes.Contains(GrToAdd) Then
+                                M.Groupes.Add(GrToAdd)
                             End If
                         End If
                     End If
@@ -113,8 +113,8 @@ Public Class GroupesZones
             Dim C As MyCarte
             C = mCC.mCarte.Item(LZ.Text)
             If Me.LGR.Text <> "" Then
-                If Not C.mGroupes.Contains(Me.LGR.Text) Then
-                    C.mGroupes.Add(Me.LGR.Text)
+                If Not C.Groupes.Contains(Me.LGR.Text) Then
+                    C.Groupes.Add(Me.LGR.Text)
                 End If
                 ReInitLZSel()
             End If
@@ -140,8 +140,8 @@ Public Class GroupesZones
             If mCC.mCarte.IDExiste(LZSel.Text) Then
                 Dim C As MyCarte
                 C = mCC.mCarte.Item(LZSel.Text)
-                If C.mGroupes.Contains(Me.LGR.Text) Then
-                    C.mGroupes.Remove(Me.LGR.Text)
+                If C.Groupes.Contains(Me.LGR.Text) Then
+                    C.Groupes.Remove(Me.LGR.Text)
                 End If
                 ReInitLZSel()
 
@@ -158,8 +158,8 @@ Public Class GroupesZones
             ' Deleting a group strips its name from every zone. The list is then rebuilt from
             ' GetListeGroupes.
             For Each C In mCC.mCarte
-                If C.mGroupes.Contains(Me.LGR.Text) Then
-                    C.mGroupes.Remove(Me.LGR.Text)
+                If C.Groupes.Contains(Me.LGR.Text) Then
+                    C.Groupes.Remove(Me.LGR.Text)
                 End If
             Next
 

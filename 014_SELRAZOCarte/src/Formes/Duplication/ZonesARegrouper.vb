@@ -32,7 +32,7 @@ Public Class ZonesARegrouper
         LZ.Items.Clear()
         Dim cts As MyCarte
         For Each cts In mCC.mCarte
-            LZ.Items.Add(cts.ID)
+            LZ.Items.Add(cts.Identifiant)
         Next
         If LZ.Items.Count > 0 Then LZ.Text = LZ.Items(0)
 
@@ -71,7 +71,7 @@ Public Class ZonesARegrouper
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         If mCC.mCarte.IDExiste(LZ.Text) Then
             Dim c As MyCarte = mCC.mCarte(LZ.Text)
-            c.mGroupes.Add("TEMPORAIRE")
+            c.Groupes.Add("TEMPORAIRE")
             ReInitLZSel()
         End If
     End Sub
@@ -83,7 +83,7 @@ Public Class ZonesARegrouper
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If mCC.mCarte.GRExiste("TEMPORAIRE") AndAlso mCC.mCarte.IDExiste(LZSel.Text) Then
             Dim c As MyCarte = mCC.mCarte(LZSel.Text)
-            If c.mGroupes.Contains("TEMPORAIRE") Then c.mGroupes.Remove("TEMPORAIRE")
+            If c.Groupes.Contains("TEMPORAIRE") Then c.Groupes.Remove("TEMPORAIRE")
             ReInitLZSel()
         End If
     End Sub
@@ -96,8 +96,8 @@ Public Class ZonesARegrouper
             For Each c In z
                 ' Skipping zones already tagged keeps each one from getting "TEMPORAIRE" twice
                 ' when groups overlap.
-                If Not mCC.mCarte(c.ID).mGroupes.Contains("TEMPORAIRE") Then
-                    mCC.mCarte(c.ID).mGroupes.Add("TEMPORAIRE")
+                If Not mCC.mCarte(c.Identifiant).Groupes.Contains("TEMPORAIRE") Then
+                    mCC.mCarte(c.Identifiant).Groupes.Add("TEMPORAIRE")
                 End If
             Next
             ReInitLZSel()

@@ -116,14 +116,14 @@ Public Class RechercheAdresse
             mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GoogleMap AndAlso
             Config.Déclarations.CONFIG.CARTE.GoogleApiKey <> ApiKey.Text Then
             Config.Déclarations.CONFIG.CARTE.GoogleApiKey = ApiKey.Text
-            Configuration.MyCONFIG.Save()
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         End If
 
         If ApiKey.Text <> "" And
             mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.MapQuest AndAlso
             Config.Déclarations.CONFIG.CARTE.MapQuestApiKey <> ApiKey.Text Then
             Config.Déclarations.CONFIG.CARTE.MapQuestApiKey = ApiKey.Text
-            Configuration.MyCONFIG.Save()
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         End If
 
         ' For Here, the key box holds the application ID and the code box holds the application
@@ -134,7 +134,7 @@ Public Class RechercheAdresse
             Config.Déclarations.CONFIG.CARTE.HereApiCode <> ApiCode.Text) Then
             Config.Déclarations.CONFIG.CARTE.HereApiID = ApiKey.Text
             Config.Déclarations.CONFIG.CARTE.HereApiCode = ApiCode.Text
-            Configuration.MyCONFIG.Save()
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         End If
 
         Dim G As MyNetGeocodeFactory = MyNetGeocodeFactory.GetInstance(mAPI)

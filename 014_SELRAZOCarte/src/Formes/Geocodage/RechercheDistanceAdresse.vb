@@ -80,20 +80,20 @@ Public Class RechercheDistanceAdresse
         If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.GOOGLEMAP_API Then
             If Déclarations.CONFIG.CARTE.GoogleApiKey <> ApiKey.Text Then
                 Déclarations.CONFIG.CARTE.GoogleApiKey = ApiKey.Text
-                MyCONFIG.Save()
+                Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
         If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.MAPQUEST_API Then
             If Déclarations.CONFIG.CARTE.MapQuestApiKey <> ApiKey.Text Then
                 Déclarations.CONFIG.CARTE.MapQuestApiKey = ApiKey.Text
-                MyCONFIG.Save()
+                Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
         If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.HERE_API Then
             If (Déclarations.CONFIG.CARTE.HereApiID <> ApiKey.Text) Or (Déclarations.CONFIG.CARTE.HereApiCode <> ApiCode.Text) Then
                 Déclarations.CONFIG.CARTE.HereApiID = ApiKey.Text
                 Déclarations.CONFIG.CARTE.HereApiCode = ApiCode.Text
-                MyCONFIG.Save()
+                Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
 
             End If
         End If

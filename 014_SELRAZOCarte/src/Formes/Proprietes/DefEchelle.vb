@@ -162,6 +162,23 @@ Public Class DefEchelle
         Me.P.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' Preview: the scale bar being edited, centred in P, drawn even when it is hidden on the map.
+    ''' </summary>
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mEchelle Is Nothing Then Exit Sub
+        Dim Centre As Point = mEchelle.Center
+        Dim Affiche As Boolean = mEchelle.mIsAffiche
+        mEchelle.Center = New Point(P.Width \ 2, P.Height \ 2)
+        mEchelle.mIsAffiche = True
+        Try
+            mEchelle.Draw(e.Graphics)
+        Finally
+            mEchelle.Center = Centre
+            mEchelle.mIsAffiche = Affiche
+        End Try
+    End Sub
+
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         Dim proj As IProjection = mCarte.Projection
         ' The scale bar's own projection takes precedence over the map's.

@@ -92,6 +92,11 @@ Public Class DockManagerProprietes
     End Sub
 
 
+    Private Sub GX_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If Lock Then Exit Sub
+        mGroup.mMarge = New Point(CInt(GX.Value), CInt(GY.Value))
+    End Sub
+
     Private Sub Grouper_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Grouper.CheckedChanged
         If Lock Then Exit Sub
         mGroup.mGroupByDock = Grouper.Checked

@@ -96,5 +96,23 @@ Public Class DonneesManquantes
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TP.SelectedIndexChanged
         PApercu.Invalidate()
     End Sub
+
+    ''' <summary>
+    ''' Preview of the missing-data style as the kind chosen in TP shows it: a stroke of its border
+    ''' for borders, a filled box otherwise, with the legend text beside it.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mInter Is Nothing Then Exit Sub
+        Dim R As New Rectangle(10, 10, Math.Max(1, PApercu.Height - 20), Math.Max(1, PApercu.Height - 20))
+        If TP.Text = "Bordure" Then
+            mInter.BackManquant.Bord.DrawLine(e.Graphics, R.Left, R.Top + R.Height \ 2, R.Right, R.Top + R.Height \ 2)
+        Else
+            Using gp As New Drawing2D.GraphicsPath
+                gp.AddRectangle(R)
+                mInter.BackManquant.Draw(e.Graphics, gp, True)
+            End Using
+        End If
+        e.Graphics.DrawString(mInter.TEXTManquant, Me.Font, Brushes.Black, R.Right + 10, R.Top + (R.Height - Me.Font.Height) / 2)
+    End Sub
 End Class
 End Namespace

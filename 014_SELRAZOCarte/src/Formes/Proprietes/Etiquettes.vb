@@ -97,7 +97,7 @@ Public Class Etiquettes
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles Button5.Click
-        mEtiquette.Fleche.SetFleche()
+        mEtiquette.Fleche.SetFlecheSimple()
     End Sub
 
     Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PApercu.Paint
@@ -107,7 +107,7 @@ Public Class Etiquettes
         Dim Cy As Integer = PApercu.Height / 2
         ' The background is drawn first, the text over it, and the border last so it stays on top;
         ' the rectangle is inset 10 pixels, so 192x168 gives 172x148.
-        mEtiquette.Back.Back.DrawRectangle(e.Graphics, New Rectangle(10, 10, PApercu.Width - 20, PApercu.Height - 20))
+        mEtiquette.Back.Interieur.DrawRectangle(e.Graphics, New Rectangle(10, 10, PApercu.Width - 20, PApercu.Height - 20))
         mEtiquette.Texte = mEtiquette.MacroTexte
         mEtiquette.Draw(e.Graphics, Cx, Cy)
         mEtiquette.Back.Bord.DrawRectangle(e.Graphics, New Rectangle(10, 10, PApercu.Width - 20, PApercu.Height - 20))

@@ -119,6 +119,45 @@ Partial Public Class LegendesPositionsRelatives
             onItem = Nothing
         End If
     End Sub
+    ''' <summary>
+    ''' A left drag moves the selected item to the grid point under the mouse; otherwise the item
+    ''' under the mouse is framed.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim O As Point = mLegend.mLeg.mPosition
+        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso onItem IsNot Nothing Then
+            onItem.PositionRelative = New Point(CInt(Math.Round((e.X - O.X) / 20.0)) * 20, CInt(Math.Round((e.Y - O.Y) / 20.0)) * 20)
+        End If
+        Dim it As Carte.Legendes.MyLegend = mLegend.GetItem(e.X, e.Y)
+        If it Is Nothing Then
+            mRectOn = Rectangle.Empty
+        Else
+            mRectOn = New Rectangle(O.X + it.PositionRelative.X, O.Y + it.PositionRelative.Y, it.mWidth, it.mHeight)
+        End If
+        P.Invalidate()
+    End Sub
+#End Region
+
+#Region "Dessins"
+    ''' <summary>
+    ''' The grid, the legend with its items at their relative positions, and the item under the
+    ''' mouse framed.
+    ''' </summary>
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        DrawGrille(e.Graphics)
+        If mLegend Is Nothing Then Exit Sub
+        mLegend.Draw(e.Graphics)
+        If Not mRectOn.IsEmpty Then e.Graphics.DrawRectangle(Pens.Red, mRectOn)
+    End Sub
+
+    ''' <summary>
+    ''' Brings the items back to the legend's corner: the smallest relative position becomes 0, 0.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mLegend Is Nothing OrElse mLegend.Count = 0 Then Exit Sub
+        TranslatePos(GetMinPosRelative())
+        P.Invalidate()
+    End Sub
 #End Region
 
 End Class

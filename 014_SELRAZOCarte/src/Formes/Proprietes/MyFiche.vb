@@ -53,6 +53,38 @@ Partial Public Class MyFiche
         IsLock = False
         PApercu.Invalidate()
     End Sub
+    ''' <summary>
+    ''' Writes the dialog's fields into the card being edited (the activation into the map's card,
+    ''' where InitProprietes reads it), then redraws the preview.
+    ''' </summary>
+    Private Sub Reinitproprietes()
+        If IsLock Then Exit Sub
+        If mFiche.mCC IsNot Nothing Then mFiche.mCC.mCarte.onFiche.IsActive = IsActive.Checked
+        mFiche.Text = Titre.Text
+        mFiche.mPosition = New Point(CInt(X.Value), CInt(Y.Value))
+        mFiche.mSize = New Size(CInt(Largeur.Value), CInt(Hauteur.Value))
+        mFiche.mMargePhoto = New Point(CInt(MargeX.Value), CInt(MargeY.Value))
+        mFiche.mSizePhoto = New Size(CInt(LPhoto.Value), CInt(HPhoto.Value))
+        mFiche.mLinkText = TLink.Text
+        mFiche.mLinkValue = ALink.Text
+        mFiche.mPhoto = TPhoto.Text
+        PApercu.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Preview: the card at the top left of PApercu, with its title bar.
+    ''' </summary>
+    Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If mFiche Is Nothing Then Exit Sub
+        Dim Position As Point = mFiche.mPosition
+        mFiche.mPosition = New Point(5, 20)
+        Try
+            mFiche.Draw(e.Graphics, False)
+        Finally
+            mFiche.mPosition = Position
+        End Try
+    End Sub
+
     Private Sub Titre_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Titre.TextChanged, TLink.TextChanged, ALink.TextChanged, TPhoto.TextChanged
         Reinitproprietes()
     End Sub

@@ -20,6 +20,7 @@ Namespace Formes.Tools
 		Dim ArrayMulti As New ArrayList
 		Dim oldSynt As String
 		Private ShowData As Boolean = True
+		Private mCouche As Couches.MyCoucheFactory
 #End Region
 #Region "Constructeur"
 		Public Sub New(ByVal CC As CartesControl, ByVal IsModal As Boolean, ByVal ShowData As Boolean)
@@ -166,7 +167,7 @@ Namespace Formes.Tools
 		Private Sub RechercheDonnees_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation = Location
 			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible = False
-			MyCONFIG.Save()
+			Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
 			onVisibilityChanged(False, ToolWindowEnum.RechercheDonnees)
 			DToolsRechercheDonnees = Nothing
 			CarteControl.Focus()
@@ -175,7 +176,7 @@ Namespace Formes.Tools
 			' Locked until the window has loaded.
 			If IsLock Then Exit Sub
 			Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesLocation = Location
-			MyCONFIG.Save()
+			Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
 		End Sub
 #End Region
 	End Class

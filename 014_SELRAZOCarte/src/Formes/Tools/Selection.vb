@@ -190,14 +190,14 @@ Public Class Selection
         If IsLock Then Return
         Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionLocation = Me.Location
 
-        Configuration.MyCONFIG.Save()
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
     End Sub
 
     Private Sub Selection_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing always stores the window as hidden, then tells listeners and hands focus back to
         ' the map.
         Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible = False
-        Configuration.MyCONFIG.Save()
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         onVisibilityChanged(False, ToolWindowEnum.Selection)
         CarteControl.Focus()
     End Sub

@@ -404,7 +404,7 @@ Public Class ToolWindowFactory
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomLocation = f.Location
                 Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible = True
         End Select
-        MyCONFIG.Save()
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         ' IsPositionned gates onMoveEnd in WndProc. Moves that happen before the first
         ' SetLocation, such as Show and the first Location assignments, are not reported.
         f.IsPositionned = True

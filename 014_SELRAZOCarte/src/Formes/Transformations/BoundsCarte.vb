@@ -30,7 +30,7 @@ Public Class BoundsCarte
         For Each MyS As String In [Enum].GetNames(GetType(GeoProjections.IProjection.TypeCoordonnees))
             CoordDestination.Items.Add(MyS)
         Next
-        CoordDestination.Text = GeoProjections.IProjection.TypeCoordonnees.Angles.ToString
+        CoordDestination.Text = GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES.ToString
 
         ProjectionDestination.Items.Clear()
         ' The empty first entry means no projection, so Projection returns Nothing.

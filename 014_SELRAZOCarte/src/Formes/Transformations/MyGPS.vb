@@ -39,7 +39,7 @@ Public Class MyGPS
         For Each Elt As String In [Enum].GetNames(GetType(Parseur.GeoProjections.IProjection.UniteAngle))
             Angle.Items.Add(Elt)
         Next
-        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.Degree.ToString
+        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX.ToString
         If Not mCC.mCarte.Projection Is Nothing Then
             Datum_Autre.Text = "Datum " + mCC.mCarte.Projection.Datum.Nom
         End If
@@ -122,7 +122,7 @@ Public Class MyGPS
 
         ' This applies in both branches, so the transform's source is always geographic
         ' coordinates.
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSrc0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
         T0.ProjectionSource = ProjDst0
         T0.ProjectionDestination = ProjSrc0
@@ -168,7 +168,7 @@ Public Class MyGPS
             ProjDst0.AngleUnite = mCC.mCarte.Projection.AngleUnite
         End If
 
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSrc0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
         T0.ProjectionSource = ProjDst0
         T0.ProjectionDestination = ProjSrc0
@@ -265,14 +265,14 @@ Public Class MyGPS
                 ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
             End If
 
-            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             Try
                 ' The combo was filled with the enum names, so the chosen text parses back. Any
                 ' other text falls back to degrees. This overrides the unit copied from the map
                 ' above.
                 ProjDst0.AngleUnite = System.Enum.Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
             Catch ex As Exception
-                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
             End Try
             ' The map's own projection object is used as the destination here, not a clone. The
             ' result is in map coordinates.
@@ -326,12 +326,12 @@ Public Class MyGPS
                 ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
             End If
 
-            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Try
                 ProjDst0.AngleUnite = System.Enum.Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
             Catch ex As Exception
-                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
             End Try
             T0.ProjectionSource = ProjSrc0
             T0.ProjectionDestination = ProjDst0
@@ -453,7 +453,7 @@ Public Class MyGPS
         TypeSourceCoord = ProjSrc0.TypeCoord
 
         ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.ProjectionSource = ProjSrc0
         T0.ProjectionDestination = ProjDst0
         Dim Pt0, PT1 As Parseur.GeoProjections.MyTriPoint
@@ -466,7 +466,7 @@ Public Class MyGPS
         ' source becomes long/lat and its destination goes back to the map's coordinate type, so
         ' GetArrayLatitude maps geographic samples into the map. Both ends are clones of the map
         ' projection, so no datum change is involved.
-        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.mProjDestination.TypeCoord = TypeSourceCoord
 
 
@@ -523,7 +523,7 @@ Public Class MyGPS
         TypeSourceCoord = ProjSrc0.TypeCoord
 
         ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.ProjectionSource = ProjSrc0
         T0.ProjectionDestination = ProjDst0
         Dim Pt0, PT1 As Parseur.GeoProjections.MyTriPoint
@@ -535,7 +535,7 @@ Public Class MyGPS
         PT1 = T0.Transform(PT1)
         ' The transform is reversed after the corners are converted, the same way as for the
         ' parallels.
-        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.mProjDestination.TypeCoord = TypeSourceCoord
 
         Dim j As Integer

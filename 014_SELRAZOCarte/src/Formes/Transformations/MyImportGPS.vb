@@ -63,7 +63,7 @@ Partial Public Class MyImportGPS
         For Each St In [Enum].GetNames(GetType(Parseur.GeoProjections.IProjection.UniteAngle))
             Angle.Items.Add(St)
         Next
-        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.Degree.ToString
+        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX.ToString
     End Sub
 
     ''' <summary>
@@ -106,7 +106,7 @@ Partial Public Class MyImportGPS
         LaTrans = New Parseur.GeoProjections.MyProjectionTransform
         Dim ProjSource As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections("WGS_84")
 
-        ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.SystemeLatitudeLongitudes
+        ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
 
         Try
@@ -114,7 +114,7 @@ Partial Public Class MyImportGPS
             ' so the text must match one of the names loaded into the combo.
             ProjSource.AngleUnite = [Enum].Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
         Catch ex As Exception
-            ProjSource.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+            ProjSource.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
         End Try
 
 
@@ -223,11 +223,11 @@ Partial Public Class MyImportGPS
 
 
         Dim ProjSource As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections("WGS_84")
-        ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.SystemeLatitudeLongitudes
+        ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         Try
             ProjSource.AngleUnite = [Enum].Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
         Catch ex As Exception
-            ProjSource.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+            ProjSource.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
         End Try
 
         Dim ProjDest As Parseur.GeoProjections.IProjection = mCC.mCarte.Projection

@@ -133,7 +133,7 @@ Public Class ProfilTrack
         mSelPoint = mOpSource(i)
         If Not CC.mCarte.Projection Is Nothing Then
             Dim proj As IProjection = Projections.ProjByID(100)
-            proj.TypeCoord = IProjection.TypeCoordonnees.Degres
+            proj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             Dim mTransform As New MyProjectionTransform
             mTransform.mProjSource = CC.mCarte.Projection
             mTransform.mProjDestination = proj
@@ -367,7 +367,7 @@ Public Class ProfilTrack
 
     Private Sub RechercherAltitude()
         Dim mPProjGeo As IProjection = Projections.ProjByID(1000)
-        mPProjGeo.TypeCoord = IProjection.TypeCoordonnees.Degres
+        mPProjGeo.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ' Points are converted to degrees for the lookup. mOp keeps the index order of mOpSource,
         ' so each altitude is written back in place.
         Dim mOp As MyTriPointArray = mOpSource.GetTransfromProjection(Me.CC.mCarte.Projection, mPProjGeo)

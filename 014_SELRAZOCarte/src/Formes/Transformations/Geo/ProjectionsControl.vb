@@ -70,7 +70,7 @@ Public Class ProjectionsControl
         For Each s As String In System.Enum.GetNames(GetType(IProjection.TypeCoordonnees))
             CoordDestination.Items.Add(s)
         Next
-        CoordDestination.Text = IProjection.TypeCoordonnees.DecimalDegree.ToString
+        CoordDestination.Text = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES.ToString
 
         ReInitListeProjections()
 
@@ -207,10 +207,10 @@ Public Class ProjectionsControl
 
     Private Sub DC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CoordDestination.SelectedIndexChanged
         Try
-            ' Enum.Parse throws on text matching no member, so DC falls back to DecimalDegree.
+            ' Enum.Parse throws on text matching no member, so DC falls back to longitudes and latitudes.
             DC = System.Enum.Parse(GetType(IProjection.TypeCoordonnees), CoordDestination.Text)
         Catch ex As Exception
-            DC = IProjection.TypeCoordonnees.DecimalDegree
+            DC = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         End Try
     End Sub
 
