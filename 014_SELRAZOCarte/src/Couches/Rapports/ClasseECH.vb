@@ -9,6 +9,7 @@ Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Base.Variables
 Imports Selrazo.Stat
+Imports MyStat = Selrazo.Carte.Base.Variables.MyStat
 
 Namespace Couches.Rapports
 <Serializable()> Public Class ClasseECH

@@ -10,6 +10,7 @@ Imports Selrazo.Carte.Serialisation
 Imports Selrazo.Config
 Imports Selrazo.Config.Déclarations
 Imports Selrazo.Stat
+Imports MyStat = Selrazo.Carte.Base.Variables.MyStat
 Imports System.Text
 
 Namespace Couches.Rapports

@@ -3,6 +3,7 @@ Imports Selrazo.Carte.Base.Variables
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
 Imports Selrazo.Stat
+Imports MyStat = Selrazo.Carte.Base.Variables.MyStat
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Config
