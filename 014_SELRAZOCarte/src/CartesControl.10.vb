@@ -532,7 +532,7 @@ Partial Public Class CartesControl
             pCentre2.DashPattern = DashIntervals
             ' Timer counts seconds. On even seconds the white dashes shift by 2, half of the 4+4
             ' pattern, so the outline alternates between two phases across repaints.
-            Dim t As Integer = CInt(Math.Floor(Timer))
+            Dim t As Integer = CInt(Math.Floor(DateAndTime.Timer))
             If t / 2 = Int(t / 2) Then
                 pCentre2.DashOffset = 2
             End If

@@ -16,7 +16,7 @@ Partial Public Class CartesControl
     Private Sub MenuInfosGPS_Click(ByVal sender As Object, ByVal e As EventArgs)
         If onInfosGPS Is Nothing Then Exit Sub
         Dim MENUITEM As ToolStripMenuItem = sender
-        Dim CP As ToolStrip = MENUITEM.GetCurrentParent
+        Dim CP As System.Windows.Forms.ToolStrip = MENUITEM.GetCurrentParent
         Dim IND As Integer = CP.Items.IndexOf(MENUITEM)
 
         ' Items are told apart only by their position in the parent strip, so reordering or
@@ -63,7 +63,7 @@ Partial Public Class CartesControl
     Private Sub MenuANNOTATION_Click(ByVal sender As Object, ByVal e As EventArgs)
         If onMark Is Nothing Then Exit Sub
         Dim MENUITEM As ToolStripMenuItem = sender
-        Dim CP As ToolStrip = MENUITEM.GetCurrentParent
+        Dim CP As System.Windows.Forms.ToolStrip = MENUITEM.GetCurrentParent
         Dim IND As Integer = CP.Items.IndexOf(MENUITEM)
 
         ' Dispatch is by position, as in the track menu. Index 3 has no case and is taken to be a
@@ -308,7 +308,7 @@ Partial Public Class CartesControl
         ' nothing runs.
         If C Is Nothing OrElse C.SelectedIDs.Count = 0 Then LANGMESSAGES.GetAvertissement("Carte.2") : Exit Sub
         Dim MENUITEM As ToolStripMenuItem = sender
-        Dim CP As ToolStrip = MENUITEM.GetCurrentParent
+        Dim CP As System.Windows.Forms.ToolStrip = MENUITEM.GetCurrentParent
         Dim IND As Integer = CP.Items.IndexOf(MENUITEM)
 
         Select Case IND
@@ -364,7 +364,7 @@ Partial Public Class CartesControl
         Dim C As Couches.MyCoucheFactory = mCarte.CarteControl.GetCoucheFactorySelected()
         If C Is Nothing OrElse C.SelectedIDs.Count = 0 Then LANGMESSAGES.GetAvertissement("Carte.2") : Exit Sub
         Dim MENUITEM As ToolStripMenuItem = sender
-        Dim CP As ToolStrip = MENUITEM.GetCurrentParent
+        Dim CP As System.Windows.Forms.ToolStrip = MENUITEM.GetCurrentParent
         Dim IND As Integer = CP.Items.IndexOf(MENUITEM)
 
         Select Case IND

@@ -494,7 +494,7 @@ Partial Public Class CartesControl
                                 End If
                             Else
                                 Select Case mIntersection
-                                    Case TypeIntersection.Centre
+                                    Case TypeIntersection.Centroid
                                         Dim Pt As Point = ICF.GetPositionCarte
                                         If myRegion.IsVisible(Pt) Then
                                             NewIdx.Add(Idx(i))

@@ -4,6 +4,7 @@ Imports Selrazo.Config
 
 
 Partial Public Class MMTSelectFlux
+    Private mCarte As MyCartes
 
     Private Vars As MyVariables
 

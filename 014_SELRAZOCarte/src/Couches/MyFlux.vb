@@ -29,8 +29,8 @@ Namespace Couches
         ''' <summary>
         ''' -1 means no column. Any other value is a column position in the attribute table.
         ''' </summary>
-        Private mIDOriIndex As Single = -1
-        Private mIDDestIndex As Single = -1
+        Friend mIDOriIndex As Single = -1
+        Friend mIDDestIndex As Single = -1
 
         Public TypeDeFluORI As Fonctions.TypeDeParent = Fonctions.TypeDeParent.Carte
         Public TypeDeFluDEST As Fonctions.TypeDeParent = Fonctions.TypeDeParent.Carte

@@ -18,12 +18,12 @@ Public Class MyReseaux
     ''' Index pour le noeud d'origine du réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Private mNoeudOriIndex As Integer = -1
+    Friend mNoeudOriIndex As Integer = -1
     ''' <summary>
     ''' Index pour le noeud de destination du réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Private mNoeudDestIndex As Integer = -1
+    Friend mNoeudDestIndex As Integer = -1
     Public Property EtiquetteA As New MyEtiquette
     Public Property EtiquetteB As New MyEtiquette
 #End Region

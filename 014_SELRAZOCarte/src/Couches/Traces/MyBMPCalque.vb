@@ -249,7 +249,7 @@ Namespace Couches.Traces
             ' while keeping the aspect ratio. For example, a 1000x500 layer asked for 100x100
             ' gives Rx=0.1, Ry=0.2, R=0.2, which yields a 200x100 thumbnail.
             Dim R As Double = Math.Max(Rx, Ry)
-            bmp = New Bitmap(Me.oC.mWidth * R, Me.oC.mHeight * R)
+            bmp = New Bitmap(CInt(Me.oC.mWidth * R), CInt(Me.oC.mHeight * R))
             Dim Graph As Graphics = Graphics.FromImage(bmp)
             Graph.Clear(Color.White)
             For nBmp As Integer = 0 To Fichier.Count - 1
