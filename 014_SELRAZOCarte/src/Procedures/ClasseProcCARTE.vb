@@ -1398,6 +1398,25 @@ Namespace Procedures
             End If
         End Sub
 
+        ''' <summary>
+        ''' Sets the class legend of the target, chosen as for LEGENDEDIAGRAMMES, with the arguments
+        ''' of the LEGENDE option of PROC COUCHEMSH.
+        ''' </summary>
+        Private Sub GestionLEGENDE(Op As MyOption)
+            If mCC.mCarte Is Nothing Then
+                Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas définir de légende.", Op)
+            End If
+            Dim IA As MyCoucheFactory = mCC.mCarte
+            For Each Cle As String In {"POLYGONE", "RESEAU", "POINT"}
+                If Op.Args(Cle).IsInit Then
+                    IA = mCC.mCarte.mListeCouches(Op.Args(Cle).GetString())
+                    If IA Is Nothing Then Throw New MyAttentionException("La couche " & Op.Args(Cle).GetString() & " n'existe pas.", Op)
+                    Exit For
+                End If
+            Next
+            ClasseProcCOUCHEMSH.SetLegendeFromOption(IA.Intervals.mLegends, Op)
+        End Sub
+
         Private Sub GestionPOINTS(Op As MyOption)
             If mCC.mCarte Is Nothing Then
                 Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas gérer de couche de points.", Op)

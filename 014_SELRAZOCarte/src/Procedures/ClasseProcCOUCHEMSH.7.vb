@@ -395,6 +395,98 @@ Namespace Procedures
 #End Region
 
 #Region "ENCART"
+        ''' <summary>
+        ''' LEGENDE sets the class legend of the current layer: its texts (Texte, TexteDeb,
+        ''' TexteFin), orientation, anchor, style (Nom), font (TEXTE...) and position (Left, Top),
+        ''' or hides it (Masquer). Arguments left out keep their values.
+        ''' </summary>
+        Private Sub GestionLEGENDE(ByVal Op As MyOption)
+            If Me.IA Is Nothing Then Throw New MyErreurException("Aucune couche n'est définie pour y associer une légende.", Op)
+            SetLegendeFromOption(Me.IA.Intervals.mLegends, Op)
+        End Sub
+
+        Friend Shared Sub SetLegendeFromOption(ByVal L As Legendes.MyLegends, ByVal Op As MyOption)
+            L.IsMasquer = Op.Args("MASQUER").IsInit
+            If L.IsMasquer Then Exit Sub
+            L.SetLegende(Op.Args("TEXTE").GetString(L.MacroTexte), Op.Args("TEXTEDEB").GetString(L.FirstMacroTexte), Op.Args("TEXTEFIN").GetString(L.LastMacroTexte))
+            If Op.Args("ORIENTATION").IsInit Then [Enum].TryParse(Op.Args("ORIENTATION").GetString(""), True, L.Orientation)
+            Dim A As AncreEnum
+            If Op.Args("ANCRE").IsInit AndAlso [Enum].TryParse(Op.Args("ANCRE").GetString(""), True, A) Then L.Ancre = A
+            If Op.Args("NOM").IsInit AndAlso Graph.MyLegend.NomExist(Op.Args("NOM").GetString("")) Then L.mLeg = Graph.MyLegend.Open(Op.Args("NOM").GetString(""))
+            L.mLeg.mT = MyTexte.GetTexteFromOption(Op, "TEXTE", L.mLeg.mT)
+            L.mLeg.mPosition = New Point(Op.Args("LEFT").GetInteger(L.mLeg.mPosition.X), Op.Args("TOP").GetInteger(L.mLeg.mPosition.Y))
+            L.ChangeProprietesItems()
+        End Sub
+
+        ''' <summary>
+        ''' LEGENDEDIAGRAMMES sets the legend of the current layer's diagrams, as the option of the
+        ''' same name of PROC CARTE does.
+        ''' </summary>
+        Private Sub GestionLEGENDEDIAGRAMMES(ByVal Op As MyOption)
+            If Me.IA Is Nothing Then Throw New MyErreurException("Aucune couche n'est définie pour y associer une légende de diagrammes.", Op)
+            Dim L As Couches.Diagrammes.MyGraphDiagrammeLegend = Me.IA.Graphs.GraphLegend
+            L.IsMasquer = Op.Args("MASQUER").IsInit
+            L.IsImbrique = Op.Args("ISIMBRIQUE").IsInit
+            L.ListeValeurs = Op.Args("VALEURS").GetString(L.ListeValeurs.Replace(";", ",")).Replace(",", ";")
+            L.CenterGraph = New PointF(Op.Args("CENTREX").GetInteger(CInt(L.CenterGraph.X)), Op.Args("CENTREY").GetInteger(CInt(L.CenterGraph.Y)))
+        End Sub
+
+        ''' <summary>
+        ''' GRAPHIQUE ID = name FICHIER = chart.mmg X = Y = WIDTH = HEIGHT = puts a saved chart on
+        ''' the map (X, Y its centre); ISTRANSPARENT with COLORTRANSPARENT makes a colour see-through;
+        ''' SUPPRIMER removes it. A new chart starts at 300 x 200 in the middle of the map.
+        ''' </summary>
+        Private Sub GestionGRAPHIQUE(ByVal Op As MyOption)
+            If mCC.mCarte Is Nothing Then Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas ajouter de graphique.", Op)
+            Dim Nom As String = Op.Args("ID").GetString("")
+            If Nom = "" Then Throw New MyAttentionException("L'option GRAPHIQUE requiert l'argument ID.", Op)
+            Dim Gs As Couches.Graphiques.MyGraphiques = mCC.mCarte.mGraphiques
+            If Op.Args("SUPPRIMER").IsInit Then
+                Gs.Remove(Nom)
+                Exit Sub
+            End If
+            Dim G As Couches.Graphiques.MyGraphique = Gs(Nom)
+            If G Is Nothing Then
+                G = New Couches.Graphiques.MyGraphique
+                G.ID = Nom
+                G.Size = New Size(300, 200)
+                G.Position = New Point(mCC.mCarte.mWidth \ 2, mCC.mCarte.mHeight \ 2)
+                Gs.Add(G)
+            End If
+            If Op.Args("FICHIER").IsInit Then
+                G.Fichier = Config.Fonctions.RenvoiFichier(Op.Args("FICHIER").GetString(""), ".mmg", False)
+                If Not IO.File.Exists(G.Fichier) Then Throw New MyAttentionException("Le graphique " & Op.Args("FICHIER").GetString("") & " n'existe pas.", Op)
+            End If
+            G.Position = New Point(Op.Args("X").GetInteger(G.Position.X), Op.Args("Y").GetInteger(G.Position.Y))
+            G.Size = New Size(Op.Args("WIDTH").GetInteger(G.Size.Width), Op.Args("HEIGHT").GetInteger(G.Size.Height))
+            G.IsCouleurTransparent = Op.Args("ISTRANSPARENT").IsInit
+            G.CouleurTransparent = Op.Args("COLORTRANSPARENT").GetColor(G.CouleurTransparent)
+            mCC.mCarte.RedrawGraphiques(Nom)
+        End Sub
+
+        ''' <summary>
+        ''' FICHES sets the information card shown on the map items: the card style of the preset
+        ''' NOM, its title (TITRE), text (TEXTE), link (TEXTELIEN, LIEN), photo and size; the cards
+        ''' are shown with ACTIVE and hidden with INACTIVE.
+        ''' </summary>
+        Private Sub GestionFICHES(ByVal Op As MyOption)
+            If mCC.mCarte Is Nothing Then Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas définir de fiches.", Op)
+            Dim F As Couches.Divers.MyFiche = mCC.mCarte.onFiche
+            If Op.Args("NOM").IsInit Then
+                Dim P As Couches.Divers.MyFiche = Couches.Divers.MyFiche.Open(Op.Args("NOM").GetString(""))
+                If P Is Nothing Then Throw New MyAttentionException("La fiche " & Op.Args("NOM").GetString("") & " n'existe pas.", Op)
+                F.GetProprietesFrom(P, False)
+            End If
+            F.Text = Op.Args("TITRE").GetString(F.Text)
+            F.mMacroTexte = Op.Args("TEXTE").GetString(F.mMacroTexte)
+            F.mLinkText = Op.Args("TEXTELIEN").GetString(F.mLinkText)
+            F.mLinkValue = Op.Args("LIEN").GetString(F.mLinkValue)
+            F.mPhoto = Op.Args("PHOTO").GetString(F.mPhoto)
+            F.mSize = New Size(Op.Args("WIDTH").GetInteger(F.mSize.Width), Op.Args("HEIGHT").GetInteger(F.mSize.Height))
+            If Op.Args("ACTIVE").IsInit Then F.IsActive = True
+            If Op.Args("INACTIVE").IsInit Then F.IsActive = False
+        End Sub
+
         Private Sub GestionENCART(ByVal Op As MyOption)
 
             If mCC.mCarte Is Nothing Then Throw New MyErreurException("Aucun fond de carte n'est ouvert.", Op)
