@@ -5,7 +5,7 @@ Imports Selrazo.Carte.Formats.MSH
 Imports System.Drawing.Drawing2D
 Imports System.IO
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Carte.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Carte.Fonctions
 
@@ -166,7 +166,7 @@ Namespace Couches
             Dim mIsOnObject As Boolean = False
 
             'Recuperation des coordonnees du polygone
-            Dim mOpi As MyPoints = Me.mPts.Clone
+            Dim mOpi As Base.MyPoints = Me.mPts.Clone
 
             'Simplification du polygone
             For i As Integer = 0 To mOpi.Count - 1

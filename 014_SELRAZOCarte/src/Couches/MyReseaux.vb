@@ -32,7 +32,7 @@ Public Class MyReseaux
     ''' item.
     ''' </summary>
     Public Sub New()
-        Back = New MyBackground(False)
+        Back = New Utilities.Dessin.MyBackground(False)
         Back.Bord.mIsBord = True
         TypeDeSchema = TypeDeSchemaEnum.Bordures
         EtiquetteA.BackTexte.Interieur.Col1 = Color.Green
@@ -492,7 +492,7 @@ Fin:
         Return R
     End Function
     Public Overrides Function SetZoomProprietes() As Boolean
-        Dim R As New ZoomProprietes(Me)
+        Dim R As New Formes.Proprietes.ZoomProprietes(Me)
         If R.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ZoomLimiteSup = R.ZoomSup.Value
             ZoomLimiteInf = R.ZoomInf.Value

@@ -240,7 +240,7 @@ Public Class MyIntervals
     ''' </summary>
     Public Overloads Sub Add(ByVal Lig As MyInterval, ByVal NewLegend As Boolean)
         If NewLegend Then
-            Dim L As New MyLegend
+            Dim L As New Legendes.MyLegend
             L.Stat = Lig.Stat
             L.Categorie = Lig.Categorie
             L.TexteOrigine = Lig.Categorie
@@ -267,7 +267,7 @@ Public Class MyIntervals
         If Lig.Categorie <> Nothing Then
             ' Duplicate categories are ignored, keeping one class per distinct value.
             If Not Me.CategorieExiste(Lig.Categorie) Then
-                Dim L As New MyLegend
+                Dim L As New Legendes.MyLegend
                 L.Stat = Lig.Stat
                 L.Categorie = Lig.Categorie
                 L.TexteOrigine = Lig.Categorie
@@ -330,10 +330,10 @@ Public Class MyIntervals
         Dim B(), V() As Double
         ' B and V swap roles depending on the bounds type. V gives VraiMin/VraiMax and the range
         ' used to pick values, and B gives Q1/Q2.
-        If BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Val Then
+        If BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Valeur Then
             B = BTest.GetBornes()
             V = BTest.GetBornesVAL(Me.Tableau)
-        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Frq Then
+        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT Then
             V = BTest.GetBornes()
             B = BTest.GetBornesVAL(Me.Tableau)
         End If

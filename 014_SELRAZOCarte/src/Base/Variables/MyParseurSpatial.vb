@@ -21,6 +21,10 @@ Public Class MyParseurSpatial
 
     '---------------------------------------------------------------------------------------------------------------
     Friend mIndexID As Integer
+    Friend Cs As Selrazo.Carte.Base.MyCartes
+    Friend Ps As Couches.MyPolygones
+    Friend Rs As Couches.MyReseaux
+    Friend Vs As Couches.MyVilles
 
     Dim IsPolygones As Boolean = False
     Dim IsReseaux As Boolean = False
@@ -453,11 +457,11 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                     i = sntA.P
                 Case 517
                     'MakeLibrary
-                    If vps.Count = 1 Then rVal = -CInt(MakeLibrary(vps(0)))
+                    If vps.Count = 1 Then rVal = -CInt(Parseur.Fonctions.FonctionsDivers.MakeLibrary(vps(0)))
                     i = sntA.P
                 Case 518
                     'RemoveLibrary
-                    If vps.Count = 1 Then rVal = -CInt(RemoveLibrary(vps(0)))
+                    If vps.Count = 1 Then rVal = -CInt(Parseur.Fonctions.FonctionsDivers.RemoveLibrary(vps(0)))
                     i = sntA.P
 
                     'les statistiques
