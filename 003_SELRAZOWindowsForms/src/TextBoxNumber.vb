@@ -9,4 +9,12 @@ Public Class TextBoxNumber
         If Not (Char.IsDigit(e.KeyChar) OrElse Char.IsControl(e.KeyChar) OrElse "-+.,".IndexOf(e.KeyChar) >= 0) Then e.Handled = True
         MyBase.OnKeyPress(e)
     End Sub
+
+    ''' <summary>
+    ''' The number typed, rounded to an integer; 0 when the text is not a number.
+    ''' </summary>
+    Public Function GetInteger() As Integer
+        If IsNumeric(Text) Then Return CInt(CDbl(Text))
+        Return 0
+    End Function
 End Class

@@ -2,6 +2,7 @@ Namespace Formes.Calques
 Partial Public Class MyCalqueTreeView
     Inherits TreeView
     Private mCC As CartesControl
+    Private mBmpCalques As Carte.Base.Divers.MyBMPCalques
     Private components As System.ComponentModel.Container
     Private Sub InitializeComponent()
         Me.AllowDrop = True

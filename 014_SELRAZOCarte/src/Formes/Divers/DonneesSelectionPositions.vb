@@ -11,6 +11,7 @@ Public Class DonneesSelectionPositions
 
     Private mTa As Selrazo.Data.MyTable
     Private mCC As CartesControl
+    Private mIA As Selrazo.Carte.Couches.MyCoucheFactory
 
     Public Event Compile(ByVal Code As String, ByVal Silent As Boolean)
     Public Event CopieFicSansDecomp(ByVal TabIn As String, ByVal TabOut As String, ByVal KeepVars As String)
@@ -74,7 +75,7 @@ Public Class DonneesSelectionPositions
                             oi.mPts(id).mOp = op.Clone
                         End If
                         op = New Selrazo.Parseur.GeoProjections.MyTriPointArray
-                        oi = mCC.mCarte(ii)
+                        oi = CType(mIA.ItemByPositionDansFichier(CInt(v.Item(0).GetValue(mTa.EncodeIN))), Selrazo.Carte.Base.MyCarte)
                     End If
                     If jj = 0 Then
                         ' id still holds the previous row's value here, because it is read only
@@ -88,10 +89,25 @@ Public Class DonneesSelectionPositions
                     x = v.Item(1).GetValue(mTa.EncodeIN)
                     y = v.Item(2).GetValue(mTa.EncodeIN)
                     id = v.Item(3).GetValue(mTa.EncodeIN)
-
+                    op.Add(New Selrazo.Parseur.GeoProjections.MyTriPoint(x, y))
                 Next
+                If op IsNot Nothing AndAlso op.Count > 0 Then oi.mPts(id).mOp = op.Clone
+                mCC.mCarte.ReDraw()
+                mCC.P.Invalidate()
         End Select
     End Sub
+    ''' <summary>
+    ''' A row picked in the table highlights on the map the object its INDEX column names.
+    ''' </summary>
+    Private Sub DC_SelectedCellules(ByVal NomVar As String, ByVal NumLignes As Selrazo.Data.Database.Index.MyRowIDArray)
+        If NumLignes Is Nothing OrElse NumLignes.Count = 0 Then Exit Sub
+        mCC.SelectLigne(CInt(mTa.RecupLigneTexte(NumLignes(0))(0)))
+    End Sub
+
+    Private Sub DonneesSelection_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        DC.Close()
+    End Sub
+
     Private Sub DC_Proprietes(ByVal Path As String) Handles DC.Proprietes
         RaiseEvent ProprietesTable(Path)
     End Sub

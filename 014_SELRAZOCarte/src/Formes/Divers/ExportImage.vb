@@ -458,7 +458,7 @@ Public Class ExportImage
         Button2_Click(Nothing, Nothing)
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Dim Core As New Selrazo.Windows.Forms.Librairies.Library
+        Dim Core As New Selrazo.Windows.Forms.Library
         Core.ShowDialog()
         InitListe()
     End Sub

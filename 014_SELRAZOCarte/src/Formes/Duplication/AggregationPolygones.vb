@@ -30,7 +30,7 @@ Public Class AggregationPolygones
             Liste.Items.Clear()
 
             For i As Integer = 0 To IA.TableSELRAZO.VariablesAttributs.Count - 1
-                Liste.Items.Add(IA.TableSELRAZO.VariablesAttributs(i).Nom)
+                Liste.Items.Add(IA.TableSELRAZO.VariablesAttributs()(i).Nom)
             Next
         End If
     End Sub

@@ -11,7 +11,7 @@ Public Class RechercheAdresse
 
     Private CC As CartesControl
 
-    Private mAPI As MyNetGeocodeFactory.TypeGeocodeAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GoogleMap
+    Private mAPI As MyNetGeocodeFactory.TypeGeocodeAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE
 
     Public Sub New(ByVal Appliform As Form, ByVal Cs As CartesControl)
 
@@ -113,14 +113,14 @@ Public Class RechercheAdresse
         ' A key is written to the configuration only when it is non-empty and differs from the
         ' stored one, so a search does not save it again each time.
         If ApiKey.Text <> "" And
-            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GoogleMap AndAlso
+            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE AndAlso
             Config.Déclarations.CONFIG.CARTE.GoogleApiKey <> ApiKey.Text Then
             Config.Déclarations.CONFIG.CARTE.GoogleApiKey = ApiKey.Text
             Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
         End If
 
         If ApiKey.Text <> "" And
-            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.MapQuest AndAlso
+            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.MAPQUEST AndAlso
             Config.Déclarations.CONFIG.CARTE.MapQuestApiKey <> ApiKey.Text Then
             Config.Déclarations.CONFIG.CARTE.MapQuestApiKey = ApiKey.Text
             Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
@@ -129,7 +129,7 @@ Public Class RechercheAdresse
         ' For Here, the key box holds the application ID and the code box holds the application
         ' code.
         If ApiKey.Text <> "" And
-            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.Here AndAlso
+            mAPI = MyNetGeocodeFactory.TypeGeocodeAPI.HERE AndAlso
             (Config.Déclarations.CONFIG.CARTE.HereApiID <> ApiKey.Text Or
             Config.Déclarations.CONFIG.CARTE.HereApiCode <> ApiCode.Text) Then
             Config.Déclarations.CONFIG.CARTE.HereApiID = ApiKey.Text
@@ -155,7 +155,7 @@ Public Class RechercheAdresse
                 Try
                     ' Isolines and routes always use Here, whatever geocoder is chosen in the
                     ' list.
-                    Dim I As MyNetIsolineHere = MyNetIsolineFactory.GetInstance(MyNetGeocodeFactory.TypeGeocodeAPI.Here)
+                    Dim I As MyNetIsolineHere = MyNetIsolineFactory.GetInstance(MyNetGeocodeFactory.TypeGeocodeAPI.HERE)
                     Dim Time As Integer = 30
                     Integer.TryParse(TempsAcces.Text, Time)
                     ' The entry is in minutes, or in kilometres when IsDistance is checked.
@@ -177,7 +177,7 @@ Public Class RechercheAdresse
                 Dim CurPos As MyGeoPosition = CC.mAdresses(CC.mAdresses.Count - 1)
                 If Not PrecPos.Equals(CurPos) Then
                     Try
-                        Dim Itineraire As MyNetRouteFactory = MyNetRouteFactory.GetInstance(MyNetRouteFactory.TypeGeocodeAPI.Here)
+                        Dim Itineraire As MyNetRouteFactory = MyNetRouteFactory.GetInstance(MyNetRouteFactory.TypeGeocodeAPI.HERE)
                         Itineraire.ChercheRoute(PrecPos.Latitude, PrecPos.Longitude, CurPos.Latitude, CurPos.Longitude)
                         If Itineraire.IsOK Then
                             CC.mSelPointsCheminLonLat.Add(Itineraire.Route)
@@ -305,13 +305,13 @@ Public Class RechercheAdresse
     Private Sub API_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles API.SelectedIndexChanged
         [Enum].TryParse(Of MyNetGeocodeFactory.TypeGeocodeAPI)(API.Text, mAPI)
         Select Case mAPI
-            Case MyNetGeocodeFactory.TypeGeocodeAPI.GoogleMap
+            Case MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE
                 ApiKey.Text = Config.Déclarations.CONFIG.CARTE.GoogleApiKey
                 ApiCode.Text = ""
-            Case MyNetGeocodeFactory.TypeGeocodeAPI.MapQuest
+            Case MyNetGeocodeFactory.TypeGeocodeAPI.MAPQUEST
                 ApiKey.Text = Config.Déclarations.CONFIG.CARTE.MapQuestApiKey
                 ApiCode.Text = ""
-            Case MyNetGeocodeFactory.TypeGeocodeAPI.Here
+            Case MyNetGeocodeFactory.TypeGeocodeAPI.HERE
                 ApiKey.Text = Config.Déclarations.CONFIG.CARTE.HereApiID
                 ApiCode.Text = Config.Déclarations.CONFIG.CARTE.HereApiCode
         End Select

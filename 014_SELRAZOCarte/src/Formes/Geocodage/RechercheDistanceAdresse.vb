@@ -12,7 +12,7 @@ Namespace Formes.Geocodage
 Public Class RechercheDistanceAdresse
     Private CC As CartesControl
 
-    Private mAPI As TypeGeocodeAPI = TypeGeocodeAPI.GOOGLEMAP_API
+    Private mAPI As TypeGeocodeAPI = TypeGeocodeAPI.GOOGLE
 
     Public Sub New(ByVal Appliform As Form, ByVal Cs As CartesControl)
 
@@ -77,19 +77,19 @@ Public Class RechercheDistanceAdresse
         CC.P.Cursor = Cursors.WaitCursor
         ' A key is saved only when non-empty and changed, so an empty box never erases the stored
         ' key.
-        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.GOOGLEMAP_API Then
+        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.GOOGLE Then
             If Déclarations.CONFIG.CARTE.GoogleApiKey <> ApiKey.Text Then
                 Déclarations.CONFIG.CARTE.GoogleApiKey = ApiKey.Text
                 Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
-        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.MAPQUEST_API Then
+        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.MAPQUEST Then
             If Déclarations.CONFIG.CARTE.MapQuestApiKey <> ApiKey.Text Then
                 Déclarations.CONFIG.CARTE.MapQuestApiKey = ApiKey.Text
                 Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
             End If
         End If
-        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.HERE_API Then
+        If ApiKey.Text <> "" And mAPI = TypeGeocodeAPI.HERE Then
             If (Déclarations.CONFIG.CARTE.HereApiID <> ApiKey.Text) Or (Déclarations.CONFIG.CARTE.HereApiCode <> ApiCode.Text) Then
                 Déclarations.CONFIG.CARTE.HereApiID = ApiKey.Text
                 Déclarations.CONFIG.CARTE.HereApiCode = ApiCode.Text
@@ -145,13 +145,13 @@ Public Class RechercheDistanceAdresse
     Private Sub API_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles API.SelectedIndexChanged
         [Enum].TryParse(Of TypeGeocodeAPI)(API.Text, mAPI)
         Select Case mAPI
-            Case TypeGeocodeAPI.GOOGLEMAP_API
+            Case TypeGeocodeAPI.GOOGLE
                 ApiKey.Text = Déclarations.CONFIG.CARTE.GoogleApiKey
                 ApiCode.Text = ""
-            Case TypeGeocodeAPI.MAPQUEST_API
+            Case TypeGeocodeAPI.MAPQUEST
                 ApiKey.Text = Déclarations.CONFIG.CARTE.MapQuestApiKey
                 ApiCode.Text = ""
-            Case TypeGeocodeAPI.HERE_API
+            Case TypeGeocodeAPI.HERE
                 ApiKey.Text = Déclarations.CONFIG.CARTE.HereApiID
                 ApiCode.Text = Déclarations.CONFIG.CARTE.HereApiCode
         End Select

@@ -58,13 +58,13 @@ Partial Public Class BarreXML
         Bandbutton.Location = New Point(0, 0)
         mBand.ArrangeButton()
         Select Case mBand.Orientation
-            Case MySymboleButtonBand.OrientationBarre.Horizontal
+            Case MySymboleButtonBand.OrientationBarre.Horizontale
                 Bandbutton.Dock = DockStyle.Top
                 ' The width uses HauteurButton too, so buttons are square. With 4 buttons of 24
                 ' and a margin of 2, the width is 4*24 + 5*2 = 106.
                 Bandbutton.Size = New Drawing.Size(mBand.Count * mBand.HauteurButton + (mBand.Count + 1) * mBand.MargeXButton, _
                    mBand.HauteurButton + 2 * mBand.MargeYButton)
-            Case MySymboleButtonBand.OrientationBarre.Vertical
+            Case MySymboleButtonBand.OrientationBarre.Verticale
                 Bandbutton.Dock = DockStyle.Left
                 Bandbutton.Size = New Drawing.Size(mBand.HauteurButton + 2 * mBand.MargeXButton, _
                 mBand.Count * mBand.HauteurButton + (mBand.Count + 1) * mBand.MargeYButton)

@@ -43,7 +43,7 @@ Public Class Calques
         If ICarteControl Is Nothing Then Exit Sub
 
         ICarteControl.CalquesControl.Dock = System.Windows.Forms.DockStyle.Fill
-        ICarteControl.Focus()
+        CType(ICarteControl, Control).Focus()
 
     End Sub
     Private Overloads Sub Calques_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd

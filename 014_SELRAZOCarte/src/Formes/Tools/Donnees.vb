@@ -128,6 +128,26 @@ Namespace Formes.Tools
             If DC.HasChanges Then DC.Enregistrer()
         End Sub
 
+        ''' <summary>
+        ''' Changes not saved are offered for saving; the window is then recorded as closed.
+        ''' </summary>
+        Private Sub DonneesSelection_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+            If DC.HasChanges AndAlso MsgBox("Vous avez effectué des modifications, voulez-vous les enregistrer ?", MsgBoxStyle.YesNo, "Données") = MsgBoxResult.Yes Then
+                DC.Enregistrer()
+            End If
+            DC.Close()
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible = False
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+            onVisibilityChanged(False, ToolWindowEnum.Donnees)
+            DToolsDonnees = Nothing
+        End Sub
+
+        Private Sub Donnees_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs)
+            If IsLock Then Exit Sub
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesLocation = Bounds
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+        End Sub
+
         Private Sub DonneesSelection_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
             ' The grid is undocked and sized by hand to leave room for the button bar in Panel1.
             DC.Dock = DockStyle.None

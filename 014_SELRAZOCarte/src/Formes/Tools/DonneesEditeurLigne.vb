@@ -44,6 +44,26 @@ Namespace Formes.Tools
             Me.IsLock = False
         End Sub
 
+        ''' <summary>
+        ''' Gives the line editor back to the map's docked panel, shown again, and records the
+        ''' window as closed.
+        ''' </summary>
+        Private Sub DonneesEditeurLigne_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+            Panel1.Controls.Remove(CarteControl.mED)
+            CarteControl.mPanelEditeurLigne.Panel1.Controls.Add(CarteControl.mED)
+            CarteControl.mPanelEditeurLigne.SetVisibility(True)
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible = False
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+            onVisibilityChanged(False, ToolWindowEnum.EditeurLigne)
+            DToolsDonneesEditeurLigne = Nothing
+        End Sub
+
+        Private Sub DonneesEditeurLigne_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs)
+            If IsLock Then Exit Sub
+            Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneLocation = Bounds
+            Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+        End Sub
+
     End Class
 
 

@@ -85,6 +85,29 @@ Partial Public Class DonneesPanel
         Me.Text = cof.TableSELRAZO.Fichier
     End Sub
 
+    ''' <summary>
+    ''' Gives the data view back to the map's docked panel, shown again, and records the window
+    ''' as closed.
+    ''' </summary>
+    Private Sub DonneesPanel_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        Me.Controls.Remove(CarteControl.mDC)
+        CarteControl.mPanelDC.Panel1.Controls.Add(CarteControl.mDC)
+        CarteControl.mPanelDC.SetVisibility(True)
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelVisible = False
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+        onVisibilityChanged(False, ToolWindowEnum.DonneesPanel)
+        DToolsDonneesPanel = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the window's size for the next opening; SetLocation keeps its place.
+    ''' </summary>
+    Private Sub DonneesPanel_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs)
+        If IsLock Then Exit Sub
+        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesPanelLocation = Bounds
+        Global.SELRAZO.Config.Configuration.MyCONFIG.Save()
+    End Sub
+
     Public Sub BindNomGroupes()
         If CarteControl.mCarte Is Nothing Then Exit Sub
 

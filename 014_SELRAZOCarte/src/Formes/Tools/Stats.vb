@@ -109,7 +109,7 @@ Public Class Stats
 				If Nvar = ColID Then
 					NvoItem.ForeColor = Color.Red
 				End If
-				Typ = CType(Vars(i).mType, Parseur.MyVariable.VariableType).ToString
+				Typ = CType(Vars(i).mType, Parseur.MyVariable.TypeDeVariable).ToString
 				NvoItem.SubItems.Add(Typ)
 				NvoItem.SubItems.Add(Vars(i).mFormat)
 				NvoItem.SubItems.Add(Vars(i).Label)
@@ -287,12 +287,45 @@ Public Class Stats
             End If
 
             RS.SetStat()
-            AddItemsToRapport(RS)
+            AddItemsToRapport(RS, If(IsTitre.Checked, Titre.Text, Nothing), GroupBox2.Controls)
             mIR.RapportStatistiques.Add(RS)
             mIR.RedrawRapports()
 			CarteControl.mCarte.RedrawBMPFinal()
             CarteControl.P.Invalidate()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Gives the report one line per statistic whose check box (Cmin ... Csom in Checks) is
+    ''' ticked, in the dialogs' order, under the title when there is one. Each line shows the
+    ''' check box's text and the statistic in the variable's format; lines are 20 pixels apart,
+    ''' as GetSizeRapport allows.
+    ''' </summary>
+    Friend Shared Sub AddItemsToRapport(ByVal Rapport As MyRapportStatistique, ByVal Titre As String, ByVal Checks As Control.ControlCollection)
+        Dim Lignes As New List(Of String())
+        If Titre IsNot Nothing Then Lignes.Add(New String() {"titre", Titre})
+        For Each Stat As String() In New String()() {New String() {"min", "Cmin"}, New String() {"max", "Cmax"}, New String() {"n", "Cn"}, New String() {"variance", "Cvar"}, New String() {"std", "Cstd"}, New String() {"moyenne", "Cmoy"}, New String() {"somme", "Csom"}}
+            Dim Ch As CheckBox = CType(Checks(Stat(1)), CheckBox)
+            If Ch IsNot Nothing AndAlso Ch.Checked Then
+                If Stat(0) = "n" Then
+                    Lignes.Add(New String() {Stat(0), Ch.Text & " : &n"})
+                Else
+                    Lignes.Add(New String() {Stat(0), Ch.Text & " : %format(&" & Stat(0) & ",&format)"})
+                End If
+            End If
+        Next
+        For i As Integer = 0 To Lignes.Count - 1
+            Dim It As New MyRapportStatistique.MyItem
+            It.ID = Lignes(i)(0)
+            It.MacroTexte = Lignes(i)(1)
+            It.F = New Font("Arial", 8, If(It.ID = "titre", FontStyle.Bold, FontStyle.Regular))
+            It.ColNom = Color.Black
+            It.mBack = New Utilities.Dessin.MyBackground(False)
+            It.Aligne = StringAlignment.Near
+            It.Bounds = New Rectangle(0, 0, Rapport.Size.Width - 10, 16)
+            It.Relative = New Point(5 - Rapport.Size.Width \ 2, 10 - Rapport.Size.Height \ 2 + 20 * i)
+            Rapport.Items.Add(It)
+        Next
     End Sub
 
     Private Function GetListeSelection() As String

@@ -616,8 +616,9 @@ Public Class ToolWindowFactory
     ''' Active la ToolWindow d'une barre XML
     ''' </summary>
     Public Shared Sub AfficherToolsXML(ByVal CC As CartesControl, ByVal Band As MySymboleButtonBand)
-        ' Only the three deployable menu types become floating bars. Other band types are ignored.
-        If Band.mType = MySymboleButtonBand.TypeBarres.MenuPrincipalHdeployable Or Band.mType = MySymboleButtonBand.TypeBarres.MenuPrincipalVdeployable Or Band.mType = MySymboleButtonBand.TypeBarres.MenuVdeployable Then
+        ' Only the bands read from the toolbar XML become floating bars. Other band types are
+        ' ignored.
+        If Band.mType = MySymboleButtonBand.TypeBarres.XML Then
 
             ' Hidden bands are skipped here. The overload without a band closes them instead.
             If Band.Visible Then
@@ -661,7 +662,7 @@ Public Class ToolWindowFactory
         ' Syncs every bar with its band. Visible bands are shown or refreshed; hidden ones are
         ' closed, which saves their state.
         For Each Band As MySymboleButtonBand In CC.mSymbolesButtonBandXml
-            If Band.mType = MySymboleButtonBand.TypeBarres.MenuPrincipalHdeployable Or Band.mType = MySymboleButtonBand.TypeBarres.MenuPrincipalVdeployable Or Band.mType = MySymboleButtonBand.TypeBarres.MenuVdeployable Then
+            If Band.mType = MySymboleButtonBand.TypeBarres.XML Then
 
                 If Band.Visible Then
                     AfficherToolsXML(CC, Band)

@@ -391,6 +391,24 @@ Partial Public Class Zoom
 
     End Sub
 
+    ''' <summary>
+    ''' A zoom box starts at the pressed point; it is drawn as the mouse moves.
+    ''' </summary>
+    Private Sub ZoomingDebut(ByVal x As Integer, ByVal y As Integer)
+        PtDebZoom = New Point(x, y)
+        RZoom = RectangleF.Empty
+    End Sub
+
+    ''' <summary>
+    ''' The box drawn on the thumbnail becomes the view of the map; a box with no size zooms nothing.
+    ''' </summary>
+    Private Sub ZoomingFin(ByVal x As Integer, ByVal y As Integer)
+        ZoomingEnCours(x, y)
+        AppliquerRZoom()
+        RZoom = RectangleF.Empty
+        Me.P.Invalidate()
+    End Sub
+
     Private Sub ZoomingEnCours(ByVal x As Integer, ByVal y As Integer)
         ' Taking the minimum and absolute values gives a positive box whatever the drag direction.
         RZoom = New Rectangle(Math.Min(x, PtDebZoom.X), _

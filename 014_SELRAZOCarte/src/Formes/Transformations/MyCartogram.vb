@@ -3,6 +3,7 @@ Public Class MyCartogram
     Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
     Public mCC As CartesControl
+    Public mIA As Carte.Couches.MyCoucheFactory
 
     Sub New(CC As CartesControl, IA As Carte.Couches.MyCoucheFactory)
         InitializeComponent()  'Montage du formulaire

@@ -34,6 +34,7 @@ Public Class MyFusionZones
 
 #Region "Déclaration"
     Public CC As CartesControl
+    Public Cs As MyCartes
     Public mOp1 As List(Of MyTriPointArray)
     Public mCadreOp1 As List(Of MyTriPointArray)
     ''' <summary>

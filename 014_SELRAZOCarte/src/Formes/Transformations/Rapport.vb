@@ -1,6 +1,7 @@
 Namespace Formes.Transformations
 Public Class Rapport : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Private Lock As Boolean = True
+    Private mCarte As Base.MyCartes
 
     ''' <summary>
     ''' When Cs is Nothing, the labels keep their designer text and Rapp stays empty, so IsValide

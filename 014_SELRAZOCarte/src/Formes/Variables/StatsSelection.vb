@@ -254,36 +254,8 @@ Public Class StatsSelection
 
         Return Liste
     End Function
-    ''' <summary>
-    ''' Gives the report one line per statistic ticked in GroupBox2, in the dialog's order, under
-    ''' the title when IsTitre is ticked. Each line shows the check box's text and the statistic
-    ''' in the variable's format; lines are 20 pixels apart, as GetSizeRapport allows.
-    ''' </summary>
     Private Sub AddItemsToRapport(ByVal Rapport As MyRapportStatistique)
-        Dim Lignes As New List(Of String())
-        If IsTitre.Checked Then Lignes.Add(New String() {"titre", Titre.Text})
-        For Each Stat As String() In New String()() {New String() {"min", "Cmin"}, New String() {"max", "Cmax"}, New String() {"n", "Cn"}, New String() {"variance", "Cvar"}, New String() {"std", "Cstd"}, New String() {"moyenne", "Cmoy"}, New String() {"somme", "Csom"}}
-            Dim Ch As CheckBox = CType(GroupBox2.Controls(Stat(1)), CheckBox)
-            If Ch IsNot Nothing AndAlso Ch.Checked Then
-                If Stat(0) = "n" Then
-                    Lignes.Add(New String() {Stat(0), Ch.Text & " : &n"})
-                Else
-                    Lignes.Add(New String() {Stat(0), Ch.Text & " : %format(&" & Stat(0) & ",&format)"})
-                End If
-            End If
-        Next
-        For i As Integer = 0 To Lignes.Count - 1
-            Dim It As New MyRapportStatistique.MyItem
-            It.ID = Lignes(i)(0)
-            It.MacroTexte = Lignes(i)(1)
-            It.F = New Font("Arial", 8, If(It.ID = "titre", FontStyle.Bold, FontStyle.Regular))
-            It.ColNom = Color.Black
-            It.mBack = New Utilities.Dessin.MyBackground(False)
-            It.Aligne = StringAlignment.Near
-            It.Bounds = New Rectangle(0, 0, Rapport.Size.Width - 10, 16)
-            It.Relative = New Point(5 - Rapport.Size.Width \ 2, 10 - Rapport.Size.Height \ 2 + 20 * i)
-            Rapport.Items.Add(It)
-        Next
+        Tools.Stats.AddItemsToRapport(Rapport, If(IsTitre.Checked, Titre.Text, Nothing), GroupBox2.Controls)
     End Sub
     Private Function GetNbItems()
         Dim mC As Control

@@ -291,6 +291,24 @@ Partial Public Class ZoomControl
     Dim Moving As Boolean = False
     Dim Zooming As Boolean = False
     Dim PtDebZoom As Point
+    ''' <summary>
+    ''' A zoom box starts at the pressed point; it is drawn as the mouse moves.
+    ''' </summary>
+    Private Sub ZoomingDebut(ByVal x As Integer, ByVal y As Integer)
+        PtDebZoom = New Point(x, y)
+        RZoom = RectangleF.Empty
+    End Sub
+
+    ''' <summary>
+    ''' The box drawn on the thumbnail becomes the view of the map; a box with no size zooms nothing.
+    ''' </summary>
+    Private Sub ZoomingFin(ByVal x As Integer, ByVal y As Integer)
+        ZoomingEnCours(x, y)
+        AppliquerRZoom()
+        RZoom = RectangleF.Empty
+        Me.P.Invalidate()
+    End Sub
+
     Private Sub ZoomingEnCours(ByVal x As Integer, ByVal y As Integer)
         ' The box is normalised for any drag direction. A start at (50,40) with the cursor at
         ' (20,60) gives (20,40,30,20).
