@@ -20,7 +20,8 @@ Namespace Couches
     Public Class MyVilles
         Inherits MyCoucheFactory
         Implements Base.Divers.ICalque
-        Protected mIs3D As Boolean = False
+        Friend mIs3D As Boolean = False
+        Public IsTreeQuadLoading As Boolean
         Public IsRecreerSelrazo As Boolean = False
         Protected mPathEcw As String
         Protected mPathEcwCalib As String
@@ -455,7 +456,7 @@ Namespace Couches
         ''' The zoom limits change only when the dialog is confirmed.
         ''' </summary>
         Public Overrides Function SetZoomProprietes() As Boolean
-            Dim C As New ZoomProprietes(Me)
+            Dim C As New Formes.Proprietes.ZoomProprietes(Me)
             If C.ShowDialog = DialogResult.OK Then
                 Me.ZoomLimiteSup = C.ZoomSup.Value
                 Me.ZoomLimiteInf = C.ZoomInf.Value
@@ -647,8 +648,8 @@ Namespace Couches
                     Dim mOP As New MyTriPointArray
                     mOP.Add(V0.Coord.Clone)
                     mOP.Add(V1.Coord.Clone)
-                    mRes.DistanceOriDest = MyIntersection.Distance(mOP(0), mOP(1))
-                    Dim mPt As New MyPoint
+                    mRes.DistanceOriDest = Base.MyIntersection.Distance(mOP(0), mOP(1))
+                    Dim mPt As New Base.MyPoint
                     mPt.mOp = mOP
                     mRes.mPts.Add(mPt)
                     mReseaux.Add(mRes)
@@ -1227,9 +1228,9 @@ Namespace Couches
         End Sub
         Public Function HasIcones() As Boolean
             For Each V As MyVille In Me
-                ' A point counts when its icon is of a type other than Symbole, or when the file
+                ' A point counts when its icon is of a type other than Aucune, or when the file
                 ' of its icon exists.
-                If V.Puce.mPuce.Back.Interieur.mIcone.IsIcone AndAlso ((Not (V.Puce.mPuce.Back.Interieur.mIcone.Icone = Dessin.MyBackIcone.TypeIcone.Symbole)) Or IO.File.Exists(V.Puce.mPuce.Back.Interieur.mIcone.Filename)) Then Return True
+                If V.Puce.mPuce.Back.Interieur.mIcone.IsIcone AndAlso ((Not (V.Puce.mPuce.Back.Interieur.mIcone.Icone = Dessin.MyBackIcone.TypeIcone.Aucune)) Or IO.File.Exists(V.Puce.mPuce.Back.Interieur.mIcone.Filename)) Then Return True
             Next
         End Function
 #End Region

@@ -28,7 +28,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Shared Function getAltitude(ByVal longitude As Double, ByVal latitude As Double) As Double
             Dim Altitude As Double = 0
-            Dim g = Geocodage.MyNetElevationFactory.GetInstance(Geocodage.MyNetElevationFactory.TypeGeocodeAPI.GoogleElevation)
+            Dim g = Geocodage.MyNetElevationFactory.GetInstance(Geocodage.MyNetElevationFactory.TypeGeocodeAPI.GOOGLE)
             g.ChercheAltitude(longitude, latitude)
             If g.IsOK Then
                 Altitude = g.Height
@@ -313,7 +313,7 @@ Namespace Couches.Traces
             For i As Integer = 1 To mOp.Count - 1
                 Dim op1 As MyTriPoint = mOp(i - 1)
                 Dim op2 As MyTriPoint = mOp(i)
-                Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
+                Dim d As Double = Base.MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
                 serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next
@@ -384,7 +384,7 @@ Namespace Couches.Traces
             For i As Integer = 1 To Pts.Count - 1
                 Dim op1 As MyTriPoint = Pts(i - 1)
                 Dim op2 As MyTriPoint = Pts(i)
-                Dim d As Double = MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
+                Dim d As Double = Base.MyIntersection.DistanceZ(op1, op2, Me.mProjectionSource, Me.mProjection)
                 distottot += d
                 serd.Add(New Utilities.MyValue(distottot.ToString, TypeDeVariable.Numeric))
             Next
@@ -1416,7 +1416,7 @@ Namespace Couches.Traces
                             pc = (dvar - vm) / (vmx - vm)
                             cb = sc(Int((pc * (sc.Count - 1))))
                             b2.Color1 = cb.Interieur.Col1
-                            b2.mType = Config.IBord.TypeBordure.Plein
+                            b2.mType = Config.IBord.TypeBordure.RouteSimple
                             b2.DrawLine(g, Pts(dp - 1).X, Pts(dp - 1).Y, Pts(dp).X, Pts(dp).Y)
                         Next
                         Dim Mp As New Utilities.Dessin.MyPuce
