@@ -573,13 +573,6 @@ Partial Public Class CartesControl
 
     End Sub
 
-    'Creer un Groupe de Zones Filtré
-    Function CreerGroupeZonesFiltre()
-        If mCarte Is Nothing Then MsgBox(Fonctions.Lang.GetString("CarteControl.Message41") & vbCrLf & Fonctions.Lang.GetString("CarteControl.Message55"), _
-                                         MsgBoxStyle.Exclamation, Fonctions.Lang.GetString("CarteControl.Message10")) : Exit Function
-        Dim GF As New Formes.Duplication.GroupeFiltre(mCarte)
-        GF.ShowDialog()
-    End Function
 #End Region
 
 End Class

@@ -561,4 +561,17 @@ Partial Public Class CartesControl
         Me.DrawCoin(g, RectFromCoin(mc, 3), Color.Blue)
     End Sub
 
+    'Creer un Groupe de Zones Filtré
+    ''' <summary>
+    ''' Opens the window that puts the zones matching a filter in a group.
+    ''' </summary>
+    Public Sub CreerGroupeZonesFiltre()
+        If mCarte Is Nothing Then
+            Config.Déclarations.LANGMESSAGES.GetAvertissement("Carte.64")
+            Exit Sub
+        End If
+        Dim GF As New Formes.Duplication.GroupeFiltre(mCarte)
+        GF.ShowDialog()
+    End Sub
+
 End Class

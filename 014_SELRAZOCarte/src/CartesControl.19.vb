@@ -893,4 +893,35 @@ Partial Public Class CartesControl
 
 #End Region
 
+    ''' <summary>
+    ''' The row numbers in the data file of the selected items of the selected layer; Nothing
+    ''' when no layer is selected.
+    ''' </summary>
+    Friend Function GetArrayFichierIndexSelection() As ArrayList
+        Dim CF As MyCoucheFactory = GetCoucheFactorySelected()
+        If CF Is Nothing Then Return Nothing
+        Dim A As New ArrayList
+        Dim Idx As MyRowIDArray = CF.GetArrayFichierIndexSelection()
+        For i As Integer = 0 To Idx.Count - 1
+            A.Add(Idx(i))
+        Next
+        Return A
+    End Function
+
+    ''' <summary>
+    ''' The identifiers of the selected items of the selected layer; Nothing when no layer is
+    ''' selected.
+    ''' </summary>
+    Friend Function GetArrayIDSelection() As ArrayList
+        Dim CF As MyCoucheFactory = GetCoucheFactorySelected()
+        If CF Is Nothing Then Return Nothing
+        Dim A As New ArrayList
+        If CF.TableSELRAZO Is Nothing Then Return A
+        For i As Integer = 0 To CF.SelectedIDs.Count - 1
+            Dim It As MyCoucheItemFactory = CF.Item(CF.SelectedIDs(i))
+            If It IsNot Nothing Then A.Add(It.Identifiant)
+        Next
+        Return A
+    End Function
+
 End Class

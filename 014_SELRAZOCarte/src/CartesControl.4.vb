@@ -4,6 +4,7 @@ Imports Selrazo.Carte.Base.Divers
 Imports Selrazo.Config
 Imports Selrazo.Config.Index
 Imports Selrazo.Parseur
+Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Utilities
 Imports Selrazo.Utilities.Dessin
 Imports Selrazo.Windows.Forms
@@ -800,6 +801,97 @@ Partial Public Class CartesControl
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Opens the web tiles T at zoom level z (1 to 19) centred on longitude Lon and latitude Lat
+    ''' in degrees. An empty map (none yet, or nothing placed) is given the WGS84 longitude and
+    ''' latitude projection and the extent the control shows at that level, 256 pixels a tile; a
+    ''' map already placed is zoomed to that level and centred on the point.
+    ''' </summary>
+    Public Sub OuvreOpenStreetMap(ByVal z As Integer, ByVal Lon As Double, ByVal Lat As Double, ByVal T As MyOpenStreetMap.TileTypeEnum, ByVal Redessine As Boolean)
+        z = Math.Max(1, Math.Min(z, 19))
+        Dim W As Integer = Math.Max(1, P.Width)
+        Dim H As Integer = Math.Max(1, P.Height)
+        If mCarte Is Nothing Then ReinitialisationCarte(False)
+        Dim CarteVide As Boolean = mCarte.OrigineBounds Is Nothing OrElse mCarte.Count = 0
+        If mCarte.Projection Is Nothing Then
+            Dim Pr As IProjection = CType(Projections.ProjByID(1000).Clone, IProjection)
+            Pr.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+            mCarte.Projection = Pr
+        End If
+
+        If CarteVide Then
+            ' Tile coordinates of the centre at level z, then of the two corners of the control.
+            Dim n As Double = 2 ^ z
+            Dim LatR As Double = Math.Max(-85.05, Math.Min(85.05, Lat)) * Math.PI / 180.0
+            Dim tx As Double = (Lon + 180.0) / 360.0 * n
+            Dim ty As Double = (1.0 - Math.Log(Math.Tan(LatR) + 1.0 / Math.Cos(LatR)) / Math.PI) / 2.0 * n
+            Dim HG As MyTriPoint = VersProjectionCarte(TuileVersLongLat(tx - W / 512.0, ty - H / 512.0, n))
+            Dim BD As MyTriPoint = VersProjectionCarte(TuileVersLongLat(tx + W / 512.0, ty + H / 512.0, n))
+            mCarte.OrigineBounds = New MyRectangleF(Math.Min(HG.X, BD.X), Math.Min(HG.Y, BD.Y), Math.Abs(BD.X - HG.X), Math.Abs(BD.Y - HG.Y))
+            mCarte.Bounds = New MyRectangleF(0, 0, W, H)
+            mCarte.CadreDessin = New Rectangle(0, 0, W, H)
+            mCarte.SetSize(W, H)
+            mCarte.ZoomFactor = 1
+            OuvreOpenStreetMap(T, Redessine, False)
+            SetZoomPotarValue()
+        Else
+            OuvreOpenStreetMap(T, False, False)
+            Dim Raster As MyOpenStreetMap = mCarte.mOpenRaster.GetFirstActiveRaster
+            Dim Rapport As Double = 1
+            If Raster IsNot Nothing Then Rapport = Raster.GetRapportZoom(New Rectangle(0, 0, W, H), z)
+            If Rapport <= 0 OrElse Double.IsNaN(Rapport) OrElse Double.IsInfinity(Rapport) Then Rapport = 1
+            Dim Zm As New Couches.Zoom.MyZoom(Me, Couches.Zoom.MyZoom.ModeEnum.Zoom)
+            Zm.ZoomToReel(Lon, Lat, mCarte.ZoomFactor * Rapport * 100.0, True, Redessine)
+            Zm.Dispose()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The longitude and latitude of the tile position (tx, ty) at a level of n tiles a side.
+    ''' </summary>
+    Private Shared Function TuileVersLongLat(ByVal tx As Double, ByVal ty As Double, ByVal n As Double) As PointF
+        Dim Lon As Double = tx / n * 360.0 - 180.0
+        Dim Lat As Double = Math.Atan(Math.Sinh(Math.PI * (1.0 - 2.0 * ty / n))) * 180.0 / Math.PI
+        Return New PointF(CSng(Lon), CSng(Lat))
+    End Function
+
+    ''' <summary>
+    ''' A longitude and latitude in degrees (WGS84) in the coordinates of the map's projection.
+    ''' </summary>
+    Private Function VersProjectionCarte(ByVal LongLat As PointF) As MyTriPoint
+        Dim Pt As New MyTriPoint(LongLat.X, LongLat.Y)
+        Dim Source As IProjection = CType(Projections.ProjByID(1000).Clone, IProjection)
+        Source.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+        Dim Tr As New MyProjectionTransform
+        Tr.ProjectionSource = Source
+        Tr.ProjectionDestination = mCarte.Projection
+        Try
+            Return Tr.Transform(Pt)
+        Catch ex As Exception
+            Return Pt
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Fits the map to a page of size S: the control and the drawing frame take that size and
+    ''' the map is scaled and centred in the frame. Redessine redraws it at once.
+    ''' </summary>
+    Public Sub AjusterPage(ByVal S As Size, ByVal Redessine As Boolean)
+        If mCarte Is Nothing Then Exit Sub
+        If S.Width <= 0 Or S.Height <= 0 Then Exit Sub
+        Me.Width = S.Width
+        Me.Height = S.Height
+        mCarte.SetSize(S.Width, S.Height)
+        mCarte.SetCadreDessin(New Rectangle(0, 0, S.Width, S.Height))
+        mCarte.AjusteCarteTailleCadre()
+        mCarte.ZoomFactor = 1
+        SetZoomPotarValue()
+        If Redessine Then
+            mCarte.ReDraw(S.Width, S.Height)
+            P.Invalidate()
+        End If
     End Sub
 
 End Class

@@ -402,6 +402,122 @@ Partial Public Class CartesControl
 
         If Not Cont Then NewTAB.EffaceFichier()
     End Sub
+    ''' <summary>
+    ''' Reads back a table written by SauverObjets and adds its objects to the map: a rectangle
+    ''' or ellipse is read from two rows (corner, then size), the other shapes from one row per
+    ''' vertex. An object whose group and ID already exist replaces the old one.
+    ''' </summary>
+    Public Sub AjouterObjetsMMT(ByVal Path As String, ByVal Redessine As Boolean)
+        If mCarte Is Nothing Then Exit Sub
+        If Not IO.File.Exists(Path) Then Exit Sub
+        Dim T As New MyTable
+        T.Fichier = Path
+        Dim Manque As String = ""
+        T.IsVarInTab("GROUPE ID X Y TYPE", Manque)
+        If Manque <> "" Then
+            T.CloseTable()
+            LANGMESSAGES.GetAvertissement("Carte.69")
+            Exit Sub
+        End If
+        Dim Noms() As String = {"GROUPE", "ID", "X", "Y", "TYPE", "R1", "G1", "B1", "R2", "G2", "B2", "TENSION", "EPAISSEURBORD", "OPACITE", "ISPLEIN", "ISBORD", "DASHCAP", "DASHSTYLE", "ENDCAP", "STARTCAP", "LINEJOIN"}
+        Dim Pos(Noms.Length - 1) As Integer
+        For k As Integer = 0 To Noms.Length - 1
+            Pos(k) = T.IndiceVar(Noms(k)) - 1
+        Next
+        Dim Lu As New Dictionary(Of String, MyObjet)
+        Dim Groupes As New Dictionary(Of String, String)
+        Dim Ordre As New List(Of String)
+        Dim NbLignes As New Dictionary(Of String, Integer)
+        For i As Integer = 1 To T.N
+            Dim L() As String = T.RecupLigneTexte(i)
+            Dim Val As Func(Of Integer, String) = Function(k As Integer) If(Pos(k) >= 0 AndAlso Pos(k) < L.Length, L(Pos(k)), "")
+            Dim Num As Func(Of Integer, Double) = Function(k As Integer) LireNombre(Val(k))
+            Dim Cle As String = Val(0) & vbTab & Val(1)
+            Dim O As MyObjet = Nothing
+            If Not Lu.TryGetValue(Cle, O) Then
+                O = New MyObjet
+                O.ID = Val(1)
+                Try
+                    O.mType = CType([Enum].Parse(GetType(MyObjet.TypeObjet), Val(4), True), MyObjet.TypeObjet)
+                Catch ex As Exception
+                    O.mType = MyObjet.TypeObjet.Polygone
+                End Try
+                If Pos(5) >= 0 Then O.Couleur1 = Color.FromArgb(CInt(Num(5)), CInt(Num(6)), CInt(Num(7)))
+                If Pos(8) >= 0 Then O.Couleur2 = Color.FromArgb(CInt(Num(8)), CInt(Num(9)), CInt(Num(10)))
+                If Pos(11) >= 0 Then O.Tension = CSng(Num(11))
+                If Pos(12) >= 0 Then O.BorderWidth = CInt(Num(12))
+                If Pos(13) >= 0 Then O.Opacite = CInt(Num(13))
+                If Pos(14) >= 0 Then O.IsPlein = Num(14) <> 0
+                If Pos(15) >= 0 Then O.IsBord = Num(15) <> 0
+                If Pos(16) >= 0 Then O.DashCap = CType(CInt(Num(16)), Drawing2D.DashCap)
+                If Pos(17) >= 0 Then O.DashStyle = CType(CInt(Num(17)), Drawing2D.DashStyle)
+                If Pos(18) >= 0 Then O.EndCap = CType(CInt(Num(18)), Drawing2D.LineCap)
+                If Pos(19) >= 0 Then O.StartCap = CType(CInt(Num(19)), Drawing2D.LineCap)
+                If Pos(20) >= 0 Then O.LineJoin = CType(CInt(Num(20)), Drawing2D.LineJoin)
+                Lu.Add(Cle, O)
+                Groupes.Add(Cle, Val(0))
+                Ordre.Add(Cle)
+                NbLignes.Add(Cle, 0)
+            End If
+            Dim X As Double = Num(2), Y As Double = Num(3)
+            Select Case O.mType
+                Case MyObjet.TypeObjet.Rectangle, MyObjet.TypeObjet.Ellipse
+                    If NbLignes(Cle) = 0 Then
+                        O.Rect = New Rectangle(CInt(X), CInt(Y), 0, 0)
+                    Else
+                        O.Rect = New Rectangle(O.Rect.X, O.Rect.Y, CInt(X), CInt(Y))
+                    End If
+                Case Else
+                    O.AddPoint(X, Y)
+            End Select
+            NbLignes(Cle) += 1
+        Next
+        T.CloseTable()
+        For Each Cle As String In Ordre
+            Dim Gr As String = Groupes(Cle)
+            If Not mCarte.mObjets.CleExiste(Gr) Then mCarte.mObjets.Add(Gr, New MyObjets)
+            Dim Os As MyObjets = mCarte.mObjets(Gr)
+            If Os.ObjetExiste(Lu(Cle).ID) Then Os.Remove(Lu(Cle).ID)
+            Os.Add(Lu(Cle))
+            Os.SetParentCarte(mCarte)
+        Next
+        If Redessine Then
+            mCarte.RedrawObjets()
+            mCarte.RedrawBMPFinal()
+            P.Invalidate()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A number of a table cell, written with a dot or a comma; 0 when it does not read.
+    ''' </summary>
+    Private Shared Function LireNombre(ByVal S As String) As Double
+        Dim D As Double
+        If Double.TryParse(S.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, D) Then Return D
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Adds the saved chart Path (.mmg) to the map, 300 by 200 pixels in the middle of the map,
+    ''' under a free ID made from the file name.
+    ''' </summary>
+    Public Sub AjouteMMG(ByVal Path As String)
+        If mCarte Is Nothing Then
+            LANGMESSAGES.GetAvertissement("Carte.64")
+            Exit Sub
+        End If
+        If Not IO.File.Exists(Path) Then Exit Sub
+        Dim G As New Couches.Graphiques.MyGraphique
+        G.ID = mCarte.mGraphiques.GetFreeID(IO.Path.GetFileNameWithoutExtension(Path))
+        G.Size = New Size(300, 200)
+        G.Position = New Point(mCarte.mWidth \ 2, mCarte.mHeight \ 2)
+        G.Fichier = Path
+        mCarte.mGraphiques.Add(G)
+        mCarte.RedrawGraphiques(G.ID)
+        mCarte.RedrawBMPFinal()
+        P.Invalidate()
+    End Sub
+
     Public Sub CreerCoucheFlux()
         If mCarte Is Nothing Then Exit Sub
         Dim DLG As New AddGroupe(mCarte.mListeCouches)
@@ -567,7 +683,7 @@ Partial Public Class CartesControl
     End Function
     Public Sub CreerCouchePoints()
         If mCarte Is Nothing Then Exit Sub
-        Dim DLG As New AddGroupePoints(mCarte.mListeCouches)
+        Dim DLG As New Formes.Dessin.Polygones.AddGroupe(mCarte.mListeCouches)
         Dim DLG2 As DessinVillesProprietes
         Dim DLG3 As DessinVillesIdentifiants
         Dim NewObj As MyVilles

@@ -561,21 +561,6 @@ Partial Public Class MyCartes
         Return ListeIDZones
     End Function
 
-    Public Function GetGroupeZoneClone(ByVal GR As String) As MyCartes
-        Dim Cs As New MyCartes
-        For Each cs2 As MyCarte In List
-            If cs2.mGroupes.Contains(GR) Then
-                Cs.Add(cs2.Clone, False)
-            End If
-        Next
-        ' An empty group gives Nothing, not an empty collection.
-        If Cs.Count > 0 Then
-            Cs.ConstruitIDIndex()
-            Return Cs
-        Else
-            Return Nothing
-        End If
-    End Function
 #End Region
 
 #Region " Browse "

@@ -448,6 +448,69 @@ Namespace Base
         End Sub
 
 
+
+        ''' <summary>
+        ''' A copy of the zones of the group GR; Nothing when the group has no zone.
+        ''' </summary>
+        Public Function GetGroupeZoneClone(ByVal GR As String) As MyCartes
+            Dim Cs As New MyCartes
+            For i As Integer = 0 To Count - 1
+                Dim C As MyCarte = Me(i)
+                If C.Groupes.Contains(GR) Then
+                    Cs.Add(CType(C.Clone, MyCarte), False)
+                End If
+            Next
+            ' An empty group gives Nothing, not an empty collection.
+            If Cs.Count > 0 Then
+                Cs.ConstruitIDIndex()
+                Return Cs
+            Else
+                Return Nothing
+            End If
+        End Function
+
+        ''' <summary>
+        ''' True when the map has zones and its picture has been drawn, which the merging of zones
+        ''' works from.
+        ''' </summary>
+        Public Function CarteBMPIsOK() As Boolean
+            Return Count > 0 AndAlso BMPFinal IsNot Nothing AndAlso ListeBMP IsNot Nothing AndAlso ListeBMP.Count > 0
+        End Function
+
+        ''' <summary>
+        ''' Zooms in one step, the point (x, y) of the picture becoming the centre of the view.
+        ''' </summary>
+        Public Sub ZoomAgrandir(ByVal x As Integer, ByVal y As Integer)
+            ZoomSens(x, y, Fonctions.ZoomSens.Agrandir)
+        End Sub
+
+        ''' <summary>
+        ''' Zooms out one step, the point (x, y) of the picture becoming the centre of the view.
+        ''' </summary>
+        Public Sub ZoomReduire(ByVal x As Integer, ByVal y As Integer)
+            ZoomSens(x, y, Fonctions.ZoomSens.Reduire)
+        End Sub
+
+        Private Sub ZoomSens(ByVal x As Integer, ByVal y As Integer, ByVal Sens As Fonctions.ZoomSens)
+            If CarteControl Is Nothing Then Exit Sub
+            Dim Z As New Couches.Zoom.MyZoom(CarteControl, Couches.Zoom.MyZoom.ModeEnum.Zoom)
+            AddHandler Z.DessinFinished, AddressOf CarteControl.ZoomFinished
+            Z.ZoomReduireAgrandir(x, y, Sens, True)
+            Z.Dispose()
+        End Sub
+
+        ''' <summary>
+        ''' Writes the zones to Path (.msh), with the attribute table (.selrazo) beside it when
+        ''' IsSelrazo; IsOpenPTS tells whether the zones' points are already loaded.
+        ''' </summary>
+        Public Overloads Sub SauverMSH(ByVal Path As String, ByVal IsSelrazo As Boolean, ByVal IsOpenPTS As Boolean)
+            If IsSelrazo Then
+                SauverMSH(Path, IsOpenPTS)
+            Else
+                Dim CV As New Formats.MSH.MyMIGtoMSH
+                CV.SaveSansSELRAZO(IO.Path.ChangeExtension(Path, Nothing), Me, IsOpenPTS)
+            End If
+        End Sub
         Public Sub ConstruitIDIndex()
             ' A negative IDIndex means there is no identifier column, so the lookup index is
             ' dropped.

@@ -864,7 +864,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property TraceGPS() As MyTracesGPS
+    Public Property TraceGPS() As MyTracesGPS Implements ICarte.TraceGPS
         Get
             Return Me.mTracesGPS
         End Get

@@ -515,6 +515,18 @@ Partial Public MustInherit Class MyCoucheFactory
     End Function
 
 #Region "ExportShp"
+    ''' <summary>
+    ''' Asks for another analysis variable of the layer (tool window MMTChangeValeur); the choice is
+    ''' passed to the map control's onChangeValeur.
+    ''' </summary>
+    Public Sub ChangerDeVariableDAnalyse()
+        Dim CC As CartesControl = CarteControl
+        If CC Is Nothing Then Exit Sub
+        Dim F As New Global.SELRAZO.Carte.Formes.Discretisation.MMTChangeValeur(CC, Me)
+        AddHandler F.ChangeValeur, AddressOf CC.onChangeValeur
+        F.Show()
+    End Sub
+
     Public Sub SauverMSHSelection()
         Dim Filtre As String = LANGMESSAGES.GetStringByNumber("Filtre.2")
 

@@ -52,6 +52,8 @@ Public Interface ICarte
     Property GetHeight() As Integer
     Property CadreDessin() As Rectangle
     Property TranslateDeplacement() As MyTriPoint
+    ''' <summary>The GPS traces shown on the map.</summary>
+    Property TraceGPS() As Couches.Traces.MyTracesGPS
 
 
 

@@ -624,7 +624,7 @@ Namespace Couches.Traces
         Public mEncart As MyEncarts
         Public mTitre2 As MyTitre2s
 
-        Public Property TraceGPS() As MyTracesGPS
+        Public Property TraceGPS() As MyTracesGPS Implements ICarte.TraceGPS
             Get
                 Return Me.mTracesGPS
             End Get
@@ -1083,6 +1083,28 @@ Namespace Couches.Traces
             Call Me.ChangeRapportSansRedraw(R, False, False)
             TranslateSansRedraw(mCadreDessin.X, mCadreDessin.Y)
             Me.ZoomFactor = 1
+        End Sub
+
+        ''' <summary>
+        ''' Zooms in one step, the point (x, y) of the picture becoming the centre of the view.
+        ''' </summary>
+        Public Sub ZoomAgrandir(ByVal x As Integer, ByVal y As Integer)
+            ZoomSens(x, y, Fonctions.ZoomSens.Agrandir)
+        End Sub
+
+        ''' <summary>
+        ''' Zooms out one step, the point (x, y) of the picture becoming the centre of the view.
+        ''' </summary>
+        Public Sub ZoomReduire(ByVal x As Integer, ByVal y As Integer)
+            ZoomSens(x, y, Fonctions.ZoomSens.Reduire)
+        End Sub
+
+        Private Sub ZoomSens(ByVal x As Integer, ByVal y As Integer, ByVal Sens As Fonctions.ZoomSens)
+            If mP Is Nothing Then Exit Sub
+            Dim Z As New Couches.Zoom.MyZoom(mP, Couches.Zoom.MyZoom.ModeEnum.Zoom)
+            AddHandler Z.DessinFinished, AddressOf mP.ZoomFinished
+            Z.ZoomReduireAgrandir(x, y, Sens, True)
+            Z.Dispose()
         End Sub
 
         Public Sub ReplaceALOrigine()
