@@ -742,7 +742,7 @@ Public Class MyGraphLegend : Implements ICloneable
                         Barre = New MyBarre(Me.mGraphParams.Barres)
 
                         Barre.Groupe = k
-                        Barre.mTypeBarre = MyBarre.TypeDeBarre.BOTTOM
+                        Barre.mTypeBarre = MyBarre.TypeDeBarre.Flat
                         Barre.mBack = Leg.mLeg.Back.Clone
 
                         Barre.Bord.IsBord = False
@@ -966,7 +966,7 @@ Public Class MyGraphLegend : Implements ICloneable
                             Dim d1 As Double = CDbl(tx1)
 
                             MyGr.AxeY(0, d1)
-                            If GRParams.IsText Then MyGr.AddLabel(d1, 0, Format(d1, GRParams.FormatValeur), "", GRParams.CouleurPolice, 2, GRParams.F.Name, GRParams.F.Size, CShort(GRParams.F.Bold), CShort(GRParams.F.Italic), Color.Transparent)
+                            If GRParams.IsText Then MyGr.AddLabel(d1, 0, Format(d1, GRParams.FormatValeur), "", GRParams.CouleurPolice, 2, GRParams.F.Name, GRParams.F.Size, CShort(GRParams.F.Bold), CShort(GRParams.F.Italic), Color.Transparent, 0)
 
                         Catch ex As Exception
 
@@ -983,7 +983,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
 
         Dim Deriv As New MySpline(GrParams.SplineLoi)
-        Deriv.TypeCourbe = MySpline.TypeDeCourbeEnum.Lineaire
+        Deriv.TypeCourbe = MySpline.TypeDeCourbeEnum.Polygone
         Dim TX As ArrayList
         Dim TY As ArrayList
         Dim xi As Single

@@ -1378,6 +1378,64 @@ Namespace Legendes
         End Function
 
         ''' <summary>
+        ''' Sets Size from the entries as Draw lays them out. The width is one column: the room of
+        ''' a vertical title, the symbol and the widest entry text (Draw steps the columns of the
+        ''' horizontal and multi-line layouts by it). The height is the room of a title above and
+        ''' one row of symbol and text per line; the continuous layouts take their gradient length.
+        ''' The automatic legend's height is one row.
+        ''' </summary>
+        Public Sub SetBounds()
+            Dim lW As Integer = mLeg.mSizePuce.Width
+            Dim lH As Integer = mLeg.mSizePuce.Height
+            Dim lE As Integer = mLeg.mEspacePuce
+            Dim X As Integer = 0
+            Dim Y As Integer = 0
+            If Titre.mTitrePos = MyTitreLegend.TitrePosition.InHaut Then
+                Y = CInt(Titre.S.Height + 10)
+            ElseIf Titre.mTitrePos = MyTitreLegend.TitrePosition.OnHaut Then
+                Y = CInt(Titre.S.Height / 2 + 5)
+            ElseIf Titre.mTitrePos = MyTitreLegend.TitrePosition.InVerticalGauche Then
+                X = CInt(Titre.S.Height + 5)
+            End If
+            Dim Tw, Th As Single
+            Using B As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(B)
+                For I As Integer = 0 To Count - 1
+                    Dim S As SizeF = Item(I).MeSureString(g, I = 0, I = Count - 1)
+                    Tw = Math.Max(Tw, S.Width)
+                    Th = Math.Max(Th, S.Height)
+                Next
+            End Using
+            Dim Ligne As Integer = CInt(Math.Max(lH + lE, Th))
+            Dim Largeur As Integer = CInt(X + 10 + lW + Tw)
+            Dim Hauteur As Integer
+            Select Case Orientation
+                Case TypeOrientationLegende.Horizontale
+                    Hauteur = Ligne
+                Case TypeOrientationLegende.DeuxLignes To TypeOrientationLegende.SixLignes
+                    Hauteur = Math.Min(Count, CInt(Orientation)) * Ligne
+                Case TypeOrientationLegende.ContinueHorizontale
+                    Largeur = HauteurDegrade
+                    Hauteur = CInt(lH + Th)
+                Case TypeOrientationLegende.ContinueVerticale
+                    Hauteur = HauteurDegrade + lH
+                Case TypeOrientationLegende.Libre
+                    For I As Integer = 0 To Count - 1
+                        Largeur = Math.Max(Largeur, CInt(Item(I).PositionRelative.X + 10 + lW + Tw))
+                        Hauteur = Math.Max(Hauteur, Item(I).PositionRelative.Y + Ligne)
+                    Next
+                Case Else
+                    Hauteur = Count * Ligne
+            End Select
+            Largeur = Math.Max(Largeur, CInt(Titre.S.Width) + 10)
+            ' The automatic legend steps its rows by Size.Height.
+            If mIsLegendAuto Then
+                Size = New Size(Largeur, Ligne)
+            Else
+                Size = New Size(Largeur, Y + Hauteur + lE)
+            End If
+        End Sub
+
+        ''' <summary>
         ''' SetBounds runs first so Size matches the current entries.
         ''' </summary>
         Public Function GetBounds() As System.Drawing.Rectangle
