@@ -200,7 +200,9 @@ Partial Public Class AjoutFondCarte
                 ' Must run before SauverMSH, since it appends the items and table. It also
                 ' disposes CsToAddEnCours and sets it to Nothing.
                 AddCSToCartes(F)
-                mCC.mCarte.SauverMSH(F, True, False)
+                ' Only the outlines are written: the stacked table is already F.selrazo.
+                Dim MSH As New Selrazo.Carte.Formats.MSH.MyMIGtoMSH
+                MSH.Save(F, mCC.mCarte, Selrazo.Carte.Formats.MSH.MyMIGtoMSH.ShapesEnum.Polygon, False)
 
                 If Selrazo.Config.Fonctions.FondCarteExist(F) Then
                     mCC.OuvreMSH(F & ".msh", "", True)

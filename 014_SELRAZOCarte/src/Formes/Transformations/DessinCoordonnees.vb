@@ -78,8 +78,8 @@ Public Class DessinCoordonnees
         ListePTS.Items.Clear()
 
         ' The columns are rebuilt each time, each taking half the list width.
-        ListePTS.Columns.Add(Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Origine"), ListePTS.Width / 2, HorizontalAlignment.Left)
-        ListePTS.Columns.Add(Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Destination"), ListePTS.Width / 2, HorizontalAlignment.Left)
+        ListePTS.Columns.Add(Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Origine"), CInt(ListePTS.Width / 2), HorizontalAlignment.Left)
+        ListePTS.Columns.Add(Config.Déclarations.LANGMESSAGES.GetStringByNumber("Colonne.Destination"), CInt(ListePTS.Width / 2), HorizontalAlignment.Left)
 
 
         For i As Integer = 0 To mPts.Count - 1

@@ -61,6 +61,15 @@ Public Class MyGPS
         mCC.SetHandlers()
     End Sub
 
+    ''' <summary>
+    ''' Fermer gives the map its own mouse and paint handlers back and closes the window.
+    ''' </summary>
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        RemoveHandlers()
+        mCC.P.Invalidate()
+        Me.Close()
+    End Sub
+
 
     Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         'Affichage de la Carte

@@ -43,6 +43,33 @@ Public Class ProfilTrack
     Public BSel, B1, B2 As Utilities.Dessin.MyBackground
     Public Puce1, Puce2, Puce3 As Utilities.Dessin.MyPuce
 
+    ''' <summary>
+    ''' The profile of the route Op of the map CC: the chart of its altitudes along the distance
+    ''' covered (P) beside the route itself (P2). Altitudes looked up here stay in mOpSource, a copy
+    ''' of Op, for the caller to take back.
+    ''' </summary>
+    Public Sub New(ByVal CC As CartesControl, ByVal Op As MyTriPointArray)
+        InitializeComponent()
+        Me.CC = CC
+        mOpSource = Op.Clone
+        If CC.mCarte.Projection IsNot Nothing Then mPDest = CType(CC.mCarte.Projection.Clone, IProjection)
+        mPasX = 10
+        mPasY = 10
+        BSel = New Utilities.Dessin.MyBackground("BouleVerte")
+        B1 = New Utilities.Dessin.MyBackground("BouleRouge")
+        B2 = New Utilities.Dessin.MyBackground("BouleBleue")
+        Puce1 = New Utilities.Dessin.MyPuce("defaut")
+        Puce2 = New Utilities.Dessin.MyPuce("Survol")
+        Puce3 = New Utilities.Dessin.MyPuce("Selection")
+        Lock = True
+        AddHandler Me.Load, AddressOf ProfilTrack_Load
+        AddHandler P.MouseMove, AddressOf P_MouseMove
+        AddHandler P2.MouseDown, AddressOf P2_MouseDown
+        AddHandler P2.MouseMove, AddressOf P2_MouseMove
+        AddHandler P2.MouseUp, AddressOf P2_MouseUp
+        AddHandler P2.MouseWheel, AddressOf P2_MouseWheel
+    End Sub
+
     Private Sub ProfilTrack_Load(ByVal sender As Object, ByVal e As EventArgs)
         OrigineBounds = mOpSource.Bounds
         ' The frame keeps the route's aspect ratio. With bounds of 2000×1000 and a 400×400 P2, zr1
@@ -277,6 +304,108 @@ Public Class ProfilTrack
                 End With
             End If
         End With
+    End Sub
+
+    ''' <summary>
+    ''' The inverse of GetPTPBoxFromReelCoordonnees: a pixel of P2 in route coordinates.
+    ''' </summary>
+    Public Function GetReelCoordonneesFromPTPBox(ByVal x As Single, ByVal y As Single) As MyTriPoint
+        Dim l As Double = OrigineBounds.Left + (x - CadreBounds.Left) * OrigineBounds.Width / CadreBounds.Width
+        Dim t As Double = OrigineBounds.Bottom - (y - CadreBounds.Top) * OrigineBounds.Height / CadreBounds.Height
+        Return New MyTriPoint(l, t)
+    End Function
+
+    ''' <summary>
+    ''' Draws the profile, altitude along the distance covered, as the chart of P, with labels
+    ''' every PasX and PasY steps. SetInfoPosition reads positions back through the same chart.
+    ''' </summary>
+    Private Sub SetGraph()
+        If mOpDistance Is Nothing OrElse mOpDistance.Count = 0 Then Exit Sub
+        Dim Dist As New ArrayList
+        Dim Alt As New ArrayList
+        For i As Integer = 0 To mOpDistance.Count - 1
+            Dist.Add(mOpDistance(i).X)
+            Alt.Add(mOpDistance(i).Y)
+        Next
+        Dim MinX As Single = CSng(mOpDistance.Bounds.Left)
+        Dim MaxX As Single = CSng(mOpDistance.Bounds.Right)
+        Dim MinY As Single = CSng(mOpDistance.Bounds.Top)
+        Dim MaxY As Single = CSng(mOpDistance.Bounds.Bottom)
+        If MaxX <= MinX Then MaxX = MinX + 1
+        If MaxY <= MinY Then MaxY = MinY + 1
+        mGr = New Graph.MyGraph
+        mGr.BMP_WIDTH = P.Width
+        mGr.BMP_HEIGHT = P.Height
+        mGr.Cadre(New Graph.MyCadre(mGr))
+        mGr.InitMinMax(MinX, MinY, MaxX, MaxY)
+        Dim S As New Graph.MySpline()
+        S.Groupe = 1
+        S.mSeries.Clear()
+        S.mSeries.mX = New Utilities.MySerie("DISTANCE", Parseur.MyVariable.TypeDeVariable.[Double], "", "Distance", Dist)
+        S.mSeries.mSeries.Add(New Utilities.MySerie("ALTITUDE", Parseur.MyVariable.TypeDeVariable.[Double], "", "Altitude", Alt))
+        mGr.AddItem(S)
+        Dim LA As New Graph.MyLabelAbscisse
+        LA.Groupe = 1
+        mGr.SetAutomatiqueLabelAbscisses(LA, Math.Max(1, Math.Min(20, mPasX)), MinY)
+        Dim LO As New Graph.MyLabelOrdonnee
+        LO.Groupe = 1
+        mGr.SetAutomatiqueLabelOrdonnees(LO, Math.Max(1, Math.Min(20, mPasY)), MinX)
+        mGr.ReDraw()
+        mBMPGraph = mGr.GetBitmap(P.Width, P.Height)
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The pointer's place along the chart shows the figures of the route up to that point and
+    ''' marks it on the route.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Lock OrElse mOpDistance Is Nothing Then Exit Sub
+        mPoint = e.Location
+        SetInfoPosition(e.X, e.Y)
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' In Main mode a drag pans the route (P2_Paint shows the shift until the button is let go);
+    ''' in the zoom modes a click zooms in or out about the point clicked.
+    ''' </summary>
+    Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        mPointP2 = e.Location
+        mPointP2_2 = e.Location
+        Select Case Mode
+            Case ModeEnum.ZoomPlus : ZoomPlus()
+            Case ModeEnum.ZoomMoins : ZoomMoins()
+        End Select
+        P2.Invalidate()
+    End Sub
+
+    Private Sub P2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Mode = ModeEnum.Main AndAlso e.Button = MouseButtons.Left Then
+            mPointP2_2 = e.Location
+            P2.Invalidate()
+        End If
+    End Sub
+
+    Private Sub P2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Mode = ModeEnum.Main AndAlso e.Button = MouseButtons.Left Then
+            TranslatePoints(New Point(e.X - mPointP2.X, e.Y - mPointP2.Y), True)
+            mPointP2 = Point.Empty
+            mPointP2_2 = Point.Empty
+            P2.Invalidate()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The wheel zooms about the pointer, in when turned forward.
+    ''' </summary>
+    Private Sub P2_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Delta = 0 Then Exit Sub
+        mPointP2 = e.Location
+        If e.Delta > 0 Then ZoomPlus() Else ZoomMoins()
+        mPointP2 = Point.Empty
+        P2.Invalidate()
     End Sub
 
     Private Sub TranslatePoints(ByVal T As Point, ByVal IsRedraw As Boolean)

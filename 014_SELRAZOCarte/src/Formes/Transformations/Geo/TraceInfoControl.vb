@@ -245,6 +245,28 @@ Partial Public Class TraceInfoControl
         P.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The pointer's place along the chart picks the trace point whose figures are shown and
+    ''' which is marked on the chart and on the map.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If Lock OrElse mTrace Is Nothing OrElse mActiveGraph Is Nothing OrElse mActiveGraph.mGr Is Nothing OrElse mSelPoints Is Nothing Then Exit Sub
+        Dim i As Integer = mTrace.GetIndexFromGraphPosition(mActiveGraph, e.X, e.Y)
+        If i < 0 OrElse i >= mSelPoints.Count OrElse i >= mTrace.mOp.Count Then Exit Sub
+        mPointDist = e.Location
+        mTrace.mSelIndex = i
+        StartTh(e.X, e.Y)
+    End Sub
+
+    ''' <summary>
+    ''' Leaving the chart clears the position shown on it.
+    ''' </summary>
+    Private Sub P_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+        mPointDist = Point.Empty
+        mSelPoint = Nothing
+        P.Invalidate()
+    End Sub
+
     Public Sub P_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles P.Paint
         If mTrace Is Nothing Then Exit Sub
 
