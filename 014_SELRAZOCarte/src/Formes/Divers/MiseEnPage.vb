@@ -801,6 +801,133 @@ Partial Public Class MiseEnPage
     End Sub
 
 
+    ''' <summary>
+    ''' A left press picks what the drag moves: a handle of the diagram chart legend, then of the
+    ''' map, a title, the legend, the diagram legend or the page frame's corner.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        mPoint = e.Location
+        Dim BI As TypeDeBord = IsOnBorder(RectCarte, e.X, e.Y)
+        Dim BI2 As TypeDeBord = IsOnBorder(RectGRAPH2, e.X, e.Y)
+        If IsGRAPH AndAlso BI2 <> TypeDeBord.NullePart Then
+            mMode = CType([Enum].Parse(GetType(ModeDeplacement), BI2.ToString & "GRAPH"), ModeDeplacement)
+        ElseIf BI <> TypeDeBord.NullePart Then
+            mMode = CType([Enum].Parse(GetType(ModeDeplacement), BI.ToString), ModeDeplacement)
+        ElseIf IsOnTitre(e.X, e.Y) Then
+            onTitre = GetTitre(e.X, e.Y)
+            mMode = ModeDeplacement.Titre
+        ElseIf IsOnLegend(e.X, e.Y) Then
+            mMode = ModeDeplacement.Legende
+        ElseIf IsOnLegendDiagramme(e.X, e.Y) Then
+            mMode = ModeDeplacement.LegendeDiagramme
+        ElseIf IsOnCadre(e.X, e.Y) Then
+            mMode = ModeDeplacement.Cadre
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Appliquer: the map takes the page frame's size, is drawn in the map rectangle, and the
+    ''' chosen layer's legends take the places given here.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not IsValid() Then Exit Sub
+        GetIARectangles()
+        mCC.SizeControl = New Size(CInt(X.Text), CInt(Y.Text))
+        mCarte.GetWidth = CInt(X.Text)
+        mCarte.GetHeight = CInt(Y.Text)
+        mCarte.CadreDessin = New Rectangle(CInt(XC.Text), CInt(YC.Text), CInt(WC.Text), CInt(HC.Text))
+        mCarte.AjusteCarteTailleCadre()
+        IsApplique = True
+        DialogResult = DialogResult.OK
+    End Sub
+
+    ''' <summary>
+    ''' The layer whose legends the page shows: the map itself or the group chosen in GRORI.
+    ''' </summary>
+    Private Function GetIA() As Carte.Base.Divers.IAttributable
+        If Not TypeOf mCarte Is Base.MyCartes Then Return Nothing
+        Dim Cs As Base.MyCartes = DirectCast(mCarte, Base.MyCartes)
+        Dim Groupes As Hashtable = Nothing
+        Select Case CType([Enum].Parse(GetType(Fonctions.TypeDeParent), ParentORI.Text, True), Fonctions.TypeDeParent)
+            Case Fonctions.TypeDeParent.Carte : Return Cs
+            Case Fonctions.TypeDeParent.Point : Groupes = Cs.Points
+            Case Fonctions.TypeDeParent.Flux : Groupes = Cs.Flux
+            Case Fonctions.TypeDeParent.Polygone : Groupes = Cs.Polygones
+            Case Fonctions.TypeDeParent.Reseau : Groupes = Cs.Reseaux
+        End Select
+        If Groupes IsNot Nothing AndAlso Groupes.ContainsKey(GRORI.Text) Then Return CType(Groupes(GRORI.Text), Carte.Base.Divers.IAttributable)
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The chosen layer's legend, diagram legend and diagram chart legend, when shown, become the
+    ''' frames the page shows and moves, in map pixels like the page frame.
+    ''' </summary>
+    Private Sub SetIARectangles()
+        IsLegend = False
+        IsLegendDiagramme = False
+        IsGRAPH = False
+        Dim IA As Carte.Base.Divers.IAttributable = GetIA()
+        If IA IsNot Nothing Then
+            Dim L As Legendes.MyLegends = CType(IA, Carte.Base.Divers.ILegendable).Legende
+            If L IsNot Nothing AndAlso L.IsAffiche Then
+                Dim R As Rectangle = L.Bounds
+                LX = R.X : LY = R.Y : LWidth = R.Width : LHeight = R.Height
+                LOrientation = L.Orientation
+                IsLegend = True
+            End If
+            If IA.Graphs IsNot Nothing Then
+                If IA.Graphs.Legend IsNot Nothing AndAlso IA.Graphs.Legend.IsAffiche Then
+                    Dim R As Rectangle = IA.Graphs.Legend.Bounds
+                    LDX = R.X : LDY = R.Y : LDWidth = R.Width : LDHeight = R.Height
+                    IsLegendDiagramme = True
+                End If
+                If IA.Graphs.GraphLegend IsNot Nothing AndAlso IA.Graphs.GraphLegend.IsAffiche Then
+                    RectGRAPH = IA.Graphs.GraphLegend.Bounds
+                    IsGRAPH = True
+                End If
+            End If
+        End If
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Gives the chosen layer's legends the places they were moved to on the page.
+    ''' </summary>
+    Private Sub GetIARectangles()
+        Dim IA As Carte.Base.Divers.IAttributable = GetIA()
+        If IA Is Nothing Then Exit Sub
+        If IsLegend Then CType(IA, Carte.Base.Divers.ILegendable).Legende.Bounds = New Rectangle(LX, LY, LWidth, LHeight)
+        If IsLegendDiagramme Then IA.Graphs.Legend.Bounds = New Rectangle(LDX, LDY, LDWidth, LDHeight)
+        If IsGRAPH Then IA.Graphs.GraphLegend.Bounds = RectGRAPH
+    End Sub
+
+    ''' <summary>
+    ''' Moves the handle of the diagram chart legend being dragged, as DeplacementCoinEnCours does
+    ''' for the map: the opposite edge stays where it is.
+    ''' </summary>
+    Private Sub DeplacementCoinGRAPHEnCours(ByVal x As Integer, ByVal y As Integer)
+        Dim HC_ As Single = GetRapport()
+        Dim Px As Integer = CInt(x * HC_) - 20
+        Dim Py As Integer = CInt(y * HC_) - 20
+        Dim L As Integer = RectGRAPH.Left, T As Integer = RectGRAPH.Top, R As Integer = RectGRAPH.Right, B As Integer = RectGRAPH.Bottom
+        Select Case mMode
+            Case ModeDeplacement.CoinHautGaucheGRAPH : L = Px : T = Py
+            Case ModeDeplacement.CoinHautDroitGRAPH : R = Px : T = Py
+            Case ModeDeplacement.CoinBasGaucheGRAPH : L = Px : B = Py
+            Case ModeDeplacement.CoinBasDroitGRAPH : R = Px : B = Py
+            Case ModeDeplacement.MilieuHautGRAPH : T = Py
+            Case ModeDeplacement.MilieuBasGRAPH : B = Py
+            Case ModeDeplacement.MilieuGaucheGRAPH : L = Px
+            Case ModeDeplacement.MilieuDroitGRAPH : R = Px
+            Case ModeDeplacement.MilieuGRAPH
+                RectGRAPH.Location = New Point(Px - RectGRAPH.Width \ 2, Py - RectGRAPH.Height \ 2)
+                Exit Sub
+        End Select
+        RectGRAPH = Rectangle.FromLTRB(L, T, Math.Max(L + 1, R), Math.Max(T + 1, B))
+    End Sub
+
     '###############################################################################
     '#                                    TITRe
     '###############################################################################

@@ -890,6 +890,19 @@ Namespace Formes.Divers
                 End If
             End If
         End Sub
+        ''' <summary>
+        ''' On a one-page print a left press on a handle of the margins starts moving it; the ratio
+        ''' is fixed for the drag.
+        ''' </summary>
+        Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            If mPrint Is Nothing OrElse Not mPrint.IsPage OrElse e.Button <> MouseButtons.Left Then Exit Sub
+            Dim T As TypeDeBord = IsOnBorder(GetRectangleMarge(), e.X, e.Y)
+            If T = TypeDeBord.NullePart Then Exit Sub
+            RapportFixe = GetRapport()
+            mMode = CType([Enum].Parse(GetType(ModeDeplacement), T.ToString), ModeDeplacement)
+            mPoint = e.Location
+            IsDeplacement = True
+        End Sub
         Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
             If Not mPrint.IsPage Then Exit Sub
             Dim T As TypeDeBord
