@@ -234,6 +234,131 @@ Partial Public Class Automate2
         ListeIDClasse.EndUpdate()
     End Function
 
+    ''' <summary>
+    ''' One map a ticked class: the chosen layer of the copy mCs keeps only the objects whose
+    ''' identifier TEMP._ListeID puts in that class, the view is fitted to them (and, with Ana, the
+    ''' layer's classes are computed again on them), and the map is written to Rep as
+    ''' "CLASS - suffix" in each ticked format; the preview shows the last image written. The
+    ''' layer gets all its objects, its classes and the view back at the end. Interrupt is read
+    ''' after each class; DoEvents lets its button be clicked.
+    ''' </summary>
+    Public Sub Appliquer()
+        If IsApplique = False OrElse mSelectedCouches Is Nothing Then Exit Sub
+        Dim Fichier As String = Selrazo.Config.Fonctions.RenvoiFichier("TEMP._ListeID", ".selrazo", False)
+        If Not File.Exists(Fichier) Then Exit Sub
+
+        ' Class of each identifier, from the (class, identifier) rows of TEMP._ListeID.
+        Dim Table As New Selrazo.Data.MyTable
+        Table.Fichier = Fichier
+        Dim iColID As Integer = Table.VariablesAttributs.IndiceVariable(mSelectedCouches.Variables(mSelectedCouches.IDIndex).Nom)
+        Dim iColClasse As Integer = Table.VariablesAttributs.IndiceVariable(ListVar.Text)
+        Dim ClasseDe As New Dictionary(Of String, String)
+        For J As Integer = 1 To Table.N
+            Dim Ligne() As String = Table.RecupLigneTexte(J)
+            ClasseDe(Ligne(iColID)) = Ligne(iColClasse)
+        Next
+        Table.CloseTable()
+
+        ' A library name typed in the folder box stands for its folder.
+        Dim Dossier As String = Rep.Text
+        If Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(Dossier) Then Dossier = Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs(Dossier)
+
+        ' The group added in New is mCs itself: it stays out of the list while the map is drawn
+        ' and saved, since it would draw and write the map inside itself.
+        Dim IsGroupe As Boolean = mCouches.CleExiste(idCarte)
+        If IsGroupe Then mCouches.RemoveCarte(idCarte)
+        mCs.SetPictureBox(mCC)
+        Dim Tous As New List(Of Carte.Couches.MyCoucheItemFactory)(mSelectedCouches)
+        Dim IntervallesTous As Carte.Base.Discretisation.MyIntervals = CType(mSelectedCouches.Intervals.Clone, Carte.Base.Discretisation.MyIntervals)
+        Dim BoundsTous As Parseur.GeoProjections.MyRectangleF = mCs.Bounds
+        Dim ZoomTous As Double = mCs.ZoomFactor
+        Dim IsIntersectTous As Boolean = mCs.mListeCouches.IsDrawOnlyIntersect
+
+        For Each LV As System.Windows.Forms.ListViewItem In ListeClasses.Items
+            If Not LV.Checked Then Continue For
+            Dim Classe As String = LV.Text
+            TInfo.Text = "Traitement en cours, patientez ..."
+            Info.Text = vbTab & "Region" & vbTab & "= " & Classe & vbCrLf & vbTab & "Constitution du fond de carte"
+            System.Windows.Forms.Application.DoEvents()
+
+            mSelectedCouches.Clear()
+            For Each It As Carte.Couches.MyCoucheItemFactory In Tous
+                Dim C As String = Nothing
+                If ClasseDe.TryGetValue(It.Identifiant, C) AndAlso C = Classe Then mSelectedCouches.Add(It)
+            Next
+            If mSelectedCouches.Count = 0 Then Continue For
+            If mSelectedCouches Is mCs Then mCs.ConstruitIDIndex()
+            mSelectedCouches.ReBuildSpatialIndex()
+
+            Info.Text = vbTab & "Region" & vbTab & "= " & Classe & vbCrLf & vbTab & "Calculs des analyses"
+            System.Windows.Forms.Application.DoEvents()
+            If Ana.Checked AndAlso mSelectedCouches.Intervals.Count > 0 AndAlso Not mSelectedCouches.IsAllMissingValues Then
+                If mSelectedCouches.ValueType = Fonctions.TypeValeur.Numerique Then
+                    mSelectedCouches.Intervals.ChangeTableau(mSelectedCouches.GetVecteurValeur())
+                    mSelectedCouches.AppliquerIntervallesSansRedraw()
+                Else
+                    mSelectedCouches.AppliquerCategoriesSansRedraw()
+                End If
+            End If
+
+            ' The class's objects fill the frame of the whole map, centred, keeping their aspect:
+            ' the view is scaled about the picture origin, which scales their box S by R, then
+            ' moved so that box sits in the middle of the map's frame.
+            mCs.Bounds = BoundsTous
+            mCs.ZoomFactor = ZoomTous
+            Dim S As RectangleF = mCs.GetBoundsPBoxFromReelCoordonnees(mSelectedCouches.GetReelBounds())
+            If S.Width > 0 AndAlso S.Height > 0 Then
+                Dim R As Double = 1.0# / Math.Max(S.Width / BoundsTous.Width, S.Height / BoundsTous.Height)
+                mCs.ChangeRapportSansRedraw(R, False, False)
+                mCs.TranslateSansRedraw(BoundsTous.X + (BoundsTous.Width - S.Width * R) / 2.0# - S.X * R, BoundsTous.Y + (BoundsTous.Height - S.Height * R) / 2.0# - S.Y * R)
+            End If
+
+            Info.Text = vbTab & "Region" & vbTab & "= " & Classe & vbCrLf & vbTab & "Dessin de la carte"
+            System.Windows.Forms.Application.DoEvents()
+            mCs.mListeCouches.IsDrawOnlyIntersect = True
+            mCs.ReDraw()
+
+            ' File name: the class in upper case with ` made ', then " - " and the suffix; class
+            ' "nord" with suffix "v1" gives "NORD - v1.bmp".
+            Dim Nom As String = IO.Path.Combine(Dossier, Classe.ToUpper.Replace("`", "'") & " - " & Pref.Text)
+            Info.Text = "Sauvegarde des fichiers ..."
+            Dim Formats As New Dictionary(Of String, Boolean) From {{".bmp", bmp.Checked}, {".jpg", jpg.Checked}, {".png", png.Checked}, {".mic", mic.Checked}}
+            For Each Ext As KeyValuePair(Of String, Boolean) In Formats
+                If Ext.Value AndAlso Divers.ExportImage.Exporter(Nom & Ext.Key, mCs, False) Then
+                    Info.Text &= vbCrLf & vbTab & IO.Path.GetFileName(Nom & Ext.Key)
+                    ' A map file has no picture to preview.
+                    If Ext.Key <> ".mic" Then ImageFilename = Nom & Ext.Key
+                    P.Invalidate()
+                    System.Windows.Forms.Application.DoEvents()
+                End If
+            Next
+
+            If Interrupt Then
+                TInfo.Text = "Traitement interrompu !"
+                Info.Text = "Vous pouvez recommencer un traitement ou fermer la fenêtre."
+                Exit For
+            End If
+        Next
+        If Not Interrupt Then TInfo.Text = "Fin du traitement."
+
+        mSelectedCouches.Clear()
+        mSelectedCouches.AddRange(Tous)
+        If mSelectedCouches Is mCs Then mCs.ConstruitIDIndex()
+        mSelectedCouches.ReBuildSpatialIndex()
+        mSelectedCouches.Intervals = IntervallesTous
+        If IntervallesTous.Count > 0 Then
+            If mSelectedCouches.ValueType = Fonctions.TypeValeur.Numerique Then
+                mSelectedCouches.AppliquerIntervallesSansRedraw()
+            Else
+                mSelectedCouches.AppliquerCategoriesSansRedraw()
+            End If
+        End If
+        mCs.Bounds = BoundsTous
+        mCs.ZoomFactor = ZoomTous
+        mCs.mListeCouches.IsDrawOnlyIntersect = IsIntersectTous
+        If IsGroupe Then mCouches.Add(idCarte, mCs)
+    End Sub
+
     Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles P.Paint
         If File.Exists(ImageFilename) Then
             ' The Bitmap is disposed after each paint, so the image file is not held open between

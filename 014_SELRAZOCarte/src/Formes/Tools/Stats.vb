@@ -28,7 +28,6 @@ Imports Selrazo.Windows.Forms
 Imports Selrazo.Carte.Couches
 Imports Selrazo.Carte.Couches.Rapports
 Imports Selrazo.Data
-Imports Selrazo.Stat
 Imports Selrazo.Parseur
 
 Namespace Formes.Tools

@@ -852,6 +852,156 @@ SUITE:
     End Sub
 
     ''' <summary>
+    ''' Where a placed point lands: on a vertex of another ring within 2 pixels (GetOtherPointsRound),
+    ''' other than the vertices being moved with it, otherwise at the cursor.
+    ''' </summary>
+    Private Function GetPointPose(ByVal PtReel As MyTriPoint) As MyTriPoint
+        For Each pt As MyTriPoint In GetOtherPointsRound(PtReel)
+            If mIsOnPointSimultane Is Nothing OrElse Not mIsOnPointSimultane.Contains(pt) Then Return New MyTriPoint(pt.X, pt.Y)
+        Next
+        Return PtReel
+    End Function
+
+    ''' <summary>
+    ''' Puts the vertex picked in Deplacer1 at Pt, together with its copies in the other rings that
+    ''' were found when it was picked, so shared borders stay joined.
+    ''' </summary>
+    Private Sub DeplacePoint(ByVal Pt As MyTriPoint)
+        Dim Pts As New List(Of MyTriPoint) From {mSelPoints(IndexPointBefore)}
+        If mIsOnPointSimultane IsNot Nothing Then Pts.AddRange(mIsOnPointSimultane)
+        For Each pt2 As MyTriPoint In Pts
+            pt2.X = Pt.X
+            pt2.Y = Pt.Y
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Only the pan needs the press: it records where the drag starts, and P_Paint shifts the
+    ''' picture by mPoint2 - mPoint until the release.
+    ''' </summary>
+    Private Sub P_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If Mode = ModeEnum.Main AndAlso e.Button = MouseButtons.Left Then
+            mPoint = e.Location
+            mPoint2 = e.Location
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the coordinates under the cursor. In the pan the picture follows the drag. In the modes
+    ''' that pick a vertex the one under the cursor is marked; in the second step of an insert the
+    ''' spot where the point would land is marked, and in the second step of a move the vertex
+    ''' follows the cursor.
+    ''' </summary>
+    Private Sub P_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        AfficheDonnesPanel(e.X, e.Y)
+        If Mode = ModeEnum.Main Then
+            If e.Button = MouseButtons.Left AndAlso mPoint <> Point.Empty Then
+                mPoint2 = e.Location
+                P.Invalidate()
+            End If
+            Exit Sub
+        End If
+        If mSelPoints Is Nothing Then Exit Sub
+        Dim PtReel As MyTriPoint = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+        mSelPoint = Nothing
+        Select Case Mode
+            Case ModeEnum.SupprimePoint, ModeEnum.InsererPointBefore1, ModeEnum.InsererPointAfter1, ModeEnum.Deplacer1
+                mSelPoint = GetSelPoint(PtReel)
+            Case ModeEnum.InsererPointBefore2, ModeEnum.InsererPointAfter2
+                mSelPoint = GetPointPose(PtReel)
+            Case ModeEnum.Deplacer2
+                DeplacePoint(GetPointPose(PtReel))
+        End Select
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' A click acts by mode. The normal mode selects the ring under it; the point modes take the
+    ''' vertex of the selected ring within 2 pixels (a click elsewhere does nothing); the second
+    ''' step of an insert or a move places the point as GetPointPose says and goes back to picking a
+    ''' point. The pan moves the frame by the drag, and the zoom modes zoom about the click.
+    ''' </summary>
+    Private Sub P_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        Dim PtReel As MyTriPoint = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+        Select Case Mode
+            Case ModeEnum.Aucun
+                SelecPathPoint(PtReel)
+                Exit Sub
+            Case ModeEnum.Main
+                If mPoint = Point.Empty Then Exit Sub
+                TranslatePoints(New Point(e.X - mPoint.X, e.Y - mPoint.Y), False)
+                mPoint = New Point
+                mPoint2 = New Point
+                Redraw()
+                Exit Sub
+            Case ModeEnum.ZoomPlus, ModeEnum.ZoomMoins
+                mPoint = e.Location
+                If Mode = ModeEnum.ZoomPlus Then ZoomPlus() Else ZoomMoins()
+                Exit Sub
+        End Select
+        If mSelPoints Is Nothing Then Exit Sub
+        Dim Index As Integer = GetSelPointIndex(PtReel)
+        Select Case Mode
+            Case ModeEnum.SupprimePoint
+                ' A ring keeps at least three vertices.
+                If Index = -1 OrElse mSelPoints.Count < 4 Then Exit Sub
+                RemoveSelPoint(PtReel)
+                mSelPoints.CalculBounds()
+                Redraw()
+            Case ModeEnum.InsererPointAfter1
+                If Index = -1 Then Exit Sub
+                ' Insert cannot append, so nothing goes after the last vertex.
+                If Index + 1 = mSelPoints.Count Then
+                    LANGMESSAGES.GetAvertissement("Carte.151")
+                Else
+                    IndexPointBefore = Index
+                    IndexPointAfter = Index + 1
+                    Mode = ModeEnum.InsererPointAfter2
+                End If
+            Case ModeEnum.InsererPointBefore1
+                If Index = -1 Then Exit Sub
+                If Index = 0 Then
+                    LANGMESSAGES.GetAvertissement("Carte.152")
+                Else
+                    IndexPointBefore = Index - 1
+                    IndexPointAfter = Index
+                    Mode = ModeEnum.InsererPointBefore2
+                End If
+            Case ModeEnum.InsererPointBefore2, ModeEnum.InsererPointAfter2
+                Insert(GetPointPose(PtReel))
+                mSelPoint = Nothing
+                Mode = If(Mode = ModeEnum.InsererPointBefore2, ModeEnum.InsererPointBefore1, ModeEnum.InsererPointAfter1)
+                Redraw()
+            Case ModeEnum.Deplacer1
+                If Index = -1 Then Exit Sub
+                IndexPointBefore = Index
+                mIsOnPointSimultane = GetOtherPointsExact(mSelPoints(Index))
+                ' No copy elsewhere gives the plain marker in DrawPoints.
+                If mIsOnPointSimultane.Count = 0 Then mIsOnPointSimultane = Nothing
+                Mode = ModeEnum.Deplacer2
+            Case ModeEnum.Deplacer2
+                DeplacePoint(GetPointPose(PtReel))
+                mSelPoints.CalculBounds()
+                mIsOnPointSimultane = Nothing
+                Mode = ModeEnum.Deplacer1
+                Redraw()
+        End Select
+        AfficheMode()
+        P.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The wheel zooms about the cursor, in whatever mode.
+    ''' </summary>
+    Private Sub P_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs)
+        mPoint = e.Location
+        If e.Delta > 0 Then ZoomPlus() Else ZoomMoins()
+        mPoint = New Point
+        mPoint2 = New Point
+    End Sub
+
+    ''' <summary>
     ''' Candidates come from the quad index, then each vertex is tested with a 4-pixel box; no hit
     ''' returns False.
     ''' </summary>
