@@ -234,7 +234,7 @@ Partial Public Class CartesControl
     Public Sub DefinitionDeplacementRapportEnCours(x As Short, y As Short)
         P.Cursor = Cursors.SizeAll
         ' Reports have no anchor, so they follow the cursor at once with no threshold.
-        mSelRapp.SetPosition(x, y)
+        mSelRapp.Position = New Point(x, y)
         P.Invalidate()
     End Sub
     Public Sub DefinitionDeplacementRapportFin()
@@ -257,7 +257,7 @@ Partial Public Class CartesControl
     End Sub
     Public Sub DefinitionDeplacementTableauEnCours(x As Short, y As Short)
         P.Cursor = Cursors.SizeAll
-        mSelTableau.SetPosition(x, y)
+        mSelTableau.Position = New Point(x, y)
         P.Invalidate()
     End Sub
     Public Sub DefinitionDeplacementTableauFin()

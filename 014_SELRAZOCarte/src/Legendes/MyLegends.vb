@@ -1347,6 +1347,35 @@ Namespace Legendes
         End Property
 #End Region
 
+        ''' <summary>
+        ''' Puts the legend's top-left corner at P (the position its entries are drawn from).
+        ''' </summary>
+        Public Sub SetPosition(ByVal P As Point)
+            mLeg.mPosition = P
+        End Sub
+
+        ''' <summary>
+        ''' Scales the legend's texts, bullets and margins by R (the title, the legend style and each
+        ''' entry), as the map does for its placed objects when its scale changes.
+        ''' </summary>
+        Public Sub ChangeRapportObjects(ByVal R As Double)
+            If Titre IsNot Nothing AndAlso Titre.mTexte IsNot Nothing Then Titre.mTexte.ChangeRapportObjects(R)
+            ChangeRapportLegende(mLeg, R)
+            For i As Integer = 0 To Count - 1
+                Dim Lg As MyLegend = Item(i)
+                If Lg IsNot Nothing Then ChangeRapportLegende(Lg.mLeg, R)
+            Next
+        End Sub
+
+        Private Shared Sub ChangeRapportLegende(ByVal L As Selrazo.Graph.MyLegend, ByVal R As Double)
+            If L Is Nothing Then Exit Sub
+            If L.mT IsNot Nothing Then L.mT.ChangeRapportObjects(R)
+            L.mSizePuce = New Size(CInt(L.mSizePuce.Width * R), CInt(L.mSizePuce.Height * R))
+            L.mEspacePuce = CShort(L.mEspacePuce * R)
+            L.mMargeHautBas = New Point(CInt(L.mMargeHautBas.X * R), CInt(L.mMargeHautBas.Y * R))
+            L.mMargeGaucheDroite = New Point(CInt(L.mMargeGaucheDroite.X * R), CInt(L.mMargeGaucheDroite.Y * R))
+        End Sub
+
         Public Function IsOnObject(ByVal x As Integer, ByVal y As Integer) As Boolean
             If IsMasquer = True Then Return False
             Return GetBounds.Contains(x, y)

@@ -576,6 +576,16 @@ Public Class MyEchelle
 
     End Sub
 
+    ''' <summary>
+    ''' Scales the scale bar's place, size and text by R, as the map does for its placed objects
+    ''' when its scale changes.
+    ''' </summary>
+    Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+        Center = New Point(CInt(Center.X * R), CInt(Center.Y * R))
+        Size = New Size(CInt(Size.Width * R), CInt(Size.Height * R))
+        If mTexte IsNot Nothing Then mTexte.ChangeRapportObjects(R)
+    End Sub
+
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
         Dim os As New MyEchelle

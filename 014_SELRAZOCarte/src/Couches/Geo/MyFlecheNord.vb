@@ -796,6 +796,16 @@ Public Class MyFlecheNord
     ''' <summary>
     ''' Text and colours are cloned, but the map reference is shared with the copy.
     ''' </summary>
+    ''' <summary>
+    ''' Scales the arrow's place, height and text by R, as the map does for its placed objects
+    ''' when its scale changes.
+    ''' </summary>
+    Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+        Position = New PointF(CSng(Position.X * R), CSng(Position.Y * R))
+        Hauteur = CInt(Hauteur * R)
+        If mTexte IsNot Nothing Then mTexte.ChangeRapportObjects(R)
+    End Sub
+
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim F As New MyFlecheNord
         F.mIsAffiche = mIsAffiche

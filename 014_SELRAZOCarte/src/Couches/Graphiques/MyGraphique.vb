@@ -302,6 +302,14 @@ Namespace Couches.Graphiques
             Return RectDest.Contains(x, y)
         End Function
 
+        ''' <summary>
+        ''' Places the chart in R: its size becomes R's and its centre R's centre.
+        ''' </summary>
+        Public Sub SetBounds(ByVal R As Rectangle)
+            Size = R.Size
+            Position = New Point(CInt(R.X + R.Width / 2), CInt(R.Y + R.Height / 2))
+        End Sub
+
         Public Function GetBounds() As Rectangle
             Dim R As New Rectangle(Position.X - Size.Width / 2, Position.Y - Size.Height / 2, Me.Size.Width, Size.Height)
             Return R

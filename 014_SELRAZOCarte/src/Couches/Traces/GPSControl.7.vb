@@ -547,7 +547,7 @@ Partial Public Class GPSControl
 #Region "Deplacement des tableaux"
     Public Sub DefinitionDeplacementTableauEnCours(ByVal x As Short, ByVal y As Short)
         P.Cursor = Cursors.SizeAll
-        mSelTableau.SetPosition(x, y)
+        mSelTableau.Position = New Point(x, y)
         P.Invalidate()
     End Sub
 

@@ -19,7 +19,7 @@ Namespace Couches.Traces
         Public oP As MyTraceGPS
 
         Public IsAffiche As Boolean
-        Public mRapportPolice As Double
+        Public mRapportPolice As Double = 1
         Public mMacroTexte As String
         Public mTexte As String
         Public mPuce As String

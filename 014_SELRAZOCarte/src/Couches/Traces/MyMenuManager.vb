@@ -431,6 +431,51 @@ Partial Public Class MyMenuManager
     End Sub
 
     ''' <summary>
+    ''' The data menu (SetMenuDonnees); its indices count the table submenu at 1 and the
+    ''' separators at 2, 6 and 8: the trace attributes, the Excel, CSV and DBF imports, the SQL
+    ''' query wizard, and a table opened in the program's data window.
+    ''' </summary>
+    Private Shared Sub MenuDonnees_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim A As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
+        Select Case A.GetCurrentParent().Items.IndexOf(A)
+            Case 0
+                If mCC IsNot Nothing Then mCC.AttributsTrace()
+            Case 3
+                AssistantImportExcelDirect()
+            Case 4
+                MenuCarte.MyMenuManager.AssistantImportCSVDirect(False)
+            Case 5
+                MenuCarte.MyMenuManager.AssistantImportDBFDirect(False)
+            Case 7
+                Dim R As New Global.SELRAZO.Data.AssistREQ
+                AddHandler R.Compile, AddressOf onCompileRequete
+                AddHandler R.AffichePGM, AddressOf Utilities.Fonctions.EventRaiser.onVisualiserPGM
+                R.ShowDialog()
+            Case 9
+                Dim [OF] As New OpenFile
+                [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+                If [OF].ShowDialog = DialogResult.OK AndAlso IO.File.Exists([OF].FileName) Then
+                    ' The table is shown in the data part's grid, in a window of its own.
+                    Dim F As New Form
+                    F.Text = IO.Path.GetFileName([OF].FileName)
+                    F.Size = New Size(800, 500)
+                    Dim DC As New Global.SELRAZO.Data.DonneeControl
+                    DC.Dock = DockStyle.Fill
+                    F.Controls.Add(DC)
+                    F.Show()
+                    DC.OuvreDonnees([OF].FileName)
+                End If
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The query wizard's script is run by the GPS window, with its messages shown.
+    ''' </summary>
+    Private Shared Sub onCompileRequete(ByVal Code As String)
+        If mCC IsNot Nothing Then mCC.onCompile(Code, False, False)
+    End Sub
+
+    ''' <summary>
     ''' Cancelling the dialog does nothing. A chosen file goes through the same existence check as a
     ''' path given directly.
     ''' </summary>

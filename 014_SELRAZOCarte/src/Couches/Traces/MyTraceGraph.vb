@@ -25,7 +25,7 @@ Public Class MyTraceGraph
         Intervalle
     End Enum
 
-    Public mRapportPolice As Double
+    Public mRapportPolice As Double = 1
     Public mID As String
 
     Public mPasX As Double
@@ -236,6 +236,19 @@ Public Class MyTraceGraph
                                 mBoundsGraph.Width * R,
                                 mBoundsGraph.Height * R)
         mRapportPolice *= R
+    End Sub
+    ''' <summary>
+    ''' Moves or resizes the graph to R; Redessine redraws the trace's graphs.
+    ''' </summary>
+    Public Sub ChangeBounds(ByVal R As Rectangle, ByVal Redessine As Boolean)
+        Bounds = R
+        If Redessine AndAlso oP IsNot Nothing Then oP.RedrawGraphs()
+    End Sub
+    Public Sub ChangeSize(ByVal s As Size)
+        Bounds = New Rectangle(mBoundsGraph.X, mBoundsGraph.Y, s.Width, s.Height)
+    End Sub
+    Public Sub ChangeLocation(ByVal pt As Point)
+        Bounds = New Rectangle(pt.X, pt.Y, mBoundsGraph.Width, mBoundsGraph.Height)
     End Sub
     Public Sub SetParent(ByVal T As MyTraceGPS, ByVal FromClone As Boolean)
         oP = T

@@ -18,7 +18,7 @@ Namespace Couches.Traces
         Public IsVitesse As Boolean
         Public IsAffiche As Boolean
 
-        Public mRapportPolice As Double
+        Public mRapportPolice As Double = 1
         ''' <summary>
         ''' Parent track, set through SetParent. Draw and the sizing helpers read oP.InfosParcours,
         ''' so it must be set before the first Draw.
@@ -35,6 +35,23 @@ Namespace Couches.Traces
 
         Private mListeParcours As List(Of String)
         Private mListeTemps As List(Of String)
+
+        ''' <summary>
+        ''' Moves or resizes the box to R; Redessine redraws the trace's information layer.
+        ''' </summary>
+        Public Sub ChangeBounds(ByVal R As Rectangle, ByVal Redessine As Boolean)
+            mBounds = R
+            If Redessine AndAlso oP IsNot Nothing Then oP.RedrawInfo()
+        End Sub
+
+        ''' <summary>
+        ''' Scales the box (position and size) and its font by R, as the map does for its placed
+        ''' objects when its scale changes.
+        ''' </summary>
+        Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+            mBounds = New Rectangle(CInt(mBounds.X * R), CInt(mBounds.Y * R), CInt(mBounds.Width * R), CInt(mBounds.Height * R))
+            mRapportPolice *= R
+        End Sub
 
         Public Sub SetParent(ByVal T As MyTraceGPS)
             Me.oP = T
