@@ -453,14 +453,9 @@ Partial Public Class CartesControl
         Dim lTable As MyTable = lCF.GetTableSelection
 
         If Not lTable Is Nothing Then
-            Dim createTableau As New CreateTableau(AppliForm, mCarte.mTableaux, lTable)
-            ' A closed modal form does not return DialogResult.None, so the redraw runs however
-            ' the dialog was closed.
-            If createTableau.ShowDialog <> DialogResult.None Then
-                mCarte.RedrawTableaux()
-                Me.mCarte.RedrawBMPFinal()
-            End If
-
+            ' The selection's rows become a new table on the map, which then opens in the table
+            ' editor.
+            CreerTableauDepuisTable(lTable)
         End If
 
     End Sub
@@ -520,13 +515,33 @@ Partial Public Class CartesControl
 
         If mCarte Is Nothing Then Exit Sub
 
-        Dim createTableau As New CreateTableau(AppliForm, mCarte.mTableaux)
+        ' A data table chosen by the user becomes a new table on the map.
+        Dim [OF] As New Windows.Forms.Librairies.OpenFile
+        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If [OF].ShowDialog <> DialogResult.OK OrElse Not File.Exists([OF].FileName) Then Exit Sub
+        Dim lTable As New MyTable
+        lTable.Fichier = [OF].FileName
+        CreerTableauDepuisTable(lTable)
 
-        If createTableau.ShowDialog <> DialogResult.None Then
-            mCarte.RedrawTableaux()
-            Me.mCarte.RedrawBMPFinal()
-        End If
+    End Sub
 
+    ''' <summary>
+    ''' Adds a table on the map filled from Ta (all its variables), centred in the map, then opens
+    ''' the table editor on it; the map is redrawn whatever the editor returns.
+    ''' </summary>
+    Private Sub CreerTableauDepuisTable(ByVal Ta As MyTable)
+        Dim Id As String = mCarte.mTableaux.GetFreeID(IO.Path.GetFileNameWithoutExtension(Ta.Fichier) & " ")
+        Dim Tab As New MyTableau
+        Tab.ID = Id
+        Tab.Position = New Point(mCarte.mWidth \ 2, mCarte.mHeight \ 2)
+        mCarte.mTableaux.Add(Tab)
+        mCarte.mTableaux(Id).InitDatasource(Ta, False, True)
+        Tab.ReDraw()
+        Dim Editeur As New Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux, Id)
+        Editeur.ShowDialog()
+        mCarte.RedrawTableaux()
+        mCarte.RedrawBMPFinal()
+        P.Invalidate()
     End Sub
     ''' <summary>
     ''' Only a GPS trace graph in interval mode can become a table. With no graph, or another graph

@@ -40,6 +40,56 @@ Public Class MyCalque
     Private RNum As RectangleF
     Private RThumb As RectangleF
 
+#Region "Disposition"
+    Private Sub MyCalque_Load(ByVal sender As Object, ByVal e As EventArgs)
+        SetRectangles()
+    End Sub
+
+    Private Sub MyCalque_SizeChanged(ByVal sender As Object, ByVal e As EventArgs)
+        SetRectangles()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the 36-pixel header of the row from left to right: the thumbnail (3, 3, 30, 30),
+    ''' the up and down arrows, the layer number, the visibility box (where VisibleCheck2 sits,
+    ''' 64, 8), the expand box when the layer has options, the name, then the load and delete
+    ''' icons at the right edge. The option lines below start at y = 36 (DrawOptions).
+    ''' </summary>
+    Private Sub SetRectangles()
+        Dim W As Single = Math.Max(Width, 120)
+        RThumb = New RectangleF(3, 3, 30, 30)
+        RUp = New RectangleF(36, 5, 12, 12)
+        RDown = New RectangleF(36, 19, 12, 12)
+        RNum = New RectangleF(49, 8, 15, 20)
+        RVisible = New RectangleF(64, 8, 16, 16)
+        VisibleCheck2.Location = New Point(64, 8)
+        RPlus = New RectangleF(84, 13, 10, 10)
+        RSuppr = New RectangleF(W - 20, 10, 16, 16)
+        RLoad = New RectangleF(W - 38, 10, 16, 16)
+        RPoint = New RectangleF(W - 50, 14, 8, 8)
+        Dim XText As Single = If(mBMPCalque IsNot Nothing AndAlso GetNbOption() > 0, 98, 84)
+        RText = New RectangleF(XText, 0, Math.Max(10, W - 40 - XText), 36)
+    End Sub
+
+    ''' <summary>
+    ''' The two arrows that move the layer up or down the list.
+    ''' </summary>
+    Private Sub DrawUpDown(ByVal g As Graphics)
+        Dim C As Color = Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+        If Not mVisible Then C = SystemColors.GrayText
+        Dim Pinceau As New SolidBrush(C)
+        Dim Haut() As PointF = {New PointF(RUp.Left + RUp.Width / 2, RUp.Top + 2), New PointF(RUp.Right - 1, RUp.Bottom - 2), New PointF(RUp.Left + 1, RUp.Bottom - 2)}
+        Dim Bas() As PointF = {New PointF(RDown.Left + 1, RDown.Top + 2), New PointF(RDown.Right - 1, RDown.Top + 2), New PointF(RDown.Left + RDown.Width / 2, RDown.Bottom - 2)}
+        Dim Mode As SmoothingMode = g.SmoothingMode
+        g.SmoothingMode = SmoothingMode.AntiAlias
+        g.FillPolygon(Pinceau, Haut)
+        g.FillPolygon(Pinceau, Bas)
+        g.SmoothingMode = Mode
+        Pinceau.Dispose()
+    End Sub
+#End Region
+
 #Region "Declaration"
     ''' <summary>
     ''' Click reports a visibility change from the check box, not a plain click on the row. Activer
@@ -104,6 +154,7 @@ Public Class MyCalque
                 End If
                 VisibleCheck2.Text = mBMPCalque.Nom
             End If
+            SetRectangles()
         End Set
     End Property
     Private Sub MyCalque_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DoubleClick

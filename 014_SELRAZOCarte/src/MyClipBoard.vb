@@ -20,6 +20,10 @@ Public Class MyClipBoard
 
 #Region " Déclarations "
     Private RText As RectangleF
+    ''' <summary>
+    ''' The sample of the copied item, at the left of the row.
+    ''' </summary>
+    Private RSample As RectangleF
 #End Region
 
     Public Sub New()
@@ -30,6 +34,24 @@ Public Class MyClipBoard
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, True)
         AddHandler Me.Load, AddressOf Me.MyCalque_Load
         AddHandler Me.Resize, AddressOf Me.MyClipBoard_Resize
+    End Sub
+
+    Private Sub MyCalque_Load(ByVal sender As Object, ByVal e As EventArgs)
+        SetRectangles()
+    End Sub
+
+    Private Sub MyClipBoard_Resize(ByVal sender As Object, ByVal e As EventArgs)
+        SetRectangles()
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The row shows the sample of the copied item in a 40-pixel box at the left and the paste
+    ''' link after it, over the rest of the width.
+    ''' </summary>
+    Private Sub SetRectangles()
+        RSample = New RectangleF(4, 4, 40, Math.Max(4, Height - 8))
+        RText = New RectangleF(52, 0, Math.Max(1, Width - 56), Math.Max(1, Height - 1))
     End Sub
 
 #End Region
@@ -99,6 +121,25 @@ Public Class MyClipBoard
         ' One-pixel separator along the bottom edge.
         e.Graphics.DrawLine(P, 0, Me.Height - 1, Me.Width, Me.Height - 1)
         P.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Draws the copied item (its fill, border, bullet or label style) in the sample box.
+    ''' </summary>
+    Private Sub DrawIClip(ByVal g As Graphics)
+        If mIClip Is Nothing Then Exit Sub
+        Dim GP As New Drawing2D.GraphicsPath
+        GP.AddRectangle(RSample)
+        Try
+            mIClip.Draw(g, GP, True)
+        Catch ex As Exception
+            ' An item that cannot draw itself in a box is drawn at the box centre.
+            Try
+                mIClip.Draw(g, RSample.X + RSample.Width / 2, RSample.Y + RSample.Height / 2)
+            Catch ex2 As Exception
+            End Try
+        End Try
+        GP.Dispose()
     End Sub
 
     Private Sub DrawText(ByVal g As Graphics)

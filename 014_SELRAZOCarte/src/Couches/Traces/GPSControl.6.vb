@@ -452,12 +452,25 @@ Partial Public Class GPSControl
 
     Sub CreerTableauFromTable()
         If mCarte Is Nothing Then Exit Sub
-        Dim DCreateTableau As Selrazo.Utilities.Formes.Tableaux.CreateTableau
-        DCreateTableau = New Selrazo.Utilities.Formes.Tableaux.CreateTableau(AppliForm, mCarte.mTableaux)
-        If DCreateTableau.ShowDialog() = DialogResult.OK Then
-            mCarte.RedrawTableaux()
-            mCarte.RedrawBMPFinal()
-        End If
+        ' A data table chosen by the user becomes a new table on the map, centred in it, which
+        ' then opens in the table editor.
+        Dim [OF] As New Selrazo.Windows.Forms.Librairies.OpenFile
+        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If [OF].ShowDialog <> DialogResult.OK OrElse Not IO.File.Exists([OF].FileName) Then Exit Sub
+        Dim Ta As New Selrazo.Data.MyTable
+        Ta.Fichier = [OF].FileName
+        Dim Id As String = mCarte.mTableaux.GetFreeID(IO.Path.GetFileNameWithoutExtension(Ta.Fichier) & " ")
+        Dim Tab As New MyTableau
+        Tab.ID = Id
+        Tab.Position = New Point(mCarte.mWidth \ 2, mCarte.mHeight \ 2)
+        mCarte.mTableaux.Add(Tab)
+        mCarte.mTableaux(Id).InitDatasource(Ta, False, True)
+        Tab.ReDraw()
+        Dim Editeur As New Selrazo.Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux, Id)
+        Editeur.ShowDialog()
+        mCarte.RedrawTableaux()
+        mCarte.RedrawBMPFinal()
+        P.Invalidate()
     End Sub
 
     Sub CreerTableauFromTraceGraph()
