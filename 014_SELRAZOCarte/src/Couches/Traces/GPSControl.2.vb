@@ -163,7 +163,7 @@ Partial Public Class GPSControl
                 ' When the journal file does not exist, no window opens and no message is shown.
                 Dim f = Global.SELRAZO.Config.Déclarations.CONFIG.JOURNAL.mFile
                 If System.IO.File.Exists(f) Then
-                    Dim mjournal As New MyJournal(f)
+                    Dim mjournal As New Global.SELRAZO.Carte.Formes.Configuration.MyJournal(f)
                     mjournal.ShowDialog()
                 End If
         End Select
