@@ -72,7 +72,7 @@ Public Class AssistFusionMSH
             s &= "Proc FUSIONMSH ;" & vbCrLf
             s &= "  Fichier1MSH " & F1Source.Text & " ;" & vbCrLf
             s &= "  Fichier2MSH " & F2Source.Text & " ;" & vbCrLf
-            s &= "  DestinationMSH " & FDest.Text & " ;" & vbCrLf
+            s &= "  Sortie Fichier = " & FDest.Text & " ;" & vbCrLf
             s &= "Finproc ;" & vbCrLf
             Return s
         Else
