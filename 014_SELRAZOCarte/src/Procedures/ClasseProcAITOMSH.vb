@@ -68,7 +68,7 @@ Namespace Procedures
                     Dim i As Integer
                     For i = 0 To files.Length - 1
                         Dim f As New FileInfo(files(i))
-                        Me.LanceTraitement(files(i), Rep2 & "\" & f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh")
+                        Me.LanceTraitement(files(i), IO.Path.Combine(Rep2, f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh"))
                     Next
                 Else
                     Me.onInfoLog("ERREUR:" & vbTab & "le répertoire " & Rep2 & " n'existe pas.")

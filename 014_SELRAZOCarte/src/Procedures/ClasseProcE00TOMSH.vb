@@ -77,7 +77,7 @@ Namespace Procedures
                         nf = New IO.FileInfo(files(I))
                         ' The output keeps the name up to its last dot and swaps in ".msh":
                         ' "zone.e00" gives Rep2\zone.msh.
-                        LanceTraitement(files(I), Rep2 & "\" & nf.Name.Substring(0, nf.Name.LastIndexOf(".")) & ".msh")
+                        LanceTraitement(files(I), IO.Path.Combine(Rep2, nf.Name.Substring(0, nf.Name.LastIndexOf(".")) & ".msh"))
                     Next
                 Else
                     onInfoLog("ERREUR:" & ControlChars.Tab & "le répertoire " & Rep2 & " n'existe pas.")

@@ -72,7 +72,7 @@ Public Class ClasseProcMIFTOMSH
                     Dim fii As New FileInfo(ff(i))
                     ' The extension is cut at the last dot: "zone.a.mif" gives Rep2 &
                     ' "\zone.a.msh".
-                    LanceTraitement(ff(i), Rep2 & "\" & fii.Name.Substring(0, fii.Name.LastIndexOf(".")) & ".msh")
+                    LanceTraitement(ff(i), IO.Path.Combine(Rep2, fii.Name.Substring(0, fii.Name.LastIndexOf(".")) & ".msh"))
                 Next
             Else
                 onInfoLog("ERREUR:" & vbTab & "le répertoire " & Rep2 & " n'existe pas.")

@@ -156,7 +156,7 @@ Namespace Procedures
                         Dim f As New System.IO.FileInfo(l(i))
                         ' Only the text after the last dot is cut. For example, roads.v2.shp gives
                         ' Rep2\roads.v2.msh.
-                        LanceTraitement(l(i), Rep2 & "\" & f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh")
+                        LanceTraitement(l(i), IO.Path.Combine(Rep2, f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh"))
                     Next i
                 Else
                     onInfoLog("ERREUR:" & vbTab & "le répertoire " & Rep2 & " n'existe pas.")

@@ -375,7 +375,7 @@ Partial Public Class MyAItoMSH
         'creation des tablemig
         TabShapeSELRAZO = New MyTable
         ' The attribute table is written to "<mRep>\<LayerName>.selrazo", beside the .msh file.
-        TabShapeSELRAZO.NouveauFichier = mRep & "\" & AICouche.LayerName & ".selrazo"
+        TabShapeSELRAZO.NouveauFichier = IO.Path.Combine(mRep, AICouche.LayerName & ".selrazo")
 
         Dim V As New MyVariables
         V.Add("ID", MyVariable.TypeDeVariable.C, "", "", AICouche.LongueurID)
@@ -429,20 +429,20 @@ Partial Public Class MyAItoMSH
         If AICouche.Shape = MyAICouche.ShapesEnum.Reseau Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Reseaux(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Reseaux(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
             End If
         End If
         If AICouche.Shape = MyAICouche.ShapesEnum.Polygone Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Polygones(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Polygones(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
             End If
         End If
         If AICouche.Shape = MyAICouche.ShapesEnum.Point Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
                 ' Points use the Save overload with one fewer flag than networks and polygons.
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Points(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Points(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False)
             End If
         End If
 

@@ -31,7 +31,7 @@ Public Class MyDEM
         Dim FI As New FileInfo(Path)
         ' The file name must contain a '.'; Substring throws otherwise.
         mName = FI.Name.Substring(0, FI.Name.LastIndexOf("."))
-        mRep = FI.DirectoryName & "\"
+        mRep = FI.DirectoryName & IO.Path.DirectorySeparatorChar
         If System.IO.File.Exists(mRep & mName & ".hdr") Then
             Dim TH As MyTable = GetHDR()
         End If

@@ -775,7 +775,7 @@ Namespace Formats.Externes
             End If
             'Les Points sont identifiés par leur index dans le fichier
             'Les polygones sont identifiés par leur index dans le fichier
-            Dim NomCouche As String = RacineMSH.Substring(RacineMSH.LastIndexOf("\") + 1)
+            Dim NomCouche As String = IO.Path.GetFileName(RacineMSH)
 
             ' NomCouche is the text after the last backslash of RacineMSH, or all of it when there
             ' is none.

@@ -243,7 +243,7 @@ Namespace Formats.Externes
             ' The .mif and .mid are opened by this base name whatever extension the given path
             ' had. FileMode.Open throws if the .mif is missing.
             mName = IFile.Name.Substring(0, IFile.Name.LastIndexOf("."))
-            mRep = IFile.DirectoryName & "\"
+            mRep = IFile.DirectoryName & IO.Path.DirectorySeparatorChar
             'Ouverture du fichier MIF
             FSMif = New IO.FileStream(mRep & mName & ".mif", IO.FileMode.Open, IO.FileAccess.Read)
             FReadMif = New IO.StreamReader(FSMif, System.Text.Encoding.GetEncoding("iso-8859-1"))

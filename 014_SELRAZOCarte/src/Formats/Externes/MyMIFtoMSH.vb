@@ -242,7 +242,7 @@ Partial Public Class MyMIFtoMSH
   Private Sub GetFileInfo(ByVal Path As String)
     Dim FI As New FileInfo(Path)
     mName = FI.Name.Substring(0, FI.Name.LastIndexOf("."))
-    mRep = FI.DirectoryName & "\"
+    mRep = FI.DirectoryName & IO.Path.DirectorySeparatorChar
     FSMif = New FileStream(mRep & mName & ".mif", FileMode.Open, FileAccess.Read)
 
     ' Both files are read as ISO-8859-1 (Latin-1).

@@ -340,7 +340,7 @@ Namespace Formats.Externes
         Private Sub ChargeIndexSHP(ByVal Path As String)
             Dim FD As New IO.FileInfo(Path)
             mName = FD.Name.Substring(0, FD.Name.LastIndexOf("."))
-            mRep = FD.DirectoryName & "\"
+            mRep = FD.DirectoryName & IO.Path.DirectorySeparatorChar
             If IO.File.Exists(mRep & mName & ".shx") Then
                 GetSHX()
                 IsSHX = True
