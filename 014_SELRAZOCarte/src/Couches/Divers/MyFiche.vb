@@ -578,6 +578,45 @@ Namespace Couches.Divers
             Return TB
         End Function
 #End Region
+        ''' <summary>
+        ''' PROC FICHE: builds the card preset NOM and saves it in the COULEURS library. OUVRE Nom =
+        ''' starts from an existing preset; TITRE, TEXTE (text and its font), PHOTO, TEXTELIEN,
+        ''' LIEN and TAILLE Width = Height = set the card; REPLACE allows overwriting a user preset.
+        ''' </summary>
+        Public Sub SetProcOptions(ByVal P As MyProc)
+            Dim time1 As DateTime = Now
+            onInfoLog("")
+            onInfoLog("NOTE:" & vbTab & "Début de la Proc FICHE, " & time1.ToLongDateString & " " & time1.ToLongTimeString)
+            onInfoLog("")
+            Dim Nom As String = P.Item("NOM").GetString("")
+            If Nom = "" Then Throw New MyErreurException("Vous devez définir un nom avec l'option NOM pour créer une fiche prédéfinie")
+            If Not P.Item("REPLACE").IsInit AndAlso NomExist(Nom) Then
+                Throw New MyErreurException("La fiche prédéfinie " & Nom & " existe déjà. Utilisez l'option REPLACE pour la remplacer.")
+            ElseIf IsAssembly(Nom) Then
+                Throw New MyErreurException("La fiche prédéfinie " & Nom & " est interne à Cynorel et ne peut pas être modifiée.")
+            End If
+            If P.Item("OUVRE").IsInit Then
+                Dim F As MyFiche = Open(P.Item("OUVRE").Args("NOM").GetString(""))
+                If F Is Nothing Then
+                    onInfoLog("ATTENTION:" & vbTab & "La fiche prédéfinie " & P.Item("OUVRE").Args("NOM").GetString("") & " n'existe pas.")
+                Else
+                    GetProprietesFrom(F, True)
+                End If
+            End If
+            If P.Item("TITRE").IsInit Then Text = P.Item("TITRE").GetString("")
+            If P.Item("TEXTE").IsInit Then
+                mTexte = MyTexte.GetTexteFromOption(P.Item("TEXTE"), "", mTexte)
+                mMacroTexte = mTexte.MacroTexte
+            End If
+            If P.Item("PHOTO").IsInit Then mPhoto = P.Item("PHOTO").GetString("")
+            If P.Item("TEXTELIEN").IsInit Then mLinkText = P.Item("TEXTELIEN").GetString("")
+            If P.Item("LIEN").IsInit Then mLinkValue = P.Item("LIEN").GetString("")
+            If P.Item("TAILLE").IsInit Then mSize = New Size(P.Item("TAILLE").Args("WIDTH").GetInteger(mSize.Width), P.Item("TAILLE").Args("HEIGHT").GetInteger(mSize.Height))
+            SaveXML(Nom)
+            onInfoLog("NOTE:" & vbTab & "Fiche prédéfinie " & Nom & " enregistrée.")
+            onInfoLog("NOTE:" & vbTab & "Fin de la Proc FICHE, le traitement a pris : " & Config.Fonctions.FormatIntervalTemps(Now.Subtract(time1)))
+        End Sub
+
 #Region "Evènements"
         Protected Sub onInfoLog(ByVal Info As String)
             RaiseEvent InfoLog(Info)
