@@ -339,7 +339,7 @@ Namespace Couches
 
 			oClone.RapportStatistiques = CType(Me.RapportStatistiques.Clone, MyRapportStatistiques)
 
-			oClone.Stat = CType(Me.Stat.Clone, MyStat)
+			oClone.Stat = CType(Me.Stat.Clone, Base.Variables.MyStat)
 		End Sub
 
 		Public Shared Function GetNewCouche(ByVal TP As TypeDeParent) As MyCoucheFactory

@@ -13,7 +13,7 @@ Imports Selrazo.Stat
 Namespace Couches.Rapports
 <Serializable()> Public Class ClasseECH
 
-    Dim Stat As MyStat 'Echantillon
+    Dim Stat As Base.Variables.MyStat 'Echantillon
     ''' <summary>
     ''' The setters only ever set this text; it stays until assigned through Erreur.
     ''' </summary>
@@ -47,13 +47,13 @@ Namespace Couches.Rapports
     Dim mCste As Object = -0.2
 
 
-    Sub New(ByVal S As MyStat)
+    Sub New(ByVal S As Base.Variables.MyStat)
         'Cette routine crée la classe statistique de variables indicées pour le calcul des modèles
         Echantillon = S
     End Sub
 
-    WriteOnly Property Echantillon As MyStat
-        Set(ByVal value As MyStat)
+    WriteOnly Property Echantillon As Base.Variables.MyStat
+        Set(ByVal value As Base.Variables.MyStat)
             Stat = value
             ' Sorted in place first. Histogramme, Noyau, the box-plot quartiles and the reads of
             ' TVal(0) and TVal(mN − 1) as min and max all rely on ascending order.
@@ -186,7 +186,7 @@ Namespace Couches.Rapports
     Public Sub GenereLoi()
         'Génère un échantillon à partir des lois de probabilités existantes
         Dim i As Long
-        Stat = New MyStat
+        Stat = New Base.Variables.MyStat
         ReDim Stat.TVal(0 To mN)
         For i = 0 To mN - 1
             ' Uniforme, Gumbel and Cauchy ignore mP1 and mP2; a law without a case leaves 0 in its

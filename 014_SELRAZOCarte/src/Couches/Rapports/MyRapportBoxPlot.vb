@@ -24,7 +24,7 @@ Namespace Couches.Rapports
         ''' Stat is the sample the three charts are drawn from. Redraw does nothing while it is
         ''' Nothing, and Clone then returns Nothing.
         ''' </summary>
-        Private Stat As MyStat
+        Private Stat As Base.Variables.MyStat
 
         ''' <summary>
         ''' Each bitmap stays Nothing until Redraw builds it. While it is Nothing, Draw shows
@@ -308,7 +308,7 @@ Namespace Couches.Rapports
             SizeRepart = New Size(200, 200)
             SizeMoustache = New Size(200, 200)
         End Sub
-        Public Sub New(ByVal S As MyStat, ByVal Redessine As Boolean)
+        Public Sub New(ByVal S As Base.Variables.MyStat, ByVal Redessine As Boolean)
             Me.New()
             SetStat(S, Redessine)
         End Sub
@@ -318,7 +318,7 @@ Namespace Couches.Rapports
         ''' Pass Redessine = False to swap the sample without rebuilding the images, for example
         ''' before sizes are set. The old bitmaps are kept until Redraw runs.
         ''' </summary>
-        Public Sub SetStat(ByVal S As MyStat, ByVal Redessine As Boolean)
+        Public Sub SetStat(ByVal S As Base.Variables.MyStat, ByVal Redessine As Boolean)
             Stat = S
             If Redessine Then Redraw()
         End Sub

@@ -38,7 +38,7 @@ Namespace Couches.Rapports
         Public IsHisto As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsHisto
         Public IsMoustache As Boolean = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.RappIsMoustache
         Public Fichier As String ' lien de la table
-        Public Stat As New MyStat
+        Public Stat As New Base.Variables.MyStat
         Public mBackground As New MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.BackRapport)
         ''' <summary>
         ''' This stays -1 until SetStat finds a numeric column, and it then indexes each row read

@@ -126,7 +126,7 @@ Public Class Stats
 	Private Sub AfficheStats(ByVal Index As Integer)
 		VarIndexActif = Index
         Dim Echantillon As New ArrayList
-		Dim ValStat As MyStat
+		Dim ValStat As Base.Variables.MyStat
 		Dim v As Parseur.MyVariable = Vars(Index)
 		Dim X As Integer
 		For X = 1 To mTA.N
@@ -140,7 +140,7 @@ Public Class Stats
         Next
         mTA.CloseTable()
 
-        ValStat = New MyStat
+        ValStat = New Base.Variables.MyStat
 		ValStat.AddValue(Echantillon)
 		Echantillon.Clear()
 
