@@ -360,10 +360,10 @@ Partial Public Class CartesControl
 
         For i = 0 To mSymbolesButtonBandXml.Count - 1
 
+            ' Menu bands (XML) are shown as menus, and the Sample band is the button catalogue of
+            ' the toolbar editor; neither is drawn on the map.
             If mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML Then
+            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.Sample Then
 
                 mSymbolesButtonBandXml(i).Draw(g)
 

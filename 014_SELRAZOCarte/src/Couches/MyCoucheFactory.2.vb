@@ -901,19 +901,44 @@ Namespace Couches
 
         ''' <summary>
         ''' Writes the layer sorted by the variables ByVars under Path (a prefix without extension):
-        ''' the program's TriMSH script is filled with the layer's map, the destination and the sort
-        ''' keys and run through the map control, as PROC COUCHEMSH does.
+        ''' the data table is sorted keeping each row's former place (MyFichier.TriKeepOrder), the
+        ''' items are written to Path.msh in the new order and the sorted table beside them as
+        ''' Path.selrazo. PROC TRIMSH calls this, so the sort is done here, not through the TriMSH
+        ''' script, which runs PROC TRIMSH.
         ''' </summary>
         Public Sub TriMSH(ByVal Path As String, ByVal ByVars As String, ByVal TableSELRAZO As MyTable, ByVal IDIndex As Integer) Implements ICoucheMSH.TriMSH
-            Dim s As IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Selrazo.Carte.PGM.TriMSH.mat")
-            If s Is Nothing OrElse CarteControl Is Nothing Then Exit Sub
-            Dim sr As New IO.StreamReader(s)
-            Dim PRG As String = sr.ReadToEnd
-            sr.Close()
-            PRG = PRG.Replace("##SOURCE##", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FichierSourceMSH))
-            PRG = PRG.Replace("##TEMPMSH##", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Path & ".msh"))
-            PRG = PRG.Replace("##SORTBY##", ByVars)
-            CarteControl.onCompile(PRG, True, True)
+            If TableSELRAZO Is Nothing Then Exit Sub
+            Dim CC As CartesControl = CarteControl
+            If CC IsNot Nothing Then Base.MyFichier.SetHandle(CC)
+            Dim PathOut As String
+            Try
+                PathOut = Base.MyFichier.TriKeepOrder(TableSELRAZO.Fichier, ByVars, True)
+            Finally
+                If CC IsNot Nothing Then Base.MyFichier.RemoveHandle(CC)
+            End Try
+            Dim TaOut As New MyTable
+            TaOut.Fichier = Config.Fonctions.RenvoiFichier(PathOut)
+            Dim Fichier As String = TaOut.Fichier
+            Dim Bounds As MyRectangleF = Nothing
+            If Carte IsNot Nothing Then Bounds = Carte.OrigineBounds
+            Dim M As New Formats.MSH.MyMIGtoMSH
+            Select Case TypeParent
+                Case Fonctions.TypeDeParent.Carte
+                    M.SaveSansSELRAZO(Path, ToCartes, TaOut)
+                Case Fonctions.TypeDeParent.Point
+                    M.SaveSansSELRAZO(Path, CType(Me, MyVilles), Bounds, TaOut)
+                Case Fonctions.TypeDeParent.Polygone
+                    M.SaveSansSELRAZO(Path, CType(Me, MyPolygones), Bounds, TaOut)
+                Case Fonctions.TypeDeParent.Cercle
+                    M.SaveSansSELRAZO(Path, CType(Me, MyCercles), Bounds, TaOut)
+                Case Fonctions.TypeDeParent.Reseau
+                    M.SaveSansSELRAZO(Path, CType(Me, MyReseaux), Bounds, TaOut)
+                Case Fonctions.TypeDeParent.Flux
+                    M.SaveSansSELRAZO(Path, CType(Me, MyFlux), Bounds, TaOut)
+            End Select
+            ' The sorted table goes beside the written items; the sort's temporary table goes.
+            IO.File.Copy(Fichier, Path & ".selrazo", True)
+            IO.File.Delete(Fichier)
         End Sub
 
         ''' <summary>Légende des intervals associés à la couche</summary>

@@ -373,8 +373,9 @@ Partial Public Class GPSControl
     Public Sub DrawButtonBand(g As Graphics) Implements Selrazo.Utilities.Symboles.IBarreSymboleControl.DrawButtonBand
         Dim i As Integer
         For i = 0 To Me.mSymbolesButtonBandXml.Count - 1
-            ' Toolbar-type bands are skipped, and every other band draws itself.
-            If mSymbolesButtonBandXml(i).mType = MySymboleButtonBand.TypeBarres.XML Then Continue For
+            ' Toolbar-type bands and the Sample band (the toolbar editor's button catalogue) are
+            ' skipped, and every other band draws itself.
+            If mSymbolesButtonBandXml(i).mType = MySymboleButtonBand.TypeBarres.XML Or mSymbolesButtonBandXml(i).mType = MySymboleButtonBand.TypeBarres.Sample Then Continue For
             mSymbolesButtonBandXml(i).Draw(g)
         Next
     End Sub

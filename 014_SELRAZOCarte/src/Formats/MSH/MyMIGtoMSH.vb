@@ -1051,6 +1051,37 @@ Namespace Formats.MSH
             CloseFiles(False, False)
         End Sub
 
+        ''' <summary>
+        ''' The towns in the order of TaNewOrder (its _ORDER_ column gives each row's place in the
+        ''' layer's file, else the row number), one point record each, without a data table.
+        ''' </summary>
+        Public Sub SaveSansSELRAZO(ByVal Path As String, ByVal Vs As Carte.Couches.MyVilles, ByVal OrigineBounds As MyRectangleF, ByVal TaNewOrder As Selrazo.Data.MyTable)
+            Dim TaCartes As New Carte.Base.MyCartes
+            TaCartes.Back = Vs.Puce.mPuce.Back
+            Me.LargeurPoints = CShort(Vs.Puce.mPuce.Bounds.Width)
+            Me.HauteurPoints = CShort(Vs.Puce.mPuce.Bounds.Height)
+            Dim IndexVarOrder As Integer = TaNewOrder.VariablesAttributs.IndiceVariable("_ORDER_")
+            For I As Integer = 1 To TaNewOrder.N
+                Dim T() As String = TaNewOrder.RecupLigneTexte(I)
+                Dim Pos As Integer = I
+                If (IndexVarOrder > 0) Then Integer.TryParse(T(IndexVarOrder), Pos)
+                If (Pos > 0) Then
+                    Dim V As Carte.Couches.MyVille = Vs.ItemByPositionDansFichier(Pos)
+                    If V IsNot Nothing Then
+                        Dim Pol As New Carte.Base.MyCarte
+                        Pol.Identifiant = V.Identifiant
+                        Pol.mPts("0").AddPoint(V.GetPosition, False)
+                        TaCartes.Add(Pol, False)
+                    End If
+                End If
+            Next
+            TaNewOrder.CloseTable()
+            TaCartes.SetOrigineBounds()
+            Save(Path, TaCartes, ShapesEnum.Point, False)
+            TaCartes.Dispose()
+            CloseFiles(False, False)
+        End Sub
+
         Public Sub SaveSansSELRAZO(ByVal Path As String, ByVal Fs As Carte.Couches.MyFlux, ByVal OrigineBounds As MyRectangleF, ByVal TaNewOrder As Selrazo.Data.MyTable)
             Dim TaCartes As Carte.Base.MyCartes
             Dim IndexVarOrder As Integer
