@@ -360,10 +360,10 @@ Partial Public Class CartesControl
 
         For i = 0 To mSymbolesButtonBandXml.Count - 1
 
-            If mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreHorizontaleFin _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreVerticaleGauche _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.BarreVerticaleDroite _
-            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.Logo Then
+            ' Menu bands (XML) are shown as menus, and the Sample band is the button catalogue of
+            ' the toolbar editor; neither is drawn on the map.
+            If mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.XML _
+            And mSymbolesButtonBandXml(i).mType <> MySymboleButtonBand.TypeBarres.Sample Then
 
                 mSymbolesButtonBandXml(i).Draw(g)
 
@@ -457,7 +457,7 @@ Partial Public Class CartesControl
 
                 ' The 10x10 marker is drawn after the disc so it stays on top.
                 Dim RectPuce As Rectangle = New Rectangle(r.X - 5, r.Y - 5, 10, 10)
-                Dim Puce As New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
+                Dim Puce As New Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
                 Puce.DrawPuce(g, RectPuce)
 
             Next
@@ -532,7 +532,7 @@ Partial Public Class CartesControl
             pCentre2.DashPattern = DashIntervals
             ' Timer counts seconds. On even seconds the white dashes shift by 2, half of the 4+4
             ' pattern, so the outline alternates between two phases across repaints.
-            Dim t As Integer = CInt(Math.Floor(Timer))
+            Dim t As Integer = CInt(Math.Floor(DateAndTime.Timer))
             If t / 2 = Int(t / 2) Then
                 pCentre2.DashOffset = 2
             End If
@@ -663,7 +663,7 @@ Partial Public Class CartesControl
                     it.ToReseau.Draw(g, Back.Bord)
                 Case Fonctions.TypeDeParent.Point
 
-                    Dim mPuce As MyPuce = New MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
+                    Dim mPuce As Utilities.Dessin.MyPuce = New Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.SurvolPuce)
 
                     ' The marker bounds are scaled by the same ratio so the marker keeps its
                     ' screen size under the map transform.

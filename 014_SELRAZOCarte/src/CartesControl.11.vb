@@ -80,7 +80,7 @@ Partial Public Class CartesControl
                 Next
             Case Fonctions.TypeDeParent.Point
                 Dim v As MyVille
-                Dim ir As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+                Dim ir As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
                 MyScaleF = mCarte.GetTransformRapportTrait
                 ' The selection chip is scaled by the same ratio; CInt rounds, so an 8-pixel
                 ' side at 0.5 becomes 4.
@@ -143,10 +143,10 @@ Partial Public Class CartesControl
             Case Fonctions.TypeDeParent.Flux
                 Dim f As New MyFleche(False)
                 f.Interieur.IsBack = True
-                f.Interieur.Color1 = Color.Red
-                f.Interieur.Color2 = Color.Yellow
+                f.Interieur.Col1 = Color.Red
+                f.Interieur.Col2 = Color.Yellow
                 f.Interieur.Opacite = 50
-                f.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.YElliptique
+                f.Interieur.BackDegrade = Selrazo.Config.IInterieur.TypeDegrade.Radial
 
                 MyScaleF = mCarte.GetTransformRapportTrait
                 ' The highlight arrow is 6 units times the stroke ratio, so 12 at a ratio of
@@ -318,7 +318,7 @@ Partial Public Class CartesControl
     End Sub
 
     Private Sub DrawSelectedChemin(ByVal g As Graphics)
-        Dim pi As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+        Dim pi As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
         ' mSelPointsChemin holds screen coordinates and must not be Nothing; n points give n -
         ' 1 orange segments.
         If mSelPointsChemin.Count > 0 Then
@@ -344,7 +344,7 @@ Partial Public Class CartesControl
         Dim r2 As PointF
         Dim r3 As PointF
         Dim rinter As Rectangle
-        Dim pi As New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+        Dim pi As New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
 
         ' mSelPoints holds real coordinates, converted to screen for each chip and for the
         ' segment back to the previous point.
@@ -352,7 +352,7 @@ Partial Public Class CartesControl
             For i = 0 To mSelPoints.Count - 1
                 r = mCarte.GetPTPBoxFromReelCoordonnees(mSelPoints(i))
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)
-                pi.Back.Interieur.Color1 = Color.Blue
+                pi.Back.Interieur.Col1 = Color.Blue
                 pi.Back.Interieur.DrawDisque(g, r1)
                 pi.Back.Bord.DrawDisque(g, r1)
                 If i > 0 Then
@@ -369,14 +369,14 @@ Partial Public Class CartesControl
             rinter = New Rectangle(CInt(r3.X - 5), CInt(r3.Y - 5), 10, 10)
             ' The shared chip is turned green only after the blue points, so the two colours
             ' never mix.
-            pi.Back.Interieur.Color1 = Color.Green
+            pi.Back.Interieur.Col1 = Color.Green
             pi.Back.Interieur.DrawDisque(g, rinter)
             pi.Back.Bord.DrawDisque(g, rinter)
         End If
 
         If mDecoupePath1 IsNot Nothing Then
             Dim _mi As Integer
-            Dim br As New SolidBrush(MyColor.OpacityColor(Color.OrangeRed, 50))
+            Dim br As New SolidBrush(Base.MyColor.OpacityColor(Color.OrangeRed, 50))
             ' PathPoints returns a copy of the path's points, so converting them to screen
             ' coordinates in place leaves mDecoupePath1 itself in real coordinates.
             Dim pts As PointF() = mDecoupePath1.PathPoints
@@ -391,7 +391,7 @@ Partial Public Class CartesControl
         End If
         If mDecoupePath2 IsNot Nothing Then
             Dim _mi As Integer
-            Dim br As New SolidBrush(MyColor.OpacityColor(Color.Blue, 50))
+            Dim br As New SolidBrush(Base.MyColor.OpacityColor(Color.Blue, 50))
             ' As above, only the copy of mDecoupePath2's points is converted; the stored path
             ' keeps its real coordinates.
             Dim pts As PointF() = mDecoupePath2.PathPoints
@@ -408,13 +408,13 @@ Partial Public Class CartesControl
     Private Sub DrawSommets(ByVal g As Graphics)
         Dim r As PointF
         Dim i As Integer
-        Dim pi As MyPuce
+        Dim pi As Utilities.Dessin.MyPuce
         Dim r1 As Rectangle
 
         ' mSelSommets and mSelSommetsDest must not be Nothing and hold boxed PointF in screen
         ' coordinates; any other item type makes CType throw.
         If mSelSommets.Count > 0 Then
-            pi = New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+            pi = New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
             For i = 0 To mSelSommets.Count - 1
                 r = CType(mSelSommets.Item(i), PointF)
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)
@@ -424,7 +424,7 @@ Partial Public Class CartesControl
         End If
 
         If mSelSommetsDest.Count > 0 Then
-            pi = New MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
+            pi = New Utilities.Dessin.MyPuce(Selrazo.Config.Déclarations.CONFIG.CARTE.SelectionPuce)
             For i = 0 To mSelSommetsDest.Count - 1
                 r = CType(mSelSommetsDest.Item(i), PointF)
                 r1 = New Rectangle(CInt(r.X - 4), CInt(r.Y - 4), 8, 8)
@@ -559,6 +559,19 @@ Partial Public Class CartesControl
         Me.DrawCoin(g, RectFromCoin(llc, 3), Color.Blue)
         Me.DrawCoin(g, RectFromCoin(lrc, 3), Color.Blue)
         Me.DrawCoin(g, RectFromCoin(mc, 3), Color.Blue)
+    End Sub
+
+    'Creer un Groupe de Zones Filtré
+    ''' <summary>
+    ''' Opens the window that puts the zones matching a filter in a group.
+    ''' </summary>
+    Public Sub CreerGroupeZonesFiltre()
+        If mCarte Is Nothing Then
+            Config.Déclarations.LANGMESSAGES.GetAvertissement("Carte.64")
+            Exit Sub
+        End If
+        Dim GF As New Formes.Duplication.GroupeFiltre(mCarte)
+        GF.ShowDialog()
     End Sub
 
 End Class

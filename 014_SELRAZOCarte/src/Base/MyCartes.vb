@@ -4,6 +4,8 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports Selrazo.Carte.Couches.Traces
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalque = Selrazo.Carte.Base.Divers.MyBMPCalque
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 Imports Selrazo.Carte.Base
 Imports Selrazo.Carte.Couches
 Imports Selrazo.Carte.Couches.Geo
@@ -55,8 +57,43 @@ Partial Public Class MyCartes
     Public mIsUndoRedoPossible As Boolean
     Private mIsAsync As Boolean
 
-    Public mIsochrone As Couches.Isochrones.MyIsochrone
+    Public mIsochrone As Couches.Isochrones.MyIsochrones
     Public mImages As Couches.Images.MyImages
+
+    <NonSerialisable()> Public ListeBMP As MyBMPCalques
+    <NonSerialisable()> Public BMPFinal As MyBMPCalque
+    Public mEtiquettes As Couches.MyEtiquettes
+    Public mObjets As Couches.Objets.MyGroupesObjets
+    Public mIcones As Couches.Icones.MyIcones
+    Public mFiches As List(Of MyFiche)
+    Public onFiche As MyFiche
+    Public mDem As Formats.Externes.MyDEM
+    Public mMeridiens As MyMeridiens
+    Public mParalleles As MyParalleles
+    Public mGlobe As MyGlobe
+    Public mCarte3D As Couches.Carte3D.MyCarte3D
+    Public mCarroyage As Discretisation.MyCarroyage
+    Public mTransform As Transformations.MyTransforms
+
+    Public LabelValeur As String
+    Public LibelleCarte As String
+    Public IDCarte As String
+    Public NiveauCarte As Fonctions.NiveauCarte
+    Public NiveauDetail As Fonctions.NiveauCarte
+    Public IsBandeauIGN As Boolean
+    Public TexteBandeauIGN As String
+    Public PoliceBandeauIGN As Font
+    Public CouleurBandeauIGN As Color
+    Public OrientationBandeau As Fonctions.Orientation
+
+    <NonSerialisable()> Public iAccel As Integer
+    <NonSerialisable()> Public IsLock As Boolean
+    Public mIsComplet As Boolean
+    Public mIsEvaluation As Boolean
+    Public mIsExpire As Boolean
+    Public IsReflected As Integer
+    Public IsTreeQuadLoading As Boolean
+    Private mLockTreeQuadAsync As Boolean
 
 #End Region
 
@@ -64,6 +101,58 @@ Partial Public Class MyCartes
 
     Public Sub New()
         Me.New(True)
+    End Sub
+
+    ''' <summary>
+    ''' Creates the map's furniture and layer lists. With Init False (a clone in the making) the
+    ''' layer list gets no default layers and no handlers: the caller copies its own or calls
+    ''' InitialiseCalques(True).
+    ''' </summary>
+    Public Sub New(ByVal Init As Boolean)
+        MyBase.New()
+        mListeCouches = New MyListeCouches
+        mListeCouches.SetParentCarte(Me)
+        mFileIDs = New SELRAZO.Config.Index.MyRowIDArray
+        mBackGround = New MyCadreBackground
+        mBackGround.Oc = Me
+        mRasters = New MyGroupesRasters
+        mRasters.SetParentCarte(Me)
+        mOpenRaster = New MyOpenRaster
+        mOpenRaster.SetParentCarte(Me)
+        mDockManager = New MyDockManager
+        mDockManager.oC = Me
+        mEchelle = New MyEchelle
+        mEchelle.oC = Me
+        mFlecheNord = New MyFlecheNord
+        mFlecheNord.oC = Me
+        mTableaux = New MyTableaux
+        mTitre2 = New MyTitre2s
+        mEncart = New MyEncarts
+        mEncart.SetParentCarte(Me)
+        mTracesGPS = New MyTracesGPS
+        mGraphiques = New Couches.Graphiques.MyGraphiques
+        mIsochrone = New Couches.Isochrones.MyIsochrones
+        mImages = New Couches.Images.MyImages
+        mEtiquettes = New Couches.MyEtiquettes
+        mObjets = New Couches.Objets.MyGroupesObjets
+        mIcones = New Couches.Icones.MyIcones
+        mFiches = New List(Of MyFiche)
+        onFiche = New MyFiche
+        mMeridiens = New MyMeridiens
+        mParalleles = New MyParalleles
+        mGlobe = New MyGlobe
+        mCarte3D = New Couches.Carte3D.MyCarte3D
+        mCarroyage = New Discretisation.MyCarroyage
+        mTransform = New Transformations.MyTransforms
+        mTracesGPS.SetParentCarte(Me, False, False)
+        mZoomFactor = 1
+        BMPFinal = New MyBMPCalque
+        PoliceBandeauIGN = New Font("Arial", 8)
+        CouleurBandeauIGN = Color.Black
+        IsReflected = 1
+        ListeBMP = New MyBMPCalques
+        ListeBMP.SetParent(Me)
+        If Init Then InitialiseCalques(True)
     End Sub
 
     ''' <summary>
@@ -100,7 +189,7 @@ Partial Public Class MyCartes
     ''' matches the encoding declared in the header GetXML adds.
     ''' </summary>
     Public Sub SaveXML(ByVal Path As String) Implements Selrazo.Carte.Base.Divers.ICarte.SaveXML
-        Path = Fonctions.RenvoiFichier(Path, "", False)
+        Path = Config.Fonctions.RenvoiFichier(Path, "", False)
         Dim Fso As New FileStream(Path, FileMode.Create)
         Dim Sw As New StreamWriter(Fso)
         Sw.Write(Me.GetXML(True, 0))
@@ -183,7 +272,7 @@ Partial Public Class MyCartes
     ''' Root is prefixed to "/Carte". An empty Root selects the document element, and each matching
     ''' Carte is applied in turn.
     ''' </summary>
-    Public Sub SetXML(ByVal xPathDoc As XPathDocument, ByVal Root As String)
+    Public Overloads Sub SetXML(ByVal xPathDoc As XPathDocument, ByVal Root As String)
         Dim xNav As XPathNavigator
         Dim xPathIterator As XPathNodeIterator
 
@@ -195,7 +284,7 @@ Partial Public Class MyCartes
         Loop
     End Sub
 
-    Public Sub SetXMLStyle(ByVal xPathDoc As XPathDocument, ByVal Root As String)
+    Public Overloads Sub SetXMLStyle(ByVal xPathDoc As XPathDocument, ByVal Root As String)
         Dim xNav As XPathNavigator
         Dim xPathIterator As XPathNodeIterator
 
@@ -206,6 +295,110 @@ Partial Public Class MyCartes
             Me.SetXMLStyle(xPathIterator)
         Loop
     End Sub
+
+    ''' <summary>
+    ''' Reads one Carte element as GetXML writes it: size, bounds, background, projection, drawing
+    ''' frame, the zones' own layer (its Couche element), the layer list, the furniture and the
+    ''' cards. Legends and layer bitmaps are read by SetOpenXML.
+    ''' </summary>
+    Public Overrides Sub SetXML(ByVal It As XPathNodeIterator)
+        Dim I As XPathNodeIterator
+        I = It.Current.Select("Width")
+        If I.MoveNext Then mWidth = Integer.Parse(I.Current.Value)
+        I = It.Current.Select("Height")
+        If I.MoveNext Then mHeight = Integer.Parse(I.Current.Value)
+        OrigineBounds = GetXMLRectangle(It, "OrigineBounds")
+        Bounds = GetXMLRectangle(It, "Bounds")
+        I = It.Current.Select("ArrierePlan")
+        If I.MoveNext Then mBackGround.SetXML(I)
+        I = It.Current.Select("Projection")
+        If I.MoveNext Then
+            Dim P As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(Integer.Parse(I.Current.SelectSingleNode("ProjID").Value))
+            If P IsNot Nothing Then
+                P = CType(P.Clone, IProjection)
+                P.TypeCoord = CType([Enum].Parse(GetType(IProjection.TypeCoordonnees), I.Current.SelectSingleNode("Coordonnees").Value), IProjection.TypeCoordonnees)
+                P.Unite = CType([Enum].Parse(GetType(IProjection.UniteLongueur), I.Current.SelectSingleNode("Unite").Value), IProjection.UniteLongueur)
+                P.AngleUnite = CType([Enum].Parse(GetType(IProjection.UniteAngle), I.Current.SelectSingleNode("Angle").Value), IProjection.UniteAngle)
+                mProjection = P
+            End If
+        End If
+        I = It.Current.Select("CadreX")
+        If I.MoveNext Then
+            mCadreDessin = New Rectangle(I.Current.ValueAsInt, It.Current.SelectSingleNode("CadreY").ValueAsInt, It.Current.SelectSingleNode("CadreWidth").ValueAsInt, It.Current.SelectSingleNode("CadreHeight").ValueAsInt)
+        End If
+        I = It.Current.Select("Couche")
+        If I.MoveNext Then MyBase.SetXML(I)
+        mListeCouches.Clear()
+        I = It.Current.Select("Couches")
+        If I.MoveNext Then mListeCouches.SetXML(I)
+        mTracesGPS.SetParentCarte(Me, False, False)
+        mTracesGPS.SetXML(It)
+        mTitre2.Clear()
+        I = It.Current.Select("Titres")
+        If I.MoveNext Then mTitre2.SetXML(I)
+        I = It.Current.Select("Graphiques")
+        If I.MoveNext Then mGraphiques.SetXML(I)
+        mTableaux.Clear()
+        I = It.Current.Select("Tableaux")
+        If I.MoveNext Then mTableaux.SetXML(I)
+        mEncart.SetParentCarte(Me)
+        I = It.Current.Select("Encarts")
+        If I.MoveNext Then mEncart.SetXML(I)
+        I = It.Current.Select("Images")
+        If I.MoveNext Then mImages.SetXML(I)
+        mIsochrone.SetParentCarte(Me)
+        I = It.Current.Select("Isochrones")
+        If I.MoveNext Then mIsochrone.SetXML(I)
+        I = It.Current.Select("OpenRasters")
+        If I.MoveNext Then mOpenRaster.SetXML(I)
+        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXML(It)
+        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXML(It)
+        I = It.Current.Select("Fiche")
+        If I.MoveNext Then onFiche.SetXML(I)
+        mFiches.Clear()
+        I = It.Current.Select("Fiches/Fiche")
+        While I.MoveNext
+            Dim F As New MyFiche
+            F.SetXML(I)
+            AddFiche(F, False)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Applies the style part of a Carte element: the layers' and furniture's looks; geometry,
+    ''' data and projection stay as they are.
+    ''' </summary>
+    Public Overloads Sub SetXMLStyle(ByVal It As XPathNodeIterator)
+        Dim I As XPathNodeIterator
+        I = It.Current.Select("ArrierePlan")
+        If I.MoveNext Then mBackGround.SetXML(I)
+        I = It.Current.Select("Couche")
+        If I.MoveNext Then MyBase.SetXMLStyle(I)
+        I = It.Current.Select("Couches")
+        If I.MoveNext Then mListeCouches.SetXMLStyle(I)
+        I = It.Current.Select("Titres")
+        If I.MoveNext Then mTitre2.SetXMLStyle(I)
+        I = It.Current.Select("Tableaux")
+        If I.MoveNext Then mTableaux.SetXMLStyle(I)
+        I = It.Current.Select("Encarts")
+        If I.MoveNext Then mEncart.SetXMLStyle(I)
+        I = It.Current.Select("Images")
+        If I.MoveNext Then mImages.SetXMLStyle(I)
+        I = It.Current.Select("Isochrones")
+        If I.MoveNext Then mIsochrone.SetXMLStyle(I)
+        I = It.Current.Select("OpenRasters")
+        If I.MoveNext Then mOpenRaster.SetXMLStyle(I)
+        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXMLStyle(It)
+        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXMLStyle(It)
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle GetXML writes as Name & "X", "Y", "Width" and "Height" (current culture).
+    ''' </summary>
+    Private Shared Function GetXMLRectangle(ByVal It As XPathNodeIterator, ByVal Name As String) As MyRectangleF
+        Return New MyRectangleF(Double.Parse(It.Current.SelectSingleNode(Name & "X").Value), Double.Parse(It.Current.SelectSingleNode(Name & "Y").Value),
+                                Double.Parse(It.Current.SelectSingleNode(Name & "Width").Value), Double.Parse(It.Current.SelectSingleNode(Name & "Height").Value))
+    End Function
 
     ''' <summary>
     ''' niveau is the indent depth. Each child element is written one level deeper than Carte.
@@ -557,8 +750,8 @@ Partial Public Class MyCartes
 
 #Region "MSH"
 
-    Public Sub AddMSH(ByVal Lig As MyCoucheItemFactory, ByVal TestSuppression As Boolean, ByVal SetProp As Boolean)
-
+    Public Shadows Sub AddMSH(ByVal Lig As MyCoucheItemFactory, ByVal TestSuppression As Boolean, ByVal SetProp As Boolean)
+        MyBase.AddMSH(Lig, TestSuppression, SetProp)
     End Sub
 
 
@@ -671,7 +864,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property TraceGPS() As MyTracesGPS
+    Public Property TraceGPS() As MyTracesGPS Implements ICarte.TraceGPS
         Get
             Return Me.mTracesGPS
         End Get

@@ -146,10 +146,10 @@ Namespace Base
         End Function
 
         Public Shared Function IsLimitrofPoints(ByVal Pts1 As MyPoint, ByVal Pts2 As MyPoint) As Boolean
-            Dim M As MySegments
-            M.Add(Pts1.mOp, "A", False)
-            M.Add(Pts2.mOp, "B", True)
-            Return M.HasLimitrof
+            Dim A As New Parseur.GeoProjections.MySegments, B As New Parseur.GeoProjections.MySegments
+            A.Add(Pts1.mOp, "A")
+            B.Add(Pts2.mOp, "B")
+            Return A.GetNbConnexion(B) > 0
         End Function
 
         ''' <summary>
@@ -840,7 +840,7 @@ Namespace Base
             If Cs.Projection IsNot Nothing Then
                 Dist = Distance(Pt1, Pt2)
                 Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(Dist, Dist), Cs.Projection.Unite)
-                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.Kilomètres)
+                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.KILOMETRES)
                 Dist = Pt.X
             End If
             ' With Vitesse in kilometres per hour this yields minutes: 30 km at 60 gives 30. A

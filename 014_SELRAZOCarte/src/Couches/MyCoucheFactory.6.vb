@@ -53,7 +53,7 @@ Partial Public MustInherit Class MyCoucheFactory
     End Sub
 
 
-    Private mOpacite As Integer
+    Protected mOpacite As Integer
 
     ''' <summary>
     ''' Setting propagates the value to each base-layer bitmap present in Carte.ListeBMP. Missing
@@ -119,7 +119,7 @@ Partial Public MustInherit Class MyCoucheFactory
 #Region "variables"
 
     'La couche est elle visible ou non ?
-    Private mIsCoucheVisible As Boolean
+    Friend mIsCoucheVisible As Boolean
 
 #End Region
 

@@ -42,6 +42,7 @@ Public Class MyEtiquette
     Public mIsFusionFond As Boolean = False
 
     Public mParentObjet As Selrazo.Carte.Base.Divers.IEtiquettable
+    Private oC As SELRAZO.Carte.Base.MyCartes
 
     Sub SetXML(ByVal It As XPathNodeIterator)
 
@@ -476,7 +477,7 @@ Public Class MyEtiquette
     End Function
     Public Function SetOpacite() As Boolean Implements IEtiquettes.SetOpacite
         Dim D As New Selrazo.Carte.Formes.Proprietes.SetOpacite(Me)
-        If D.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If D.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' The value goes through the Opacite property so that the cached bitmap is updated as
             ' well.
             Opacite = D.Opacite.Value
@@ -556,7 +557,7 @@ Public Class MyEtiquette
         Dim D As New Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesProprietes(Me, Vars)
         ' The dialog edits D.mEtiquette, and its settings are copied back only on OK. The position
         ' is applied only if the dialog reports that it changed.
-        If D.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If D.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             GetProprietesFromSansTexte(CType(D.mEtiquette, MyEtiquette))
             If D.HasPositionChanged Then PositionRelative = D.Position
             D.Close()
@@ -633,7 +634,7 @@ Public Class MyEtiquette
             Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
             Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
             mT.SetBoundsFusion(New Rectangle(x + PositionRelative.X + rMax.X, y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
             ' The translation is applied between Save and Restore so that it does not leak into
@@ -757,7 +758,7 @@ Public Class MyEtiquette
         Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
         Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-        mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+        mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
         mT.SetBoundsFusion(New Rectangle(x + PositionRelative.X + rMax.X, y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
         Dim R As RectangleF = New RectangleF(-Max.Width / 2, -Max.Height / 2, Max.Width, Max.Height)
@@ -871,7 +872,7 @@ Public Class MyEtiquette
             Dim SizeMaxMax As Integer = Math.Max(Max.Width, Max.Height)
             Dim rSMax As New Rectangle(-SizeMaxMax / 2, -SizeMaxMax / 2, SizeMaxMax, SizeMaxMax)
 
-            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.DansBoiteCentre
+            mT.mPosText = Selrazo.Utilities.Dessin.MyTexte.TypePositionTexte.Fusion
             mT.SetBoundsFusion(New Rectangle(PositionTemporaire.X + PositionRelative.X + rMax.X, PositionTemporaire.Y + PositionRelative.Y + rMax.Y, rMax.Width, rMax.Height))
 
             Dim GS As Drawing2D.GraphicsState = g.Save

@@ -692,8 +692,8 @@ Namespace Legendes
         ''' Orientation and Tri read by the tests below. Positions are copied only for Libre, and
         ''' ranks only when sorting by rank or variable.
         ''' </summary>
-        Public Function SetProprietes() As Boolean
-            Dim F As New Selrazo.Carte.Formes.Proprietes.LegendesProprietes(Nothing, Me)
+        Public Function SetProprietes(Optional ByVal Inter As Base.Discretisation.MyIntervals = Nothing) As Boolean
+            Dim F As New Selrazo.Carte.Formes.Proprietes.LegendesProprietes(Inter, Me)
             If F.ShowDialog = DialogResult.OK Then
                 GetProprietesFromObjets(F.mLegend)
 
@@ -1027,7 +1027,8 @@ Namespace Legendes
 
             'Titre
             Titre.mTexte.MacroTexte = GetTexteGlobal()
-            Titre.mTexte.GetSize(g)
+            Titre.mTexte.Texte = Titre.mTexte.GetTexte(Titre.mTexte.MacroTexte)
+            Titre.S = Titre.mTexte.GetSize(g)
             X = 0
             Y = 0
             If Titre.mTitrePos = MyTitreLegend.TitrePosition.InHaut Then
@@ -1346,6 +1347,35 @@ Namespace Legendes
         End Property
 #End Region
 
+        ''' <summary>
+        ''' Puts the legend's top-left corner at P (the position its entries are drawn from).
+        ''' </summary>
+        Public Sub SetPosition(ByVal P As Point)
+            mLeg.mPosition = P
+        End Sub
+
+        ''' <summary>
+        ''' Scales the legend's texts, bullets and margins by R (the title, the legend style and each
+        ''' entry), as the map does for its placed objects when its scale changes.
+        ''' </summary>
+        Public Sub ChangeRapportObjects(ByVal R As Double)
+            If Titre IsNot Nothing AndAlso Titre.mTexte IsNot Nothing Then Titre.mTexte.ChangeRapportObjects(R)
+            ChangeRapportLegende(mLeg, R)
+            For i As Integer = 0 To Count - 1
+                Dim Lg As MyLegend = Item(i)
+                If Lg IsNot Nothing Then ChangeRapportLegende(Lg.mLeg, R)
+            Next
+        End Sub
+
+        Private Shared Sub ChangeRapportLegende(ByVal L As Selrazo.Graph.MyLegend, ByVal R As Double)
+            If L Is Nothing Then Exit Sub
+            If L.mT IsNot Nothing Then L.mT.ChangeRapportObjects(R)
+            L.mSizePuce = New Size(CInt(L.mSizePuce.Width * R), CInt(L.mSizePuce.Height * R))
+            L.mEspacePuce = CShort(L.mEspacePuce * R)
+            L.mMargeHautBas = New Point(CInt(L.mMargeHautBas.X * R), CInt(L.mMargeHautBas.Y * R))
+            L.mMargeGaucheDroite = New Point(CInt(L.mMargeGaucheDroite.X * R), CInt(L.mMargeGaucheDroite.Y * R))
+        End Sub
+
         Public Function IsOnObject(ByVal x As Integer, ByVal y As Integer) As Boolean
             If IsMasquer = True Then Return False
             Return GetBounds.Contains(x, y)
@@ -1375,6 +1405,64 @@ Namespace Legendes
             Next
             Return Nothing
         End Function
+
+        ''' <summary>
+        ''' Sets Size from the entries as Draw lays them out. The width is one column: the room of
+        ''' a vertical title, the symbol and the widest entry text (Draw steps the columns of the
+        ''' horizontal and multi-line layouts by it). The height is the room of a title above and
+        ''' one row of symbol and text per line; the continuous layouts take their gradient length.
+        ''' The automatic legend's height is one row.
+        ''' </summary>
+        Public Sub SetBounds()
+            Dim lW As Integer = mLeg.mSizePuce.Width
+            Dim lH As Integer = mLeg.mSizePuce.Height
+            Dim lE As Integer = mLeg.mEspacePuce
+            Dim X As Integer = 0
+            Dim Y As Integer = 0
+            If Titre.mTitrePos = MyTitreLegend.TitrePosition.InHaut Then
+                Y = CInt(Titre.S.Height + 10)
+            ElseIf Titre.mTitrePos = MyTitreLegend.TitrePosition.OnHaut Then
+                Y = CInt(Titre.S.Height / 2 + 5)
+            ElseIf Titre.mTitrePos = MyTitreLegend.TitrePosition.InVerticalGauche Then
+                X = CInt(Titre.S.Height + 5)
+            End If
+            Dim Tw, Th As Single
+            Using B As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(B)
+                For I As Integer = 0 To Count - 1
+                    Dim S As SizeF = Item(I).MeSureString(g, I = 0, I = Count - 1)
+                    Tw = Math.Max(Tw, S.Width)
+                    Th = Math.Max(Th, S.Height)
+                Next
+            End Using
+            Dim Ligne As Integer = CInt(Math.Max(lH + lE, Th))
+            Dim Largeur As Integer = CInt(X + 10 + lW + Tw)
+            Dim Hauteur As Integer
+            Select Case Orientation
+                Case TypeOrientationLegende.Horizontale
+                    Hauteur = Ligne
+                Case TypeOrientationLegende.DeuxLignes To TypeOrientationLegende.SixLignes
+                    Hauteur = Math.Min(Count, CInt(Orientation)) * Ligne
+                Case TypeOrientationLegende.ContinueHorizontale
+                    Largeur = HauteurDegrade
+                    Hauteur = CInt(lH + Th)
+                Case TypeOrientationLegende.ContinueVerticale
+                    Hauteur = HauteurDegrade + lH
+                Case TypeOrientationLegende.Libre
+                    For I As Integer = 0 To Count - 1
+                        Largeur = Math.Max(Largeur, CInt(Item(I).PositionRelative.X + 10 + lW + Tw))
+                        Hauteur = Math.Max(Hauteur, Item(I).PositionRelative.Y + Ligne)
+                    Next
+                Case Else
+                    Hauteur = Count * Ligne
+            End Select
+            Largeur = Math.Max(Largeur, CInt(Titre.S.Width) + 10)
+            ' The automatic legend steps its rows by Size.Height.
+            If mIsLegendAuto Then
+                Size = New Size(Largeur, Ligne)
+            Else
+                Size = New Size(Largeur, Y + Hauteur + lE)
+            End If
+        End Sub
 
         ''' <summary>
         ''' SetBounds runs first so Size matches the current entries.

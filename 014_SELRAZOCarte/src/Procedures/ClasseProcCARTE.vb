@@ -584,7 +584,7 @@ Namespace Procedures
                     If GC.TableSELRAZO IsNot Nothing Then
                         Dim Vs As Parseur.MyVariables = GC.TableSELRAZO.VariablesAttributs
                         If Vs.VariableExiste(v1.ToUpper) Then
-                            If MyFichier.IsIDVar(GC.TableSELRAZO.Fichier, Vs.IndiceVariable(v1.ToUpper)) Then
+                            If Base.MyFichier.IsIDVar(GC.TableSELRAZO.Fichier, Vs.IndiceVariable(v1.ToUpper)) Then
                                 GC.SetIDVar(v1)
                             Else
                                 Throw New MyErreurException("La variable " & v1 & " ne peut pas être définie comme identifiant car elle possède des doublons", Op)
@@ -628,7 +628,7 @@ Namespace Procedures
             ' The join key is looked up in upper case. The key must be unique in the joined table,
             ' otherwise the run stops.
             If Table.VariablesAttributs.VariableExiste(ID.ToUpper) Then
-                If MyFichier.IsIDVar(tableFic, Table.VariablesAttributs.IndiceVariable(ID.ToUpper)) Then
+                If Base.MyFichier.IsIDVar(tableFic, Table.VariablesAttributs.IndiceVariable(ID.ToUpper)) Then
                     ' The map is selected in the panel before the join. The join target itself
                     ' still comes from CARTE, POLYGONE and the other target arguments.
                     mCC.SetPanelObjet(Fonctions.TypeDeParent.Carte, "")
@@ -666,9 +666,9 @@ Namespace Procedures
             Dim TA As New MyTable
             TA.Fichier = Table
 
-            MyFichier.SetHandle(mCC)
-            MyFichier.JointureGaucheID(GC, TA, VarOrigineNom, ID, True)
-            MyFichier.RemoveHandle(mCC)
+            Base.MyFichier.SetHandle(mCC)
+            Base.MyFichier.JointureGaucheID(GC, TA, VarOrigineNom, ID, True)
+            Base.MyFichier.RemoveHandle(mCC)
             GC.TableSELRAZO.Fichier = GC.TableSELRAZO.Fichier
             GC.Variables.Dispose()
             GC.Variables.AddImport(GC.TableSELRAZO.VariablesAttributs)
@@ -1273,9 +1273,9 @@ Namespace Procedures
 
                     V = vars.Variable(varNom)
 
-                    V.mBack.Interieur.Color1 = Op.Args("COLOR").GetColor(Color.Navy)
+                    V.mBack.Interieur.Col1 = Op.Args("COLOR").GetColor(Color.Navy)
                     V.mBack.Bord.Color1 = Op.Args("BORDERCOLOR").GetColor(Color.Black)
-                    V.mBack.Interieur.Color2 = Op.Args("HATCHCOLOR").GetColor(Color.Black)
+                    V.mBack.Interieur.Col2 = Op.Args("HATCHCOLOR").GetColor(Color.Black)
                     V.mBack.Interieur.TypeHachure = Op.Args("STYLEHACHURE").GetStyleHachure(Drawing2D.HatchStyle.BackwardDiagonal)
                     V.HauteurMax = Op.Args("HAUTEURMAX").GetInteger(500) / 10000 'diviser par 10000 pour contrer multiplication
                     V.LargeurMax = Op.Args("LARGEURMAX").GetInteger(500) / 10000 'diviser par 10000 pour contrer multiplication
@@ -1396,6 +1396,25 @@ Namespace Procedures
                     onInfoLogATTENTION("Mauvaise valeurs pour les arguments de l'option LEGENDEDIAGRAMMES, " & vbCrLf & "ATTENTION:" & vbTab & ex.Message)
                 End Try
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Sets the class legend of the target, chosen as for LEGENDEDIAGRAMMES, with the arguments
+        ''' of the LEGENDE option of PROC COUCHEMSH.
+        ''' </summary>
+        Private Sub GestionLEGENDE(Op As MyOption)
+            If mCC.mCarte Is Nothing Then
+                Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas définir de légende.", Op)
+            End If
+            Dim IA As MyCoucheFactory = mCC.mCarte
+            For Each Cle As String In {"POLYGONE", "RESEAU", "POINT"}
+                If Op.Args(Cle).IsInit Then
+                    IA = mCC.mCarte.mListeCouches(Op.Args(Cle).GetString())
+                    If IA Is Nothing Then Throw New MyAttentionException("La couche " & Op.Args(Cle).GetString() & " n'existe pas.", Op)
+                    Exit For
+                End If
+            Next
+            ClasseProcCOUCHEMSH.SetLegendeFromOption(IA.Intervals.mLegends, Op)
         End Sub
 
         Private Sub GestionPOINTS(Op As MyOption)
@@ -1520,8 +1539,8 @@ Namespace Procedures
                     End If
 
                     ' Each style argument that is not given keeps the layer's current value.
-                    coucheFlux.Back.Interieur.Color1 = Op.Args("COLOR").GetColor(coucheFlux.Back.Interieur.Color1)
-                    coucheFlux.Back.Interieur.Color2 = Op.Args("BORDERCOLOR").GetColor(coucheFlux.Back.Interieur.Color2)
+                    coucheFlux.Back.Interieur.Col1 = Op.Args("COLOR").GetColor(coucheFlux.Back.Interieur.Col1)
+                    coucheFlux.Back.Interieur.Col2 = Op.Args("BORDERCOLOR").GetColor(coucheFlux.Back.Interieur.Col2)
                     coucheFlux.Back.Interieur.Opacite = Op.Args("OPACITE").GetInteger(coucheFlux.Back.Interieur.Opacite)
                     coucheFlux.Back.Bord.DWidth1 = Op.Args("LARGEURMAX").GetInteger(coucheFlux.Back.Bord.DWidth1)
                     coucheFlux.Back.Bord.DWidth2 = Op.Args("LARGEURMIN").GetInteger(coucheFlux.Back.Bord.DWidth2)
@@ -1590,7 +1609,7 @@ Namespace Procedures
                         ' An ID that is not in the projection list stops the run. NOTRANSFORM
                         ' turns off the transform flag passed to MyProjette.Projection.
                         idProj = Op.Args("ID").GetInteger(-1)
-                        If Declarations.Projections.ProjByID(idProj) IsNot Nothing Then
+                        If Parseur.GeoProjections.Declarations.Projections.ProjByID(idProj) IsNot Nothing Then
                             MyProjette.Projection(mCC, idProj, unitLongueur, unitangle, unitCoordonnees, Not Op.Args("NOTRANSFORM").IsInit, False)
                         Else
                             Throw New MyErreurException("L'identifiant de projection " & idProj.ToString & " n'est pas valide.", Op)

@@ -15,6 +15,9 @@ Partial Public Class MyCarroyage
 	Public IsAffiche As Boolean=False
 	<NonSerialized()> <NonSerialisable()> Public HCell As New HashtableMyCell
 	<NonSerialized()> <NonSerialisable()> Private ListeCouleursDiscretes As New ArrayList
+	<NonSerialized(), NonSerialisable()> Public Oc As MyCartes
+	Public Sub New()
+	End Sub
 	''' <summary>
 	''' The value is passed as MyLissageCouleurs.TypeDeLissage by its underlying number, so member
 	''' order must match that enum.
@@ -46,7 +49,7 @@ Partial Public Class MyCarroyage
 	Private Sub CreeTableauCouleursDiscretes()
 		Me.ListeCouleursDiscretes.Clear()
 		For i As Integer = 0 To Oc.Intervals.Count - 1
-			Me.ListeCouleursDiscretes.Add(Oc.Intervals.mLegends(i).mLeg.Back.Interieur.Color1)
+			Me.ListeCouleursDiscretes.Add(Oc.Intervals.mLegends(i).mLeg.Back.Interieur.Col1)
 		Next
 	End Sub
 	Public Sub ClearGrille()
@@ -141,7 +144,7 @@ Partial Public Class MyCarroyage
 				Dim Rf As MyRectangleF = CType(C, MyCarte).mPts.GetBounds
 				If Rf.Contains(Pt) Then
 					If C.mPts.Contains(Pt) Then
-						Return CType(C, MyCarte).Back.Interieur.Color1
+						Return CType(C, MyCarte).Back.Interieur.Col1
 					End If
 				End If
 			Next

@@ -52,6 +52,8 @@ Public Interface ICarte
     Property GetHeight() As Integer
     Property CadreDessin() As Rectangle
     Property TranslateDeplacement() As MyTriPoint
+    ''' <summary>The GPS traces shown on the map.</summary>
+    Property TraceGPS() As Couches.Traces.MyTracesGPS
 
 
 
@@ -133,7 +135,7 @@ Public Interface ICarte
     Sub onFinProgress()
     Sub onInitialiseProgressBar(ByVal Count As Integer)
     Sub SaveCalque(ByVal B As Bitmap, ByVal Calque As String, ByVal i As Integer)
-    Sub RedrawBMPFinal(ByVal nImages As Integer)
+    Overloads Sub RedrawBMPFinal(ByVal nImages As Integer)
 
 
     ''' <summary>

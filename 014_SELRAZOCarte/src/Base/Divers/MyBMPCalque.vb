@@ -26,6 +26,7 @@ Namespace Base.Divers
 
 #Region "propriétés de classe"
         Public mNom As String
+        Public oC As MyCartes
         Public mLabel As String
         Public Fichier As New ArrayList
         Public IsFile As New MyBooleanArray
@@ -49,8 +50,8 @@ Namespace Base.Divers
         ''' </summary>
         Sub New()
 
-            mBack.Interieur.Color1 = Déclarations.CONFIG.GENERAL.ToolWindowsC1
-            mBack.Interieur.Color2 = Déclarations.CONFIG.GENERAL.ToolWindowsC2
+            mBack.Interieur.Col1 = Déclarations.CONFIG.GENERAL.ToolWindowsC1
+            mBack.Interieur.Col2 = Déclarations.CONFIG.GENERAL.ToolWindowsC2
             mBack.Interieur.IsBack = True
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal

@@ -171,11 +171,11 @@ Namespace Base.Variables
 
         Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
             Me.New()
-            Carte.Serialisation.MySerialiseur.SetValues(CType(Me, Object), info)
+            MySerialiseur.SetValues(CType(Me, Object), info)
         End Sub
 
         Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Carte.Serialisation.MySerialiseur.GetValues(CType(Me, Object), info)
+            MySerialiseur.GetValues(CType(Me, Object), info)
         End Sub
 
     End Class
@@ -529,7 +529,7 @@ Namespace Base.Variables
                 H += "HMax = " & CInt(HauteurMax).ToString & " "
                 H += "HMin = " & CInt(HauteurMin).ToString & " "
                 If mSymbol IsNot Nothing Then
-                    H += "Symbole = '" & Fonctions.Get_Librairie_Dot_Nom_FromFile(mSymbol.Fichier) & "'"
+                    H += "Symbole = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(mSymbol.Fichier) & "'"
                 Else
                     H += mBack.GetSyntaxeCOUCHEMSH("BORD")
                 End If

@@ -21,6 +21,7 @@ Partial Public Class MyGlobe
     ''' it is turned on through the options.
     ''' </summary>
     Public IsAffiche As Boolean = False
+    <Base.NonSerialisable()> Private oC As Base.MyCartes
     ''' <summary>
     ''' Public fields skip the property checks below. Clone and GetProprietesFrom copy these fields
     ''' directly, so no range check or min/max reordering happens there. The defaults cover the
@@ -99,10 +100,10 @@ Partial Public Class MyGlobe
 
     Public Sub New()
         Back.Bord.Color1 = Color.Black
-        Back.Interieur.Color1 = Color.White
-        Back.Interieur.Color2 = Color.AliceBlue
+        Back.Interieur.Col1 = Color.White
+        Back.Interieur.Col2 = Color.AliceBlue
         Back.Interieur.IsDegrade = True
-        Back.Interieur.BackDegrade = IInterieur.TypeDegrade.HorizontalCentre
+        Back.Interieur.BackDegrade = IInterieur.TypeDegrade.CentreHorizontal
     End Sub
 
     ''' <summary>
@@ -146,7 +147,7 @@ Partial Public Class MyGlobe
 
         ' Forced to geographic after TypeCoord was copied, so the bounds are always read as
         ' longitude and latitude.
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Géographique
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         ProjSrc = oC.Projection.Clone()
 

@@ -350,7 +350,7 @@ Public Class MyTitre2
         ' Each rescale rounds through an integer Rectangle, so repeated calls drift; width 15
         ' times 1.5 gives 22, not 22.5.
         mBounds = New Rectangle(mBounds.X * R, mBounds.Y * R, mBounds.Width * R, mBounds.Height * R)
-        mT.ChangeRapportObjectsNonMovable(R)
+        mT.ChangeRapportObjects(R)
     End Sub
     Public Sub ChangeRapportObjects(ByVal R As Double)
         mBounds = New Rectangle(mBounds.X * R, mBounds.Y * R, mBounds.Width * R, mBounds.Height * R)
@@ -498,7 +498,7 @@ Public Class MyTitre2
                     mT.Back.Interieur.DrawDisque(g, R)
                 Case MyTexte.TypeBackground.Rectangle
                     mT.Back.Interieur.DrawRectangle(g, R)
-                Case MyTexte.TypeBackground.Square
+                Case MyTexte.TypeBackground.Cercle
                     mT.Back.Interieur.DrawDisque(g, R2)
             End Select
         End If
@@ -514,7 +514,7 @@ Public Class MyTitre2
                     mT.Back.Bord.DrawDisque(g, R)
                 Case MyTexte.TypeBackground.Rectangle
                     mT.Back.Bord.DrawRectangle(g, R)
-                Case MyTexte.TypeBackground.Square
+                Case MyTexte.TypeBackground.Cercle
                     mT.Back.Bord.DrawDisque(g, R2)
             End Select
         End If

@@ -42,10 +42,10 @@ Partial Public Class GPSControl
         Dim BL As New Point(R.X + R.Width, R.Y)
 
         Dim C As New Point(x, y)
-        If MyIntersection.IsOnLine(C, TL, TR) Then Return True
-        If MyIntersection.IsOnLine(C, TR, BR) Then Return True
-        If MyIntersection.IsOnLine(C, BR, BL) Then Return True
-        If MyIntersection.IsOnLine(C, BL, TL) Then Return True
+        If Base.MyIntersection.IsOnLine(C, TL, TR) Then Return True
+        If Base.MyIntersection.IsOnLine(C, TR, BR) Then Return True
+        If Base.MyIntersection.IsOnLine(C, BR, BL) Then Return True
+        If Base.MyIntersection.IsOnLine(C, BL, TL) Then Return True
         ' A click on the centre handle of the 100% bounds also counts as being on the border.
         If IsOnCoinCadreDessin(C.X, C.Y) = TypeDeBordObjet.Milieu Then Return True
         Return False
@@ -335,7 +335,7 @@ Partial Public Class GPSControl
         ' coordinates. Y is stored as Lat1 and X as Lon1.
         Dim pPos As MyTriPoint = mCarte.GetReelCoordonneesFromPTPBox(mCarte.GetWidth / 2, mCarte.GetHeight / 2)
         Dim mProj As IProjection = Projections.ProjByID(1019)
-        mProj.TypeCoord = IProjection.TypeCoordonnees.Angulaire
+        mProj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         pPos = pPos.GetTransfromProjection(mCarte.mProjection, mProj)
         Selrazo.Config.Déclarations.CONFIG.CARTE.Lat1 = pPos.Y
         Selrazo.Config.Déclarations.CONFIG.CARTE.Lon1 = pPos.X

@@ -166,6 +166,53 @@ Partial Public Class MyAIReader
         End Sub
 
     End Class
+    ''' <summary>
+    ''' Reads one layer, from the line after its begin tag to its end tag: the name of its "(Name)
+    ''' Ln" line, the objects (one a "%AI3_Note:ID" header), the longest identifier, the bounds of
+    ''' every "x y m|l|c" point and the line range the converter reads again. A layer whose first
+    ''' object has a single point holds points, one whose first object is filled or closed
+    ''' (f, F, b, B, s) holds polygons, any other holds networks.
+    ''' </summary>
+    Private Sub GetLayer()
+        Dim C As New MyAICouche
+        Dim MM As New MyMINMAX
+        Dim NbPts As Integer = 0
+        C.IndexDeb = IndiceLecture
+        C.LayerName = "Calque" & (AICouches.Count + 1).ToString
+        Dim Ligne As String = GetLigne()
+        While Ligne IsNot Nothing AndAlso Not Ligne.ToUpper.StartsWith(BaliseENDLAYER)
+            Dim L As String = Ligne.Trim
+            If L.EndsWith(" Ln") And L.StartsWith("(") And L.LastIndexOf(")") > 1 Then
+                C.LayerName = Config.Fonctions.GetValideNomFichier(L.Substring(1, L.LastIndexOf(")") - 1))
+            ElseIf L.ToUpper.StartsWith(BaliseOBJET) Then
+                C.NbObjets += 1
+                NbPts = 0
+                If L.Contains(":") Then C.LongueurID = Math.Max(C.LongueurID, L.Substring(L.IndexOf(":") + 1).Length)
+            ElseIf C.NbObjets > 0 Then
+                Dim ss() As String = L.Split(" "c)
+                If ss.Length >= 3 AndAlso (ss(ss.Length - 1) = "m" Or ss(ss.Length - 1) = "l" Or ss(ss.Length - 1) = "c") Then
+                    Dim x, y As Double
+                    If Double.TryParse(ss(ss.Length - 3), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, x) And Double.TryParse(ss(ss.Length - 2), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, y) Then
+                        MM.SetMinMax(x, y)
+                        NbPts += 1
+                    End If
+                ElseIf C.Shape = MyAICouche.ShapesEnum.Aucun And ss.Length = 1 And "fFbBsS".Contains(L) And L.Length = 1 Then
+                    If NbPts = 1 Then
+                        C.Shape = MyAICouche.ShapesEnum.Point
+                    ElseIf L = "S" Then
+                        C.Shape = MyAICouche.ShapesEnum.Reseau
+                    Else
+                        C.Shape = MyAICouche.ShapesEnum.Polygone
+                    End If
+                End If
+            End If
+            Ligne = GetLigne()
+        End While
+        C.IndexFin = IndiceLecture
+        C.Bounds = New RectangleF(CSng(MM.X), CSng(MM.Y), CSng(MM.Width), CSng(MM.Height))
+        If C.NbObjets > 0 Then AICouches.Add(C)
+    End Sub
+
     Public Function GetLigne() As String
         ' Returns Nothing at end of stream, and the line count still goes up.
         GetLigne = FReadAI.ReadLine
@@ -255,7 +302,9 @@ Partial Public Class MyAItoMSH
     Private IndiceLecture As Integer = 0
 
     Public AICouche As MyAICouche
+    Public Cs As MyCartes
     Public NbObjets As Integer = 0
+
     Public Bounds As RectangleF
     Public CBounds As RectangleF
     Public Rapport, Translate As PointF
@@ -326,7 +375,7 @@ Partial Public Class MyAItoMSH
         'creation des tablemig
         TabShapeSELRAZO = New MyTable
         ' The attribute table is written to "<mRep>\<LayerName>.selrazo", beside the .msh file.
-        TabShapeSELRAZO.NouveauFichier = mRep & "\" & AICouche.LayerName & ".selrazo"
+        TabShapeSELRAZO.NouveauFichier = IO.Path.Combine(mRep, AICouche.LayerName & ".selrazo")
 
         Dim V As New MyVariables
         V.Add("ID", MyVariable.TypeDeVariable.C, "", "", AICouche.LongueurID)
@@ -380,20 +429,20 @@ Partial Public Class MyAItoMSH
         If AICouche.Shape = MyAICouche.ShapesEnum.Reseau Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Reseaux(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Reseaux(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
             End If
         End If
         If AICouche.Shape = MyAICouche.ShapesEnum.Polygone Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Polygones(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Polygones(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False, False)
             End If
         End If
         If AICouche.Shape = MyAICouche.ShapesEnum.Point Then
             If Cs.mListeCouches.CleExiste(AICouche.LayerName) Then
                 Cs.mListeCouches.SetParentCarte(Cs)
                 ' Points use the Save overload with one fewer flag than networks and polygons.
-                MSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.Points(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False)
+                MSH.Save(IO.Path.Combine(mRep, AICouche.LayerName & ".msh"), Cs.Points(AICouche.LayerName), Cs.Projection, Cs.OrigineBounds, False)
             End If
         End If
 

@@ -61,7 +61,7 @@ Partial Public Class SchemaCouleurs
     ''' </summary>
     Private Sub MyToolStripColors1_BordChanged(ByVal sender As Object, ByVal e As Utilities.Dessin.Colors.EditColorCancelEventArgs) Handles MyToolStripColors1.BordChanged
         For i As Integer = 0 To mSchemas.Count - 1
-            mSchemas.Item(i).Bord.Color1 = e.Color.Interieur.Color1
+            mSchemas.Item(i).Bord.Color1 = e.Color.Interieur.Col1
         Next
         InitColors()
     End Sub
@@ -153,7 +153,7 @@ Partial Public Class SchemaCouleurs
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
@@ -184,7 +184,7 @@ Partial Public Class SchemaCouleurs
                 mCoucheFactory.OuvreSchemaCouleur(SchCoul.Text, True, False)
                 mCC.GenereSyntaxeSCHEMACOULEUR(mCoucheFactory, False)
             End If
-            DialogResult = Windows.Forms.DialogResult.OK
+            DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
     Private Sub InitColors()
@@ -210,7 +210,7 @@ Partial Public Class SchemaCouleurs
     End Sub
 
     Public Sub GetColors()
-        mSchemas = CType(Selrazo.Utilities.MyInstanceFactory.Instance(Utilities.MyInstanceFactory.TypeXMLObject.schema).Item(SchCoul.Text).Clone, Selrazo.Utilities.Schemas.MySchemaCouleur)
+        mSchemas = CType(Selrazo.Utilities.MyInstanceFactory.Instance(Utilities.MyInstanceFactory.TypeXMLObject.SchemaCouleurs).Item(SchCoul.Text).Clone, Selrazo.Utilities.Schemas.MySchemaCouleur)
 
         If mSchemas IsNot Nothing Then
             ' A NumericUpDown raises ValueChanged only when the value actually changes, so the

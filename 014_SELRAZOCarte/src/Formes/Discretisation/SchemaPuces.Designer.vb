@@ -371,8 +371,8 @@ Partial Class SchemaPuces
         MyInterieur2.BackDegradeSigma = 0.5!
         MyInterieur2.BackDegradeVitesse = 0.5!
         MyInterieur2.Centre = New System.Drawing.Point(50, 50)
-        MyInterieur2.Color1 = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        MyInterieur2.Color2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
+        MyInterieur2.Col1 = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        MyInterieur2.Col2 = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
         MyInterieur2.IsBack = True
         MyInterieur2.IsDegrade = False
         MyInterieur2.IsHachure = False
@@ -393,7 +393,7 @@ Partial Class SchemaPuces
         MyBord3.Opacite = 100
         MyBord3.Pointille = System.Drawing.Drawing2D.DashCap.Flat
         MyBord3.Tension = 0.0!
-        MyBord3.Type = Selrazo.Config.IBord.TypeBordure.simple
+        MyBord3.Type = Selrazo.Config.IBord.TypeBordure.RouteSimple
         MyBackground2.Bord = MyBord3
         MyBackground2.Bordure = MyBord3
         MyBackground2.Interieur = MyInterieur2
@@ -402,7 +402,7 @@ Partial Class SchemaPuces
         MyPuce1.Bounds = CType(resources.GetObject("MyPuce1.Bounds"), System.Drawing.RectangleF)
         MyPuce1.IsSymbol = False
         MyPuce1.Nom = Nothing
-        MyPuce1.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Cercle
+        MyPuce1.Puce = Selrazo.Utilities.Dessin.MyPuce.TypeDePuce.Disque
         MyPuce1.Symbol = Nothing
         Me.PuceGrid1.Puce = MyPuce1
         Me.PuceGrid1.ShowCustomColors = False

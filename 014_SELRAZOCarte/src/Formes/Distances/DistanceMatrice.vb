@@ -13,6 +13,7 @@ Partial Public Class DistanceMatrice
     ''' Starts True and is cleared only at the end of Load, once both parent lists hold their items.
     ''' </summary>
     Public Lock As Boolean = True
+    Private mCarte As MyCartes
 
 
 #Region "Initialisations"
@@ -82,7 +83,7 @@ Partial Public Class DistanceMatrice
             If ParentO.TableSELRAZO Is Nothing Then Return False
 
             ' Distances between the layer's own addresses, using the columns picked in GrAdresse.
-            MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
+            Base.MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
         ElseIf RLoc.Checked Then
 
 
@@ -93,7 +94,7 @@ Partial Public Class DistanceMatrice
             If ParentO.TableSELRAZO Is Nothing Then Return False
             ' The typed address in GrLoc comes first as the single start point, then the layer
             ' columns from GrAdresse.
-            MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, Adresse.Text, CP.Text, Ville.Text, Pays.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
+            Base.MyIntersection.SetMatriceDistance(ParentO, Fichier.Text, Adresse.Text, CP.Text, Ville.Text, Pays.Text, TAdresse.Text, TCP.Text, TVille.Text, TPays.Text, M)
 
 
         Else
@@ -104,7 +105,7 @@ Partial Public Class DistanceMatrice
             If Chp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 Pr = Chp.mPr
             End If
-            MyIntersection.SetMatriceDistance(mCarte, Fichier.Text, ParentO, ParentD, mCarte.Projection, Pr)
+            Base.MyIntersection.SetMatriceDistance(mCarte, Fichier.Text, ParentO, ParentD, mCarte.Projection, Pr)
         End If
 
 
@@ -185,7 +186,7 @@ Partial Public Class DistanceMatrice
 
 
                     For i As Integer = 0 To ParentO.TableSELRAZO.VariablesAttributs.Count - 1
-                        Dim Var As Selrazo.Parseur.MyVariable = ParentO.TableSELRAZO.VariablesAttributs(i)
+                        Dim Var As Selrazo.Parseur.MyVariable = ParentO.TableSELRAZO.VariablesAttributs()(i)
                         TAdresse.Items.Add(Var.Nom)
                         TCP.Items.Add(Var.Nom)
                         TVille.Items.Add(Var.Nom)

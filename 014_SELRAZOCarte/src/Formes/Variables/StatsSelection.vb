@@ -72,7 +72,7 @@ Public Class StatsSelection
 
         For i = 0 To Vars.Count - 1
             VarTitre = Vars(i).Nom
-            If MyVariable.IsTypeNumeric(Vars(i).mType) Then
+            If Parseur.MyVariable.IsTypeNumeric(Vars(i).mType) Then
                 item1 = New ListViewItem(VarTitre)
 
                 If VarTitre = PreviousVar Then
@@ -98,7 +98,7 @@ Public Class StatsSelection
 
         VarIndexActif = Index
 
-        Dim v As MyVariable = Vars(Index)
+        Dim v As Parseur.MyVariable = Vars(Index)
 
         ' Rows are read from 1 to N. Cells that are not numeric are skipped, so the count covers
         ' only numeric values.
@@ -154,9 +154,9 @@ Public Class StatsSelection
 
         ' The active variable is remembered by name. After the table changes, it is reselected and
         ' its index is looked up again in the new variables.
-        Dim Var As MyVariable = Vars(VarIndexActif)
+        Dim Var As Parseur.MyVariable = Vars(VarIndexActif)
         If Var IsNot Nothing Then
-            If MyVariable.IsTypeNumeric(Var.mType) Then
+            If Parseur.MyVariable.IsTypeNumeric(Var.mType) Then
                 VarActive = Var.Nom
             End If
         End If
@@ -199,8 +199,8 @@ Public Class StatsSelection
             End If
             Rapport.Size = GetSizeRapport()
             Rapport.IsHisto = False
-            Rapport.mBackground.Back.Opacite = 20
-            Rapport.mBackground.Back.Col1 = Color.LightGray
+            Rapport.mBackground.Interieur.Opacite = 20
+            Rapport.mBackground.Interieur.Col1 = Color.LightGray
             Rapport.mBackground.Bord.IsBord = True
             Rapport.mBackground.Bord.Color1 = Color.Orange
             Rapport.Fichier = mIR.TableSELRAZO.Fichier
@@ -254,6 +254,9 @@ Public Class StatsSelection
 
         Return Liste
     End Function
+    Private Sub AddItemsToRapport(ByVal Rapport As MyRapportStatistique)
+        Tools.Stats.AddItemsToRapport(Rapport, If(IsTitre.Checked, Titre.Text, Nothing), GroupBox2.Controls)
+    End Sub
     Private Function GetNbItems()
         Dim mC As Control
         Dim Count As Integer = 0
