@@ -44,7 +44,7 @@ Public Class Titres
         If IsLock Then Exit Sub
         mTitre.mT.mMacroTexte = Libelle.Text
         ' TAncre only holds AncreEnum names, so Parse expects one of them.
-        mTitre.Ancre = CType([Enum].Parse(GetType(Divers.AncreEnum), TAncre.Text), Divers.AncreEnum)
+        mTitre.Ancre = CType([Enum].Parse(GetType(Carte.Base.Divers.AncreEnum), TAncre.Text), Carte.Base.Divers.AncreEnum)
         mTitre.Label = Libelle.Text
 
         P.Invalidate()

@@ -156,7 +156,7 @@ Namespace Outils
 
             ' Fill, then text, then border, so the border is drawn over the fill and the text.
             Et.Back.Interieur.DrawRectangle(g, r)
-            Dim s As New SolidBrush(Et.BackTexte.Interieur.Color1)
+            Dim s As New SolidBrush(Et.BackTexte.Interieur.Col1)
             Dim sf As New StringFormat
             sf.Alignment = StringAlignment.Center
             sf.LineAlignment = StringAlignment.Center

@@ -44,7 +44,7 @@ Partial Public Class MyOutilLegendeDiagramme
     ''' <summary>
     ''' Written by name through ToString, and read back from the dialog by name.
     ''' </summary>
-    Friend Ancre As AncreEnum = AncreEnum.MilieuGauche
+    Friend Ancre As AncreEnum = AncreEnum.Gauche
     Private mIsSetProprietes As Boolean = False
     Private IsMasquer As Boolean = False
     Private IsMasquerVariable As Boolean = False

@@ -16,7 +16,7 @@ Namespace Outils
 <Serializable()> _
 Public Class MyOutilOursin
     Inherits MyOutilFactory
-    Implements IJointurable, IDiscretisable
+    Implements IJointurable, Interfaces.IDiscretisable
 
 #Region "Interface"
     Private IODonnees As String = ""
@@ -31,7 +31,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Private Function GetIOFond() As IDiscretisable
+    Private Function GetIOFond() As Interfaces.IDiscretisable
         Return Parent.Item(IOFond)
     End Function
 
@@ -39,11 +39,11 @@ Public Class MyOutilOursin
         Return Parent.Item(IODonnees)
     End Function
 
-    Private Function GetIOOri() As IDiscretisable
+    Private Function GetIOOri() As Interfaces.IDiscretisable
         Return Parent.Item(IOOri)
     End Function
 
-    Private Function GetIODest() As IDiscretisable
+    Private Function GetIODest() As Interfaces.IDiscretisable
         Return Parent.Item(IODest)
     End Function
 
@@ -99,7 +99,7 @@ Public Class MyOutilOursin
 
             ' The colour snaps to the nearest named colour, so a custom RGB value is written as a
             ' colour name and not as its exact value.
-            AddCode(Txt, "  Parametres Color = " & MyColor.GetNearestNamedColor(mColor).Name & " Width = " & mWidth.ToString & " ;")
+            AddCode(Txt, "  Parametres Color = " & Utilities.Dessin.MyColor.GetNearestNamedColor(mColor).Name & " Width = " & mWidth.ToString & " ;")
             ' IDFlux is optional. An empty mID leaves the line out, and IsValide only checks that
             ' mID exists when it is set.
             If mID <> "" Then
@@ -326,7 +326,7 @@ Public Class MyOutilOursin
     ''' Code is returned only once while IsCodeAlreadySent stays set. Later calls return "" so a
     ''' shared input is not emitted twice in one script.
     ''' </summary>
-    Public Overrides Function GetSyntaxe() As String Implements IJointurable.GetSyntaxe, IDiscretisable.GetSyntaxe
+    Public Overrides Function GetSyntaxe() As String Implements IJointurable.GetSyntaxe, Interfaces.IDiscretisable.GetSyntaxe
         If IsValide() AndAlso Not IsCodeAlreadySent Then
             IsCodeAlreadySent = True
             Return GenereSyntaxe()
@@ -359,7 +359,7 @@ Public Class MyOutilOursin
 
 #Region "Méthodes Or"
 
-#Region "Interface IDiscretisable"
+#Region "Interface Interfaces.IDiscretisable"
     ' Surcharge des propriétés qui vont chercher dans le parent 
     Public Overrides Property DicoFond() As MyDicoFonds
         Get
@@ -375,7 +375,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property FichierMSH() As String Implements IDiscretisable.FichierMSH
+    Public Property FichierMSH() As String Implements Interfaces.IDiscretisable.FichierMSH
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.FichierMSH
@@ -388,7 +388,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property Identifiant() As String Implements IDiscretisable.Identifiant
+    Public Property Identifiant() As String Implements Interfaces.IDiscretisable.Identifiant
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.Identifiant
@@ -401,7 +401,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property NomCouche() As String Implements IDiscretisable.NomCouche
+    Public Property NomCouche() As String Implements Interfaces.IDiscretisable.NomCouche
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.NomCouche
@@ -414,7 +414,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property TableauCarteItems() As System.Collections.ArrayList Implements IDiscretisable.TableauCarteItems
+    Public Property TableauCarteItems() As System.Collections.ArrayList Implements Interfaces.IDiscretisable.TableauCarteItems
         Get
             ' With no background linked, the getter returns Nothing and the setter drops the
             ' value.
@@ -430,7 +430,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property TP() As TypeDeParent Implements IDiscretisable.TP
+    Public Property TP() As TypeDeParent Implements Interfaces.IDiscretisable.TP
         Get
             ' With no background linked, the getter reports Aucun.
             If Parent.CleExiste(IOFond) Then
@@ -977,10 +977,10 @@ Public Class MyOutilTexte
     End Function
 
     ''' <summary>
-    ''' Only IDiscretisable targets are accepted. Any other target returns the default False.
+    ''' Only Interfaces.IDiscretisable targets are accepted. Any other target returns the default False.
     ''' </summary>
     Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
-        If TypeOf (IO) Is IDiscretisable Then
+        If TypeOf (IO) Is Interfaces.IDiscretisable Then
             Return True
         End If
     End Function
