@@ -454,19 +454,7 @@ Namespace Outils
             n.VarID = VarID
             n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
             n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
-            n.Oc = Parent
-            n.Cle = Cle
-            n.Fils = CType(Fils.Clone, ArrayList)
-            n.Peres = CType(Peres.Clone, ArrayList)
-            n.Label = Label
-            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
-            n.Position = Position
-            n.TailleIcon = TailleIcon
-            n.Opacite = Opacite
-            n.Police = Police
-            n.Groupe = Groupe
-            n.IsCodeAlreadySent = IsCodeAlreadySent
-            Return n
+            Return CopieVers(n)
         End Function
 
     End Class
@@ -839,19 +827,7 @@ Namespace Outils
             n.PosCarte = PosCarte
             If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, MyBackground)
             n.Var = Var
-            n.Oc = Parent
-            n.Cle = Cle
-            n.Fils = CType(Fils.Clone, ArrayList)
-            n.Peres = CType(Peres.Clone, ArrayList)
-            n.Label = Label
-            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
-            n.Position = Position
-            n.TailleIcon = TailleIcon
-            n.Opacite = Opacite
-            n.Police = Police
-            n.Groupe = Groupe
-            n.IsCodeAlreadySent = IsCodeAlreadySent
-            Return n
+            Return CopieVers(n)
         End Function
 
     End Class

@@ -553,19 +553,7 @@ fin:
         n.Syntaxe = Syntaxe
         n.IOFond = IOFond
         n.IODonnees = IODonnees
-        n.Oc = Parent
-        n.Cle = Cle
-        n.Fils = CType(Fils.Clone, ArrayList)
-        n.Peres = CType(Peres.Clone, ArrayList)
-        n.Label = Label
-        n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
-        n.Position = Position
-        n.TailleIcon = TailleIcon
-        n.Opacite = Opacite
-        n.Police = Police
-        n.Groupe = Groupe
-        n.IsCodeAlreadySent = IsCodeAlreadySent
-        Return n
+        Return CopieVers(n)
     End Function
 
 End Class

@@ -417,6 +417,27 @@ Namespace Outils
 		Public MustOverride Sub CatchException() Implements IOutil.CatchException
 		Public MustOverride Function Clone() As Object Implements ICloneable.Clone
 
+		''' <summary>
+		''' Gives the copy n of this tool what every Clone copies: the parent and key shared, copies of
+		''' the links and of the background dictionary, the label, position, icon size, opacity, font,
+		''' group and sent flag.
+		''' </summary>
+		Protected Function CopieVers(ByVal n As MyOutilFactory) As MyOutilFactory
+			n.Oc = Oc
+			n.Cle = Cle
+			n.Fils = CType(mFils.Clone, ArrayList)
+			n.Peres = CType(mPeres.Clone, ArrayList)
+			n.Label = mLabel
+			n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
+			n.Position = mPosition
+			n.TailleIcon = mSizeIcon
+			n.Opacite = mOpacite
+			n.Police = mFont
+			n.Groupe = mGroupeOutil
+			n.IsCodeAlreadySent = mIsCodeSent
+			Return n
+		End Function
+
 #End Region
 
 #Region "Interface ISerializable pays sprint"

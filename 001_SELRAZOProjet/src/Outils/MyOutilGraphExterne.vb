@@ -464,19 +464,7 @@ Namespace Outils
             n.PosCarte = PosCarte
             n.Size = Size
             If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, Utilities.Dessin.MyBackground)
-            n.Oc = Parent
-            n.Cle = Cle
-            n.Fils = CType(Fils.Clone, ArrayList)
-            n.Peres = CType(Peres.Clone, ArrayList)
-            n.Label = Label
-            n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
-            n.Position = Position
-            n.TailleIcon = TailleIcon
-            n.Opacite = Opacite
-            n.Police = Police
-            n.Groupe = Groupe
-            n.IsCodeAlreadySent = IsCodeAlreadySent
-            Return n
+            Return CopieVers(n)
         End Function
 
     End Class

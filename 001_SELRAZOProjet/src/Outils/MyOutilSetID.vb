@@ -389,19 +389,7 @@ Namespace Outils
         n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
         n.IsFondDeCarte = IsFondDeCarte
         n.IOLegende = IOLegende
-        n.Oc = Parent
-        n.Cle = Cle
-        n.Fils = CType(Fils.Clone, ArrayList)
-        n.Peres = CType(Peres.Clone, ArrayList)
-        n.Label = Label
-        n.DicoFond = CType(DicoFond.Clone, Dico.MyDicoFonds)
-        n.Position = Position
-        n.TailleIcon = TailleIcon
-        n.Opacite = Opacite
-        n.Police = Police
-        n.Groupe = Groupe
-        n.IsCodeAlreadySent = IsCodeAlreadySent
-        Return n
+        Return CopieVers(n)
     End Function
 
 End Class
