@@ -190,6 +190,21 @@ Namespace Dessin
         Me.New(True)
     End Sub
     ''' <summary>
+    ''' As MyBord.New(Nom): a registered name is cloned, else a KnownColor name sets Col1, else the
+    ''' field initialisers stay (the map's background and frame fills are named this way).
+    ''' </summary>
+    Public Sub New(ByVal Nom As String)
+        mIcone = New MyBackIcone
+        If Nom Is Nothing Then Exit Sub
+        If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+            Dim B As MyXMLObjectFactory = CType(MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone, MyXMLObjectFactory)
+            Me.Nom = B.Nom
+            GetProprietesFrom(B)
+        ElseIf SetColorFromString(Nom) Then
+            Me.Nom = ""
+        End If
+    End Sub
+    ''' <summary>
     ''' The name match ignores case and covers every KnownColor, system colours included. On no
     ''' match, False is returned and Col1 is left unchanged. A match also resets Opacite from that
     ''' colour's alpha.
