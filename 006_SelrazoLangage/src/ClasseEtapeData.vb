@@ -13,7 +13,7 @@ Public Class ClasseEtapeData
     Private TabOld() As MyTable
     Private TabNew As New MyTable
     Private mDTTable As MyDatabaseTable
-    Private TJOIN As New Procedures.ClasseJOIN
+    Private TJOIN As New Selrazo.Data.Procedures.ClasseJOIN
     ''' <summary>
     ''' One parser per script line, with the same index as Synt.
     ''' </summary>
@@ -386,7 +386,7 @@ Public Class ClasseEtapeData
                     Dim CurVar As Parseur.MyVariable
                     For i = 0 To Me.Variables.Count - 1
                         CurVar = Variables(i)
-                        If CurVar.mType = Parseur.MyVariable.TypeDeVariable.Caractere AndAlso _
+                        If CurVar.mType = Parseur.MyVariable.TypeDeVariable.C AndAlso _
                             (Not HasDeclareAndInit(CurVar.Nom) And _
                             Not HasLengthAndInit(CurVar.Nom)) Then
 
@@ -601,8 +601,8 @@ Public Class ClasseEtapeData
                 If Variables.VariableExiste(StTest(0)) AndAlso _
                     StTest.Length > 1 AndAlso _
                     IsNumeric(StTest(1)) Then
-                    If Variables.Variable(StTest(0)).mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
-                        Variables.Variable(StTest(0)).mType = Parseur.MyVariable.TypeDeVariable.Caractere
+                    If Variables.Variable(StTest(0)).mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
+                        Variables.Variable(StTest(0)).mType = Parseur.MyVariable.TypeDeVariable.C
                     End If
                     Variables.Variable(StTest(0)).Longueur = StTest(1)
                 End If
@@ -630,12 +630,12 @@ Public Class ClasseEtapeData
                     ' type are variable names. For example, "DECLARE A B Numerique" types A
                     ' and B, but only those still Indefini.
                     V = GetTypeVariable(StTest(StTest.Length - 1))
-                    If V <> Parseur.MyVariable.TypeDeVariable.Indefini Then
+                    If V <> Parseur.MyVariable.TypeDeVariable.NonDefini Then
                         For i2 = 1 To StTest.Length - 2
                             'Vérifie le type indiqué
                             If Variables.VariableExiste(StTest(i2)) Then
                                 If Parseur.MyVariable.IsValidNomVariable(StTest(i2)) Then
-                                    If Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+                                    If Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                                         Variables.Variable(StTest(i2)).mType = V
                                     End If
                                 Else
@@ -652,8 +652,8 @@ Public Class ClasseEtapeData
                                 'Vérifie le type indiqué
                                 If Parseur.MyVariable.IsValidNomVariable(StTest(i2)) Then
                                     If Variables.VariableExiste(StTest(i2)) Then
-                                        If Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
-                                            Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.Caractere
+                                        If Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
+                                            Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.C
                                         End If
                                         Variables.Variable(StTest(i2)).Longueur = CInt(NomVar)
                                     Else
@@ -816,7 +816,7 @@ Public Class ClasseEtapeData
                 Return CType([Enum].Parse(GetType(Parseur.MyVariable.TypeDeVariable), s), Parseur.MyVariable.TypeDeVariable)
             End If
         Next i
-        Return Parseur.MyVariable.TypeDeVariable.Indefini
+        Return Parseur.MyVariable.TypeDeVariable.NonDefini
     End Function
 
     Public Sub NouveauFormat()
@@ -869,7 +869,7 @@ TraiteFormat:
     End Sub
 
     Public Sub AffecteValue(ByVal NomV As String, ByVal V As String, ByVal Typ As Parseur.MyVariable.TypeDeVariable)
-        If Typ = Parseur.MyVariable.TypeDeVariable.Caractere Then
+        If Typ = Parseur.MyVariable.TypeDeVariable.C Then
             AffecteValue(NomV, V)
         ElseIf Parseur.MyVariable.IsTypeNumeric(Typ) Then
             AffecteValue(NomV, V)
@@ -891,7 +891,7 @@ TraiteFormat:
     Public Sub AffecteType(ByVal NomV As String)
         'On affecte le type numérique à la variable
         If Variables.VariableExiste(NomV) Then
-            Variables.Variable(NomV).mType = Parseur.MyVariable.TypeDeVariable.Numerique
+            Variables.Variable(NomV).mType = Parseur.MyVariable.TypeDeVariable.Numeric
         End If
     End Sub
 
@@ -918,10 +918,10 @@ TraiteFormat:
 
         Variable.IsByte = False
         ' An untyped target takes the type of its first computed expression.
-        If Variable.mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+        If Variable.mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
             Variable.mType = Parseur.MyVariable.GetTypeVariable(CalcLigne(j).RenvoiType)
         End If
-        If Variable.mType = Parseur.MyVariable.TypeDeVariable.Caractere Then
+        If Variable.mType = Parseur.MyVariable.TypeDeVariable.C Then
             If NomV(1).Trim <> "''" Then
                 Variable.Valeur = CStr(CalcLigne(j).Resultat)
             Else
@@ -929,7 +929,7 @@ TraiteFormat:
                 Variable.Valeur = ""
             End If
 
-        ElseIf Variable.mType = Parseur.MyVariable.TypeDeVariable.Numerique_Pack Then
+        ElseIf Variable.mType = Parseur.MyVariable.TypeDeVariable.[Decimal] Then
             If NomV(1).Trim <> "." And NomV(1).Trim <> "," Then
                 Variable.Valeur = CalcLigne(j).Resultat
                 If Variable.Valeur = Nothing Then Variable.Valeur = "0"
@@ -939,7 +939,7 @@ TraiteFormat:
             End If
         Else
             ' An empty numeric value is stored as ",", the same marker PutNewNom gives new
-            ' non-character variables, while Numerique_Pack uses "0".
+            ' non-character variables, while [Decimal] (packed numeric) uses "0".
             If NomV(1).Trim <> "." And NomV(1).Trim <> "," Then
                 Variable.Valeur = CalcLigne(j).Resultat
                 If Variable.Valeur = Nothing Then Variable.Valeur = ","
@@ -955,7 +955,7 @@ TraiteFormat:
         Message = ""
 
         If IsJoin() Then
-            s = TableWithOptions([Enum].GetName(GetType(Procedures.ClasseJOIN.TypeDeJointure), GetTypeJoin()), Trim(Me.Synt(0)))
+            s = TableWithOptions([Enum].GetName(GetType(Selrazo.Data.Procedures.ClasseJOIN.TypeDeJointure), GetTypeJoin()), Trim(Me.Synt(0)))
             Dim ParamJointure() As String = s.Trim.Split(" ")
 
             If File.Exists(RenvoiFichier(ParamJointure(1), ".selrazo", False)) Then
@@ -1520,10 +1520,10 @@ Suivant:
         End If
     End Function
 
-    Private Function GetTypeJoin() As Procedures.ClasseJOIN.TypeDeJointure
+    Private Function GetTypeJoin() As Selrazo.Data.Procedures.ClasseJOIN.TypeDeJointure
         Dim St() As String
         St = Me.Synt(0).ToUpper.Trim.Split(" ")
-        Return CType([Enum].Parse(GetType(Procedures.ClasseJOIN.TypeDeJointure), St(0)), Procedures.ClasseJOIN.TypeDeJointure)
+        Return CType([Enum].Parse(GetType(Selrazo.Data.Procedures.ClasseJOIN.TypeDeJointure), St(0)), Selrazo.Data.Procedures.ClasseJOIN.TypeDeJointure)
     End Function
 
     Private Function IsBy() As Boolean
@@ -2074,8 +2074,8 @@ Suivant:
             TESTTVAR.SetParams(St.ToUpper, Typ)
             TESTTVAR.IsKeep = False
             TESTTVAR.IsDrop = True
-            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Caractere _
-                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.C _
+                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                 TESTTVAR.Valeur = ""
             Else
                 TESTTVAR.Valeur = ","
@@ -2092,8 +2092,8 @@ Suivant:
             TESTTVAR.IsKeep = False
             TESTTVAR.IsDrop = True
             TESTTVAR.IsRetain = IsRetain
-            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Caractere _
-                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.C _
+                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                 TESTTVAR.Valeur = ""
             Else
                 TESTTVAR.Valeur = ","
@@ -2111,8 +2111,8 @@ Suivant:
         If Variables.IsNouvelleVariable(St) Then
             TESTTVAR = New Parseur.MyVariable
             TESTTVAR.SetParams(St.ToUpper, Typ)
-            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Caractere _
-               Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.C _
+               Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                 TESTTVAR.Valeur = ""
             Else
                 TESTTVAR.Valeur = ","
@@ -2127,8 +2127,8 @@ Suivant:
             TESTTVAR = New Parseur.MyVariable
             TESTTVAR.SetParams(St.ToUpper, Typ)
             TESTTVAR.IsRetain = IsRetain
-            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Caractere _
-                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+            If TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.C _
+                Or TESTTVAR.mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                 TESTTVAR.Valeur = ""
             Else
                 TESTTVAR.Valeur = ","
@@ -2181,7 +2181,7 @@ Suivant:
                 CalcLigne(i).Phrase = SyntPhrase(i)
                 IndNom = GetIndiceNom(F(0).Trim.ToUpper)
                 If IndNom > -1 AndAlso _
-                    Variables(IndNom).mType = Parseur.MyVariable.TypeDeVariable.Indefini Then
+                    Variables(IndNom).mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                     Variables(IndNom).mType = Parseur.MyVariable.GetTypeVariable(CalcLigne(i).RenvoiType)
                 End If
             End If

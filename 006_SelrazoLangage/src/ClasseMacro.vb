@@ -282,7 +282,7 @@ Public Class ClasseMacro
                 Rtb.SelectAll()
                 Rtb.SelectedText = Contenu
             End Try
-            St = NettoyeCode(Rtb.Text)
+            St = MyCodeFonctions.NettoyeCode(Rtb.Text)
             Rtb.Dispose()
             If St <> Nothing Then
                 Mac2 = New ClasseMacro
@@ -585,7 +585,7 @@ Public Class ClasseMacro
                 onInfoLog(Tabul & Trim(Lignes(i)) & " ;")
             Next
         End If
-        onProcedure(NettoyeCode(ResStr.Trim))
+        onProcedure(MyCodeFonctions.NettoyeCode(ResStr.Trim))
         ResStr = ""
         IsSyntInLog = True
     End Sub
@@ -597,7 +597,7 @@ Public Class ClasseMacro
     Private Sub GestionDATABASE(ByRef ResStr As String)
         If Not ResStr.Trim.ToUpper.StartsWith("FINDATABASE") And Not ResStr.Trim.ToUpper.StartsWith("DATABASE ;") Then
             ResStr = RemoveBlanks(ResStr)
-            onDatabase(DB, NettoyeCode(ResStr.Trim))
+            onDatabase(DB, MyCodeFonctions.NettoyeCode(ResStr.Trim))
         End If
         ResStr = ""
         IsSyntInLog = True

@@ -63,23 +63,23 @@ Public Class ClasseMatrix
                 ' The word operators need a space on each side, so names containing "ne", "lt" and
                 ' so on are left alone. Spaces around the symbols are then removed, e.g. "x ge 2"
                 ' becomes "x>=2".
-                A = ReplaceChaine(A, " ne ", "<>")
-                A = ReplaceChaine(A, " lt ", "<")
-                A = ReplaceChaine(A, " gt ", ">")
-                A = ReplaceChaine(A, " eq ", "=")
-                A = ReplaceChaine(A, " le ", "<=")
-                A = ReplaceChaine(A, " ge ", ">=")
+                A = MyCodeFonctions.ReplaceChaine(A, " ne ", "<>")
+                A = MyCodeFonctions.ReplaceChaine(A, " lt ", "<")
+                A = MyCodeFonctions.ReplaceChaine(A, " gt ", ">")
+                A = MyCodeFonctions.ReplaceChaine(A, " eq ", "=")
+                A = MyCodeFonctions.ReplaceChaine(A, " le ", "<=")
+                A = MyCodeFonctions.ReplaceChaine(A, " ge ", ">=")
 
-                A = ReplaceChaine(A, " >= ", ">=")
-                A = ReplaceChaine(A, " <= ", "<=")
-                A = ReplaceChaine(A, " <> ", "<>")
+                A = MyCodeFonctions.ReplaceChaine(A, " >= ", ">=")
+                A = MyCodeFonctions.ReplaceChaine(A, " <= ", "<=")
+                A = MyCodeFonctions.ReplaceChaine(A, " <> ", "<>")
 
-                A = ReplaceChaine(A, " =", "=")
-                A = ReplaceChaine(A, "= ", "=")
-                A = ReplaceChaine(A, " <", "<")
-                A = ReplaceChaine(A, " >", ">")
-                A = ReplaceChaine(A, "< ", "<")
-                A = ReplaceChaine(A, "> ", ">")
+                A = MyCodeFonctions.ReplaceChaine(A, " =", "=")
+                A = MyCodeFonctions.ReplaceChaine(A, "= ", "=")
+                A = MyCodeFonctions.ReplaceChaine(A, " <", "<")
+                A = MyCodeFonctions.ReplaceChaine(A, " >", ">")
+                A = MyCodeFonctions.ReplaceChaine(A, "< ", "<")
+                A = MyCodeFonctions.ReplaceChaine(A, "> ", ">")
 
                 SyntValue(J) = A.ToString()
             Next J

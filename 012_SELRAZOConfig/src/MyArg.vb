@@ -183,7 +183,7 @@ Public Class MyArg
         Return v
     End Function
 
-    Public Function GetString(ByVal Defaut As String) As String
+    Public Function GetString(Optional ByVal Defaut As String = "") As String
         Dim s As String = Defaut
         If IsInit Then s = Texte
         ' A null or empty result is always returned as "".

@@ -171,8 +171,8 @@ Namespace Procedures
                                 TypeControl = Windows.Forms.MyDialog.TypeControl.None
                             End Try
                         End If
-                        If TypeControl = Windows.Forms.MyDialog.TypeControl.Nombre Then
-                            ' A Nombre control starts with "1". It receives VALEURDEFAUT only
+                        If TypeControl = Windows.Forms.MyDialog.TypeControl.Numeric Then
+                            ' A Numeric control starts with "1". It receives VALEURDEFAUT only
                             ' after MINVALUE and MAXVALUE (defaults 0 and 1000) have been set
                             ' below.
                             MonIC = F.AddControl(TypeControl, NomCourt, New System.Drawing.Point(X, Y), Width, Height, "1", Texte, IsMultiLigne)
@@ -180,11 +180,11 @@ Namespace Procedures
                             MonIC = F.AddControl(TypeControl, NomCourt, New System.Drawing.Point(X, Y), Width, Height, Valeur, Texte, IsMultiLigne)
                         End If
 
-                        If TypeControl = Windows.Forms.MyDialog.TypeControl.Chemin Then
+                        If TypeControl = Windows.Forms.MyDialog.TypeControl.File Then
                             ' If AddControl doesn't return the expected control class, the cast
                             ' throws. The general catch then logs it as a warning.
                             DirectCast(MonIC, Windows.Forms.MyFileControl).Pattern = Op.Args("PATTERN").GetString("*.*")
-                        ElseIf TypeControl = Windows.Forms.MyDialog.TypeControl.Nombre Then
+                        ElseIf TypeControl = Windows.Forms.MyDialog.TypeControl.Numeric Then
                             DirectCast(MonIC, Windows.Forms.MyNumericControl).MinValue = Op.Args("MINVALUE").GetInteger(0)
                             DirectCast(MonIC, Windows.Forms.MyNumericControl).MaxValue = Op.Args("MAXVALUE").GetInteger(1000)
                             DirectCast(MonIC, Windows.Forms.MyNumericControl).ControlText = Valeur

@@ -202,7 +202,7 @@ Namespace Procedures
                 ' key into CONFIG.GENERAL.Libs and that path is used instead.
                 If Not System.IO.Directory.Exists(SourceDirectory) Then
                     SourceDirectory = P.Item("SOURCE").Args("LIBRAIRIE").GetString
-                    SourceDirectory = CONFIG.GENERAL.Libs.Item(SourceDirectory)
+                    SourceDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Item(SourceDirectory)
                     If Not System.IO.Directory.Exists(SourceDirectory) Then
                         onInfoLog("ERREUR:" + vbTab + "Le répertoire " + SourceDirectory + " n'existe pas !")
                         GoTo Fin
@@ -223,7 +223,7 @@ Namespace Procedures
                     ' and ends in the error below.
                     If Not System.IO.Directory.Exists(DestDirectory) Then
                         DestDirectory = P.Item("DESTINATION").Args("LIBRAIRIE").GetString
-                        DestDirectory = CONFIG.GENERAL.Libs.Item(DestDirectory)
+                        DestDirectory = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Item(DestDirectory)
                         If Not System.IO.Directory.Exists(DestDirectory) Then
                             DestDirectory = P.Item("DESTINATION").Args("PATH").GetString
                             If DestDirectory <> "" Then
