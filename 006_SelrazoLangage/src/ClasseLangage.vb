@@ -2655,13 +2655,12 @@ Public Class ClasseLangage
         Dim Fich As String = RenvoiFichier(NomTab, ".selrazo", False)
         Dim NomTabWithoutExtension As String
         Dim NomTabWithoutPath As String
-        ' Splits the output path into its folder and its file name without the four-character
-        ' ".selrazo". Example: "X\Y\T.selrazo" gives "X\Y" and "T". When that folder is a registered
-        ' database path and the database holds T, the step writes to that database table.
+        ' Splits the output path into its folder and its file name without ".selrazo". Example:
+        ' "X\Y\T.selrazo" gives "X\Y" and "T". When that folder is a registered database path
+        ' and the database holds T, the step writes to that database table.
         If Fich <> "" Then
-            NomTabWithoutExtension = Fich.Substring(0, Fich.LastIndexOf("\"))
-            NomTabWithoutPath = Fich.Substring(Fich.LastIndexOf("\") + 1)
-            NomTabWithoutPath = NomTabWithoutPath.Substring(0, NomTabWithoutPath.Length - 4)
+            NomTabWithoutExtension = Path.GetDirectoryName(Fich)
+            NomTabWithoutPath = Path.GetFileNameWithoutExtension(Fich)
             If Selrazo.Data.Declarations.DataBases.IsDatabasePath(NomTabWithoutExtension) Then
                 Dim DB As Database.MyDatabase
                 DB = Selrazo.Data.Declarations.DataBases.GetDatabase(NomTabWithoutExtension)

@@ -259,7 +259,7 @@ Public Class ClasseMacro
 
     ''' <summary>
     ''' The argument is resolved as a file name, and its last four characters are replaced by
-    ''' ".MAT". The code runs in a new ClasseMacro whose events are forwarded here. That instance
+    ''' ".mat". The code runs in a new ClasseMacro whose events are forwarded here. That instance
     ''' has its own DB and cursors, so a USE inside the file does not change this instance's
     ''' database.
     ''' </summary>
@@ -268,8 +268,8 @@ Public Class ClasseMacro
         Dim Debut As Integer = i + 7
         Dim Fin As Integer = FermePar(St, Debut)
         St = St.Substring(Debut, Fin - Debut - 2)
-        St = RenvoiFichier(St, ".mat", False).ToUpper
-        St = Mid(St, 1, St.Length - 4) & ".MAT"
+        St = RenvoiFichier(St, ".mat", False)
+        St = Mid(St, 1, St.Length - 4) & ".mat"
         If IO.File.Exists(St) Then
             Dim Rtb As New System.Windows.Forms.RichTextBox
             Try
@@ -710,7 +710,7 @@ Public Class ClasseMacro
         Dim ta As MyDatabaseTable = cp.ExecuteQueury(ReqCursor)
         If Not ta Is Nothing Then
             'we create a file temp
-            Dim fic As String = GetFreeFile("TEMP", "_Cursor", ".selrazo")
+            Dim fic As String = Config.Fonctions.GetFreeFile("TEMP", "_Cursor", ".selrazo")
             ' The copy must come before DB.ClearTemporaryTables(), so that the cursor's file is
             ' taken from the query result before temporary tables are cleared.
             IO.File.Copy(ta.Table.Fichier, fic, True)
@@ -906,11 +906,11 @@ Public Class ClasseMacro
         Next
 
         If Tab.Length = 1 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), "_Temp", ".selrazo"))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), "_Temp", ".selrazo"))
         ElseIf Tab.Length = 2 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), Tab(1), ".selrazo"))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), Tab(1), ".selrazo"))
         ElseIf Tab.Length = 3 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), Tab(1), Tab(2)))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), Tab(1), Tab(2)))
         Else
             Return ""
         End If
