@@ -405,6 +405,7 @@ Public Class ClasseMacro
             End If
             St2 &= StSaut
             ResStr &= ResoudMacro(St2)
+            St2 = ""
         End If
         Return Fin
     End Function
