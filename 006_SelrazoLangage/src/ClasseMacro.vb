@@ -1370,7 +1370,7 @@ Public Class ClasseMacro
             Case "DATABASE"
                 If temp1.Length > 1 Then
                     If Not Declarations.DataBases.DatabaseExiste(temp1(1)) Then
-                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La base de données " & UCase(temp(1)) & " n'existe pas")
+                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La base de données " & UCase(temp1(1)) & " n'existe pas")
                     End If
                 End If
                 If Trim(temp(UBound(temp) - 1)) = "FINDATABASE" Then
@@ -1379,7 +1379,7 @@ Public Class ClasseMacro
             Case "PROC"
                 If temp1.Length > 1 Then
                     If Not Déclarations.CONFIG.GENERAL.mProcs.ProcExist(temp1(1)) Then
-                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La procédure " & UCase(temp(1)) & " n'existe pas")
+                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La procédure " & UCase(temp1(1)) & " n'existe pas")
                     End If
                 End If
                 If Trim(temp(UBound(temp) - 1)) = "FINPROC" Then
