@@ -76,13 +76,14 @@ Public Class LangageTests
     End Function
 
     ''' <summary>
-    ''' %LET, %FOR, %IF/%ELSE inside the loop, a %SUB called in the step, then a TAB step that reads
-    ''' the table, computes, filters and keeps.
+    ''' %INCLU of a .mat file (its %LET), %FOR, %IF/%ELSE inside the loop, a %SUB called in the step,
+    ''' then a TAB step that reads the table, computes, filters and keeps.
     ''' </summary>
     <Fact>
     Public Sub MacrosEtEtapeTab()
+        File.WriteAllText(Fonctions.RenvoiFichier("Work.inclus", ".mat", False), "%Let N = 3 ;")
         TextPRG.Compile(
-            "%Let N = 3 ;" & vbCrLf &
+            "%Inclu(Work.inclus) ;" & vbCrLf &
             "%Sub Ligne(V) ; X = &V ; Y = &V * 2 ; Stock ; %FinSub ;" & vbCrLf &
             "Tab Work.Carres ;" & vbCrLf &
             "%For I = 1 %To &N ;" & vbCrLf &
