@@ -32,6 +32,7 @@ Public Class LangageTests
         MyCONFIG.Load()
         Directory.CreateDirectory(Path.Combine(D, "Temp"))
         Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(D, "Temp"))
+        Déclarations.RepTemp = Path.Combine(D, "Temp")
         MyCONFIG.LoadProcedures()
         SyncLock Verrou
             If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
@@ -172,6 +173,41 @@ Public Class LangageTests
         Assert.Equal("Lyon", Trouve(0))
         Assert.Equal(45.764, CDbl(Trouve(5)), 3)
         Assert.Equal("Nulle-Part", Lit("Temp.Rejetes").Single()(0))
+    End Sub
+
+    Private ReadOnly Graphique As New SELRAZO.Graph.GraphControl
+
+    ''' <summary>
+    ''' The host's answer to GraphStart: the chart window's control PROC GRAPH draws into.
+    ''' </summary>
+    Private Sub DonneGraphique(ByRef GR As SELRAZO.Graph.GraphControl)
+        GR = Graphique
+    End Sub
+
+    ''' <summary>
+    ''' PROC reaches the statistics (STAT by class, ACP of a normed table whose eigenvalues add up
+    ''' to its number of variables) and the chart the host hands in (GRAPH).
+    ''' </summary>
+    <Fact>
+    Public Sub ProcStatistiquesEtGraphique()
+        AddHandler TextPRG.GraphStart, AddressOf DonneGraphique
+        Graphique.NouveauGraph()
+        TextPRG.Compile(
+            "Tab Work.P ; Length NOM = 5 ;" &
+            "  NOM = 'a' ; A = 1 ; B = 2 ; C = 3 ; Stock ; NOM = 'b' ; A = 2 ; B = 1 ; C = 5 ; Stock ;" &
+            "  NOM = 'c' ; A = 3 ; B = 4 ; C = 4 ; Stock ; NOM = 'd' ; A = 4 ; B = 3 ; C = 8 ; Stock ;" &
+            "  NOM = 'e' ; A = 5 ; B = 6 ; C = 6 ; Stock ; FinTab ;" &
+            "Tab Work.V ; Length G = 1 ; G = 'x' ; A = 1 ; Stock ; G = 'x' ; A = 3 ; Stock ; G = 'y' ; A = 10 ; Stock ; FinTab ;" &
+            "Proc Stat ; Table Work.V ; Var A ; Class G ; Fonctions N Mean ; TabOut Work.R ; FinProc ;" &
+            "Proc Acp ; Table Work.P ; Ind NOM ; Var A B C ; Normee ; Sorties VP=Work.VP CoordIndiv=Work.CI ; FinProc ;" &
+            "Proc Graph ; Series Type=Barre Table=Work.P Vars=A,B VarX=C ; Titre Texte='Essai' ; FinProc ;")
+        RemoveHandler TextPRG.GraphStart, AddressOf DonneGraphique
+        Assert.Empty(Erreurs())
+        Assert.Equal({"x|2|N", "x|2|MEAN", "y|1|N", "y|10|MEAN"}, Lit("Work.R").Select(Function(L) String.Join("|", L)).ToArray)
+        Assert.Equal(3.0, Lit("Work.VP").Sum(Function(L) CDbl(L(0))), 6)
+        Assert.Equal(5, Lit("Work.CI").Count)
+        Dim Barres = CType(Graphique.Graph.mItems.GetGraphItem(SELRAZO.Graph.IGraphItem.TypeItem.Barre, 0), SELRAZO.Graph.MyBarre)
+        Assert.Equal(2, Barres.mSeries.mSeries.Count)
     End Sub
 
     ''' <summary>
