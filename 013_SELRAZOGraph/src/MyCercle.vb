@@ -30,8 +30,8 @@ Partial Public Class MyCercle
         mR = 1
         mIsSchema = True
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Cercle) Then
-                Dim C As MyCercle = Open(CONFIG.GRAPH.Cercle)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Cercle) Then
+                Dim C As MyCercle = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Cercle)
                 If C IsNot Nothing Then
                     Nom = C.Nom
                     GetProprietesFromOpen(C)
@@ -87,13 +87,13 @@ Partial Public Class MyCercle
     ''' source, coordinates and name are kept.
     ''' </summary>
     Public Sub GetProprietesFromOpen(ByVal C As MyCercle)
-        mBack = CType(C.mBack.Clone, Dessin.MyBackground)
+        mBack = CType(C.mBack.Clone, Utilities.Dessin.MyBackground)
         mSchema = CType(C.mSchema.Clone, Schemas.MySchemaCouleur)
         mIsSchema = C.mIsSchema
         mLegend = CType(C.mLegend.Clone, MyLegend)
         mR = C.mR
-        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Dessin.MyTexte)
-        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Dessin.MyTexte)
+        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Utilities.Dessin.MyTexte)
+        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Utilities.Dessin.MyTexte)
         mIsAbscisseLabel = C.mIsAbscisseLabel
         mIsValuesLabel = C.mIsValuesLabel
     End Sub
@@ -222,7 +222,7 @@ Partial Public Class MyCercle
 
     Public Overloads Sub SaveXML(ByVal Nom As String)
         Dim MyStream As System.IO.FileStream
-        Dim monpath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+        Dim monpath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
         monpath &= ".xml"
         ' FileMode.Create replaces any existing file of the same name.
         MyStream = New System.IO.FileStream(monpath, IO.FileMode.Create)
@@ -284,7 +284,7 @@ Partial Public Class MyCercle
             Return S
         Else
             Dim S As MyCercle
-            Dim monpath As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+            Dim monpath As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
             monpath &= ".xml"
             S = OpenPath(monpath, Nom)
             If S IsNot Nothing Then
@@ -326,11 +326,11 @@ Partial Public Class MyCercle
     End Function
     Public Overloads Shared Function IsUserFile(ByVal Nom As String) As Boolean
 
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
-            System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
+            System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
 
 
-            Dim dirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            Dim dirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim t() As System.IO.FileInfo = dirInfo.GetFiles("*.xml")
             If t.Length <= 0 Then Return False
             Dim f1 As System.IO.FileInfo
@@ -343,7 +343,7 @@ Partial Public Class MyCercle
                 If NOMFICHIER.ToUpper.StartsWith(GetNameSpace.ToUpper) Then
                     NOMFICHIER = NOMFICHIER.Substring(GetNameSpace.Length)
                     If NOMFICHIER.ToUpper = Nom.ToUpper Then
-                        path = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+                        path = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
                         path &= ".xml"
                         ' A file counts only if it loads, so an unreadable file is reported as
                         ' absent.
@@ -402,17 +402,15 @@ Partial Public Class MyCercle
             For Each NAME As String In RessourcesNames
                 If NAME.ToUpper.StartsWith(MyAssembly.GetName.Name.ToUpper + "." + GetNameSpace.ToUpper) And NAME.ToUpper.EndsWith(".XML") Then
                     Dim NOMFICHIER As String = NAME.Remove(NAME.Length - 4, 4)
-                    ' Drops the first 10 characters plus the 13 of "Graph.Cercle.", 23 in all,
-                    ' leaving only the style name.
-                    NOMFICHIER = NOMFICHIER.Remove(0, 10 + GetNameSpace.Length)
+                    NOMFICHIER = NOMFICHIER.Remove(0, MyAssembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(NOMFICHIER)
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
-       System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") = True AndAlso _
+       System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
 
-                Dim dirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+                Dim dirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim t() As System.IO.FileInfo = dirInfo.GetFiles("*.xml")
 
                 If t.Length > 0 Then
@@ -454,6 +452,16 @@ Partial Public Class MyCercle
         Next
         Return LISTE_RETOUR
     End Function
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyCercle(N).GetApercu(100, 100))
+        Next
+    End Sub
 
     Public Overloads Shared Function GetListeImages() As List(Of Bitmap)
         Dim LISTE_RETOUR As New List(Of Bitmap)
@@ -581,7 +589,7 @@ Partial Public Class MyCercle
                             R = VBounds.Valeur
                         End If
 
-                        Dim BB As Dessin.MyBackground
+                        Dim BB As Utilities.Dessin.MyBackground
                         ' The background is chosen by position in the series collection, so
                         ' colours follow its enumeration order.
                         BB = Me.GetBack(NumSerie)
@@ -629,7 +637,7 @@ Partial Public Class MyCercle
             If Serie.IsNumeric = True Then
                 ' Same index as in DrawCercle, so each bullet matches its bubbles; DrawPuce
                 ' works on a copy.
-                Dim B As Dessin.MyBackground = CType(GetBack(NumSerie).Clone, Dessin.MyBackground)
+                Dim B As Utilities.Dessin.MyBackground = CType(GetBack(NumSerie).Clone, Utilities.Dessin.MyBackground)
                 Dim RPuce As New Rectangle(RBounds.X + mLegend.mMargeGaucheDroite.X, Y, mLegend.mSizePuce.Width, mLegend.mSizePuce.Height)
                 mLegend.DrawPuce(g, B, RPuce)
                 ' The text box starts half a spacing above the bullet and is one spacing
@@ -717,7 +725,7 @@ Partial Public Class MyCercle
         Dim C As MyCercle = CType(It, MyCercle)
 
         Nom = C.Nom
-        mBack = CType(C.mBack.Clone, Dessin.MyBackground)
+        mBack = CType(C.mBack.Clone, Utilities.Dessin.MyBackground)
 
         Coord1 = C.Coord1
         Coord2 = C.Coord2
@@ -728,8 +736,8 @@ Partial Public Class MyCercle
         mIsSchema = C.mIsSchema
 
         mLegend = CType(C.mLegend.Clone, MyLegend)
-        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Dessin.MyTexte)
-        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Dessin.MyTexte)
+        PoliceAbscisses = CType(C.PoliceAbscisses.Clone, Utilities.Dessin.MyTexte)
+        mPoliceValeurs = CType(C.mPoliceValeurs.Clone, Utilities.Dessin.MyTexte)
         mIsAbscisseLabel = C.mIsAbscisseLabel
         mIsValuesLabel = C.mIsValuesLabel
     End Sub
@@ -792,7 +800,7 @@ Partial Public Class MyCercle
         Dim C As New MyCercle(False)
         C.Nom = Nom
         C.Groupe = Groupe
-        C.mBack = CType(mBack.Clone, Dessin.MyBackground)
+        C.mBack = CType(mBack.Clone, Utilities.Dessin.MyBackground)
 
         C.Coord1 = Coord1
         C.Coord2 = Coord2

@@ -32,8 +32,8 @@ Partial Public Class MyLigne
       mSeries.SetDefaultSerie(Type)
       If HasInit Then
 
-         If NomExist(CONFIG.GRAPH.Ligne) Then
-            Dim tmpLigne As MyLigne = MyLigne.Open(CONFIG.GRAPH.Ligne)
+         If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Ligne) Then
+            Dim tmpLigne As MyLigne = MyLigne.Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Ligne)
             If tmpLigne IsNot Nothing Then
                Nom = tmpLigne.Nom
                GetProprietesFromOpen(tmpLigne)
@@ -362,8 +362,8 @@ Partial Public Class MyLigne
    Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
       Dim SDir As String
 
-      If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-         Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+      If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+         Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
          Dim FI() As System.IO.FileInfo = DI.GetFiles("*.xml")
          If FI.Length > 0 Then
 
@@ -453,18 +453,14 @@ Partial Public Class MyLigne
                    S1.ToUpper.EndsWith(".XML") Then
                S2 = S1.Remove(S1.Length - 4, 4)
 
-               ' Removes 10 + 12 = 22 characters: the assembly name with its dot, then
-               ' "Graph.Ligne.". This leaves only the style name when the assembly name is nine
-               ' characters long. For a resource named as nine letters, a dot, then
-               ' "Graph.Ligne.Bleu.xml", the result is "Bleu".
-               S2 = S2.Remove(0, 10 + MyLigne.GetNameSpace.Length)
+               S2 = S2.Remove(0, truc.GetName.Name.Length + 1 + MyLigne.GetNameSpace.Length)
 
                Liste.Add(S2)
             End If
          Next
 
-         If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim DI As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+         If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim DI As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim FI() As System.IO.FileInfo = DI.GetFiles("*.xml")
             If FI.Length > 0 Then
                Dim SS As String
@@ -499,6 +495,16 @@ Partial Public Class MyLigne
       Next
       Return T
    End Function
+
+   ''' <summary>
+   ''' One 100 by 100 preview per style of Liste, in the same order.
+   ''' </summary>
+   Private Shared Sub DrawListe()
+       ImageListeImages = New List(Of Bitmap)
+       For Each N As String In Liste
+           ImageListeImages.Add(New MyLigne(N).GetApercu(100, 100))
+       Next
+   End Sub
 
    Public Shared Function GetListeImages() As List(Of System.Drawing.Bitmap)
       Dim T As New List(Of System.Drawing.Bitmap)
@@ -693,10 +699,10 @@ Public Property BoundsLabels() As MySeries
       Next
       ' IsOnObject and GetFirstPoint require exactly four series and look them up by these
       ' names, so the names and count must match.
-      mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbX))
-      mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbY))
-      mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbW))
-      mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.Lng, "0", "", tbH))
+      mSerieBounds.Add(New MySerie("X", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbX))
+      mSerieBounds.Add(New MySerie("Y", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbY))
+      mSerieBounds.Add(New MySerie("WIDTH", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbW))
+      mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", tbH))
 
 
       ' Dessin des puces

@@ -138,7 +138,7 @@ Public Class MyPathBackground
     Back.Draw(g, P)
     Bord.Draw(g, P, Closed)
   End Sub
-  Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double)
+  Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double) Implements IClipBoardable.Draw
   End Sub
 #End Region
 
@@ -149,7 +149,7 @@ Public Class MyPathBackground
     Dim bol() As Boolean
 
     'Option Backgroundon
-    bol = SELRAZO.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 29))
+    bol = MyConvert.GetBool(B(Index + 29))
 
     If bol(0) Then
       Back.IsBack = bol(1)
@@ -182,7 +182,7 @@ Public Class MyPathBackground
     Dim bol() As Boolean
 
     'Option BORDURE
-    bol = SELRAZO.Utilities.Formats.MSH.MyConvert.GetBool(B(Index + 30))
+    bol = MyConvert.GetBool(B(Index + 30))
     If bol(0) Then
       Bord.IsBord = bol(1)
       Bord.Color1 = Color.FromArgb(CInt(B(Index + 80)), CInt(B(Index + 81)), CInt(B(Index + 82)))
@@ -287,7 +287,7 @@ Public Class MyPathBackground
     Bord = CType(B.Bord.Clone, MyBordReseau)
     Back = CType(B.Back.Clone, MyBackPathInterieur)
   End Sub
-  Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable)
+  Public Sub GetProprietesFrom(ByVal Ob As IClipBoardable) Implements IClipBoardable.GetProprietesFrom
     If TypeOf Ob Is MyPathBackground Then
       Dim B As MyPathBackground = CType(Ob, MyPathBackground)
       Me.GetProprietesFromBackground(B)
@@ -299,7 +299,7 @@ Public Class MyPathBackground
       Me.GetProprietesFromBackground(P.mBack)
     End If
   End Sub
-  Public Function Egale(ByVal Ob As IClipBoardable) As Boolean
+  Public Function Egale(ByVal Ob As IClipBoardable) As Boolean Implements IClipBoardable.Egale
     If TypeOf Ob Is MyPathBackground Then
       Dim B As MyPathBackground = CType(Ob, MyPathBackground)
       If Not Back.Egale(B.Back) Then Return False
@@ -658,9 +658,9 @@ Public Class MyPathBackground
   End Function
   ''FILE
   Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-    If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-      If IO.Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
-        Dim mDirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+      If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+        Dim mDirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
         Dim mFilesInfo() As IO.FileInfo = mDirInfo.GetFiles("*.xml")
         If mFilesInfo.Length > 0 Then
           For Each Fi As IO.FileInfo In mFilesInfo
@@ -735,9 +735,9 @@ Public Class MyPathBackground
         lCouleurNom.Add(lCouleur(i).Nom)
       Next
 
-      If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-        If IO.Directory.Exists(CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
-          Dim mDirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
+      If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+        If IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS")) Then
+          Dim mDirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Chemin("COULEURS"))
           Dim mFilesInfo() As IO.FileInfo = mDirInfo.GetFiles("*.xml")
           If mFilesInfo.Length > 0 Then
             For Each Fi2 As IO.FileInfo In mFilesInfo
@@ -811,7 +811,7 @@ Public Class MyPathBackground
 
     Return Fond
   End Function
-  Public Function CloneSansPositions(ByVal Ob As Object) As Object
+  Public Function CloneSansPositions(ByVal Ob As Object) As Object Implements IClipBoardable.CloneSansPositions
     Return Nothing
   End Function
 #End Region
@@ -820,20 +820,20 @@ Public Class MyPathBackground
   Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
     ' Loads Defaut first, then the serialized values overwrite it.
     Me.New()
-    Serialisation.MySerialiseur.SetValues(Me, info)
+    MySerialiseur.SetValues(Me, info)
   End Sub
 
   Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-    Serialisation.MySerialiseur.GetValues(Me, info)
+    MySerialiseur.GetValues(Me, info)
   End Sub
 #End Region
 
 #Region "IMPLEMENTATION DE L'INTERFACE IBACKGROUND"
-  Property Background() As SELRAZO.Config.IBack Implements SELRAZO.Config.IBackground.Background
+  Property Background() As SELRAZO.Config.IInterieur Implements SELRAZO.Config.IBackground.Background
     Get
       Return Back
     End Get
-    Set(ByVal value As SELRAZO.Config.IBack)
+    Set(ByVal value As SELRAZO.Config.IInterieur)
       Back = CType(value, MyBackPathInterieur)
     End Set
   End Property

@@ -62,6 +62,37 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Public mCurrentIndex As Integer                 'Is An index in the case of zoom
 
+    ''' <summary>
+    ''' An empty Normal button: no symbol, action or index (-1), 24 pixels square, faded to 30 %
+    ''' until hovered.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        mSymboleName = ""
+        mTag = ""
+        mAction = ""
+        mPGMAction = ""
+        mActionUnchecked = ""
+        mPGMActionUnchecked = ""
+        mFichierUnchecked = ""
+        mToolTipText = ""
+        mIndexAction = -1
+        mIndex = -1
+        Opacite = 30
+        OpaciteOn = 100
+        Size = New Size(24, 24)
+        mValueArray = New List(Of Double)
+        mBackZoom = New MyBackground
+        mTimer = New Timer With {.Interval = 3000}
+    End Sub
+
+    ''' <summary>
+    ''' The point, in band coordinates, lies on this button.
+    ''' </summary>
+    Friend Function IsOnButton(ByVal x As Integer, ByVal y As Integer) As Boolean
+        Return New Rectangle(Location, Size).Contains(x, y)
+    End Function
+
     Public Sub New(ByVal Parent As MySymboleButtonBand, ByVal Node As System.Xml.XPath.XPathNavigator)
         Me.New()
         mParent = Parent
@@ -155,7 +186,7 @@ Partial Public Class MySymboleButton
         Set(ByVal value As String)
             ' A name whose .mat file, as resolved by RenvoiFichier, does not exist is ignored and
             ' the previous value kept.
-            If File.Exists(Fonctions.RenvoiFichier(value, ".mat", False)) Then
+            If File.Exists(Config.Fonctions.RenvoiFichier(value, ".mat", False)) Then
                 Me.mPGMAction = value
             End If
         End Set
@@ -335,13 +366,13 @@ Partial Public Class MySymboleButton
     End Function
 
     Friend Function IsPGMAction() As Boolean
-        If File.Exists(Fonctions.RenvoiFichier(mPGMAction, ".mat", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(mPGMAction, ".mat", False)) Then
             Return True
         End If
         Return False
     End Function
     Friend Function IsPGMActionUnchecked() As Boolean
-        If File.Exists(Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)) Then
             Return True
         End If
         Return False
@@ -353,7 +384,7 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Friend Function GetPGMAction() As String
         Dim Objet As New System.Windows.Forms.RichTextBox
-        Dim Fichier As String = Fonctions.RenvoiFichier(mPGMAction, ".mat", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier(mPGMAction, ".mat", False)
         Try
             Objet.LoadFile(Fichier)
         Catch ex As Exception
@@ -376,7 +407,7 @@ Partial Public Class MySymboleButton
     ''' </summary>
     Friend Function GetPGMActionUnchecked() As String
         Dim Objet As New System.Windows.Forms.RichTextBox
-        Dim Fichier As String = Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier(mPGMActionUnchecked, ".mat", False)
         Try
             Objet.LoadFile(Fichier)
         Catch ex As Exception
@@ -631,7 +662,7 @@ Partial Public Class MySymboleButton
         ' measured bounds; anything else is skipped.
         If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
             If (pointTriangle.Count = 1 And Me.Count = 1) AndAlso (mS.Item(0).TypeItem = Formats.MIS.MyMIS.ShapesEnum.Texte) Then
-                RSymbole = CType(mS.Item(0), MySymboleItemTexte).BoundsText(g).ToRectangleF()
+                RSymbole = CType(mS.Item(0), MySymboleItemTexte).Bounds(g).ToRectangleF()
 
                 If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
                     Exit Sub
@@ -708,7 +739,7 @@ Partial Public Class MySymboleButton
         Dim RSymbole As RectangleF = pointTriangle.Bounds.ToRectangleF
         If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
             If (pointTriangle.Count = 1 And Me.Count = 1) AndAlso (mS.Item(0).TypeItem = Formats.MIS.MyMIS.ShapesEnum.Texte) Then
-                RSymbole = CType(mS.Item(0), MySymboleItemTexte).BoundsText(g).ToRectangleF()
+                RSymbole = CType(mS.Item(0), MySymboleItemTexte).Bounds(g).ToRectangleF()
 
                 If (RSymbole.Width <= 0 Or RSymbole.Height <= 0) Then
                     Exit Sub
@@ -924,8 +955,8 @@ Partial Public Class MySymboleButton
         End If
 
         mT = N.Select("FichierSymbole")
-        If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-            Me.GetProprieteFromSymbole(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+        If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+            Me.GetProprieteFromSymbole(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
         End If
 
         '*****************************************************************************
@@ -954,8 +985,8 @@ Partial Public Class MySymboleButton
             End If
 
             mT = N.Select("FichierSymboleUnchecked")
-            If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+            If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
             End If
 
         End If
@@ -1005,8 +1036,8 @@ Partial Public Class MySymboleButton
 
         mT = N.Select("FichierSymbole")
         mT.MoveNext()
-        If mT.Current.Value <> "" AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-            Me.GetProprieteFromSymbole(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+        If mT.Current.Value <> "" AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+            Me.GetProprieteFromSymbole(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
         End If
 
         '*****************************************************************************
@@ -1033,8 +1064,8 @@ Partial Public Class MySymboleButton
             End If
 
             mT = N.Select("FichierSymboleUnchecked")
-            If mT.MoveNext AndAlso File.Exists(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
-                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
+            If mT.MoveNext AndAlso File.Exists(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)) Then
+                Me.GetProprieteFromSymboleUnchecked(MySymbole.Open(Config.Fonctions.RenvoiFichier(mT.Current.Value, ".selrazo", False)))
             End If
 
         End If
@@ -1085,7 +1116,7 @@ Partial Public Class MySymboleButton
 
         ' FichierSymbole is written only while its file exists, so a file that has moved drops the
         ' reference on the next save.
-        If File.Exists(Fonctions.RenvoiFichier(Me.Fichier, ".selrazo", False)) Then
+        If File.Exists(Config.Fonctions.RenvoiFichier(Me.Fichier, ".selrazo", False)) Then
             St += Espace + "<FichierSymbole>" + Me.Fichier + "</FichierSymbole>" + vbCrLf
         End If
 
@@ -1111,7 +1142,7 @@ Partial Public Class MySymboleButton
             'ECRITURE DU TEXTE
             St += Espace + "<PGMActionUnchecked>" + Me.mPGMActionUnchecked + "</PGMActionUnchecked>" + vbCrLf
 
-            If File.Exists(Fonctions.RenvoiFichier(Me.mFichierUnchecked, ".selrazo", False)) Then
+            If File.Exists(Config.Fonctions.RenvoiFichier(Me.mFichierUnchecked, ".selrazo", False)) Then
                 St += Espace + "<FichierSymboleUnchecked>" + Me.mFichierUnchecked + "</FichierSymboleUnchecked>" + vbCrLf
             End If
 

@@ -83,7 +83,7 @@ Namespace Titres
 
             ' On cancel nothing is copied back and the title keeps its current properties; on OK
             ' the changes are read from the dialog's mTitre, not from Me.
-            If fPTit.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If fPTit.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 'Reprise des propriétés du titre modifié
                 GetProprietesFrom(fPTit.mTitre)
                 Return True
@@ -157,19 +157,19 @@ Namespace Titres
             ' The size is measured with the export font, then F goes back to the drawing font and
             ' is switched again around the straight-text drawing, so F leaves Draw as the drawing
             ' font in both branches.
-            F = CONFIG.CARTE.GetFontExport(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim size As SizeF = g.MeasureString(Texte, F)
 
             GetRectangle(size)
 
-            F = CONFIG.CARTE.GetFontDessin(F)
+            F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
             If IsArc Then
                 'Dessin sur un arc
                 Arc.Draw(g, Me)
             Else
                 'Dessin recal
-                F = CONFIG.CARTE.GetFontExport(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
                 ' The translation, rotation and SmoothingMode last only until Restore, so RText is
                 ' drawn relative to PosTemp and the caller gets g back as it was.
                 Dim state As GraphicsState = g.Save
@@ -220,7 +220,7 @@ Namespace Titres
 
                 ' The main text is drawn after the outline so that it lies on top of it.
                 g.DrawString(Texte, F, New SolidBrush(MyColor.OpacityColor(ForeColor, Opacite)), RText, drawFormat)
-                F = CONFIG.CARTE.GetFontDessin(F)
+                F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
                 drawFormat.Dispose()
                 g.Restore(state)
@@ -233,6 +233,45 @@ Namespace Titres
         ''' </summary>
         Public Function IsOnTitre(ByVal x As Integer, ByVal y As Integer) As Boolean
             Return REtiq.Contains(x, y)
+        End Function
+
+        ''' <summary>
+        ''' Places a text of size S: PosTemp is Position, or a corner or edge middle of ParentBounds
+        ''' when Automatique says so; RText is centred on PosTemp, REtiq is RText on the page.
+        ''' </summary>
+        Public Sub GetRectangle(ByVal S As SizeF)
+            Dim P As Point = Position
+            If Automatique <> TextePosition.Libre AndAlso Not ParentBounds.IsEmpty Then
+                Dim Marge As Integer = 5
+                Dim x As Single, y As Single
+                Select Case Automatique
+                    Case TextePosition.GaucheHaut, TextePosition.GaucheBas
+                        x = ParentBounds.Left + Marge + S.Width / 2
+                    Case TextePosition.DroiteHaut, TextePosition.DroiteBas
+                        x = ParentBounds.Right - Marge - S.Width / 2
+                    Case Else
+                        x = ParentBounds.Left + ParentBounds.Width / 2.0F
+                End Select
+                Select Case Automatique
+                    Case TextePosition.GaucheHaut, TextePosition.CentreHaut, TextePosition.DroiteHaut
+                        y = ParentBounds.Top + Marge + S.Height / 2
+                    Case Else
+                        y = ParentBounds.Bottom - Marge - S.Height / 2
+                End Select
+                P = Point.Round(New PointF(x, y))
+            End If
+            PosTemp = P
+            RText = New RectangleF(-S.Width / 2, -S.Height / 2, S.Width, S.Height)
+            REtiq = RText
+            REtiq.Offset(P)
+        End Sub
+
+        ''' <summary>
+        ''' Size of the expanded text measured with g, at the origin.
+        ''' </summary>
+        Public Function GetBounds(ByVal g As Graphics) As Rectangle
+            Dim S As SizeF = g.MeasureString(GetTexte(MacroTexte), F)
+            Return New Rectangle(0, 0, CInt(Math.Ceiling(S.Width)), CInt(Math.Ceiling(S.Height)))
         End Function
 
         Public Function GetBounds() As Rectangle
@@ -302,10 +341,10 @@ Namespace Titres
             ' Fields start from their declared defaults before SetValues applies the stored
             ' values.
             Me.New()
-            Serialisation.MySerialiseur.SetValues(Me, info)
+            MySerialiseur.SetValues(Me, info)
         End Sub
         Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Serialisation.MySerialiseur.GetValues(Me, info)
+            MySerialiseur.GetValues(Me, info)
         End Sub
 #End Region
 
