@@ -110,7 +110,7 @@ Namespace Couches.Traces
         ''' <summary>
         ''' Adds the IDs of tiles touched by R to the set that RedrawBMPFinalPartiel redraws later.
         ''' </summary>
-        Public Sub AddFilesID(ByVal R As Rectangle)
+        Public Sub AddFilesID(ByVal R As Rectangle) Implements Selrazo.Utilities.Tableaux.ITableauAble.AddFilesID
             mFileIDs = Selrazo.Config.Index.MyRowIDArray.Union(Me.mFileIDs, MyBMPCalques.GetFileIDs(Me.mWidth, Me.mHeight, R))
         End Sub
 
@@ -918,6 +918,9 @@ Namespace Couches.Traces
         Public Function GetReelCoordonneesFromPTPBox(ByVal x As Integer, ByVal y As Integer) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
             Return Me.GetReelCoordonneesFromPTPBox(New PointF(x, y))
         End Function
+        Public Function GetReelCoordonneesFromPTPBox(ByVal x As Double, ByVal y As Double) As MyTriPoint Implements ICarte.GetReelCoordonneesFromPTPBox
+            Return Me.GetReelCoordonneesFromPTPBox(New PointF(CSng(x), CSng(y)))
+        End Function
 
         ''' <summary>
         ''' Inverse of GetTransformMatrix. Both rectangles need nonzero width and height, or the
@@ -952,6 +955,15 @@ Namespace Couches.Traces
             ' the smaller coordinates and absolute sizes.
             Dim RF As New RectangleF(Math.Min(Pt1.X, Pt2.X), Math.Min(Pt1.Y, Pt2.Y), Math.Abs(Pt1.X - Pt2.X), Math.Abs(Pt1.Y - Pt2.Y))
             Return RF
+        End Function
+        ''' <summary>
+        ''' The inverse of GetBoundsPBoxFromReelCoordonnees: a picture-box rectangle in real
+        ''' coordinates, rebuilt from its two corners because of the Y flip.
+        ''' </summary>
+        Public Function GetReelBoundsFromPTPBox(ByVal R As RectangleF) As MyRectangleF Implements ICarte.GetReelBoundsFromPTPBox
+            Dim P1 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Left, R.Top))
+            Dim P2 As MyTriPoint = GetReelCoordonneesFromPTPBox(New PointF(R.Right, R.Bottom))
+            Return New MyRectangleF(Math.Min(P1.X, P2.X), Math.Min(P1.Y, P2.Y), Math.Abs(P1.X - P2.X), Math.Abs(P1.Y - P2.Y))
         End Function
         ''' <summary>
         ''' Builds a separate map for one OpenStreetMap tile type. The bounds are reprojected from
@@ -1044,6 +1056,17 @@ Namespace Couches.Traces
 
         Public Sub ReplaceALOrigineSansRedraw()
             Me.Bounds = New MyRectangleF(0, 0, Me.Bounds.Width, Me.Bounds.Height)
+        End Sub
+
+        ''' <summary>
+        ''' Scales the map's screen bounds and its zoom by R about the picture box origin; WithObjects
+        ''' also scales the objects placed on it, WithCadreDessin the drawing frame.
+        ''' </summary>
+        Public Sub ChangeRapportSansRedraw(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean) Implements ICarte.ChangeRapportSansRedraw
+            Me.Bounds = New MyRectangleF(Me.Bounds.X * R, Me.Bounds.Y * R, Me.Bounds.Width * R, Me.Bounds.Height * R)
+            Me.ZoomFactor *= R
+            If WithObjects Then Me.ChangeRapportObjectsNonMovable(R)
+            If WithCadreDessin Then Me.CadreDessin = New Rectangle(CInt(Me.CadreDessin.X * R), CInt(Me.CadreDessin.Y * R), CInt(Me.CadreDessin.Width * R), CInt(Me.CadreDessin.Height * R))
         End Sub
 
         Public Sub ChangeRapport(ByVal R As Double, ByVal WithObjects As Boolean, ByVal WithCadreDessin As Boolean)
@@ -1872,7 +1895,7 @@ Namespace Couches.Traces
         ''' Recalculer toutes les images de la carte
         ''' </summary>
         ''' <remarks></remarks>
-        Public Sub RedrawBMPFinal()
+        Public Sub RedrawBMPFinal() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinal
             ' Re-entry guard. While the full composite renders, calls arriving from inside it
             ' (DessinChanged handlers, layer events) return at once. The flag is cleared again at
             ' the end of this method.
@@ -2019,7 +2042,7 @@ Namespace Couches.Traces
         ''' one snapshot on this thread. The progress bar is sized as the ID count times the tile
         ''' count.
         ''' </summary>
-        Public Sub RedrawBMPFinalPartiel()
+        Public Sub RedrawBMPFinalPartiel() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawBMPFinalPartiel
             Me.onInitialiseProgressBar(Me.mFileIDs.Count)
             Me.onDemarreProgress()
 
@@ -2163,7 +2186,7 @@ Namespace Couches.Traces
             Next
         End Sub
 
-        Public Sub RedrawTableaux()
+        Public Sub RedrawTableaux() Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'On remet la liaison avec la couche
 
             mTableaux.SetParentCarte(Me)
@@ -2180,7 +2203,7 @@ Namespace Couches.Traces
         ''' Unknown IDs are ignored. The table's layer is named "TABLEAU " plus the uppercased ID
         ''' and is created on first draw.
         ''' </summary>
-        Public Sub RedrawTableaux(ByVal ID As String)
+        Public Sub RedrawTableaux(ByVal ID As String) Implements Selrazo.Utilities.Tableaux.ITableauAble.RedrawTableaux
             'Calcul sur PBox et pas sur Bmp
             Dim Tx As MyTableau = Me.mTableaux.Item(ID)
             If Tx Is Nothing Then Exit Sub
