@@ -259,7 +259,7 @@ Public Class ClasseMacro
 
     ''' <summary>
     ''' The argument is resolved as a file name, and its last four characters are replaced by
-    ''' ".MAT". The code runs in a new ClasseMacro whose events are forwarded here. That instance
+    ''' ".mat". The code runs in a new ClasseMacro whose events are forwarded here. That instance
     ''' has its own DB and cursors, so a USE inside the file does not change this instance's
     ''' database.
     ''' </summary>
@@ -268,8 +268,8 @@ Public Class ClasseMacro
         Dim Debut As Integer = i + 7
         Dim Fin As Integer = FermePar(St, Debut)
         St = St.Substring(Debut, Fin - Debut - 2)
-        St = RenvoiFichier(St, ".mat", False).ToUpper
-        St = Mid(St, 1, St.Length - 4) & ".MAT"
+        St = RenvoiFichier(St, ".mat", False)
+        St = Mid(St, 1, St.Length - 4) & ".mat"
         If IO.File.Exists(St) Then
             Dim Rtb As New System.Windows.Forms.RichTextBox
             Try
@@ -282,7 +282,7 @@ Public Class ClasseMacro
                 Rtb.SelectAll()
                 Rtb.SelectedText = Contenu
             End Try
-            St = NettoyeCode(Rtb.Text)
+            St = MyCodeFonctions.NettoyeCode(Rtb.Text)
             Rtb.Dispose()
             If St <> Nothing Then
                 Mac2 = New ClasseMacro
@@ -405,6 +405,7 @@ Public Class ClasseMacro
             End If
             St2 &= StSaut
             ResStr &= ResoudMacro(St2)
+            St2 = ""
         End If
         Return Fin
     End Function
@@ -585,7 +586,7 @@ Public Class ClasseMacro
                 onInfoLog(Tabul & Trim(Lignes(i)) & " ;")
             Next
         End If
-        onProcedure(NettoyeCode(ResStr.Trim))
+        onProcedure(MyCodeFonctions.NettoyeCode(ResStr.Trim))
         ResStr = ""
         IsSyntInLog = True
     End Sub
@@ -597,7 +598,7 @@ Public Class ClasseMacro
     Private Sub GestionDATABASE(ByRef ResStr As String)
         If Not ResStr.Trim.ToUpper.StartsWith("FINDATABASE") And Not ResStr.Trim.ToUpper.StartsWith("DATABASE ;") Then
             ResStr = RemoveBlanks(ResStr)
-            onDatabase(DB, NettoyeCode(ResStr.Trim))
+            onDatabase(DB, MyCodeFonctions.NettoyeCode(ResStr.Trim))
         End If
         ResStr = ""
         IsSyntInLog = True
@@ -710,7 +711,7 @@ Public Class ClasseMacro
         Dim ta As MyDatabaseTable = cp.ExecuteQueury(ReqCursor)
         If Not ta Is Nothing Then
             'we create a file temp
-            Dim fic As String = GetFreeFile("TEMP", "_Cursor", ".selrazo")
+            Dim fic As String = Config.Fonctions.GetFreeFile("TEMP", "_Cursor", ".selrazo")
             ' The copy must come before DB.ClearTemporaryTables(), so that the cursor's file is
             ' taken from the query result before temporary tables are cleared.
             IO.File.Copy(ta.Table.Fichier, fic, True)
@@ -906,11 +907,11 @@ Public Class ClasseMacro
         Next
 
         If Tab.Length = 1 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), "_Temp", ".selrazo"))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), "_Temp", ".selrazo"))
         ElseIf Tab.Length = 2 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), Tab(1), ".selrazo"))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), Tab(1), ".selrazo"))
         ElseIf Tab.Length = 3 Then
-            Return Get_Librairie_Dot_Nom_FromFile(GetFreeFile(Tab(0), Tab(1), Tab(2)))
+            Return Get_Librairie_Dot_Nom_FromFile(Config.Fonctions.GetFreeFile(Tab(0), Tab(1), Tab(2)))
         Else
             Return ""
         End If
@@ -1369,7 +1370,7 @@ Public Class ClasseMacro
             Case "DATABASE"
                 If temp1.Length > 1 Then
                     If Not Declarations.DataBases.DatabaseExiste(temp1(1)) Then
-                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La base de données " & UCase(temp(1)) & " n'existe pas")
+                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La base de données " & UCase(temp1(1)) & " n'existe pas")
                     End If
                 End If
                 If Trim(temp(UBound(temp) - 1)) = "FINDATABASE" Then
@@ -1378,7 +1379,7 @@ Public Class ClasseMacro
             Case "PROC"
                 If temp1.Length > 1 Then
                     If Not Déclarations.CONFIG.GENERAL.mProcs.ProcExist(temp1(1)) Then
-                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La procédure " & UCase(temp(1)) & " n'existe pas")
+                        Throw New InvalidCastException("ERREUR:" & vbTab & "PROBLEME DE COMPILATION: La procédure " & UCase(temp1(1)) & " n'existe pas")
                     End If
                 End If
                 If Trim(temp(UBound(temp) - 1)) = "FINPROC" Then
