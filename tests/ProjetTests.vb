@@ -15,7 +15,8 @@ Imports Xunit
 ''' <summary>
 ''' The project flowchart as its window runs it: tools added to the canvas, linked by a right drag
 ''' from one to the other, set up through their own dialogs (answered by a timer, as a user would),
-''' in a new data folder read in fr-FR. Config keeps its state in a shared module.
+''' in a new data folder read in fr-FR with the language ready (TEMP, PROC templates, functions,
+''' databases, as the start loads them). Config keeps its state in a shared module.
 ''' </summary>
 <Collection("Config")>
 Public Class ProjetTests
@@ -31,6 +32,16 @@ Public Class ProjetTests
         Déclarations.CONFIG.GENERAL.mAppRacine = D
         Déclarations.CONFIG.GENERAL.mLibs.Clear()
         MyCONFIG.Load()
+        Directory.CreateDirectory(Path.Combine(D, "Temp"))
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(D, "Temp"))
+        Déclarations.RepTemp = Path.Combine(D, "Temp")
+        MyCONFIG.LoadProcedures()
+        If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
+        SELRAZO.Data.Declarations.DataBases = New SELRAZO.Data.Database.MyDatabases
+        Dim Fin As Date = Now.AddSeconds(20)
+        While SELRAZO.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
         Canevas = New MyOrganControl(Fenetre)
         Fenetre.Controls.Add(Canevas)
     End Sub
@@ -103,7 +114,8 @@ Public Class ProjetTests
 
     ''' <summary>
     ''' Data, filter and statistics tools linked in a chain give the filter's Tab step, then the
-    ''' PROC STAT on its output; the .mip saved and opened again gives the same project and script.
+    ''' PROC STAT on its output, which the language runs (as the project window hands it on); the
+    ''' .mip saved and opened again gives the same project and script.
     ''' </summary>
     <Fact>
     Public Sub DonneesFiltreStatistiquesSyntaxeEtFichierMip()
@@ -143,6 +155,12 @@ Public Class ProjetTests
             "  TabOut WORK.STATS;" & vbCrLf &
             "FinProc ;" & vbCrLf
         Assert.Equal(Attendu, Canevas.GetSyntaxe)
+        Selrazo.Langage.TextPRG.Compile(Canevas.GetSyntaxe, False)
+        Dim Stats As New MyTable
+        Stats.Fichier = Fonctions.RenvoiFichier("WORK.STATS", ".selrazo", False)
+        Assert.Equal(1, Stats.N)
+        Assert.Equal(2646, CDbl(Stats.CellCol("POP", 1)))
+        Stats.CloseTable()
 
         Dim Mip As String = Path.Combine(D, "Projet.mip")
         Canevas.EnregistrerSous(Mip)
