@@ -207,7 +207,7 @@ Public Class BaseDeDonnees
             ElseIf TEXTE(i) = "" Then
                 MyToolStrip.AddSeparateur(st)
             ElseIf TEXTE(i).StartsWith("CK_") Then
-                MyToolStrip.AddBoutonBand(st, TEXTE(i).Replace("CK_", "PGM_"), ButtonType.CheckMark)
+                MyToolStrip.AddBoutonBand(st, TEXTE(i).Replace("CK_", "PGM_"), ButtonType.Check)
             ElseIf TEXTE(i).StartsWith("L_") Then
                 MyToolStrip.AddLabel(st, TEXTE(i).Substring(2), 60)
             End If
@@ -649,9 +649,9 @@ Public Class BaseDeDonnees
 
         End Set
     End Property
-    Public Overrides ReadOnly Property TypeFenetre() As TypeDeFenetre
+    Public Overrides ReadOnly Property TypeFenetre() As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre
         Get
-            Return TypeDeFenetre.BDD
+            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.BaseDeDonnees
         End Get
     End Property
 

@@ -98,6 +98,15 @@ Partial Public Class Cartes
     End Sub
     Private Shared Sub tsMain_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
     End Sub
+    ''' <summary>
+    ''' A press on the strip's grip arms the undocking that tsMain_MouseMove performs.
+    ''' </summary>
+    Private Shared Sub tsMain_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If DirectCast(sender, ToolStrip).GripRectangle.Contains(e.Location) Then
+            m_StartPoint = e.Location
+            CanUndock = True
+        End If
+    End Sub
 
     ''' <summary>
     ''' Green while a strip is being dragged and red after the drag ends. MouseUp and MouseLeave put
@@ -1078,10 +1087,10 @@ Partial Public Class Cartes
             MenuCarte.MyMenuManager.ReinitMenuAttributs(DirectCast(ITEMMENU, ToolStripMenuItem))
         End If
     End Sub
-    Public Sub LockCarte() Implements Selrazo.Windows.Forms.IMyForm.LockCarte
+    Public Sub LockCarte()
         Me.BeginAsyncIndication()
     End Sub
-    Public Sub UnLockCarte() Implements Selrazo.Windows.Forms.IMyForm.UnLockCarte
+    Public Sub UnLockCarte()
         Me.EndAsyncIndication()
     End Sub
     ''' <summary>

@@ -420,7 +420,7 @@ Public Class Donnees : Implements IMyForm
 
     Public Overloads ReadOnly Property TypeFenetre() As ToolStrip.TypeDeFenetre Implements IMyForm.TypeFenetre
         Get
-            Return TypeDeFenetre.Données
+            Return ToolStrip.TypeDeFenetre.Donnees
         End Get
     End Property
 #End Region

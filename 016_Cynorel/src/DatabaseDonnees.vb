@@ -10,6 +10,16 @@ Public Class DatabaseDonnees
 
 #End Region
 
+    ''' <summary>
+    ''' Window on a table of a database, titled Nom. A temporary table is deleted when the window
+    ''' closes.
+    ''' </summary>
+    Public Sub New(ByVal DT As Selrazo.Data.Database.MyDatabaseTable, ByVal Nom As String, ByVal IsTemporaire As Boolean)
+        InitializeComponent()
+        mDTTable = DT
+        mIsTemporaire = IsTemporaire
+        Me.Text = Nom
+    End Sub
 
     Private Sub DonneesSelection_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '---- Mise à jour du menu
@@ -37,7 +47,7 @@ Public Class DatabaseDonnees
         End If
     End Sub
 
-    Private Sub BaseDeDonnees_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BaseDeDonnees_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         Champs.BDDData.Remove(Champs.BDDData.ActiveIndex)
         Champs.Maman.ToolStripFenetre.RemoveButton(Me)
     End Sub
@@ -55,7 +65,7 @@ Public Class DatabaseDonnees
 
     Public Overrides ReadOnly Property TypeFenetre() As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre
         Get
-            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.Database
+            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.BaseDeDonneesData
         End Get
     End Property
 

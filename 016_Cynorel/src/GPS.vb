@@ -831,7 +831,7 @@ Public Class GPS
     ''' </summary>
     Public Overrides ReadOnly Property TypeFenetre() As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre
         Get
-            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.CarteGPS
+            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.TraceGPS
         End Get
     End Property
 

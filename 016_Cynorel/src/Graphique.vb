@@ -78,7 +78,7 @@ Public Class Graphique
             ElseIf Tx2.Item(i) = "" Then
                 Selrazo.Windows.Forms.ToolStrip.MyToolStrip.AddSeparateur(mStrip)
             ElseIf Tx2.Item(i).StartsWith("CK_") = True Then
-                Selrazo.Windows.Forms.ToolStrip.MyToolStrip.AddBoutonBand(mStrip, Tx2.Item(i).Replace("CK_", "PGM_"), Selrazo.Windows.Forms.ToolStrip.ButtonType.Checker)
+                Selrazo.Windows.Forms.ToolStrip.MyToolStrip.AddBoutonBand(mStrip, Tx2.Item(i).Replace("CK_", "PGM_"), Selrazo.Windows.Forms.ToolStrip.ButtonType.Check)
             ElseIf Tx2.Item(i).StartsWith("L_") = True Then
                 Selrazo.Windows.Forms.ToolStrip.MyToolStrip.AddLabel(mStrip, Tx2.Item(i).Substring(2), 60)
             End If

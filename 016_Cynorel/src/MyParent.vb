@@ -24,7 +24,6 @@ Public Class MyParent
 #Region "Declaration"
     Public Const WM_ACTIVATEAPP As Integer = &H1C
     Const WM_USER As Integer = &H400
-    Const WM_SETREDRAW As Integer = &HB
     Const EM_GETEVENTMASK As Integer = WM_USER + &H3B
     Const EM_SETEVENTMASK As Integer = WM_USER + &H45
 
@@ -588,7 +587,8 @@ Public Class MyParent
     ''' </summary>
     Private Sub Maman_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sy As New System.Text.StringBuilder("WM_CYNOREL")
-        _wmUserId = ONE_INSTANCE_APP.MyStart.RegisterWindowMessage(sy)
+        ' Only Windows hands a second launch's arguments over; elsewhere no message carries this id.
+        _wmUserId = If(Environment.OSVersion.Platform = PlatformID.Win32NT, ONE_INSTANCE_APP.MyStart.RegisterWindowMessage(sy), -1)
 
         Dim __B As Selrazo.Data.Database.MyDatabase
         Dim de As DictionaryEntry
@@ -685,10 +685,10 @@ Public Class MyParent
         ' IsLockRedraw set here is cleared again only in the Graphique branch below.
         If Champs.Graph IsNot Nothing Then Champs.Graph.GR.IsLockRedraw = True
 
-        ' WM_SETREDRAW with 0 stops the frame and all its children from painting while toolbars,
-        ' tab pages and panels are swapped. Painting is re-enabled at the end of this handler. Any
-        ' early exit added between these two points would leave the window unpainted.
-        If Not IsLoad Then SendMessage(Me.Handle, WM_SETREDRAW, 0, New IntPtr(0))
+        ' Layout is suspended while toolbars, tab pages and panels are swapped, and resumed at the
+        ' end of this handler. Any early exit added between these two points would leave it
+        ' suspended.
+        If Not IsLoad Then Me.SuspendLayout()
         ReInitBoutonsDeLaToolBar()
 
         ' The map, GPS and script window collections are each given the new active child.
@@ -823,9 +823,9 @@ Public Class MyParent
             Me.PanelBDD.Visible = True
             Champs.BDD.AfficheFenetres()
         End If
-        ' Re-enabling WM_SETREDRAW does not repaint by itself, so the window is refreshed and
+        ' Resuming the layout does not repaint by itself, so the window is refreshed and
         ' invalidated with its children.
-        If IsLoad = False Then SendMessage(Me.Handle, WM_SETREDRAW, 1, New IntPtr(0))
+        If IsLoad = False Then Me.ResumeLayout()
         If IsLoad = False Then Me.Refresh() : Me.Invalidate(True)
     End Sub
 
@@ -976,6 +976,70 @@ Public Class MyParent
         Return False
     End Function
 
+    ''' <summary>
+    ''' The export assistant for the table Path. The syntax it builds is compiled by the language,
+    ''' and shown in a script window when the assistant is asked to.
+    ''' </summary>
+    Friend Sub AssistantExporter(ByVal Path As String)
+        Dim F As New Selrazo.Data.AssistEXPORTER(Path)
+        AddHandler F.Compile, AddressOf ONE_INSTANCE_APP.MyStart.DB_CompileSilent
+        AddHandler F.AffichePGM, AddressOf AfficheCodePGM
+        F.ShowDialog()
+    End Sub
+
+    Private Sub AfficheCodePGM(ByVal Code As String)
+        If Champs.PGM.Count = 0 Then NouvelleFENETREPGM()
+        Champs.PGM(Champs.PGM.ActiveIndex).RT.AjoutePGMText(Code)
+    End Sub
+
+    ''' <summary>
+    ''' A missing file does nothing. With a map window active, the import goes into that map;
+    ''' otherwise it goes into the data tables.
+    ''' </summary>
+    Friend Sub AssistantImportExcelDirect(ByVal Path As String)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If TypeOf ActiveMdiChild Is Cartes Then
+            Dim F As New Selrazo.Carte.Formes.Variables.DonneesImportExcel(CType(ActiveMdiChild, Cartes).CartesControl1, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Selrazo.Data.Formes.Variables.DonneesImportExcel(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    Friend Sub AssistantImportCSVDirect(ByVal Path As String)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If TypeOf ActiveMdiChild Is Cartes Then
+            Dim F As New Selrazo.Carte.Formes.Variables.DonneesImportCSV(CType(ActiveMdiChild, Cartes).CartesControl1, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Selrazo.Data.Formes.Variables.DonneesImportCSV(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    Friend Sub AssistantImportDBFDirect(ByVal Path As String)
+        If Not IO.File.Exists(Path) Then Exit Sub
+        If TypeOf ActiveMdiChild Is Cartes Then
+            Dim F As New Selrazo.Carte.Formes.Variables.DonneesImportDBF(CType(ActiveMdiChild, Cartes).CartesControl1, Path)
+            F.ShowDialog()
+        Else
+            Dim F As New Selrazo.Data.Formes.Variables.DonneesImportDBF(Path)
+            F.ShowDialog()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Records the sizes and pinned states of the journal and explorer panels, which Maman_Load
+    ''' restores at the next start.
+    ''' </summary>
+    Friend Sub SauveParametresFenetres()
+        CONFIG.GENERAL.JournalHeight = Me.PanelJournal.DimensionMax
+        CONFIG.GENERAL.IsJournalEpingle = Me.PanelJournal.Epingle
+        CONFIG.GENERAL.ExplorateurWidth = Me.PanelExplo.DimensionMax
+        CONFIG.GENERAL.IsExplorateurEpingle = Me.PanelExplo.Epingle
+    End Sub
+
 #End Region
 
 
@@ -1038,11 +1102,10 @@ Public Class MyParent
                     Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement("Config.11")
                 End Try
             Case 3
-                Dim MySF As New Formes.DemandeDeLicence
+                Dim MySF As New DemandeDeLicence
                 MySF.ShowDialog()
             Case 4
-                Dim MySF As New Formes.SaisieLicence
-                MySF.ShowDialog()
+                MyLicenceProvider.MyLicence.SetLicence(False)
             Case 5
                 ONE_INSTANCE_APP.MyStart.CheckForMiseAjour(True)
             Case 7
@@ -1678,6 +1741,13 @@ Public Class MyParent
         Selrazo.Data.Declarations.DataBases.onChange(DB)
     End Sub
 
+    ''' <summary>
+    ''' The folder and the file chosen in the explorer are shown in the first two status bar panels.
+    ''' </summary>
+    Private Sub Explo_AffichePanel(ByVal Index As Short, ByVal Message As String) Handles Explo.AffichePanel
+        Fonctions.AfficheDansPanel(Index, Message)
+    End Sub
+
     Private Sub GetIsDatabase(ByVal Name As String, ByRef IsDatabase As Boolean) Handles Explo.GetIsDatabase
         IsDatabase = Selrazo.Data.Declarations.DataBases.DatabaseExiste(Name)
     End Sub
@@ -2059,12 +2129,5 @@ Public Class MyParent
 
 #End Region
 
-#Region "*************************** API "
-    ''' <summary>
-    ''' Option Strict Off lets the Integer message and wParam passed by Mother_MdiChildActivate
-    ''' convert to IntPtr. lParam is passed by reference, and WM_SETREDRAW does not use it.
-    ''' </summary>
-    Private Declare Auto Function SendMessage Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal Msg As IntPtr, ByVal wParam As IntPtr, ByRef lParam As IntPtr) As IntPtr
-#End Region
 
 End Class

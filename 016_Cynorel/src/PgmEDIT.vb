@@ -351,6 +351,22 @@ Public Class PgmEdit
         End Select
     End Sub
 
+    ''' <summary>
+    ''' The editor's fourth menu, as in the database window: abbreviations at position 0, macros at
+    ''' position 1.
+    ''' </summary>
+    Private Sub Assistant_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Menu As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
+        Select Case Menu.GetCurrentParent.Items.IndexOf(Menu)
+            Case 0
+                Dim Ab As New Abbrev
+                Ab.ShowDialog()
+            Case 1
+                Dim Mac As New MacrosEditeur
+                Mac.ShowDialog()
+        End Select
+    End Sub
+
     Private Sub Executer()
         DemarreExecution()
     End Sub
@@ -612,7 +628,7 @@ Public Class PgmEdit
 
     Public ReadOnly Property TypeFenetre() As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre Implements Selrazo.Windows.Forms.IMyForm.TypeFenetre
         Get
-            Return TypeDeFenetre.Autres
+            Return Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre.PGM
         End Get
     End Property
 End Class

@@ -183,7 +183,7 @@ Public Class Explo
             Init_Explorateur()
         End Set
     End Property
-    Public Sub Init_Explorateur()
+    Public Sub Init_Explorateur() Implements Selrazo.Data.Database.IDatabaseExplo.Init_Explorateur
         Init_Explorateur("*.xml;*.log;*.inx;*.sql;*.miv;*.mis;*.mir;*.mip;*.msh;*.selrazo;*.mmg;*.mat;*.msx;*.mic;*.rapp;*.xls;*.xlsx;*.bmp;*.jpg;*.gif;*.tif;*.tiff;*.png;*.mdb;*.txt;*.dat;*.csv;*.shp;*.dbf;*.shx;*.mid;*.mif;.mgp;.gpx;.tcx")
     End Sub
     ''' <summary>
@@ -207,17 +207,17 @@ Public Class Explo
     ''' <summary>
     ''' With no handler attached, the list stays empty and every table shows as closed.
     ''' </summary>
-    Public Function GetListePathSELRAZOToUpperOpened() As Selrazo.Config.MyStringArray
+    Public Function GetListePathSELRAZOToUpperOpened() As Selrazo.Config.MyStringArray Implements Selrazo.Data.Database.IDatabaseExplo.GetListePathSELRAZOToUpperOpened
         Dim L As New Selrazo.Config.MyStringArray
         RaiseEvent EventGetListePathSELRAZOToUpperOpened(L)
         Return L
     End Function
-    Public Function GetListeIAVisible() As Selrazo.Config.MyBooleanArray
+    Public Function GetListeIAVisible() As Selrazo.Config.MyBooleanArray Implements Selrazo.Data.Database.IDatabaseExplo.GetListeIAVisible
         Dim L As New Selrazo.Config.MyBooleanArray
         RaiseEvent EventGetListeIAVisible(L)
         Return L
     End Function
-    Public Sub RefreshCarte(ByVal ListeOpen As Selrazo.Config.MyStringArray, ByVal ListeVisible As Selrazo.Config.MyBooleanArray)
+    Public Sub RefreshCarte(ByVal ListeOpen As Selrazo.Config.MyStringArray, ByVal ListeVisible As Selrazo.Config.MyBooleanArray) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshCarte
         RefreshCarte(TreeView1.Nodes.Item(0), ListeOpen, ListeVisible)
     End Sub
     ''' <summary>
@@ -226,7 +226,7 @@ Public Class Explo
     ''' ListeVisible must be indexed in parallel with it. A table not found in the list is shown
     ''' closed and unchecked.
     ''' </summary>
-    Public Sub RefreshCarte(N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal ListeOpen As Selrazo.Config.MyStringArray, ByVal ListeVisible As Selrazo.Config.MyBooleanArray)
+    Public Sub RefreshCarte(N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal ListeOpen As Selrazo.Config.MyStringArray, ByVal ListeVisible As Selrazo.Config.MyBooleanArray) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshCarte
         If N.TypeObjet = MyTreeNode.DatabaseType.DatabaseTables Then
             For Each Node As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes
 
@@ -329,7 +329,7 @@ Public Class Explo
     ''' <summary>
     ''' There is no Exit For, so every root child with this ID is rebuilt.
     ''' </summary>
-    Public Sub RefreshBase(DB As MyDatabase)
+    Public Sub RefreshBase(DB As MyDatabase) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshBase
         For Each N As Selrazo.Data.Formes.Database.MyTreeNode In TreeView1.Nodes.Item(0).Nodes
             If N.ID = DB.ID Then
                 RefreshBase(N, DB, True)
@@ -341,7 +341,7 @@ Public Class Explo
     ''' collections filtered by this table's ID. The work therefore grows with the number of objects
     ''' in the whole database, once per table. The group order must match RefreshTable(DT).
     ''' </summary>
-    Public Sub RefreshTable(ByVal N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal DT As MyDatabaseTable)
+    Public Sub RefreshTable(ByVal N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal DT As MyDatabaseTable) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshTable
         N.Nodes.Clear()
         Dim N1 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.DatabaseTableColonnes, Nothing, Me, N)
         N.Nodes.Add(N1)
@@ -673,14 +673,14 @@ Public Class Explo
     End Sub
 
     'ajoute une base de donnees
-    Public Sub AddBase(ByVal DB As MyDatabase)
+    Public Sub AddBase(ByVal DB As MyDatabase) Implements Selrazo.Data.Database.IDatabaseExplo.AddBase
         ' The new base is added with its groups collapsed.
         Dim N As New MyTreeNode(DB.DatabaseName, DB.ID, MyTreeNode.DatabaseType.Database, DB, Me, TreeView1.Nodes.Item(0))
         TreeView1.Nodes.Item(0).Nodes.Add(N)
         RefreshBase(N, DB, False)
     End Sub
     'retire une base de donnees
-    Public Sub RemoveBase(ByVal DB As MyDatabase)
+    Public Sub RemoveBase(ByVal DB As MyDatabase) Implements Selrazo.Data.Database.IDatabaseExplo.RemoveBase
         ' Stops at the first node with this ID.
         For Each N As Selrazo.Data.Formes.Database.MyTreeNode In TreeView1.Nodes.Item(0).Nodes
             If N.ID = DB.ID Then

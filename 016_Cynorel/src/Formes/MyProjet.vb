@@ -179,7 +179,7 @@ Namespace Formes
                 ElseIf Bt(i) = "" Then
                     MyToolStrip.AddSeparateur(kstrip)
                 ElseIf Bt(i).StartsWith("CK_") Then
-                    MyToolStrip.AddBoutonBand(kstrip, Bt(i).Replace("CK_", "PGM_"), ButtonType.CheckBox)
+                    MyToolStrip.AddBoutonBand(kstrip, Bt(i).Replace("CK_", "PGM_"), ButtonType.Check)
                 ElseIf Bt(i).StartsWith("L_") Then
                     MyToolStrip.AddLabel(kstrip, Bt(i).Substring(2), 60)
                 End If

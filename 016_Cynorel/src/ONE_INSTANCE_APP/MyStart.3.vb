@@ -101,12 +101,12 @@ Namespace ONE_INSTANCE_APP
   Private Shared Sub SendMessageLicence(ByVal CheckComplet As Boolean, ByVal TypeAcces As Déclarations.TypeAcces)
    'Choix de la page à afficher en fonction du type d'accès
    If CheckComplet Then
-    If TypeAcces <> Déclarations.TypeAcces.LICENCE_OK Then
+    If TypeAcces <> Déclarations.TypeAcces.Complet Then
      Dim mcx As New Formes.MessageLicence(LANGMESSAGES.GetStringByNumber("Mother.10"))
      mcx.ShowDialog()
     End If
    Else
-    If TypeAcces <> Déclarations.TypeAcces.LICENCE_OK AndAlso TypeAcces <> Déclarations.TypeAcces.ACCESLIMITE Then
+    If TypeAcces <> Déclarations.TypeAcces.Complet AndAlso TypeAcces <> Déclarations.TypeAcces.Evaluation Then
      Dim mcx As New Formes.MessageLicence(LANGMESSAGES.GetStringByNumber("Mother.11"))
      mcx.ShowDialog()
     End If
@@ -116,12 +116,12 @@ Namespace ONE_INSTANCE_APP
   Private Shared Sub SendMessageLicenceGPS(ByVal CheckComplet As Boolean, ByVal TypeAcces As Déclarations.TypeAcces)
    'Choix de la page à afficher en fonction du type d'accès
    If CheckComplet Then
-    If TypeAcces <> Déclarations.TypeAcces.LICENCE_OK Then
+    If TypeAcces <> Déclarations.TypeAcces.Complet Then
      Dim mcx As New Formes.MessageLicenceGPS(LANGMESSAGES.GetStringByNumber("Mother.12"))
      mcx.ShowDialog()
     End If
    Else
-    If TypeAcces <> Déclarations.TypeAcces.LICENCE_OK AndAlso TypeAcces <> Déclarations.TypeAcces.ACCESLIMITE Then
+    If TypeAcces <> Déclarations.TypeAcces.Complet AndAlso TypeAcces <> Déclarations.TypeAcces.Evaluation Then
      Dim mcx As New Formes.MessageLicenceGPS(LANGMESSAGES.GetStringByNumber("Mother.13"))
      mcx.ShowDialog()
     End If
@@ -131,11 +131,11 @@ Namespace ONE_INSTANCE_APP
   Public Shared Function CheckForMiseAjour(ByVal Msg As Boolean)
    Dim VersionLct As String
    If MyTelechargement.IsConnected Then
-    If System.IO.File.Exists(Application.StartupPath & "\Update\SolbeZo.exe") Then
+    If System.IO.File.Exists(Path.Combine(Application.StartupPath, "Update", "SolbeZo.exe")) Then
      Dim VerNow As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
      Dim AllVerNowSplit() As String = VerNow.Split(New String() {"."}, System.StringSplitOptions.None)
      VerNow = AllVerNowSplit(0) & "." & AllVerNowSplit(1) & "." & AllVerNowSplit(2)
-     Dim TempPath As String = GetTempPath() & "\"
+     Dim TempPath As String = GetTempPath() & Path.DirectorySeparatorChar
      If Not System.IO.Directory.Exists(TempPath) Then
       MakeLibrary(TempPath)
      End If
@@ -171,8 +171,8 @@ Namespace ONE_INSTANCE_APP
 
   Private Shared Sub MiseAjourDeCynorel()
    If MyTelechargement.IsConnected Then
-    If System.IO.File.Exists(Application.StartupPath & "\Update\SolbeZo.exe") Then
-     System.Diagnostics.Process.Start(Application.StartupPath & "\Update\SolbeZo.exe", """" & GetTempPath() & """")
+    If System.IO.File.Exists(Path.Combine(Application.StartupPath, "Update", "SolbeZo.exe")) Then
+     System.Diagnostics.Process.Start(Path.Combine(Application.StartupPath, "Update", "SolbeZo.exe"), """" & GetTempPath() & """")
      Application.Exit()
     End If
    Else
@@ -185,8 +185,8 @@ Namespace ONE_INSTANCE_APP
    If System.IO.Directory.Exists(stPathDlg) Then
     Return stPathDlg
    End If
-   MakeLibrary(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Cynorel")
-   Return System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Cynorel"
+   MakeLibrary(Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Cynorel"))
+   Return Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Cynorel")
   End Function
 
   Public Shared Sub DB_FinChargement()

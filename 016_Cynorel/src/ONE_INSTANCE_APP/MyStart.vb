@@ -14,6 +14,7 @@ Namespace ONE_INSTANCE_APP
   Friend Const ONE_INSTANCE_WM_NAME As String = "WM_CYNOREL"
   Friend ONE_INSTANCE_FORM_TITLE As String = "Cynorel"
   Friend Shared oneInstanceMutex As System.Threading.Mutex
+  Friend Shared oneInstanceLock As IO.FileStream
 
   Friend Declare Ansi Function PostMessageA Lib "user32.dll" (ByVal hwnd As IntPtr, ByVal msg As IntPtr, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Integer
   Friend Declare Ansi Function RegisterWindowMessage Lib "user32.dll" Alias "RegisterWindowMessageA" (ByVal lpString As StringBuilder) As Integer
@@ -27,6 +28,16 @@ Namespace ONE_INSTANCE_APP
   Public Function Start() As Boolean
    Dim createdNew As Boolean
    oneInstanceMutex = New System.Threading.Mutex(True, ONE_INSTANCE_MUTEX_NAME, createdNew)
+   ' Mono keeps a named mutex inside its process: the first instance also holds a lock on a file
+   ' of the temporary folder, which the system releases when it ends.
+   oneInstanceLock = New IO.FileStream(IO.Path.Combine(IO.Path.GetTempPath(), ONE_INSTANCE_MUTEX_NAME), IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite)
+   Try
+    oneInstanceLock.Lock(0, 1)
+   Catch ex As IO.IOException
+    createdNew = False
+   End Try
+   ' The arguments are handed to the first instance through Windows atoms and messages only.
+   If Not createdNew AndAlso Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return False
    If Not createdNew Then
     Dim hwnd As IntPtr
     Dim messageName As New StringBuilder(ONE_INSTANCE_WM_NAME)
@@ -56,6 +67,65 @@ Namespace ONE_INSTANCE_APP
    End If
    Return True
   End Function
+
+  ''' <summary>
+  ''' Suite du démarrage de la première instance : configuration, licence, bases de données,
+  ''' objets partagés, fenêtres, et branchement des événements du langage, des bases et des
+  ''' librairies sur le programme. Crée la fenêtre principale Champs.Maman.
+  ''' </summary>
+  Public Sub Suite()
+   Selrazo.Config.Configuration.MyCONFIG.Load()
+   oLic = CType(System.ComponentModel.LicenseManager.Validate(GetType(MyStart), Me), MyLicenceProvider.MyLicence)
+   Déclarations.AccesCynorel = oLic.AccesCynorel
+   Déclarations.AccesModuleGeocodage = oLic.AccesModuleGeocodage
+   Déclarations.AccesModuleOrganigramme = oLic.AccesModuleOrganigramme
+   Déclarations.AccesModuleGPS = oLic.AccesModuleGPS
+   MyLicenceProvider.MessageLicence = AddressOf SendMessageLicence
+   MyLicenceGPSProvider.MessageLicence = AddressOf SendMessageLicenceGPS
+   AddHandler MyLicenceProvider.MyLicence.Compile, AddressOf DB_CompileSilent
+
+   Dim DBs As New Selrazo.Data.Database.MyDatabases
+   Selrazo.Data.Declarations.DataBases = DBs
+   AddHandler DBs.FinChargement, AddressOf DB_FinChargement
+   AddHandler DBs.Refresh, AddressOf DB_Refresh
+   AddHandler DBs.AddDatabase, AddressOf DB_AddDatabase
+   AddHandler DBs.RemoveDatabase, AddressOf DB_RemoveDatabase
+   AddHandler DBs.ExporterTable, AddressOf DB_Exporter
+   AddHandler DBs.Compile, AddressOf DB_CompileSilent
+   AddHandler DBs.CopieFicSansDecomp, AddressOf DB_CopieFicSansDecomp
+   AddHandler DBs.EditeurDeLigne, AddressOf DB_EditeurDeLigne
+   AddHandler Déclarations.CONFIG.GENERAL.mLibs.AddLib, AddressOf AddLib
+   AddHandler Déclarations.CONFIG.GENERAL.mLibs.RemoveLib, AddressOf RemoveLib
+
+   LoadObjects()
+   SetXMLWindows()
+
+   Champs.CC = New CarteCollec
+   Champs.GPSC = New GPSCollec
+   Champs.BDD = New BDDCollec
+   Champs.BDDData = New BDDDataCollec
+   Champs.DonC = New DonCollec
+   Champs.ProjetC = New ProjetCollec
+   Champs.PGM = New PGMCollec
+
+   Dim Lang As Selrazo.Langage.ClasseLangage = Selrazo.Langage.m_FonctionsDivers.TextPRG
+   AddHandler Lang.InfoLog, AddressOf Cynorel.Fonctions.InfoLog
+   AddHandler Lang.InfoPanel, AddressOf Cynorel.Fonctions.AfficheDansPanel
+   AddHandler Lang.GraphStart, AddressOf Cynorel.Fonctions.GraphStart
+   AddHandler Lang.GraphProducted, AddressOf Cynorel.Fonctions.GraphProducted
+   AddHandler Lang.CarteProducted, AddressOf Cynorel.Fonctions.CarteProducted
+   AddHandler Lang.GetActiveCarteControl, AddressOf Cynorel.Fonctions.GetActiveCarteControl
+   AddHandler Lang.GetActiveGraphControl, AddressOf Cynorel.Fonctions.GetActiveGraphControl
+   AddHandler Lang.DemarreProgramme, AddressOf Cynorel.Fonctions.DemarreProgramme
+   AddHandler Lang.FinProgramme, AddressOf Cynorel.Fonctions.FinProgramme
+   AddHandler Lang.OuvreDonnees, AddressOf Cynorel.Fonctions.OuvreDONNEES
+   AddHandler Lang.UseDatabase, AddressOf Cynorel.Fonctions.UseDatabase
+
+   Champs.Maman = New MyParent
+   AddHandler Lang.AjouteLib, AddressOf Champs.Maman.AjouteLib
+   AddHandler Lang.EffaceLib, AddressOf Champs.Maman.EffaceLib
+   AddHandler DBs.ProprietesTable, AddressOf Champs.Maman.DC_Proprietes
+  End Sub
 
   Public Sub LoadObjects()
    Try
