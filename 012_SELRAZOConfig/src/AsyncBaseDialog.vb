@@ -8,6 +8,10 @@ Namespace AsyncDialog
         Inherits Form
 
         Public Property IsLoadingCircle As Boolean = True
+        ''' <summary>
+        ''' Set by the window while it loads, so that what its loading starts can tell.
+        ''' </summary>
+        Public IsInLoad As Boolean = False
         Private mCircle As LoadingCircle
         Private mNbIndications As Integer
         Private mIsLoading As Boolean

@@ -235,12 +235,12 @@ Public Class Donnees : Implements IMyForm
             binReader.Close()
 
             Dim mVARS As New MyVariables
-            mVARS.Add("I", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("BYTE", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT16", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT32", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT64", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("DOUBLE", MyVariable.TypeDeVariable.Numérique, "# ### ##0.00", "")
+            mVARS.Add("I", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("BYTE", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT16", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT32", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT64", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("DOUBLE", MyVariable.TypeDeVariable.Numeric, "# ### ##0.00", "")
             Dim mTable As New MyTable
 
             Dim RecordIN As Integer = -1

@@ -206,7 +206,7 @@ Public Class MyParent
         Me.SplitterCalque.Dock = System.Windows.Forms.DockStyle.Top
         Me.SplitterCalque.Location = New System.Drawing.Point(0, 400)
         Me.SplitterCalque.Name = "SplitterCalque"
-        Me.SplitterCalque.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Horizontal
+        Me.SplitterCalque.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Haut
         Me.SplitterCalque.Size = New System.Drawing.Size(171, 8)
         Me.SplitterCalque.TabIndex = 9
         Me.SplitterCalque.TabStop = False

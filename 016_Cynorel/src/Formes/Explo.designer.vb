@@ -60,7 +60,7 @@ Partial Class Explo
         Me.Splitter1.Dock = System.Windows.Forms.DockStyle.Top
         Me.Splitter1.Location = New System.Drawing.Point(0, 256)
         Me.Splitter1.Name = "Splitter1"
-        Me.Splitter1.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Horizontal
+        Me.Splitter1.Orientation = Selrazo.Windows.Forms.MySplitterHorizontal.Oriente.Haut
         Me.Splitter1.Size = New System.Drawing.Size(280, 8)
         Me.Splitter1.TabIndex = 8
         Me.Splitter1.TabStop = False

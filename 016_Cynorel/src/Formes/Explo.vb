@@ -227,7 +227,7 @@ Public Class Explo
     ''' closed and unchecked.
     ''' </summary>
     Public Sub RefreshCarte(N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal ListeOpen As Selrazo.Config.MyStringArray, ByVal ListeVisible As Selrazo.Config.MyBooleanArray) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshCarte
-        If N.TypeObjet = MyTreeNode.DatabaseType.DatabaseTables Then
+        If N.TypeObjet = MyTreeNode.DatabaseType.RacineTables Then
             For Each Node As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes
 
                 Dim T As MyDatabaseTable = CType(Node.DB_Object, MyDatabaseTable)
@@ -275,9 +275,9 @@ Public Class Explo
 
         N.Text = T.DatabaseName
 
-        Dim NT As New MyTreeNode("Tables", -1, MyTreeNode.DatabaseType.DatabaseTables, T, Me, N)
+        Dim NT As New MyTreeNode("Tables", -1, MyTreeNode.DatabaseType.RacineTables, T, Me, N)
         N.Nodes.Add(NT)
-        Dim Nv As New MyTreeNode("Vues", -1, MyTreeNode.DatabaseType.DatabaseVues, T, Me, N)
+        Dim Nv As New MyTreeNode("Vues", -1, MyTreeNode.DatabaseType.RacineVues, T, Me, N)
         N.Nodes.Add(Nv)
 
         Dim Liste As ArrayList = T.toArray
@@ -285,7 +285,7 @@ Public Class Explo
 
         For i = 0 To Liste.Count - 1
             Dim DT As MyDatabaseTable = CType(Liste.Item(i), MyDatabaseTable)
-            Dim N2 As New MyTreeNode(DT.TableName, DT.ID, MyTreeNode.DatabaseType.DatabaseTable, DT, Me, NT)
+            Dim N2 As New MyTreeNode(DT.TableName, DT.ID, MyTreeNode.DatabaseType.Table, DT, Me, NT)
             Dim j As Integer
             ' Checked is set only for tables found in the host's open list, matched on the
             ' upper-cased file path.
@@ -305,7 +305,7 @@ Public Class Explo
         Dim ListeDV As ArrayList = T.Vues.toArray
         For i = 0 To ListeDV.Count - 1
             Dim DV As MyDatabaseVue = CType(ListeDV.Item(i), MyDatabaseVue)
-            Dim N2 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.DatabaseVue, DV, Me, Nv)
+            Dim N2 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.Vue, DV, Me, Nv)
             Nv.Nodes.Add(N2)
             RefreshVue(N2, DV)
         Next
@@ -343,20 +343,20 @@ Public Class Explo
     ''' </summary>
     Public Sub RefreshTable(ByVal N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal DT As MyDatabaseTable) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshTable
         N.Nodes.Clear()
-        Dim N1 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.DatabaseTableColonnes, Nothing, Me, N)
+        Dim N1 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.RacineColonnes, Nothing, Me, N)
         N.Nodes.Add(N1)
-        Dim N2 As New MyTreeNode("Clés primaires", -1, MyTreeNode.DatabaseType.PrimaryKey, Nothing, Me, N)
+        Dim N2 As New MyTreeNode("Clés primaires", -1, MyTreeNode.DatabaseType.RacinePrimaryKey, Nothing, Me, N)
         N.Nodes.Add(N2)
-        Dim N3 As New MyTreeNode("Indexes", -1, MyTreeNode.DatabaseType.IndexKeys, Nothing, Me, N)
+        Dim N3 As New MyTreeNode("Indexes", -1, MyTreeNode.DatabaseType.RacineIndex, Nothing, Me, N)
         N.Nodes.Add(N3)
 
-        Dim N4 As New MyTreeNode("Clés étrangères", -1, MyTreeNode.DatabaseType.ForeignKey, Nothing, Me, N)
+        Dim N4 As New MyTreeNode("Clés étrangères", -1, MyTreeNode.DatabaseType.RacineForeignKey, Nothing, Me, N)
         N.Nodes.Add(N4)
-        Dim N5 As New MyTreeNode("Contraintes", -1, MyTreeNode.DatabaseType.Constraint, Nothing, Me, N)
+        Dim N5 As New MyTreeNode("Contraintes", -1, MyTreeNode.DatabaseType.RacineCheckConstraint, Nothing, Me, N)
         N.Nodes.Add(N5)
-        Dim N6 As New MyTreeNode("Valeurs par défaut", -1, MyTreeNode.DatabaseType.DefaultValue, Nothing, Me, N)
+        Dim N6 As New MyTreeNode("Valeurs par défaut", -1, MyTreeNode.DatabaseType.RacineDefaultValue, Nothing, Me, N)
         N.Nodes.Add(N6)
-        Dim N7 As New MyTreeNode("Requêtes", -1, MyTreeNode.DatabaseType.Requetes, Nothing, Me, N)
+        Dim N7 As New MyTreeNode("Requêtes", -1, MyTreeNode.DatabaseType.RacineRequete, Nothing, Me, N)
         N.Nodes.Add(N7)
 
         Dim Liste As ArrayList = DT.DataBase.Columns.toArray
@@ -372,17 +372,17 @@ Public Class Explo
                     Dim TypeNode As Selrazo.Data.Formes.Database.MyTreeNode.DatabaseType
                     Select Case V.mType
                         Case Selrazo.Parseur.MyVariable.TypeDeVariable.C
-                            TypeNode = MyTreeNode.DatabaseType.Column_Caractere
+                            TypeNode = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
 
-                            TypeNode = MyTreeNode.DatabaseType.Column_Numerique
+                            TypeNode = MyTreeNode.DatabaseType.ColumnNumeric
                     End Select
 
                     ' Character variables show as text and everything else as numeric. A key
                     ' column overrides that, and primary key is tested last, so a column that is
                     ' both shows as a primary key.
-                    If DT.IsForeignKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.Column_ForeignKey
-                    If DT.IsPrimaryKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.Column_PrimaryKey
+                    If DT.IsForeignKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.ColumnForeignKey
+                    If DT.IsPrimaryKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.ColumnPrimaryKey
                     Dim N8 As New MyTreeNode(V.ToDatabaseString, DC.ID, TypeNode, DC, Me, N1)
 
                     N1.Nodes.Add(N8)
@@ -398,7 +398,7 @@ Public Class Explo
             KeyPair1 = CType(Enumerator.Current, DictionaryEntry)
             Dim PK As MyPrimaryKey = CType(KeyPair1.Value, MyPrimaryKey)
             If PK.TableID = DT.ID Then
-                Dim N8 As New MyTreeNode(PK.KeyName, PK.TableID, MyTreeNode.DatabaseType.ColumnPrimaryKey, PK, Me, N2)
+                Dim N8 As New MyTreeNode(PK.KeyName, PK.TableID, MyTreeNode.DatabaseType.PrimaryKey, PK, Me, N2)
                 N2.Nodes.Add(N8)
 
             End If
@@ -417,7 +417,7 @@ Public Class Explo
         For i = 0 To ListeREQ.Count - 1
             Dim REQ As MyDatabaseRequete = CType(ListeREQ.Item(i), MyDatabaseRequete)
             If REQ.TABLE_ID = DT.ID Then
-                Dim N8 As New MyTreeNode(REQ.KeyName, REQ.ID_OBJECT, MyTreeNode.DatabaseType.DatabaseRequete, REQ, Me, N7)
+                Dim N8 As New MyTreeNode(REQ.KeyName, REQ.ID_OBJECT, MyTreeNode.DatabaseType.Requete, REQ, Me, N7)
                 N7.Nodes.Add(N8)
             End If
         Next
@@ -426,7 +426,7 @@ Public Class Explo
         For i = 0 To ListeReferences.Count - 1
             Dim R As MyForeignKey = CType(ListeReferences.Item(i), MyForeignKey)
             If R.TableID = DT.ID Then
-                Dim N8 As New MyTreeNode(R.KeyName, R.ID_OBJECT, MyTreeNode.DatabaseType.ColumnForeignKey, R, Me, N4)
+                Dim N8 As New MyTreeNode(R.KeyName, R.ID_OBJECT, MyTreeNode.DatabaseType.ForeignKey, R, Me, N4)
                 N4.Nodes.Add(N8)
             End If
         Next
@@ -435,7 +435,7 @@ Public Class Explo
         For i = 0 To ListeDV.Count - 1
             Dim DV As MyDefaultValue = CType(ListeDV.Item(i), MyDefaultValue)
             If DV.TableID = DT.ID Then
-                Dim N8 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.ColumnDefaultValue, DV, Me, N6)
+                Dim N8 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.DefaultValue, DV, Me, N6)
                 N6.Nodes.Add(N8)
             End If
         Next
@@ -444,7 +444,7 @@ Public Class Explo
         For i = 0 To ListeCC.Count - 1
             Dim CC As MyCheckConstraint = CType(ListeCC.Item(i), MyCheckConstraint)
             If CC.TableID = DT.ID Then
-                Dim N8 As New MyTreeNode(CC.KeyName, CC.ID_OBJECT, MyTreeNode.DatabaseType.ColumnCheckConstraint, CC, Me, N5)
+                Dim N8 As New MyTreeNode(CC.KeyName, CC.ID_OBJECT, MyTreeNode.DatabaseType.CheckConstraint, CC, Me, N5)
                 N5.Nodes.Add(N8)
             End If
         Next
@@ -459,20 +459,20 @@ Public Class Explo
                 For Each N1 As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes
                     If N1.ID = DT.ID Then
                         N1.Nodes.Clear()
-                        Dim N2 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.DatabaseTableColonnes, Nothing, Me, N1)
+                        Dim N2 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.RacineColonnes, Nothing, Me, N1)
                         N1.Nodes.Add(N2)
-                        Dim N3 As New MyTreeNode("Clés primaires", -1, MyTreeNode.DatabaseType.PrimaryKey, Nothing, Me, N1)
+                        Dim N3 As New MyTreeNode("Clés primaires", -1, MyTreeNode.DatabaseType.RacinePrimaryKey, Nothing, Me, N1)
                         N1.Nodes.Add(N3)
-                        Dim N7 As New MyTreeNode("Indexes", -1, MyTreeNode.DatabaseType.IndexKeys, Nothing, Me, N1)
+                        Dim N7 As New MyTreeNode("Indexes", -1, MyTreeNode.DatabaseType.RacineIndex, Nothing, Me, N1)
                         N1.Nodes.Add(N7)
 
-                        Dim N4 As New MyTreeNode("Clés étrangères", -1, MyTreeNode.DatabaseType.ForeignKey, Nothing, Me, N1)
+                        Dim N4 As New MyTreeNode("Clés étrangères", -1, MyTreeNode.DatabaseType.RacineForeignKey, Nothing, Me, N1)
                         N1.Nodes.Add(N4)
-                        Dim N5 As New MyTreeNode("Contraintes", -1, MyTreeNode.DatabaseType.Constraint, Nothing, Me, N1)
+                        Dim N5 As New MyTreeNode("Contraintes", -1, MyTreeNode.DatabaseType.RacineCheckConstraint, Nothing, Me, N1)
                         N1.Nodes.Add(N5)
-                        Dim N6 As New MyTreeNode("Valeurs par défaut", -1, MyTreeNode.DatabaseType.DefaultValue, Nothing, Me, N1)
+                        Dim N6 As New MyTreeNode("Valeurs par défaut", -1, MyTreeNode.DatabaseType.RacineDefaultValue, Nothing, Me, N1)
                         N1.Nodes.Add(N6)
-                        Dim N8 As New MyTreeNode("Requêtes", -1, MyTreeNode.DatabaseType.Requetes, Nothing, Me, N1)
+                        Dim N8 As New MyTreeNode("Requêtes", -1, MyTreeNode.DatabaseType.RacineRequete, Nothing, Me, N1)
                         N1.Nodes.Add(N8)
 
                         Dim Liste As ArrayList = DT.DataBase.Columns.toArray
@@ -486,13 +486,13 @@ Public Class Explo
                                     Dim TypeNode As Selrazo.Data.Formes.Database.MyTreeNode.DatabaseType
                                     Select Case V.mType
                                         Case Selrazo.Parseur.MyVariable.TypeDeVariable.C
-                                            TypeNode = MyTreeNode.DatabaseType.Column_Caractere
+                                            TypeNode = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
-                                            TypeNode = MyTreeNode.DatabaseType.Column_Numerique
+                                            TypeNode = MyTreeNode.DatabaseType.ColumnNumeric
                                     End Select
 
-                                    If DT.IsForeignKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.Column_ForeignKey
-                                    If DT.IsPrimaryKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.Column_PrimaryKey
+                                    If DT.IsForeignKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.ColumnForeignKey
+                                    If DT.IsPrimaryKeyColumn(V.Nom) Then TypeNode = MyTreeNode.DatabaseType.ColumnPrimaryKey
                                     Dim N9 As New MyTreeNode(V.ToDatabaseString, DC.ID, TypeNode, DC, Me, N2)
                                     N2.Nodes.Add(N9)
                                 End If
@@ -506,7 +506,7 @@ Public Class Explo
                             KeyPair1 = CType(Enumerator.Current, DictionaryEntry)
                             Dim PK As MyPrimaryKey = CType(KeyPair1.Value, MyPrimaryKey)
                             If PK.TableID = DT.ID Then
-                                Dim N9 As New MyTreeNode(PK.KeyName, PK.TableID, MyTreeNode.DatabaseType.ColumnPrimaryKey, PK, Me, N3)
+                                Dim N9 As New MyTreeNode(PK.KeyName, PK.TableID, MyTreeNode.DatabaseType.PrimaryKey, PK, Me, N3)
                                 N3.Nodes.Add(N9)
 
                             End If
@@ -525,7 +525,7 @@ Public Class Explo
                         For i = 0 To ListeREQ.Count - 1
                             Dim REQ As MyDatabaseRequete = CType(ListeREQ.Item(i), MyDatabaseRequete)
                             If REQ.TABLE_ID = DT.ID Then
-                                Dim N9 As New MyTreeNode(REQ.KeyName, REQ.ID_OBJECT, MyTreeNode.DatabaseType.DatabaseRequete, REQ, Me, N8)
+                                Dim N9 As New MyTreeNode(REQ.KeyName, REQ.ID_OBJECT, MyTreeNode.DatabaseType.Requete, REQ, Me, N8)
                                 N8.Nodes.Add(N9)
                             End If
                         Next
@@ -534,7 +534,7 @@ Public Class Explo
                         For i = 0 To ListeReferences.Count - 1
                             Dim R As MyForeignKey = CType(ListeReferences.Item(i), MyForeignKey)
                             If R.TableID = DT.ID Then
-                                Dim N9 As New MyTreeNode(R.KeyName, R.ID_OBJECT, MyTreeNode.DatabaseType.ColumnForeignKey, R, Me, N4)
+                                Dim N9 As New MyTreeNode(R.KeyName, R.ID_OBJECT, MyTreeNode.DatabaseType.ForeignKey, R, Me, N4)
                                 N4.Nodes.Add(N9)
                             End If
                         Next
@@ -543,7 +543,7 @@ Public Class Explo
                         For i = 0 To ListeDV.Count - 1
                             Dim DV As MyDefaultValue = CType(ListeDV.Item(i), MyDefaultValue)
                             If DV.TableID = DT.ID Then
-                                Dim N9 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.ColumnDefaultValue, DV, Me, N6)
+                                Dim N9 As New MyTreeNode(DV.KeyName, DV.ID_OBJECT, MyTreeNode.DatabaseType.DefaultValue, DV, Me, N6)
                                 N6.Nodes.Add(N9)
                             End If
                         Next
@@ -552,7 +552,7 @@ Public Class Explo
                         For i = 0 To ListeCC.Count - 1
                             Dim CC As MyCheckConstraint = CType(ListeCC.Item(i), MyCheckConstraint)
                             If CC.TableID = DT.ID Then
-                                Dim N9 As New MyTreeNode(CC.KeyName, CC.ID_OBJECT, MyTreeNode.DatabaseType.ColumnCheckConstraint, CC, Me, N5)
+                                Dim N9 As New MyTreeNode(CC.KeyName, CC.ID_OBJECT, MyTreeNode.DatabaseType.CheckConstraint, CC, Me, N5)
                                 N5.Nodes.Add(N9)
                             End If
                         Next
@@ -563,7 +563,7 @@ Public Class Explo
     End Sub
     Friend Sub RefreshVue(ByVal N As Selrazo.Data.Formes.Database.MyTreeNode, ByVal V As MyDatabaseVue) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshVue
         N.Nodes.Clear()
-        Dim N1 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.DatabaseTableColonnes, Nothing, Me, N)
+        Dim N1 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.RacineColonnes, Nothing, Me, N)
         N.Nodes.Add(N1)
 
         Dim Liste As ArrayList = V.DataBase.Columns.toArray
@@ -580,9 +580,9 @@ Public Class Explo
                     Dim TypeNode As Selrazo.Data.Formes.Database.MyTreeNode.DatabaseType
                     Select Case Var.mType
                         Case Selrazo.Parseur.MyVariable.TypeDeVariable.C
-                            TypeNode = MyTreeNode.DatabaseType.Column_Caractere
+                            TypeNode = MyTreeNode.DatabaseType.ColumnCaractere
                         Case Else
-                            TypeNode = MyTreeNode.DatabaseType.Column_Numerique
+                            TypeNode = MyTreeNode.DatabaseType.ColumnNumeric
                     End Select
 
                     Dim N8 As New MyTreeNode(Var.ToDatabaseString, DC.ID, TypeNode, DC, Me, N1)
@@ -601,7 +601,7 @@ Public Class Explo
                 For Each N1 As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes.Item(1).Nodes
                     If N1.ID = V.ID_OBJECT Then
                         N1.Nodes.Clear()
-                        Dim N2 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.DatabaseTableColonnes, Nothing, Me, N1)
+                        Dim N2 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.RacineColonnes, Nothing, Me, N1)
                         N1.Nodes.Add(N2)
 
                         Dim Liste As ArrayList = V.DataBase.Columns.toArray
@@ -617,9 +617,9 @@ Public Class Explo
                                     Dim TypeNode As Selrazo.Data.Formes.Database.MyTreeNode.DatabaseType
                                     Select Case Var.mType
                                         Case Selrazo.Parseur.MyVariable.TypeDeVariable.C
-                                            TypeNode = MyTreeNode.DatabaseType.Column_Caractere
+                                            TypeNode = MyTreeNode.DatabaseType.ColumnCaractere
                                         Case Else
-                                            TypeNode = MyTreeNode.DatabaseType.Column_Numerique
+                                            TypeNode = MyTreeNode.DatabaseType.ColumnNumeric
                                     End Select
 
                                     Dim N3 As New MyTreeNode(Var.ToDatabaseString, DC.ID, TypeNode, DC, Me, N2)
@@ -866,7 +866,7 @@ Public Class Explo
         ' Docking follows the order in which the designer added the controls: the tree is laid out
         ' first, the splitter below it, and the list fills what is left. In the other orientation
         ' the list is hidden, the tree fills the panel, and the splitter sits at the bottom.
-        If Splitter1.Orientation = MySplitterHorizontal.Oriente.Horizontal Then
+        If Splitter1.Orientation = MySplitterHorizontal.Oriente.Haut Then
             ListView1.Visible = True
             TreeView1.Dock = DockStyle.Top
             ListView1.Dock = DockStyle.Fill
@@ -1047,7 +1047,7 @@ Public Class Explo
         If TN Is Nothing = False Then
             If TypeOf TN Is Selrazo.Data.Formes.Database.MyTreeNode Then
                 Dim MTN As Selrazo.Data.Formes.Database.MyTreeNode = CType(TN, Selrazo.Data.Formes.Database.MyTreeNode)
-                If MTN.TypeObjet = MyTreeNode.DatabaseType.DatabaseTable Then
+                If MTN.TypeObjet = MyTreeNode.DatabaseType.Table Then
                     ' A single left click counts when it lands under 16 pixels right of the
                     ' label's left edge and under 16 below its top. Points left of the label also
                     ' pass, because the difference is negative. With bounds at (40, 32), clicks
@@ -1486,18 +1486,11 @@ Public Class Explo
 
     End Function
     ''' <summary>
-    ''' Returns the 16×16 shell icon for a file or folder path, or Nothing when the shell gives
-    ''' none. Icon.FromHandle does not take ownership of the handle, so disposing the returned Icon
-    ''' leaves the handle alive.
+    ''' Returns the icon associated with a file, or Nothing for a folder or a path that does not exist.
     ''' </summary>
     Private Function GetIcon(ByVal Filename As String) As Drawing.Icon
-
-        Dim hii As m_Explorateur.SHFILEINFO = New m_Explorateur.SHFILEINFO()
-        Dim i As IntPtr = m_Explorateur.SHGetFileInfo(Filename, 0, hii, System.Runtime.InteropServices.Marshal.SizeOf(hii), _
-               m_Explorateur.FILEINFO_FLAGS.SHGFI_ICON Or m_Explorateur.FILEINFO_FLAGS.SHGFI_SMALLICON)
-
-        If hii.hIcon = IntPtr.Zero Then Return Nothing
-        Return System.Drawing.Icon.FromHandle(hii.hIcon)
+        If Not IO.File.Exists(Filename) Then Return Nothing
+        Return System.Drawing.Icon.ExtractAssociatedIcon(Filename)
 
     End Function
     ''' <summary>
@@ -1597,35 +1590,35 @@ Public Class Explo
     Private Sub ListView1_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView1.ColumnClick
         ' Clicking the column already sorted on flips the order; clicking another column switches
         ' the key and keeps the current order. Assigning 0, 1 and 2 to mTri only matches the
-        ' comparisons while SortType.Nom, Taille and Date equal 0, 1 and 2.
+        ' comparisons while SortType.Noms, Tailles and Dates equal 0, 1 and 2.
         Select Case e.Column
             Case 0
 
-                If mTri = MyFileInfos.SortType.Nom Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Croissant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Decroissant
+                If mTri = MyFileInfos.SortType.Noms Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Croissant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
                 mTri = 0
 
             Case 1
-                If mTri = MyFileInfos.SortType.Taille Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Croissant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Decroissant
+                If mTri = MyFileInfos.SortType.Tailles Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Croissant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
                 mTri = 1
 
             Case 2
-                If mTri = MyFileInfos.SortType.Date Then
-                    If mTriOrdre = MyFileInfos.SortOrdre.Croissant Then
-                        mTriOrdre = MyFileInfos.SortOrdre.Decroissant
+                If mTri = MyFileInfos.SortType.Dates Then
+                    If mTriOrdre = MyFileInfos.SortOrdre.Ascending Then
+                        mTriOrdre = MyFileInfos.SortOrdre.Descending
                     Else
-                        mTriOrdre = MyFileInfos.SortOrdre.Croissant
+                        mTriOrdre = MyFileInfos.SortOrdre.Ascending
                     End If
                 End If
                 mTri = 2
