@@ -74,6 +74,12 @@ Namespace ONE_INSTANCE_APP
   ''' librairies sur le programme. Crée la fenêtre principale Champs.Maman.
   ''' </summary>
   Public Sub Suite()
+   ' The installers and ChangeDataPath record the data folder, which holds the configuration.
+   Dim DataPath As String = MyLicenceProvider.MyLicence.GetDataPath()
+   If Not String.IsNullOrEmpty(DataPath) AndAlso IO.Directory.Exists(DataPath) Then
+    Déclarations.AppRacine = DataPath
+    Déclarations.CONFIG.GENERAL.mAppRacine = DataPath
+   End If
    Selrazo.Config.Configuration.MyCONFIG.Load()
    oLic = CType(System.ComponentModel.LicenseManager.Validate(GetType(MyStart), Me), MyLicenceProvider.MyLicence)
    Déclarations.AccesCynorel = oLic.AccesCynorel
