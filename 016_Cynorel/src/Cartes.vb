@@ -1226,15 +1226,12 @@ Partial Public Class Cartes
     End Sub
 
     ''' <summary>
-    ''' Splits a full path at its last backslash. For example, C:\Cartes\monde.mic gives file
-    ''' monde.mic and path C:\Cartes. With no backslash, LastIndexOf gives -1 and Substring(0, -1)
-    ''' throws.
+    ''' Splits a full path into its folder and its file name. For example, C:\Cartes\monde.mic
+    ''' gives file monde.mic and path C:\Cartes.
     ''' </summary>
     Public Sub PathEtFile(ByVal Chemin As String)
-        Dim I As String
-        I = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(I + 1)
-        mPath = Chemin.Substring(0, I)
+        mFile = IO.Path.GetFileName(Chemin)
+        mPath = IO.Path.GetDirectoryName(Chemin)
         Me.Text = LANGFORMS.GetStringByNumber("Carte") & "~" & "[" & mFile & "]"
     End Sub
 

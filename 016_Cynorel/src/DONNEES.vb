@@ -343,11 +343,9 @@ Public Class Donnees : Implements IMyForm
         End If
     End Sub
     Private Sub PathEtFile(ByVal Chemin As String)
-        ' For "C:\data\pop.selrazo", pos is 7, mFile is "pop.selrazo" and mPath is "C:\data". With no
-        ' backslash, pos is -1 and Substring(0, -1) throws ArgumentOutOfRangeException.
-        Dim pos As Integer = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(pos + 1)
-        mPath = Chemin.Substring(0, pos)
+        ' For "C:\data\pop.selrazo", mFile is "pop.selrazo" and mPath is "C:\data".
+        mFile = IO.Path.GetFileName(Chemin)
+        mPath = IO.Path.GetDirectoryName(Chemin)
 
         Me.Text = LANGFORMS.GetStringByNumber("Donnees") + "~[" + mFile + "]"
         If DC.HasChanges Then

@@ -565,14 +565,12 @@ Public Class GPS
 #End Region
 
     ''' <summary>
-    ''' Splits a full path at its last backslash. For example, "C:\Traces\a.gpx" gives pos 9, mFile
-    ''' "a.gpx" and mPath "C:\Traces". A path with no backslash makes pos -1, and the second
-    ''' Substring then throws.
+    ''' Splits a full path into its folder and its file name. For example, "C:\Traces\a.gpx" gives
+    ''' mFile "a.gpx" and mPath "C:\Traces".
     ''' </summary>
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim pos As String = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(pos + 1)
-        mPath = Chemin.Substring(0, pos)
+        mFile = IO.Path.GetFileName(Chemin)
+        mPath = IO.Path.GetDirectoryName(Chemin)
         Me.Text = "TRACE~[" + mFile + "]"
     End Sub
     ''' <summary>

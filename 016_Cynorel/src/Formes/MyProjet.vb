@@ -469,13 +469,12 @@ Namespace Formes
         End Sub
 
         ''' <summary>
-        ''' This splits at the last backslash: "C:\proj\a.prj" gives mFile "a.prj" and mPath
-        ''' "C:\proj". Chemin must contain a backslash, because with none Substring(0, -1) throws.
+        ''' This splits the folder from the file name: "C:\proj\a.prj" gives mFile "a.prj" and mPath
+        ''' "C:\proj".
         ''' </summary>
         Private Sub PathEtFile(ByVal Chemin As String)
-            Dim i As String = Chemin.LastIndexOf("\")
-            mFile = Chemin.Substring(i + 1)
-            mPath = Chemin.Substring(0, i)
+            mFile = IO.Path.GetFileName(Chemin)
+            mPath = IO.Path.GetDirectoryName(Chemin)
             Me.Text = LANGMESSAGES.GetStringByNumber("Projet.2") & "~[" & mFile & "]"
             ' " *" is appended while the control reports unsaved changes.
             If Me.MyOrganControl1.HasChanges Then Me.Text += " *"
