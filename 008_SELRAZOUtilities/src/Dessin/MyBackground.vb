@@ -5,7 +5,7 @@ Imports Selrazo.Utilities.Formes
 Imports Selrazo.Utilities.Formes.Proprietes
 Imports System.Xml.XPath
 Imports Selrazo.Utilities.Formats
-Imports Selrazo.Utilities.Formats.MSH
+Imports Selrazo.Config.Formats.MSH
 Imports Selrazo.Utilities.Dessin.Backgrounds
 Imports Selrazo.Utilities.Schemas
 
@@ -117,12 +117,12 @@ Public Class MyBackground
     ''' <summary>
     ''' The fill is drawn before the border so the border stays on top of it.
     ''' </summary>
-    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IBackground.Draw
         Me.Interieur.Draw(g, P)
         Me.Bord.Draw(g, P, Closed)
     End Sub
 
-    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
+    Public Overloads Overrides Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean) Implements IBackground.Draw
         Me.Interieur.Draw(g, P)
         Me.Bord.Draw(g, P, Closed)
     End Sub
@@ -196,7 +196,7 @@ Public Class MyBackground
         Return MyBackground.HasNom(Op, "")
     End Function
     Public Shared Function HasNom(ByVal Op As MyOption, ByVal Prefix As String) As Boolean
-        Dim NomOp As MyOption = Op.Args.Item(Prefix & "NOM")
+        Dim NomOp As MyArg = Op.Args.Item(Prefix & "NOM")
         Return NomOp.IsInit
     End Function
     Public Shared Function GetNom(ByVal Op As MyOption) As MyBackground
@@ -210,8 +210,8 @@ Public Class MyBackground
     End Function
     Public Shared Function HasSchema(ByVal Op As MyOption) As Boolean
         Dim mReturn As Boolean = False
-        Dim SchemaOp As MyOption = Op.Args.Item("SCHEMA")
-        Dim IndiceSchemaOp As MyOption = Op.Args.Item("INDICESCHEMA")
+        Dim SchemaOp As MyArg = Op.Args.Item("SCHEMA")
+        Dim IndiceSchemaOp As MyArg = Op.Args.Item("INDICESCHEMA")
         ' Both options must be set; one alone returns False.
         If SchemaOp.IsInit And IndiceSchemaOp.IsInit Then
             mReturn = True
@@ -223,8 +223,8 @@ Public Class MyBackground
     End Function
     Public Shared Function GetSchema(ByVal Op As MyOption, ByVal Prefix As String) As MyBackground
         Dim mBack As New MyBackground
-        Dim SchemaOp As MyOption = Op.Args.Item(Prefix & "SCHEMA")
-        Dim IndiceSchemaOp As MyOption = Op.Args.Item(Prefix & "INDICESCHEMA")
+        Dim SchemaOp As MyArg = Op.Args.Item(Prefix & "SCHEMA")
+        Dim IndiceSchemaOp As MyArg = Op.Args.Item(Prefix & "INDICESCHEMA")
         If SchemaOp.IsInit And IndiceSchemaOp.IsInit Then
             Dim Schema As MySchemaCouleur
             ' A missing SCHEMA value falls back to the "Defaut" scheme. An unknown scheme or an

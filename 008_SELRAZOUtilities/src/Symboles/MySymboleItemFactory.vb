@@ -1,5 +1,5 @@
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Utilities.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Utilities.Formats.MIS
 Imports System.Runtime.Serialization
@@ -94,7 +94,7 @@ Namespace Symboles
             End Set
         End Property
 
-        Public Overridable Property Bounds As MyRectangleF
+        Public Overridable Property Bounds As MyRectangleF Implements ISymboleItem.Bounds
             Get
                 Dim R As MyRectangleF
                 If Points IsNot Nothing Then

@@ -135,7 +135,7 @@ Public Class MySymboleItemReseau
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             Try
                 f.SetValue(Me, info.GetValue(f.Name, f.FieldType))
@@ -152,7 +152,7 @@ Public Class MySymboleItemReseau
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.GetObjectData(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             info.AddValue(f.Name, f.GetValue(Me))
         Next
@@ -236,7 +236,7 @@ Public Class MySymboleItemTexte
     ''' Centres the text box on the origin and then moves it to the first point. For example, a
     ''' 40x10 box becomes (-20,-5,40,10) before the offset.
     ''' </summary>
-    Default Public Overloads Property Bounds(ByVal g As Drawing.Graphics) As MyRectangleF
+    Public Overloads Property Bounds(ByVal g As Drawing.Graphics) As MyRectangleF
         Get
             If Points IsNot Nothing Then
                 Dim RF As Rectangle = Me.Texte.GetBounds(g)
@@ -275,7 +275,7 @@ Public Class MySymboleItemTexte
             ' caller.
             Try
                 Dim Coef As Double = Math.Min(R.Width / RF.Width, R.Height / RF.Height)
-                kt.F = New Drawing.Font(kt.F.FontFamily, kt.F.Size * Coef, kt.F.Style)
+                kt.F = New Drawing.Font(kt.F.FontFamily, CSng(kt.F.Size * Coef), kt.F.Style)
                 kt.Draw(g)
             Catch ex As Exception
 
@@ -296,7 +296,7 @@ Public Class MySymboleItemTexte
             kt.Position = Point.Round(Tp.Item(0).ToPointF)
             Try
                 Dim Coef As Double = Math.Min(R.Width / RF.Width, R.Height / RF.Height)
-                kt.F = New Drawing.Font(kt.F.FontFamily, kt.F.Size * Coef, kt.F.Style)
+                kt.F = New Drawing.Font(kt.F.FontFamily, CSng(kt.F.Size * Coef), kt.F.Style)
                 kt.Draw(g)
             Catch ex As Exception
 
@@ -357,7 +357,7 @@ Public Class MySymboleItemTexte
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             Try
                 f.SetValue(Me, info.GetValue(f.Name, f.FieldType))
@@ -373,7 +373,7 @@ Public Class MySymboleItemTexte
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.GetObjectData(info, context)
         Dim tt As Type = Me.GetType
-        Dim m As ArrayList = Utilities.Serialisation.MySerialiseur.GetMembres(tt)
+        Dim m As ArrayList = MySerialiseur.GetMembres(tt)
         For Each f As Reflection.FieldInfo In m
             info.AddValue(f.Name, f.GetValue(Me))
         Next
