@@ -381,10 +381,7 @@ Partial Public Class MyLabel
             For Each res As String In listeRes
                 If res.ToUpper.StartsWith(Reflexion.GetName.Name.ToUpper() & "." & GetNameSpace.ToUpper) And res.ToUpper.EndsWith(".XML") Then
                     Dim NomFic As String = res.Remove(res.Length - 4, 4)
-                    ' A fixed 10 characters plus the namespace are stripped from the front. This
-                    ' gives the bare style name only when the prefix before the namespace, dot
-                    ' included, is 10 characters long.
-                    NomFic = NomFic.Remove(0, 10 + GetNameSpace().Length)
+                    NomFic = NomFic.Remove(0, Reflexion.GetName.Name.Length + 1 + GetNameSpace().Length)
                     Liste.Add(NomFic)
                 End If
             Next
@@ -419,6 +416,16 @@ Partial Public Class MyLabel
         Next
         Return retour
     End Function
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New ArrayList
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyLabel(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim liste As New List(Of Bitmap)
         For i As Integer = 0 To ImageListeImages.Count - 1 Step 1
@@ -623,10 +630,10 @@ Partial Public Class MyLabel
         Next
         ' The boxes are kept as four parallel series indexed alike. IsOnObject and GetFirstPoint
         ' rely on all four being present.
-        mSerieBounds.Add(New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeX))
-        mSerieBounds.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeY))
-        mSerieBounds.Add(New MySerie("WIDTH", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeWidth))
-        mSerieBounds.Add(New MySerie("HEIGHT", Selrazo.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", ListeHeight))
+        mSerieBounds.Add(New MySerie("X", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeX))
+        mSerieBounds.Add(New MySerie("Y", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeY))
+        mSerieBounds.Add(New MySerie("WIDTH", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeWidth))
+        mSerieBounds.Add(New MySerie("HEIGHT", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeHeight))
         Mat.Dispose()
         g.Restore(Etat)
     End Sub

@@ -36,8 +36,8 @@ Partial Public Class MyRadar
     Public Sub New(ByVal HasInit As Boolean)
         mSeries.SetDefaultSerie(Me.Type)
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Radar) Then 'niveau user > assembly
-                Dim Radar As MyRadar = Open(CONFIG.GRAPH.Radar)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Radar) Then 'niveau user > assembly
+                Dim Radar As MyRadar = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Radar)
                 If Radar IsNot Nothing Then
                     Nom = Radar.Nom
                     GetProprietesFromOpen(Radar)
@@ -202,7 +202,7 @@ Partial Public Class MyRadar
         End While
     End Sub
     Public Overrides Function GetXML(ByVal IsHeader As Boolean, ByVal niveau As Integer, ByVal WithData As Boolean) As String
-        Dim SB As New Text.StringBuilder
+        Dim SB As New System.Text.StringBuilder
         If IsHeader Then
             SB.Append("<?xml version='1.0' encoding='UTF-8'?>")
             SB.Append(vbCrLf)
@@ -259,7 +259,7 @@ Partial Public Class MyRadar
 
         ' FileMode.Create overwrites any existing file of that name. Only the style is saved,
         ' because WithData is False.
-        Dim Fichier As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+        Dim Fichier As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
         Fichier &= ".xml"
 
         Dim stream As New System.IO.FileStream(Fichier, IO.FileMode.Create)
@@ -313,7 +313,7 @@ Partial Public Class MyRadar
             Radar.Nom = Nom
             Return Radar
         Else
-            Dim Fichier As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+            Dim Fichier As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
             Fichier &= ".xml"
             Radar = OpenPath(Fichier, Nom)
             If Radar IsNot Nothing Then
@@ -339,8 +339,8 @@ Partial Public Class MyRadar
         Return False
     End Function
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-            Dim DirectoryInfo As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+            Dim DirectoryInfo As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
             Dim lstFiles() As IO.FileInfo = DirectoryInfo.GetFiles("*.xml")
             If lstFiles.Length > 0 Then
                 For Each Fichier As IO.FileInfo In lstFiles
@@ -351,7 +351,7 @@ Partial Public Class MyRadar
                     If A.ToUpper.StartsWith(GetNameSpace.ToUpper) Then
                         A = A.Substring(GetNameSpace.Length)
                         If A.ToUpper = Nom.ToUpper Then
-                            Dim Fichier2 As String = Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
+                            Dim Fichier2 As String = Config.Fonctions.RenvoiFichier("COULEURS." & GetNameSpace() & Nom, "", False)
                             Fichier2 &= ".xml"
                             Dim Style As MyRadar = OpenPath(Fichier2, Nom)
                             If Style IsNot Nothing Then
@@ -407,15 +407,13 @@ Partial Public Class MyRadar
             For Each MyString As String In lstStrings
                 If MyString.ToUpper.StartsWith(MyAssembly.GetName.Name.ToUpper & "." & GetNameSpace.ToUpper) And MyString.ToUpper.EndsWith(".XML") Then
                     Dim w As String = MyString.Remove(MyString.Length - 4, 4)
-                    ' Strips a fixed 10 + 12 = 22 leading characters. This matches the prefix
-                    ' tested above only when the assembly name plus its dot is 10 characters long.
-                    w = w.Remove(0, 10 + GetNameSpace.Length)
+                    w = w.Remove(0, MyAssembly.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(w)
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim DirectoryInfo As New IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") AndAlso IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim DirectoryInfo As New IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim lstFiles() As IO.FileInfo = DirectoryInfo.GetFiles("*.xml")
                 If lstFiles.Length > 0 Then
                     For Each Fichier As IO.FileInfo In lstFiles
@@ -443,6 +441,16 @@ Partial Public Class MyRadar
         Next
         Return Liste2
     End Function
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MyRadar(N).GetApercu(100, 100))
+        Next
+    End Sub
+
     Public Shared Function GetListeImages() As List(Of Bitmap)
         Dim Liste2 As New List(Of Bitmap)
         For Each image As Bitmap In ImageListeImages
@@ -773,6 +781,33 @@ Editor(GetType(MySerieUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)
         End If
 
     End Sub
+    ''' <summary>
+    ''' The name of each branch (mX) written at its end, in the abscissa font.
+    ''' </summary>
+    Public Sub DrawAbscissesLabels(ByVal g As Graphics)
+        Dim GrState As GraphicsState = g.Save
+        g.TranslateTransform(Me.RectCentre.Left, Me.RectCentre.Top)
+        For i As Integer = 0 To Me.mSeries.mX.Count - 1
+            Dim P As PointF = GetCoord2(i)
+            Me.PoliceAbscisses.Draw(g, Me.mSeries.mX.GetLabel(i), CInt(P.X), CInt(P.Y))
+        Next
+        g.Restore(GrState)
+    End Sub
+
+    ''' <summary>
+    ''' The value of each ring written on the first branch, in the abscissa font. DrawGrille calls
+    ''' it inside DrawRadar's translation.
+    ''' </summary>
+    Public Sub DrawGrilleLabels(ByVal g As Graphics)
+        For i As Integer = 0 To GridValues.Count - 1
+            Dim A As MyValue = GridValues(i)
+            If Not A.mIsMissing AndAlso A.Valeur > 0 Then
+                Dim P As PointF = GetCoord2(0, A.Valeur)
+                Me.PoliceAbscisses.Draw(g, GridValues.GetLabel(i), CInt(P.X), CInt(P.Y))
+            End If
+        Next
+    End Sub
+
     Public Sub DrawValuesLabels(ByVal g As Graphics)
         Dim Region As New Region
         Region.MakeEmpty()

@@ -40,15 +40,15 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     ''' and OpenPath use New(False) because New(True) itself calls Open.
     ''' </summary>
     Public Sub New(ByVal HasInit As Boolean)
-        Back.Color1 = Color.Violet
+        Back.Col1 = Color.Violet
         Back.IsDegrade = False
         Bord.Color1 = Color.SteelBlue
         mSeries.SetDefaultSerie(Type)
         mIsSchema = True
         mR = 10
         If HasInit Then
-            If NomExist(CONFIG.GRAPH.Slice) Then
-                Dim M As MySlice = Open(CONFIG.GRAPH.Slice)
+            If NomExist(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Slice) Then
+                Dim M As MySlice = Open(Global.SELRAZO.Config.Déclarations.CONFIG.GRAPH.Slice)
                 If M IsNot Nothing Then
                     Nom = M.Nom
                     GetProprietesFromOpen(M)
@@ -373,9 +373,9 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     ''' opened is the path RenvoiFichier builds from Nom.
     ''' </summary>
     Public Shared Function IsUserFile(ByVal Nom As String) As Boolean
-        If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-            If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                Dim DirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+        If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+            If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                Dim DirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                 Dim FInfos() As System.IO.FileInfo = DirInfo.GetFiles("*.xml")
                 If FInfos.Length > 0 Then
                     For Each FInfo As System.IO.FileInfo In FInfos
@@ -438,14 +438,14 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
             For Each Ree As String In Ress
                 If ((Ree.ToUpper.StartsWith(Courante.GetName.Name.ToUpper + "." + GetNameSpace.ToUpper)) And (Ree.ToUpper.EndsWith(".XML"))) Then
                     Dim NomF As String = Ree.Remove(Ree.Length - 4, 4)
-                    NomF = NomF.Remove(0, 10 + GetNameSpace.Length)
+                    NomF = NomF.Remove(0, Courante.GetName.Name.Length + 1 + GetNameSpace.Length)
                     Liste.Add(NomF)
                 End If
             Next
 
-            If CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
-                If System.IO.Directory.Exists(CONFIG.GENERAL.mLibs("COULEURS")) Then
-                    Dim DirInfo As New System.IO.DirectoryInfo(CONFIG.GENERAL.mLibs("COULEURS"))
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist("COULEURS") Then
+                If System.IO.Directory.Exists(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS")) Then
+                    Dim DirInfo As New System.IO.DirectoryInfo(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("COULEURS"))
                     Dim FInfos() As System.IO.FileInfo = DirInfo.GetFiles("*.xml")
                     If FInfos.Length > 0 Then
                         For Each FInfo As System.IO.FileInfo In FInfos
@@ -471,6 +471,16 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
         Next
         Return Listee
     End Function
+
+    ''' <summary>
+    ''' One 100 by 100 preview per style of Liste, in the same order.
+    ''' </summary>
+    Private Shared Sub DrawListe()
+        ImageListeImages = New List(Of Bitmap)
+        For Each N As String In Liste
+            ImageListeImages.Add(New MySlice(N).GetApercu(100, 100))
+        Next
+    End Sub
 
     ''' <summary>
     ''' Returns clones, so callers may dispose of them.
@@ -707,7 +717,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                             GR.AddArc(R1, R1_R, R_R1 - R1_R)
                             GR.AddLine(PB2, PB1)
                             ' Walls use a darker tone of the slice colour so they read as shading.
-                            Back.Interieur.Color1 = MyColor.Assombrir(Back.Interieur.Color1, 100)
+                            Back.Interieur.Col1 = MyColor.Assombrir(Back.Interieur.Col1, 100)
                             Back.Interieur.Draw(g, GR)
                             Dim Region As New System.Drawing.Region(GR)
                             ' Once drawn, the outer wall is taken out of the clip, so radial walls
