@@ -1895,40 +1895,39 @@ Public Class MyParent
         For Each g As Selrazo.Graph.MyGraphItemFactory In mGr.mItems
             If Not g Is Ob AndAlso g.Groupe = Ob.Groupe AndAlso g.Type = Ob.Type Then
                 Select Case g.Type
-                    Case IGraphItem.TypeItem.POINT
+                    Case IGraphItem.TypeItem.Point
                         Dim pPoint As MyPoint = CType(g, MyPoint)
                         Dim pOrigine As MyPoint = CType(Ob, MyPoint)
                         pPoint.mBack.GetProprietesFrom(pOrigine.mBack) 'Couleur
                         ' The marker is cloned, so each item gets its own copy instead of sharing
                         ' the source's instance.
                         pPoint.Puce = CType(pOrigine.Puce.Clone, Selrazo.Utilities.Dessin.MyPuce)
-                    Case IGraphItem.TypeItem.LABEL
+                    Case IGraphItem.TypeItem.Label
                         Dim pl As MyLabel = CType(g, MyLabel)
                         Dim pOrigine As MyLabel = CType(Ob, MyLabel)
                         pl.mPoliceValeurs.GetProprietesFromOpen(pOrigine.mPoliceValeurs, True) 'True car le dernier setting
                         ' Keeps the font size of the source label as the reference size.
                         mTailleLabelOrigine = pOrigine.mPoliceValeurs.F.Size
-                    Case IGraphItem.TypeItem.LABELABS
+                    Case IGraphItem.TypeItem.LabelAbscisse
                         Dim pl As MyLabelAbscisse = CType(g, MyLabelAbscisse)
                         Dim pOrigine As MyLabelAbscisse = CType(Ob, MyLabelAbscisse)
                         pl.mPoliceValeurs.GetProprietesFromOpen(pOrigine.mPoliceValeurs, True) 'True car le dernier setting
                         mTailleLabelOrigine = pOrigine.mPoliceValeurs.F.Size
-                    Case IGraphItem.TypeItem.LABELORD
+                    Case IGraphItem.TypeItem.LabelOrdonnee
                         Dim pl As MyLabelOrdonnee = CType(g, MyLabelOrdonnee)
                         Dim pOrigine As MyLabelOrdonnee = CType(Ob, MyLabelOrdonnee)
                         pl.mPoliceValeurs.GetProprietesFromOpen(pOrigine.mPoliceValeurs, True) 'True car le dernier setting
                         mTailleLabelOrigine = pOrigine.mPoliceValeurs.F.Size
-                    Case IGraphItem.TypeItem.LABELTIT
+                    Case IGraphItem.TypeItem.Titre
                         Dim pl As MyLabelTitre = CType(g, MyLabelTitre)
                         Dim pOrigine As MyLabelTitre = CType(Ob, MyLabelTitre)
                         pl.mTexte.GetProprietesFromOpen(pOrigine.mTexte, True) 'True car le dernier setting
-                    Case IGraphItem.TypeItem.CAMEMBERT, IGraphItem.TypeItem.CELLULE, IGraphItem.TypeItem.TRANCHE
+                    Case IGraphItem.TypeItem.Pie, IGraphItem.TypeItem.Cercle, IGraphItem.TypeItem.Slice
                         g.Bord.GetProprietesFrom(Ob.Bord)
-                    Case IGraphItem.TypeItem.BARRE, IGraphItem.TypeItem.AXE, IGraphItem.TypeItem.CHART
+                    Case IGraphItem.TypeItem.Abscisse, IGraphItem.TypeItem.Ordonnee, IGraphItem.TypeItem.Cadre
                         g.mBack.GetProprietesFrom(Ob.mBack)
-                    Case IGraphItem.TypeItem.COURBE
-                        ' Curve items are handled as MyBarre, and copy the bar type along with the
-                        ' fill.
+                    Case IGraphItem.TypeItem.Barre
+                        ' Bars copy the bar type along with the fill.
                         Dim br As MyBarre = CType(g, MyBarre)
                         Dim brOrigine As MyBarre = CType(Ob, MyBarre)
                         br.TypeBarre = brOrigine.TypeBarre
