@@ -29,7 +29,7 @@ Namespace Base
         ' ------------------------------------------------------------------------------------------------------------
         ' Ouverture de la Table SELRAZO
         ' ------------------------------------------------------------------------------------------------------------
-        Public Function OpenPathMIGetMSH() As Boolean
+        Public Overloads Function OpenPathMIGetMSH() As Boolean
 
             ' The table is replaced before any check, so after a False return TableSELRAZO is a
             ' new, empty MyTable.
@@ -108,6 +108,35 @@ Namespace Base
         ' ------------------------------------------------------------------------------------------------------------
         Public Overrides Sub SauverMSH(ByVal Path As String)
             SauverMSH(Path, IsOpenPTS)
+        End Sub
+
+        ''' <summary>
+        ''' Saves the selected items of the map, with their attribute rows, as Pref.msh and
+        ''' Pref.selrazo (the same steps as a layer's selection save).
+        ''' </summary>
+        Public Overrides Sub SauverMSHSelection(ByVal Pref As String, ByVal ArrayIndexSelection As Config.Index.MyRowIDArray)
+            If ArrayIndexSelection.Count = 0 OrElse TableSELRAZO Is Nothing Then Exit Sub
+            Dim Cs As New MyCartes
+            Cs.TableSELRAZO = New Data.MyTable
+            Cs.TableSELRAZO.Fichier = Pref & ".selrazo"
+            Dim MyVarMT As Parseur.MyVariables = TableSELRAZO.VariablesAttributs
+            Cs.TableSELRAZO.InitTab(MyVarMT)
+            Cs.FichierSourceMSH = FichierSourceMSH
+            Cs.Projection = Projection
+            For i = 0 To ArrayIndexSelection.Count - 1
+                If ArrayIndexSelection(i) + 1 <= TableSELRAZO.N Then
+                    Dim C As MyCarte = Me(ArrayIndexSelection(i))
+                    If Not C Is Nothing Then
+                        Cs.Add(C)
+                        MyVarMT.SetValues(TableSELRAZO.RecupLigneTexte(C.IndexPostionDansFichier))
+                        Cs.TableSELRAZO.RempliTab(MyVarMT, True)
+                    End If
+                End If
+            Next
+            Cs.TableSELRAZO.RempliFin()
+            Cs.TableSELRAZO.CloseTable()
+            TableSELRAZO.CloseTable()
+            Cs.SauverMSH(Pref & ".msh")
         End Sub
 
 #End Region
@@ -746,7 +775,7 @@ Namespace Base
 
 #Region "Propriétés spécifiques"
 
-        Public Overrides Property TreeQuadIndex() As MyQuadTripointIndex(Of IQuadObject)
+        Public Overrides Property TreeQuadIndex() As MyQuadTripointIndex(Of IQuadObject) Implements Selrazo.Carte.Base.Divers.ICarte.TreeQuadIndex
             Get
                 Return MyBase.TreeQuadIndex
             End Get

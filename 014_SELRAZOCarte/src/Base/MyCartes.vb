@@ -22,41 +22,41 @@ Imports Selrazo.Utilities
 Namespace Base
 Partial Public Class MyCartes
     Inherits MyCoucheFactory
-    Implements ICalque, IDrawable, ITableauAble, ICarte
+    Implements Base.Divers.ICalque, IDrawable, ITableauAble, ICarte
 
 
 #Region "Membres"
 
-    Private mP As CartesControl
+    Public mP As CartesControl
 
-    Private mCouchesInfoTableSELRAZO As MyCouchesInfoTableSELRAZO
-    Private mListeCouches As MyListeCouches
-    Private mRasters As MyGroupesRasters
-    Private mDockManager As MyDockManager
-    Private mEchelle As MyEchelle
-    Private mFlecheNord As MyFlecheNord
-    Private mTableaux As MyTableaux
-    Private mTitre2 As MyTitre2s
-    Private mEncart As MyEncarts
-    Private mTracesGPS As MyTracesGPS
-    Private mGraphiques As MyGraphiques
+    Public mListeCouches As MyListeCouches
+    <NonSerialisable()> Public mFileIDs As SELRAZO.Config.Index.MyRowIDArray
+    Public mRasters As MyGroupesRasters
+    Public mDockManager As MyDockManager
+    Public mEchelle As MyEchelle
+    Public mFlecheNord As MyFlecheNord
+    Public mTableaux As MyTableaux
+    Public mTitre2 As MyTitre2s
+    Public mEncart As MyEncarts
+    Public mTracesGPS As MyTracesGPS
+    Public mGraphiques As Couches.Graphiques.MyGraphiques
 
-    Private mWidth As Integer
-    Private mHeight As Integer
-    Private mCadreDessin As Rectangle
+    Public mWidth As Integer
+    Public mHeight As Integer
+    Public mCadreDessin As Rectangle
 
     Private mOrigineBounds, mBounds As MyRectangleF
-    Private mZoomFactor As Double
+    Public mZoomFactor As Double
     Private mRectangleEncart As MyRectangleF
-    Private mBackGround As MyCadreBackground
-    Private mOpenRaster As MyOpenRaster
+    Public mBackGround As MyCadreBackground
+    Public mOpenRaster As MyOpenRaster
     Private mLockRedrawFinal As Boolean
 
-    Private mIsUndoRedoPossible As Boolean
+    Public mIsUndoRedoPossible As Boolean
     Private mIsAsync As Boolean
 
-    Private mIsochrone As MyIsochrone
-    Private mImages As MyImages
+    Public mIsochrone As Couches.Isochrones.MyIsochrone
+    Public mImages As Couches.Images.MyImages
 
 #End Region
 
@@ -99,7 +99,7 @@ Partial Public Class MyCartes
     ''' FileMode.Create overwrites any existing file. StreamWriter writes UTF-8 by default, which
     ''' matches the encoding declared in the header GetXML adds.
     ''' </summary>
-    Public Sub SaveXML(ByVal Path As String)
+    Public Sub SaveXML(ByVal Path As String) Implements Selrazo.Carte.Base.Divers.ICarte.SaveXML
         Path = Fonctions.RenvoiFichier(Path, "", False)
         Dim Fso As New FileStream(Path, FileMode.Create)
         Dim Sw As New StreamWriter(Fso)
@@ -594,7 +594,7 @@ Partial Public Class MyCartes
     ''' <summary>
     ''' Always returns this map. Assignments are ignored.
     ''' </summary>
-    Public Overrides Property Carte() As MyCartes Implements ITableauAble.Carte
+    Public Overrides Property Carte() As MyCartes
         Get
             Return Me
         End Get
@@ -604,7 +604,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Overrides Property CarteControl() As CartesControl Implements ITableauAble.CarteControl
+    Public Overrides Property CarteControl() As CartesControl
         Get
             Return Me.mP
         End Get
@@ -623,7 +623,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property DockManager() As MyDockManager
+    Public Property DockManager() As MyDockManager Implements Selrazo.Carte.Base.Divers.ICarte.DockManager
         Get
             Return mDockManager
         End Get
@@ -633,7 +633,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property Echelle() As MyEchelle
+    Public Property Echelle() As MyEchelle Implements Selrazo.Carte.Base.Divers.ICarte.Echelle
         Get
             Return Me.mEchelle
         End Get
@@ -642,7 +642,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property Tableaux() As MyTableaux
+    Public Property Tableaux() As MyTableaux Implements Selrazo.Carte.Base.Divers.ICarte.Tableaux
         Get
             Return Me.mTableaux
         End Get
@@ -661,7 +661,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property Encart() As MyEncarts
+    Public Property Encart() As MyEncarts Implements Selrazo.Carte.Base.Divers.ICarte.Encart
         Get
             Return Me.mEncart
         End Get
@@ -698,7 +698,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property RectangleEncart() As MyRectangleF
+    Public Property RectangleEncart() As MyRectangleF Implements Selrazo.Carte.Base.Divers.ICarte.RectangleEncart
         Get
             Return mRectangleEncart
         End Get
@@ -707,7 +707,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property LockRedrawFinal() As Boolean
+    Public Property LockRedrawFinal() As Boolean Implements Selrazo.Carte.Base.Divers.ICarte.LockRedrawFinal
         Get
             Return mLockRedrawFinal
         End Get
@@ -726,7 +726,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overloads Property BackGround() As MyCadreBackground
+    Public Overloads Property BackGround() As MyCadreBackground Implements Selrazo.Carte.Base.Divers.ICarte.BackGround
         Get
             Return mBackGround
         End Get
@@ -735,7 +735,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property OpenRaster() As MyOpenRaster
+    Public Property OpenRaster() As MyOpenRaster Implements Selrazo.Carte.Base.Divers.ICarte.OpenRaster
         Get
             Return mOpenRaster
         End Get
@@ -745,7 +745,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property IsUndoRedoPossible() As Boolean
+    Public Property IsUndoRedoPossible() As Boolean Implements Selrazo.Carte.Base.Divers.ICarte.IsUndoRedoPossible
         Get
             Return mIsUndoRedoPossible
         End Get
@@ -781,7 +781,7 @@ Partial Public Class MyCartes
     End Property
 
 
-    Public Property GetWidth() As Integer Implements ICarte.Width
+    Public Property GetWidth() As Integer Implements ICarte.GetWidth
         Get
             Return Me.mWidth
         End Get
@@ -790,7 +790,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Property GetHeight() As Integer Implements ICarte.Height
+    Public Property GetHeight() As Integer Implements ICarte.GetHeight
         Get
             Return Me.mHeight
         End Get
@@ -809,7 +809,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overloads Overrides Property Projection() As IProjection
+    Public Overloads Overrides Property Projection() As IProjection Implements Selrazo.Carte.Base.Divers.ICarte.Projection
         Get
             Return MyBase.Projection
         End Get
@@ -896,7 +896,7 @@ Partial Public Class MyCartes
         End Set
     End Property
 
-    Public Overrides Property CarteBounds() As MyRectangleF Implements ICarte.CarteBounds, ITableauAble.CarteBounds
+    Public Overrides Property CarteBounds() As MyRectangleF
         Get
             Return Me.Bounds
         End Get
@@ -909,7 +909,7 @@ Partial Public Class MyCartes
     ''' P must be a CartesControl, or CType throws. The map size is copied from the control at that
     ''' moment and is not kept in sync afterwards.
     ''' </summary>
-    Public Sub SetPictureBox(ByVal P As ICarteControl)
+    Public Sub SetPictureBox(ByVal P As ICarteControl) Implements Selrazo.Carte.Base.Divers.ICarte.SetPictureBox
         CarteControl = CType(P, CartesControl)
         mWidth = CarteControl.Width
         mHeight = CarteControl.Height
