@@ -1,0 +1,49 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Selrazo.Config
+Imports Xunit
+
+''' <summary>
+''' The program's start as Champs.Main runs it (MyStart.Start, then Suite), on a data folder recorded in
+''' the registry as the installers record it.
+''' </summary>
+<Collection("Cynorel")>
+Public Class CynorelTests
+
+    <Fact>
+    Public Sub StartCreatesTheMainWindowItsCollectionsAndTheConfiguration()
+        Using New CleCynorel
+            Dim Donnees As String = Path.Combine(Path.GetTempPath(), "cynorel-donnees-" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(Donnees)
+            Using Cle As RegistryKey = Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
+                Cle.SetValue("DataPath", Donnees)
+            End Using
+            Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
+            Assert.True(Demarrage.Start())
+            Demarrage.Suite()
+
+            Assert.NotNull(Cynorel.Champs.Maman)
+            Assert.Equal(0, Cynorel.Champs.CC.Count + Cynorel.Champs.GPSC.Count + Cynorel.Champs.BDD.Count + Cynorel.Champs.BDDData.Count + Cynorel.Champs.DonC.Count + Cynorel.Champs.ProjetC.Count + Cynorel.Champs.PGM.Count)
+            Assert.True(File.Exists(Path.Combine(Donnees, "Cynorel.Config.xml")))
+            Assert.True(Directory.Exists(Path.Combine(Donnees, "DonneesSources")))
+            ' A new install runs in its evaluation state.
+            Assert.Equal(Déclarations.TypeAcces.Evaluation, Déclarations.AccesCynorel)
+            Cynorel.Champs.Maman.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SecondStartExitsAndLeavesTheFirstRunning()
+        Assert.True(New Cynorel.ONE_INSTANCE_APP.MyStart().Start())
+        Dim Info As New ProcessStartInfo("mono", """" & GetType(Cynorel.Champs).Assembly.Location & """") With {.UseShellExecute = False}
+        Using Second As Process = Process.Start(Info)
+            Try
+                Assert.True(Second.WaitForExit(60000))
+                Assert.Equal(0, Second.ExitCode)
+            Finally
+                If Not Second.HasExited Then Second.Kill()
+            End Try
+        End Using
+    End Sub
+
+End Class
