@@ -663,11 +663,11 @@ Partial Public Class CartesControl
     Private Function DrawFlecheHorizontale(ByVal g As Graphics, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal IsLeft As Boolean)
         Dim fl As New MyFleche
         If IsLeft Then
-            fl.Interieur.Color1 = Color.SteelBlue
-            fl.Interieur.Color2 = Color.Transparent
+            fl.Interieur.Col1 = Color.SteelBlue
+            fl.Interieur.Col2 = Color.Transparent
         Else
-            fl.Interieur.Color2 = Color.SteelBlue
-            fl.Interieur.Color1 = Color.Transparent
+            fl.Interieur.Col2 = Color.SteelBlue
+            fl.Interieur.Col1 = Color.Transparent
         End If
         fl.Interieur.BackDegrade = IInterieur.TypeDegrade.Horizontal
         fl.Interieur.IsDegrade = True
@@ -681,11 +681,11 @@ Partial Public Class CartesControl
     Private Function DrawFlecheVerticale(ByVal g As Graphics, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal IsUp As Boolean)
         Dim fl As New MyFleche
         If IsUp Then
-            fl.Interieur.Color1 = Color.SteelBlue
-            fl.Interieur.Color2 = Color.Transparent
+            fl.Interieur.Col1 = Color.SteelBlue
+            fl.Interieur.Col2 = Color.Transparent
         Else
-            fl.Interieur.Color2 = Color.SteelBlue
-            fl.Interieur.Color1 = Color.Transparent
+            fl.Interieur.Col2 = Color.SteelBlue
+            fl.Interieur.Col1 = Color.Transparent
         End If
         fl.Interieur.BackDegrade = IInterieur.TypeDegrade.Vertical
         fl.Interieur.IsDegrade = True
@@ -703,7 +703,7 @@ Partial Public Class CartesControl
     ''' </summary>
     Private Sub DrawPanDock(ByVal g As Graphics)
         If Not IsPucesFlottantes Then Exit Sub
-        Dim mBCopy As MyBackground
+        Dim mBCopy As Utilities.Dessin.MyBackground
         Dim Symbole1 As MySymbole = MySymbole.Open("AncrageBasDroite", True)
         Dim Symbole2 As MySymbole = MySymbole.Open("AncrageBasGauche", True)
         Dim Symbole3 As MySymbole = MySymbole.Open("AncrageHautGauche", True)
@@ -746,7 +746,7 @@ Partial Public Class CartesControl
         'Test de la position pour savoir s'il faut afficher une zone
         Dim X As Integer = mPointDock.X
         Dim Y As Integer = mPointDock.Y
-        mBCopy = New MyBackground("Vert30")
+        mBCopy = New Utilities.Dessin.MyBackground("Vert30")
         ' The border is cloned before it is recoloured, so the highlighted target keeps the
         ' original "Vert30" border while the preview zone gets the gray 5-wide border set below.
         BCopy = mBCopy.Bord.Clone

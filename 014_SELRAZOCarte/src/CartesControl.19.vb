@@ -74,7 +74,7 @@ Partial Public Class CartesControl
             Exit Sub
         End If
 
-        If LANGMESSAGES.GetOuiNon("Carte.18") = Windows.Forms.DialogResult.Yes Then
+        If LANGMESSAGES.GetOuiNon("Carte.18") = System.Windows.Forms.DialogResult.Yes Then
             Dim MSHSource As String
             Dim MyRegroupement As MyRegroupe
 
@@ -249,7 +249,7 @@ Partial Public Class CartesControl
 
         Me.P.Cursor = Cursors.Default
 
-        If Déclarations.LANGMESSAGES.GetOuiNon("Carte.60") = Windows.Forms.DialogResult.Yes Then
+        If Déclarations.LANGMESSAGES.GetOuiNon("Carte.60") = System.Windows.Forms.DialogResult.Yes Then
 
             R = mCarte.OrigineBounds
             Rc = mCarte.Bounds
@@ -415,7 +415,7 @@ Partial Public Class CartesControl
                     End If
                     mMode = ModificationMode.Normal
                 Else
-                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = Windows.Forms.DialogResult.Yes Then
+                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = System.Windows.Forms.DialogResult.Yes Then
                         Me.OpenLoadPoints()
                     End If
                     mMode = ModificationMode.Normal
@@ -494,7 +494,7 @@ Partial Public Class CartesControl
                                 End If
                             Else
                                 Select Case mIntersection
-                                    Case TypeIntersection.Centre
+                                    Case TypeIntersection.Centroid
                                         Dim Pt As Point = ICF.GetPositionCarte
                                         If myRegion.IsVisible(Pt) Then
                                             NewIdx.Add(Idx(i))
@@ -523,7 +523,7 @@ Partial Public Class CartesControl
                     End If
                     mMode = ModificationMode.Normal
                 Else
-                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = Windows.Forms.DialogResult.Yes Then
+                    If Déclarations.LANGMESSAGES.GetOuiNon("Carte.16") = System.Windows.Forms.DialogResult.Yes Then
                         Me.OpenLoadPoints()
                     End If
                     mMode = ModificationMode.Normal
@@ -710,7 +710,7 @@ Partial Public Class CartesControl
 
         pcsrc = mCarte.Projection
         pcdst = Projections.ProjByID(1000)
-        pcdst.TypeCoord = IProjection.TypeCoordonnees.Cartesian
+        pcdst.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
         t.ProjectionSource = pcsrc
         t.ProjectionDestination = pcdst
@@ -743,7 +743,7 @@ Partial Public Class CartesControl
         Dim res As MyTriPoint
 
         pcdst = Projections.ProjByID(1000)
-        pcdst.TypeCoord = IProjection.TypeCoordonnees.Cartesian
+        pcdst.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
         pcsrc = mCarte.Projection
 
@@ -892,5 +892,36 @@ Partial Public Class CartesControl
     End Function
 
 #End Region
+
+    ''' <summary>
+    ''' The row numbers in the data file of the selected items of the selected layer; Nothing
+    ''' when no layer is selected.
+    ''' </summary>
+    Friend Function GetArrayFichierIndexSelection() As ArrayList
+        Dim CF As MyCoucheFactory = GetCoucheFactorySelected()
+        If CF Is Nothing Then Return Nothing
+        Dim A As New ArrayList
+        Dim Idx As MyRowIDArray = CF.GetArrayFichierIndexSelection()
+        For i As Integer = 0 To Idx.Count - 1
+            A.Add(Idx(i))
+        Next
+        Return A
+    End Function
+
+    ''' <summary>
+    ''' The identifiers of the selected items of the selected layer; Nothing when no layer is
+    ''' selected.
+    ''' </summary>
+    Friend Function GetArrayIDSelection() As ArrayList
+        Dim CF As MyCoucheFactory = GetCoucheFactorySelected()
+        If CF Is Nothing Then Return Nothing
+        Dim A As New ArrayList
+        If CF.TableSELRAZO Is Nothing Then Return A
+        For i As Integer = 0 To CF.SelectedIDs.Count - 1
+            Dim It As MyCoucheItemFactory = CF.Item(CF.SelectedIDs(i))
+            If It IsNot Nothing Then A.Add(It.Identifiant)
+        Next
+        Return A
+    End Function
 
 End Class

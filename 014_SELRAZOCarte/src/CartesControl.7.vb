@@ -94,7 +94,7 @@ Partial Public Class CartesControl
                 ' The stored route points are read in projection 1019 with radian coordinates and
                 ' converted to the map projection before being saved.
                 Proj = GeoProjections.Declarations.Projections.ProjByID(1019)
-                Proj.TypeCoord = IProjection.TypeCoordonnees.Radians
+                Proj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                 NewReseau.Projection = mCarte.Projection
                 Dim Noeud As Integer = 1
                 Dim LngMaxOri As Integer = 0
@@ -495,10 +495,10 @@ Partial Public Class CartesControl
         End If
 
         'Si l'Identifiant n'est pas un identifiant alors on le change
-        If Not MyFichier.IsIDVar(Tb.Fichier, ip) Then
-            MyFichier.SetHandle(Me)
-            Dim NomIDVar As String = MyFichier.CreateIDVar(Tb.Fichier, "TEMP.ImportPoints", "ID")
-            MyFichier.RemoveHandle(Me)
+        If Not Base.MyFichier.IsIDVar(Tb.Fichier, ip) Then
+            Base.MyFichier.SetHandle(Me)
+            Dim NomIDVar As String = Base.MyFichier.CreateIDVar(Tb.Fichier, "TEMP.ImportPoints", "ID")
+            Base.MyFichier.RemoveHandle(Me)
             Tb.CloseTable()
             Tb.Fichier = RenvoiFichier("TEMP.ImportPoints", ".selrazo", False)
             With Tb.VariablesAttributs

@@ -90,10 +90,10 @@ Partial Public Class MyCarte
     <Category("Couleurs")> _
     Public Property CouleurInterieure() As System.Drawing.Color
         Get
-            Return Back.Interieur.Color1
+            Return Back.Interieur.Col1
         End Get
         Set(ByVal Couleur As Color)
-            Back.Interieur.Color1 = Couleur
+            Back.Interieur.Col1 = Couleur
         End Set
     End Property
 
@@ -101,10 +101,10 @@ Partial Public Class MyCarte
     <Category("Couleurs")> _
     Public Property CouleurHachures() As System.Drawing.Color
         Get
-            Return Back.Interieur.Color2
+            Return Back.Interieur.Col2
         End Get
         Set(ByVal Couleur As Color)
-            Back.Interieur.Color2 = Couleur
+            Back.Interieur.Col2 = Couleur
         End Set
     End Property
 
@@ -213,10 +213,10 @@ Partial Public Class MyCarte
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics)
         ' "Vierge" means no fill at all, so nothing is drawn.
         If Back.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = Back.Interieur.Color1
+        Dim Cl As Color = Back.Interieur.Col1
         ' A hatched fill uses Color2 as well, so the fill is skipped only when both colours are
         ' transparent.
-        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
         If IsDrawable() Then
@@ -231,8 +231,8 @@ Partial Public Class MyCarte
     End Sub
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal Paths() As Drawing2D.GraphicsPath)
         If Back.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = Back.Interieur.Color1
-        If Cl.Equals(Color.Transparent) And Back.Interieur.Color2.Equals(Color.Transparent) Then
+        Dim Cl As Color = Back.Interieur.Col1
+        If Cl.Equals(Color.Transparent) And Back.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
 
@@ -314,8 +314,8 @@ Partial Public Class MyCarte
 
     Public Sub DrawInterieur(ByVal g As Drawing.Graphics, ByVal B As Utilities.Dessin.MyBackground)
         If B.Interieur.Nom = "Vierge" Then Exit Sub
-        Dim Cl As Color = B.Interieur.Color1
-        If Cl.Equals(Color.Transparent) And B.Interieur.Color2.Equals(Color.Transparent) Then
+        Dim Cl As Color = B.Interieur.Col1
+        If Cl.Equals(Color.Transparent) And B.Interieur.Col2.Equals(Color.Transparent) Then
             Exit Sub
         End If
 
@@ -550,7 +550,7 @@ Partial Public Class MyCarte
                 ' Tolerance is one tenth of the larger side of the outline, e.g. 50 for a 500x200
                 ' outline. Hit-testing works on this coarse shape, so clicks near the edge can
                 ' land on either side.
-                Dim DistanceReduction As Double = Max(r.Width, r.Height) / 10
+                Dim DistanceReduction As Double = Math.Max(r.Width, r.Height) / 10
 
                 Dim D_P As New Selrazo.Parseur.GeoProjections.MyDouglasPeuker(MyArrayOp, DistanceReduction)
                 D_P.Execute()
@@ -700,9 +700,9 @@ Partial Public Class MyCarte
             Dim Rbg As New Rectangle(Pt2.X + 4, CInt(Pt2.Y + Sz.Height - 1), CInt(Sz.Width - 2), 8)
             Dim R2bg As New Rectangle(CInt(Pt2.X + Sz.Width - 1), Pt2.Y + 4, 8, CInt(Sz.Height - 2))
             Dim Rcbg As New Rectangle(CInt(Pt2.X + Sz.Width + 1), CInt(Pt2.Y + Sz.Height + 1), 6, 6)
-            Dim LGbg As New LinearGradientBrush(Rbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Vertical)
-            Dim L2Gbg As New LinearGradientBrush(R2bg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.Horizontal)
-            Dim LCGbg As New LinearGradientBrush(Rcbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 10), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), LinearGradientMode.ForwardDiagonal)
+            Dim LGbg As New Drawing2D.LinearGradientBrush(Rbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.Vertical)
+            Dim L2Gbg As New Drawing2D.LinearGradientBrush(R2bg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 50), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.Horizontal)
+            Dim LCGbg As New Drawing2D.LinearGradientBrush(Rcbg, MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 10), MyColor.OpacityColor(MyColor.OpacityColor(ColBord, Opacite), 0), Drawing2D.LinearGradientMode.ForwardDiagonal)
             g.FillRectangle(LGbg, Rbg)
             g.FillRectangle(L2Gbg, R2bg)
             g.FillRectangle(LCGbg, Rcbg)

@@ -61,19 +61,19 @@ Namespace Base
                 End If
             End If
             'Si on charge la carte
-            Dim V As MyVariables
+            Dim V As Base.Variables.MyVariables
             ' Reloading keeps the user's settings: the old variables are cloned, the list is
             ' rebuilt from the table's attributes, and the old properties are applied onto the new
             ' list.
             If Variables IsNot Nothing Then
                 V = Variables.Clone
-                Variables = New MyVariables
+                Variables = New Base.Variables.MyVariables
                 Variables.AddImport(TableSELRAZO.VariablesAttributs)
                 Variables.SetProprietes(V)
                 V.Dispose()
             Else
                 'Si c'est une nouvelle carte
-                Variables = New MyVariables
+                Variables = New Base.Variables.MyVariables
                 Variables.AddImport(TableSELRAZO.VariablesAttributs)
             End If
             'Ici on force les index à ne pas exister car il ne faut pas les reconstruire
@@ -108,6 +108,15 @@ Namespace Base
         ' ------------------------------------------------------------------------------------------------------------
         Public Overrides Sub SauverMSH(ByVal Path As String)
             SauverMSH(Path, IsOpenPTS)
+        End Sub
+
+        ''' <summary>
+        ''' Writes the zones to Path (.msh, with its .selrazo beside it); IsOpenPTS tells whether the
+        ''' zones' points are already loaded.
+        ''' </summary>
+        Public Overloads Sub SauverMSH(ByVal Path As String, ByVal IsOpenPTS As Boolean)
+            Dim CV As New Formats.MSH.MyMIGtoMSH
+            CV.Save(IO.Path.ChangeExtension(Path, Nothing), Me, IsOpenPTS)
         End Sub
 
         ''' <summary>

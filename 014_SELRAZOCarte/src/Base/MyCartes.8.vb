@@ -1,5 +1,7 @@
 Imports Selrazo.Parseur
 Imports Selrazo.Carte.Base.Divers
+Imports MyBMPCalque = Selrazo.Carte.Base.Divers.MyBMPCalque
+Imports MyBMPCalques = Selrazo.Carte.Base.Divers.MyBMPCalques
 Imports System.IO
 Imports Selrazo.Carte.Base
 Imports Selrazo.Config
@@ -229,7 +231,7 @@ Partial Public Class MyCartes
             ' The layer must be registered before SaveCalque is called, because SaveCalque ignores
             ' unknown names.
             If Not ListeBMP.Contains(CleCalq) Then
-               ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+               ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
             End If
 
             Me.onProgressInfoText("Dessin du groupe d'objets :" & Cle)
@@ -309,7 +311,7 @@ Partial Public Class MyCartes
       CleCalq = "GRAPHIQUE " & Cle.ToUpper
 
       If Not ListeBMP.Contains(CleCalq) Then
-         ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+         ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
       End If
 
       Me.onProgressInfoText("Dessin du graphique :" & Cle)
@@ -393,7 +395,7 @@ Partial Public Class MyCartes
       CleCalq = "TABLEAU " & Cle.ToUpper
 
       If Not ListeBMP.Contains(CleCalq) Then
-         ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+         ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
       End If
 
       Me.onProgressInfoText("Dessin du tableau :" & Cle)
@@ -469,7 +471,7 @@ Partial Public Class MyCartes
 
          CleCalq = "RAPPORT STATISTIQUE " & Cle.ToUpper
          If Not ListeBMP.Contains(CleCalq) Then
-            ListeBMP.Add(CleCalq, New MyBMPCalque(False))
+            ListeBMP.Add(CleCalq, New MyBMPCalque(False, Nothing))
          End If
 
          Me.onProgressInfoText("Dessin du rapport :" & Cle)
@@ -555,7 +557,7 @@ Partial Public Class MyCartes
             CleCalq = "ICONES " & Cle.ToUpper
 
             If Not ListeBMP.Contains(CleCalq) Then
-               ListeBMP.Add(CleCalq, New MyBMPCalque(True))
+               ListeBMP.Add(CleCalq, New MyBMPCalque(True, Nothing))
             End If
 
             Me.onProgressInfoText("Dessin des icônes " & Cle)
@@ -611,7 +613,7 @@ Partial Public Class MyCartes
                         Case TypeDeParent.Carte
 
                            For Each UneCarte As MyCarte In Me
-                              Dim path As Drawing2D.GraphicsPath = UneCarte.GetPath
+                              Dim path As Drawing2D.GraphicsPath() = UneCarte.GetPath
 
                               Dim boundsMaj As Parseur.GeoProjections.MyRectangleF = UneCarte.GetBoundsMajeur(path)
 
@@ -726,7 +728,7 @@ Partial Public Class MyCartes
       If X = True And mIcones.IsLegend Then
          Dim cleCalqLGE As String = "LEGENDE DES ICONES"
          If Not ListeBMP.Contains(cleCalqLGE) Then
-            ListeBMP.Add(cleCalqLGE, New MyBMPCalque(False))
+            ListeBMP.Add(cleCalqLGE, New MyBMPCalque(False, Nothing))
          End If
 
          Me.onProgressInfoText("Dessin des légendes des icônes")

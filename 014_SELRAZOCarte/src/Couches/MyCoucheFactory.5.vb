@@ -515,6 +515,18 @@ Partial Public MustInherit Class MyCoucheFactory
     End Function
 
 #Region "ExportShp"
+    ''' <summary>
+    ''' Asks for another analysis variable of the layer (tool window MMTChangeValeur); the choice is
+    ''' passed to the map control's onChangeValeur.
+    ''' </summary>
+    Public Sub ChangerDeVariableDAnalyse()
+        Dim CC As CartesControl = CarteControl
+        If CC Is Nothing Then Exit Sub
+        Dim F As New Global.SELRAZO.Carte.Formes.Discretisation.MMTChangeValeur(CC, Me)
+        AddHandler F.ChangeValeur, AddressOf CC.onChangeValeur
+        F.Show()
+    End Sub
+
     Public Sub SauverMSHSelection()
         Dim Filtre As String = LANGMESSAGES.GetStringByNumber("Filtre.2")
 
@@ -612,7 +624,7 @@ Partial Public MustInherit Class MyCoucheFactory
         ArrayIDsSelection = GetArrayFichierIndexSelection()
         If ArrayIDsSelection.Count <= 0 Then Exit Sub
 
-        Dim SelVar As New ValeurCategorielle
+        Dim SelVar As New Formes.Variables.ValeurCategorielle
         If SelVar.ShowDialog() = DialogResult.OK Then
             If Me.ValueType = Fonctions.TypeValeur.Numerique Or Me.ValeurIndex > -1 Then
                 Me.Intervals.Clear()

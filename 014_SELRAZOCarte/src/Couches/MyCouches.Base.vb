@@ -67,7 +67,7 @@ Namespace Couches
 
 			MMT = New MMTChoixValeur
 
-			If MMT.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+			If MMT.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
 				Exit Sub
 			End If
 
@@ -159,7 +159,7 @@ Namespace Couches
 			End If
 
 			CarteProp = New MMTChoixByVars(Me.TableSELRAZO.VariablesAttributs)
-			If CarteProp.ShowDialog = Windows.Forms.DialogResult.OK Then
+			If CarteProp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
 				Dim selVar As String = CType(CarteProp, MMTChoixByVars).ByVars
 				Dim pathfilename As String
@@ -304,7 +304,7 @@ Namespace Couches
 				Me.PathTableSELRAZO = Me.TableSELRAZO.Fichier
 				Me.SetLibrairieEtNom()
 
-				oClone.Variables = New MyVariables
+				oClone.Variables = New Base.Variables.MyVariables
 				oClone.Variables.AddImport(oClone.TableSELRAZO.VariablesAttributs)
 				oClone.Variables.SetProprietes(Me.Variables)
 
@@ -339,7 +339,7 @@ Namespace Couches
 
 			oClone.RapportStatistiques = CType(Me.RapportStatistiques.Clone, MyRapportStatistiques)
 
-			oClone.Stat = CType(Me.Stat.Clone, MyStat)
+			oClone.Stat = CType(Me.Stat.Clone, Base.Variables.MyStat)
 		End Sub
 
 		Public Shared Function GetNewCouche(ByVal TP As TypeDeParent) As MyCoucheFactory

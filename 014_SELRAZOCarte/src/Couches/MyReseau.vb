@@ -5,7 +5,7 @@ Imports Selrazo.Carte.Formats.MSH
 Imports System.Drawing.Drawing2D
 Imports System.IO
 Imports Selrazo.Utilities.Dessin
-Imports Selrazo.Carte.Geometrie
+Imports Selrazo.Config.Geometrie
 Imports Selrazo.Parseur.GeoProjections
 Imports Selrazo.Carte.Fonctions
 
@@ -80,7 +80,7 @@ Namespace Couches
         Public Function GetPath() As GraphicsPath
 
             Dim g As New GraphicsPath
-            Dim MP As MyPoint
+            Dim MP As Base.MyPoint
 
             For i As Integer = 0 To Me.mPts.Count - 1
                 MP = Me.mPts.Item(i)
@@ -96,7 +96,7 @@ Namespace Couches
         Public Function GetPath(ByVal Pts As Base.MyPoints) As GraphicsPath
 
             Dim g As New GraphicsPath
-            Dim MP As MyPoint
+            Dim MP As Base.MyPoint
 
             For i As Integer = 0 To Pts.Count - 1
                 MP = Pts.Item(i)
@@ -112,7 +112,7 @@ Namespace Couches
             Dim g As New GraphicsPath
 
             If Index < Me.mPts.Count And Index >= 0 Then
-                Dim Pt As MyPoint = Me.mPts.Item(Index)
+                Dim Pt As Base.MyPoint = Me.mPts.Item(Index)
                 If Pt.mOp.Length > 1 Then g.AddCurve(Pt.mOp.ToTableauPointf, Me.Back.Bord.Tension)
             End If
 
@@ -166,7 +166,7 @@ Namespace Couches
             Dim mIsOnObject As Boolean = False
 
             'Recuperation des coordonnees du polygone
-            Dim mOpi As MyPoints = Me.mPts.Clone
+            Dim mOpi As Base.MyPoints = Me.mPts.Clone
 
             'Simplification du polygone
             For i As Integer = 0 To mOpi.Count - 1
@@ -199,7 +199,7 @@ Namespace Couches
 
         Public Sub Rotate(ByVal R As Fonctions.TypeRotation)
             For i As Integer = 0 To Me.mPts.Count - 1
-                Dim M As MyPoint = Me.mPts.Item(i)
+                Dim M As Base.MyPoint = Me.mPts.Item(i)
                 For i1 As Integer = 0 To M.mOp.Length - 1
                     Select Case R
                         Case TypeRotation.Flip90
@@ -884,7 +884,7 @@ Namespace Couches
             If Me.EtiquetteA.Texte <> "" Then
                 Pts01(0) = PtA
                 Pts01(1) = PtB
-                B0 = New SolidBrush(Me.EtiquetteA.BackTexte.Interieur.Color1)
+                B0 = New SolidBrush(Me.EtiquetteA.BackTexte.Interieur.Col1)
                 Call DrawFleche(g, 1, Pts01, AAC, B0)
                 B0.Dispose()
             End If
@@ -894,7 +894,7 @@ Namespace Couches
             If Me.EtiquetteB.Texte <> "" Then
                 Pts11(0) = PtB
                 Pts11(1) = PtA
-                B1 = New SolidBrush(EtiquetteB.BackTexte.Interieur.Color1)
+                B1 = New SolidBrush(EtiquetteB.BackTexte.Interieur.Col1)
                 Call DrawFleche(g, 1, Pts11, AAC, B1)
                 B1.Dispose()
             End If

@@ -18,12 +18,12 @@ Public Class MyReseaux
     ''' Index pour le noeud d'origine du réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Private mNoeudOriIndex As Integer = -1
+    Friend mNoeudOriIndex As Integer = -1
     ''' <summary>
     ''' Index pour le noeud de destination du réseau
     ''' </summary>
     ''' <remarks></remarks>
-    Private mNoeudDestIndex As Integer = -1
+    Friend mNoeudDestIndex As Integer = -1
     Public Property EtiquetteA As New MyEtiquette
     Public Property EtiquetteB As New MyEtiquette
 #End Region
@@ -32,11 +32,11 @@ Public Class MyReseaux
     ''' item.
     ''' </summary>
     Public Sub New()
-        Back = New MyBackground(False)
+        Back = New Utilities.Dessin.MyBackground(False)
         Back.Bord.mIsBord = True
         TypeDeSchema = TypeDeSchemaEnum.Bordures
-        EtiquetteA.BackTexte.Interieur.Color1 = Color.Green
-        EtiquetteB.BackTexte.Interieur.Color1 = Color.Red
+        EtiquetteA.BackTexte.Interieur.Col1 = Color.Green
+        EtiquetteB.BackTexte.Interieur.Col1 = Color.Red
         SetLegendeType()
     End Sub
 
@@ -291,7 +291,7 @@ Fin:
     Public Overrides Sub ReBuildSpatialIndex()
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
@@ -323,7 +323,7 @@ Fin:
     Public Sub ReBuildSpatialIndexAsync()
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
@@ -372,7 +372,7 @@ Fin:
         End If
         Dim ZoomFactor As New GeoProjections.MyTriPoint(1, 1)
         If Not oC Is Nothing AndAlso Not oC.Projection Is Nothing Then
-            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Degres Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.Radian Then
+            If oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Or oC.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES Then
                 ZoomFactor = New GeoProjections.MyTriPoint(100, 100)
             End If
         End If
@@ -492,7 +492,7 @@ Fin:
         Return R
     End Function
     Public Overrides Function SetZoomProprietes() As Boolean
-        Dim R As New ZoomProprietes(Me)
+        Dim R As New Formes.Proprietes.ZoomProprietes(Me)
         If R.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ZoomLimiteSup = R.ZoomSup.Value
             ZoomLimiteInf = R.ZoomInf.Value

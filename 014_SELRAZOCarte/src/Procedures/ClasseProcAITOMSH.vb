@@ -43,7 +43,7 @@ Namespace Procedures
 
             ' The destination may be a library name; it is swapped for that library's path when
             ' the name exists in CONFIG.GENERAL.mLibs.
-            FicAI = Fonctions.RenvoiFichier(FicAI, ".selrazo", False)
+            FicAI = Config.Fonctions.RenvoiFichier(FicAI, ".selrazo", False)
 
             If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(RepMSH) Then RepMSH = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs(RepMSH)
 
@@ -68,7 +68,7 @@ Namespace Procedures
                     Dim i As Integer
                     For i = 0 To files.Length - 1
                         Dim f As New FileInfo(files(i))
-                        Me.LanceTraitement(files(i), Rep2 & "\" & f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh")
+                        Me.LanceTraitement(files(i), IO.Path.Combine(Rep2, f.Name.Substring(0, f.Name.LastIndexOf(".")) & ".msh"))
                     Next
                 Else
                     Me.onInfoLog("ERREUR:" & vbTab & "le répertoire " & Rep2 & " n'existe pas.")

@@ -39,7 +39,7 @@ Namespace Procedures
             Dim TempsExec As TimeSpan = Now.Subtract(DateCMD)
 
             onInfoLog("")
-            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc E00TOMSH, le traitement a pris : " & Selrazo.Carte.Procedures.Fonctions.FormatIntervalTemps(TempsExec))
+            onInfoLog("NOTE:" & ControlChars.Tab & "Fin de la Proc E00TOMSH, le traitement a pris : " & Fonctions.FormatIntervalTemps(TempsExec))
             onInfoLog("")
 
         End Sub
@@ -77,7 +77,7 @@ Namespace Procedures
                         nf = New IO.FileInfo(files(I))
                         ' The output keeps the name up to its last dot and swaps in ".msh":
                         ' "zone.e00" gives Rep2\zone.msh.
-                        LanceTraitement(files(I), Rep2 & "\" & nf.Name.Substring(0, nf.Name.LastIndexOf(".")) & ".msh")
+                        LanceTraitement(files(I), IO.Path.Combine(Rep2, nf.Name.Substring(0, nf.Name.LastIndexOf(".")) & ".msh"))
                     Next
                 Else
                     onInfoLog("ERREUR:" & ControlChars.Tab & "le répertoire " & Rep2 & " n'existe pas.")

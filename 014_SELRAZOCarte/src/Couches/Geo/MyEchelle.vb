@@ -169,9 +169,9 @@ Public Class MyEchelle
             Dim ID As Integer = -1
             ' This local shadows the Unit field, so the value read here only sets the projection's
             ' unit and not the scale's own.
-            Dim Unit As IProjection.UniteLongueur = IProjection.UniteLongueur._Pixel
-            Dim AngleUnit As IProjection.UniteAngle = IProjection.UniteAngle.Degre
-            Dim TypeCoord As IProjection.TypeCoordonnees = IProjection.TypeCoordonnees.XY
+            Dim Unit As IProjection.UniteLongueur = IProjection.UniteLongueur.METRES
+            Dim AngleUnit As IProjection.UniteAngle = IProjection.UniteAngle.DEGRESDECIMAUX
+            Dim TypeCoord As IProjection.TypeCoordonnees = IProjection.TypeCoordonnees.CARTESIENNES
 
             Its2 = Its.Current.Select("ProjID")
             Its2.MoveNext()
@@ -574,6 +574,16 @@ Public Class MyEchelle
         mAncre = It.mAncre
         mIsAffiche = It.mIsAffiche
 
+    End Sub
+
+    ''' <summary>
+    ''' Scales the scale bar's place, size and text by R, as the map does for its placed objects
+    ''' when its scale changes.
+    ''' </summary>
+    Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+        Center = New Point(CInt(Center.X * R), CInt(Center.Y * R))
+        Size = New Size(CInt(Size.Width * R), CInt(Size.Height * R))
+        If mTexte IsNot Nothing Then mTexte.ChangeRapportObjects(R)
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone

@@ -508,7 +508,7 @@ Public Class MyFlecheNord
 
         Dim P As PointF
 
-        dist = MyIntersection.Distance(Position, Pt)
+        dist = Base.MyIntersection.Distance(Position, Pt)
 
         Ratio = dist / Hauteur
 
@@ -570,7 +570,7 @@ Public Class MyFlecheNord
             oProjC.TypeCoord = Me.oC.Projection.TypeCoord
             oProjC.Unite = Me.oC.Projection.Unite
             oProjC.AngleUnite = Me.oC.Projection.AngleUnite
-            oProjC.TypeCoord = IProjection.TypeCoordonnees.GRAPH
+            oProjC.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
             oProjDest = oC.Projection.Clone
 
@@ -604,7 +604,7 @@ Public Class MyFlecheNord
         Dim mPT As New MyProjectionTransform
         mProjSrc = Me.Carte.Projection
         mProjDest = Declarations.Projections.ProjByID(1000)
-        mProjDest.TypeCoord = IProjection.TypeCoordonnees.GRAPH
+        mProjDest.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
 
         Return Pt.GetTransfromProjection(mProjSrc, mProjDest)
     End Function
@@ -768,7 +768,7 @@ Public Class MyFlecheNord
             End If
 
         Else
-            GetAvertissement("Carte.150")
+            Config.LANGMESSAGES.GetAvertissement("Carte.150")
         End If
 
         Return False
@@ -796,6 +796,16 @@ Public Class MyFlecheNord
     ''' <summary>
     ''' Text and colours are cloned, but the map reference is shared with the copy.
     ''' </summary>
+    ''' <summary>
+    ''' Scales the arrow's place, height and text by R, as the map does for its placed objects
+    ''' when its scale changes.
+    ''' </summary>
+    Public Sub ChangeRapportObjectsNonMovable(ByVal R As Double)
+        Position = New PointF(CSng(Position.X * R), CSng(Position.Y * R))
+        Hauteur = CInt(Hauteur * R)
+        If mTexte IsNot Nothing Then mTexte.ChangeRapportObjects(R)
+    End Sub
+
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim F As New MyFlecheNord
         F.mIsAffiche = mIsAffiche

@@ -8,8 +8,11 @@ Namespace Couches.Graphiques
         Inherits System.Collections.CollectionBase
         Implements ICloneable, IDisposable
 
+        Public oC As MyCartes
+
         Public Sub New()
             MyBase.New()
+
         End Sub
 
         'Lecture dU XML
@@ -210,7 +213,7 @@ Namespace Couches.Graphiques
             If Nav.MoveNext Then Size = MyXML.GetSizeFromXML(Nav.Current.Value)
 
             Nav = It.Current.Select("Fichier")
-            If Nav.MoveNext Then Me.Fichier = Fonctions.RenvoiFichier(Nav.Current.Value, ".mmg", False)
+            If Nav.MoveNext Then Me.Fichier = Config.Fonctions.RenvoiFichier(Nav.Current.Value, ".mmg", False)
 
             'Cree le fichier a partir du XML s'il n'existe pas
             If Not IO.File.Exists(Me.Fichier) Then
@@ -248,7 +251,7 @@ Namespace Couches.Graphiques
             MyXML.SetBaliseColor(St, niveau + 1, "CouleurTransparent", Me.CouleurTransparent)
             MyXML.SetBalise(St, niveau + 1, "Position", MyXML.GetXMLPoint(Position))
             MyXML.SetBalise(St, niveau + 1, "Size", MyXML.GetXMLSize(Size))
-            MyXML.SetBalise(St, niveau + 1, "Fichier", Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Fichier))
+            MyXML.SetBalise(St, niveau + 1, "Fichier", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Fichier))
             If mGR IsNot Nothing Then St.Append(mGR.GetXML(False, niveau + 1, True))
             MyXML.SetBaliseFerme(St, niveau, "Graphique")
 
@@ -298,6 +301,14 @@ Namespace Couches.Graphiques
             Dim RectDest As New RectangleF(Position.X - Size.Width / 2, Position.Y - Size.Height / 2, Size.Width, Size.Height)
             Return RectDest.Contains(x, y)
         End Function
+
+        ''' <summary>
+        ''' Places the chart in R: its size becomes R's and its centre R's centre.
+        ''' </summary>
+        Public Sub SetBounds(ByVal R As Rectangle)
+            Size = R.Size
+            Position = New Point(CInt(R.X + R.Width / 2), CInt(R.Y + R.Height / 2))
+        End Sub
 
         Public Function GetBounds() As Rectangle
             Dim R As New Rectangle(Position.X - Size.Width / 2, Position.Y - Size.Height / 2, Me.Size.Width, Size.Height)

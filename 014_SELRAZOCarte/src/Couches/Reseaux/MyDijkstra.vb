@@ -495,12 +495,12 @@ Partial Public Class MyDijkstra
                 ' In all-points mode the weight is the straight length between the segment's two
                 ' coordinates, ignoring the table columns.
                 Dim D As Double
-                D = MyIntersection.Distance(CoordA, CoordB)
+                D = Base.MyIntersection.Distance(CoordA, CoordB)
                 ' The length is passed as both X and Y of a point because the conversion routines
                 ' take points. X then carries the length, converted from the map's unit into
                 ' metres.
                 Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(D, D), Rs.Carte.Projection.Unite)
-                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.M_)
+                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.METRES)
                 D = Pt.X
                 Valeur = D
                 IsValeur = True
@@ -891,6 +891,8 @@ Partial Public Class MyDijkstra
     Public IsAllPoints As Boolean = False
     Public IsVitesse As Boolean = False
     Public IsInit As Boolean = False
+    Public oRs As MyReseaux
+
 
     Public Sub New(ByVal R As DistanceMatrixResults, ByVal lSommet As MyTriPointArray)
         IsInit = True

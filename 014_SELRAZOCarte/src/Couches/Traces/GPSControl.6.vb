@@ -452,12 +452,25 @@ Partial Public Class GPSControl
 
     Sub CreerTableauFromTable()
         If mCarte Is Nothing Then Exit Sub
-        Dim DCreateTableau As Selrazo.Utilities.Formes.Tableaux.CreateTableau
-        DCreateTableau = New Selrazo.Utilities.Formes.Tableaux.CreateTableau(AppliForm, mCarte.mTableaux)
-        If DCreateTableau.ShowDialog() = DialogResult.OK Then
-            mCarte.RedrawTableaux()
-            mCarte.RedrawBMPFinal()
-        End If
+        ' A data table chosen by the user becomes a new table on the map, centred in it, which
+        ' then opens in the table editor.
+        Dim [OF] As New Selrazo.Windows.Forms.Librairies.OpenFile
+        [OF].Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If [OF].ShowDialog <> DialogResult.OK OrElse Not IO.File.Exists([OF].FileName) Then Exit Sub
+        Dim Ta As New Selrazo.Data.MyTable
+        Ta.Fichier = [OF].FileName
+        Dim Id As String = mCarte.mTableaux.GetFreeID(IO.Path.GetFileNameWithoutExtension(Ta.Fichier) & " ")
+        Dim Tab As New MyTableau
+        Tab.ID = Id
+        Tab.Position = New Point(mCarte.mWidth \ 2, mCarte.mHeight \ 2)
+        mCarte.mTableaux.Add(Tab)
+        mCarte.mTableaux(Id).InitDatasource(Ta, False, True)
+        Tab.ReDraw()
+        Dim Editeur As New Selrazo.Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux, Id)
+        Editeur.ShowDialog()
+        mCarte.RedrawTableaux()
+        mCarte.RedrawBMPFinal()
+        P.Invalidate()
     End Sub
 
     Sub CreerTableauFromTraceGraph()
@@ -504,8 +517,8 @@ Partial Public Class GPSControl
         Dim ProjSource, ProjDest As IProjection
         ProjSource = mCarte.mProjection
         ' The destination is EPSG 4326, expressed in degrees rather than radians.
-        ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Degres
+        ProjDest = GeoProjections.Declarations.Projections.ProjByID(1000)
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjTrans.ProjectionSource = ProjSource
         ProjTrans.ProjectionDestination = ProjDest
         Try
@@ -525,8 +538,8 @@ Partial Public Class GPSControl
         PtSource = New MyTriPoint(Coord.X, Coord.Y)
         Dim ProjTrans As New MyProjectionTransform
         Dim ProjSource, ProjDest As IProjection
-        ProjDest = GeoProjections.Declarations.Projections.ProjByID(GeoProjections.EPSGCodeEnum.ProjCode4326)
-        ProjDest.TypeCoord = IProjection.TypeCoordonnees.Degres
+        ProjDest = GeoProjections.Declarations.Projections.ProjByID(1000)
+        ProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSource = mCarte.mProjection
         ' This is the reverse of GetLongLat: EPSG 4326 in degrees is the source and the map
         ' projection is the destination. The same (0, 0) result stands for no projection or a

@@ -547,7 +547,7 @@ Partial Public Class GPSControl
 #Region "Deplacement des tableaux"
     Public Sub DefinitionDeplacementTableauEnCours(ByVal x As Short, ByVal y As Short)
         P.Cursor = Cursors.SizeAll
-        mSelTableau.SetPosition(x, y)
+        mSelTableau.Position = New Point(x, y)
         P.Invalidate()
     End Sub
 
@@ -598,7 +598,6 @@ Partial Public Class GPSControl
             ' map whose OrigineBounds width is 2000 gives 0.1 × 2000 = 200 units.
             myFactorPixel = myDistancePixel / mCarte.Bounds.Width 'Recup Facteur largeur px et facteur largeur reel
             a = myFactorPixel * mCarte.OrigineBounds.Width
-            myDistancePixel = CType((a / mCarte.mProjection.ScaleX), Single)
 
             Dim Maj As New MyTriPoint(a, a)
             a = Maj.X

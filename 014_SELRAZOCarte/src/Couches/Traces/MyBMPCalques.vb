@@ -37,6 +37,9 @@ Namespace Couches.Traces
         Public Shared TailleDalleX As Integer = 800
         Public Shared TailleDalleY As Integer = 600
 
+        Public Sub New()
+        End Sub
+
         ' -----------------------------------------------------------------
         '     Ajout de l'event AddCalqueEvent et RemoveCalqueEvent (version 3.0.31)
         '     (ajouts d'une réference croisée sur l'instance Overlay et Calques pour activer le Zoom total)
@@ -48,6 +51,7 @@ Namespace Couches.Traces
         '     OrderDraw, pour connaitre l'ordre de dessin
         ' -----------------------------------------------------------------
         Private mOrderDraw As New List(Of String)
+        <NonSerialized()> Public oC As MyCarteGPS
         ''' <summary>
         ''' The setter accepts any list. Names matching no key are skipped by drawing and by GetXML.
         ''' </summary>

@@ -33,6 +33,8 @@ Partial Public Class MyMSHtoSHP
     Public Bounds As MyRectangleF
     Public CBounds As MyRectangleF
     Public IsNewCarte As Boolean = False
+    Public Cs As MyCartes
+
     Public RacineSHP As String
     Public RacineMSH As String
     Public FSSHP As FileStream
@@ -63,7 +65,7 @@ Partial Public Class MyMSHtoSHP
         Dim FI As New FileInfo(String.Concat(RacineMSH, ".selrazo"))
 
         If FI.Attributes = FileAttributes.Normal Then
-            Dim D As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBF)
+            Dim D As MyDataAccessDBase = MyDataAccessFactory.GetIDataAccess(ProviderEnum.DBASES)
             Dim Tbl As New MyTable()
 
             Tbl.Fichier = String.Concat(RacineMSH, ".selrazo")

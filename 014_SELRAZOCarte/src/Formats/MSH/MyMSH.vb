@@ -79,6 +79,9 @@ Partial Public Class MyMSH
     Public GRCouche As String
 
     Public IsNewCarte As Boolean = False
+    Public Cs As MyCartes
+    Public IA As MyCoucheFactory
+
 
     ''' <summary>
     ''' Orientation is stored first because the readers consult it while loading.
@@ -138,7 +141,7 @@ Partial Public Class MyMSH
         Dim mSR As IO.BinaryReader
         Dim TabByte() As Byte
 
-        If MyFichier.WaitForFile(Path) Then
+        If Base.MyFichier.WaitForFile(Path) Then
 
             mFS = New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             mFS.Seek(0, IO.SeekOrigin.Begin)
@@ -168,7 +171,7 @@ Partial Public Class MyMSH
             If TabShapeSELRAZO IsNot Nothing Then
                 ' GetIDVar gives the identifier column. A database table with exactly one primary
                 ' key column replaces it with that column.
-                IDIndex = MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
+                IDIndex = Base.MyFichier.GetIDVar(TabShapeSELRAZO.Fichier)
                 IsSELRAZO = True
 
                 If TabShapeSELRAZO.IsDataBaseTable Then
@@ -298,10 +301,10 @@ Partial Public Class MyMSH
                 Dim C As New Selrazo.Carte.Base.MyCarte
                 C.Identifiant = "Cadre"
                 ' Five points, the last repeating the first, close the frame ring.
-                C.mPts("0").AddPoint(Bounds.Left, Bounds.Top)
-                C.mPts("0").AddPoint(Bounds.Right, Bounds.Top)
-                C.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom)
-                C.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom)
+                C.mPts("0").AddPoint(Bounds.Left, Bounds.Top, False)
+                C.mPts("0").AddPoint(Bounds.Right, Bounds.Top, False)
+                C.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom, False)
+                C.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom, False)
                 C.mPts("0").AddPoint(Bounds.Left, Bounds.Top, True)
                 Cs.Add(C)
 
@@ -452,17 +455,17 @@ Partial Public Class MyMSH
         Dim X As New Utilities.Dessin.MyInterieur
         ' TabBool(0) says whether the fill fields below are present; when it is false, a default
         ' MyInterieur is kept.
-        Dim TabBool() As Boolean = MyConvert.GetBool(B(29))
+        Dim TabBool() As Boolean = Config.Formats.MSH.MyConvert.GetBool(B(29))
 
         If TabBool(0) Then
             X.IsBack = TabBool(1) ' Padding (TabBool(0)) sert a avoir le changement sur le padding
 
             ' Fill colours are RGB triplets at bytes 69-71 and 72-74. Flags 2 and 3 make either
             ' colour transparent.
-            X.Color1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
-            X.Color2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
-            If TabBool(2) Then X.Color1 = Drawing.Color.Transparent
-            If TabBool(3) Then X.Color2 = Drawing.Color.Transparent
+            X.Col1 = Drawing.Color.FromArgb(B(69), B(70), B(71))
+            X.Col2 = Drawing.Color.FromArgb(B(72), B(73), B(74))
+            If TabBool(2) Then X.Col1 = Drawing.Color.Transparent
+            If TabBool(3) Then X.Col2 = Drawing.Color.Transparent
             X.IsHachure = TabBool(4)
             X.IsDegrade = TabBool(5)
             X.BackDegrade = CType(B(75), IInterieur.TypeDegrade)
@@ -480,7 +483,7 @@ Partial Public Class MyMSH
 
         ' Border flags are at byte 30. The border fields run from byte 80 to byte 99, the last
         ' header byte.
-        TabBool = MyConvert.GetBool(B(30))
+        TabBool = Config.Formats.MSH.MyConvert.GetBool(B(30))
 
         If TabBool(0) Then
             X.IsBord = TabBool(1) ' Padding (TabBool(0)) sert a avoir le changement sur le padding
@@ -506,7 +509,7 @@ Partial Public Class MyMSH
         Dim I As Integer, VI As Integer
         Dim NOV1 As Integer ' On utilise NOV1 pour le nombre de pts dans le trou ;)
         Dim V As Double, V2 As Double
-        Dim Pt As MyPoint
+        Dim Pt As Base.MyPoint
         Dim Nb As Integer
         Dim VT1 As Integer = BitConverter.ToInt32(B, Pos + 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, Pos + 40) '20
@@ -578,7 +581,7 @@ Partial Public Class MyMSH
                     V2 = Bounds.Bottom - (V2 - Bounds.Y)
                 End If
             End If
-            C.mPts(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            C.mPts(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
             C.IsOpenPTS = True
             Cmpt += 1
         Next
@@ -679,7 +682,7 @@ Partial Public Class MyMSH
         ' are read later, on demand, through GetPoints.
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbPolys += 1
         Return Index
 
@@ -747,7 +750,7 @@ Partial Public Class MyMSH
         ' As for polygons, line coordinates are skipped here and read on demand through GetPoints.
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbReseaux += 1
         Return Index
     End Function
@@ -816,7 +819,7 @@ Partial Public Class MyMSH
         ' The skip is 24 bytes per point here, for X, Y and Z.
         Index = Index + VT2 * 24
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbReseaux += 1
 
         Return Index
@@ -912,7 +915,7 @@ Partial Public Class MyMSH
 
         Index = Index + VT2 * 16
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
         NbFlux += 1
         Return Index
     End Function
@@ -992,7 +995,7 @@ Partial Public Class MyMSH
 
         C.Coord = New MyTriPoint(V, V2)
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 16
         NbVilles += 1
@@ -1070,7 +1073,7 @@ Partial Public Class MyMSH
 
         C.Coord = New MyTriPoint(V, V2, V3)
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 24
         NbVilles += 1
@@ -1158,7 +1161,7 @@ Partial Public Class MyMSH
         C.Coord = New MyTriPoint((X + X2) / 2, (Y + Y2) / 2, R)
         C.Rayon = R
 
-        Cs.mListeCouches(GRCouche).AddMSH(C)
+        Cs.mListeCouches(GRCouche).AddMSH(C, False, False)
 
         Index = Index + 32
         NbCercles += 1
@@ -1172,7 +1175,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1230,12 +1233,12 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1258,7 +1261,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1322,12 +1325,12 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1347,7 +1350,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double, V3 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1410,12 +1413,12 @@ Partial Public Class MyMSH
                 V2 = OrigineBounds.Bottom - V2
             End If
 
-            Points(VI.ToString).AddPointSansRedim(New MyTriPoint(V, V2, V3), Cmpt)
+            Points(VI.ToString).AddPointSansRedim(New MyTriPoint(V, V2, V3), Cmpt, False)
 
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1563,7 +1566,7 @@ Partial Public Class MyMSH
         Dim V As Double, V2 As Double
         Dim VT1 As Integer = BitConverter.ToInt32(B, 36) '4
         Dim VT2 As Integer = BitConverter.ToInt32(B, 40) '20
-        Dim Points As New MyPoints
+        Dim Points As New Base.MyPoints
         Dim DebPart() As Integer
 
         If VT1 > 10000 Or VT1 < 0 Then
@@ -1609,12 +1612,12 @@ Partial Public Class MyMSH
                 End If
             End If
 
-            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt)
+            Points(VI.ToString).AddPointSansRedim(V, V2, Cmpt, False)
 
             Cmpt += 1
         Next
 
-        Dim Pt1 As MyPoint
+        Dim Pt1 As Base.MyPoint
 
         For Each Pt1 In Points
 
@@ -1840,7 +1843,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Carte
                 Dim C As Selrazo.Carte.Base.MyCartes = IA
                 Dim CE As MyCarte
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim V0 As Integer
                 Dim Pt As MyTriPoint
@@ -1853,7 +1856,7 @@ Partial Public Class MyMSH
                             Pt = PE.mOp(V0)
                             V(1).Valeur = Pt.X.ToString
                             V(2).Valeur = Pt.Y.ToString
-                            M.RempliTab(V)
+                            M.RempliTab(V, True)
 
                         Next
                     Next
@@ -1866,7 +1869,7 @@ Partial Public Class MyMSH
             Case TypeDeParent.Polygone
                 Dim C As Selrazo.Carte.Couches.MyPolygones = IA
                 Dim CE As Selrazo.Carte.Couches.MyPolygone
-                Dim PE As MyPoint
+                Dim PE As Base.MyPoint
 
                 Dim Pt As MyTriPoint
 
@@ -1879,7 +1882,7 @@ Partial Public Class MyMSH
                             Pt = PE.mOp(I)
                             V(1).Valeur = Pt.X.ToString
                             V(2).Valeur = Pt.Y.ToString
-                            M.RempliTab(V)
+                            M.RempliTab(V, True)
 
                         Next
                     Next

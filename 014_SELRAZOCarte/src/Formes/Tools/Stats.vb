@@ -28,7 +28,6 @@ Imports Selrazo.Windows.Forms
 Imports Selrazo.Carte.Couches
 Imports Selrazo.Carte.Couches.Rapports
 Imports Selrazo.Data
-Imports Selrazo.Stat
 Imports Selrazo.Parseur
 
 Namespace Formes.Tools
@@ -104,12 +103,12 @@ Public Class Stats
 			Dim Nvar As String
 			Dim Typ As String
 			Nvar = Vars(i).Nom
-			If MyVariable.IsTypeNumeric(Vars(i).mType) Then
+			If Parseur.MyVariable.IsTypeNumeric(Vars(i).mType) Then
 				NvoItem = New ListViewItem(Nvar)
 				If Nvar = ColID Then
 					NvoItem.ForeColor = Color.Red
 				End If
-				Typ = CType(Vars(i).mType, MyVariable.VariableType).ToString
+				Typ = CType(Vars(i).mType, Parseur.MyVariable.TypeDeVariable).ToString
 				NvoItem.SubItems.Add(Typ)
 				NvoItem.SubItems.Add(Vars(i).mFormat)
 				NvoItem.SubItems.Add(Vars(i).Label)
@@ -126,8 +125,8 @@ Public Class Stats
 	Private Sub AfficheStats(ByVal Index As Integer)
 		VarIndexActif = Index
         Dim Echantillon As New ArrayList
-		Dim ValStat As MyStat
-		Dim v As MyVariable = Vars(Index)
+		Dim ValStat As Base.Variables.MyStat
+		Dim v As Parseur.MyVariable = Vars(Index)
 		Dim X As Integer
 		For X = 1 To mTA.N
 			Dim Exp As String() = mTA.RecupLigneTexte(X)
@@ -140,7 +139,7 @@ Public Class Stats
         Next
         mTA.CloseTable()
 
-        ValStat = New MyStat
+        ValStat = New Base.Variables.MyStat
 		ValStat.AddValue(Echantillon)
 		Echantillon.Clear()
 
@@ -185,8 +184,8 @@ Public Class Stats
         Dim SelectedVariable As String
         ' The previous choice is kept by name, since the same attribute may sit at another index
         ' in the new table.
-        Dim v As MyVariable = Vars.Item(VarIndexActif)
-        If v IsNot Nothing AndAlso MyVariable.IsTypeNumeric(v.mType) Then
+        Dim v As Parseur.MyVariable = Vars.Item(VarIndexActif)
+        If v IsNot Nothing AndAlso Parseur.MyVariable.IsTypeNumeric(v.mType) Then
             SelectedVariable = v.Nom
         End If
 
@@ -269,7 +268,7 @@ Public Class Stats
             RS.Size = GetSizeRapport()
             RS.IsHisto = False
             RS.mBackground.Interieur.Opacite = 20
-            RS.mBackground.Interieur.Color1 = Color.LightGray
+            RS.mBackground.Interieur.Col1 = Color.LightGray
             RS.mBackground.Bord.IsBord = True
             RS.mBackground.Bord.Color1 = Color.Orange
             RS.Fichier = mIR.TableSELRAZO.Fichier
@@ -287,12 +286,45 @@ Public Class Stats
             End If
 
             RS.SetStat()
-            AddItemsToRapport(RS)
+            AddItemsToRapport(RS, If(IsTitre.Checked, Titre.Text, Nothing), GroupBox2.Controls)
             mIR.RapportStatistiques.Add(RS)
             mIR.RedrawRapports()
 			CarteControl.mCarte.RedrawBMPFinal()
             CarteControl.P.Invalidate()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Gives the report one line per statistic whose check box (Cmin ... Csom in Checks) is
+    ''' ticked, in the dialogs' order, under the title when there is one. Each line shows the
+    ''' check box's text and the statistic in the variable's format; lines are 20 pixels apart,
+    ''' as GetSizeRapport allows.
+    ''' </summary>
+    Friend Shared Sub AddItemsToRapport(ByVal Rapport As MyRapportStatistique, ByVal Titre As String, ByVal Checks As Control.ControlCollection)
+        Dim Lignes As New List(Of String())
+        If Titre IsNot Nothing Then Lignes.Add(New String() {"titre", Titre})
+        For Each Stat As String() In New String()() {New String() {"min", "Cmin"}, New String() {"max", "Cmax"}, New String() {"n", "Cn"}, New String() {"variance", "Cvar"}, New String() {"std", "Cstd"}, New String() {"moyenne", "Cmoy"}, New String() {"somme", "Csom"}}
+            Dim Ch As CheckBox = CType(Checks(Stat(1)), CheckBox)
+            If Ch IsNot Nothing AndAlso Ch.Checked Then
+                If Stat(0) = "n" Then
+                    Lignes.Add(New String() {Stat(0), Ch.Text & " : &n"})
+                Else
+                    Lignes.Add(New String() {Stat(0), Ch.Text & " : %format(&" & Stat(0) & ",&format)"})
+                End If
+            End If
+        Next
+        For i As Integer = 0 To Lignes.Count - 1
+            Dim It As New MyRapportStatistique.MyItem
+            It.ID = Lignes(i)(0)
+            It.MacroTexte = Lignes(i)(1)
+            It.F = New Font("Arial", 8, If(It.ID = "titre", FontStyle.Bold, FontStyle.Regular))
+            It.ColNom = Color.Black
+            It.mBack = New Utilities.Dessin.MyBackground(False)
+            It.Aligne = StringAlignment.Near
+            It.Bounds = New Rectangle(0, 0, Rapport.Size.Width - 10, 16)
+            It.Relative = New Point(5 - Rapport.Size.Width \ 2, 10 - Rapport.Size.Height \ 2 + 20 * i)
+            Rapport.Items.Add(It)
+        Next
     End Sub
 
     Private Function GetListeSelection() As String

@@ -19,6 +19,8 @@ Partial Public Class AjoutFondCarte
         LibreSansProportions = 4
     End Enum
     Private mCC As CartesControl
+    Private CsToAddOri As MyCartes
+    Private CsToAddEnCours As MyCartes
 
     Friend Mode As ModeEnum = ModeEnum.Position
     ''' <summary>
@@ -198,7 +200,9 @@ Partial Public Class AjoutFondCarte
                 ' Must run before SauverMSH, since it appends the items and table. It also
                 ' disposes CsToAddEnCours and sets it to Nothing.
                 AddCSToCartes(F)
-                mCC.mCarte.SauverMSH(F, True, False)
+                ' Only the outlines are written: the stacked table is already F.selrazo.
+                Dim MSH As New Selrazo.Carte.Formats.MSH.MyMIGtoMSH
+                MSH.Save(F, mCC.mCarte, Selrazo.Carte.Formats.MSH.MyMIGtoMSH.ShapesEnum.Polygon, False)
 
                 If Selrazo.Config.Fonctions.FondCarteExist(F) Then
                     mCC.OuvreMSH(F & ".msh", "", True)
@@ -489,6 +493,20 @@ Partial Public Class AjoutFondCarte
         End Try
     End Function
 
+    ''' <summary>
+    ''' Starts a drag of the added map's frame: a handle under the mouse gives the corner or centre
+    ''' that DeplacementCoinCSTOADDEnCours moves; elsewhere inside the frame the whole frame moves.
+    ''' </summary>
+    Public Sub DefinitionDeplacementCSTOADDDebut(ByVal x As Short, ByVal y As Short)
+        Dim tdb As TypeDeBordObjet = Me.IsOnBorderCSTOADD(x, y)
+        If tdb <> TypeDeBordObjet.NullePart Then
+            mModeDUPLIQUEES = [Enum].Parse(GetType(ModeDeplacementDupliquees), tdb.ToString)
+        ElseIf Me.IsOnCSTOADD(x, y) Then
+            mModeDUPLIQUEES = ModeDeplacementDupliquees.Milieu
+        Else
+            mModeDUPLIQUEES = ModeDeplacementDupliquees.Normal
+        End If
+    End Sub
     Public Function DefinitionDeplacementCSTOADDFin()
         mCC.P.Invalidate()
     End Function

@@ -39,7 +39,7 @@ Public Class MyGPS
         For Each Elt As String In [Enum].GetNames(GetType(Parseur.GeoProjections.IProjection.UniteAngle))
             Angle.Items.Add(Elt)
         Next
-        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.Degree.ToString
+        Angle.Text = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX.ToString
         If Not mCC.mCarte.Projection Is Nothing Then
             Datum_Autre.Text = "Datum " + mCC.mCarte.Projection.Datum.Nom
         End If
@@ -59,6 +59,15 @@ Public Class MyGPS
         RemoveHandler mCC.P.MouseMove, AddressOf P_MouseMove
         RemoveHandler mCC.P.Paint, AddressOf P_Paint
         mCC.SetHandlers()
+    End Sub
+
+    ''' <summary>
+    ''' Fermer gives the map its own mouse and paint handlers back and closes the window.
+    ''' </summary>
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        RemoveHandlers()
+        mCC.P.Invalidate()
+        Me.Close()
     End Sub
 
 
@@ -81,7 +90,7 @@ Public Class MyGPS
                 ' so the current point sits above the saved ones.
                 Dim Rect As New Rectangle(Pt.X - 4, Pt.Y - 4, 8, 8)
                 ' The colour is set on each pass because the same MyPuce is turned green below.
-                MyPuce.Back.Interieur.Color1 = System.Drawing.Color.Blue
+                MyPuce.Back.Interieur.Col1 = System.Drawing.Color.Blue
                 MyPuce.Back.Interieur.DrawDisque(g, Rect)
                 MyPuce.Back.Bord.DrawDisque(g, Rect)
             Next
@@ -93,7 +102,7 @@ Public Class MyGPS
         If P.X > 0 And P.Y > 0 Then
             Dim R As System.Drawing.Rectangle
             R = New Rectangle(P.X - 5, P.Y - 5, 10, 10)
-            MyPuce.Back.Interieur.Color1 = Color.Green
+            MyPuce.Back.Interieur.Col1 = Color.Green
             MyPuce.Back.Interieur.DrawDisque(g, R)
             MyPuce.Back.Bord.DrawDisque(g, R)
         End If
@@ -122,7 +131,7 @@ Public Class MyGPS
 
         ' This applies in both branches, so the transform's source is always geographic
         ' coordinates.
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSrc0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
         T0.ProjectionSource = ProjDst0
         T0.ProjectionDestination = ProjSrc0
@@ -168,7 +177,7 @@ Public Class MyGPS
             ProjDst0.AngleUnite = mCC.mCarte.Projection.AngleUnite
         End If
 
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         ProjSrc0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
         T0.ProjectionSource = ProjDst0
         T0.ProjectionDestination = ProjSrc0
@@ -265,14 +274,14 @@ Public Class MyGPS
                 ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
             End If
 
-            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             Try
                 ' The combo was filled with the enum names, so the chosen text parses back. Any
                 ' other text falls back to degrees. This overrides the unit copied from the map
                 ' above.
                 ProjDst0.AngleUnite = System.Enum.Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
             Catch ex As Exception
-                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
             End Try
             ' The map's own projection object is used as the destination here, not a clone. The
             ' result is in map coordinates.
@@ -326,12 +335,12 @@ Public Class MyGPS
                 ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
             End If
 
-            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+            ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             Try
                 ProjDst0.AngleUnite = System.Enum.Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
             Catch ex As Exception
-                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.Degree
+                ProjDst0.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
             End Try
             T0.ProjectionSource = ProjSrc0
             T0.ProjectionDestination = ProjDst0
@@ -453,7 +462,7 @@ Public Class MyGPS
         TypeSourceCoord = ProjSrc0.TypeCoord
 
         ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.ProjectionSource = ProjSrc0
         T0.ProjectionDestination = ProjDst0
         Dim Pt0, PT1 As Parseur.GeoProjections.MyTriPoint
@@ -466,7 +475,7 @@ Public Class MyGPS
         ' source becomes long/lat and its destination goes back to the map's coordinate type, so
         ' GetArrayLatitude maps geographic samples into the map. Both ends are clones of the map
         ' projection, so no datum change is involved.
-        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.mProjDestination.TypeCoord = TypeSourceCoord
 
 
@@ -523,7 +532,7 @@ Public Class MyGPS
         TypeSourceCoord = ProjSrc0.TypeCoord
 
         ProjDst0 = DirectCast(mCC.mCarte.Projection.Clone(), IProjection)
-        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        ProjDst0.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.ProjectionSource = ProjSrc0
         T0.ProjectionDestination = ProjDst0
         Dim Pt0, PT1 As Parseur.GeoProjections.MyTriPoint
@@ -535,7 +544,7 @@ Public Class MyGPS
         PT1 = T0.Transform(PT1)
         ' The transform is reversed after the corners are converted, the same way as for the
         ' parallels.
-        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.Geographique
+        T0.mProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         T0.mProjDestination.TypeCoord = TypeSourceCoord
 
         Dim j As Integer
