@@ -46,7 +46,7 @@ Partial Public Class Cartes
 
     Private IsDemarre As Boolean = False
     Private LastSender As Base.MyCartes
-    Dim mModeProgress As Divers.ModeDonneesPanel = Divers.ModeDonneesPanel.Text
+    Dim mModeProgress As Divers.ModeDonneesPanel = Divers.ModeDonneesPanel.Normal
     Dim OldYScrollValue, OldXScrollValue, DisplayScrollValue As Integer
     ''' <summary>
     ''' The map control is created here rather than in the designer, at the designer's 680x557
@@ -372,7 +372,7 @@ Partial Public Class Cartes
                     If MBTA.DropDownButtonPressed Then
                         Exit Try
                     End If
-                    o.SetDiagrammes(Couches.Diagrammes.MyGraphs.TypeDiagramme.Diagramme)
+                    o.SetDiagrammes(Couches.Diagrammes.MyGraphs.TypeDiagramme.Batons)
                 Catch ex As Exception
                     LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Mother.2") & vbCrLf & ex.Message)
                 End Try
@@ -465,7 +465,7 @@ Partial Public Class Cartes
                 End Try
             Case "C_TOOLS_LIBRAIRIES"
 
-                Dim f As New Library
+                Dim f As New Selrazo.Windows.Forms.Library
                 f.ShowDialog()
 
             Case "C_TOOLS_BARRESOUTILS"
@@ -497,7 +497,7 @@ Partial Public Class Cartes
                     If Not t.Selected Then
                         ToolWindowFactory.AfficherToolsDiagrammes(Champs.CC(Champs.CC.ActiveIndex).CartesControl1)
                     Else
-                        ToolWindowFactory.CloseEvent(ToolWindowEnum.Graphique)
+                        ToolWindowFactory.CloseEvent(ToolWindowEnum.Diagramme)
                     End If
 
                 Catch ex As Exception
@@ -652,13 +652,13 @@ Partial Public Class Cartes
                 End Try
             Case "C_ZOOMPLUS"
                 Try
-                    Champs.CC(Champs.CC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Plus)
+                    Champs.CC(Champs.CC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Agrandir)
                 Catch ex As Exception
                     LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Mother.2") & vbCrLf & ex.Message)
                 End Try
             Case "C_ZOOMMOINS"
                 Try
-                    Champs.CC(Champs.CC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Moins)
+                    Champs.CC(Champs.CC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Reduire)
                 Catch ex As Exception
                     LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Mother.2") & vbCrLf & ex.Message)
                 End Try
@@ -776,7 +776,7 @@ Partial Public Class Cartes
         Dim o As MyCoucheFactory
         o = Champs.CC(Champs.CC.ActiveIndex).CartesControl1.GetCoucheFactorySelected
         If o Is Nothing Then Exit Sub
-        o.BackInterieur.Color1 = e.Color.Interieur.Color1
+        o.BackInterieur.Col1 = e.Color.Interieur.Col1
 
         If o.SelectedIDs.Count > 0 Then
             o.ChangeProprietesItemsInterieur(o.SelectedIDs)
@@ -795,7 +795,7 @@ Partial Public Class Cartes
         o = Champs.CC(Champs.CC.ActiveIndex).CartesControl1.GetCoucheFactorySelected
         If o Is Nothing Then Exit Sub
         ' The border handler also reads the colour from e.Color.Interieur.
-        o.Bord.Color1 = e.Color.Interieur.Color1
+        o.Bord.Color1 = e.Color.Interieur.Col1
         If o.SelectedIDs.Count > 0 Then
             o.ChangeProprietesItemsBordures(o.SelectedIDs)
         Else
@@ -928,11 +928,11 @@ Partial Public Class Cartes
         Dim IT As System.EventHandler = AddressOf MenuCarte.MyMenuManager.MenuAffichageBarresOutils_Click
         Dim agh As Selrazo.Utilities.Symboles.MySymboleButtonBandArray
         agh = Selrazo.Carte.MenuCarte.MyMenuManager.GetBarreBoutonsXML
-        ' One submenu entry per toolbar band except AucuneBarreOutils. All entries share one click
+        ' One submenu entry per toolbar band except the Sample band. All entries share one click
         ' handler.
         For i As Integer = 0 To agh.Count - 1
             Dim kl As Selrazo.Utilities.Symboles.MySymboleButtonBand = agh(i)
-            If Not kl.mType = Selrazo.Utilities.Symboles.MySymboleButtonBand.TypeBarres.AucuneBarreOutils Then
+            If Not kl.mType = Selrazo.Utilities.Symboles.MySymboleButtonBand.TypeBarres.Sample Then
                 DDB.DropDownItems.Add(New Selrazo.Windows.Forms.MyToolStripMenuItem(kl.Text, IT, Keys.None))
             End If
         Next
@@ -1318,7 +1318,7 @@ Partial Public Class Cartes
             Champs.Maman.St.Panels.Add(Champs.Maman.P2)
             Champs.Maman.St.Panels.Add(Champs.Maman.P3)
             Champs.Maman.St.Panels.Add(Champs.Maman.P4)
-            If Mode = Divers.ModeDonneesPanel.Text Then
+            If Mode = Divers.ModeDonneesPanel.Normal Then
                 Champs.Maman.P1.Style = StatusBarPanelStyle.Text
                 Champs.Maman.P3.Style = StatusBarPanelStyle.Text
             End If
@@ -1327,7 +1327,7 @@ Partial Public Class Cartes
         ' change. It is -1 in text mode and 0 in progress mode.
         If mModeProgress <> Mode Then
             mModeProgress = Mode
-            If Mode = Divers.ModeDonneesPanel.Text Then
+            If Mode = Divers.ModeDonneesPanel.Normal Then
 
                 Champs.Maman.St.setProgressBarPanel = -1
                 Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
@@ -1357,7 +1357,7 @@ Partial Public Class Cartes
         If mModeProgress <> Mode Then
 
             mModeProgress = Mode
-            If Mode = Divers.ModeDonneesPanel.Text Then
+            If Mode = Divers.ModeDonneesPanel.Normal Then
                 Champs.Maman.St.setProgressBarPanel = -1
                 Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
             Else
@@ -1416,7 +1416,7 @@ Partial Public Class Cartes
 
             Champs.Maman.St.progressBar.Value = Champs.Maman.St.progressBar.Value + 1
         Else
-            mModeProgress = Divers.ModeDonneesPanel.Text
+            mModeProgress = Divers.ModeDonneesPanel.Normal
             Champs.Maman.St.setProgressBarPanel = -1
             Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
         End If

@@ -183,13 +183,13 @@ Public Class GPS
                 End Try
             Case "TRACE_ZOOMPLUS"
                 Try
-                    Champs.GPSC(Champs.GPSC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Grandir)
+                    Champs.GPSC(Champs.GPSC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Agrandir)
                 Catch ex As Exception
                     LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Mother.2") + vbCrLf + ex.Message)
                 End Try
             Case "TRACE_ZOOMMOINS"
                 Try
-                    Champs.GPSC(Champs.GPSC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Retrecir)
+                    Champs.GPSC(Champs.GPSC.ActiveIndex).CartesControl1.PassageModeZoom(ZoomSens.Reduire)
                 Catch ex As Exception
                     LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Mother.2") + vbCrLf + ex.Message)
                 End Try
@@ -481,25 +481,25 @@ Public Class GPS
         Select Case Index
             ' Cases follow the order of the Rasters menu captions, and each picks one tile source.
             Case 0 'Open Street Map
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.OSM)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.OpenStreetMap)
             Case 1 'Map Quest Routes
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.MapQuest0)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.MapQuestRoads)
             Case 2 'Map Quest Satellite 
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.MapQuest1)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.MapQuestSatellite)
             Case 3 'Virtual Earth Roads 
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarth0)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarthRoads)
             Case 4 'Virtual Earth Satellite 
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarth1)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarthAerial)
             Case 5 'Virtual Earth Hybrid 
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarth2)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.VirtualEarthHybrid)
             Case 6 'Here Satellite
                 Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereSatellite)
             Case 7 'Here Terrain
                 Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereTerrain)
             Case 8 'Here Hybrid 
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereHybrid)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereHybride)
             Case 9 'Here Roads
-                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereTerrainPixel)
+                Me.CartesControl1.ActiveOpenStreetMap(Rasters.MyOpenStreetMap.TileTypeEnum.HereRoads)
         End Select
     End Sub
 
@@ -517,9 +517,9 @@ Public Class GPS
             Case 2 'Zoom
                 Me.CartesControl1.ZoomFactor()
             Case 3 'Grandir
-                Me.CartesControl1.PassageModeZoom(ZoomSens.Grandir)
+                Me.CartesControl1.PassageModeZoom(ZoomSens.Agrandir)
             Case 4 'Retrecir
-                Me.CartesControl1.PassageModeZoom(ZoomSens.Retrecir)
+                Me.CartesControl1.PassageModeZoom(ZoomSens.Reduire)
             Case 5 'mesurer
                 Me.CartesControl1.PassageModeDistanceLignes()
             Case 6 'deplacer puces
@@ -618,7 +618,7 @@ Public Class GPS
             Champs.Maman.St.Panels.Add(Champs.Maman.P3)
             Champs.Maman.St.Panels.Add(Champs.Maman.P4)
 
-            If Mode = ModeDonneesPanel.Donnees Then
+            If Mode = ModeDonneesPanel.Normal Then
                 Champs.Maman.P1.Style = StatusBarPanelStyle.Text
                 Champs.Maman.P3.Style = StatusBarPanelStyle.Text
 
@@ -630,7 +630,7 @@ Public Class GPS
         ' panel.
         If mModeProgress <> Mode Then
             mModeProgress = Mode
-            If Mode = ModeDonneesPanel.Donnees Then
+            If Mode = ModeDonneesPanel.Normal Then
                 Champs.Maman.St.setProgressBarPanel = -1
 
                 Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
@@ -650,7 +650,7 @@ Public Class GPS
         ' Panel indexes the current layout, so it must be below Panels.Count.
         Champs.Maman.St.Panels(Panel).Text = Text
     End Sub
-    Private mModeProgress As ModeDonneesPanel = ModeDonneesPanel.Donnees
+    Private mModeProgress As ModeDonneesPanel = ModeDonneesPanel.Normal
     ''' <summary>
     ''' Writes to the status bar only on the UI thread. A call from another thread is dropped
     ''' without being marshalled.
@@ -659,7 +659,7 @@ Public Class GPS
         If Me.InvokeRequired = False Then
             If mModeProgress <> Mode Then
                 mModeProgress = Mode
-                If Mode = ModeDonneesPanel.Donnees Then
+                If Mode = ModeDonneesPanel.Normal Then
                     Champs.Maman.St.setProgressBarPanel = -1
 
                     Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
@@ -720,7 +720,7 @@ Public Class GPS
             mModeProgress = ModeDonneesPanel.Progress
             Champs.Maman.St.progressBar.Value += 1
         Else
-            mModeProgress = ModeDonneesPanel.Donnees
+            mModeProgress = ModeDonneesPanel.Normal
             Champs.Maman.St.setProgressBarPanel = -1
             Champs.Maman.St.Panels(0).Style = StatusBarPanelStyle.Text
         End If

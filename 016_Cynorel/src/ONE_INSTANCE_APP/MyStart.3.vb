@@ -380,7 +380,7 @@ Namespace ONE_INSTANCE_APP
    Dim startLat As Double = 42.5
    Dim startLong As Double = 1.5
    Dim endLong As Double = 5
-   Dim tileType As Couches.Rasters.MyOpenStreetMap.TileTypeEnum = Couches.Rasters.MyOpenStreetMap.TileTypeEnum.MAPNIK
+   Dim tileType As Couches.Rasters.MyOpenStreetMap.TileTypeEnum = Couches.Rasters.MyOpenStreetMap.TileTypeEnum.OpenStreetMap
    Dim myt As New Couches.Rasters.MyOpenStreetMap(tileType)
    Dim myc1, myc2 As GeoProjections.MyTriPoint
    Dim MinX, MaxX, MinY, MaxY As Integer
