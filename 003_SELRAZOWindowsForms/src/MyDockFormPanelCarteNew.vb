@@ -22,7 +22,7 @@ Public Class MyDockFormPanelCarteNew
     Private IsOnEpingle As Boolean = False
     Private IsOnLoadedPoints As Boolean = False
     Private IsOnDeleteCouche As Boolean = False
-    Private mImageString As String
+    Private mImageString As String = ""
     Private mModeDeroulant As EtatBarre = EtatBarre.Agrandit
     Private mMaxDim As Integer = 200
     Private mMinDim As Integer = 20
@@ -104,7 +104,7 @@ Public Class MyDockFormPanelCarteNew
         End Get
         Set(ByVal Value As String)
             ' Values that MySymbole rejects are ignored, so the previous symbol is kept. DrawIcon
-            ' checks again because the initial value is Nothing.
+            ' checks again because the initial value is empty.
             If MySymbole.IsAssemblySymbol(Value) Then
                 mImageString = Value
             End If

@@ -16,7 +16,7 @@ Public Class MyDockFormPanelNew
     Private IsEpingle As Boolean = True
     Private IsOnCroix As Boolean = False
     Private IsOnEpingle As Boolean = False
-    Private mImageString As String 'Symbole à afficher
+    Private mImageString As String = "" 'Symbole à afficher
     Private mModeDeroulant As EtatBarre = EtatBarre.Agrandit 'Etat en cours (Reduit ou Agrandit)
     Private mMaxDim As Integer = 200 'dim à l'état déroulé
     Private mMinDim As Integer = 20 'dim à l'état roule

@@ -71,7 +71,7 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mZoomControl As ZoomControl
 
     Friend SplitterCalque As MySplitterHorizontal
-    Friend mPrint As MyPrint
+    Friend mPrint As New MyPrint
 
     Private DVilles As DessinVilles
     Private DReseaux As DessinReseaux
@@ -117,7 +117,7 @@ Imports Selrazo.Carte.Couches.Titres
 
 
     Private IsChargementPointsEnCours As Boolean
-    Public onArrayIDBeforeDoubleClick As MyRowIDArray
+    Public onArrayIDBeforeDoubleClick As New MyRowIDArray
     Public onInfosGPS As MyTraceInfo
     Public onGraphGPS As MyTraceGraph
     Public onMark As MyAnnotation
@@ -146,16 +146,16 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mSelRapp As MyRapportStatistique
     Friend mSelTableau As Utilities.Tableaux.MyTableau
     Friend mSelGraphique As MyGraphique
-    Friend mSelEncart As MyEncart
+    Friend mSelEncart As New MyEncart
     Friend mSelEtiq As MyEtiquette
 
     Private mDistancePts As MyTriPointArray
 
-    Friend mAdresses As List(Of MyGeoPosition)
+    Friend mAdresses As New List(Of MyGeoPosition)
     Public mSelectedTrace As MyTraceGPS
 
-    Friend mSelPoints As MyTriPointArray
-    Friend mSelPointsChemin As MyTriPointArray
+    Friend mSelPoints As New MyTriPointArray
+    Friend mSelPointsChemin As New MyTriPointArray
     Friend mSelPointsCheminLonLat As List(Of MyTriPointArray)
     Friend mListeTemps As List(Of Single)
     Friend mListeDistance As List(Of Single)
@@ -165,8 +165,8 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mVoronoiGraph As VoronoiGraph
 
 
-    Friend mSelSommets As ArrayList
-    Friend mSelSommetsDest As ArrayList
+    Friend mSelSommets As New ArrayList
+    Friend mSelSommetsDest As New ArrayList
     Friend mSelPoint As PointF
 
 
@@ -204,8 +204,8 @@ Imports Selrazo.Carte.Couches.Titres
     ''' </summary>
     Private mBmpTempSelection As Bitmap
 
-    Public TObj As Formes.Divers.LObj
-    Public TCalque As Formes.Calques.Calques
+    Public TObj As New Formes.Divers.LObj
+    Public TCalque As New Formes.Calques.Calques
     Private TObjVisible As Boolean
     Private TCalqueVisible As Boolean
     Private IsAlreadyHide As Boolean

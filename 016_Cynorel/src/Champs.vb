@@ -144,20 +144,17 @@ Public Module Champs
         ProcOneInstance.Suite()
 
         Try
-            ' The splash gets its own thread so its ShowDialog runs a separate message loop while
-            ' this thread goes on to the main window.
-            Dim X As Threading.ThreadStart = New Threading.ThreadStart(AddressOf FenetrePresentation)
-            Dim thrMain As Threading.Thread = New Threading.Thread(X)
-            thrMain.Start()
+            ' Mono's Windows Forms runs one UI thread: the splash is shown on this thread, and its
+            ' timer runs in the main window's message loop while this thread goes on to it.
+            FenetrePresentation()
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement("Mother.15", "N", "7" & vbCrLf & ex.Message)
         End Try
-        ' Cleared as soon as the splash thread is started, not when the splash closes.
+        ' Cleared as soon as the splash is shown, not when the splash closes.
         IsInLoad = False
         Try
             ' Blocks until the main window closes. Maman is not created in Main, so if it is still
-            ' Nothing the call throws and ends in warning "8". The splash thread is a foreground
-            ' thread, so the process also waits for the splash to close.
+            ' Nothing the call throws and ends in warning "8".
             Maman.ShowDialog()
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement("Mother.15", "N", "8" & vbCrLf & ex.Message)
@@ -168,7 +165,7 @@ Public Module Champs
     Private Sub FenetrePresentation()
         Try
             Dim KF As New Ouverture
-            KF.ShowDialog()
+            KF.Show()
         Catch ex As Exception
 
         End Try

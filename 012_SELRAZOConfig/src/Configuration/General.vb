@@ -126,7 +126,6 @@ Public Class General
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "Couleurs"))
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "DonneesSources"))
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "Aide"))
-        ' Temp is created on disk but never added to mLibs, so it cannot be looked up by key.
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "Temp"))
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "PGM"))
         Call Fonctions.MakeLibrary(IO.Path.Combine(Path, "WORK"))
@@ -139,9 +138,10 @@ Public Class General
         Me.mLibs.Add("COULEURS", IO.Path.Combine(Path, "Couleurs"))
         Me.mLibs.Add("SOURCES", IO.Path.Combine(Path, "DonneesSources"))
         Me.mLibs.Add("AIDE", IO.Path.Combine(Path, "Aide"))
+        Me.mLibs.Add("TEMP", IO.Path.Combine(Path, "Temp"))
         Me.mLibs.Add("PGM", IO.Path.Combine(Path, "PGM"))
         Me.mLibs.Add("WORK", IO.Path.Combine(Path, "WORK"))
-        Me.mLibs.Add("SYMBOLES", IO.Path.Combine(Path, "SYMBOLES"))
+        Me.mLibs.Add("SYMBOLES", IO.Path.Combine(Path, "Symboles"))
         Me.mLibs.Add("TRAVAIL", IO.Path.Combine(Path, "Travail"))
         ' This needs the "SOURCES" key added above. Reordering or removing that Add would make the
         ' lookup fail.
