@@ -11,7 +11,7 @@ Imports Xunit
 Public Class CynorelTests
 
     <Fact>
-    Public Sub StartCreatesTheMainWindowItsCollectionsAndTheConfiguration()
+    Public Sub StartCreatesTheMainWindowItsCollectionsAndTheConfigurationAndASecondStartExits()
         Using New CleCynorel
             Dim Donnees As String = Path.Combine(Path.GetTempPath(), "cynorel-donnees-" & Guid.NewGuid.ToString("N"))
             Directory.CreateDirectory(Donnees)
@@ -28,21 +28,17 @@ Public Class CynorelTests
             Assert.True(Directory.Exists(Path.Combine(Donnees, "DonneesSources")))
             ' A new install runs in its evaluation state.
             Assert.Equal(Déclarations.TypeAcces.Evaluation, Déclarations.AccesCynorel)
-            Cynorel.Champs.Maman.Dispose()
-        End Using
-    End Sub
 
-    <Fact>
-    Public Sub SecondStartExitsAndLeavesTheFirstRunning()
-        Assert.True(New Cynorel.ONE_INSTANCE_APP.MyStart().Start())
-        Dim Info As New ProcessStartInfo("mono", """" & GetType(Cynorel.Champs).Assembly.Location & """") With {.UseShellExecute = False}
-        Using Second As Process = Process.Start(Info)
-            Try
-                Assert.True(Second.WaitForExit(60000))
-                Assert.Equal(0, Second.ExitCode)
-            Finally
-                If Not Second.HasExited Then Second.Kill()
-            End Try
+            ' A second start finds this one and exits at once.
+            Dim Info As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Cynorel.exe") & """") With {.UseShellExecute = False, .RedirectStandardError = True}
+            Using Second As Process = Process.Start(Info)
+                Try
+                    Assert.True(Second.WaitForExit(60000))
+                    Assert.True(Second.ExitCode = 0, Second.StandardError.ReadToEnd())
+                Finally
+                    If Not Second.HasExited Then Second.Kill()
+                End Try
+            End Using
         End Using
     End Sub
 
