@@ -28,8 +28,14 @@ Public Class FOptions
         ConnStr.Text = CONFIG.GENERAL.mSQLParms.ConnexionString
     End Sub
 
+    ''' <summary>
+    ''' "Parcourir" beside the configuration file: the data folder that holds it, with its libraries
+    ''' and databases, is changed in ChangeDataPath.
+    ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-
+        Dim F As New ChangeDataPath
+        F.ShowDialog()
+        ConfigFile.Text = CONFIG.GENERAL.mAppRacine & "\Config.dat"
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
