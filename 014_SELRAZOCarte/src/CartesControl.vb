@@ -216,6 +216,20 @@ Imports Selrazo.Carte.Couches.Titres
     ''' </summary>
     Public WithEvents mSymbolesButtonBandXml As MySymboleButtonBandArray
 
+    ''' <summary>
+    ''' Builds the designer's controls, the layer and object tool windows, and the symbol bands of
+    ''' the toolbars (from the embedded ActionBouton.xml) before LoadControle hands the control its owner.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        SetStyle(ControlStyles.ResizeRedraw, True)
+        TObj = New Formes.Divers.LObj
+        TCalque = New Formes.Calques.Calques
+        mSymbolesButtonBandXml = New MySymboleButtonBandArray(Me)
+        InitialiseBarresOutils()
+    End Sub
+
     Friend PB As Formes.Divers.MyProgressForm
     ''' <summary>
     ''' Code running on this thread must not touch this control, P, RT or PB directly. Windows
