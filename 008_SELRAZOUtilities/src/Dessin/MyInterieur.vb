@@ -190,6 +190,20 @@ Partial Public Class MyInterieur
         Me.New(True)
     End Sub
     ''' <summary>
+    ''' The catalogue entry of that name (a copy), else the KnownColor of that name, else the field
+    ''' initialisers, as MyBord does.
+    ''' </summary>
+    Public Sub New(ByVal Nom As String)
+        mIcone = New MyBackIcone
+        If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+            Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone
+            Me.Nom = B.Nom
+            GetProprietesFrom(B)
+        ElseIf SetColorFromString(Nom) Then
+            Me.Nom = ""
+        End If
+    End Sub
+    ''' <summary>
     ''' The name match ignores case and covers every KnownColor, system colours included. On no
     ''' match, False is returned and Col1 is left unchanged. A match also resets Opacite from that
     ''' colour's alpha.

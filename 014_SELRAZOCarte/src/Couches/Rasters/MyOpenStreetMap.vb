@@ -101,11 +101,10 @@ Namespace Couches.Rasters
             End Select
         End Sub
         Public Function IsConnected() As Boolean
-            ' With no proxy configured, the WinINet state is used, where non-zero means connected.
+            ' With no proxy configured, the state of the network interfaces is used.
             ' With a proxy, the test goes through MyTelechargement.
             If Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress.Length = 0 Then
-                Dim Flags As Integer
-                Return InternetGetConnectedState(Flags, 0) <> 0
+                Return NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
             Else
                 Return MyTelechargement.TestConnexionInternet(False)
             End If
