@@ -112,6 +112,7 @@ Partial Public Class MyCartes
         MyBase.New()
         mListeCouches = New MyListeCouches
         mListeCouches.SetParentCarte(Me)
+        Back = New Utilities.Dessin.MyBackground(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautZone)
         mFileIDs = New SELRAZO.Config.Index.MyRowIDArray
         mBackGround = New MyCadreBackground
         mBackGround.Oc = Me

@@ -457,12 +457,12 @@ Public Class MyListeCouches
     End Sub
 
     ''' <summary>
-    ''' The Hashtable is keyed by the upper-cased layer key. The same holds for Points, Reseaux,
-    ''' Cercles and Flux.
+    ''' The Hashtable is keyed by the upper-cased layer key and, like Item, ignores case. The same
+    ''' holds for Points, Reseaux, Cercles and Flux.
     ''' </summary>
     Public ReadOnly Property Polygones() As Hashtable
         Get
-            Dim H As New Hashtable
+            Dim H As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
             For Each s As KeyValuePair(Of String, MyCoucheFactory) In Me
                 If s.Value.TypeParent = Fonctions.TypeDeParent.Polygone Then
@@ -475,7 +475,7 @@ Public Class MyListeCouches
 
     Public ReadOnly Property Points() As Hashtable
         Get
-            Dim H As New Hashtable
+            Dim H As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
             For Each s As KeyValuePair(Of String, MyCoucheFactory) In Me
                 If s.Value.TypeParent = Fonctions.TypeDeParent.Point Then
@@ -488,7 +488,7 @@ Public Class MyListeCouches
 
     Public ReadOnly Property Reseaux() As Hashtable
         Get
-            Dim H As New Hashtable
+            Dim H As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
             For Each s As KeyValuePair(Of String, MyCoucheFactory) In Me
                 If s.Value.TypeParent = Fonctions.TypeDeParent.Reseau Then
@@ -501,7 +501,7 @@ Public Class MyListeCouches
 
     Public ReadOnly Property Cercles() As Hashtable
         Get
-            Dim H As New Hashtable
+            Dim H As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
             For Each s As KeyValuePair(Of String, MyCoucheFactory) In Me
                 If s.Value.TypeParent = Fonctions.TypeDeParent.Cercle Then
@@ -513,7 +513,7 @@ Public Class MyListeCouches
     End Property
     Public ReadOnly Property Flux() As Hashtable
         Get
-            Dim H As New Hashtable
+            Dim H As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
             For Each s As KeyValuePair(Of String, MyCoucheFactory) In Me
                 If s.Value.TypeParent = Fonctions.TypeDeParent.Flux Then

@@ -457,6 +457,17 @@ Namespace Base.Variables
         Public PositionLibre As Point
 
         ''' <summary>
+        ''' Each variable carries its diagram, background, semi bullet and statistics, which Clone,
+        ''' SetProprietes, GetXML and Dispose read.
+        ''' </summary>
+        Public Sub New()
+            mBack = New Dessin.MyBackground
+            mDiag = New MyDiagramme
+            PuceSemi = New Dessin.MyPuce
+            Stat = New MyStat
+        End Sub
+
+        ''' <summary>
         ''' mDiag and mBack must be set.
         ''' </summary>
         Function GetXML(ByVal IsHeader As Boolean, ByVal niveau As Integer) As String
