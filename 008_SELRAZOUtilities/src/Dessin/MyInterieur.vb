@@ -190,6 +190,19 @@ Partial Public Class MyInterieur
         Me.New(True)
     End Sub
     ''' <summary>
+    ''' A catalogue entry by name (cloned), else a KnownColor name, else the empty fill; as MyBord's.
+    ''' </summary>
+    Public Sub New(ByVal Nom As String)
+        Me.New(False)
+        If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
+            Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone
+            Me.Nom = B.Nom
+            GetProprietesFrom(B)
+        ElseIf SetColorFromString(Nom) Then
+            Me.Nom = ""
+        End If
+    End Sub
+    ''' <summary>
     ''' The name match ignores case and covers every KnownColor, system colours included. On no
     ''' match, False is returned and Col1 is left unchanged. A match also resets Opacite from that
     ''' colour's alpha.
