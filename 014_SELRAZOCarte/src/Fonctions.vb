@@ -161,16 +161,11 @@ Public Module Fonctions
         Return 16 * a + b
     End Function
     ''' <summary>
-    ''' Returns the first of Nom1, Nom2, ... with the extension that does not exist yet. Extension
-    ''' is given without its dot.
+    ''' A free file name in a folder or a library ("TEMP", as nearly all callers here pass): the
+    ''' part's calls bind to this module before Config's, which resolves library names.
     ''' </summary>
     Public Function GetFreeFile(ByVal Path As String, ByVal Nom As String, ByVal Extension As String) As String
-        Dim i As Short = 1
-
-        While System.IO.File.Exists(IO.Path.Combine(Path, Nom & i & "." & Extension)) = True
-            i += 1
-        End While
-        Return IO.Path.Combine(Path, Nom & i & "." & Extension)
+        Return Config.Fonctions.GetFreeFile(Path, Nom, Extension)
     End Function
     Public Enum ZoomSens
         Agrandir
