@@ -286,9 +286,6 @@ Namespace Configuration
                     End If
 
                     Save()
-                    ' Read back at once, so that this first start runs with the settings of the next
-                    ' ones (the style names written empty rather than left Nothing).
-                    Open()
                 End If
 
                 ' On a String, "= Nothing" is also true for "", so this turns a missing proxy
