@@ -32,34 +32,35 @@ Public Class Carte
     Public GoogleApiKey As String
     Public MapQuestApiKey As String
 
-    Public BackArrierePlan As String
-    Public BackCadre As String
-    Public BackMissing As String
-    Public BackRapport As String
+    ' The style names start empty (the built-in defaults), as the first start saves them in the config file.
+    Public BackArrierePlan As String = ""
+    Public BackCadre As String = ""
+    Public BackMissing As String = ""
+    Public BackRapport As String = ""
 
-    Public Legende As String
-    Public Etiquette As String
-    Public Titre As String
+    Public Legende As String = ""
+    Public Etiquette As String = ""
+    Public Titre As String = ""
 
-    Public DefautZone As String
-    Public DefautPolygone As String
-    Public DefautBord As String
-    Public DefautPuce As String
+    Public DefautZone As String = ""
+    Public DefautPolygone As String = ""
+    Public DefautBord As String = ""
+    Public DefautPuce As String = ""
 
-    Public SurvolBack As String
-    Public SurvolPuce As String
-    Public SurvolBord As String
+    Public SurvolBack As String = ""
+    Public SurvolPuce As String = ""
+    Public SurvolBord As String = ""
 
-    Public SelectionBack As String
-    Public SelectionPuce As String
-    Public SelectionBord As String
-    Public Fiches As String
+    Public SelectionBack As String = ""
+    Public SelectionPuce As String = ""
+    Public SelectionBord As String = ""
+    Public Fiches As String = ""
 
-    Public SchemaCouleurDefaut As String
-    Public SchemaPuceDefaut As String
-    Public SchemaBordureDefaut As String
-    Public SchemaCouleurDefautFlux As String
-    Public SchemaCouleurDefautReseaux As String
+    Public SchemaCouleurDefaut As String = ""
+    Public SchemaPuceDefaut As String = ""
+    Public SchemaBordureDefaut As String = ""
+    Public SchemaCouleurDefautFlux As String = ""
+    Public SchemaCouleurDefautReseaux As String = ""
 
     Public ModeExport As Boolean
     ''' <summary>
