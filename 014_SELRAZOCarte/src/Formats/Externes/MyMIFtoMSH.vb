@@ -285,14 +285,14 @@ Partial Public Class MyMIFtoMSH
 
   ''' <summary>
   ''' Bounds of every coordinate after the DATA line: the "X Y" lines of regions and polylines and
-  ''' the coordinates on Point and Line lines. The MIF reader is closed at the end.
+  ''' the coordinates on Point and Line lines. The file is read from its start (the MID reading has
+  ''' already taken the header up to DATA); the MIF reader is closed at the end.
   ''' </summary>
   Private Sub GetBounds()
     Dim MinX, MinY As Double, MaxX, MaxY As Double
     MinX = Double.MaxValue : MinY = Double.MaxValue : MaxX = Double.MinValue : MaxY = Double.MinValue
     Dim IsData As Boolean = False
-    Dim St As String = FReadMif.ReadLine
-    While St IsNot Nothing
+    For Each St As String In File.ReadLines(mRep & mName & ".mif", System.Text.Encoding.GetEncoding("iso-8859-1"))
       Dim Str() As String = St.Trim.Split(New Char() {" "c, vbTab(0)}, StringSplitOptions.RemoveEmptyEntries)
       If Not IsData Then
         IsData = St.Trim.ToUpper = "DATA"
@@ -308,8 +308,7 @@ Partial Public Class MyMIFtoMSH
           Next
         End If
       End If
-      St = FReadMif.ReadLine
-    End While
+    Next
     FReadMif.Close()
     FSMif.Close()
     If MinX <= MaxX Then Bounds = New RectangleF(CSng(MinX), CSng(MinY), CSng(MaxX - MinX), CSng(MaxY - MinY))
