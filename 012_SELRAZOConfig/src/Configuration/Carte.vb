@@ -71,15 +71,16 @@ Public Class Carte
     'Cette variable et celles qui suivent sont reprises depuis le Theme lors de la creation de la Carte
     'Il est mis a jour lors des modification de ces variables via  MetaCarte_TraitementPropListChanged 
     'Ou quand ce n'est pas sauvé
-    Public CadreWidth As Integer
-    Public CadreHeight As Integer
+    ' A new install starts with the frame and map sizes the options dialog (ConfigOPTIONS) proposes.
+    Public CadreWidth As Integer = 1140
+    Public CadreHeight As Integer = 860
     Public CarteTop As Integer
     Public CarteLeft As Integer
-    Public CarteWidth As Integer
+    Public CarteWidth As Integer = 1140
     ''' <summary>
     ''' Saved in "Bounds" as X = CarteLeft, Y = CarteTop, Width and Height.
     ''' </summary>
-    Public CarteHeight As Integer
+    Public CarteHeight As Integer = 860
 
     ''' <summary>
     ''' Can be rewritten with a "SOURCES." prefix by GetDefautFondDeCarte.
