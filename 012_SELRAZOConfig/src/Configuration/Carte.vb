@@ -32,35 +32,34 @@ Public Class Carte
     Public GoogleApiKey As String
     Public MapQuestApiKey As String
 
-    ' The style names start empty (the built-in defaults), as the first start saves them in the config file.
-    Public BackArrierePlan As String = ""
-    Public BackCadre As String = ""
-    Public BackMissing As String = ""
-    Public BackRapport As String = ""
+    Public BackArrierePlan As String
+    Public BackCadre As String
+    Public BackMissing As String
+    Public BackRapport As String
 
-    Public Legende As String = ""
-    Public Etiquette As String = ""
-    Public Titre As String = ""
+    Public Legende As String
+    Public Etiquette As String
+    Public Titre As String
 
-    Public DefautZone As String = ""
-    Public DefautPolygone As String = ""
-    Public DefautBord As String = ""
-    Public DefautPuce As String = ""
+    Public DefautZone As String
+    Public DefautPolygone As String
+    Public DefautBord As String
+    Public DefautPuce As String
 
-    Public SurvolBack As String = ""
-    Public SurvolPuce As String = ""
-    Public SurvolBord As String = ""
+    Public SurvolBack As String
+    Public SurvolPuce As String
+    Public SurvolBord As String
 
-    Public SelectionBack As String = ""
-    Public SelectionPuce As String = ""
-    Public SelectionBord As String = ""
-    Public Fiches As String = ""
+    Public SelectionBack As String
+    Public SelectionPuce As String
+    Public SelectionBord As String
+    Public Fiches As String
 
-    Public SchemaCouleurDefaut As String = ""
-    Public SchemaPuceDefaut As String = ""
-    Public SchemaBordureDefaut As String = ""
-    Public SchemaCouleurDefautFlux As String = ""
-    Public SchemaCouleurDefautReseaux As String = ""
+    Public SchemaCouleurDefaut As String
+    Public SchemaPuceDefaut As String
+    Public SchemaBordureDefaut As String
+    Public SchemaCouleurDefautFlux As String
+    Public SchemaCouleurDefautReseaux As String
 
     Public ModeExport As Boolean
     ''' <summary>
@@ -72,7 +71,7 @@ Public Class Carte
     'Cette variable et celles qui suivent sont reprises depuis le Theme lors de la creation de la Carte
     'Il est mis a jour lors des modification de ces variables via  MetaCarte_TraitementPropListChanged 
     'Ou quand ce n'est pas sauvé
-    ' A new install starts with the frame and map sizes of the options dialog (ConfigOPTIONS); at 0 a map had no size.
+    ' A new install starts with the frame and map sizes the options dialog (ConfigOPTIONS) proposes.
     Public CadreWidth As Integer = 1140
     Public CadreHeight As Integer = 860
     Public CarteTop As Integer
