@@ -32,28 +32,30 @@ Public Class Carte
     Public GoogleApiKey As String
     Public MapQuestApiKey As String
 
-    Public BackArrierePlan As String
-    Public BackCadre As String
-    Public BackMissing As String
-    Public BackRapport As String
+    ' A new install draws with the built-in presets of these names (Utilities' and Graph's catalogues); a name the
+    ' catalogue lacks gives an empty style, and Nothing failed.
+    Public BackArrierePlan As String = "Defaut"
+    Public BackCadre As String = "Defaut"
+    Public BackMissing As String = "Vierge"
+    Public BackRapport As String = "Defaut"
 
-    Public Legende As String
-    Public Etiquette As String
-    Public Titre As String
+    Public Legende As String = "Defaut"
+    Public Etiquette As String = ""
+    Public Titre As String = ""
 
-    Public DefautZone As String
-    Public DefautPolygone As String
-    Public DefautBord As String
-    Public DefautPuce As String
+    Public DefautZone As String = "DefautCarte"
+    Public DefautPolygone As String = "DefautPolygone"
+    Public DefautBord As String = "Defaut"
+    Public DefautPuce As String = "Defaut"
 
-    Public SurvolBack As String
-    Public SurvolPuce As String
-    Public SurvolBord As String
+    Public SurvolBack As String = "Survol"
+    Public SurvolPuce As String = "Survol"
+    Public SurvolBord As String = "Survol"
 
-    Public SelectionBack As String
-    Public SelectionPuce As String
-    Public SelectionBord As String
-    Public Fiches As String
+    Public SelectionBack As String = "Selection"
+    Public SelectionPuce As String = "Selection"
+    Public SelectionBord As String = "Selection"
+    Public Fiches As String = ""
 
     Public SchemaCouleurDefaut As String
     Public SchemaPuceDefaut As String
