@@ -69,9 +69,12 @@ Public Class TextBox
         End Set
     End Property
 
+    ''' <summary>
+    ''' A transparent colour (this control's own, or its parent's) stays on this control: T cannot take one.
+    ''' </summary>
     Protected Overrides Sub OnBackColorChanged(ByVal e As EventArgs)
         MyBase.OnBackColorChanged(e)
-        T.BackColor = BackColor
+        If BackColor.A = 255 Then T.BackColor = BackColor
     End Sub
     Protected Overrides Sub OnForeColorChanged(ByVal e As EventArgs)
         MyBase.OnForeColorChanged(e)

@@ -43,6 +43,15 @@ Public Class MyFlecheNord
     Public TypeText As TextEnum
 
     ''' <summary>
+    ''' The text and the two colours start at their defaults: GetXML, Clone and the drawing read them.
+    ''' </summary>
+    Public Sub New()
+        mTexte = New MyTexte
+        mCol1 = New MyBackground
+        mCol2 = New MyBackground
+    End Sub
+
+    ''' <summary>
     ''' The element names written here must match the paths read in SetXML. Enums are written by
     ''' name.
     ''' </summary>

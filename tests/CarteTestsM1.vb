@@ -1,0 +1,175 @@
+Imports System.Drawing
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Xunit
+
+''' <summary>
+''' The map jobs J4-J6 through CartesControl, hosted as 016's map window hosts it: a shown window, the shared data
+''' panel, data grid and line editor handed in by LoadControle, the menus filled by MyMenuManager. The data are
+''' tests/data (MIF/MID turned into MSH by the program's converter), copied into a new data folder; the culture is
+''' fr-FR. A warning or question box the job opens is answered (closed) and its text kept in Messages.
+''' </summary>
+<Collection("Config")>
+Public Class CarteTestsM1
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "carte-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Sources As String
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    ''' <summary>The answer to the next dialog of a given type (set by the test).</summary>
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        ' The session's TEMP library, as 012's InitialisationRepertoires makes it at the program's start.
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        ' The data in a library (SOURCES), as the map asks for its tables' folders.
+        Sources = Déclarations.CONFIG.GENERAL.mLibs("SOURCES")
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Sources, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+
+        ' As 016's Cartes window: the control on a shown window, then LoadControle with the parent's panels.
+        Fenetre.Controls.Add(CC)
+        Fenetre.Show()
+        Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        Dim PanelEditeur As New Selrazo.Windows.Forms.MyDockFormPanelNew
+        Dim ED As New Selrazo.Data.Formes.MyLigneEditeurCtrl
+        PanelEditeur.AddControl(ED)
+        CC.AddEditeurLigneControl(PanelEditeur, ED)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuValeur(New ToolStripMenuItem, CC)
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        Fenetre.Close()
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            If Environment.GetEnvironmentVariable("GARDE") Is Nothing Then Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ''' <summary>Answers the modal window on top: the test's answer for its type, else closes it and keeps its text.</summary>
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                R(F)
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    ''' <summary>A layer file of tests/data made by the program's MIF to MSH converter.</summary>
+    Private Function MSH(ByVal Nom As String) As String
+        Dim Fichier As String = Path.Combine(Sources, Nom & ".msh")
+        Dim Conv As New Selrazo.Carte.Formats.Externes.MyMIFtoMSH(Path.Combine(Sources, Nom & ".mif"), Fichier)
+        Return Fichier
+    End Function
+
+    <Fact>
+    Public Sub OuvreUnFondDeCarteMSH()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Assert.Empty(Messages)
+        Assert.NotNull(CC.mCarte)
+        Assert.Equal(9, CC.mCarte.Count)
+    End Sub
+
+    ''' <summary>A control of a dialog by its designer name.</summary>
+    Private Shared Function Ctrl(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub EnregistreLaCarteEnMICEtLaRouvre()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Fichier As String = Path.Combine(Sources, "zones.mic")
+        ' What ExportImage.Exporter runs for a .mic behind its licence gate (a new install here is not Complet).
+        CC.mCarte.SavePathSELRAZO(False)
+        CC.mCarte.SaveXML(Fichier)
+        Assert.True(File.Exists(Fichier))
+
+        ' Fichier > Ouvrir > Carte on an open map: "save the current one?" answered No.
+        Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.No
+        MyMenuManager.MenuOuvreCARTE(Fichier)
+        Assert.Empty(Messages)
+        Assert.Equal(9, CC.mCarte.Count)
+        Assert.Equal(Path.Combine(Sources, "zones.selrazo"), CC.mCarte.TableSELRAZO.Fichier)
+    End Sub
+
+    <Fact>
+    Public Sub ExporteLaCarteEnPNG()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        ' Fichier > Enregistrer > Image: PNG in SOURCES, 450 pixels high (the size a new install may export).
+        Reponses(GetType(Selrazo.Carte.Formes.Divers.ExportImage)) =
+            Sub(F)
+                Ctrl(Of ComboBox)(F, "FiltreItem").SelectedIndex = 4
+                Ctrl(Of Control)(F, "Y").Text = "450"
+                Ctrl(Of Control)(F, "Nom").Text = "carte"
+                Ctrl(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        MyMenuManager.MenuEnregistreImage()
+        Assert.Empty(Messages)
+        Using B As New Bitmap(Path.Combine(Sources, "carte.png"))
+            Assert.Equal(450, B.Height)
+            Assert.InRange(B.Width, 590, 600)
+        End Using
+    End Sub
+
+    ''' <summary>Pages printed onto bitmaps: Mono's preview controller needs an installed printer.</summary>
+    Private Class ApercuSansImprimante
+        Inherits Printing.PrintController
+        Public ReadOnly Pages As New List(Of Bitmap)
+        Public Overrides Function OnStartPage(ByVal document As Printing.PrintDocument, ByVal e As Printing.PrintPageEventArgs) As Graphics
+            Pages.Add(New Bitmap(e.PageBounds.Width, e.PageBounds.Height))
+            Return Graphics.FromImage(Pages(Pages.Count - 1))
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ApercuAvantImpression()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Apercu As New ApercuSansImprimante
+        Reponses(GetType(PrintPreviewDialog)) =
+            Sub(F)
+                Dim Doc = CType(F, PrintPreviewDialog).Document
+                Doc.PrintController = Apercu
+                Doc.Print()
+                F.Close()
+            End Sub
+        CC.ApercuImprimerCARTE()
+        Assert.Empty(Messages)
+        Assert.NotEmpty(Apercu.Pages)
+    End Sub
+
+End Class
