@@ -196,12 +196,10 @@ Partial Public Class DonneeControl
     ''' <remarks></remarks>
     Private Sub PathEtFile(ByVal Chemin As String)
 
-        ' Splits at the last backslash: "C:\Libs\Work\flux.selrazo" gives mLib "C:\Libs\Work" and
-        ' mFile "flux.selrazo". Chemin must contain a backslash.
-        Dim i As String
-        i = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(i + 1)
-        mLib = Chemin.Substring(0, i)
+        ' Splits into folder and file name: "C:\Libs\Work\flux.selrazo" gives mLib "C:\Libs\Work" and
+        ' mFile "flux.selrazo".
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mLib = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
     ''' <summary>
     ''' Ferme la table

@@ -668,6 +668,8 @@ Public Class MyListeCouches
             End If
             i += 1
         Next
+        ' The drawing order follows the rebuilt entries.
+        mLegend.TriDessin()
 
     End Sub
 

@@ -254,12 +254,8 @@ Public Class MyVoronoi
                 End If
 
                 For Y As Integer = 0 To mtp.Count - 1
+                    ' The zones keep the map's coordinates, as the layers hold and draw them.
                     Dim ptp As MyTriPointArray = mtp(Y)
-                    For K As Integer = 0 To ptp.Count - 1
-                        ptp(K) = CC.mCarte.GetPCTFromReelCoordonnees(ptp(K))
-                        ' Flips Y within the unit range. For example, 0.25 becomes 0.75.
-                        ptp(K) = New MyTriPoint(ptp(K).X, 1 - ptp(K).Y)
-                    Next
                     Dim mPoint As New MyPoint
                     mPoint.mOp = ptp
                     mPolygone.mPts.Add(mPoint)

@@ -1,0 +1,148 @@
+Imports System.Drawing
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Selrazo.Parseur.GeoProjections
+Imports Xunit
+
+''' <summary>
+''' The map jobs J7-J10 (layers, layout, geometry, coordinates) through CartesControl hosted as 016's map window hosts
+''' it, each started from its menu entry. The data are tests/data turned into MSH by the program's converter, in a new
+''' data folder, in the fr-FR culture. The job's dialogs are answered by the test (Reponses); any other modal window
+''' is closed and its text kept in Messages.
+''' </summary>
+<Collection("Config")>
+Public Class CarteTestsM2
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem2-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
+    Private ReadOnly MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "Temp"))
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAIS", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+
+        Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.AddRange({MenuCarte, MenuCouches, MenuZones, MenuCoordonnees})
+        Fenetre.Controls.Add(Barre)
+        Fenetre.Show()
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        ' The layer list, zoom and projection panels of the parent window, as 016's Mother holds them.
+        Dim Cote As New System.Windows.Forms.Panel With {.Dock = DockStyle.Right, .Width = 200}
+        Dim Calques As New Formes.Calques.CalqueControl With {.Dock = DockStyle.Fill}
+        Cote.Controls.Add(Calques)
+        Fenetre.Controls.Add(Cote)
+        CC.AddCalqueControl(Calques)
+        CC.AddProjectionZoomControl(New Formes.Transformations.Geo.ProjectionsControl, New Formes.Zoom.ZoomControl, New Selrazo.Windows.Forms.MySplitterHorizontal)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuCarte(MenuCarte, CC)
+        MyMenuManager.SetMenuCouches(MenuCouches, CC)
+        MyMenuManager.SetMenuZones(MenuZones, CC)
+        MyMenuManager.SetMenuCoordonnees(MenuCoordonnees, CC)
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        Fenetre.Close()
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                R(F)
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    ''' <summary>Clicks the entry of a menu that MyMenuManager filled (Index as the handler counts it).</summary>
+    Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal Index As Integer)
+        Menu.ShowDropDown()
+        Menu.DropDownItems(Index).PerformClick()
+    End Sub
+
+    Private Function MSH(ByVal Nom As String) As String
+        Dim Fichier As String = Path.Combine(Dossier, Nom & ".msh")
+        Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, Nom & ".mif"), Fichier)
+        Return Fichier
+    End Function
+
+    ''' <summary>The zones of tests/data as the map, the towns as a layer over it.</summary>
+    Private Sub OuvreZonesEtVilles()
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("villes")})
+        Assert.Equal(9, CC.mCarte.Count)
+    End Sub
+
+    <Fact>
+    Public Sub VoronoiDesVillesDonneUneZoneParVille()
+        OuvreZonesEtVilles()
+        Dim Villes = CType(CC.mCarte.Points.Item("VILLES"), Couches.MyCoucheFactory)
+        Villes.ActiverCouche()
+        Reponses(GetType(Formes.Transformations.MyVoronoi)) =
+            Sub(F)
+                Champ(Of CheckBox)(F, "IsExport").Checked = True
+                Champ(Of CheckBox)(F, "IsSuperpose").Checked = True
+                Champ(Of CheckBox)(F, "IsFermer").Checked = True
+                Champ(Of Label)(F, "FondExport").Text = "TEMP.VORONOI"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuZones, 5)
+
+        Assert.Empty(Messages)
+        Assert.Equal(5, CC.mCarte.Polygones.Item("VILLES_VORONOI").Count)
+        ' The file written, read back as a map: each town lies in the one zone that bears its code.
+        Dim Points As MyTriPointArray = CType(Villes, Couches.MyVilles).GetPoints
+        CC.OuvreMSH(Config.Fonctions.RenvoiFichier("TEMP.VORONOI", ".msh", False), "", False)
+        Assert.Equal(5, CC.mCarte.Count)
+        For k As Integer = 0 To 4
+            Dim Zones = Enumerable.Range(0, CC.mCarte.Count).Select(Function(i) CType(CC.mCarte.Item(i), Base.MyCarte)).
+                Where(Function(Z) Z.mPts(0).mOp.IsVisible(Points(k))).Select(Function(Z) Z.Identifiant)
+            Assert.Equal({"V" & (k + 1)}, Zones)
+        Next
+    End Sub
+End Class
