@@ -145,4 +145,35 @@ Public Class CarteTestsM2
             Assert.Equal({"V" & (k + 1)}, Zones)
         Next
     End Sub
+
+    ''' <summary>A square zone whose sides zigzag by 0.01 around straight lines, written as tests/data's MIF/MID.</summary>
+    Private Function ZoneDentelee() As String
+        Dim Pts As String = "2 45|2.5 45.01|3 44.99|3.5 45.01|4 45|4.01 45.5|3.99 46|4.01 46.5|4 47|3.5 47.01|3 46.99|2.5 47.01|2 47|1.99 46.5|2.01 46|1.99 45.5|2 45"
+        File.WriteAllText(Path.Combine(Dossier, "dentelee.mif"), "Version 300" & vbCrLf & "Delimiter "","" " & vbCrLf & "Columns 1" & vbCrLf & "  CODE Char(4)" & vbCrLf &
+                          "Data" & vbCrLf & vbCrLf & "Region  1" & vbCrLf & "  17" & vbCrLf & Pts.Replace("|", vbCrLf) & vbCrLf & "    Pen (1,2,0)" & vbCrLf)
+        File.WriteAllText(Path.Combine(Dossier, "dentelee.mid"), """Z1""" & vbCrLf)
+        Return MSH("dentelee")
+    End Function
+
+    <Fact>
+    Public Sub DouglasPeukerRameneLaZoneASesCoins()
+        MyMenuManager.MenuOuvreMSH(ZoneDentelee())
+        Dim Sortie As String = Path.Combine(Dossier, "simplifiee.msh")
+        Reponses(GetType(Formes.Transformations.MyDouglasPeuker)) =
+            Sub(F)
+                Champ(Of TextBox)(F, "Tolerance").Text = "0,1"
+                Champ(Of Label)(F, "Fond").Text = Sortie
+                Champ(Of CheckBox)(F, "IsOuvre").Checked = True
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuZones, 7)
+
+        Assert.Empty(Messages)
+        Assert.Equal(Sortie, CC.mCarte.FichierSourceMSH)
+        Dim Contour As MyTriPointArray = CType(CC.mCarte.Item(0), Base.MyCarte).mPts(0).mOp
+        ' 17 points down to the corners; the ring is reduced open from its first point, so the one before it stays
+        ' (as in ParseurTests' DouglasPeukerTests), and the file holds it clockwise.
+        Assert.Equal({"2 45", "1.99 45.5", "2 47", "4 47", "4 45", "2 45"}, Enumerable.Range(0, Contour.Count).Select(
+                     Function(i) Contour(i).X.ToString(CultureInfo.InvariantCulture) & " " & Contour(i).Y.ToString(CultureInfo.InvariantCulture)))
+    End Sub
 End Class

@@ -36,6 +36,17 @@ Public Class MyEchelle
     Public mCol1 As Selrazo.Utilities.Dessin.MyBackground
     Public mCol2 As Selrazo.Utilities.Dessin.MyBackground
 
+    ''' <summary>
+    ''' A map's scale bar starts hidden, with the divisions and thickness its dialog (DefEchelle) proposes.
+    ''' </summary>
+    Public Sub New()
+        mTexte = New Selrazo.Utilities.Dessin.MyTexte
+        mCol1 = New Selrazo.Utilities.Dessin.MyBackground
+        mCol2 = New Selrazo.Utilities.Dessin.MyBackground
+        nValues = 4
+        Epaisseur = 4
+    End Sub
+
     Public Property Back() As MyBackground
         Get
             Return mTexte.Background

@@ -43,6 +43,17 @@ Public Class MyFlecheNord
     Public TypeText As TextEnum
 
     ''' <summary>
+    ''' A map's north arrow starts hidden, with the height and diagonal factor its dialog (FlecheNord) proposes.
+    ''' </summary>
+    Public Sub New()
+        mTexte = New MyTexte
+        mCol1 = New MyBackground
+        mCol2 = New MyBackground
+        Hauteur = 10
+        FacteurDiago = 100
+    End Sub
+
+    ''' <summary>
     ''' The element names written here must match the paths read in SetXML. Enums are written by
     ''' name.
     ''' </summary>
