@@ -28,6 +28,7 @@ Public Class CarteTestsM2
     Private ReadOnly Messages As New List(Of String)
     Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Repondus As New HashSet(Of Form)
     ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
     Private ReadOnly MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
 
@@ -83,11 +84,13 @@ Public Class CarteTestsM2
 
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If Not F.Modal Then Continue For
+            If Not F.Modal OrElse Repondus.Contains(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             If Reponses.TryGetValue(F.GetType, R) Then
                 Reponses.Remove(F.GetType)
-                R(F)
+                Repondus.Add(F)
+                ' Answered from the window's own message loop, so that a dialog the answer opens gets its turn.
+                F.BeginInvoke(Sub() R(F))
             Else
                 Dim T = F.Controls.Find("Texte", True)
                 Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
@@ -175,5 +178,41 @@ Public Class CarteTestsM2
         ' (as in ParseurTests' DouglasPeukerTests), and the file holds it clockwise.
         Assert.Equal({"2 45", "1.99 45.5", "2 47", "4 47", "4 45", "2 45"}, Enumerable.Range(0, Contour.Count).Select(
                      Function(i) Contour(i).X.ToString(CultureInfo.InvariantCulture) & " " & Contour(i).Y.ToString(CultureInfo.InvariantCulture)))
+    End Sub
+
+    ''' <summary>
+    ''' The zones, in longitude/latitude (WGS84), turned into Lambert 93 from the Coordinates menu; the save dialog
+    ''' is declined, so the map is written beside its source under the projection's number.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangementDeProjectionVersLambert93()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Reponses(GetType(Formes.Transformations.ChoixProjection)) =
+            Sub(F)
+                If Champ(Of Label)(F, "ProjectionSource").Text = "Aucune" Then
+                    Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
+                    Champ(Of ComboBox)(F, "CoordDestination").Text = "LONGITUDES_LATITUDES"
+                    Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                End If
+                Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Lambert 93"
+                Champ(Of ComboBox)(F, "CoordDestination").Text = "PROJECTION_EST_NORD"
+                Champ(Of ComboBox)(F, "Unite").Text = "METRES"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) = Sub(F) F.DialogResult = DialogResult.Cancel
+        Dim Projection = CType(MenuCoordonnees.DropDownItems(0), ToolStripMenuItem)
+        MenuCoordonnees.ShowDropDown()
+        Clic(Projection, 0)
+
+        Assert.Empty(Messages)
+        Assert.Equal("Lambert 93", CC.mCarte.Projection.Nom)
+        Dim Fichier As String = Path.Combine(Dossier, "zones_1001.msh")
+        Assert.Equal(Fichier, CC.mCarte.FichierSourceMSH)
+        ' The corners (2 45) and (5 48), read back from the file: the Lambert 93 formulas give these metres.
+        CC.OuvreMSH(Fichier, "", False)
+        Dim Coins = Enumerable.Range(0, CC.mCarte.Count).SelectMany(Function(i) CType(CC.mCarte.Item(i), Base.MyCarte).mPts(0).mOp.Cast(Of MyTriPoint)).ToList
+        Assert.Contains(Coins, Function(P) Math.Abs(P.X - 621202.73) < 0.05 And Math.Abs(P.Y - 6433917.95) < 0.05)
+        Assert.Contains(Coins, Function(P) Math.Abs(P.X - 849143.23) < 0.05 And Math.Abs(P.Y - 6768512.58) < 0.05)
     End Sub
 End Class
