@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization
 
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Carte.Fonctions
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Parseur
 Imports Selrazo.Data
 Imports Selrazo.Config
@@ -510,7 +510,7 @@ fin:
   End Property
 
   'Propriete qui va/doit detenir les variables de la table
-  Public Property Variables() As MyVariables
+  Public Property Variables() As MyVariables Implements Interfaces.IJointurable.Variables, Interfaces.IDiscretisable.Variables
 
     Get
       ' Adds Vadd to the collection returned by the input when no variable of that name exists,
@@ -542,6 +542,19 @@ fin:
   End Property
 
 #End Region
+
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilAjouteVar
+        If Vadd IsNot Nothing Then n.Vadd = CType(Vadd.Clone, MyVariable)
+        n.Syntaxe = Syntaxe
+        n.IOFond = IOFond
+        n.IODonnees = IODonnees
+        Return CopieVers(n)
+    End Function
 
 End Class
 

@@ -81,7 +81,7 @@ Namespace Outils
             ' Only the extension after the last dot is replaced, e.g. "C:\data\france.msh" gives
             ' "C:\data\france.selrazo".
             FichSelrazoASauver = FichSelrazoASauver.Substring(0, FichSelrazoASauver.LastIndexOf(".")) + ".selrazo"
-            Dim AssistMMT As New Data.AssistMMT2(FichSelrazoASauver, GetIOFond().Variables, Data.AssistMMT2.ModeAttributs.Menu)
+            Dim AssistMMT As New Data.AssistMMT2(FichSelrazoASauver, GetIOFond().Variables, Data.AssistMMT2.ModeAttributs.AucuneTableSansSortie)
             ' Syntaxe and mVars change only on OK. Cancel keeps the previous choice.
             If AssistMMT.ShowDialog() = DialogResult.OK Then
                 Syntaxe = AssistMMT.GetSyntaxe()
@@ -95,7 +95,7 @@ Namespace Outils
 #Region "Propriétés héritées de l'interface IDiscretisable"
 
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 Return mVars
             End Get
@@ -319,7 +319,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 Try
@@ -337,13 +337,25 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 info.AddValue(mField.Name, mField.GetValue(Me))
             Next
         End Sub
 #End Region
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilAttributsCarte
+            n.Syntaxe = Syntaxe
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, Parseur.MyVariables)
+            n.IOFond = IOFond
+            Return CopieVers(n)
+        End Function
+
     End Class
 
 End Namespace

@@ -23,12 +23,12 @@ Namespace Outils
             Groupe = Declarations.GroupeOutil.Selectionnable
             FichierIcon = "Symboles.mis"
 
-            mBack.Interieur.Color1 = Color.Violet
+            mBack.Interieur.Col1 = Color.Violet
             mBack.Interieur.IsDegrade = True
-            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.diagonal3
-            mBack2.Interieur.Color1 = Color.Gold
+            mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.Radial
+            mBack2.Interieur.Col1 = Color.Gold
             mBack2.Interieur.IsDegrade = True
-            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.diagonal3
+            mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.Radial
         End Sub
         Private Function GetIOFond() As IDiscretisable
             Return Parent.Item(IOFond)
@@ -304,7 +304,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 Try
@@ -318,7 +318,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 info.AddValue(mField.Name, mField.GetValue(Me))

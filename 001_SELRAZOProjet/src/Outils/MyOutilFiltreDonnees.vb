@@ -2,7 +2,7 @@ Imports Selrazo.Utilitaires.Fichiers
 Imports Selrazo.Utilities
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Config
 Imports Selrazo.Config.Fonctions
 Imports Selrazo.Projet.Formes
@@ -117,12 +117,12 @@ Namespace Outils
 #Region "Genere le flux de commandes"
 
         ''' <summary>
-        ''' Returns the part after the last backslash, for example "C:\d\t.selrazo" gives "t.selrazo". With
-        ''' no backslash, or one only at index 0, the whole string is returned.
+        ''' Returns the part after the last directory separator, for example "/d/t.selrazo" gives
+        ''' "t.selrazo". With no separator, or one only at index 0, the whole string is returned.
         ''' </summary>
         Private Function GetFic(ByVal Fichier As String) As String
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
@@ -140,12 +140,12 @@ Namespace Outils
         ''' </summary>
         Private Function GetLibr(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
                 If IsLib(Fichier) Then
-                    Return CONFIG.GENERAL.Libs.Nom(S)
+                    Return Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Nom(S)
                 Else
                     Return "_TEMP" & NumLib.ToString
                 End If
@@ -160,12 +160,12 @@ Namespace Outils
         ''' </summary>
         Private Function IsLib(ByVal Fichier As String) As Boolean
             Dim STemp As String = Fichier
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim S As String
             If I > 0 Then
                 S = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(S) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(S) Then
                     Return False
                 Else
                     Return True
@@ -177,11 +177,11 @@ Namespace Outils
         ''' <summary>
         ''' Builds a Proc LIB block naming the folder of the linked source's FichierSELRAZO as _TEMP and
         ''' NumLib. It returns "" when that folder is already a registered library or the path has
-        ''' no backslash past index 0.
+        ''' no directory separator past index 0.
         ''' </summary>
         Private Function GetStrLibIn(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = GetIODonnees.FichierSELRAZO
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
             Dim Res As String = ""
@@ -192,7 +192,7 @@ Namespace Outils
             If I > 0 Then
                 Chemin = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(Chemin) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(Chemin) Then
                     NomLib = "_TEMP" & NumLib.ToString
                     Res = "Proc LIB ;" & vbCrLf
                     Res &= "  Chem " & Chemin & " ;" & vbCrLf
@@ -210,7 +210,7 @@ Namespace Outils
         ''' </summary>
         Private Function GetStrLibOut(ByVal Fichier As String, ByVal NumLib As Integer) As String
             Dim STemp As String = GetIODonnees.FichierSELRAZO
-            Dim I As Integer = STemp.LastIndexOf("\")
+            Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
             Dim Res As String = ""
@@ -221,7 +221,7 @@ Namespace Outils
             If I > 0 Then
                 Chemin = STemp.Substring(0, I)
                 STemp = STemp.Substring(I + 1)
-                If Not CONFIG.GENERAL.Libs.PathExist(Chemin) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.PathExist(Chemin) Then
                     Init = "Proc LIB ;" & vbCrLf
                     Init &= "  Nom _TEMP" & NumLib.ToString & " ;" & vbCrLf
                     Init &= "  Efface ;" & vbCrLf

@@ -12,6 +12,50 @@ Partial Public Class MyOutilImage
     Inherits MyOutilFactory
     Implements Interfaces.ICarteItem
 
+    ''' <summary>
+    ''' A new image tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Image
+        Label = "Image"
+        FichierIcon = "Image.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+    End Sub
+
+    ''' <summary>
+    ''' The image dialog: the file (kept as library and name when its folder is a library), its
+    ''' frame on the map, its opacity and transparent colour; kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.Images
+        If mFicOut <> "" Then F.Path.Text = If(mLibOut <> "", Config.Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, "", False), mFicOut)
+        F.LGR.Value = PosCarte.X
+        F.TGR.Value = PosCarte.Y
+        F.WGR.Value = Size.Width
+        F.HGR.Value = Size.Height
+        F.Opac.Value = OpaciteImage
+        F.IsTransparent.Checked = IsTransparent
+        F.PTrans.BackColor = ColorTransparent
+        If F.ShowDialog = DialogResult.OK AndAlso F.Path.Text <> "" Then
+            Dim Dossier As String = IO.Path.GetDirectoryName(F.Path.Text)
+            If Déclarations.CONFIG.GENERAL.mLibs.PathExist(Dossier) Then
+                mLibOut = Déclarations.CONFIG.GENERAL.mLibs.Nom(Dossier)
+                mFicOut = IO.Path.GetFileName(F.Path.Text)
+            Else
+                mLibOut = ""
+                mFicOut = F.Path.Text
+            End If
+            PosCarte = New Point(CInt(F.LGR.Value), CInt(F.TGR.Value))
+            Size = New Size(CInt(F.WGR.Value), CInt(F.HGR.Value))
+            OpaciteImage = CInt(F.Opac.Value)
+            IsTransparent = F.IsTransparent.Checked
+            ColorTransparent = F.PTrans.BackColor
+            Label = IO.Path.GetFileName(F.Path.Text)
+        End If
+        F.Close()
+    End Sub
+
+
     Private IOFond As String = ""
     Private IOPosition As String = ""
     Private mLibOut As String = ""
@@ -239,7 +283,7 @@ Partial Public Class MyOutilImage
         ' routine de dé-sérialisation
 
         MyBase.New(info, context)
-        Dim Ret As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             Try
                 champ.SetValue(Me, info.GetValue(champ.Name, champ.FieldType))
@@ -257,7 +301,7 @@ Partial Public Class MyOutilImage
         ' routine de sérialisation
         MyBase.GetObjectData(info, context)
 
-        Dim Ret As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             info.AddValue(champ.Name, champ.GetValue(Me))
         Next

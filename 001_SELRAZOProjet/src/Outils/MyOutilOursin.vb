@@ -16,7 +16,7 @@ Namespace Outils
 <Serializable()> _
 Public Class MyOutilOursin
     Inherits MyOutilFactory
-    Implements IJointurable, IDiscretisable
+    Implements IJointurable, Interfaces.IDiscretisable
 
 #Region "Interface"
     Private IODonnees As String = ""
@@ -31,7 +31,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Private Function GetIOFond() As IDiscretisable
+    Private Function GetIOFond() As Interfaces.IDiscretisable
         Return Parent.Item(IOFond)
     End Function
 
@@ -39,11 +39,11 @@ Public Class MyOutilOursin
         Return Parent.Item(IODonnees)
     End Function
 
-    Private Function GetIOOri() As IDiscretisable
+    Private Function GetIOOri() As Interfaces.IDiscretisable
         Return Parent.Item(IOOri)
     End Function
 
-    Private Function GetIODest() As IDiscretisable
+    Private Function GetIODest() As Interfaces.IDiscretisable
         Return Parent.Item(IODest)
     End Function
 
@@ -65,8 +65,8 @@ Public Class MyOutilOursin
             Dim Fi As New IO.FileInfo(GetIODonnees.FichierSELRAZO)
             Dim IsTEMP1 As Boolean = False
             Dim Libr As String
-            If CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
-                Libr = CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
+            If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Fi.Directory.FullName) Then
+                Libr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Fi.Directory.FullName)
             Else
                 IsTEMP1 = True
                 Libr = "_TEMP1"
@@ -81,17 +81,17 @@ Public Class MyOutilOursin
             AddCode(Txt, "  NoRedraw ;")
             AddCode(Txt, "  Table " & Libr & "." & Fi.Name & " ;")
 
-            ' With type _None no "= layer" suffix is written, because there is no layer name to
+            ' With type Aucun no "= layer" suffix is written, because there is no layer name to
             ' bind the identifier to.
             Select Case GetIOOri.TP
-                Case TypeDeParent._None
+                Case TypeDeParent.Aucun
                     AddCode(Txt, "  IDOrigine Var = " & mIDOri & " " & GetIOOri.TP.ToString & " ;")
                 Case Else
                     AddCode(Txt, "  IDOrigine Var = " & mIDOri & " " & GetIOOri.TP.ToString & " = " & GetIOOri.NomCouche & " ;")
             End Select
 
             Select Case GetIODest.TP
-                Case TypeDeParent._None
+                Case TypeDeParent.Aucun
                     AddCode(Txt, "  IDDestination Var = " & mIDDest & " " & GetIODest.TP.ToString & " ;")
                 Case Else
                     AddCode(Txt, "  IDDestination Var = " & mIDDest & " " & GetIODest.TP.ToString & " = " & GetIODest.NomCouche & " ;")
@@ -99,7 +99,7 @@ Public Class MyOutilOursin
 
             ' The colour snaps to the nearest named colour, so a custom RGB value is written as a
             ' colour name and not as its exact value.
-            AddCode(Txt, "  Parametres Color = " & MyColor.GetNearestNamedColor(mColor).Name & " Width = " & mWidth.ToString & " ;")
+            AddCode(Txt, "  Parametres Color = " & Utilities.Dessin.MyColor.GetNearestNamedColor(mColor).Name & " Width = " & mWidth.ToString & " ;")
             ' IDFlux is optional. An empty mID leaves the line out, and IsValide only checks that
             ' mID exists when it is set.
             If mID <> "" Then
@@ -326,7 +326,7 @@ Public Class MyOutilOursin
     ''' Code is returned only once while IsCodeAlreadySent stays set. Later calls return "" so a
     ''' shared input is not emitted twice in one script.
     ''' </summary>
-    Public Overrides Function GetSyntaxe() As String Implements IJointurable.GetSyntaxe, IDiscretisable.GetSyntaxe
+    Public Overrides Function GetSyntaxe() As String Implements IJointurable.GetSyntaxe, Interfaces.IDiscretisable.GetSyntaxe
         If IsValide() AndAlso Not IsCodeAlreadySent Then
             IsCodeAlreadySent = True
             Return GenereSyntaxe()
@@ -342,7 +342,7 @@ Public Class MyOutilOursin
     ''' This returns an empty MyVariables instead of Nothing when the tool is invalid. The setter
     ''' ignores its value.
     ''' </summary>
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IJointurable.Variables, Interfaces.IDiscretisable.Variables
         Get
             Dim V As New Parseur.MyVariables
             If IsValide() Then
@@ -359,7 +359,7 @@ Public Class MyOutilOursin
 
 #Region "Méthodes Or"
 
-#Region "Interface IDiscretisable"
+#Region "Interface Interfaces.IDiscretisable"
     ' Surcharge des propriétés qui vont chercher dans le parent 
     Public Overrides Property DicoFond() As MyDicoFonds
         Get
@@ -375,7 +375,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property FichierMSH() As String Implements IDiscretisable.FichierMSH
+    Public Property FichierMSH() As String Implements Interfaces.IDiscretisable.FichierMSH
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.FichierMSH
@@ -388,7 +388,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property Identifiant() As String Implements IDiscretisable.Identifiant
+    Public Property Identifiant() As String Implements Interfaces.IDiscretisable.Identifiant
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.Identifiant
@@ -401,7 +401,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property NomCouche() As String Implements IDiscretisable.NomCouche
+    Public Property NomCouche() As String Implements Interfaces.IDiscretisable.NomCouche
         Get
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.NomCouche
@@ -414,7 +414,7 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property TableauCarteItems() As System.Collections.ArrayList Implements IDiscretisable.TableauCarteItems
+    Public Property TableauCarteItems() As System.Collections.ArrayList Implements Interfaces.IDiscretisable.TableauCarteItems
         Get
             ' With no background linked, the getter returns Nothing and the setter drops the
             ' value.
@@ -430,13 +430,13 @@ Public Class MyOutilOursin
         End Set
     End Property
 
-    Public Property TP() As TypeDeParent Implements IDiscretisable.TP
+    Public Property TP() As TypeDeParent Implements Interfaces.IDiscretisable.TP
         Get
-            ' With no background linked, the getter reports ___none.
+            ' With no background linked, the getter reports Aucun.
             If Parent.CleExiste(IOFond) Then
                 Return GetIOFond.TP
             End If
-            Return TypeDeParent.___none
+            Return TypeDeParent.Aucun
         End Get
         Set(ByVal value As TypeDeParent)
 
@@ -468,7 +468,7 @@ Public Class MyOutilOursin
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -486,7 +486,7 @@ Public Class MyOutilOursin
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -503,12 +503,63 @@ Public Class MyOutilOursin
         Groupe = GroupeOutil.Discretisable
     End Sub
 
+    ''' <summary>
+    ''' Needs the linked table and background: the dialog picks the origin and destination
+    ''' identifiers in the table, the origin and destination layers among the backgrounds, and the
+    ''' colour and width of the lines; they are kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        If Parent.CleExiste(IODonnees) AndAlso Parent.CleExiste(IOFond) AndAlso GetIODonnees.Variables IsNot Nothing Then
+            Dim F As New Formes.Oursins(Parent, DicoFond, GetIODonnees.Variables)
+            F.mFleche.Interieur.Col1 = mColor
+            F.mFleche.Width = mWidth
+            If F.ShowDialog = DialogResult.OK Then
+                mIDOri = F.IDOri.Text
+                mIDDest = F.IDDest.Text
+                IOOri = DicoFond.GetIOFond(F.ParentORI.Text, F.GRORI.Text).Cle
+                IODest = DicoFond.GetIOFond(F.ParentDEST.Text, F.GRDest.Text).Cle
+                mColor = F.mFleche.Interieur.Col1
+                mWidth = CInt(F.mFleche.Width)
+            End If
+            F.Close()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilOursin
+        n.IODonnees = IODonnees
+        n.IOFond = IOFond
+        n.mID = mID
+        n.mIDDest = mIDDest
+        n.mIDOri = mIDOri
+        n.mColor = mColor
+        n.mWidth = mWidth
+        n.IOOri = IOOri
+        n.IODest = IODest
+        Return CopieVers(n)
+    End Function
+
 End Class
 
 <Serializable()> _
 Public Class MyOutilPosition
     Inherits MyOutilFactory
     Implements IPositionnable
+
+    ''' <summary>
+    ''' A new position tool of the Positionnable group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Positions
+        Label = "Position"
+        FichierIcon = "Position.mis"
+        Groupe = Declarations.GroupeOutil.Positionnable
+    End Sub
+
 
     Private mPositionObjet As Point
 
@@ -584,7 +635,7 @@ Public Class MyOutilPosition
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -598,7 +649,7 @@ Public Class MyOutilPosition
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -644,6 +695,18 @@ Public Class MyOutilTexte
     Inherits MyOutilFactory
     Implements ICarteItem
 
+    ''' <summary>
+    ''' A new texte tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Texte
+        Label = "Texte"
+        FichierIcon = "Texte.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+        mT = New MyTexte("Texte")
+    End Sub
+
+
 #Region "Fonctions Write"
     Public IOPosition As String
 
@@ -674,8 +737,8 @@ Public Class MyOutilTexte
                 If IO.File.Exists(FichierTitre) Then
                     Dim Fil As New IO.FileInfo(FichierTitre)
                     Me.Label = Get_Librairie_Dot_Nom_FromFile(Fil.Directory.FullName)
-                    If CONFIG.GENERAL.mLibs.PathExist(Fil.Directory.FullName) Then
-                        mLibr = CONFIG.GENERAL.mLibs.Nom(Fil.Directory.FullName)
+                    If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Fil.Directory.FullName) Then
+                        mLibr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Fil.Directory.FullName)
                         mFic = Fil.Name
                     Else
                         mLibr = ""
@@ -812,7 +875,7 @@ Public Class MyOutilTexte
         MyBase.New(info, context)
         'Appel des App spécifique  
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             Try
                 F.SetValue(Me, info.GetValue(F.Name, F.FieldType))
@@ -826,7 +889,7 @@ Public Class MyOutilTexte
         MyBase.GetObjectData(info, context)
         'Sauvegarde spécifique Storage de la sauvegarde
         Dim t As Type = Me.GetType()
-        Dim FIL As ArrayList = Selrazo.Carte.Serialisation.MySerialiseur.GetMembres(t)
+        Dim FIL As ArrayList = Selrazo.Config.Serialisation.MySerialiseur.GetMembres(t)
         For Each F As System.Reflection.FieldInfo In FIL
             info.AddValue(F.Name, F.GetValue(Me))
         Next
@@ -902,10 +965,10 @@ Public Class MyOutilTexte
     End Function
 
     ''' <summary>
-    ''' Only IDiscretisable targets are accepted. Any other target returns the default False.
+    ''' Only Interfaces.IDiscretisable targets are accepted. Any other target returns the default False.
     ''' </summary>
     Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
-        If TypeOf (IO) Is IDiscretisable Then
+        If TypeOf (IO) Is Interfaces.IDiscretisable Then
             Return True
         End If
     End Function

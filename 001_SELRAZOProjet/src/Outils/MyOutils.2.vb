@@ -6,7 +6,7 @@ Imports Selrazo.Projet.Divers
 Imports Selrazo.Projet.Outils
 Imports Selrazo.Carte.Base
 Imports Selrazo.Windows.Forms
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Config.Déclarations
 
 Namespace Outils
@@ -18,7 +18,7 @@ Namespace Outils
     Public mParametres As MyParametres
 
     <NonSerialized()> _
-    <NonSerialisable()> _
+    <Config.Serialisation.NonSerialisable()> _
     Friend Appliform As System.Windows.Forms.Form
 
     Public mTailleIcon As Integer
@@ -26,6 +26,20 @@ Namespace Outils
     Public mGrille As MyGrille
     Public mZoom As Single
     Public mBounds As RectangleF
+
+    ''' <summary>
+    ''' An empty project: no link, no parameter, the default grid, 32 pixel icons, the default font,
+    ''' zoom 100 %.
+    ''' </summary>
+    Public Sub New()
+        mLiens = New MyLiens
+        mParametres = New MyParametres
+        mGrille = New MyGrille
+        mTailleIcon = 32
+        mF = Control.DefaultFont
+        mZoom = 100
+        mBounds = GetBounds()
+    End Sub
 
     Default Public Property Item(ByVal Cle As String) As IOutil
         Get
@@ -329,7 +343,7 @@ Namespace Outils
     '------------------------------------------------------------------------------------------
     Public Function GetBitmap() As Bitmap
         Dim B As New Bitmap(mBounds.Width, mBounds.Height, Imaging.PixelFormat.Format24bppRgb)
-        B.SetResolution(CONFIG.CARTE.ImageResolution, CONFIG.CARTE.ImageResolution)
+        B.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim g As Graphics
         g = Graphics.FromImage(B)
         g.Clear(Color.White)
@@ -491,8 +505,13 @@ Namespace Outils
         OC.mZoom = mZoom
         OC.mBounds = mBounds
 
+        ' Each copy belongs to the new collection, as MyOutils.Add makes it, so the tools it reaches
+        ' through Parent are the copies.
         For Each d As DictionaryEntry In Me.Dictionary
-            OC.Dictionary.Add(d.Key, CType(d.Value, IOutil).Clone)
+            Dim O As IOutil = CType(CType(d.Value, IOutil).Clone, IOutil)
+            O.Parent = OC
+            O.DicoFond.Parent = OC
+            OC.Dictionary.Add(d.Key, O)
         Next
         Return OC
 
