@@ -29,7 +29,9 @@ Public Class CarteTestsM3
         Déclarations.CONFIG.GENERAL.mLibs.Clear()
         MyCONFIG.Load()
         MyCONFIG.LoadProcedures()
-        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "Temp"))
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        ' The data folder is a library, as the program asks before it uses a table of another folder.
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
         For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
             File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
         Next
@@ -54,6 +56,26 @@ Public Class CarteTestsM3
         Select Case Nom
             Case "MIFTOMSH"
                 Dim C As New Procedures.ClasseProcMIFTOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "SHPTOMSH"
+                Dim C As New Procedures.ClasseProcSHPTOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "MSHTOSHP"
+                Dim C As New Procedures.ClasseProcMSHTOSHP
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "E00TOMSH"
+                Dim C As New Procedures.ClasseProcE00TOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "AITOMSH"
+                Dim C As New Procedures.ClasseProcAITOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "FUSIONMSH"
+                Dim C As New Procedures.ClasseProcFUSIONMSH
                 AddHandler C.Infolog, AddressOf Journal.Add
                 C.SetProcOptions(P)
         End Select
@@ -92,6 +114,150 @@ Public Class CarteTestsM3
         Assert.Equal(Selrazo.Carte.Fonctions.TypeDeParent.Reseau, Rs.TypeParent)
         Assert.Equal(7, Rs.Count)
         Assert.Equal(7, Rs.TableSELRAZO.N)
+    End Sub
+
+    ''' <summary>A big-endian Int32, as the shapefile's file code, lengths and offsets are written.</summary>
+    Private Shared Sub GrosBout(ByVal W As BinaryWriter, ByVal V As Integer)
+        Dim B() As Byte = BitConverter.GetBytes(V)
+        Array.Reverse(B)
+        W.Write(B)
+    End Sub
+
+    ''' <summary>The 100-byte header of a .shp or .shx of polygons: code, length in 16-bit words, version, type, box.</summary>
+    Private Shared Sub EnTeteShp(ByVal W As BinaryWriter, ByVal Octets As Integer, ByVal Boite() As Double)
+        GrosBout(W, 9994)
+        W.Write(New Byte(19) {})
+        GrosBout(W, Octets \ 2)
+        W.Write(1000)
+        W.Write(5)
+        For Each D As Double In Boite
+            W.Write(D)
+        Next
+        W.Write(New Byte(31) {})
+    End Sub
+
+    ''' <summary>
+    ''' Writes Nom.shp, .shx and .dbf: one square polygon (one ring of five points) of side 1 per code, side by side
+    ''' from (0, 0), and a dBase table with the text column CODE.
+    ''' </summary>
+    Private Sub EcritShapefile(ByVal Nom As String, ByVal ParamArray Codes() As String)
+        Const Contenu As Integer = 44 + 4 + 5 * 16
+        Dim Boite() As Double = {0, 0, Codes.Length, 1}
+        Using Shp As New BinaryWriter(File.Create(Fichier(Nom & ".shp"))), Shx As New BinaryWriter(File.Create(Fichier(Nom & ".shx")))
+            EnTeteShp(Shp, 100 + Codes.Length * (8 + Contenu), Boite)
+            EnTeteShp(Shx, 100 + Codes.Length * 8, Boite)
+            For i As Integer = 0 To Codes.Length - 1
+                GrosBout(Shx, (100 + i * (8 + Contenu)) \ 2)
+                GrosBout(Shx, Contenu \ 2)
+                GrosBout(Shp, i + 1)
+                GrosBout(Shp, Contenu \ 2)
+                Shp.Write(5)
+                For Each D As Double In {i, 0, i + 1, 1}
+                    Shp.Write(D)
+                Next
+                Shp.Write(1)
+                Shp.Write(5)
+                Shp.Write(0)
+                For Each Pt() As Double In {New Double() {i, 0}, New Double() {i, 1}, New Double() {i + 1, 1}, New Double() {i + 1, 0}, New Double() {i, 0}}
+                    Shp.Write(Pt(0))
+                    Shp.Write(Pt(1))
+                Next
+            Next
+        End Using
+        Using Dbf As New BinaryWriter(File.Create(Fichier(Nom & ".dbf")))
+            Dbf.Write(New Byte() {3, 124, 1, 1})
+            Dbf.Write(Codes.Length)
+            Dbf.Write(CShort(32 + 32 + 1))
+            Dbf.Write(CShort(1 + 4))
+            Dbf.Write(New Byte(19) {})
+            Dbf.Write(Text.Encoding.ASCII.GetBytes("CODE".PadRight(11, ChrW(0))))
+            Dbf.Write(CByte(AscW("C"c)))
+            Dbf.Write(New Byte(3) {})
+            Dbf.Write(New Byte() {4, 0})
+            Dbf.Write(New Byte(13) {})
+            Dbf.Write(CByte(&HD))
+            For Each C As String In Codes
+                Dbf.Write(Text.Encoding.ASCII.GetBytes(" " & C.PadRight(4)))
+            Next
+            Dbf.Write(CByte(&H1A))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShpEnMsh()
+        EcritShapefile("carres", "S1", "S2")
+        Proc("SHPTOMSH", "FICHIERSHP " & Fichier("carres.shp"), "FICHIERMSH " & Fichier("carres.msh"))
+        Dim Cs As Base.MyCartes = Lit(Fichier("carres.msh"))
+        Assert.Equal(2, Cs.Count)
+        Assert.Equal("S2", Cs.TableSELRAZO.RecupLigneTexte(2)(0))
+        Dim Carre As Base.MyCarte = CType(Cs.Item(1), Base.MyCarte)
+        Carre.OpenPTS()
+        Assert.Equal(5, Carre.mPts(0).mOp.Length)
+        Assert.Equal(2.0, Carre.mPts.GetBounds.Right, 6)
+    End Sub
+
+    <Fact>
+    Public Sub MshEnShp()
+        Proc("MIFTOMSH", "FICHIERMIF " & Fichier("zones.mif"), "FICHIERMSH " & Fichier("zones.msh"))
+        Proc("MSHTOSHP", "FICHIERMSH " & Fichier("zones.msh"), "FICHIERSHP " & Fichier("zones.shp"))
+        Dim Shp() As Byte = File.ReadAllBytes(Fichier("zones.shp"))
+        Assert.Equal(New Byte() {0, 0, &H27, &HA}, Shp.Take(4))
+        Assert.Equal(5, BitConverter.ToInt32(Shp, 32))
+        Assert.Equal(9, (New FileInfo(Fichier("zones.shx")).Length - 100) \ 8)
+        ' The dBase table holds the nine rows of the zones' attribute table.
+        Dim Dbf() As Byte = File.ReadAllBytes(Fichier("zones.dbf"))
+        Assert.Equal(9, BitConverter.ToInt32(Dbf, 4))
+        Assert.Contains(" Z5  Centre", Text.Encoding.ASCII.GetString(Dbf))
+    End Sub
+
+    <Fact>
+    Public Sub E00EnMsh()
+        ' An ARC section in single precision: two arcs of three and two points.
+        File.WriteAllLines(Fichier("arcs.e00"), {
+            "EXP  0 /ESSAI/ARCS.E00",
+            "ARC  2",
+            "         1         1         0         0         1         2         3",
+            " 2.0000000E+00 4.7000000E+01 3.0000000E+00 4.7000000E+01",
+            " 4.0000000E+00 4.7000000E+01",
+            "         2         2         0         0         2         3         2",
+            " 4.0000000E+00 4.7000000E+01 4.0000000E+00 4.6000000E+01",
+            "        -1         0         0         0         0         0         0",
+            "EOS"})
+        Proc("E00TOMSH", "FICHIERE00 " & Fichier("arcs.e00"), "FICHIERMSH " & Fichier("arcs.msh"))
+        Dim Rs As Couches.MyCoucheFactory = Lit(Fichier("arcs.msh")).mListeCouches("arcs")
+        Assert.Equal(Selrazo.Carte.Fonctions.TypeDeParent.Reseau, Rs.TypeParent)
+        Assert.Equal(2, Rs.Count)
+        Assert.Equal(2, Rs.TableSELRAZO.N)
+    End Sub
+
+    <Fact>
+    Public Sub AIEnMsh()
+        ' One Illustrator layer "Zones" holding two filled squares named A1 and A2.
+        File.WriteAllLines(Fichier("plan.ai"), {
+            "%!PS-Adobe-3.0", "%%Creator: Adobe Illustrator(R) 8.0", "%%EndComments",
+            "%AI5_BeginLayer", "1 1 1 1 0 0 0 79 128 255 0 50 Lb", "(Zones) Ln",
+            "%AI3_Note:A1", "0 0 m", "10 0 l", "10 10 l", "0 10 l", "f",
+            "%AI3_Note:A2", "10 0 m", "20 0 l", "20 10 l", "10 10 l", "f",
+            "LB", "%AI5_EndLayer--", "%%EOF"})
+        Directory.CreateDirectory(Fichier("ai"))
+        Proc("AITOMSH", "FICHIERAI " & Fichier("plan.ai"), "REPDEST " & Fichier("ai"))
+        Dim Cs As Base.MyCartes = Lit(Path.Combine(Fichier("ai"), "Zones.msh"))
+        Assert.Equal(2, Cs.Count)
+        Assert.Equal("A2", Cs.TableSELRAZO.RecupLigneTexte(2)(0))
+    End Sub
+
+    <Fact>
+    Public Sub FusionDeFondsMsh()
+        Directory.CreateDirectory(Fichier("fonds"))
+        Déclarations.CONFIG.GENERAL.mLibs.Add("FONDS", Fichier("fonds"))
+        For Each N As String In {"nord", "sud"}
+            Proc("MIFTOMSH", "FICHIERMIF " & Fichier("zones.mif"), "FICHIERMSH " & Path.Combine(Fichier("fonds"), N & ".msh"))
+        Next
+        Proc("FUSIONMSH", "FICHIERS LIBRAIRIE=FONDS PATTERN=*.msh", "SORTIE FICHIER=" & Fichier("fusion.msh"))
+        ' The zones of both files, the second file's identifiers made free again.
+        Dim Cs As Base.MyCartes = Lit(Fichier("fusion.msh"))
+        Assert.Equal(18, Cs.Count)
+        Assert.Equal(18, Enumerable.Range(0, 18).Select(Function(i) Cs.Item(i).Identifiant).Distinct.Count)
     End Sub
 
     <Fact>

@@ -55,7 +55,7 @@ Public Class MyFichier
     ''' </summary>
     Public Shared Function IsValidePathMSHorSELRAZO(ByVal Path As String) As Boolean
         If Path = "" Then Return False
-        If Path.IndexOf("\") <= 0 Then Return False
+        If Path.LastIndexOf(IO.Path.DirectorySeparatorChar) <= 0 Then Return False
         Dim NameWithOutExt As String = System.IO.Path.GetFileNameWithoutExtension(Path)
         If NameWithOutExt = "" Then Return False
         Return IsValidNomFichier(NameWithOutExt)
@@ -155,6 +155,7 @@ Public Class MyFichier
 
         ' The origin comes from the first file's bounds only, and every file is loaded against it.
         Projection.OrigineBounds = msh0.Bounds
+        Projection.Bounds = msh0.Bounds
 
         ' Starts at 0, so the first file is loaded into the projection as well as read for its
         ' info. Missing files are skipped silently, but a load error stops the whole merge.

@@ -29,7 +29,7 @@ Public Class MyGraphLegend : Implements ICloneable
     Public mBMPGraph As Bitmap
     Public SizeGraph As Size
     Public CenterGraph As PointF
-    Public mGraphParams As Couches.Rapports.MyRapportBoxPlot.MyParamGraph
+    Public mGraphParams As New Couches.Rapports.MyRapportBoxPlot.MyParamGraph
     Public IsMasquer As Boolean
     Public mFile As String
     Public mCadre As String

@@ -70,7 +70,7 @@ Partial Public Class MyMSHtoSHP
 
             Tbl.Fichier = String.Concat(RacineMSH, ".selrazo")
 
-            Dim tempdbf As String = String.Concat(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "\tempdbf.dbf")
+            Dim tempdbf As String = IO.Path.Combine(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs("TEMP"), "tempdbf.dbf")
 
             'MODIF 2008 06 06
             D.CreateDBF(tempdbf, Tbl)
@@ -110,7 +110,7 @@ Partial Public Class MyMSHtoSHP
         ' Ouvre uses to build the .msh path, are set only here.
         If FI.Attributes <> FileAttributes.ReadOnly Then 'Permet de ne pas faire de traitement sur un objet SVN
             Me.mName = FI.Name.Substring(0, FI.Name.LastIndexOf("."))
-            Me.mRep = FI.DirectoryName + "\"
+            Me.mRep = FI.DirectoryName & IO.Path.DirectorySeparatorChar
 
             If File.Exists(Me.mRep & Me.mName & ".selrazo") = True Then
                 SetDBF()
