@@ -32,35 +32,36 @@ Public Class Carte
     Public GoogleApiKey As String
     Public MapQuestApiKey As String
 
-    ' The style names start empty (the built-in defaults), as the first start saves them in the config file.
-    Public BackArrierePlan As String = ""
-    Public BackCadre As String = ""
-    Public BackMissing As String = ""
-    Public BackRapport As String = ""
+    ' A new install draws with the built-in presets of these names (Utilities' and Graph's catalogues); a name the
+    ' catalogue lacks gives an empty style, and Nothing failed.
+    Public BackArrierePlan As String = "Defaut"
+    Public BackCadre As String = "Defaut"
+    Public BackMissing As String = "Vierge"
+    Public BackRapport As String = "Defaut"
 
-    Public Legende As String = ""
+    Public Legende As String = "Defaut"
     Public Etiquette As String = ""
     Public Titre As String = ""
 
-    Public DefautZone As String = ""
-    Public DefautPolygone As String = ""
-    Public DefautBord As String = ""
-    Public DefautPuce As String = ""
+    Public DefautZone As String = "DefautCarte"
+    Public DefautPolygone As String = "DefautPolygone"
+    Public DefautBord As String = "Defaut"
+    Public DefautPuce As String = "Defaut"
 
-    Public SurvolBack As String = ""
-    Public SurvolPuce As String = ""
-    Public SurvolBord As String = ""
+    Public SurvolBack As String = "Survol"
+    Public SurvolPuce As String = "Survol"
+    Public SurvolBord As String = "Survol"
 
-    Public SelectionBack As String = ""
-    Public SelectionPuce As String = ""
-    Public SelectionBord As String = ""
+    Public SelectionBack As String = "Selection"
+    Public SelectionPuce As String = "Selection"
+    Public SelectionBord As String = "Selection"
     Public Fiches As String = ""
 
-    Public SchemaCouleurDefaut As String = ""
-    Public SchemaPuceDefaut As String = ""
-    Public SchemaBordureDefaut As String = ""
-    Public SchemaCouleurDefautFlux As String = ""
-    Public SchemaCouleurDefautReseaux As String = ""
+    Public SchemaCouleurDefaut As String
+    Public SchemaPuceDefaut As String
+    Public SchemaBordureDefaut As String
+    Public SchemaCouleurDefautFlux As String
+    Public SchemaCouleurDefautReseaux As String
 
     Public ModeExport As Boolean
     ''' <summary>
@@ -72,15 +73,16 @@ Public Class Carte
     'Cette variable et celles qui suivent sont reprises depuis le Theme lors de la creation de la Carte
     'Il est mis a jour lors des modification de ces variables via  MetaCarte_TraitementPropListChanged 
     'Ou quand ce n'est pas sauvé
-    Public CadreWidth As Integer
-    Public CadreHeight As Integer
+    ' A new install starts with the frame and map sizes the options dialog (ConfigOPTIONS) proposes.
+    Public CadreWidth As Integer = 1140
+    Public CadreHeight As Integer = 860
     Public CarteTop As Integer
     Public CarteLeft As Integer
-    Public CarteWidth As Integer
+    Public CarteWidth As Integer = 1140
     ''' <summary>
     ''' Saved in "Bounds" as X = CarteLeft, Y = CarteTop, Width and Height.
     ''' </summary>
-    Public CarteHeight As Integer
+    Public CarteHeight As Integer = 860
 
     ''' <summary>
     ''' Can be rewritten with a "SOURCES." prefix by GetDefautFondDeCarte.
