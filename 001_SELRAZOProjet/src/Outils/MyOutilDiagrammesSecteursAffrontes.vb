@@ -22,10 +22,10 @@ Namespace Outils
             Groupe = Declarations.GroupeOutil.Selectionnable
             FichierIcon = "SecteursAffrontes.mis"
 
-            mBack.Interieur.Color1 = Color.Indigo
+            mBack.Interieur.Col1 = Color.Indigo
             mBack.Interieur.IsDegrade = True
             mBack.Interieur.BackDegrade = IInterieur.TypeDegrade.vertical
-            mBack2.Interieur.Color2 = Color.LavenderBlush
+            mBack2.Interieur.Col2 = Color.LavenderBlush
             mBack2.Interieur.IsDegrade = True
             mBack2.Interieur.BackDegrade = IInterieur.TypeDegrade.vertical
         End Sub
@@ -221,7 +221,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 Try
@@ -235,7 +235,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim TypeDeOutil As Type = Me.GetType
-            Dim ListeDesMembres As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
+            Dim ListeDesMembres As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(TypeDeOutil)
             Dim mField As System.Reflection.FieldInfo
             For Each mField In ListeDesMembres
                 info.AddValue(mField.Name, mField.GetValue(Me))

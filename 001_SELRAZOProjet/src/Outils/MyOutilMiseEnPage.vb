@@ -11,6 +11,41 @@ Partial Public Class MyOutilMiseEnPage
     Inherits MyOutilFactory
     Implements Interfaces.ICarteItem
 
+    ''' <summary>
+    ''' A new mise en page tool of the CarteItem group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.MiseEnPage
+        Label = "Mise en page"
+        FichierIcon = "MiseEnPage.mis"
+        Groupe = Declarations.GroupeOutil.CarteItem
+    End Sub
+
+    ''' <summary>
+    ''' The page dialog: image size (X, Y), map frame (XC, YC, WC, HC) and window adjustment; kept on
+    ''' OK, once the dialog has checked them.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.MiseEnPage
+        If mSize.Width > 0 Then
+            F.X.Text = mSize.Width.ToString
+            F.Y.Text = mSize.Height.ToString
+            F.XC.Text = mRectCarte.X.ToString
+            F.YC.Text = mRectCarte.Y.ToString
+            F.WC.Text = mRectCarte.Width.ToString
+            F.HC.Text = mRectCarte.Height.ToString
+        End If
+        F.Ajuster.Checked = IsAdjust
+        If F.ShowDialog = DialogResult.OK Then
+            mSize = New Size(CInt(F.X.Text.Replace(".", ",")), CInt(F.Y.Text.Replace(".", ",")))
+            mRectCarte = New Rectangle(CInt(F.XC.Text.Replace(".", ",")), CInt(F.YC.Text.Replace(".", ",")), CInt(F.WC.Text.Replace(".", ",")), CInt(F.HC.Text.Replace(".", ",")))
+            IsAdjust = F.Ajuster.Checked
+            Label = "Mise en page" & vbCrLf & mSize.Width.ToString & " x " & mSize.Height.ToString
+        End If
+        F.Close()
+    End Sub
+
+
     Private IOFond As String = ""
     Private mSize As Size
     Private mRectCarte As Rectangle
@@ -101,7 +136,7 @@ Partial Public Class MyOutilMiseEnPage
         ' routine de dé-sérialisation
 
         MyBase.New(info, context)
-        Dim Ret As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             Try
                 champ.SetValue(Me, info.GetValue(champ.Name, champ.FieldType))
@@ -115,7 +150,7 @@ Partial Public Class MyOutilMiseEnPage
         ' routine de sérialisation
         MyBase.GetObjectData(info, context)
 
-        Dim Ret As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+        Dim Ret As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
         For Each champ As System.Reflection.FieldInfo In Ret
             info.AddValue(champ.Name, champ.GetValue(Me))
         Next

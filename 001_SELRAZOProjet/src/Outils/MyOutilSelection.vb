@@ -26,6 +26,19 @@ Namespace Outils
         FichierIcon = "FiltreCarte.mis"
         Groupe = Declarations.GroupeOutil.Discretisable
     End Sub
+
+    ''' <summary>
+    ''' The selection dialog lists the layers of the linked background and builds the Where filter;
+    ''' the filter is kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        If Parent.CleExiste(IOFond) AndAlso GetIOFond.DicoFond.ActiveFond IsNot Nothing Then
+            Dim F As New Formes.Selection(Parent, GetIOFond.DicoFond, GetIOFond.DicoFond.ActiveFond.Variables)
+            F.Syntaxe.Text = mFiltre
+            If F.ShowDialog = DialogResult.OK Then mFiltre = F.Syntaxe.Text
+            F.Close()
+        End If
+    End Sub
 #End Region
     Public Overrides Property Cle() As String
         Get
@@ -253,7 +266,7 @@ Namespace Outils
         End Set
     End Property
 
-    Public Property Variables() As MyVariables
+    Public Property Variables() As MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             If IsValide() Then
                 Return GetIOFond.DicoFond.ActiveFond.Variables
@@ -276,7 +289,7 @@ Namespace Outils
         MyBase.New(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Carte.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Config.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             Try
                 DField.SetValue(Me, info.GetValue(DField.Name, DField.FieldType))
@@ -293,7 +306,7 @@ Namespace Outils
         MyBase.GetObjectData(info, context)
         Dim Membres As ArrayList
         Dim LeType As Type = Me.GetType
-        Membres = Carte.Serialisation.MySerialiseur.GetMembres(LeType)
+        Membres = Config.Serialisation.MySerialiseur.GetMembres(LeType)
         For Each DField As System.Reflection.FieldInfo In Membres
             info.AddValue(DField.Name, DField.GetValue(Me))
         Next
@@ -310,5 +323,17 @@ Namespace Outils
         Set(ByVal value As ArrayList)
         End Set
     End Property
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilSelection
+        n.IOFond = IOFond
+        n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+        n.mFiltre = mFiltre
+        Return CopieVers(n)
+    End Function
+
 End Class
 End Namespace
