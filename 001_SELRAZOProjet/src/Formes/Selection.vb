@@ -37,7 +37,7 @@ Public Class Selection
         Dim frmAssistPHRASE As Selrazo.Data.AssistPHRASE
         ' The assistant is built on the variables of the layer selected last.
         frmAssistPHRASE = New Selrazo.Data.AssistPHRASE(Vs)
-        If frmAssistPHRASE.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If frmAssistPHRASE.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Syntaxe.Text = frmAssistPHRASE.GetSyntaxe
         End If
         frmAssistPHRASE.Close()
@@ -55,7 +55,7 @@ Public Class Selection
         GRORI.Items.Clear()
 
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 GRORI.Visible = False
                 LORI.Visible = False
             Case Else
@@ -63,7 +63,7 @@ Public Class Selection
                 LORI.Visible = True
         End Select
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 For i = 0 To mDico.Count - 1
                     ' Every entry of mDico must resolve through oO to an IDiscretisable, or
                     ' DirectCast throws.
@@ -92,7 +92,7 @@ Public Class Selection
         oParentORI = CInt([Enum].Parse(GetType(Carte.Fonctions.TypeDeParent), ParentORI.Text))
 
         Select Case oParentORI
-            Case Carte.Fonctions.TypeDeParent.Document
+            Case Carte.Fonctions.TypeDeParent.Carte
                 For i = 0 To mDico.Count - 1
                     oD = DirectCast(oO(mDico(i)), IDiscretisable)
                     If oD.TP = oParentORI Then
@@ -114,12 +114,12 @@ Public Class Selection
         ' The dialog stays open, with no message, until the parent type and group name match an
         ' existing layer.
         If mDico.GetIOFond(ParentORI.Text, GRORI.Text) IsNot Nothing Then
-            DialogResult = Windows.Forms.DialogResult.OK
+            DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Fermer.Click
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 End Class
 End Namespace

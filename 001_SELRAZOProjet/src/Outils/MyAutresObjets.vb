@@ -75,7 +75,7 @@ Namespace Outils
                 ' The dialog starts with the current identifier. Cancelling keeps that identifier
                 ' and shows a reminder to check the data link.
                 frmID.TID.Text = VarID
-                If frmID.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If frmID.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     VarID = frmID.TID.Text
                 Else
                     MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information, "Choix de l'identifiant")
@@ -173,7 +173,7 @@ Namespace Outils
             ' TOUTES selects every parent and takes no layer name. Any other type selects the
             ' layer by its quoted name.
             Select Case TP
-                Case Carte.Fonctions.TypeDeParent.TOUTES
+                Case Carte.Fonctions.TypeDeParent.Carte
                     MyString &= "  Select " & TP.ToString & " ;" & vbCrLf
                 Case Else
                     MyString &= "  Select " & TP.ToString & " = """ & NomCouche & """ ;" & vbCrLf
@@ -205,7 +205,7 @@ Namespace Outils
             Return MyString
         End Function
 
-        Friend Overrides Function SetLienIN(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienIN(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Discretisable Then
                 ' Only one background can be linked. The slot counts as free when its key no
                 ' longer exists in Parent, so a dangling key gets replaced. With Affecte False,
@@ -213,7 +213,7 @@ Namespace Outils
                 If Not Parent.CleExiste(IOFond) Then
                     If Affecte Then
                         IOFond = IO.Cle
-                        MyBase.SetLienIN(IO)
+                        MyBase.SetLienIN(IO, True)
                     End If
                     Return True
                 Else
@@ -238,13 +238,13 @@ Namespace Outils
             Return False
         End Function
 
-        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Selectionnable Then
                 ' Outputs are stored by key, once each.
                 If Not mArraySelectionnable.Contains(IO.Cle) Then
                     If Affecte Then
                         mArraySelectionnable.Add(IO.Cle)
-                        MyBase.SetLienOUT(IO)
+                        MyBase.SetLienOUT(IO, True)
                     End If
                     Return True
                 End If
@@ -375,7 +375,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 ' Merges both variable lists. Data variables whose name is already in the
                 ' background's list are skipped, so the background's definition wins on shared
@@ -419,7 +419,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     ' A field that is missing from the stream or cannot be read is skipped and
@@ -435,13 +435,27 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next
         End Sub
 
 #End Region
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilJointure
+            n.IOFond = IOFond
+            n.IODonnees = IODonnees
+            n.VarID = VarID
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+            Return CopieVers(n)
+        End Function
 
     End Class
 
@@ -452,6 +466,18 @@ Namespace Outils
     <Serializable()> Public Class MyOutilRapportStat
         Inherits MyOutilFactory
         Implements IDiscretisable
+
+        ''' <summary>
+        ''' A new rapport statistique tool of the Discretisable group.
+        ''' </summary>
+        Public Sub New()
+            Outil = Declarations.TypeOutil.RapportStatistique
+            Label = "Rapport statistique"
+            FichierIcon = ""
+            Groupe = Declarations.GroupeOutil.Discretisable
+            Rapp = New MyRapportStatistique
+        End Sub
+
 
         Friend Rapp As MyRapportStatistique
 
@@ -515,7 +541,7 @@ Namespace Outils
                     ' it before the dialog opens.
                     Rapp.Var = Var
                     Dim FrmVRapp As New Formes.Rapport(GetIOFond.Variables, Rapp)
-                    If FrmVRapp.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    If FrmVRapp.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                         ' On OK the stored report is replaced by the Clone of the dialog's report,
                         ' and Var and the box background are then read from it. On cancel nothing
                         ' changes.
@@ -585,12 +611,12 @@ Namespace Outils
             Return MyString
         End Function
 
-        Friend Overrides Function SetLienIN(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienIN(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             If IO.Groupe = GroupeOutil.Discretisable Then
                 If Not Parent.CleExiste(IOFond) Then
                     If Affecte Then
                         IOFond = IO.Cle
-                        MyBase.SetLienIN(IO)
+                        MyBase.SetLienIN(IO, True)
                     End If
                     Return True
                 Else
@@ -614,7 +640,7 @@ Namespace Outils
             End If
         End Function
 
-        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, Optional ByVal Affecte As Boolean = True) As Boolean
+        Friend Overrides Function SetLienOUT(ByVal IO As IOutil, ByVal Affecte As Boolean) As Boolean
             ' Only Discretisable steps may follow a report. Nothing is recorded here.
             If IO.Groupe = GroupeOutil.Discretisable Then
                 Return True
@@ -736,7 +762,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 If Parent.CleExiste(IOFond) Then
                     Return GetIOFond.Variables
@@ -767,7 +793,7 @@ Namespace Outils
         Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, _
                           ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 Try
                     field.SetValue(Me, info.GetValue(field.Name, field.FieldType))
@@ -780,13 +806,29 @@ Namespace Outils
         Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, _
                                   ByVal context As Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
-            Dim members As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres([GetType])
+            Dim members As ArrayList = Config.Serialisation.MySerialiseur.GetMembres([GetType])
             For Each field As System.Reflection.FieldInfo In members
                 info.AddValue(field.Name, field.GetValue(Me))
             Next
         End Sub
 
 #End Region
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilRapportStat
+            n.Rapp = Rapp
+            n.IOFond = IOFond
+            n.IOPosition = IOPosition
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.PosCarte = PosCarte
+            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, MyBackground)
+            n.Var = Var
+            Return CopieVers(n)
+        End Function
 
     End Class
 

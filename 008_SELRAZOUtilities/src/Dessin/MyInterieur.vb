@@ -5,7 +5,7 @@ Imports Selrazo.Utilities.Formes.Proprietes
 Imports System.Xml.XPath
 
 Namespace Dessin
-Partial Public Class MyInterieur
+<Serializable()> Partial Public Class MyInterieur
     Inherits MyXMLObjectFactory
     Implements ICloneable, Config.IInterieur
     ''' <summary>
@@ -190,13 +190,14 @@ Partial Public Class MyInterieur
         Me.New(True)
     End Sub
     ''' <summary>
-    ''' The catalogue entry of that name (a copy), else the KnownColor of that name, else the field
-    ''' initialisers, as MyBord does.
+    ''' As MyBord.New(Nom): a registered name is cloned, else a KnownColor name sets Col1, else the
+    ''' field initialisers stay (the map's background and frame fills are named this way).
     ''' </summary>
     Public Sub New(ByVal Nom As String)
         mIcone = New MyBackIcone
+        If Nom Is Nothing Then Exit Sub
         If MyInstanceFactory.Instance(TypeObject).ContainsKey(Nom) Then
-            Dim B As MyXMLObjectFactory = MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone
+            Dim B As MyXMLObjectFactory = CType(MyInstanceFactory.Instance(TypeObject).Item(Nom).Clone, MyXMLObjectFactory)
             Me.Nom = B.Nom
             GetProprietesFrom(B)
         ElseIf SetColorFromString(Nom) Then

@@ -43,12 +43,14 @@ Public Class MyFlecheNord
     Public TypeText As TextEnum
 
     ''' <summary>
-    ''' The text and the two colours start at their defaults: GetXML, Clone and the drawing read them.
+    ''' A map's north arrow starts hidden, with the height and diagonal factor its dialog (FlecheNord) proposes.
     ''' </summary>
     Public Sub New()
         mTexte = New MyTexte
         mCol1 = New MyBackground
         mCol2 = New MyBackground
+        Hauteur = 10
+        FacteurDiago = 100
     End Sub
 
     ''' <summary>
