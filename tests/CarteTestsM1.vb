@@ -69,7 +69,7 @@ Public Class CarteTestsM1
         Fenetre.Dispose()
         Thread.CurrentThread.CurrentCulture = Culture
         Try
-            If Environment.GetEnvironmentVariable("GARDE") Is Nothing Then Directory.Delete(Dossier, True)
+            Directory.Delete(Dossier, True)
         Catch ex As IOException
         End Try
     End Sub
@@ -100,7 +100,7 @@ Public Class CarteTestsM1
     <Fact>
     Public Sub OuvreUnFondDeCarteMSH()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        Assert.Empty(Messages)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.NotNull(CC.mCarte)
         Assert.Equal(9, CC.mCarte.Count)
     End Sub
@@ -122,7 +122,7 @@ Public Class CarteTestsM1
         ' Fichier > Ouvrir > Carte on an open map: "save the current one?" answered No.
         Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.No
         MyMenuManager.MenuOuvreCARTE(Fichier)
-        Assert.Empty(Messages)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.Equal(9, CC.mCarte.Count)
         Assert.Equal(Path.Combine(Sources, "zones.selrazo"), CC.mCarte.TableSELRAZO.Fichier)
     End Sub
@@ -139,22 +139,14 @@ Public Class CarteTestsM1
                 Ctrl(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
             End Sub
         MyMenuManager.MenuEnregistreImage()
-        Assert.Empty(Messages)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Using B As New Bitmap(Path.Combine(Sources, "carte.png"))
             Assert.Equal(450, B.Height)
             Assert.InRange(B.Width, 590, 600)
         End Using
     End Sub
 
-    ''' <summary>Pages printed onto bitmaps: Mono's preview controller needs an installed printer.</summary>
-    Private Class ApercuSansImprimante
-        Inherits Printing.PrintController
-        Public ReadOnly Pages As New List(Of Bitmap)
-        Public Overrides Function OnStartPage(ByVal document As Printing.PrintDocument, ByVal e As Printing.PrintPageEventArgs) As Graphics
-            Pages.Add(New Bitmap(e.PageBounds.Width, e.PageBounds.Height))
-            Return Graphics.FromImage(Pages(Pages.Count - 1))
-        End Function
-    End Class
+End Class
 
     <Fact>
     Public Sub ApercuAvantImpression()
@@ -168,7 +160,7 @@ Public Class CarteTestsM1
                 F.Close()
             End Sub
         CC.ApercuImprimerCARTE()
-        Assert.Empty(Messages)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.NotEmpty(Apercu.Pages)
     End Sub
 

@@ -386,12 +386,17 @@ Partial Public MustInherit Class MyCoucheFactory
 
                 'Nouveau Chargeur MSH
                 Dim MshParse As New Formats.MSH.MyMSH
-                MshParse.Lance(Carte, FichierMSH, NomCouche)
-
-
-                ' The parser builds a whole layer; its items, projection, table and spatial index
-                ' are moved into this one.
-                Dim NewItem As MyCoucheFactory = MshParse.IA
+                Dim NewItem As MyCoucheFactory
+                If Me Is Carte Then
+                    ' The map's own zones are read as a map (its MyCarte items), not as a layer of it.
+                    MshParse.Lance(FichierMSH, NomCouche, False)
+                    NewItem = MshParse.Cs
+                Else
+                    MshParse.Lance(Carte, FichierMSH, NomCouche)
+                    ' The parser builds a whole layer; its items, projection, table and spatial index
+                    ' are moved into this one.
+                    NewItem = MshParse.IA
+                End If
 
                 'Zones
                 Me.Projection = NewItem.Projection
@@ -404,10 +409,11 @@ Partial Public MustInherit Class MyCoucheFactory
 
                 ' The parser's spatial index is reused, so no rebuild is needed after the items
                 ' are copied.
-                Me.TreeQuadIndex = MshParse.IA.TreeQuadIndex
+                Me.TreeQuadIndex = NewItem.TreeQuadIndex
 
                 ' This runs after all items are added so each one gets the map.
                 Me.SetParentCarte(Me.Carte)
+                If Me Is Carte Then Carte.SetParentCarte()
 
                 ChangeProprietesItems()
 

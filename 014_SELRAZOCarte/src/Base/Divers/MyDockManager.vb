@@ -183,6 +183,8 @@ Namespace Base.Divers
         End Sub
 #End Region
         Public Sub New()
+            ' The group's legend style, the map's default one as its other legends take it.
+            mLeg = New MyLegend(Déclarations.CONFIG.CARTE.Legende)
             mOrderDraw = New MyRowIDArray
             mListeDrawDelegate = New List(Of DrawCallbackDelegate)
             mListeActionAfter = New List(Of ActionDelegate)

@@ -91,7 +91,7 @@ Public Class MyEchelle
         MyXML.SetBalise(sb, niveau + 1, "NbValeurs", nValues.ToString)
         MyXML.SetBalise(sb, niveau + 1, "Unite", Unit.ToString)
         MyXML.SetBalise(sb, niveau + 1, "ValeurMax", VFinal.ToString)
-        MyXML.SetBalise(sb, niveau + 1, "Format", VFormat.ToString)
+        MyXML.SetBalise(sb, niveau + 1, "Format", VFormat)
         ' Projection is written only when set, so on load the current projection is kept.
         If Not mProjection Is Nothing Then
             MyXML.SetBaliseOuvre(sb, niveau + 1, "Projection")
