@@ -146,22 +146,46 @@ Public Class CarteTestsM1
         End Using
     End Sub
 
-End Class
+    ''' <summary>
+    ''' A click on the header of a grid's column (its picture box), as the user picks a column.
+    ''' </summary>
+    Private Shared Sub CliqueColonne(ByVal Grille As Selrazo.Data.DonneeControl, ByVal Nom As String)
+        Dim Choisie As String = ""
+        Dim Choix As Selrazo.Data.DonneeControl.SelectedColonneEventHandler = Sub(N) Choisie = N
+        AddHandler Grille.SelectedColonne, Choix
+        Dim Image As Control = Grille.Controls.Find("Pold", True)(0)
+        Dim Souris = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For y As Integer = 2 To 40 Step 6
+            For x As Integer = 2 To Image.Width Step 6
+                Souris.Invoke(Image, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+                If Choisie = Nom Then Exit For
+            Next
+            If Choisie = Nom Then Exit For
+        Next
+        RemoveHandler Grille.SelectedColonne, Choix
+        Assert.Equal(Nom, Choisie)
+    End Sub
 
     <Fact>
-    Public Sub ApercuAvantImpression()
+    Public Sub JointUnCSVParIdentifiant()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        Dim Apercu As New ApercuSansImprimante
-        Reponses(GetType(PrintPreviewDialog)) =
+        ' The import window: the CODE columns picked in the map's grid and in the CSV's, then Jointure.
+        Reponses(GetType(Selrazo.Carte.Formes.Variables.DonneesImportCSV)) =
             Sub(F)
-                Dim Doc = CType(F, PrintPreviewDialog).Document
-                Doc.PrintController = Apercu
-                Doc.Print()
-                F.Close()
+                CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCarte"), "CODE")
+                CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCSV"), "CODE")
+                Ctrl(Of System.Windows.Forms.Button)(F, "Jointure").PerformClick()
+                F.DialogResult = DialogResult.OK
             End Sub
-        CC.ApercuImprimerCARTE()
+        MyMenuManager.AssistantImportCSVDirect(Path.Combine(Sources, "valeurs.csv"), True)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
-        Assert.NotEmpty(Apercu.Pages)
+        Dim T = CC.mCarte.TableSELRAZO
+        Dim Pop As Integer = T.VariablesAttributs.IndiceVariable("POP")
+        Assert.True(Pop >= 0)
+        Dim Code As Integer = T.VariablesAttributs.IndiceVariable("CODE")
+        For i As Integer = 1 To T.N
+            If T.Cell(i, Code + 1).Trim = "Z5" Then Assert.Equal(15000.0, CDbl(T.Cell(i, Pop + 1)))
+        Next
     End Sub
 
 End Class
