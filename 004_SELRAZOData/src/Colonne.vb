@@ -442,6 +442,8 @@ Public Class Colonne
   Public Sub ReDraw()
     If mBMP IsNot Nothing Then mBMP.Dispose()
     mBMP = Nothing
+    ' The header sits on top of the grid, at the column's place: its cells start below it.
+    mRect = New Rectangle(mLeft, 0, mWidth, mHeight)
     If mRect.Width <= 0 Or mRect.Height <= 0 Then Exit Sub
     mBMP = New Bitmap(mRect.Width + 1, mRect.Height + 2)
     Using g As Graphics = Graphics.FromImage(mBMP)
