@@ -39,6 +39,14 @@ Public Class CarteTestsM1
         MyCONFIG.LoadProcedures()
         ' The session's TEMP library, as 012's InitialisationRepertoires makes it at the program's start.
         Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.RepTemp = Déclarations.CONFIG.GENERAL.mLibs("TEMP")
+        If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
+        ' The databases the program declares, as its start loads them.
+        Selrazo.Data.Declarations.DataBases = New Selrazo.Data.Database.MyDatabases
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
         ' The data in a library (SOURCES), as the map asks for its tables' folders.
         Sources = Déclarations.CONFIG.GENERAL.mLibs("SOURCES")
         For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
@@ -58,6 +66,13 @@ Public Class CarteTestsM1
         Dim ED As New Selrazo.Data.Formes.MyLigneEditeurCtrl
         PanelEditeur.AddControl(ED)
         CC.AddEditeurLigneControl(PanelEditeur, ED)
+        Dim PanelCalque As New Selrazo.Windows.Forms.MyDockFormPanelNew
+        Dim Calques As New Selrazo.Carte.Formes.Calques.CalqueControl
+        PanelCalque.Panel1.Controls.Add(Calques)
+        CC.AddCalqueControl(Calques)
+        CC.AddProjectionZoomControl(New Selrazo.Carte.Formes.Transformations.Geo.ProjectionsControl, New Selrazo.Carte.Formes.Zoom.ZoomControl, New Selrazo.Windows.Forms.MySplitterHorizontal)
+        ' The scripts the map writes run in the script language, as 016's map window hands them on.
+        AddHandler CC.Compile, Sub(Code, Silencieux, Force) Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile(Code, Silencieux, Force)
         MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
         MyMenuManager.SetMenuValeur(New ToolStripMenuItem, CC)
         Application.DoEvents()
@@ -154,6 +169,8 @@ Public Class CarteTestsM1
         Dim Choix As Selrazo.Data.DonneeControl.SelectedColonneEventHandler = Sub(N) Choisie = N
         AddHandler Grille.SelectedColonne, Choix
         Dim Image As Control = Grille.Controls.Find("Pold", True)(0)
+        Image.Refresh()
+        Application.DoEvents()
         Dim Souris = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         For y As Integer = 2 To 40 Step 6
             For x As Integer = 2 To Image.Width Step 6
@@ -173,7 +190,7 @@ Public Class CarteTestsM1
         Reponses(GetType(Selrazo.Carte.Formes.Variables.DonneesImportCSV)) =
             Sub(F)
                 CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCarte"), "CODE")
-                CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCSV"), "CODE")
+                CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DDBF"), "CODE")
                 Ctrl(Of System.Windows.Forms.Button)(F, "Jointure").PerformClick()
                 F.DialogResult = DialogResult.OK
             End Sub
@@ -181,7 +198,7 @@ Public Class CarteTestsM1
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim T = CC.mCarte.TableSELRAZO
         Dim Pop As Integer = T.VariablesAttributs.IndiceVariable("POP")
-        Assert.True(Pop >= 0)
+        Assert.True(Pop >= 0, T.Fichier & ": " & String.Join(",", Enumerable.Range(0, T.VariablesAttributs.Count).Select(Function(k) T.VariablesAttributs.Item(k).Nom)))
         Dim Code As Integer = T.VariablesAttributs.IndiceVariable("CODE")
         For i As Integer = 1 To T.N
             If T.Cell(i, Code + 1).Trim = "Z5" Then Assert.Equal(15000.0, CDbl(T.Cell(i, Pop + 1)))
