@@ -36,6 +36,17 @@ Public Class MyEchelle
     Public mCol1 As Selrazo.Utilities.Dessin.MyBackground
     Public mCol2 As Selrazo.Utilities.Dessin.MyBackground
 
+    ''' <summary>
+    ''' A map's scale bar starts hidden, with the divisions and thickness its dialog (DefEchelle) proposes.
+    ''' </summary>
+    Public Sub New()
+        mTexte = New Selrazo.Utilities.Dessin.MyTexte
+        mCol1 = New Selrazo.Utilities.Dessin.MyBackground
+        mCol2 = New Selrazo.Utilities.Dessin.MyBackground
+        nValues = 4
+        Epaisseur = 4
+    End Sub
+
     Public Property Back() As MyBackground
         Get
             Return mTexte.Background
@@ -80,7 +91,7 @@ Public Class MyEchelle
         MyXML.SetBalise(sb, niveau + 1, "NbValeurs", nValues.ToString)
         MyXML.SetBalise(sb, niveau + 1, "Unite", Unit.ToString)
         MyXML.SetBalise(sb, niveau + 1, "ValeurMax", VFinal.ToString)
-        MyXML.SetBalise(sb, niveau + 1, "Format", VFormat.ToString)
+        MyXML.SetBalise(sb, niveau + 1, "Format", VFormat)
         ' Projection is written only when set, so on load the current projection is kept.
         If Not mProjection Is Nothing Then
             MyXML.SetBaliseOuvre(sb, niveau + 1, "Projection")
