@@ -71,7 +71,8 @@ Public Class TextBox
 
     Protected Overrides Sub OnBackColorChanged(ByVal e As EventArgs)
         MyBase.OnBackColorChanged(e)
-        T.BackColor = BackColor
+        ' The inner box can't be transparent (a transparent group box around it): it keeps the window colour then.
+        T.BackColor = If(BackColor.A = 255, BackColor, SystemColors.Window)
     End Sub
     Protected Overrides Sub OnForeColorChanged(ByVal e As EventArgs)
         MyBase.OnForeColorChanged(e)
