@@ -17,7 +17,7 @@ Imports Xunit
 ''' is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM2
+Partial Public Class CarteTestsM2
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem2-" & Guid.NewGuid.ToString("N"))
@@ -29,6 +29,7 @@ Public Class CarteTestsM2
     Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly Repondus As New HashSet(Of Form)
+    Private Capture As Action(Of Form)
     ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
     Private ReadOnly MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
 
@@ -92,6 +93,7 @@ Public Class CarteTestsM2
                 ' Answered from the window's own message loop, so that a dialog the answer opens gets its turn.
                 F.BeginInvoke(Sub() R(F))
             Else
+                If Capture IsNot Nothing Then Capture(F)
                 Dim T = F.Controls.Find("Texte", True)
                 Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
                 F.DialogResult = DialogResult.Cancel
@@ -214,5 +216,41 @@ Public Class CarteTestsM2
         Dim Coins = Enumerable.Range(0, CC.mCarte.Count).SelectMany(Function(i) CType(CC.mCarte.Item(i), Base.MyCarte).mPts(0).mOp.Cast(Of MyTriPoint)).ToList
         Assert.Contains(Coins, Function(P) Math.Abs(P.X - 621202.73) < 0.05 And Math.Abs(P.Y - 6433917.95) < 0.05)
         Assert.Contains(Coins, Function(P) Math.Abs(P.X - 849143.23) < 0.05 And Math.Abs(P.Y - 6768512.58) < 0.05)
+    End Sub
+
+    ''' <summary>Pixels that differ between two images of the map, within a rectangle.</summary>
+    Private Shared Function Differences(ByVal A As Bitmap, ByVal B As Bitmap, ByVal R As Rectangle) As Integer
+        R.Intersect(New Rectangle(0, 0, A.Width, A.Height))
+        Dim N As Integer = 0
+        For x As Integer = R.Left To R.Right - 1
+            For y As Integer = R.Top To R.Bottom - 1
+                If A.GetPixel(x, y) <> B.GetPixel(x, y) Then N += 1
+            Next
+        Next
+        Return N
+    End Function
+
+    ''' <summary>
+    ''' The north arrow of a map in longitude/latitude, shown 40 pixels high from the Map menu: drawn where its bounds
+    ''' say.
+    ''' </summary>
+    <Fact>
+    Public Sub FlecheDuNordDessineeSurLaCarte()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, IProjection)
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Transformations.FlecheNord)) =
+            Sub(F)
+                Champ(Of CheckBox)(F, "IsAffiche").Checked = True
+                Champ(Of NumericUpDown)(F, "Hauteur").Value = 40
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuCarte, 16)
+
+        Assert.Empty(Messages)
+        Dim Fleche = CC.mCarte.mFlecheNord
+        Assert.True(Fleche.mIsAffiche)
+        Assert.Equal(40, Fleche.Hauteur)
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Fleche.Bounds) > 100)
     End Sub
 End Class

@@ -43,7 +43,8 @@ Public Class MyFlecheNord
     Public TypeText As TextEnum
 
     ''' <summary>
-    ''' A map's north arrow starts hidden, with the height and diagonal factor its dialog (FlecheNord) proposes.
+    ''' A map's north arrow starts hidden, as the compass rose (the kind Draw draws), with the height and diagonal
+    ''' factor its dialog (FlecheNord) proposes.
     ''' </summary>
     Public Sub New()
         mTexte = New MyTexte
@@ -51,6 +52,7 @@ Public Class MyFlecheNord
         mCol2 = New MyBackground
         Hauteur = 10
         FacteurDiago = 100
+        TypeFleche = FlecheEnum.RoseDesVent
     End Sub
 
     ''' <summary>
