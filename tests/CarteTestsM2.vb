@@ -17,7 +17,7 @@ Imports Xunit
 ''' is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Partial Public Class CarteTestsM2
+Public Class CarteTestsM2
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem2-" & Guid.NewGuid.ToString("N"))
@@ -29,7 +29,6 @@ Partial Public Class CarteTestsM2
     Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly Repondus As New HashSet(Of Form)
-    Private Capture As Action(Of Form)
     ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
     Private ReadOnly MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
 
@@ -93,7 +92,6 @@ Partial Public Class CarteTestsM2
                 ' Answered from the window's own message loop, so that a dialog the answer opens gets its turn.
                 F.BeginInvoke(Sub() R(F))
             Else
-                If Capture IsNot Nothing Then Capture(F)
                 Dim T = F.Controls.Find("Texte", True)
                 Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
                 F.DialogResult = DialogResult.Cancel
@@ -252,5 +250,45 @@ Partial Public Class CarteTestsM2
         Assert.True(Fleche.mIsAffiche)
         Assert.Equal(40, Fleche.Hauteur)
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Fleche.Bounds) > 100)
+    End Sub
+
+    ''' <summary>
+    ''' A towns layer from a table of coordinates (Layers > Points, open a table of longitudes and latitudes, as the
+    ''' entry hands the chosen file on): one point per row, at its coordinates, drawn over the zones.
+    ''' </summary>
+    <Fact>
+    Public Sub CoucheDePointsDepuisUneTableDeCoordonnees()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Vars As New Selrazo.Parseur.MyVariables
+        Vars.Add("CODE", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 8)
+        Vars.Add("LONGITUDE", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
+        Vars.Add("LATITUDE", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
+        Dim Table As String = Path.Combine(Dossier, "clients.selrazo")
+        Dim T As New Selrazo.Data.MyTable
+        T.NouveauFichier = Table
+        T.InitTab(Vars)
+        For Each L As String() In {New String() {"C1", "2,25", "47,75"}, New String() {"C2", "4,5", "45,5"}, New String() {"C3", "3,5", "46,5"}}
+            Vars.SetValues(L)
+            T.RempliTab(Vars, False)
+        Next
+        T.RempliFin()
+        T.CloseTable()
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+
+        ' The new layer is saved under the name asked for, in the sources library the dialog opens on.
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "clients"
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        MyMenuManager.MenuAjouterVillesMMT(Table, True)
+
+        Assert.Empty(Messages)
+        Dim Clients = CType(CC.mCarte.Points.Item("CLIENTS"), Couches.MyVilles)
+        Dim Points As MyTriPointArray = Clients.GetPoints
+        Assert.Equal({"2.25 47.75", "4.5 45.5", "3.5 46.5"}, Enumerable.Range(0, Points.Count).Select(
+                     Function(i) Points(i).X.ToString(CultureInfo.InvariantCulture) & " " & Points(i).Y.ToString(CultureInfo.InvariantCulture)))
+        Dim Ecran As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(Points(0))
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Ecran.X) - 5, CInt(Ecran.Y) - 5, 10, 10)) > 10)
     End Sub
 End Class

@@ -555,9 +555,11 @@ Partial Public Class CartesControl
             Catch ex As Exception
             End Try
         Next
-        ' Parent and spatial index are set once, after every point has been added.
+        ' Parent and spatial index are set once, after every point has been added; the points take the layer's
+        ' bullet, as PROC IMPORTPOINTS gives them.
         TV.SetParentCarte(mCarte)
         TV.ReBuildSpatialIndex()
+        TV.ChangeProprietesItemsPuces()
         Tb.CloseTable()
         TV.SaveAs(NomT, mCarte, False, True)
         TV.IDIndex = ip

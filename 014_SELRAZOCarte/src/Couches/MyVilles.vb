@@ -35,6 +35,8 @@ Namespace Couches
         Public Sub New()
             IsTreeQuadLoading = False
             Puce = New MyPuce
+            ' A new layer draws with the map's default bullet, as a layer read from MSH does (MyMSH).
+            Puce.mPuce = New Selrazo.Utilities.Dessin.MyPuce(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.DefautPuce)
             TypeDeSchema = TypeDeSchemaEnum.Puces
         End Sub
 

@@ -791,9 +791,13 @@ Namespace Formats.MSH
         ''' <remarks></remarks>
         Private Sub SetPointToMSH(ByVal C As Carte.Base.MyCarte, ByVal IsSELRAZO As Boolean)
             ' Every vertex of every part becomes its own 20-byte point record with its own .msx
-            ' entry. IsSELRAZO is not read, so no attribute row is added.
+            ' entry and, as for the other shapes, its attribute row.
             For I As Integer = 0 To C.mPts.Count - 1
                 For J As Integer = 0 To C.mPts(I).mOp.Length - 1
+                    If (IsSELRAZO = True) Then
+                        Me.Vars.Item(0).Valeur = C.Identifiant
+                        Me.TableSELRAZO.RempliTab(Vars, False)
+                    End If
                     FWMSH.Write(BitConverter.GetBytes(CInt(Me.Shape)))
                     FWMSH.Write(BitConverter.GetBytes(C.mPts(I).mOp(J).X))
                     FWMSH.Write(BitConverter.GetBytes(C.mPts(I).mOp(J).Y))
