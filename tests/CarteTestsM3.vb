@@ -1,10 +1,13 @@
 Imports System.Globalization
 Imports System.IO
 Imports System.Threading
+Imports System.Windows.Forms
 Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
 Imports Selrazo.Carte.Formats.MSH
 Imports Selrazo.Config
 Imports Selrazo.Config.Configuration
+Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
@@ -267,4 +270,141 @@ Public Class CarteTestsM3
         Assert.False(File.Exists(Fichier("absent.msh")))
     End Sub
 
+End Class
+
+''' <summary>
+''' The network and point analyses (J11) through CartesControl hosted as 016's map window hosts it, each started from
+''' its menu entry: the zones of tests/data as the map, the network and towns as layers (turned into MSH by the
+''' program's converter), in a new data folder that is a library, in the fr-FR culture. A job's own dialogs are answered
+''' by the test (Reponses); any other modal window is closed and its text kept in Messages.
+''' </summary>
+<Collection("Config")>
+Public Class CarteAnalysesM3
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem3-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Drawing.Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
+    Private ReadOnly MenuAnalyses, MenuCouches As New ToolStripMenuItem
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+
+        Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.AddRange({MenuAnalyses, MenuCouches})
+        Fenetre.Controls.Add(Barre)
+        Fenetre.Show()
+        Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        ' The layer list of the parent window, as 016's Mother holds it.
+        Dim Calques As New Formes.Calques.CalqueControl With {.Dock = DockStyle.Right}
+        Fenetre.Controls.Add(Calques)
+        CC.AddCalqueControl(Calques)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuAnalyses(MenuAnalyses, CC)
+        MyMenuManager.SetMenuCouches(MenuCouches, CC)
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            F.Close()
+        Next
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                R(F)
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    ''' <summary>Clicks an entry of a menu that MyMenuManager filled, through its submenus (indexes as the handlers count).</summary>
+    Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal ParamArray Index() As Integer)
+        For Each i As Integer In Index
+            Menu.ShowDropDown()
+            Menu = CType(Menu.DropDownItems(i), ToolStripMenuItem)
+        Next
+        Menu.PerformClick()
+    End Sub
+
+    ''' <summary>The one tool window of that type the job opened.</summary>
+    Private Shared Function Outil(Of T As Form)() As T
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T).Single
+    End Function
+
+    Private Function MSH(ByVal Nom As String) As String
+        Dim Fichier As String = Path.Combine(Dossier, Nom & ".msh")
+        Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, Nom & ".mif"), Fichier)
+        Return Fichier
+    End Function
+
+    ''' <summary>The zones of tests/data as the map, the given layer over it, made the active layer.</summary>
+    Private Function Ouvre(ByVal Couche As String) As Couches.MyCoucheFactory
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH(Couche)})
+        Dim C As Couches.MyCoucheFactory = CC.mCarte.mListeCouches(Couche)
+        C.ActiverCouche()
+        Return C
+    End Function
+
+    <Fact>
+    Public Sub DijkstraDonneLeCheminLePlusCourt()
+        Ouvre("reseau")
+        ' The map's projection as the Coordinates menu sets it: Lambert 93, in metres (the MIF gives none).
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1001).Clone, IProjection)
+        Clic(MenuCouches, 2, 8)
+        Dim F = Outil(Of Formes.Dessin.Reseaux.Dijkstra)()
+        ' The vertices are the network's points, from town V1 (2.5, 47.5) to V3 (4.5, 45.5), the roads weighed by their length.
+        Champ(Of ComboBox)(F, "Variables").Text = "COUT"
+        Champ(Of ComboBox)(F, "NoeudA").Text = New MyTriPoint(2.5, 47.5).ToString
+        Champ(Of ComboBox)(F, "NoeudB").Text = New MyTriPoint(4.5, 45.5).ToString
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Empty(Messages)
+        Dim Chemin As ListViewItem = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
+        ' V1 - V2 - V3, the diagonal (2 x 1.41 m against 4 m by V4 or V5), in minutes at the default 90 (1.9, shown as COUT: 0 decimals).
+        Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
+        Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
+        Assert.Equal("2", Chemin.SubItems(1).Text)
+    End Sub
 End Class

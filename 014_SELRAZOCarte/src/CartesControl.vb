@@ -227,6 +227,15 @@ Imports Selrazo.Carte.Couches.Titres
         TObj = New Formes.Divers.LObj
         TCalque = New Formes.Calques.Calques
         mSymbolesButtonBandXml = New MySymboleButtonBandArray(Me)
+        ' The highlights the paint and the analysis windows (shortest path, tour, barycentre,
+        ' addresses, isolines) fill and clear; empty, they draw nothing.
+        mSelPoints = New MyTriPointArray : mSelPointsChemin = New MyTriPointArray
+        mSelPointsCheminLonLat = New List(Of MyTriPointArray) : mSelIsolines = New List(Of MyTriPointArray)
+        mSelSommets = New ArrayList : mSelSommetsDest = New ArrayList
+        mSelCenter = New MyTriPointArray : mSelRadius = New ArrayList
+        mAdresses = New List(Of MyGeoPosition)
+        mListeTemps = New List(Of Single) : mListeDistance = New List(Of Single)
+        mListeNoeudOri = New List(Of String) : mListeNoeudDest = New List(Of String)
         InitialiseBarresOutils()
     End Sub
 

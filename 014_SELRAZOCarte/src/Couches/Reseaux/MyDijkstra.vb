@@ -880,6 +880,13 @@ Partial Public Class MyDijkstra
             Me.Arete = Arete
             Me.Sommet = Sommet
         End Sub
+
+        ''' <summary>
+        ''' The vertex's name: the path text and the vertex and edge lookups along a path read it.
+        ''' </summary>
+        Public Overrides Function ToString() As String
+            Return Sommet.Noeud
+        End Function
     End Class
 
 #End Region
