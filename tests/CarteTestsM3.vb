@@ -307,6 +307,7 @@ Public Class CarteAnalysesM3
         Next
         AddHandler Gardien.Tick, AddressOf Repondre
         Gardien.Start()
+        AddHandler Application.ThreadException, AddressOf Erreur
 
         Fenetre.Controls.Add(CC)
         Dim Barre As New MenuStrip
@@ -327,8 +328,14 @@ Public Class CarteAnalysesM3
         Application.DoEvents()
     End Sub
 
+    ''' <summary>An exception raised in a window's event, which the program reports in a dialog.</summary>
+    Private Sub Erreur(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        Messages.Add(e.Exception.ToString)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Gardien.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Erreur
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
             F.Close()
         Next
@@ -380,9 +387,25 @@ Public Class CarteAnalysesM3
         Return Fichier
     End Function
 
+    ''' <summary>
+    ''' A copy of tests/data's Nom.mif/.mid named Nom + "m", its coordinates multiplied by 100 000: a map in metres, as
+    ''' a projected one is (the labels of a map a few units wide would be drawn thousands of points high).
+    ''' </summary>
+    Private Function EnMetres(ByVal Nom As String) As String
+        Dim Lignes = File.ReadAllLines(Path.Combine(Dossier, Nom & ".mif")).Select(
+            Function(L)
+                Dim Mots() As String = L.Trim.Split(" "c)
+                If Mots.Length < 2 OrElse Not Mots.Skip(If(Mots(0) = "Line", 1, 0)).All(Function(M) IsNumeric(M)) Then Return L
+                Return String.Join(" ", Mots.Select(Function(M) If(IsNumeric(M), (Double.Parse(M, CultureInfo.InvariantCulture) * 100000).ToString(CultureInfo.InvariantCulture), M)))
+            End Function)
+        File.WriteAllLines(Path.Combine(Dossier, Nom & "m.mif"), Lignes)
+        File.Copy(Path.Combine(Dossier, Nom & ".mid"), Path.Combine(Dossier, Nom & "m.mid"))
+        Return Nom & "m"
+    End Function
+
     ''' <summary>The zones of tests/data as the map, the given layer over it, made the active layer.</summary>
-    Private Function Ouvre(ByVal Couche As String) As Couches.MyCoucheFactory
-        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH(Couche)})
+    Private Function Ouvre(ByVal Couche As String, Optional ByVal Zones As String = "zones") As Couches.MyCoucheFactory
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH(Zones), MSH(Couche)})
         Dim C As Couches.MyCoucheFactory = CC.mCarte.mListeCouches(Couche)
         C.ActiverCouche()
         Return C
@@ -406,5 +429,25 @@ Public Class CarteAnalysesM3
         Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
         Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
         Assert.Equal("2", Chemin.SubItems(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub FordFulkersonDonneLeFlotMaximum()
+        Ouvre(EnMetres("reseau"), EnMetres("zones"))
+        ' The node columns chosen in the data panel, as the main window hands them on.
+        CC.SetIDORIVar("ORIGINE")
+        CC.SetIDDESTVar("DESTINATION")
+        Clic(MenuCouches, 2, 9)
+        Dim F = Outil(Of Formes.Dessin.Reseaux.FordFulkerson)()
+        Champ(Of ComboBox)(F, "NoeudA").Text = "V1"
+        Champ(Of System.Windows.Forms.Button)(F, "AddA").PerformClick()
+        Champ(Of ComboBox)(F, "NoeudB").Text = "V3"
+        Champ(Of System.Windows.Forms.Button)(F, "AddB").PerformClick()
+        Champ(Of ComboBox)(F, "VariableAversB").Text = "COUT"
+        Champ(Of ComboBox)(F, "VariableBversA").Text = "COUT"
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Empty(Messages)
+        ' From V1 to V3, the roads' COUT both ways as capacities: the cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
+        Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
     End Sub
 End Class
