@@ -450,4 +450,35 @@ Public Class CarteAnalysesM3
         ' From V1 to V3, the roads' COUT both ways as capacities: the cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
         Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
     End Sub
+
+    <Fact>
+    Public Sub OptimisationDeTourneeDesVilles()
+        Ouvre("villes")
+        Clic(MenuCouches, 3, 13)
+        Dim F = Outil(Of Formes.Dessin.Points.OptimisationTournee)()
+        Champ(Of RadioButton)(F, "IsVolOiseau").Checked = True
+        Champ(Of TextBox)(F, "maxGenerationTextBox").Text = "1000"
+        Champ(Of System.Windows.Forms.Button)(F, "StartButton").PerformClick()
+        Assert.Empty(Messages)
+        ' The four corner towns of a 2 x 2 square and V2 at its centre: the square's round with one side (2) replaced by
+        ' the two half-diagonals to the centre (2 x 1.41).
+        Assert.Equal((6 + 2 * Math.Sqrt(2)).ToString("0.00"), Champ(Of Label)(F, "lastFitnessValue").Text)
+    End Sub
+
+    <Fact>
+    Public Sub BarycentreDesVillesPondereParLaPopulation()
+        Dim Villes = CType(Ouvre("villes"), Couches.MyVilles)
+        Clic(MenuCouches, 3, 14)
+        Dim F = Outil(Of Formes.Dessin.Points.Barycentre)()
+        Assert.Equal("POP", Champ(Of ComboBox)(F, "VPoids").Text)
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Champ(Of System.Windows.Forms.Button)(F, "AddPt").PerformClick()
+        Assert.Empty(Messages)
+        ' The point added to the towns: sum(POP x coordinate) / sum(POP) over the five towns (91 000 people).
+        Dim B As Couches.MyVille = Villes.Item(5)
+        Assert.Equal("Barycentre1", B.Identifiant)
+        Assert.Equal(334500 / 91000, B.Coord.X, 4)
+        Assert.Equal(4255500 / 91000, B.Coord.Y, 4)
+        Assert.Equal(6, Villes.TableSELRAZO.N)
+    End Sub
 End Class
