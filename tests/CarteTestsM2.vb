@@ -215,4 +215,80 @@ Public Class CarteTestsM2
         Assert.Contains(Coins, Function(P) Math.Abs(P.X - 621202.73) < 0.05 And Math.Abs(P.Y - 6433917.95) < 0.05)
         Assert.Contains(Coins, Function(P) Math.Abs(P.X - 849143.23) < 0.05 And Math.Abs(P.Y - 6768512.58) < 0.05)
     End Sub
+
+    ''' <summary>Pixels that differ between two images of the map, within a rectangle.</summary>
+    Private Shared Function Differences(ByVal A As Bitmap, ByVal B As Bitmap, ByVal R As Rectangle) As Integer
+        R.Intersect(New Rectangle(0, 0, A.Width, A.Height))
+        Dim N As Integer = 0
+        For x As Integer = R.Left To R.Right - 1
+            For y As Integer = R.Top To R.Bottom - 1
+                If A.GetPixel(x, y) <> B.GetPixel(x, y) Then N += 1
+            Next
+        Next
+        Return N
+    End Function
+
+    ''' <summary>
+    ''' The north arrow of a map in longitude/latitude, shown 40 pixels high from the Map menu: drawn where its bounds
+    ''' say.
+    ''' </summary>
+    <Fact>
+    Public Sub FlecheDuNordDessineeSurLaCarte()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, IProjection)
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Transformations.FlecheNord)) =
+            Sub(F)
+                Champ(Of CheckBox)(F, "IsAffiche").Checked = True
+                Champ(Of NumericUpDown)(F, "Hauteur").Value = 40
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuCarte, 16)
+
+        Assert.Empty(Messages)
+        Dim Fleche = CC.mCarte.mFlecheNord
+        Assert.True(Fleche.mIsAffiche)
+        Assert.Equal(40, Fleche.Hauteur)
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Fleche.Bounds) > 100)
+    End Sub
+
+    ''' <summary>
+    ''' A towns layer from a table of coordinates (Layers > Points, open a table of longitudes and latitudes, as the
+    ''' entry hands the chosen file on): one point per row, at its coordinates, drawn over the zones.
+    ''' </summary>
+    <Fact>
+    Public Sub CoucheDePointsDepuisUneTableDeCoordonnees()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Vars As New Selrazo.Parseur.MyVariables
+        Vars.Add("CODE", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 8)
+        Vars.Add("LONGITUDE", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
+        Vars.Add("LATITUDE", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
+        Dim Table As String = Path.Combine(Dossier, "clients.selrazo")
+        Dim T As New Selrazo.Data.MyTable
+        T.NouveauFichier = Table
+        T.InitTab(Vars)
+        For Each L As String() In {New String() {"C1", "2,25", "47,75"}, New String() {"C2", "4,5", "45,5"}, New String() {"C3", "3,5", "46,5"}}
+            Vars.SetValues(L)
+            T.RempliTab(Vars, False)
+        Next
+        T.RempliFin()
+        T.CloseTable()
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+
+        ' The new layer is saved under the name asked for, in the sources library the dialog opens on.
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "clients"
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        MyMenuManager.MenuAjouterVillesMMT(Table, True)
+
+        Assert.Empty(Messages)
+        Dim Clients = CType(CC.mCarte.Points.Item("CLIENTS"), Couches.MyVilles)
+        Dim Points As MyTriPointArray = Clients.GetPoints
+        Assert.Equal({"2.25 47.75", "4.5 45.5", "3.5 46.5"}, Enumerable.Range(0, Points.Count).Select(
+                     Function(i) Points(i).X.ToString(CultureInfo.InvariantCulture) & " " & Points(i).Y.ToString(CultureInfo.InvariantCulture)))
+        Dim Ecran As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(Points(0))
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Ecran.X) - 5, CInt(Ecran.Y) - 5, 10, 10)) > 10)
+    End Sub
 End Class
