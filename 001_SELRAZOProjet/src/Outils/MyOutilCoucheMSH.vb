@@ -12,7 +12,7 @@ Namespace Outils
         Friend mLibr As String
         Dim mID As String
         Dim mVars As Parseur.MyVariables
-        Dim mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Table
+        Dim mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Aucun
         Dim mNomCouche As String
         Dim mPr As Parseur.GeoProjections.IProjection
 
@@ -29,10 +29,38 @@ Namespace Outils
             Groupe = GroupeOutil.Discretisable
         End Sub
 
-        Public Overrides ReadOnly Property Cle() As String
+        ''' <summary>
+        ''' Asks for the .msh layer: its kind is read from its header, its variables from the .selrazo
+        ''' table beside it; a file in a library folder is kept as library and name.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Selrazo.Windows.Forms.Librairies.OpenFile
+            F.Filter = "Fond de carte Cynorel (*.msh)|*.msh"
+            If F.ShowDialog = DialogResult.OK Then
+                Dim FI As New FileInfo(F.FileName)
+                mLibr = ""
+                mFic = FI.FullName
+                SetTypeFond()
+                If mFic = "" Then Exit Sub
+                Dim Table As String = Path.ChangeExtension(FI.FullName, ".selrazo")
+                mVars = New Parseur.MyVariables
+                If File.Exists(Table) Then mVars.OpenStructure(Table)
+                Label = FI.Name
+                If Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(FI.Directory.FullName) Then
+                    mLibr = Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(FI.Directory.FullName)
+                    mFic = FI.Name
+                    Label = mLibr & "." & mFic
+                End If
+            End If
+        End Sub
+
+        Public Overrides Property Cle() As String
             Get
                 Return MyBase.Cle
             End Get
+            Set(ByVal value As String)
+                MyBase.Cle = value
+            End Set
         End Property
         Public Property TableauCarteItems() As ArrayList Implements IDiscretisable.TableauCarteItems
             Get
@@ -55,7 +83,7 @@ Namespace Outils
 
         ''' <summary>
         ''' If the header cannot be read, mFic is cleared, so FichierMSH no longer exists and
-        ''' IsValide fails. A shape not listed below leaves mTP unchanged, with Table as the initial
+        ''' IsValide fails. A shape not listed below leaves mTP unchanged, with Aucun as the initial
         ''' value.
         ''' </summary>
         Private Sub SetTypeFond()
@@ -69,16 +97,16 @@ Namespace Outils
                 Exit Sub
             End Try
             Select Case gns.Shape
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Arc
-                    mTP = Carte.Fonctions.TypeDeParent.Ligne
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Node_
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.PolyLine
+                    mTP = Carte.Fonctions.TypeDeParent.Reseau
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Point
                     mTP = Carte.Fonctions.TypeDeParent.Point
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Region
-                    mTP = Carte.Fonctions.TypeDeParent.Region
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Text
-                    mTP = Carte.Fonctions.TypeDeParent.Texte
-                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Raster
-                    mTP = Carte.Fonctions.TypeDeParent.Image
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Cercle
+                    mTP = Carte.Fonctions.TypeDeParent.Polygone
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Flux
+                    mTP = Carte.Fonctions.TypeDeParent.Flux
+                Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.MultiPoint
+                    mTP = Carte.Fonctions.TypeDeParent.Point
             End Select
         End Sub
         Public Sub VisualiserDonnees()
@@ -346,7 +374,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 Return mVars
             End Get
@@ -370,7 +398,7 @@ Namespace Outils
             MyBase.New(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Assignation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 Try
@@ -385,13 +413,33 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             ' Obtenir la liste des champs sérialisables déclarés pour l'objet actuel.
-            Dim objs As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(Me.GetType())
+            Dim objs As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(Me.GetType())
             ' Sérialisation via réflexion des membres sérialisables hérités.
             For Each mi As System.Reflection.FieldInfo In objs
                 info.AddValue(mi.Name, mi.GetValue(Me))
             Next
         End Sub
 #End Region
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilCoucheMSH
+            n.mFic = mFic
+            n.mLibr = mLibr
+            n.mID = mID
+            If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, Parseur.MyVariables)
+            n.mTP = mTP
+            n.mNomCouche = mNomCouche
+            n.mPr = mPr
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+            n.IOout = IOout
+            n.IOLegende = IOLegende
+            Return CopieVers(n)
+        End Function
 
     End Class
 

@@ -1,5 +1,5 @@
 #Region "Imports"
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System
 Imports System.Windows.Forms
 Imports System.IO
@@ -32,7 +32,7 @@ Namespace Outils
     Friend IsParametre As Boolean = False
 
     Friend mVars As New Parseur.MyVariables
-    Friend mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.RIEN
+    Friend mTP As Carte.Fonctions.TypeDeParent = Carte.Fonctions.TypeDeParent.Aucun
     Friend mNomCouche As String
 
     Private mPr As GeoProjections.IProjection
@@ -92,6 +92,46 @@ Namespace Outils
         FichierIcon = "CarteVierge.mis"
         Groupe = GroupeOutil.Discretisable
     End Sub
+
+    ''' <summary>
+    ''' The background dialog: a .msh file (its kind read from its header, kept as library and name
+    ''' when its folder is a library) or, in parameter mode, a file name, a layer kind and name and a
+    ''' variable structure; then the identifier and the projection. Kept on OK.
+    ''' </summary>
+    Public Overrides Sub SetProprietes()
+        Dim F As New Formes.FondDeCarte
+        F.mTp = mTP
+        F.mVars = CType(mVars.Clone, Parseur.MyVariables)
+        F.Fond.Text = If(IsParametre, mFic, FichierMSH)
+        F.Identifiant.Text = mID
+        F.IsParam.Checked = IsParametre
+        F.NomCouche.Text = mNomCouche
+        F.Projection = mPr
+        If F.ShowDialog = DialogResult.OK Then
+            IsParametre = F.IsParam.Checked
+            mID = F.Identifiant.Text
+            mVars = F.mVars
+            mPr = If(F.IsProj, F.Projection, Nothing)
+            mLibr = ""
+            mFic = F.Fond.Text
+            If IsParametre Then
+                mTP = CType([Enum].Parse(GetType(Carte.Fonctions.TypeDeParent), F.TP.Text), Carte.Fonctions.TypeDeParent)
+                mNomCouche = F.NomCouche.Text
+                Label = mNomCouche
+            Else
+                SetTypeFond()
+                If mFic = "" Then Exit Sub
+                Dim FI As New System.IO.FileInfo(mFic)
+                Label = FI.Name
+                If Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(FI.Directory.FullName) Then
+                    mLibr = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(FI.Directory.FullName)
+                    mFic = FI.Name
+                    Label = mLibr & "." & mFic
+                End If
+            End If
+        End If
+        F.Close()
+    End Sub
 #End Region
 
 #Region "Méthodes privées"
@@ -108,16 +148,16 @@ Namespace Outils
             Exit Sub
         End Try
         Select Case lTmp.Shape
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.TmgStandard
-                mTP = Carte.Fonctions.TypeDeParent.POINT
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Ligne
-                mTP = Carte.Fonctions.TypeDeParent.LIGNE
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Multi, Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Texte
-                mTP = Carte.Fonctions.TypeDeParent.TEXTE
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Res
-                mTP = Carte.Fonctions.TypeDeParent.RES
-            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Region
-                mTP = Carte.Fonctions.TypeDeParent.REGION
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Point
+                mTP = Carte.Fonctions.TypeDeParent.Point
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.PolyLine
+                mTP = Carte.Fonctions.TypeDeParent.Reseau
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.MultiPoint
+                mTP = Carte.Fonctions.TypeDeParent.Point
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Flux
+                mTP = Carte.Fonctions.TypeDeParent.Flux
+            Case Carte.Formats.MSH.MyMSHInfo.ShapesEnum.Polygon
+                mTP = Carte.Fonctions.TypeDeParent.Polygone
 
         End Select
         lTmp.Dispose()
@@ -178,8 +218,8 @@ Namespace Outils
             ' this folder, then a temporary _TEMP1 library declared on the folder.
             If Me.mLibr <> "" Then
                 [lib] = Me.mLibr
-            ElseIf CONFIG.GENERAL.mLibs.PathExist(lFi.Directory.FullName) Then
-                [lib] = CONFIG.GENERAL.mLibs.Nom(lFi.Directory.FullName)
+            ElseIf Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(lFi.Directory.FullName) Then
+                [lib] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(lFi.Directory.FullName)
             Else
                 IsTempLib = True
                 [lib] = "_TEMP1"
@@ -192,7 +232,7 @@ Namespace Outils
             lStr &= "  NoRedraw ;" & vbCrLf
 
             Select Case mTP
-                Case Carte.Fonctions.TypeDeParent.POINT
+                Case Carte.Fonctions.TypeDeParent.Point
                     lStr &= "  Ouvre Fichier = '" & [lib] & "." & lFi.Name & "' IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " ;" & vbCrLf
 
@@ -210,7 +250,7 @@ Namespace Outils
             lStr &= "Proc COUCHEMSH ;" & vbCrLf
             lStr &= "  NoRedraw ;" & vbCrLf
             Select Case Me.mTP
-                Case Carte.Fonctions.TypeDeParent.POINT
+                Case Carte.Fonctions.TypeDeParent.Point
                     lStr &= "  Ouvre Fichier = """ & Me.mFic & """ IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " ;" & vbCrLf
                 Case Else
@@ -508,7 +548,7 @@ Namespace Outils
             mTP = Value
         End Set
     End Property
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             Return mVars
         End Get
@@ -563,6 +603,26 @@ Namespace Outils
 
 #End Region
 
+
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilFondDeCarte
+        n.mFic = mFic
+        n.mLibr = mLibr
+        n.mID = mID
+        n.IsParametre = IsParametre
+        If mVars IsNot Nothing Then n.mVars = CType(mVars.Clone, MyVariables)
+        n.mTP = mTP
+        n.mNomCouche = mNomCouche
+        n.mPr = mPr
+        n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+        n.mArraySelectionnable = CType(mArraySelectionnable.Clone, ArrayList)
+        n.IOLegende = IOLegende
+        Return CopieVers(n)
+    End Function
 
 End Class
 End Namespace

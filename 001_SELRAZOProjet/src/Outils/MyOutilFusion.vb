@@ -1,6 +1,6 @@
 #Region "Imports"
 Imports System
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System.Windows.Forms
 Imports System.Runtime.Serialization
 Imports System.Collections
@@ -317,7 +317,7 @@ Namespace Outils
 
         End Set
     End Property
-    Public Property Variables() As Parseur.MyVariables
+    Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
         Get
             If Me.IsValide Then
                 Return Me.GetIOFond1.Variables
@@ -331,5 +331,17 @@ Namespace Outils
     End Property
 
 #End Region
+    ''' <summary>
+    ''' The clone shares the parent and the key; its lists, links and background dictionary are
+    ''' copies.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Dim n As New MyOutilFusion
+        n.IOFond1 = IOFond1
+        n.IOFond2 = IOFond2
+        n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+        Return CopieVers(n)
+    End Function
+
 End Class
 End Namespace

@@ -5,7 +5,7 @@ Imports Selrazo.Config
 Imports Selrazo.Projet.Interfaces
 Imports Selrazo.Parseur.MyVariable
 Imports Selrazo.Parseur
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Geocodage.MyGeocode
 Imports System.Reflection
 Imports Selrazo.Utilitaires.Fichiers
@@ -38,7 +38,7 @@ Namespace Outils
         ''' The join type decides which Type line is written and whether V2 goes out as CodePostal
         ''' or Departement.
         ''' </summary>
-        Private mJoint As TypeJoin = TypeJoin.COMMCP
+        Private mJoint As TypeJoin = TypeJoin.CommuneCP
 
         ''' <summary>
         ''' V1 fills the Commune or CodeCommune line and V2 the CodePostal or Departement line. Both
@@ -77,13 +77,13 @@ Namespace Outils
             Dim Fm As New Formes.MMTChoixCOMMCP(GetIODonnees.Variables)
 
             Select Case mJoint
-                Case TypeJoin.COMMDEPT
+                Case TypeJoin.CommuneDept
                     Fm.IsCOMMDEPT = True
-                Case TypeJoin.CODECOMM
+                Case TypeJoin.CodeCommune
                     Fm.IsCODECOMM = True
-                Case TypeJoin.COMM
+                Case TypeJoin.Commune
                     Fm.IsCOMM = True
-                Case TypeJoin.COMMCP
+                Case TypeJoin.CommuneCP
                     Fm.IsCOMMCP = True
             End Select
 
@@ -101,13 +101,13 @@ Namespace Outils
                 ' If several flags are set, COMMDEPT wins, then COMMCP, COMM and CODECOMM. If none
                 ' is set, mJoint keeps its value.
                 If Fm.IsCOMMDEPT Then
-                    mJoint = TypeJoin.COMMDEPT
+                    mJoint = TypeJoin.CommuneDept
                 ElseIf Fm.IsCOMMCP Then
-                    mJoint = TypeJoin.COMMCP
+                    mJoint = TypeJoin.CommuneCP
                 ElseIf Fm.IsCOMM Then
-                    mJoint = TypeJoin.COMM
+                    mJoint = TypeJoin.Commune
                 ElseIf Fm.IsCODECOMM Then
-                    mJoint = TypeJoin.CODECOMM
+                    mJoint = TypeJoin.CodeCommune
                 End If
 
                 V1 = Fm.MmtSelectCOMMCP.TCommune.Text
@@ -169,7 +169,7 @@ Namespace Outils
                 Dept = ""
 
                 ''Donnee en entree
-                If Not CONFIG.GENERAL.mLibs.PathExist(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\"))) Then
+                If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.PathExist(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\"))) Then
                     ' The input folder is not a registered library, so it is declared as _TEMP1
                     ' before the Proc and dropped after it.
                     CodeInit = "Proc LIB ;" & vbCrLf
@@ -184,7 +184,7 @@ Namespace Outils
                     CodeEnd &= "  Efface ;" & vbCrLf
                     CodeEnd &= "Finproc ;"
                 Else
-                    [Lib] = CONFIG.GENERAL.mLibs.Nom(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\")))
+                    [Lib] = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Nom(Jointeur.FichierSELRAZO.Substring(0, Jointeur.FichierSELRAZO.LastIndexOf("\")))
                 End If
 
                 ' Strips the folder and extension: "C:\d\ventes.selrazo" gives "ventes". The path
@@ -200,20 +200,20 @@ Namespace Outils
 
                     ' Despite the names, Commune holds the CodeCommune line and CP the Commune
                     ' line. COMMDEPT writes no Type line.
-                    Case TypeJoin.CODECOMM
+                    Case TypeJoin.CodeCommune
                         CodeCom = "  Type CodeCommune ; "
                         Commune = "  CodeCommune " & V1 & " ;"
 
-                    Case TypeJoin.COMM
+                    Case TypeJoin.Commune
                         CodeCom = "  Type Commune ; "
                         CP = "  Commune " & V1 & " ;"
 
-                    Case TypeJoin.COMMCP
+                    Case TypeJoin.CommuneCP
                         CodeCom = "  Type Commune_et_CodePostal ; "
                         CP = "  Commune " & V1 & " ;"
                         CodePostal = "  CodePostal " & V2 & " ;"
 
-                    Case TypeJoin.COMMDEPT
+                    Case TypeJoin.CommuneDept
                         CP = "  Commune " & V1 & " ;"
                         Dept = "  Departement " & V2 & " ;"
 
@@ -271,7 +271,7 @@ Namespace Outils
                     If GetIODonnees.Variables.VariableExiste(V1) AndAlso _
                        GetIODonnees.Variables.VariableExiste(V2) AndAlso _
                        mFicOut <> "" AndAlso _
-                       CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
+                       Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then
 
                         Return True
                     End If
@@ -299,7 +299,7 @@ Namespace Outils
             If mFicOut = "" Then _
             Throw New MyTransformerException("Aucun fichier de sortie n'est spécifié.", Me)
 
-            If Not CONFIG.GENERAL.Libs.NomExist(mLibOut) Then _
+            If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibOut) Then _
             Throw New MyTransformerException("La librairie " & mLibOut & " n'existe pas.", Me)
         End Sub
 

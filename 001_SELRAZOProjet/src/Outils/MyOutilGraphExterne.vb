@@ -15,6 +15,40 @@ Namespace Outils
         Inherits MyOutilFactory
         Implements Selrazo.Projet.Interfaces.IDiscretisable
 
+        ''' <summary>
+        ''' A new graphique externe tool of the Discretisable group.
+        ''' </summary>
+        Public Sub New()
+            Outil = Declarations.TypeOutil.GraphExterne
+            Label = "Graphique externe"
+            FichierIcon = ""
+            Groupe = Declarations.GroupeOutil.Discretisable
+        End Sub
+
+        ''' <summary>
+        ''' The dialog gives the .mmg graph ("LIB.name", WORK when no library is named) and the size of
+        ''' its frame; they are kept on OK.
+        ''' </summary>
+        Public Overrides Sub SetProprietes()
+            Dim F As New Formes.GraphExterne
+            If mFicOut <> "" Then F.TOut.Nom.Text = mLibOut & "." & mFicOut
+            If Size.Width > 0 Then F.X.Value = Size.Width : F.Y.Value = Size.Height
+            If F.ShowDialog = DialogResult.OK AndAlso F.TOut.Nom.Text <> "" Then
+                Dim Nom As String = F.TOut.Nom.Text
+                If Nom.IndexOf(".") > 0 Then
+                    mLibOut = Nom.Substring(0, Nom.IndexOf("."))
+                    mFicOut = Nom.Substring(Nom.IndexOf(".") + 1)
+                Else
+                    mLibOut = "WORK"
+                    mFicOut = Nom
+                End If
+                Size = New Size(CInt(F.X.Value), CInt(F.Y.Value))
+                Label = mLibOut & "." & mFicOut
+            End If
+            F.Close()
+        End Sub
+
+
 #Region " Membres "
         ''' <summary>
         ''' Key of the linked background tool in Parent, or "" when none is linked. Links are kept
@@ -191,7 +225,7 @@ Namespace Outils
             End Set
         End Property
 
-        Public Property Variables() As Parseur.MyVariables
+        Public Property Variables() As Parseur.MyVariables Implements Interfaces.IDiscretisable.Variables
             Get
                 If Me.Parent.CleExiste(IOFond) Then
                     Return GetIOFond.Variables
@@ -256,10 +290,10 @@ Namespace Outils
 
             Str &= "Proc RAPPORTSTAT ;" & vbCrLf
             Str &= "  NoRedraw ;" & vbCrLf
-            ' A Table parent is selected without a name. Any other parent is selected by the
+            ' An Aucun parent is selected without a name. Any other parent is selected by the
             ' background's layer name.
             Select Case TP
-                Case Carte.Fonctions.TypeDeParent.Table 'ON A RIEN ACTUELLEMENT
+                Case Carte.Fonctions.TypeDeParent.Aucun 'ON A RIEN ACTUELLEMENT
                     Str &= "  Select " & TP.ToString & " ;" & vbCrLf
                 Case Else
                     Str &= "  Select " & TP.ToString & " = " & NomCouche & " ;" & vbCrLf
@@ -391,7 +425,7 @@ Namespace Outils
         Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
             Dim type As Type = Me.GetType
-            Dim al As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(type)
+            Dim al As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(type)
             For Each fi As System.Reflection.FieldInfo In al
                 Try
                     fi.SetValue(Me, info.GetValue(fi.Name, fi.FieldType))
@@ -407,7 +441,7 @@ Namespace Outils
             MyBase.GetObjectData(info, context)
 
             Dim type As Type = Me.GetType
-            Dim al As ArrayList = Carte.Serialisation.MySerialiseur.GetMembres(type)
+            Dim al As ArrayList = Config.Serialisation.MySerialiseur.GetMembres(type)
             For Each fi As System.Reflection.FieldInfo In al
                 info.AddValue(fi.Name, fi.GetValue(Me))
             Next
@@ -415,6 +449,23 @@ Namespace Outils
         End Sub
 #End Region
 
+
+        ''' <summary>
+        ''' The clone shares the parent and the key; its lists, links and background dictionary are
+        ''' copies.
+        ''' </summary>
+        Public Overrides Function Clone() As Object
+            Dim n As New MyOutilGraphExterne
+            n.IOFond = IOFond
+            n.IOPosition = IOPosition
+            n.mLibOut = mLibOut
+            n.mFicOut = mFicOut
+            n.mArrayCarteItems = CType(mArrayCarteItems.Clone, ArrayList)
+            n.PosCarte = PosCarte
+            n.Size = Size
+            If mBack IsNot Nothing Then n.mBack = CType(mBack.Clone, Utilities.Dessin.MyBackground)
+            Return CopieVers(n)
+        End Function
 
     End Class
 End Namespace

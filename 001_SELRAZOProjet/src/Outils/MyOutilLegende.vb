@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.Serialization
 Imports System.Reflection
@@ -13,6 +13,17 @@ Namespace Outils
 Partial Public Class MyOutilLegende
     Inherits MyOutilFactory
     Implements ILegende
+
+    ''' <summary>
+    ''' A new légende tool of the Legende group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.Legende
+        Label = "Légende"
+        FichierIcon = "Legende.mis"
+        Groupe = Declarations.GroupeOutil.Legende
+    End Sub
+
     '--------------------------------------------------
     '            Les Variables
     '--------------------------------------------------

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports Selrazo.Projet.Interfaces
-Imports Selrazo.Carte.Serialisation
+Imports SELRAZO.Config.Serialisation
 Imports Selrazo.Carte.Base.Divers
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.Serialization
@@ -14,6 +14,17 @@ Namespace Outils
 Partial Public Class MyOutilLegendeDiagramme
     Inherits MyOutilFactory
     Implements ILegendeDiagramme
+
+    ''' <summary>
+    ''' A new légende tool of the LegendeDiagramme group.
+    ''' </summary>
+    Public Sub New()
+        Outil = Declarations.TypeOutil.LegendeDiagramme
+        Label = "Légende" & vbCrLf & "diagrammes"
+        FichierIcon = "Legende.mis"
+        Groupe = Declarations.GroupeOutil.LegendeDiagramme
+    End Sub
+
     '--------------------------------------------------
     '            Les Variables
     '--------------------------------------------------
@@ -33,7 +44,7 @@ Partial Public Class MyOutilLegendeDiagramme
     ''' <summary>
     ''' Written by name through ToString, and read back from the dialog by name.
     ''' </summary>
-    Friend Ancre As AncreEnum = AncreEnum.MilieuGauche
+    Friend Ancre As AncreEnum = AncreEnum.Gauche
     Private mIsSetProprietes As Boolean = False
     Private IsMasquer As Boolean = False
     Private IsMasquerVariable As Boolean = False
@@ -57,7 +68,7 @@ Partial Public Class MyOutilLegendeDiagramme
         Dim F As New Selrazo.Projet.Formes.LegendesDiagrammes(Me.ListeValeurs, Me.IsImbrique, Me.Ancre)
         F.IsMasquer.Checked = Me.IsMasquer
         F.IsMasquerVariables.Checked = Me.IsMasquerVariable
-        If F.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If F.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Me.ListeValeurs = F.ListeVal.Text
             Me.IsImbrique = F.IsImbrique.Checked
             ' TAncre.Text must be an AncreEnum name or Parse throws. By then ListeValeurs and
