@@ -1,10 +1,13 @@
 Imports System.Globalization
 Imports System.IO
 Imports System.Threading
+Imports System.Windows.Forms
 Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
 Imports Selrazo.Carte.Formats.MSH
 Imports Selrazo.Config
 Imports Selrazo.Config.Configuration
+Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
@@ -267,4 +270,215 @@ Public Class CarteTestsM3
         Assert.False(File.Exists(Fichier("absent.msh")))
     End Sub
 
+End Class
+
+''' <summary>
+''' The network and point analyses (J11) through CartesControl hosted as 016's map window hosts it, each started from
+''' its menu entry: the zones of tests/data as the map, the network and towns as layers (turned into MSH by the
+''' program's converter), in a new data folder that is a library, in the fr-FR culture. A job's own dialogs are answered
+''' by the test (Reponses); any other modal window is closed and its text kept in Messages.
+''' </summary>
+<Collection("Config")>
+Public Class CarteAnalysesM3
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem3-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Drawing.Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
+    Private ReadOnly MenuAnalyses, MenuCouches As New ToolStripMenuItem
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        AddHandler Application.ThreadException, AddressOf Erreur
+
+        Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.AddRange({MenuAnalyses, MenuCouches})
+        Fenetre.Controls.Add(Barre)
+        Fenetre.Show()
+        Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        ' The layer list of the parent window, as 016's Mother holds it.
+        Dim Calques As New Formes.Calques.CalqueControl With {.Dock = DockStyle.Right}
+        Fenetre.Controls.Add(Calques)
+        CC.AddCalqueControl(Calques)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuAnalyses(MenuAnalyses, CC)
+        MyMenuManager.SetMenuCouches(MenuCouches, CC)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>An exception raised in a window's event, which the program reports in a dialog.</summary>
+    Private Sub Erreur(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        Messages.Add(e.Exception.ToString)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Erreur
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            F.Close()
+        Next
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                R(F)
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    ''' <summary>Clicks an entry of a menu that MyMenuManager filled, through its submenus (indexes as the handlers count).</summary>
+    Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal ParamArray Index() As Integer)
+        For Each i As Integer In Index
+            Menu.ShowDropDown()
+            Menu = CType(Menu.DropDownItems(i), ToolStripMenuItem)
+        Next
+        Menu.PerformClick()
+    End Sub
+
+    ''' <summary>The one tool window of that type the job opened.</summary>
+    Private Shared Function Outil(Of T As Form)() As T
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T).Single
+    End Function
+
+    Private Function MSH(ByVal Nom As String) As String
+        Dim Fichier As String = Path.Combine(Dossier, Nom & ".msh")
+        Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, Nom & ".mif"), Fichier)
+        Return Fichier
+    End Function
+
+    ''' <summary>
+    ''' A copy of tests/data's Nom.mif/.mid named Nom + "m", its coordinates multiplied by 100 000: a map in metres, as
+    ''' a projected one is (the labels of a map a few units wide would be drawn thousands of points high).
+    ''' </summary>
+    Private Function EnMetres(ByVal Nom As String) As String
+        Dim Lignes = File.ReadAllLines(Path.Combine(Dossier, Nom & ".mif")).Select(
+            Function(L)
+                Dim Mots() As String = L.Trim.Split(" "c)
+                If Mots.Length < 2 OrElse Not Mots.Skip(If(Mots(0) = "Line", 1, 0)).All(Function(M) IsNumeric(M)) Then Return L
+                Return String.Join(" ", Mots.Select(Function(M) If(IsNumeric(M), (Double.Parse(M, CultureInfo.InvariantCulture) * 100000).ToString(CultureInfo.InvariantCulture), M)))
+            End Function)
+        File.WriteAllLines(Path.Combine(Dossier, Nom & "m.mif"), Lignes)
+        File.Copy(Path.Combine(Dossier, Nom & ".mid"), Path.Combine(Dossier, Nom & "m.mid"))
+        Return Nom & "m"
+    End Function
+
+    ''' <summary>The zones of tests/data as the map, the given layer over it, made the active layer.</summary>
+    Private Function Ouvre(ByVal Couche As String, Optional ByVal Zones As String = "zones") As Couches.MyCoucheFactory
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH(Zones), MSH(Couche)})
+        Dim C As Couches.MyCoucheFactory = CC.mCarte.mListeCouches(Couche)
+        C.ActiverCouche()
+        Return C
+    End Function
+
+    <Fact>
+    Public Sub DijkstraDonneLeCheminLePlusCourt()
+        Ouvre("reseau")
+        ' The map's projection as the Coordinates menu sets it: Lambert 93, in metres (the MIF gives none).
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1001).Clone, IProjection)
+        Clic(MenuCouches, 2, 8)
+        Dim F = Outil(Of Formes.Dessin.Reseaux.Dijkstra)()
+        ' The vertices are the network's points, from town V1 (2.5, 47.5) to V3 (4.5, 45.5), the roads weighed by their length.
+        Champ(Of ComboBox)(F, "Variables").Text = "COUT"
+        Champ(Of ComboBox)(F, "NoeudA").Text = New MyTriPoint(2.5, 47.5).ToString
+        Champ(Of ComboBox)(F, "NoeudB").Text = New MyTriPoint(4.5, 45.5).ToString
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Empty(Messages)
+        Dim Chemin As ListViewItem = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
+        ' V1 - V2 - V3, the diagonal (2 x 1.41 m against 4 m by V4 or V5), in minutes at the default 90 (1.9, shown as COUT: 0 decimals).
+        Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
+        Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
+        Assert.Equal("2", Chemin.SubItems(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub FordFulkersonDonneLeFlotMaximum()
+        Ouvre(EnMetres("reseau"), EnMetres("zones"))
+        ' The node columns chosen in the data panel, as the main window hands them on.
+        CC.SetIDORIVar("ORIGINE")
+        CC.SetIDDESTVar("DESTINATION")
+        Clic(MenuCouches, 2, 9)
+        Dim F = Outil(Of Formes.Dessin.Reseaux.FordFulkerson)()
+        Champ(Of ComboBox)(F, "NoeudA").Text = "V1"
+        Champ(Of System.Windows.Forms.Button)(F, "AddA").PerformClick()
+        Champ(Of ComboBox)(F, "NoeudB").Text = "V3"
+        Champ(Of System.Windows.Forms.Button)(F, "AddB").PerformClick()
+        Champ(Of ComboBox)(F, "VariableAversB").Text = "COUT"
+        Champ(Of ComboBox)(F, "VariableBversA").Text = "COUT"
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Empty(Messages)
+        ' From V1 to V3, the roads' COUT both ways as capacities: the cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
+        Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
+    End Sub
+
+    <Fact>
+    Public Sub OptimisationDeTourneeDesVilles()
+        Ouvre("villes")
+        Clic(MenuCouches, 3, 13)
+        Dim F = Outil(Of Formes.Dessin.Points.OptimisationTournee)()
+        Champ(Of RadioButton)(F, "IsVolOiseau").Checked = True
+        Champ(Of TextBox)(F, "maxGenerationTextBox").Text = "1000"
+        Champ(Of System.Windows.Forms.Button)(F, "StartButton").PerformClick()
+        Assert.Empty(Messages)
+        ' The four corner towns of a 2 x 2 square and V2 at its centre: the square's round with one side (2) replaced by
+        ' the two half-diagonals to the centre (2 x 1.41).
+        Assert.Equal((6 + 2 * Math.Sqrt(2)).ToString("0.00"), Champ(Of Label)(F, "lastFitnessValue").Text)
+    End Sub
+
+    <Fact>
+    Public Sub BarycentreDesVillesPondereParLaPopulation()
+        Dim Villes = CType(Ouvre("villes"), Couches.MyVilles)
+        Clic(MenuCouches, 3, 14)
+        Dim F = Outil(Of Formes.Dessin.Points.Barycentre)()
+        Assert.Equal("POP", Champ(Of ComboBox)(F, "VPoids").Text)
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Champ(Of System.Windows.Forms.Button)(F, "AddPt").PerformClick()
+        Assert.Empty(Messages)
+        ' The point added to the towns: sum(POP x coordinate) / sum(POP) over the five towns (91 000 people).
+        Dim B As Couches.MyVille = Villes.Item(5)
+        Assert.Equal("Barycentre1", B.Identifiant)
+        Assert.Equal(334500 / 91000, B.Coord.X, 4)
+        Assert.Equal(4255500 / 91000, B.Coord.Y, 4)
+        Assert.Equal(6, Villes.TableSELRAZO.N)
+    End Sub
 End Class
