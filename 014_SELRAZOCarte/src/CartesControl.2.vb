@@ -37,16 +37,6 @@ Partial Public Class CartesControl
 
 #End Region
 
-    Public Sub New()
-        MyBase.New()
-        InitializeComponent()
-        SetStyle(System.Windows.Forms.ControlStyles.ResizeRedraw, True)
-        ' A symbol band exists from construction so the toolbars can be initialised.
-        ' LoadControle replaces it with one created after the owner form is set.
-        mSymbolesButtonBandXml = New Selrazo.Utilities.Symboles.MySymboleButtonBandArray(Me)
-        InitialiseBarresOutils()
-    End Sub
-
 #Region "RPZ"
 
     ''' <summary>

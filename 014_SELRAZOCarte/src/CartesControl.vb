@@ -151,11 +151,11 @@ Imports Selrazo.Carte.Couches.Titres
 
     Private mDistancePts As MyTriPointArray
 
-    Friend mAdresses As New List(Of MyGeoPosition)
+    Friend mAdresses As List(Of MyGeoPosition)
     Public mSelectedTrace As MyTraceGPS
 
-    Friend mSelPoints As New MyTriPointArray
-    Friend mSelPointsChemin As New MyTriPointArray
+    Friend mSelPoints As MyTriPointArray
+    Friend mSelPointsChemin As MyTriPointArray
     Friend mSelPointsCheminLonLat As List(Of MyTriPointArray)
     Friend mListeTemps As List(Of Single)
     Friend mListeDistance As List(Of Single)
@@ -165,8 +165,8 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mVoronoiGraph As VoronoiGraph
 
 
-    Friend mSelSommets As New ArrayList
-    Friend mSelSommetsDest As New ArrayList
+    Friend mSelSommets As ArrayList
+    Friend mSelSommetsDest As ArrayList
     Friend mSelPoint As PointF
 
 
@@ -204,8 +204,8 @@ Imports Selrazo.Carte.Couches.Titres
     ''' </summary>
     Private mBmpTempSelection As Bitmap
 
-    Public TObj As New Formes.Divers.LObj
-    Public TCalque As New Formes.Calques.Calques
+    Public TObj As Formes.Divers.LObj
+    Public TCalque As Formes.Calques.Calques
     Private TObjVisible As Boolean
     Private TCalqueVisible As Boolean
     Private IsAlreadyHide As Boolean
