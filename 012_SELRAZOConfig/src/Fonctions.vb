@@ -140,10 +140,10 @@ Public Module Fonctions
         ' Teste que le repertoire Temp n'en contient pas plus de 5
         ' sinon on les efface tous
         '--------------------------
-        MakeLibrary(AppRacine & "\Journal")
-        CONFIG.GENERAL.Libs.Add("JOURNAL", AppRacine & "\Journal")
+        MakeLibrary(System.IO.Path.Combine(AppRacine, "Journal"))
+        CONFIG.GENERAL.Libs.Add("JOURNAL", System.IO.Path.Combine(AppRacine, "Journal"))
 
-        Dim RepTemp As DirectoryInfo = New DirectoryInfo(AppRacine & "\TEMP")
+        Dim RepTemp As DirectoryInfo = New DirectoryInfo(System.IO.Path.Combine(AppRacine, "Temp"))
 
         Dim TabDir() As DirectoryInfo
         TabDir = RepTemp.GetDirectories
@@ -155,14 +155,14 @@ Public Module Fonctions
 
         End If
 
-        Déclarations.RepTemp = FreeRepertoireTEMP(AppRacine & "\TEMP")
+        Déclarations.RepTemp = FreeRepertoireTEMP(System.IO.Path.Combine(AppRacine, "Temp"))
         Try
             MakeLibrary(Déclarations.RepTemp)
             CONFIG.GENERAL.Libs.Add("TEMP", Déclarations.RepTemp)
         Catch ex As Exception
             ' If creating or registering the session folder fails, the TEMP library points at the
             ' root TEMP folder instead.
-            CONFIG.GENERAL.Libs.Add("TEMP", AppRacine & "\TEMP")
+            CONFIG.GENERAL.Libs.Add("TEMP", System.IO.Path.Combine(AppRacine, "Temp"))
         End Try
 
 

@@ -270,7 +270,7 @@ Public Class BaseDeDonnees
         Champs.Maman.MenuStrip1.Items.Add(New ToolStripMenuItem(NEWLANG.GetStringByNumber("BDD.3")))
         Champs.Maman.MenuStrip1.Items.Add(New ToolStripMenuItem(NEWLANG.GetStringByNumber("BDD.4")))
         Champs.Maman.MenuStrip1.Items.Add(New ToolStripMenuItem(NEWLANG.GetStringByNumber("BDD.5")))
-        Champs.Maman.MenuStrip1.Items.Add(New ToolStripMenuItem(NEWLANG.GetStringByNumber("BDD.5")))
+        Champs.Maman.MenuStrip1.Items.Add(New ToolStripMenuItem(NEWLANG.GetStringByNumber("BDD.6")))
 
         ' The handlers below depend on this fixed order of the six top-level menus; the menus
         ' added above must stay in the same sequence.

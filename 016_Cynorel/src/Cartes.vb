@@ -256,12 +256,16 @@ Partial Public Class Cartes
                 If Not MenuCarte.MyMenuManager.CarteControl Is Nothing Then
                     Dim CB As Windows.Forms.ToolStripComboBox
                     Dim l As New List(Of String)
-                    If MenuCarte.MyMenuManager.CarteControl.mCarte.Count > 0 Then
+                    ' A map window whose map is not opened yet (its opening dialog cancelled) has no map: an empty list.
+                    Dim Carte = MenuCarte.MyMenuManager.CarteControl.mCarte
+                    If Carte IsNot Nothing AndAlso Carte.Count > 0 Then
                         l.Add("Carte")
                     End If
-                    For Each nomCouche As KeyValuePair(Of String, MyCoucheFactory) In MenuCarte.MyMenuManager.CarteControl.mCarte.mListeCouches
-                        l.Add(nomCouche.Key)
-                    Next
+                    If Carte IsNot Nothing Then
+                        For Each nomCouche As KeyValuePair(Of String, MyCoucheFactory) In Carte.mListeCouches
+                            l.Add(nomCouche.Key)
+                        Next
+                    End If
                     CB = CType(myToolBar.Items("C_LISTE_COUCHES"), Windows.Forms.ToolStripComboBox)
                     ' Unhooked while the items and the selection are rewritten. Otherwise each
                     ' change would run TBAR_CARTE_STRIP and activate a layer as a side effect of

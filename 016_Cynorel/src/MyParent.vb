@@ -589,6 +589,8 @@ Public Class MyParent
         Dim sy As New System.Text.StringBuilder("WM_CYNOREL")
         ' Only Windows hands a second launch's arguments over; elsewhere no message carries this id.
         _wmUserId = If(Environment.OSVersion.Platform = PlatformID.Win32NT, ONE_INSTANCE_APP.MyStart.RegisterWindowMessage(sy), -1)
+        ' Mono raises no MdiChildActivate when the last child window closes: raised when it leaves.
+        AddHandler Me.Controls.OfType(Of MdiClient)().First().ControlRemoved, Sub() If Me.MdiChildren.Length = 0 Then Mother_MdiChildActivate(Me, EventArgs.Empty)
 
         Dim __B As Selrazo.Data.Database.MyDatabase
         Dim de As DictionaryEntry
@@ -876,6 +878,10 @@ Public Class MyParent
             CType(Me.ActiveMdiChild, Graphique).CreeMenu()
         ElseIf TypeOf Me.ActiveMdiChild Is DatabaseDonnees Then
 
+        ElseIf Me.ActiveMdiChild Is Nothing Then
+            ' No child window to build the menu bar: the main window's own menus (Données, Fenêtre, Aide).
+            ClearParentMenu()
+            AddParentMenu()
         End If
     End Sub
 

@@ -18,7 +18,8 @@ Public Class Carte
     ''' <summary>
     ''' Saved as the "Raster" child of "Fond", next to the IsFond and IsRaster flags.
     ''' </summary>
-    Public OpenRaster As String  'nom du fichier image
+    ' A new install's GPS window opens on the first tile source that the options dialog lists.
+    Public OpenRaster As String = "OpenStreetMap" 'nom du fichier image
 
     Public Lon1 As Single
     Public Lat1 As Single

@@ -81,6 +81,8 @@ Namespace ONE_INSTANCE_APP
     Déclarations.CONFIG.GENERAL.mAppRacine = DataPath
    End If
    Selrazo.Config.Configuration.MyCONFIG.Load()
+   ' This session's folder in Temp, the TEMP library until the program closes (and deletes it).
+   Selrazo.Config.Fonctions.InitialisationRepertoires()
    ' This session's journal file, in the JOURNAL library.
    Déclarations.CONFIG.JOURNAL.SetNewJournalFile()
    oLic = CType(System.ComponentModel.LicenseManager.Validate(GetType(MyStart), Me), MyLicenceProvider.MyLicence)

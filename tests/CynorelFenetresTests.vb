@@ -1,0 +1,248 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports Selrazo.Config
+Imports Xunit
+
+''' <summary>
+''' The main window's Fenêtre menu: each entry opens its window, whose own menus and toolbar take the main window's
+''' menu bar and toolbar place. Each test starts the program as Champs.Main starts it (Suite, then the main window
+''' shown) on a new data folder, with tests/data in its SOURCES library. The modal windows a job opens are answered by the test (Reponses); any
+''' other is closed and its title kept in Messages.
+''' </summary>
+<Collection("Cynorel")>
+Public Class CynorelFenetresTests
+    Implements IDisposable
+
+    Private ReadOnly Cle As New CleCynorel
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Public ReadOnly Donnees As String = Path.Combine(Path.GetTempPath(), "cynorel-fenetres-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Repondus As New HashSet(Of Form)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Donnees)
+        Using R As RegistryKey = Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
+            R.SetValue("DataPath", Donnees)
+        End Using
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
+        ' A new process holds no libraries: the configuration of the new data folder makes them.
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        Demarrage.Suite()
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
+        Dim Sources As String = Déclarations.CONFIG.GENERAL.mLibs("SOURCES")
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Sources, Path.GetFileName(F)), True)
+        Next
+        Dim Conversion As New Selrazo.Carte.Formats.Externes.MyMIFtoMSH(Path.Combine(Sources, "zones.mif"), Path.Combine(Sources, "zones.msh"))
+        ' A new install opens an empty map window at start, whose map the user is asked for: no answer.
+        Cynorel.Champs.Maman.Show()
+        ' Wide enough for the map window's thirteen menus to stand in the bar (none in its overflow).
+        Cynorel.Champs.Maman.Size = New System.Drawing.Size(1600, 1000)
+        Application.DoEvents()
+        Messages.Clear()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        Cynorel.Champs.Maman.Close()
+        ' As in a new process: the databases' end of loading waits for the next main window.
+        Cynorel.Champs.Maman = Nothing
+        Thread.CurrentThread.CurrentCulture = Culture
+        Cle.Dispose()
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            ' The wait screen of a running script is the program's own, on its own thread: the script's end closes it.
+            If Not F.Modal OrElse Repondus.Contains(F) OrElse TypeOf F Is Waiting Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            Repondus.Add(F)
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                F.BeginInvoke(Sub() R(F))
+            Else
+                Messages.Add(F.GetType.Name & ": " & F.Text)
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Public Shared Function Controle(Of T As Control)(ByVal Parent As Control, ByVal Nom As String) As T
+        Return CType(Parent.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    Private Shared Iterator Function Descendants(ByVal Parent As Control) As IEnumerable(Of Control)
+        For Each C As Control In Parent.Controls
+            Yield C
+            For Each E As Control In Descendants(C)
+                Yield E
+            Next
+        Next
+    End Function
+
+    ''' <summary>The main window's menu bar, as the active window builds it.</summary>
+    Public Function Menus() As MenuStrip
+        Return Controle(Of MenuStrip)(Cynorel.Champs.Maman, "MenuStrip1")
+    End Function
+
+    ''' <summary>Clicks an entry of the main window's Fenêtre menu (Index as its handler counts).</summary>
+    Public Sub Fenetre(ByVal Index As Integer)
+        Dim Menu As ToolStripMenuItem = Menus().Items.OfType(Of ToolStripMenuItem).First(Function(I) I.Text = NEWLANG("Mother.11"))
+        Menu.ShowDropDown()
+        Menu.DropDownItems(Index).PerformClick()
+        Menu.HideDropDown()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The texts of the main window's top menus.</summary>
+    Public Function TitresMenus() As String()
+        Return Menus().Items.Cast(Of ToolStripItem).Select(Function(I) I.Text).ToArray
+    End Function
+
+    ''' <summary>The main window's menu bar: the active window's menus (by their ids), then Données, Fenêtre and Aide.</summary>
+    Private Sub MenusSont(ByVal ParamArray Ids() As String)
+        Dim Attendus = Ids.Concat({"Carte.10", "Mother.11", "Mother.12"}).Select(Function(Id) NEWLANG(Id))
+        Assert.Equal(Attendus, TitresMenus().Where(Function(T) T <> ""))
+    End Sub
+
+    ''' <summary>The visible toolbar panel's strips and their items.</summary>
+    Public Function Barre(ByVal Nom As String) As System.Windows.Forms.ToolStrip()
+        Dim P As FlowLayoutPanel = Controle(Of FlowLayoutPanel)(Cynorel.Champs.Maman, Nom)
+        Assert.True(P.Visible, Nom)
+        Return P.Controls.OfType(Of System.Windows.Forms.ToolStrip).ToArray
+    End Function
+
+    Public Sub FermeFenetres()
+        For Each F As Form In Cynorel.Champs.Maman.MdiChildren
+            F.Close()
+        Next
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub CarteOuvreUneFenetreDeCarteSurLeFondChoisi()
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
+            Sub(F)
+                Controle(Of Control)(F, "Nom").Text = "zones.msh"
+                Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        ' The empty map window of the start closed: the entry opens a new one and asks for its map.
+        FermeFenetres()
+        Fenetre(0)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, Cynorel.Champs.CC.Count)
+        Dim CC = Controle(Of Selrazo.Carte.CartesControl)(Cynorel.Champs.CC(0), "CartesControl1")
+        Assert.Equal(9, CC.mCarte.Count)
+        MenusSont("Carte.1", "Carte.2", "Carte.3", "Carte.4", "Carte.5", "Carte.6", "Carte.6bis", "Carte.7", "Carte.8", "Carte.9")
+        Assert.NotEmpty(Barre("ToolBarCarte"))
+    End Sub
+
+    Private Shared Function NEWLANG(ByVal Id As String) As String
+        Return Déclarations.NEWLANG.GetItemByNumber(Id).ToString
+    End Function
+
+    <Fact>
+    Public Sub GPSOuvreLaFenetreDesTraces()
+        Fenetre(1)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, Cynorel.Champs.GPSC.Count)
+        Assert.NotEmpty(Barre("ToolbarGPS"))
+        MenusSont("GPS.1", "GPS.2", "GPS.3", "GPS.4", "GPS.5")
+    End Sub
+
+    <Fact>
+    Public Sub DonneesOuvreLaTable()
+        Fenetre(2)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, Cynorel.Champs.DonC.Count)
+        Assert.NotEmpty(Barre("ToolbarDONNEES"))
+        MenusSont("Donnees.1", "Donnees.2", "Donnees.3")
+    End Sub
+
+    <Fact>
+    Public Sub ProgrammeExecuteLeScriptParF8()
+        Fenetre(3)
+        Assert.Equal(1, Cynorel.Champs.PGM.Count)
+        Assert.NotEmpty(Barre("ToolbarPGM"))
+        MenusSont("PGM.1", "PGM.2", "PGM.3", "PGM.4")
+        Dim RT = Controle(Of Selrazo.Editeur.EditeurControl_old)(Cynorel.Champs.PGM(0), "RT")
+        RT.Text1.Text = "Tab Work.Essai ; X = 6 ; Y = X * 7 ; Stock ; FinTab ;"
+        ' Outils > Exécuter (F8)
+        Dim Outils = Menus().Items.OfType(Of ToolStripMenuItem).First(Function(I) I.Text = NEWLANG("PGM.3"))
+        Dim Executer = CType(Outils.DropDownItems(0), ToolStripMenuItem)
+        Outils.ShowDropDown()
+        Executer.PerformClick()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim T As New Selrazo.Data.MyTable
+        T.Fichier = Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "Essai.selrazo")
+        Assert.Equal(1, T.N)
+        Assert.Equal("42", T.RecupLigneTexte(1)(1).Trim)
+        T.CloseTable()
+    End Sub
+
+    <Fact>
+    Public Sub BasesDeDonneesOuvreLEditeurSQL()
+        Fenetre(4)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, Cynorel.Champs.BDD.Count)
+        Assert.NotEmpty(Barre("ToolbarDB"))
+        MenusSont("BDD.1", "BDD.2", "BDD.3", "BDD.4", "BDD.5", "BDD.6")
+    End Sub
+
+    <Fact>
+    Public Sub GraphiqueOuvreLaFenetreDesGraphiques()
+        Fenetre(5)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.NotNull(Cynorel.Champs.Graph)
+        Assert.NotEmpty(Barre("ToolbarGRAPH"))
+        MenusSont("GRAPH.1", "GRAPH.2", "GRAPH.3", "GRAPH.4", "GRAPH.5")
+    End Sub
+
+    <Fact>
+    Public Sub ProjetOuvreLOrganigramme()
+        Fenetre(6)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, Cynorel.Champs.ProjetC.Count)
+        Assert.NotEmpty(Barre("ToolbarPROJET"))
+        MenusSont("PROJET.1", "PROJET.2")
+    End Sub
+
+    <Fact>
+    Public Sub JournalEtExplorateurSeMontrentEtSeCachent()
+        Dim Journal = Controle(Of Control)(Cynorel.Champs.Maman, "PanelJournal")
+        Dim Explo = Controle(Of Control)(Cynorel.Champs.Maman, "PanelExplo")
+        ' With no window open, the menu bar holds the main window's own menus.
+        FermeFenetres()
+        MenusSont()
+        Dim J As Boolean = Journal.Visible, E As Boolean = Explo.Visible
+        Fenetre(8)
+        Fenetre(9)
+        Assert.Equal(Not J, Journal.Visible)
+        Assert.Equal(Not E, Explo.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub LibrairiesOuvreLaGestionDesLibrairies()
+        Dim Listees As Integer = -1
+        Reponses(GetType(Selrazo.Windows.Forms.Library)) =
+            Sub(F)
+                Listees = Descendants(F).OfType(Of ListView).Single.Items.Count
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        Fenetre(11)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Déclarations.CONFIG.GENERAL.mLibs.Count, Listees)
+    End Sub
+
+End Class
