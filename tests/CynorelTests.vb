@@ -18,6 +18,8 @@ Public Class CynorelTests
             Using Cle As RegistryKey = Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
                 Cle.SetValue("DataPath", Donnees)
             End Using
+            ' A new process starts from an empty configuration (earlier tests of this process filled its libraries).
+            Déclarations.CONFIG = New Configuration.MyCONFIG()
             Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
             Assert.True(Demarrage.Start())
             Demarrage.Suite()
