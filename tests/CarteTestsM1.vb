@@ -25,9 +25,13 @@ Public Class CarteTestsM1
     Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
     Private ReadOnly Sources As String
     Private ReadOnly Messages As New List(Of String)
+    ''' <summary>The map window's Analyses menu, filled as 016's Cartes.CreeMenu fills it.</summary>
+    Private ReadOnly Analyses As New ToolStripMenuItem
     Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
     ''' <summary>The answer to the next dialog of a given type (set by the test).</summary>
     Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Vues As New HashSet(Of Form)
+    Private ReadOnly Repondus As New HashSet(Of Form)
 
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
@@ -57,6 +61,9 @@ Public Class CarteTestsM1
 
         ' As 016's Cartes window: the control on a shown window, then LoadControle with the parent's panels.
         Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.Add(Analyses)
+        Fenetre.Controls.Add(Barre)
         Fenetre.Show()
         Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
         Dim DC As New Selrazo.Data.DonneeControl
@@ -75,6 +82,7 @@ Public Class CarteTestsM1
         AddHandler CC.Compile, Sub(Code, Silencieux, Force) Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile(Code, Silencieux, Force)
         MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
         MyMenuManager.SetMenuValeur(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuAnalyses(Analyses, CC)
         Application.DoEvents()
     End Sub
 
@@ -92,11 +100,13 @@ Public Class CarteTestsM1
     ''' <summary>Answers the modal window on top: the test's answer for its type, else closes it and keeps its text.</summary>
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If Not F.Modal Then Continue For
+            ' A window is answered at the tick after it is seen: its Load has then finished.
+            If Not F.Modal OrElse Not F.Visible OrElse Vues.Add(F) OrElse Not Repondus.Add(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             If Reponses.TryGetValue(F.GetType, R) Then
                 Reponses.Remove(F.GetType)
-                R(F)
+                ' Answered from the window's own message loop, so that a box the answer opens gets its turn.
+                F.BeginInvoke(Sub() R(F))
             Else
                 Dim T = F.Controls.Find("Texte", True)
                 Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
@@ -183,10 +193,8 @@ Public Class CarteTestsM1
         Assert.Equal(Nom, Choisie)
     End Sub
 
-    <Fact>
-    Public Sub JointUnCSVParIdentifiant()
-        MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        ' The import window: the CODE columns picked in the map's grid and in the CSV's, then Jointure.
+    ''' <summary>Valeurs > Importer: the CODE columns picked in the map's grid and in the CSV's, then Jointure.</summary>
+    Private Sub JointLesValeurs()
         Reponses(GetType(Selrazo.Carte.Formes.Variables.DonneesImportCSV)) =
             Sub(F)
                 CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCarte"), "CODE")
@@ -195,14 +203,57 @@ Public Class CarteTestsM1
                 F.DialogResult = DialogResult.OK
             End Sub
         MyMenuManager.AssistantImportCSVDirect(Path.Combine(Sources, "valeurs.csv"), True)
+    End Sub
+
+    <Fact>
+    Public Sub JointUnCSVParIdentifiant()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        JointLesValeurs()
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim T = CC.mCarte.TableSELRAZO
         Dim Pop As Integer = T.VariablesAttributs.IndiceVariable("POP")
-        Assert.True(Pop >= 0, T.Fichier & ": " & String.Join(",", Enumerable.Range(0, T.VariablesAttributs.Count).Select(Function(k) T.VariablesAttributs.Item(k).Nom)))
+        Assert.True(Pop >= 0)
         Dim Code As Integer = T.VariablesAttributs.IndiceVariable("CODE")
         For i As Integer = 1 To T.N
             If T.Cell(i, Code + 1).Trim = "Z5" Then Assert.Equal(15000.0, CDbl(T.Cell(i, Pop + 1)))
         Next
     End Sub
+
+    <Fact>
+    Public Sub DiscretiseUneVariableEnClasses()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        JointLesValeurs()
+        Analyses.ShowDropDown()
+        Dim Discretisation = CType(Analyses.DropDownItems(0), ToolStripMenuItem)
+        ' Discrétisation > Choix des variables: POP ticked in the tool window.
+        Discretisation.ShowDropDown()
+        Discretisation.DropDownItems(1).PerformClick()
+        Dim Choix As Form = Application.OpenForms.OfType(Of Selrazo.Carte.Formes.Discretisation.MMTChangeValeur).Single
+        Application.DoEvents()
+        Dim Ligne = Controles(Choix).OfType(Of Selrazo.Parseur.Formes.MyVariableCheckCtrl).Single(Function(L) L.mVar.Nom = "POP")
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ligne.Controls.Find("PanelCheck", True)(0), New Object() {EventArgs.Empty})
+        Choix.Close()
+        ' Discrétisation > Discrétisation: the quintiles preset (Q5), then Appliquer.
+        Reponses(GetType(Selrazo.Carte.Formes.Discretisation.NbClasses)) =
+            Sub(F)
+                Dim Bornes = Ctrl(Of ComboBox)(F, "SchBornes")
+                Bornes.SelectedIndex = Bornes.Items.Cast(Of Object).Select(Function(B) B.ToString).ToList.IndexOf("Q5")
+                Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Discretisation.ShowDropDown()
+        Discretisation.DropDownItems(0).PerformClick()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("POP", CC.mCarte.Variables(CC.mCarte.ValeurIndex).Nom)
+        Assert.Equal(5, CC.mCarte.Intervals.Count)
+    End Sub
+
+    Private Shared Iterator Function Controles(ByVal C As Control) As IEnumerable(Of Control)
+        For Each E As Control In C.Controls
+            Yield E
+            For Each S As Control In Controles(E)
+                Yield S
+            Next
+        Next
+    End Function
 
 End Class

@@ -27,12 +27,12 @@ Public Class MyGraphLegend : Implements ICloneable
 
     Public MyGr As MyGraph
     Public mBMPGraph As Bitmap
-    Public SizeGraph As Size
+    Public SizeGraph As New Size(200, 100)
     Public CenterGraph As PointF
     Public mGraphParams As New Couches.Rapports.MyRapportBoxPlot.MyParamGraph
     Public IsMasquer As Boolean
     Public mFile As String
-    Public mCadre As String
+    Public mCadre As String = ""
     Public mTexteBas As String
     Public mTypeGraph As TypeGraphEnum
     Enum TypeGraphEnum

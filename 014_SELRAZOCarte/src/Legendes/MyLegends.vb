@@ -1042,6 +1042,8 @@ Namespace Legendes
             SetBounds()
             ' An empty list stops here, after SetBounds, so neither frame nor title is drawn.
             If Count = 0 Then Exit Sub
+            ' The drawing order follows the entries the classes were just rebuilt with.
+            TriDessin()
 
             ' More than 40 entries force the continuous horizontal layout. This writes
             ' Orientation, so the change is kept and saved.
