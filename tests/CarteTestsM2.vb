@@ -291,4 +291,44 @@ Public Class CarteTestsM2
         Dim Ecran As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(Points(0))
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Ecran.X) - 5, CInt(Ecran.Y) - 5, 10, 10)) > 10)
     End Sub
+
+    ''' <summary>
+    ''' The map written as SVG by PROC CARTE (SAUVER ... SVG), run by the script language for the active map window:
+    ''' an SVG document with one polygon per zone, at the pixels the zone is drawn at.
+    ''' </summary>
+    <Fact>
+    Public Sub ExporteLaCarteEnSVG()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Langage As Selrazo.Langage.ClasseLangage = Selrazo.Langage.m_FonctionsDivers.TextPRG
+        Dim Active As Selrazo.Langage.ClasseLangage.GetActiveCarteControlEventHandler = Sub(ByRef C As CartesControl) C = CC
+        Dim Journal As New List(Of String)
+        AddHandler Langage.GetActiveCarteControl, Active
+        AddHandler Langage.InfoLog, AddressOf Journal.Add
+        Try
+            ' A new install exports no picture over 600 x 450: refused at the window's size, written once the map is
+            ' made 600 x 450.
+            Langage.Compile("Proc Carte; Sauver Fichier = ESSAIS.carte Svg; FinProc;")
+            Assert.False(File.Exists(Path.Combine(Dossier, "carte.SVG")))
+            Assert.Contains("MessageBoxForm: Version limitée", Messages)
+            Messages.Clear()
+            Journal.Clear()
+            Langage.Compile("Proc Carte; TailleCadre Width = 600 Height = 450; Sauver Fichier = ESSAIS.carte Svg; FinProc;")
+        Finally
+            RemoveHandler Langage.GetActiveCarteControl, Active
+            RemoveHandler Langage.InfoLog, AddressOf Journal.Add
+        End Try
+
+        Assert.Empty(Messages)
+        Assert.DoesNotContain(Journal, Function(L) L IsNot Nothing AndAlso (L.StartsWith("ERREUR") OrElse L.StartsWith("ATTENTION")))
+        Dim Doc As New Xml.XmlDocument With {.XmlResolver = Nothing}
+        Doc.Load(Path.Combine(Dossier, "carte.SVG"))
+        Assert.Equal("svg", Doc.DocumentElement.LocalName)
+        Dim Zones = Doc.GetElementsByTagName("polygon")
+        Assert.Equal(9, Zones.Count)
+        ' The first zone's first point, where the map draws it.
+        Dim Premier As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(CType(CC.mCarte.Item(0), Base.MyCarte).mPts(0).mOp(0))
+        Dim Point = Zones(0).Attributes("points").Value.Split({" "c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries)(0).Split(","c)
+        Assert.Equal(Premier.X, Single.Parse(Point(0), CultureInfo.InvariantCulture), 1)
+        Assert.Equal(Premier.Y, Single.Parse(Point(1), CultureInfo.InvariantCulture), 1)
+    End Sub
 End Class

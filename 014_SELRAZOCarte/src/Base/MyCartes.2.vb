@@ -289,9 +289,15 @@ Namespace Base
                 Path = Config.CONFIG.GENERAL.mLibs.GetFullPath(Path, "SVG")
             End If
             Dim S As New StreamWriter(Path)
-            ' Header, optional caption band, then closing tag. The band must sit between them to
-            ' stay inside the SVG element.
+            ' Header, the zones, optional caption band, then closing tag. The band must sit between
+            ' them to stay inside the SVG element.
             S.WriteLine(EnteteSVG())
+            ' Each zone in its fill and border colours, in the pixels it is drawn at.
+            Dim M As Matrix = GetTransformMatrix()
+            For i As Integer = 0 To Count - 1
+                Dim Z As MyCarte = CType(Item(i), MyCarte)
+                S.Write(Z.mPts.GetPOLYSVG(Z.Back.Interieur.Col1, Z.Back.Bord.Color1, CInt(Z.Back.Bord.DWidth1), M))
+            Next
             If IsBandeauIGN Then
                 S.WriteLine(GetBandeauSVG())
             End If

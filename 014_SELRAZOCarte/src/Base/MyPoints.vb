@@ -345,12 +345,14 @@ Namespace Base
         Dim Index As Integer = GetMajeurPointsIndex()
         Return Me(Index)
     End Function
-    Public Function GetPOLYSVG(ByVal BackColor As System.Drawing.Color, ByVal BorderColor As System.Drawing.Color, ByVal BorderWidth As Integer) As String
+    Public Function GetPOLYSVG(ByVal BackColor As System.Drawing.Color, ByVal BorderColor As System.Drawing.Color, ByVal BorderWidth As Integer, Optional ByVal Transformation As System.Drawing.Drawing2D.Matrix = Nothing) As String
         Dim m As MyPoint
         For Each m In List
             ' Holes are written as polygons too, in list order; an empty collection returns
-            ' Nothing.
-            GetPOLYSVG += MySVG.GetPOLY(BackColor, BorderColor, BorderWidth, m.mOp.ToTableauPointf)
+            ' Nothing. Transformation, if given, takes the points to the drawing's pixels.
+            Dim Pts() As System.Drawing.PointF = m.mOp.ToTableauPointf
+            If Transformation IsNot Nothing Then Transformation.TransformPoints(Pts)
+            GetPOLYSVG += MySVG.GetPOLY(BackColor, BorderColor, BorderWidth, Pts)
         Next
     End Function
     Friend Function GetBoundsFromPCT(ByVal Bounds As MyRectangleF) As MyRectangleF

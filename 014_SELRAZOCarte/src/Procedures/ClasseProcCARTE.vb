@@ -854,8 +854,8 @@ Namespace Procedures
                     ' The library name is resolved to a folder, so "OUT.carte" with PNG gives
                     ' "<folder of OUT>\carte.PNG". An export that fails is logged as a warning and
                     ' does not stop the run.
-                    Dim t1 As String = Config.Déclarations.CONFIG.GENERAL.mLibs(rep) & "\"
-                    Dim Fichier As String = t1 & raci & ex
+                    Dim t1 As String = Config.Déclarations.CONFIG.GENERAL.mLibs(rep)
+                    Dim Fichier As String = IO.Path.Combine(t1, raci & ex)
                     If Selrazo.Carte.Formes.Divers.ExportImage.Exporter(Fichier, mCC.mCarte, True) Then
                         onInfoLogNOTE("Exportation vers " & rep & "." & raci & ex)
                     Else

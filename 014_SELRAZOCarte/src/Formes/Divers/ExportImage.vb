@@ -809,6 +809,10 @@ Public Class ExportImage
                     Return False
 
                 End If
+                If Extension = "SVG" Then
+                    CType(Cs, MyCartes).EnregistreSVG(Path)
+                    Return True
+                End If
                 Format = Imaging.ImageFormat.Bmp
                 bmp = Cs.GetBitmap(IsTransparent)
                 Select Case Extension
