@@ -30,7 +30,7 @@ Public Class CarteTestsM2
     Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly Repondus As New HashSet(Of Form)
     ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
-    Private ReadOnly MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
+    Private ReadOnly MenuFichier, MenuCarte, MenuCouches, MenuZones, MenuCoordonnees As New ToolStripMenuItem
 
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
@@ -40,6 +40,8 @@ Public Class CarteTestsM2
         Déclarations.CONFIG.GENERAL.mLibs.Clear()
         MyCONFIG.Load()
         MyCONFIG.LoadProcedures()
+        ' The preset backgrounds of this data folder, as the program loads them once its folder is known.
+        Selrazo.Utilities.MyInstanceFactory.Instance(Selrazo.Utilities.MyInstanceFactory.TypeXMLObject.Background).Load()
         Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "Temp"))
         Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAIS", Dossier)
         For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
@@ -50,7 +52,7 @@ Public Class CarteTestsM2
 
         Fenetre.Controls.Add(CC)
         Dim Barre As New MenuStrip
-        Barre.Items.AddRange({MenuCarte, MenuCouches, MenuZones, MenuCoordonnees})
+        Barre.Items.AddRange({MenuFichier, MenuCarte, MenuCouches, MenuZones, MenuCoordonnees})
         Fenetre.Controls.Add(Barre)
         Fenetre.Show()
         Dim DC As New Selrazo.Data.DonneeControl
@@ -63,7 +65,7 @@ Public Class CarteTestsM2
         Fenetre.Controls.Add(Cote)
         CC.AddCalqueControl(Calques)
         CC.AddProjectionZoomControl(New Formes.Transformations.Geo.ProjectionsControl, New Formes.Zoom.ZoomControl, New Selrazo.Windows.Forms.MySplitterHorizontal)
-        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuFichier(MenuFichier, CC)
         MyMenuManager.SetMenuCarte(MenuCarte, CC)
         MyMenuManager.SetMenuCouches(MenuCouches, CC)
         MyMenuManager.SetMenuZones(MenuZones, CC)
@@ -330,5 +332,91 @@ Public Class CarteTestsM2
         Dim Point = Zones(0).Attributes("points").Value.Split({" "c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries)(0).Split(","c)
         Assert.Equal(Premier.X, Single.Parse(Point(0), CultureInfo.InvariantCulture), 1)
         Assert.Equal(Premier.Y, Single.Parse(Point(1), CultureInfo.InvariantCulture), 1)
+    End Sub
+
+    ''' <summary>
+    ''' Web tiles as a new map (File > Open > online rasters: OpenStreetMap at level 7 on 3.5 E 46.5 N) from the
+    ''' stand-in tile server, reached through the proxy the dialog sets: the tiles are fetched into the IMAGES
+    ''' library and drawn on the map; then the layer's own dialog (Layers > Rasters) draws them at half opacity.
+    ''' </summary>
+    <Fact>
+    Public Sub FondDeTuilesOpenStreetMap()
+        Dim Ouvrir = CType(MenuFichier.DropDownItems(1), ToolStripMenuItem)
+        Using Serveur As New ServeurLocal
+            Reponses(GetType(Formes.Dessin.Rasters.MyOpenStreetMapInit)) =
+                Sub(F)
+                    Champ(Of TextBox)(F, "Adresse").Text = CType(Net.WebRequest.DefaultWebProxy, Net.WebProxy).Address.ToString
+                    Champ(Of ComboBox)(F, "TileType").Text = "OpenStreetMap"
+                    Champ(Of ComboBox)(F, "ZoomLevel").Text = "7"
+                    Champ(Of NumericUpDown)(F, "Lon1").Value = 3.5D
+                    Champ(Of NumericUpDown)(F, "Lat1").Value = 46.5D
+                    Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                End Sub
+            Try
+                MenuFichier.ShowDropDown()
+                Clic(Ouvrir, 3)
+            Finally
+                Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = ""
+            End Try
+            Assert.Contains("c.tile.openstreetmap.org/7/", Serveur.Requetes())
+        End Using
+        Assert.Empty(Messages)
+        Assert.NotEmpty(Directory.GetFiles(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("IMAGES"), "OpenStreetMap", "7"), "*.png", SearchOption.AllDirectories))
+        ' The tiles' grey at the centre of the map.
+        Dim Centre As New Point(CC.mCarte.GetWidth \ 2, CC.mCarte.GetHeight \ 2)
+        Assert.Equal(Color.FromArgb(224, 224, 224).ToArgb, CC.mCarte.GetBitmap(False).GetPixel(Centre.X, Centre.Y).ToArgb)
+
+        Reponses(GetType(Formes.Dessin.Rasters.MyOpenStreetMap)) =
+            Sub(F)
+                Champ(Of NumericUpDown)(F, "Opac").Value = 50
+                Champ(Of System.Windows.Forms.Button)(F, "Fermer").PerformClick()
+            End Sub
+        Dim Rasters = CType(MenuCouches.DropDownItems(7), ToolStripMenuItem)
+        MenuCouches.ShowDropDown()
+        Clic(Rasters, 2)
+        Assert.Empty(Messages)
+        ' Half of the grey over the white page.
+        Assert.InRange(CC.mCarte.GetBitmap(False).GetPixel(Centre.X, Centre.Y).R, 235, 245)
+    End Sub
+
+    ''' <summary>
+    ''' The zones' Dorling cartogram on SURFACE (Zones menu): one circle a zone, its area in proportion to the
+    ''' zone's value, the circles pulled together until they touch without overlapping, saved as a layer of circles
+    ''' and drawn over the zones.
+    ''' </summary>
+    <Fact>
+    Public Sub CartogrammeDeDorling()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Reponses(GetType(Formes.Transformations.MyCartogram)) =
+            Sub(F)
+                Champ(Of ComboBox)(F, "ListVar").Text = "SURFACE"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "cartogramme"
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Clic(MenuZones, 6)
+
+        Assert.Empty(Messages)
+        Dim Couche = CType(CC.mCarte.mListeCouches("CARTE_CARTOGRAM"), Couches.MyCercles)
+        Assert.True(File.Exists(Couche.FichierSourceMSH))
+        Dim C = Enumerable.Range(0, Couche.Count).Select(Function(i) CType(Couche(i), Couches.MyCercle)).ToList
+        Assert.Equal(9, C.Count)
+        ' SURFACE runs from 10000 (Z1) to 10800 (Z9).
+        Assert.Equal(1.08, (C(8).Rayon / C(0).Rayon) ^ 2, 6)
+        For i As Integer = 0 To 8
+            For j As Integer = i + 1 To 8
+                Dim Distance As Double = MyTriPoint.Distance(C(i).Coord, C(j).Coord)
+                Assert.True(Distance >= 0.99 * (C(i).Rayon + C(j).Rayon), C(i).Identifiant & " " & C(j).Identifiant)
+            Next
+        Next
+        ' Neighbours touch: Z1 and Z2 side by side.
+        Assert.Equal(1, MyTriPoint.Distance(C(0).Coord, C(1).Coord) / (C(0).Rayon + C(1).Rayon), 2)
+        ' Halfway between Z1's centre and its edge, the circles' blue over the white zone (a thin black outline).
+        Dim Milieu As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(C(0).Coord.X + C(0).Rayon / 2, C(0).Coord.Y))
+        Dim Couleur As Color = CC.mCarte.GetBitmap(False).GetPixel(CInt(Milieu.X), CInt(Milieu.Y))
+        Assert.True(Couleur.B > Couleur.R + 20, Couleur.ToString)
     End Sub
 End Class

@@ -325,8 +325,9 @@ Partial Public Class CartesControl
 
             For i = 0 To mSelCenter.Count - 1
 
-                Dim pt = mSelCenter(i)
-                Dim R As Double = mSelRadius(i)
+                ' The centres and radii are in map units, as the zones they stand for.
+                Dim pt = mCarte.GetPTPBoxFromReelCoordonnees(mSelCenter(i))
+                Dim R As Double = mSelRadius(i) / mCarte.GetTransformRapportTrait()
                 ' Centre (50,40) with R=10 gives the square (40,30,20,20) enclosing the disc.
                 Dim rect As Rectangle = New Rectangle(pt.X - R, pt.Y - R, 2 * R, 2 * R)
 

@@ -805,8 +805,9 @@ Partial Public Class CartesControl
 
     ''' <summary>
     ''' Opens the web tiles T at zoom level z (1 to 19) centred on longitude Lon and latitude Lat
-    ''' in degrees. An empty map (none yet, or nothing placed) is given the WGS84 longitude and
-    ''' latitude projection and the extent the control shows at that level, 256 pixels a tile; a
+    ''' in degrees. An empty map (none yet, or nothing placed) is given the tiles' Mercator (WGS84)
+    ''' projection in longitude and latitude, as the tile layers ask, and the extent the control
+    ''' shows at that level, 256 pixels a tile; a
     ''' map already placed is zoomed to that level and centred on the point.
     ''' </summary>
     Public Sub OuvreOpenStreetMap(ByVal z As Integer, ByVal Lon As Double, ByVal Lat As Double, ByVal T As MyOpenStreetMap.TileTypeEnum, ByVal Redessine As Boolean)
@@ -816,7 +817,7 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then ReinitialisationCarte(False)
         Dim CarteVide As Boolean = mCarte.OrigineBounds Is Nothing OrElse mCarte.Count = 0
         If mCarte.Projection Is Nothing Then
-            Dim Pr As IProjection = CType(Projections.ProjByID(1000).Clone, IProjection)
+            Dim Pr As IProjection = CType(Projections.ProjByID(1019).Clone, IProjection)
             Pr.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             mCarte.Projection = Pr
         End If

@@ -465,13 +465,10 @@ Partial Public Class MyCartogram
             ' attribute rows.
             C.Identifiant = I.ToString
             C.Parent = Cercles
-            ' Centres are converted from the working coordinates to display coordinates.
-            C.Coord = mCC.mCarte.GetPCTFromReelCoordonnees(mCC.mCarte.GetReelCoordonneesFromPTPBox(X(I), Y(I)))
-            ' The radius is converted by mapping a point one radius to the right and measuring the
-            ' distance, so it follows the same coordinate transform as the centre.
-            Dim T2 As GeoProjections.MyTriPoint = mCC.mCarte.GetPCTFromReelCoordonnees(mCC.mCarte.GetReelCoordonneesFromPTPBox(X(I) + Radius(I), Y(I)))
+            ' Centres and radii are worked out in the map's coordinates (the zones' own), as the layers hold them.
+            C.Coord = New GeoProjections.MyTriPoint(X(I), Y(I))
             C.IsDessine = True
-            C.Rayon = GeoProjections.MyTriPoint.Distance(C.Coord, T2)
+            C.Rayon = Radius(I)
             Cercles.Add(C)
         Next
         mCC.mCarte.mListeCouches.Add(mIA.NomCouche & "_CARTOGRAM", Cercles)
@@ -486,6 +483,10 @@ Partial Public Class MyCartogram
             Cercles.ValueType = mIA.ValueType
             Cercles.SetValeurIndex(mIA.ValeurIndex)
         End If
+        ' Drawn over the map with the layer's style, as the Voronoi zones superposed are.
+        Cercles.ChangeProprietesItems()
+        Cercles.ReDrawIA()
+        mCC.mCarte.RedrawBMPFinal()
     End Sub
 
     ''' <summary>

@@ -4,6 +4,8 @@
 ' looked up by postcode or name in the town list Villes.txt, distances are great-circle distances, a route is
 ' the straight line between its ends driven at 80 km/h, an isoline is the circle reached, and every height is
 ' 0 (no terrain model). Distances are in metres and times in seconds.
+' It also stands in for the map tile servers (c.tile.openstreetmap.org, otile1/oatile1.mqcdn.com,
+' tiles.virtualearth.net, 4.base/4.aerial.maps.api.here.com): every tile is blank (no renderer), one plain colour.
 Imports System.Globalization
 Imports System.IO
 Imports System.Net
@@ -96,6 +98,20 @@ Public Class ServicesWeb
     ''' Answers a request for one of the services and returns True; False for any other path.
     ''' </summary>
     Public Shared Function Repond(ByVal Requete As HttpListenerRequest, ByVal Reponse As HttpListenerResponse) As Boolean
+        Dim Hote As String = Requete.Url.Host
+        If Hote.EndsWith(".tile.openstreetmap.org") OrElse Hote.EndsWith(".mqcdn.com") OrElse Hote = "tiles.virtualearth.net" OrElse Hote.EndsWith(".maps.api.here.com") Then
+            ' A tile of 256 pixels a side, JPEG as Virtual Earth serves them, PNG for the others.
+            Using Tuile As New Drawing.Bitmap(256, 256), Flux As New MemoryStream
+                Using G As Drawing.Graphics = Drawing.Graphics.FromImage(Tuile)
+                    G.Clear(Drawing.Color.FromArgb(224, 224, 224))
+                End Using
+                Tuile.Save(Flux, If(Hote = "tiles.virtualearth.net", Drawing.Imaging.ImageFormat.Jpeg, Drawing.Imaging.ImageFormat.Png))
+                Reponse.ContentType = If(Hote = "tiles.virtualearth.net", "image/jpeg", "image/png")
+                Reponse.ContentLength64 = Flux.Length
+                Flux.WriteTo(Reponse.OutputStream)
+            End Using
+            Return True
+        End If
         Dim Q As Specialized.NameValueCollection = Requete.QueryString
         Dim X As String
         Select Case Requete.Url.AbsolutePath

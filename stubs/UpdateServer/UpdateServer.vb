@@ -2,7 +2,7 @@
 ' updates.example, www.stats.example, www.stats-carto.example): a local HTTP server that answers
 ' GET /fichiers/install/<file> with the file of that name from the folder it is given (version.txt,
 ' Majx86.zip, with Content-Length) and GET /php/<page>.php (Update.php, stats.php) with 200 "OK".
-' The web services of the geocoding part are answered by ServicesWeb.vb.
+' The web services of the geocoding part and the map tiles are answered by ServicesWeb.vb.
 ' Every request is written to the console and to hits.log in that folder.
 ' Usage: mono UpdateServer.exe <folder> [port, 80 by default]
 Imports System.IO

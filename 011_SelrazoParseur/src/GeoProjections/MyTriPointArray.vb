@@ -549,7 +549,8 @@ Public Class MyTriPointArray
 	''' these bounds reach IsLimitrof.
 	''' </summary>
 	Public Function IsVoisin(ByVal Pts As MyTriPointArray) As Boolean
-		If Not Pts.Bounds.IntersectWith(Me.Bounds) Then Return False
+		' Two boxes that only touch (a side shared along a grid line) may still hold neighbours.
+		If Pts.Bounds.Left > Bounds.Right Or Pts.Bounds.Right < Bounds.Left Or Pts.Bounds.Top > Bounds.Bottom Or Pts.Bounds.Bottom < Bounds.Top Then Return False
 		Dim SegemtsRef As New MySegments(Me, "TEMP")
 		For k As Integer = 1 To Pts.Count - 1
 			Dim seg As New MySegment(Pts.Item(k - 1), Pts.Item(k))
@@ -563,7 +564,7 @@ Public Class MyTriPointArray
 	''' 0 when the bounds do not meet.
 	''' </summary>
 	Public Function PerimetreCommun(ByVal Pts As MyTriPointArray) As Double
-		If Not Pts.Bounds.IntersectWith(Me.Bounds) Then Return 0
+		If Pts.Bounds.Left > Bounds.Right Or Pts.Bounds.Right < Bounds.Left Or Pts.Bounds.Top > Bounds.Bottom Or Pts.Bounds.Bottom < Bounds.Top Then Return 0
 		Dim Perimetre As Double
 		Dim SegmentsRef As New MySegments(Me, "TEMP")
 		Perimetre = 0

@@ -123,7 +123,12 @@ Partial Public Class MyCercle
 
             Back.Interieur.DrawDisque(g, R)
         End If
+        ' R is in map units under the map's transform: the border width is scaled by the map's
+        ' stroke ratio for this pass, as a zone's contour is.
+        Dim Rapport As Single = ParentCarte.GetTransformRapportTrait()
+        Back.Bord.Inflate(Rapport)
         Back.Bord.DrawDisque(g, R)
+        Back.Bord.Inflate(1 / Rapport)
     End Sub
     Public Sub DrawCercleBrute(ByVal g As Graphics, ByVal Pts() As PointF)
         Dim p As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath
