@@ -481,4 +481,25 @@ Public Class CarteAnalysesM3
         Assert.Equal(4255500 / 91000, B.Coord.Y, 4)
         Assert.Equal(6, Villes.TableSELRAZO.N)
     End Sub
+
+    <Fact>
+    Public Sub PotentielDesZonesPourChaqueVille()
+        Dim Villes = Ouvre("villes")
+        ' Each town's potential: the sum over the zones of SURFACE / distance between the town and the zone's centre.
+        Reponses(GetType(Formes.Dessin.Points.PotentielPoints)) =
+            Sub(F)
+                Champ(Of RadioButton)(F, "BY_Var").Checked = True
+                Champ(Of RadioButton)(F, "Somme").Checked = True
+                Champ(Of CheckBox)(F, "IsRayon").Checked = False
+                Champ(Of Control)(F, "Synt").Text = "SURFACE/_D_"
+                Champ(Of System.Windows.Forms.Button)(F, "Appliquer").PerformClick()
+            End Sub
+        Clic(MenuAnalyses, 6)
+        Assert.Empty(Messages)
+        ' V2 stands at the centre of zone Z5: distance 0 (counted as 1) to Z5, 1 to Z2, Z4, Z6, Z8, and 1.41 to the corners.
+        Dim V2() As String = Villes.TableSELRAZO.RecupLigneTexte(2)
+        Dim Attendu As Double = 10400 + 10100 + 10300 + 10500 + 10700 + (10000 + 10200 + 10600 + 10800) / Math.Sqrt(2)
+        Assert.Equal("_POTENTIEL_", Villes.TableSELRAZO.VariablesAttributs()(3).Nom)
+        Assert.Equal(Attendu, Double.Parse(V2(3)), 1)
+    End Sub
 End Class

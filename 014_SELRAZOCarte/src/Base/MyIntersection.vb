@@ -659,7 +659,7 @@ Namespace Base
         End Sub
 
         ''' <summary>
-        ''' Returns the position of the item at Index as given. The callers shown pass record
+        ''' Returns the position of the item of record number Index: the callers pass record
         ''' numbers starting at 1.
         ''' </summary>
         Public Shared Function GetCentreIA(ByVal Cs As MyCartes, ByVal IA As MyCoucheFactory, ByVal Index As Integer) As MyTriPoint
@@ -667,7 +667,7 @@ Namespace Base
             Select Case IA.TypeParent
 
             End Select
-            CoordC = IA.Item(Index).GetPosition
+            CoordC = IA.Item(Index - 1).GetPosition
             Return CoordC
         End Function
 
@@ -779,7 +779,7 @@ Namespace Base
                         Select Case TI
                             Case Fonctions.TypeIntersection.Centroid
                                 Pt1 = GetCentreIA(Carte, Cs, i + 1)
-                                D1 = Distance(Pt, Pt1)
+                                D1 = Distance(Pt.ToPointF, Carte.GetPTPBoxFromReelCoordonnees(Pt1))
                             Case Fonctions.TypeIntersection.Intersection, Fonctions.TypeIntersection.Inclusion
                                 gp = c.mPts.Path
                                 D1 = Distance(gp, Pt.ToPointF)
@@ -797,7 +797,7 @@ Namespace Base
                         Select Case TI
                             Case Fonctions.TypeIntersection.Centroid
                                 Pt1 = GetCentreIA(Carte, Ps, i + 1)
-                                D1 = Distance(Pt, Pt1)
+                                D1 = Distance(Pt.ToPointF, Carte.GetPTPBoxFromReelCoordonnees(Pt1))
                             Case Fonctions.TypeIntersection.Intersection, Fonctions.TypeIntersection.Inclusion
                                 gp = c.mPts.Path
                                 D1 = Distance(gp, Pt.ToPointF)
@@ -809,7 +809,7 @@ Namespace Base
                     For i As Integer = 0 To Vs.Count - 1
                         Dim c As MyVille = Vs.Item(i)
                         Dim PtC1 As MyTriPoint = c.GetPosition
-                        Dim D1 As Double = Distance(Pt, PtC1)
+                        Dim D1 As Double = Distance(Pt.ToPointF, Carte.GetPTPBoxFromReelCoordonnees(PtC1))
                         H.Add(i, D1)
                     Next
             End Select

@@ -789,6 +789,8 @@ Namespace Couches.Diagrammes
                     mLegend.Add(l)
                 End If
             Next
+            ' The drawing order follows the rebuilt entries.
+            mLegend.TriDessin()
         End Sub
 
         ''' <summary>
