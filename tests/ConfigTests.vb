@@ -99,6 +99,30 @@ Public Class ConfigTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The messages of a first start (licence key, licence level, update, databases) and of the
+    ''' CSV join read as sentences in both languages, not as their keys.
+    ''' </summary>
+    <Fact>
+    Public Sub MessagesDuPremierDemarrageRedigesDansLesDeuxLangues()
+        Dim Culture As String = Déclarations.CONFIG.GENERAL.Culture
+        Dim Messages As New MyLangueManager(MyLangueManager.TypeLang.Message)
+        Try
+            For Each Id As String In {"Config.9", "Config.1", "Config.2", "Mother.10", "Mother.11", "Config.22", "Carte.126"}
+                Déclarations.CONFIG.GENERAL.Culture = "fr-FR"
+                Dim Fr As String = Messages.GetStringByNumber(Id)
+                Déclarations.CONFIG.GENERAL.Culture = "en-US"
+                Dim En As String = Messages.GetStringByNumber(Id)
+                Assert.NotEqual(Id, Fr)
+                Assert.NotEqual(Id, En)
+                Assert.NotEqual(Fr, En)
+            Next
+            Assert.Equal("Error while loading the databases (step 2)", Messages.GetStringByNumber("Mother.14", "n", "2"))
+        Finally
+            Déclarations.CONFIG.GENERAL.Culture = Culture
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DecoupageHorsGuillemetsEtParentheses()
         Dim T As MyStringArray = MyCodeFonctions.GetArrayValues("a,'x,y',f(b,c),d", ",")
