@@ -71,7 +71,7 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mZoomControl As ZoomControl
 
     Friend SplitterCalque As MySplitterHorizontal
-    Friend mPrint As MyPrint
+    Friend mPrint As New MyPrint
 
     Private DVilles As DessinVilles
     Private DReseaux As DessinReseaux
@@ -117,7 +117,7 @@ Imports Selrazo.Carte.Couches.Titres
 
 
     Private IsChargementPointsEnCours As Boolean
-    Public onArrayIDBeforeDoubleClick As MyRowIDArray
+    Public onArrayIDBeforeDoubleClick As New MyRowIDArray
     Public onInfosGPS As MyTraceInfo
     Public onGraphGPS As MyTraceGraph
     Public onMark As MyAnnotation
@@ -146,7 +146,7 @@ Imports Selrazo.Carte.Couches.Titres
     Friend mSelRapp As MyRapportStatistique
     Friend mSelTableau As Utilities.Tableaux.MyTableau
     Friend mSelGraphique As MyGraphique
-    Friend mSelEncart As MyEncart
+    Friend mSelEncart As New MyEncart
     Friend mSelEtiq As MyEtiquette
 
     Private mDistancePts As MyTriPointArray
@@ -227,6 +227,15 @@ Imports Selrazo.Carte.Couches.Titres
         TObj = New Formes.Divers.LObj
         TCalque = New Formes.Calques.Calques
         mSymbolesButtonBandXml = New MySymboleButtonBandArray(Me)
+        ' The highlights the paint and the analysis windows (shortest path, tour, barycentre,
+        ' addresses, isolines) fill and clear; empty, they draw nothing.
+        mSelPoints = New MyTriPointArray : mSelPointsChemin = New MyTriPointArray
+        mSelPointsCheminLonLat = New List(Of MyTriPointArray) : mSelIsolines = New List(Of MyTriPointArray)
+        mSelSommets = New ArrayList : mSelSommetsDest = New ArrayList
+        mSelCenter = New MyTriPointArray : mSelRadius = New ArrayList
+        mAdresses = New List(Of MyGeoPosition)
+        mListeTemps = New List(Of Single) : mListeDistance = New List(Of Single)
+        mListeNoeudOri = New List(Of String) : mListeNoeudDest = New List(Of String)
         InitialiseBarresOutils()
     End Sub
 
