@@ -101,12 +101,22 @@ Public Class CarteTestsM1
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
             ' A window is answered at the tick after it is seen: its Load has then finished.
-            If Not F.Modal OrElse Not F.Visible OrElse Vues.Add(F) OrElse Not Repondus.Add(F) Then Continue For
+            If Not F.Modal OrElse Not F.Visible OrElse Vues.Add(F) OrElse Repondus.Contains(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             If Reponses.TryGetValue(F.GetType, R) Then
                 Reponses.Remove(F.GetType)
-                ' Answered from the window's own message loop, so that a box the answer opens gets its turn.
-                F.BeginInvoke(Sub() R(F))
+                Repondus.Add(F)
+                ' Answered from the window's own message loop, so that a box the answer opens gets its turn;
+                ' a window the answer leaves open is closed at a later tick.
+                F.BeginInvoke(Sub()
+                                  Try
+                                      R(F)
+                                  Catch ex As Exception
+                                      Messages.Add(F.GetType.Name & ": " & ex.ToString)
+                                      F.DialogResult = DialogResult.Cancel
+                                  End Try
+                                  Repondus.Remove(F)
+                              End Sub)
             Else
                 Dim T = F.Controls.Find("Texte", True)
                 Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
@@ -155,19 +165,19 @@ Public Class CarteTestsM1
     <Fact>
     Public Sub ExporteLaCarteEnPNG()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        ' Fichier > Enregistrer > Image: PNG in SOURCES, 450 pixels high (the size a new install may export).
+        ' Fichier > Enregistrer > Image: PNG in SOURCES, 600 pixels wide (the size a new install may export).
         Reponses(GetType(Selrazo.Carte.Formes.Divers.ExportImage)) =
             Sub(F)
                 Ctrl(Of ComboBox)(F, "FiltreItem").SelectedIndex = 4
-                Ctrl(Of Control)(F, "Y").Text = "450"
+                Ctrl(Of Control)(F, "X").Text = "600"
                 Ctrl(Of Control)(F, "Nom").Text = "carte"
                 Ctrl(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
             End Sub
         MyMenuManager.MenuEnregistreImage()
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Using B As New Bitmap(Path.Combine(Sources, "carte.png"))
-            Assert.Equal(450, B.Height)
-            Assert.InRange(B.Width, 590, 600)
+            Assert.Equal(600, B.Width)
+            Assert.InRange(B.Height, 400, 450)
         End Using
     End Sub
 
@@ -194,7 +204,7 @@ Public Class CarteTestsM1
     End Sub
 
     ''' <summary>Valeurs > Importer: the CODE columns picked in the map's grid and in the CSV's, then Jointure.</summary>
-    Private Sub JointLesValeurs()
+    Private Sub JointLesValeurs(Optional ByVal Fichier As String = "valeurs.csv")
         Reponses(GetType(Selrazo.Carte.Formes.Variables.DonneesImportCSV)) =
             Sub(F)
                 CliqueColonne(Ctrl(Of Selrazo.Data.DonneeControl)(F, "DCarte"), "CODE")
@@ -202,7 +212,7 @@ Public Class CarteTestsM1
                 Ctrl(Of System.Windows.Forms.Button)(F, "Jointure").PerformClick()
                 F.DialogResult = DialogResult.OK
             End Sub
-        MyMenuManager.AssistantImportCSVDirect(Path.Combine(Sources, "valeurs.csv"), True)
+        MyMenuManager.AssistantImportCSVDirect(Path.Combine(Sources, Fichier), True)
     End Sub
 
     <Fact>
@@ -220,31 +230,126 @@ Public Class CarteTestsM1
     End Sub
 
     <Fact>
-    Public Sub DiscretiseUneVariableEnClasses()
+    Public Sub JointUnCSVAuxIdentifiantsRepetesEnAgregeant()
+        ' Two rows for Z1: CODE is no identifier of the CSV, so the join sums POP by CODE.
+        File.WriteAllLines(Path.Combine(Sources, "doublons.csv"), {"CODE;POP", "Z1;1000", "Z1;200", "Z5;15000"})
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        ' "Aggregate the rows that share an identifier?" answered OK; then POP summed in the aggregation window.
+        Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.OK
+        Reponses(GetType(Selrazo.Utilities.Formes.Tableaux.ValeursFonction)) =
+            Sub(F)
+                Ctrl(Of Selrazo.Windows.Forms.ListView)(F, "ListVar").Items.Cast(Of ListViewItem).Single(Function(L) L.Text = "POP").Selected = True
+                Ctrl(Of System.Windows.Forms.Button)(F, "AddValeur").PerformClick()
+                Ctrl(Of RadioButton)(F, "SUM").Checked = True
+                Ctrl(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+            End Sub
+        JointLesValeurs("doublons.csv")
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim T = CC.mCarte.TableSELRAZO
+        Dim Pop As Integer = T.VariablesAttributs.IndiceVariable("POP")
+        Dim Code As Integer = T.VariablesAttributs.IndiceVariable("CODE")
+        Dim Valeurs = Enumerable.Range(1, T.N).ToDictionary(Function(i) T.Cell(i, Code + 1).Trim, Function(i) T.Cell(i, Pop + 1).Trim)
+        Assert.Equal(1200.0, CDbl(Valeurs("Z1")))
+        Assert.Equal(15000.0, CDbl(Valeurs("Z5")))
+    End Sub
+
+    ''' <summary>
+    ''' After the join: Discrétisation > Choix des variables (POP ticked in the tool window), then Discrétisation >
+    ''' Discrétisation, whose window the test answers.
+    ''' </summary>
+    Private Sub DiscretisePOP(ByVal Reponse As Action(Of Form))
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
         JointLesValeurs()
         Analyses.ShowDropDown()
         Dim Discretisation = CType(Analyses.DropDownItems(0), ToolStripMenuItem)
-        ' Discrétisation > Choix des variables: POP ticked in the tool window.
         Discretisation.ShowDropDown()
         Discretisation.DropDownItems(1).PerformClick()
         Dim Choix As Form = Application.OpenForms.OfType(Of Selrazo.Carte.Formes.Discretisation.MMTChangeValeur).Single
         Application.DoEvents()
-        Dim Ligne = Controles(Choix).OfType(Of Selrazo.Parseur.Formes.MyVariableCheckCtrl).Single(Function(L) L.mVar.Nom = "POP")
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ligne.Controls.Find("PanelCheck", True)(0), New Object() {EventArgs.Empty})
+        Coche(Choix, "POP")
         Choix.Close()
-        ' Discrétisation > Discrétisation: the quintiles preset (Q5), then Appliquer.
-        Reponses(GetType(Selrazo.Carte.Formes.Discretisation.NbClasses)) =
-            Sub(F)
-                Dim Bornes = Ctrl(Of ComboBox)(F, "SchBornes")
-                Bornes.SelectedIndex = Bornes.Items.Cast(Of Object).Select(Function(B) B.ToString).ToList.IndexOf("Q5")
-                Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-            End Sub
+        Reponses(GetType(Selrazo.Carte.Formes.Discretisation.NbClasses)) = Reponse
         Discretisation.ShowDropDown()
         Discretisation.DropDownItems(0).PerformClick()
-        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.Equal("POP", CC.mCarte.Variables(CC.mCarte.ValeurIndex).Nom)
-        Assert.Equal(5, CC.mCarte.Intervals.Count)
+    End Sub
+
+    ''' <summary>The number of zones in each class of the map.</summary>
+    Private Function Effectifs() As Integer()
+        Return Enumerable.Range(0, CC.mCarte.Intervals.Count).Select(Function(k) CC.mCarte.Intervals(k).Stat.N).ToArray
+    End Function
+
+    <Fact>
+    Public Sub DiscretiseUneVariableEnClasses()
+        ' The quintiles preset (Q5), then Appliquer.
+        DiscretisePOP(Sub(F)
+                          Dim Bornes = Ctrl(Of ComboBox)(F, "SchBornes")
+                          Bornes.SelectedIndex = Bornes.Items.Cast(Of Object).Select(Function(B) B.ToString).ToList.IndexOf("Q5")
+                          Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                      End Sub)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' The quintiles of the nine zones: the smallest value (Z7) alone in the first class.
+        Assert.Equal({1, 2, 2, 2, 2}, Effectifs)
+        Assert.Equal(15000.0, CC.mCarte.Intervals(4).Stat.Max)
+    End Sub
+
+    <Fact>
+    Public Sub DiscretiseParPasConstantApresEnregistrementDesBornes()
+        ' Pas constant of 4800 (bounds on the values), Appliquer refused until the bounds are saved under a name.
+        DiscretisePOP(Sub(F)
+                          Ctrl(Of Control)(F, "Pas").Text = "4800"
+                          Ctrl(Of System.Windows.Forms.Button)(F, "Button4").PerformClick()
+                          Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                          Ctrl(Of Control)(F, "NomFic").Text = "PAS4800"
+                          Ctrl(Of System.Windows.Forms.Button)(F, "Button6").PerformClick()
+                          Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                      End Sub)
+        Assert.Equal({"MessageBoxForm: Réessayez"}, Messages)
+        ' 600, 5400, 10200, 15000, 19800: Z2 (5400) and Z9 (9800) in the second class, Z5 (15000) alone in the last.
+        Assert.Equal({6, 2, 0, 1}, Effectifs)
+        Assert.Equal(600.0, CC.mCarte.Intervals(0).Stat.VraiMin)
+    End Sub
+
+    ''' <summary>Ticks a variable in a window's list of variables (the parser's or the map's), as a click on its box.</summary>
+    Private Shared Sub Coche(ByVal F As Control, ByVal Nom As String)
+        Dim Ligne = Controles(F).Single(Function(L) L.GetType.Name = "MyVariableCheckCtrl" AndAlso CObj(L).mVar.Nom = Nom)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ligne.Controls.Find("PanelCheck", True)(0), New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' What Analyses > Diagrammes > (a type) runs behind its licence gate (CartesControl.Analyse: a new install is
+    ''' refused): the diagrams window of the selected layer, the variables ticked, then OK.
+    ''' </summary>
+    Private Sub DessineDesDiagrammes(ByVal Type As Selrazo.Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme, ByVal ParamArray Noms() As String)
+        Reponses(GetType(Selrazo.Carte.Formes.Dessin.Diagrammes.DiagrammeVSUP)) =
+            Sub(F)
+                For Each Nom As String In Noms
+                    Coche(F, Nom)
+                Next
+                Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        CC.GetCoucheFactorySelected.SetDiagrammes(Type)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+    End Sub
+
+    <Fact>
+    Public Sub DessineDesCerclesProportionnels()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        JointLesValeurs()
+        DessineDesDiagrammes(Selrazo.Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme.Disques, "POP")
+        Dim G = CC.mCarte.Graphs
+        Assert.Equal(Selrazo.Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme.Disques, G.TypeGraph)
+        Assert.Equal({"POP"}, Enumerable.Range(0, G.Vars.Count).Select(Function(k) G.Vars(k).Nom).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub DessineDesDiagrammesEnSecteurs()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        JointLesValeurs()
+        DessineDesDiagrammes(Selrazo.Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme.Secteurs, "POP", "REVENU")
+        Dim G = CC.mCarte.Graphs
+        Assert.Equal(Selrazo.Carte.Couches.Diagrammes.MyGraphs.TypeDiagramme.Secteurs, G.TypeGraph)
+        Assert.Equal({"POP", "REVENU"}, Enumerable.Range(0, G.Vars.Count).Select(Function(k) G.Vars(k).Nom).ToArray)
     End Sub
 
     Private Shared Iterator Function Controles(ByVal C As Control) As IEnumerable(Of Control)

@@ -485,6 +485,8 @@ Partial Public Class Cellule
         Try
             If Not mBMP Is Nothing Then
                 mBMP.Dispose()
+                ' The cell stays in its column: Draw makes its bitmap again.
+                mBMP = Nothing
             End If
         Catch ex As Exception
 

@@ -33,7 +33,7 @@ Public Class MyGraphLegend : Implements ICloneable
     Public IsMasquer As Boolean
     Public mFile As String
     Public mCadre As String = ""
-    Public mTexteBas As String
+    Public mTexteBas As String = ""
     Public mTypeGraph As TypeGraphEnum
     Enum TypeGraphEnum
         Histogramme

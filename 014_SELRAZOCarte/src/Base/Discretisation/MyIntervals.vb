@@ -331,11 +331,11 @@ Public Class MyIntervals
         ' B and V swap roles depending on the bounds type. V gives VraiMin/VraiMax and the range
         ' used to pick values, and B gives Q1/Q2.
         If BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.Valeur Then
-            B = BTest.GetBornes()
-            V = BTest.GetBornesVAL(Me.Tableau)
-        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT Then
             V = BTest.GetBornes()
             B = BTest.GetBornesVAL(Me.Tableau)
+        ElseIf BTest.TypeIntervalle = MyBorne.TypeIntervalleEnum.PCT Then
+            B = BTest.GetBornes()
+            V = BTest.GetBornesVAL(Me.Tableau)
         End If
         ' Exits before clearing, so an empty result keeps the previous classes.
         If B.Length = 0 Then Exit Sub
