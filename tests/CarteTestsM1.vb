@@ -100,8 +100,9 @@ Public Class CarteTestsM1
     ''' <summary>Answers the modal window on top: the test's answer for its type, else closes it and keeps its text.</summary>
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-            ' A window is answered at the tick after it is seen: its Load has then finished.
-            If Not F.Modal OrElse Not F.Visible OrElse Vues.Add(F) OrElse Repondus.Contains(F) Then Continue For
+            ' A window is answered at the tick after it is seen: its Load has then finished. A window of another
+            ' thread (the program's wait screen) closes itself.
+            If F.InvokeRequired OrElse Not F.Modal OrElse Not F.Visible OrElse Vues.Add(F) OrElse Repondus.Contains(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             If Reponses.TryGetValue(F.GetType, R) Then
                 Reponses.Remove(F.GetType)
