@@ -365,6 +365,13 @@ Public Class CarteTestsM2
         ' The tiles' grey at the centre of the map.
         Dim Centre As New Point(CC.mCarte.GetWidth \ 2, CC.mCarte.GetHeight \ 2)
         Assert.Equal(Color.FromArgb(224, 224, 224).ToArgb, CC.mCarte.GetBitmap(False).GetPixel(Centre.X, Centre.Y).ToArgb)
+        ' The pointer over a map of tiles alone, with no zone under it.
+        Cursor.Position = CC.Picture.PointToScreen(Centre)
+        For k As Integer = 1 To 10
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Next
+        Assert.False(Fenetre.IsDisposed)
 
         Reponses(GetType(Formes.Dessin.Rasters.MyOpenStreetMap)) =
             Sub(F)

@@ -559,11 +559,9 @@ Partial Public Class CartesControl
 
         If IsDrawOnSurvol AndAlso IsModeNormal() AndAlso CF IsNot Nothing Then
             Dim OldIndice As Integer = mSelectedIndice
-            If CF.IsOnItem(x, y) Then
-                mSelectedIndice = CF.GetItemIndice(x, y)
-            Else
-                mSelectedIndice = -1
-            End If
+            ' -1 off every item; unlike IsOnItem it also answers for a layer without spatial index
+            ' (a map of web tiles alone has no zone).
+            mSelectedIndice = CF.GetItemIndice(x, y)
             If OldIndice <> mSelectedIndice Then P.Invalidate()
         End If
 
@@ -816,11 +814,7 @@ Partial Public Class CartesControl
         If IA Is Nothing Then Exit Sub
         mMode = ModificationMode.Normal
         mTempRectSelection = New RectangleF
-        If IA.IsOnItem(Pt.X, Pt.Y) Then
-            mSelectedIndice = IA.GetItemIndice(Pt.X, Pt.Y)
-        Else
-            mSelectedIndice = -1
-        End If
+        mSelectedIndice = IA.GetItemIndice(Pt.X, Pt.Y)
         AddToSelectionDoubleClick()
     End Sub
 
@@ -862,7 +856,7 @@ Partial Public Class CartesControl
         If F.IsOnToolBar(x, y) Then Exit Sub
         Dim CF As MyCoucheFactory = GetCoucheFactorySelected()
         Dim Indice As Integer = -1
-        If CF IsNot Nothing AndAlso CF.IsOnItem(x, y) Then Indice = CF.GetItemIndice(x, y)
+        If CF IsNot Nothing Then Indice = CF.GetItemIndice(x, y)
         If Indice >= 0 Then
             If F.IsAffiche AndAlso F.mIA Is CF AndAlso F.mIndexPosition = Indice Then Exit Sub
             Dim Item As MyCoucheItemFactory = CF(Indice)
