@@ -426,4 +426,54 @@ Public Class CarteTestsM2
         Dim Couleur As Color = CC.mCarte.GetBitmap(False).GetPixel(CInt(Milieu.X), CInt(Milieu.Y))
         Assert.True(Couleur.B > Couleur.R + 20, Couleur.ToString)
     End Sub
+
+    ''' <summary>
+    ''' The zones moved by 1 east and 2 north (Coordinates > Translate), written under a new name chosen when asked
+    ''' and opened from it.
+    ''' </summary>
+    <Fact>
+    Public Sub TranslationDesZones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.Yes
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "deplacees"
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Reponses(GetType(Formes.Transformations.Translation)) =
+            Sub(F)
+                Champ(Of Control)(F, "X").Text = "1"
+                Champ(Of Control)(F, "Y").Text = "2"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuCoordonnees, 7)
+
+        Assert.Empty(Messages)
+        Assert.EndsWith("deplacees.msh", CC.mCarte.FichierSourceMSH)
+        Dim Contour As MyTriPointArray = CType(CC.mCarte.Item(0), Base.MyCarte).mPts(0).mOp
+        Assert.Equal({"3 49", "4 49", "4 50", "3 50", "3 49"}, Enumerable.Range(0, Contour.Count).Select(
+                     Function(i) Contour(i).X.ToString(CultureInfo.InvariantCulture) & " " & Contour(i).Y.ToString(CultureInfo.InvariantCulture)))
+    End Sub
+
+    ''' <summary>
+    ''' The zones turned half a turn (Coordinates > Rotate, Flip180) about the middle of the map: the north-west
+    ''' zone comes to the south-east corner, and the map is fitted to the window again.
+    ''' </summary>
+    <Fact>
+    Public Sub RotationDesZones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Reponses(GetType(Formes.Transformations.Rotation)) =
+            Sub(F)
+                Champ(Of ComboBox)(F, "Rot").Text = "Flip180"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Clic(MenuCoordonnees, 8)
+
+        Assert.Empty(Messages)
+        Dim Z1 As Base.MyCarte = Enumerable.Range(0, CC.mCarte.Count).Select(Function(i) CType(CC.mCarte.Item(i), Base.MyCarte)).Single(Function(Z) Z.Identifiant = "Z1")
+        Assert.Equal("X = 4 ; Y = 45 ; Width = 1 ; Height = 1", Z1.mPts(0).mOp.Bounds.ToString)
+        Dim Cadre As Rectangle = CC.mCarte.CadreDessin
+        Dim Vue As RectangleF = CC.mCarte.GetBoundsPBoxFromReelCoordonnees(CC.mCarte.OrigineBounds)
+        Assert.True(Cadre.Contains(Rectangle.Round(Vue)) AndAlso Vue.Height > Cadre.Height * 0.9, Vue.ToString)
+    End Sub
 End Class

@@ -386,6 +386,8 @@ Partial Public Class CartesControl
         With New Formes.Transformations.Rotation
             .ShowDialog()
             mCarte.RotateSansRedraw(CType([Enum].Parse(GetType(TypeRotation), .Rot.Text), TypeRotation))
+            ' The turned map's extent is its new origin: it is fitted to the drawing frame again.
+            mCarte.AjusterRapportSansRedraw()
             mCarte.ReDraw(Me.Width, Me.Height)
             P.Invalidate()
             .Close()

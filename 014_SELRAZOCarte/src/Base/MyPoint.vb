@@ -215,8 +215,9 @@ Public Class MyPoint
     End Sub
 
     ''' <summary>
-    ''' The same formulas as the Integer overload, but bounds are not recalculated and the winding
-    ''' is not restored.
+    ''' The same turns as the Integer overload, within the box X, Y, W, H (the map's extent, in map
+    ''' units, which need not start at 0); bounds are not recalculated and the winding is not
+    ''' restored.
     ''' </summary>
     Public Sub Rotate(R As Fonctions.TypeRotation, X As Double, Y As Double, W As Double, H As Double)
         Dim i As Integer
@@ -224,16 +225,16 @@ Public Class MyPoint
         For i = 0 To mOp.Length - 1
             Select Case R
                 Case Fonctions.TypeRotation.Flip90
-                    mOp(i) = New Parseur.GeoProjections.MyTriPoint((W / 2) + (mOp(i).Y - (H / 2)), (H / 2) + (mOp(i).X - (W / 2)), mOp(i).Z)
+                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(X + (W / 2) + (mOp(i).Y - (Y + H / 2)), Y + (H / 2) + (mOp(i).X - (X + W / 2)), mOp(i).Z)
                 Case Fonctions.TypeRotation.Flip180
-                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(W - (mOp(i).X), H - (mOp(i).Y), mOp(i).Z)
+                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(X + W - (mOp(i).X - X), Y + H - (mOp(i).Y - Y), mOp(i).Z)
                 Case Fonctions.TypeRotation.Flip270
 
                 Case Fonctions.TypeRotation.ReflectionVerticale
-                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(mOp(i).X, H - (mOp(i).Y), mOp(i).Z)
+                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(mOp(i).X, Y + H - (mOp(i).Y - Y), mOp(i).Z)
 
                 Case Fonctions.TypeRotation.ReflectionHorizontale
-                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(W - (mOp(i).X), mOp(i).Y, mOp(i).Z)
+                    mOp(i) = New Parseur.GeoProjections.MyTriPoint(X + W - (mOp(i).X - X), mOp(i).Y, mOp(i).Z)
 
                 Case Fonctions.TypeRotation.RetourneY
                     mOp(i) = New Parseur.GeoProjections.MyTriPoint(mOp(i).X, Y + H - (mOp(i).Y - Y), mOp(i).Z)
