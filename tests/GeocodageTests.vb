@@ -6,6 +6,7 @@ Imports Selrazo.Config.Configuration
 Imports Selrazo.Data
 Imports Selrazo.Geocodage
 Imports Selrazo.Geocodage.Procedures
+Imports Selrazo.Langage
 Imports Selrazo.Parseur
 Imports Xunit
 
@@ -31,6 +32,8 @@ Public Class GeocodageTests
         MyCONFIG.LoadProcedures()
         ' The Temp folder Load makes: a TEMP folder beside it would be the same one under MONO_IOMAP.
         Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(Dossier, "Temp"))
+        ' Its sorts and TAB steps go to the script language, as the program hands them on.
+        LangageTests.DeclareBases()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -77,25 +80,9 @@ Public Class GeocodageTests
         Return L
     End Function
 
-    ''' <summary>
-    ''' The sorts that geocoding asks the script language for, run as its PROC TRI runs them (006 ClasseLangage.ProcTRI):
-    ''' the table is copied to TEMP.Tri and sorted back into its place. The TAB steps it also asks for only tidy up.
-    ''' </summary>
-    Private Shared Sub Compile(ByVal Code As String, ByVal Silent As Boolean, ByVal Forced As Boolean)
-        If Not Code.StartsWith("Proc TRI") Then Return
-        Dim L() As String = Code.Split(";"c)
-        Dim Nom As String = L(1).Trim.Substring("Table ".Length)
-        File.Copy(Fonctions.RenvoiFichier(Nom, ".selrazo", False), Fonctions.RenvoiFichier("TEMP.Tri", ".selrazo", False), True)
-        Dim Tri As New Selrazo.Data.Procedures.ClasseTRI
-        Tri.Table = "TEMP.Tri"
-        Tri.VarsBy = L(2).Trim.Substring("By ".Length)
-        Tri.TableDeSortie = Nom
-        Tri.Execute()
-    End Sub
-
     Private Shared Function ProcGeocodage(ByVal ParamArray Options() As String) As ClasseProcGEOCODAGE
         Dim Proc As New ClasseProcGEOCODAGE
-        AddHandler Proc.Compile, AddressOf Compile
+        AddHandler Proc.Compile, AddressOf TextPRG.Compile
         Dim P As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("GEOCODAGE").Clone(), MyProc)
         P.AddLignes(Options)
         Proc.SetProcOptions(P)
@@ -132,11 +119,13 @@ Public Class GeocodageTests
     Public Sub SecondPassFindsTheTownInItsDepartment()
         Table("TEMP.ADRESSES", {"VILLE", "CODE"}, {"Paris", "75008"}, {"Nulle-Part", "99999"})
         Dim G As New MyGeocode
-        AddHandler G.Compile, AddressOf Compile
+        AddHandler G.Compile, AddressOf TextPRG.Compile
         G.SetProperties(Fonctions.RenvoiFichier("TEMP.ADRESSES", ".selrazo", False), MyGeocode.TypeJoin.CommuneCP,
                         MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE, "", "", "VILLE", "CODE", "VILLE", "CODE", "", "", False)
         Assert.True(G.ExecuteGeocodeFile(MyGeocode.TypePassage.Premier))
         Assert.Equal(0, G.NbTrouves)
+        ' The first pass's rejects lose their empty coordinates; the second pass gives them back.
+        Assert.DoesNotContain("LONGITUDE", Lignes(MyGeocode.FICHIER_REJETS)(0).Keys)
         Assert.True(G.ExecuteGeocodeFile(MyGeocode.TypePassage.Deuxieme))
 
         Dim Trouves = Lignes(MyGeocode.FICHIER_OUT2)

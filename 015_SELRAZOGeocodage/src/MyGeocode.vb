@@ -311,7 +311,7 @@ Public Class MyGeocode
         TaNotFound.CloseTable()
 
         ' Mise en forme des observations trouvées et export
-        Compile = "Tab TEMP._REJETS TEMP._REJETS_2 ;" & vbCrLf
+        Compile = "Tab TEMP._REJETS ;" & vbCrLf
         Compile = Compile & "  Ouvre TEMP._REJETS ;" & vbCrLf
         Compile = Compile & "  Drop LONGITUDE LATITUDE ;" & vbCrLf
         Compile = Compile & "FinTab ;" & vbCrLf
@@ -455,12 +455,12 @@ Public Class MyGeocode
         TaASS.CloseTable()
 
         ' Mise en forme des observations trouvées et export
-        Compile = "Tab TEMP._REJETS TEMP._REJETS_2 ;" & vbCrLf
+        Compile = "Tab TEMP._REJETS ;" & vbCrLf
         Compile = Compile & "  Ouvre TEMP._REJETS ;" & vbCrLf
         Compile = Compile & "  Drop LONGITUDE LATITUDE ;" & vbCrLf
         Compile = Compile & "FinTab ;" & vbCrLf
         onCompile(Compile, True, True)
-        ' The temporary file named by the script is removed once the script has run.
+        ' The rows set aside under TEMP._REJETS_2 during preparation are removed once the script has run.
         File.Delete(RenvoiFichier("TEMP._REJETS_2", ".selrazo", False))
 
     End Sub
