@@ -37,14 +37,20 @@ Public Class LangageTests
         SyncLock Verrou
             If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
         End SyncLock
-        ' The databases the program declares, as its start loads them.
+        DeclareBases()
+        AddHandler TextPRG.InfoLog, AddressOf Journal.Add
+        AddHandler TextPRG.OuvreDonnees, AddressOf Ouvertes.Add
+    End Sub
+
+    ''' <summary>
+    ''' The databases the program declares, as its start loads them: every TAB step looks its output up among them.
+    ''' </summary>
+    Friend Shared Sub DeclareBases()
         Declarations.DataBases = New SELRAZO.Data.Database.MyDatabases
         Dim Fin As Date = Now.AddSeconds(20)
         While Declarations.DataBases.IsLoad And Now < Fin
             Thread.Sleep(50)
         End While
-        AddHandler TextPRG.InfoLog, AddressOf Journal.Add
-        AddHandler TextPRG.OuvreDonnees, AddressOf Ouvertes.Add
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -173,6 +179,170 @@ Public Class LangageTests
         Assert.Equal("Lyon", Trouve(0))
         Assert.Equal(45.764, CDbl(Trouve(5)), 3)
         Assert.Equal("Nulle-Part", Lit("Temp.Rejetes").Single()(0))
+    End Sub
+
+    Private Carte As Selrazo.Carte.CartesControl
+
+    ''' <summary>
+    ''' The host's answer to GetActiveCarteControl: the control of the active map window.
+    ''' </summary>
+    Private Sub DonneCarte(ByRef CC As Selrazo.Carte.CartesControl)
+        CC = Carte
+    End Sub
+
+    ''' <summary>
+    ''' A map window as 016 makes it (the control on a shown window, LoadControle with the data panel, the line editor, layer and zoom controls), handed
+    ''' to the language; the zones and towns of tests/data made base maps Work.zones and Work.villes by PROC MIFTOMSH.
+    ''' </summary>
+    Private Function FenetreCarte() As Form
+        Dim Donnees As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+        Dim Fenetre As New Form
+        Carte = New Selrazo.Carte.CartesControl With {.Dock = DockStyle.Fill}
+        Fenetre.Controls.Add(Carte)
+        Fenetre.Show()
+        Dim Panel As New SELRAZO.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New DonneeControl
+        Panel.AddControl(DC)
+        Carte.LoadControle(Fenetre, Panel, DC, True, False)
+        Dim PanelEditeur As New SELRAZO.Windows.Forms.MyDockFormPanelNew
+        Dim ED As New Selrazo.Data.Formes.MyLigneEditeurCtrl
+        PanelEditeur.AddControl(ED)
+        Carte.AddEditeurLigneControl(PanelEditeur, ED)
+        Dim PanelCalque As New SELRAZO.Windows.Forms.MyDockFormPanelNew
+        Dim Calques As New Selrazo.Carte.Formes.Calques.CalqueControl
+        PanelCalque.Panel1.Controls.Add(Calques)
+        Carte.AddCalqueControl(Calques)
+        Carte.AddProjectionZoomControl(New Selrazo.Carte.Formes.Transformations.Geo.ProjectionsControl, New Selrazo.Carte.Formes.Zoom.ZoomControl, New SELRAZO.Windows.Forms.MySplitterHorizontal)
+        AddHandler Carte.Compile, AddressOf TextPRG.Compile
+        AddHandler TextPRG.GetActiveCarteControl, AddressOf DonneCarte
+        ' A message box the map opens goes to the journal as an error, and is closed.
+        Dim Gardien As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler Gardien.Tick,
+            Sub()
+                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToArray
+                    Journal.Add("ERREUR:" & vbTab & String.Join(" ", Controles(F).Select(Function(c) c.Text)))
+                    F.Close()
+                Next
+            End Sub
+        Gardien.Start()
+        AddHandler Fenetre.Disposed,
+            Sub()
+                Gardien.Dispose()
+                RemoveHandler TextPRG.GetActiveCarteControl, AddressOf DonneCarte
+            End Sub
+        TextPRG.Compile(
+            "Proc MifToMsh ; FichierMif " & Path.Combine(Donnees, "zones.mif") & " ; FichierMsh " & Fonctions.RenvoiFichier("Work.zones", ".msh") & " ; FinProc ;" &
+            "Proc MifToMsh ; FichierMif " & Path.Combine(Donnees, "villes.mif") & " ; FichierMsh " & Fonctions.RenvoiFichier("Work.villes", ".msh") & " ; FinProc ;")
+        Return Fenetre
+    End Function
+
+    ''' <summary>
+    ''' PROC COUCHEMSH opens the zones as the base map of the active map window and adds the towns as a layer.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcCoucheMshOuvreUnFondDeCarte()
+        Using FenetreCarte()
+            TextPRG.Compile(
+                "Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; FinProc ;" &
+                "Proc CoucheMsh ; Ouvre Fichier=Work.villes NomCouche=Villes ; FinProc ;")
+            Assert.Empty(Erreurs())
+            Assert.Equal(9, Carte.mCarte.Count)
+            Assert.Equal(5, Carte.mCarte.mListeCouches("Villes").Count)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' PROC CARTE opens the base map, joins a table's values to its zones by their code and makes four classes of
+    ''' them (bounds preset Q4); PROC RAPPORTSTAT adds to the map a report of that variable's statistics.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcCarteJointDiscretiseEtRapporte()
+        Using FenetreCarte()
+            TextPRG.Compile(
+                "Tab Work.V ; Length CODE = 4 ; %For I = 1 %To 9 ; CODE = ""Z&I"" ; POP = &I * 100 ; Stock ; %Next ; FinTab ;" &
+                "Proc Carte ; FondDeCarte Fichier=Work.zones ; JointureFichier Fichier=Work.V VarId=CODE Carte ;" &
+                "  SetVarAnalyse Var=POP Carte ; Analyse Q4 Carte ; FinProc ;" &
+                "Proc RapportStat ; Rapport Ajouter ID=R1 ; Var POP ; FinProc ;")
+            Assert.Empty(Erreurs())
+            Dim Classes = Carte.mCarte.Intervals
+            Assert.Equal(4, Classes.Count)
+            Assert.Equal(100.0, Classes(0).Stat.Q1)
+            Assert.Equal(901.0, Classes(3).Stat.Q2)
+            Dim Rapport = Carte.mCarte.RapportStatistiques("R1").Stat
+            Assert.Equal(9, Rapport.N)
+            Assert.Equal(500.0, Rapport.Moyenne)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' PROC IMPORTPOINTS makes a layer of points from a table of coordinates; PROC OURSINS draws flows from zone to
+    ''' zone read from a table of origins and destinations.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcImportPointsEtOursins()
+        Using FenetreCarte()
+            TextPRG.Compile(
+                "Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; FinProc ;" &
+                "Tab Work.P ; X = 2.5 ; Y = 47.5 ; Stock ; X = 3.5 ; Y = 46.5 ; Stock ; X = 4 ; Y = 45 ; Stock ; FinTab ;" &
+                "Proc ImportPoints ; Table Work.P ; FichierMsh Work.pts ; VarX X ; VarY Y ; FinProc ;" &
+                "Tab Work.F ; Length O = 4 ; Length D = 4 ; O = 'Z1' ; D = 'Z5' ; Stock ; O = 'Z9' ; D = 'Z5' ; Stock ; FinTab ;" &
+                "Proc Oursins ; Table Work.F ; IdOrigine Var=O Carte ; IdDestination Var=D Carte ; FinProc ;")
+            Assert.Empty(Erreurs())
+            Assert.Equal(3, CType(Carte.mCarte.mListeCouches("PTS"), Selrazo.Carte.Couches.MyVilles).Count)
+            Assert.Equal(2, CType(Carte.mCarte.mListeCouches("F"), Selrazo.Carte.Couches.MyFlux).Count)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' PROC REGROUPE merges the zones that share a value into a new base map; PROC TRIMSH writes the base map
+    ''' sorted by a variable.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcRegroupeEtTriMsh()
+        Using FenetreCarte()
+            TextPRG.Compile(
+                "Tab Work.zones ; Ouvre Work.zones ; Length REG = 3 ; REG = Substr(NOM, 1, 3) ; FinTab ;" &
+                "Proc Regroupe ; Groupe Var=REG CreeGroupe ; FichierMsh Nom=Work.zones ; SaveAs Nom=Work.reg ; FinProc ;" &
+                "Proc TriMsh ; Source Nom=Work.zones ; By Vars=NOM ; SaveAs Nom=Work.zt ; FinProc ;")
+            Assert.Empty(Erreurs())
+            Assert.Equal({"Nor", "Oue", "Cen", "Est", "Sud"}, Lit("Work.reg").Select(Function(L) L(0)).ToArray)
+            Assert.Equal({"Centre", "Est", "Nord"}, Lit("Work.zt").Select(Function(L) L(1)).Take(3).ToArray)
+            TextPRG.Compile("Proc CoucheMsh ; Ouvre Fichier=Work.reg IsFondCarte ; FinProc ;")
+            Assert.Equal(5, Carte.mCarte.Count)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' PROC GOOGLEMAPJS writes the zones of the base map and their data as a Google Maps script.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcGoogleMapJs()
+        Using FenetreCarte()
+            TextPRG.Compile(
+                "Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; FinProc ;" &
+                "Proc GoogleMapJs ; Javascript ; SaveAs Nom=Work.gm ; Datas ListeVars=NOM ; FinProc ;")
+            Assert.Empty(Erreurs())
+            Dim Script As String = File.ReadAllText(Fonctions.RenvoiFichier("Work.gm", ".js"))
+            Assert.Equal(9, Script.Split({"polys.push("}, StringSplitOptions.None).Length - 1)
+            Assert.Contains("'NOM' : 'Sud-Est'", Script)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The drawing presets (008): a background, its fill and border read from the options, saved under its
+    ''' name, then a colour scheme made of it.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcBackgroundEtSchema()
+        TextPRG.Compile(
+            "Proc Background ; Nom Langage ; ArrierePlan Color1=Red ; Bordure IsBord Color1=Blue Width1=3 ; FinProc ;" &
+            "Proc Schema ; Nom Langage ; Background Nom=Langage ; Background Nom=Langage ; FinProc ;")
+        Assert.Empty(Erreurs())
+        Dim B = CType(Selrazo.Utilities.Dessin.MyBackgrounds.Instance("Langage"), Selrazo.Utilities.Dessin.MyBackground)
+        Assert.Equal(Color.Red.ToArgb, B.Interieur.Col1.ToArgb)
+        Assert.True(B.Bord.IsBord)
+        Assert.Equal(3, B.Bord.DWidth1)
+        Assert.Equal(2, CType(Selrazo.Utilities.Schemas.MySchemaCouleurs.Instance("Langage"), Selrazo.Utilities.Schemas.MySchemaCouleur).Count)
     End Sub
 
     Private ReadOnly Graphique As New SELRAZO.Graph.GraphControl

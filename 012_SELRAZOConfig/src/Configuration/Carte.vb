@@ -121,8 +121,8 @@ Public Class Carte
     Public LegLastMacroTexte As String
     Public LegGraphTop As Integer
     Public LegGraphLeft As Integer
-    Public LegGraphWidth As Integer
-    Public LegGraphHeight As Integer
+    Public LegGraphWidth As Integer = 200 ' as the legend dialog starts (LegendesProprietes)
+    Public LegGraphHeight As Integer = 100
 
 
     Public RappPosition As Point
@@ -146,7 +146,7 @@ Public Class Carte
     Public GRCouleurLoi As Color
     Public GRParamLoi1 As Double
     Public GRParamLoi2 As Double
-    Public GRNbClasses As Integer
+    Public GRNbClasses As Integer = 20 ' as the report chart dialog starts (DessinRapportGraph)
 
     Public GRCouleurTransparent As Color
     Public GRIsCouleurTransparent As Boolean

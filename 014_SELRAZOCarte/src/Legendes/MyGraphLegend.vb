@@ -27,12 +27,13 @@ Public Class MyGraphLegend : Implements ICloneable
 
     Public MyGr As MyGraph
     Public mBMPGraph As Bitmap
-    Public SizeGraph As Size
-    Public CenterGraph As PointF
+    ' A new chart takes the place, size and visibility the map saves as its legend defaults (CONFIG.CARTE.LegGraph*); it names no frame.
+    Public SizeGraph As New Size(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphWidth, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphHeight)
+    Public CenterGraph As New PointF(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphLeft + SizeGraph.Width / 2, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegGraphTop + SizeGraph.Height / 2)
     Public mGraphParams As New Couches.Rapports.MyRapportBoxPlot.MyParamGraph
-    Public IsMasquer As Boolean
+    Public IsMasquer As Boolean = Not Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.LegIsGraphVisible
     Public mFile As String
-    Public mCadre As String
+    Public mCadre As String = ""
     Public mTexteBas As String
     Public mTypeGraph As TypeGraphEnum
     Enum TypeGraphEnum

@@ -247,8 +247,7 @@ Namespace Procedures
                     Throw New MyErreurException("La couche " & arg.GetString() & " n'existe pas", Op)
                 End If
 
-                ' The layer file name is passed upper-cased.
-                mCC.AjouteMSH(NomFichier.ToUpper(), "", False)
+                mCC.AjouteMSH(NomFichier, "", False)
             End If
         End Sub
 

@@ -419,7 +419,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                     If Op.Args.Item("ISFONDCARTE").IsInit Then
                         Dim Table As New Selrazo.Data.MyTable
                         Table.Fichier = NomFichier.Replace(".msh", ".selrazo")
-                        IA = mCC.OuvreMSH(NomFichier.ToUpper, NomCouche, False)
+                        IA = mCC.OuvreMSH(NomFichier, NomCouche, False)
                         If Not IA Is Nothing Then
                             ' The selection is reset so that it cannot refer to objects from the
                             ' previous content.
@@ -431,7 +431,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                             IA.Opacite = Op.Args.Item("OPACITE").GetInteger(100)
                         End If
                     Else
-                        IA = mCC.AjouteMSH(NomFichier.ToUpper, NomCouche, False)
+                        IA = mCC.AjouteMSH(NomFichier, NomCouche, False)
                         If Not IA Is Nothing Then
                             IsSelection = False
                             mCC.ClearSelected(False)
@@ -449,7 +449,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                 If Not System.IO.File.Exists(NomFichier) Then
                     Throw New MyErreurException("La carte " & FichierArgs.GetString("") & " n'existe pas.", Op)
                 Else
-                    mCC.OuvreMIC(NomFichier.ToUpper, False, False)
+                    mCC.OuvreMIC(NomFichier, False, False)
                     IA = Nothing
                     If Not mCC.mCarte Is Nothing Then
                         ' IA is set to the map only when the loaded map holds at least one

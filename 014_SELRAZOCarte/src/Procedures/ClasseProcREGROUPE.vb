@@ -57,10 +57,7 @@ Namespace Procedures
                         If mCTF.TableSELRAZO IsNot Nothing Then
 
                             Dim fichierPRJ As String = mCTF.TableSELRAZO.Fichier
-                            ' Assumes a three-letter extension, e.g. "D:\x\base.prj" becomes
-                            ' "D:\x\base.msh". A path shorter than 4 characters makes Substring
-                            ' throw.
-                            fichierPRJ = fichierPRJ.Substring(0, fichierPRJ.Length - 4) & ".msh"
+                            fichierPRJ = IO.Path.ChangeExtension(fichierPRJ, ".msh")
 
                             Var = P("GROUPE").Args("VAR").GetString("")
                             If Not mCTF.TableSELRAZO.VariablesAttributs.VariableExiste(Var) Then Throw New MyErreurException("La variable " & Var & " n'est pas dans la table !", P("GROUPE"))
@@ -229,7 +226,7 @@ Namespace Procedures
                     Lignes.Add(Valeur, New List(Of String()))
                 End If
                 It.OpenPTS()
-                Dim C As New Base.MyCarte
+                Dim C As New Base.MyCarte With {.Parent = mCC.mCarte}
                 C.Identifiant = It.Identifiant
                 If TypeOf It Is Base.MyCarte Then
                     C.mPts = CType(It, Base.MyCarte).mPts.Clone
