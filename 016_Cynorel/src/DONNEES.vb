@@ -235,12 +235,12 @@ Public Class Donnees : Implements IMyForm
             binReader.Close()
 
             Dim mVARS As New MyVariables
-            mVARS.Add("I", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("BYTE", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT16", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT32", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("INT64", MyVariable.TypeDeVariable.Numérique, "0", "")
-            mVARS.Add("DOUBLE", MyVariable.TypeDeVariable.Numérique, "# ### ##0.00", "")
+            mVARS.Add("I", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("BYTE", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT16", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT32", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("INT64", MyVariable.TypeDeVariable.Numeric, "0", "")
+            mVARS.Add("DOUBLE", MyVariable.TypeDeVariable.Numeric, "# ### ##0.00", "")
             Dim mTable As New MyTable
 
             Dim RecordIN As Integer = -1
@@ -343,11 +343,9 @@ Public Class Donnees : Implements IMyForm
         End If
     End Sub
     Private Sub PathEtFile(ByVal Chemin As String)
-        ' For "C:\data\pop.selrazo", pos is 7, mFile is "pop.selrazo" and mPath is "C:\data". With no
-        ' backslash, pos is -1 and Substring(0, -1) throws ArgumentOutOfRangeException.
-        Dim pos As Integer = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(pos + 1)
-        mPath = Chemin.Substring(0, pos)
+        ' For "C:\data\pop.selrazo", mFile is "pop.selrazo" and mPath is "C:\data".
+        mFile = IO.Path.GetFileName(Chemin)
+        mPath = IO.Path.GetDirectoryName(Chemin)
 
         Me.Text = LANGFORMS.GetStringByNumber("Donnees") + "~[" + mFile + "]"
         If DC.HasChanges Then
@@ -420,7 +418,7 @@ Public Class Donnees : Implements IMyForm
 
     Public Overloads ReadOnly Property TypeFenetre() As ToolStrip.TypeDeFenetre Implements IMyForm.TypeFenetre
         Get
-            Return TypeDeFenetre.Données
+            Return ToolStrip.TypeDeFenetre.Donnees
         End Get
     End Property
 #End Region

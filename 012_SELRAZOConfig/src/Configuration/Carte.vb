@@ -121,8 +121,8 @@ Public Class Carte
     Public LegLastMacroTexte As String
     Public LegGraphTop As Integer
     Public LegGraphLeft As Integer
-    Public LegGraphWidth As Integer = 200 ' as the legend dialog starts (LegendesProprietes)
-    Public LegGraphHeight As Integer = 100
+    Public LegGraphWidth As Integer
+    Public LegGraphHeight As Integer
 
 
     Public RappPosition As Point
