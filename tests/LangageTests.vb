@@ -266,8 +266,8 @@ Public Class LangageTests
             Assert.Empty(Erreurs())
             Dim Classes = Carte.mCarte.Intervals
             Assert.Equal(4, Classes.Count)
-            Assert.Equal(100.0, Classes(0).Stat.Q1)
-            Assert.Equal(901.0, Classes(3).Stat.Q2)
+            Assert.Equal(100.0, Classes(0).Stat.VraiMin)
+            Assert.Equal(901.0, Classes(3).Stat.VraiMax)
             Dim Rapport = Carte.mCarte.RapportStatistiques("R1").Stat
             Assert.Equal(9, Rapport.N)
             Assert.Equal(500.0, Rapport.Moyenne)
