@@ -1,8 +1,10 @@
 Imports Selrazo.Matrice
 Imports Selrazo.Matrice.Fonctions
 Imports Xunit
+Imports Xunit.Abstractions
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCollectionOrderer("Selrazo.Tests.CynorelEnDernier", "Tests")>
 
 Public Class MatriceTests
     Private Shared Function Matrice(ByVal ParamArray Lignes()() As Double) As ClasseMatrice
@@ -44,4 +46,14 @@ Public Class MatriceTests
         Assert.Equal(1.0, X.T(1, 1), 6)
         Assert.Equal(3.0, X.T(2, 1), 6)
     End Sub
+End Class
+
+''' <summary>
+''' The program's start (collection "Cynorel") attaches its handlers to the shared libraries for the rest of the
+''' process: its collection runs after the others, which call the parts as a library's caller does.
+''' </summary>
+Public Class CynorelEnDernier : Implements ITestCollectionOrderer
+    Public Function OrderTestCollections(Collections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return Collections.OrderBy(Function(c) c.DisplayName.Contains("Cynorel")).ThenBy(Function(c) c.DisplayName)
+    End Function
 End Class
