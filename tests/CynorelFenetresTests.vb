@@ -33,8 +33,8 @@ Public Class CynorelFenetresTests
         AddHandler Gardien.Tick, AddressOf Repondre
         Gardien.Start()
         Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
-        ' A new process holds no libraries: the configuration of the new data folder makes them.
-        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        ' A new process starts from an empty configuration (earlier tests of this process filled its libraries).
+        Déclarations.CONFIG = New Configuration.MyCONFIG()
         Demarrage.Suite()
         Dim Fin As Date = Now.AddSeconds(20)
         While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
@@ -49,17 +49,31 @@ Public Class CynorelFenetresTests
         Cynorel.Champs.Maman.Show()
         ' Wide enough for the map window's thirteen menus to stand in the bar (none in its overflow).
         Cynorel.Champs.Maman.Size = New System.Drawing.Size(1600, 1000)
-        Application.DoEvents()
+        ' The databases' end of loading looks for the main window each second, then fills the explorer.
+        Attendre(2500)
         Messages.Clear()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Gardien.Stop()
+        ' The journal's lines reach its window through threads that wait for this thread's messages.
+        Attendre(500)
         Cynorel.Champs.Maman.Close()
-        ' As in a new process: the databases' end of loading waits for the next main window.
+        ' A chart window only hides itself when asked to close, which keeps the main window open.
+        Cynorel.Champs.Maman.Dispose()
+        Gardien.Stop()
+        ' As in a new process: no main window yet (the databases' end of loading waits for it), no chart window.
         Cynorel.Champs.Maman = Nothing
+        Cynorel.Champs.Graph = Nothing
         Thread.CurrentThread.CurrentCulture = Culture
         Cle.Dispose()
+    End Sub
+
+    Private Shared Sub Attendre(ByVal Millisecondes As Integer)
+        Dim Fin As Date = Now.AddMilliseconds(Millisecondes)
+        While Now < Fin
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
     End Sub
 
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
@@ -144,6 +158,12 @@ Public Class CynorelFenetresTests
         Assert.Equal(1, Cynorel.Champs.CC.Count)
         Dim CC = Controle(Of Selrazo.Carte.CartesControl)(Cynorel.Champs.CC(0), "CartesControl1")
         Assert.Equal(9, CC.mCarte.Count)
+        ' The opening's wait screen has closed: the main window takes input again.
+        Dim Fin As Date = Now.AddSeconds(5)
+        While Not Cynorel.Champs.Maman.Enabled AndAlso Now < Fin
+            Attendre(100)
+        End While
+        Assert.True(Cynorel.Champs.Maman.Enabled)
         MenusSont("Carte.1", "Carte.2", "Carte.3", "Carte.4", "Carte.5", "Carte.6", "Carte.6bis", "Carte.7", "Carte.8", "Carte.9")
         Assert.NotEmpty(Barre("ToolBarCarte"))
     End Sub

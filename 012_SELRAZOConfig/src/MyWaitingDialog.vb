@@ -7,6 +7,7 @@ Public Class MyWaitingDialog
     Public Event Interruption()
 
     Private Thread1 As Thread
+    Private mWaiting As Waiting
 
     Enum ParentTraitement
         Aucun
@@ -50,6 +51,7 @@ Public Class MyWaitingDialog
 
     Private Sub MakeItHappen(ByVal strMsg As String)
         Dim _OnWaitingAsync As New Waiting
+        mWaiting = _OnWaitingAsync
         Dim SpTread() As String
 
         Try
@@ -94,7 +96,13 @@ Public Class MyWaitingDialog
             'Annule le traitement
             mParentTraitement = ParentTraitement.Aucun
             IsWaitingDemarre = False
-            Thread1.Abort(Nothing)
+            ' Mono enables the windows its ShowDialog disabled when the dialog ends: the screen is closed on its
+            ' own thread (an aborted thread left every window of the program disabled).
+            If mWaiting IsNot Nothing AndAlso mWaiting.IsHandleCreated Then
+                mWaiting.BeginInvoke(New MethodInvoker(AddressOf mWaiting.Close))
+            Else
+                Thread1.Abort(Nothing)
+            End If
         End If
     End Sub
 

@@ -190,9 +190,15 @@ Namespace ONE_INSTANCE_APP
   End Function
 
   Public Shared Sub DB_FinChargement()
-   While Champs.Maman Is Nothing
+   ' The trees are filled on the main window's thread once it has its window: Mono's InvokeRequired does not
+   ' ask a control's parents, and the trees' own calls from this loading thread hung in X.
+   While Champs.Maman Is Nothing OrElse Not Champs.Maman.IsHandleCreated
     System.Threading.Thread.Sleep(1000)
    End While
+   If Champs.Maman.InvokeRequired Then
+    Champs.Maman.BeginInvoke(New MethodInvoker(AddressOf DB_FinChargement))
+    Exit Sub
+   End If
    If Not Champs.Maman Is Nothing Then
     Try
      Champs.Maman.TreeBDD.Init_Explorateur()
