@@ -78,8 +78,7 @@ Public Class CynorelFenetresTests
 
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-            ' The wait screen of a running script is the program's own, on its own thread: the script's end closes it.
-            If Not F.Modal OrElse Repondus.Contains(F) OrElse TypeOf F Is Waiting Then Continue For
+            If Not F.Modal OrElse Repondus.Contains(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             Repondus.Add(F)
             If Reponses.TryGetValue(F.GetType, R) Then
@@ -110,13 +109,18 @@ Public Class CynorelFenetresTests
         Return Controle(Of MenuStrip)(Cynorel.Champs.Maman, "MenuStrip1")
     End Function
 
-    ''' <summary>Clicks an entry of the main window's Fenêtre menu (Index as its handler counts).</summary>
-    Public Sub Fenetre(ByVal Index As Integer)
-        Dim Menu As ToolStripMenuItem = Menus().Items.OfType(Of ToolStripMenuItem).First(Function(I) I.Text = NEWLANG("Mother.11"))
+    ''' <summary>Clicks an entry (Index as its handler counts) of the main window's menu of that title.</summary>
+    Public Sub Clic(ByVal Titre As String, ByVal Index As Integer)
+        Dim Menu As ToolStripMenuItem = Menus().Items.OfType(Of ToolStripMenuItem).First(Function(I) I.Text = Titre)
         Menu.ShowDropDown()
         Menu.DropDownItems(Index).PerformClick()
         Menu.HideDropDown()
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clicks an entry of the main window's Fenêtre menu (Index as its handler counts).</summary>
+    Public Sub Fenetre(ByVal Index As Integer)
+        Clic(NEWLANG("Mother.11"), Index)
     End Sub
 
     ''' <summary>The texts of the main window's top menus.</summary>
@@ -199,16 +203,47 @@ Public Class CynorelFenetresTests
         Dim RT = Controle(Of Selrazo.Editeur.EditeurControl_old)(Cynorel.Champs.PGM(0), "RT")
         RT.Text1.Text = "Tab Work.Essai ; X = 6 ; Y = X * 7 ; Stock ; FinTab ;"
         ' Outils > Exécuter (F8)
-        Dim Outils = Menus().Items.OfType(Of ToolStripMenuItem).First(Function(I) I.Text = NEWLANG("PGM.3"))
-        Dim Executer = CType(Outils.DropDownItems(0), ToolStripMenuItem)
-        Outils.ShowDropDown()
-        Executer.PerformClick()
+        Clic(NEWLANG("PGM.3"), 0)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim T As New Selrazo.Data.MyTable
         T.Fichier = Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "Essai.selrazo")
         Assert.Equal(1, T.N)
         Assert.Equal("42", T.RecupLigneTexte(1)(1).Trim)
         T.CloseTable()
+    End Sub
+
+    ''' <summary>The script editor's Assistants > Macros: a macro saved there is called by the next script.</summary>
+    <Fact>
+    Public Sub MacroEnregistreeDansLEditeurEstAppeleeParLeScript()
+        Fenetre(3)
+        Reponses(GetType(Cynorel.MacrosEditeur)) =
+            Sub(F)
+                Dim Champs = Descendants(F).OfType(Of TextBox).ToArray
+                Champs(0).Text = "Ligne"
+                Champs(1).Text = "V"
+                Descendants(F).OfType(Of Selrazo.Editeur.EditeurControl_old).Single.Text1.Text = "X = &V ; Y = &V * 2 ; Stock ;"
+                Descendants(F).OfType(Of System.Windows.Forms.Button).First(Function(B) B.Text = "Enregistrer").PerformClick()
+                F.Close()
+            End Sub
+        Clic(NEWLANG("PGM.4"), 1)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Controle(Of Selrazo.Editeur.EditeurControl_old)(Cynorel.Champs.PGM(0), "RT").Text1.Text = "Tab Work.M ; %Ligne(5) ; FinTab ;"
+        Clic(NEWLANG("PGM.3"), 0)
+        Dim T As New Selrazo.Data.MyTable
+        T.Fichier = Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "M.selrazo")
+        Assert.Equal({"5", "10"}, T.RecupLigneTexte(1).Select(Function(V) V.Trim).ToArray)
+        T.CloseTable()
+    End Sub
+
+    <Fact>
+    Public Sub UneFenetreDejaOuverteRevientAvecSesMenus()
+        Fenetre(3)
+        Fenetre(4)
+        MenusSont("BDD.1", "BDD.2", "BDD.3", "BDD.4", "BDD.5", "BDD.6")
+        Fenetre(3)
+        Assert.Equal(1, Cynorel.Champs.PGM.Count)
+        MenusSont("PGM.1", "PGM.2", "PGM.3", "PGM.4")
+        Assert.NotEmpty(Barre("ToolbarPGM"))
     End Sub
 
     <Fact>

@@ -26,19 +26,24 @@ Public Class MyWaitingDialog
     Private rct, bForm As Rectangle
 
     ''' <summary>
-    ''' Shows the waiting screen on its own thread, centred on Mother (or on the screen), until
-    ''' CloseWaitScreen is called for the same treatment. The thread name carries the message and
-    ''' whether the treatment can be interrupted (only when someone handles Interruption).
+    ''' Shows the waiting screen, centred on Mother (or on the screen), until CloseWaitScreen is
+    ''' called for the same treatment; it can be interrupted only when someone handles Interruption.
     ''' </summary>
     Public Sub ShowWaitScreen(ByVal strMessage As String, ByVal traitement As ParentTraitement, ByVal Mother As Windows.Forms.Form)
 
         IsWaitingDemarre = True
         mParentTraitement = traitement
         bForm = If(Mother IsNot Nothing, Mother.Bounds, Screen.PrimaryScreen.WorkingArea)
-        Thread1 = New Thread(AddressOf MakeItHappen)
-        Thread1.Name = strMessage & ";" & (InterruptionEvent IsNot Nothing).ToString
-        Thread1.IsBackground = True
-        Thread1.Start(strMessage)
+        ' Shown on the calling thread: under Mono the message loop of a second thread took the X events that a
+        ' scroll of the program's windows waits for, and the program hung.
+        mWaiting = New Waiting
+        mWaiting.SetMessage(strMessage, InterruptionEvent IsNot Nothing)
+        mWaiting.Top = (bForm.Top - mWaiting.Height / 2) + ((bForm.Bottom - bForm.Top) / 2)
+        mWaiting.Left = (bForm.Left - mWaiting.Width / 2) + ((bForm.Right - bForm.Left) / 2)
+        mWaiting.StartPosition = FormStartPosition.Manual
+        AddHandler mWaiting.Interruption, AddressOf onInterruption
+        AddHandler mWaiting.FinInit, AddressOf onFinInitialisationFenetre
+        mWaiting.Show()
     End Sub
 
     Private mIsStarted As Boolean = False
@@ -51,7 +56,6 @@ Public Class MyWaitingDialog
 
     Private Sub MakeItHappen(ByVal strMsg As String)
         Dim _OnWaitingAsync As New Waiting
-        mWaiting = _OnWaitingAsync
         Dim SpTread() As String
 
         Try
@@ -96,13 +100,8 @@ Public Class MyWaitingDialog
             'Annule le traitement
             mParentTraitement = ParentTraitement.Aucun
             IsWaitingDemarre = False
-            ' Mono enables the windows its ShowDialog disabled when the dialog ends: the screen is closed on its
-            ' own thread (an aborted thread left every window of the program disabled).
-            If mWaiting IsNot Nothing AndAlso mWaiting.IsHandleCreated Then
-                mWaiting.BeginInvoke(New MethodInvoker(AddressOf mWaiting.Close))
-            Else
-                Thread1.Abort(Nothing)
-            End If
+            mWaiting.Close()
+            mWaiting.Dispose()
         End If
     End Sub
 

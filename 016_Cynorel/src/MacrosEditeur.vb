@@ -50,7 +50,8 @@ Public Class MacrosEditeur
 
     Private Sub Enregistrer_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If Nom.Text = "" Or RT.Text1.Text = "" Then Exit Sub
-        CONFIG.EDITEUR.FoncMacros.Add(Nom.Text, RT.Text1.Text, Parametres.Text.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries), Definition.Text)
+        ' The language finds a macro by its name in capitals, as a %SUB compiles it.
+        CONFIG.EDITEUR.FoncMacros.Add(Nom.Text.ToUpper, RT.Text1.Text, Parametres.Text.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries), Definition.Text)
         InitListe()
         Liste.Text = Nom.Text
     End Sub

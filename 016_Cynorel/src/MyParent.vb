@@ -1138,6 +1138,8 @@ Public Class MyParent
         If Champs.CC.Count > 0 Then
             Champs.CC(Champs.CC.ActiveIndex).BringToFront()
             Champs.CC(Champs.CC.ActiveIndex).Visible = True
+            ' Mono's BringToFront makes an MDI child the active one without raising MdiChildActivate.
+            Champs.CC(Champs.CC.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETRECarte(True)
         End If
@@ -1147,6 +1149,7 @@ Public Class MyParent
         If Champs.GPSC.Count > 0 Then
             Champs.GPSC(Champs.GPSC.ActiveIndex).BringToFront()
             Champs.GPSC(Champs.GPSC.ActiveIndex).Visible = True
+            Champs.GPSC(Champs.GPSC.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETREGPS()
         End If
@@ -1156,6 +1159,7 @@ Public Class MyParent
         If Champs.BDD.Count > 0 Then
             Champs.BDD(Champs.BDD.ActiveIndex).BringToFront()
             Champs.BDD(Champs.BDD.ActiveIndex).Visible = True
+            Champs.BDD(Champs.BDD.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETREBDD()
         End If
@@ -1165,6 +1169,7 @@ Public Class MyParent
         If Champs.DonC.Count > 0 Then
             Champs.DonC(Champs.DonC.ActiveIndex).BringToFront()
             Champs.DonC(Champs.DonC.ActiveIndex).Visible = True
+            Champs.DonC(Champs.DonC.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETREDonnees()
         End If
@@ -1177,6 +1182,7 @@ Public Class MyParent
             Selrazo.Config.Déclarations.EditeurIntPtr = Champs.PGM(Champs.PGM.ActiveIndex).Handle
             Champs.PGM(Champs.PGM.ActiveIndex).BringToFront()
             Champs.PGM(Champs.PGM.ActiveIndex).Visible = True
+            Champs.PGM(Champs.PGM.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETREPGM()
         End If
@@ -1190,6 +1196,7 @@ Public Class MyParent
         If Not Champs.Graph Is Nothing Then
             Champs.Graph.BringToFront()
             Champs.Graph.Visible = True
+            Champs.Graph.Activate()
         Else
             Me.NouvelleFENETREGraphique()
         End If
@@ -1200,6 +1207,7 @@ Public Class MyParent
             Selrazo.Config.Déclarations.ToolBarProjetIntPtr = Me.OutilsProjetControl.Handle
             Champs.ProjetC(Champs.ProjetC.ActiveIndex).BringToFront()
             Champs.ProjetC(Champs.ProjetC.ActiveIndex).Visible = True
+            Champs.ProjetC(Champs.ProjetC.ActiveIndex).Activate()
         Else
             Me.NouvelleFENETREProjet()
         End If

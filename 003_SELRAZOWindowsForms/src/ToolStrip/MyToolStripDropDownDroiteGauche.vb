@@ -38,6 +38,8 @@ Namespace ToolStrip
         Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
             MyBase.OnClick(e)
             DirectCast(mFenetre, Form).BringToFront()
+            ' Mono's BringToFront makes an MDI child the active one without telling its parent: activated too.
+            DirectCast(mFenetre, Form).Activate()
             RaiseEvent FenetreActive(mFenetre)
         End Sub
 
@@ -104,6 +106,7 @@ Namespace ToolStrip
             If DropDownItems.Count = 1 Then
                 Dim it As MyToolStripDropDownItemFenetre = DirectCast(DropDownItems.Item(0), MyToolStripDropDownItemFenetre)
                 DirectCast(it.Fenetre, Form).BringToFront()
+                DirectCast(it.Fenetre, Form).Activate()
                 onFenetreActive(it.Fenetre)
             Else
                 MyBase.OnClick(e)

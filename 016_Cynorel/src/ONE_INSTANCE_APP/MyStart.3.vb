@@ -190,18 +190,15 @@ Namespace ONE_INSTANCE_APP
   End Function
 
   Public Shared Sub DB_FinChargement()
-   ' The trees are filled on the main window's thread once it has its window: Mono's InvokeRequired does not
-   ' ask a control's parents, and the trees' own calls from this loading thread hung in X.
+   ' Waits for the main window's own window: the database tree is filled on its thread below.
    While Champs.Maman Is Nothing OrElse Not Champs.Maman.IsHandleCreated
     System.Threading.Thread.Sleep(1000)
    End While
-   If Champs.Maman.InvokeRequired Then
-    Champs.Maman.BeginInvoke(New MethodInvoker(AddressOf DB_FinChargement))
-    Exit Sub
-   End If
    If Not Champs.Maman Is Nothing Then
     Try
-     Champs.Maman.TreeBDD.Init_Explorateur()
+     ' Mono's InvokeRequired does not ask the parents of the hidden tree: it was filled on this loading thread
+     ' and its scroll hung in X.
+     Champs.Maman.Invoke(New MethodInvoker(AddressOf Champs.Maman.TreeBDD.Init_Explorateur))
     Catch ex As Exception
      LANGMESSAGES.GetAvertissement("Mother.14", "N", "1")
     End Try
