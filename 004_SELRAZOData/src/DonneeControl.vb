@@ -121,7 +121,7 @@ Partial Public Class DonneeControl
     ''' <remarks></remarks>
     Public Function Fichier() As String
         ' Inverse of PathEtFile.
-        Return mLib + "\" + mFile
+        Return System.IO.Path.Combine(mLib, mFile)
     End Function
     ''' <summary>
     ''' Indique qu'il y a des modifications en attente d'enregistrement

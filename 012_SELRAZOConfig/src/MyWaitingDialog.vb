@@ -25,8 +25,8 @@ Public Class MyWaitingDialog
     Private rct, bForm As Rectangle
 
     ''' <summary>
-    ''' Shows the waiting screen on its own thread, centred on Mother (or on the screen), until
-    ''' CloseWaitScreen is called for the same treatment. The thread name carries the message and
+    ''' Shows the waiting screen on its own thread (under Mono on this one), centred on Mother (or on
+    ''' the screen), until CloseWaitScreen is called for the same treatment. The thread name carries the message and
     ''' whether the treatment can be interrupted (only when someone handles Interruption).
     ''' </summary>
     Public Sub ShowWaitScreen(ByVal strMessage As String, ByVal traitement As ParentTraitement, ByVal Mother As Windows.Forms.Form)
@@ -37,11 +37,25 @@ Public Class MyWaitingDialog
         Thread1 = New Thread(AddressOf MakeItHappen)
         Thread1.Name = strMessage & ";" & (InterruptionEvent IsNot Nothing).ToString
         Thread1.IsBackground = True
-        Thread1.Start(strMessage)
+        ' Mono's X11 driver hangs when two threads run windows (a scroll on one waits for an expose
+        ' event that the other reads): there the screen is shown on the calling thread.
+        mSurPlace = Environment.OSVersion.Platform <> PlatformID.Win32NT
+        If Not mSurPlace Then
+            Thread1.Start(strMessage)
+            Exit Sub
+        End If
+        mWaiting = New Waiting With {.StartPosition = FormStartPosition.Manual}
+        mWaiting.SetMessage(strMessage, InterruptionEvent IsNot Nothing)
+        mWaiting.Location = New Point(bForm.Left + (bForm.Width - mWaiting.Width) \ 2, bForm.Top + (bForm.Height - mWaiting.Height) \ 2)
+        AddHandler mWaiting.Interruption, AddressOf onInterruption
+        mWaiting.Show()
+        mWaiting.Refresh()
     End Sub
 
     Private mIsStarted As Boolean = False
     Private mIsOpened As Boolean = False
+    Private mWaiting As Waiting
+    Private mSurPlace As Boolean
 
 
     Private HDeb As Date
@@ -94,7 +108,11 @@ Public Class MyWaitingDialog
             'Annule le traitement
             mParentTraitement = ParentTraitement.Aucun
             IsWaitingDemarre = False
-            Thread1.Abort(Nothing)
+            If mSurPlace Then
+                mWaiting.Close()
+            Else
+                Thread1.Abort(Nothing)
+            End If
         End If
     End Sub
 

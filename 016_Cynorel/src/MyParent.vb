@@ -1,4 +1,4 @@
-Option Strict Off
+﻿Option Strict Off
 Option Explicit On
 
 Imports Selrazo.Config
@@ -1083,7 +1083,7 @@ Public Class MyParent
         Select Case a
             Case 0
                 Try
-                    Process.Start(CONFIG.GENERAL.mLibs("AIDE") & "\" & "AideCynorel.pdf")
+                    Process.Start(IO.Path.Combine(CONFIG.GENERAL.mLibs("AIDE"), "AideCynorel.pdf"))
                 Catch ex As Exception
                     ' Any failure to start the help file ends here, whether the file is absent or
                     ' no program opens it.
@@ -1102,10 +1102,11 @@ Public Class MyParent
                     Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement("Config.11")
                 End Try
             Case 3
-                Dim MySF As New DemandeDeLicence
+                Dim MySF As New Formes.DemandeDeLicence
                 MySF.ShowDialog()
             Case 4
-                MyLicenceProvider.MyLicence.SetLicence(False)
+                Dim MySF As New Formes.SaisieLicence
+                MySF.ShowDialog()
             Case 5
                 ONE_INSTANCE_APP.MyStart.CheckForMiseAjour(True)
             Case 7
@@ -1731,6 +1732,17 @@ Public Class MyParent
         Champs.DonC(Champs.DonC.ActiveIndex).BringToFront()
     End Sub
 
+
+    ''' <summary>
+    ''' A file of any other kind opens in the program the system gives it.
+    ''' </summary>
+    Private Sub Explo_Autre_DblClick(ByVal Path As String, ByVal Fichier As String) Handles Explo.Autre_DblClick
+        Try
+            Process.Start(Path & Fichier)
+        Catch ex As Exception
+            Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement("Mother.1")
+        End Try
+    End Sub
 
     Private Sub Explo_RenameLibrairie(ByVal OldName As String, ByVal NewName As String) Handles Explo.RenameLibrairie
         ' A library rename is mirrored only if a database has the old name. The renamed database

@@ -142,6 +142,7 @@ Public Class Explo
         TreeView1.Nodes.Add(N1)
         TreeView1.Nodes.Add("Bureau")
         TreeView1.Nodes(1).Nodes.Add("Librairies")
+        TreeView1.Nodes(1).Nodes.Add("Poste de travail")
 
     End Sub
 
@@ -794,6 +795,7 @@ Public Class Explo
             TreeView1.Nodes.Item(1).Nodes.Item(0).Nodes.Clear()
             TreeView1.Nodes.Item(1).Nodes.Item(0).ImageIndex = 15
             RefreshLibrairies()
+            AjoutLecteurs()
 
             ListView1.Columns.Add((LANGMESSAGES.GetStringByNumber("Colonne.Nom")), 150, HorizontalAlignment.Left)
             ListView1.Columns.Add((LANGMESSAGES.GetStringByNumber("Colonne.Taille")), 80, HorizontalAlignment.Right)
@@ -1099,7 +1101,7 @@ Public Class Explo
         Return False
     End Function
     ''' <summary>
-    ''' Maps a tree node to the folder it shows, with a trailing backslash, or returns "" when the
+    ''' Maps a tree node to the folder it shows, with a trailing separator, or returns "" when the
     ''' node is not a browsable folder. Every call also raises AffichePanel(0, path) and
     ''' AffichePanel(1, ""), so the drag and menu handlers reset the panels too. The offsets 20, 17,
     ''' 18 and 24 are the lengths of the root prefixes and break if any of those node texts change.
@@ -1124,7 +1126,7 @@ Public Class Explo
                 Else
                     Dim DB As MyDatabase = Selrazo.Data.Declarations.DataBases(NomBase)
                     If DB Is Nothing = False Then
-                        Chemin = DB.Path & "\"
+                        Chemin = DB.Path & IO.Path.DirectorySeparatorChar
                     Else
                         Chemin = ""
                     End If
@@ -1139,9 +1141,9 @@ Public Class Explo
                     ' The first segment is the library name, looked up in the config, and the rest
                     ' is appended as it stands. With library ROUTES at "D:\Geo",
                     ' "Bureau\Librairies\ROUTES\2020" gives "D:\Geo\2020\".
-                    Chemin = CONFIG.GENERAL.Libs(Diff.Substring(0, Diff.IndexOf("\"))) & Diff.Substring(Diff.IndexOf("\")) & "\"
+                    Chemin = (CONFIG.GENERAL.Libs(Diff.Substring(0, Diff.IndexOf("\"))) & Diff.Substring(Diff.IndexOf("\")) & "\").Replace("\"c, IO.Path.DirectorySeparatorChar)
                 Else
-                    Chemin = CONFIG.GENERAL.Libs(Diff) & "\"
+                    Chemin = CONFIG.GENERAL.Libs(Diff) & IO.Path.DirectorySeparatorChar
                 End If
 
             End If
@@ -1154,7 +1156,7 @@ Public Class Explo
         ElseIf Parent.FullPath.StartsWith("Bureau\Poste de travail\") Then
             ' Skips "Bureau\Poste de travail\" (24 characters). Drive nodes carry texts like "C:"
             ' without the backslash, so "...\C:\Data" becomes "C:\Data\".
-            Chemin = Parent.FullPath.Substring(24) & "\"
+            Chemin = (Parent.FullPath.Substring(24) & "\").Replace("\"c, IO.Path.DirectorySeparatorChar)
         Else
             Chemin = ""
         End If
@@ -1175,7 +1177,7 @@ Public Class Explo
                 ' attribute is Directory. A hidden folder reads "Hidden, Directory" and is left
                 ' out, as are read-only, system or compressed ones.
                 If Dirinfo.Attributes.ToString = System.IO.FileAttributes.Directory.ToString Then
-                    Dim nom As String = sDir.Substring(sDir.LastIndexOf("\") + 1)
+                    Dim nom As String = IO.Path.GetFileName(sDir)
 
                     SousRepVerif(sDir)
 
@@ -1569,9 +1571,9 @@ Public Class Explo
     Private Sub ListView1_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles ListView1.ItemDrag
         Dim LV As System.Windows.Forms.ListView = CType(sender, System.Windows.Forms.ListView)
         Try
-            ' The drag carries the full path as text, with only the file name upper-cased:
-            ' "C:\Data\" and "routes.selrazo" give "C:\Data\ROUTES.SELRAZO".
-            Dim TexteSelectionne As String = CType(e.Item, ListViewItem).Text.ToUpper
+            ' The drag carries the full path as text: "C:\Data\" and "routes.selrazo" give
+            ' "C:\Data\routes.selrazo".
+            Dim TexteSelectionne As String = CType(e.Item, ListViewItem).Text
             Dim CheminDossier As String
             CheminDossier = DeterminerCheminDossier(TreeView1.SelectedNode())
             If String.IsNullOrEmpty(CheminDossier) Then
@@ -1793,7 +1795,7 @@ Public Class Explo
         If MyTreeNode.FullPath.StartsWith("Bureau\Poste de travail\") Then
             ' Strips "Bureau\Poste de travail\" (24 characters): "...\C:\Data" gives "C:\Data"
             ' with no trailing backslash, so the paths built below add "\" themselves.
-            Chemin = MyTreeNode.FullPath.Substring(24)
+            Chemin = MyTreeNode.FullPath.Substring(24).Replace("\"c, IO.Path.DirectorySeparatorChar)
 
             If Directory.Exists(Chemin) Then
                 Dim MyToolStripMenuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
@@ -1819,8 +1821,8 @@ Public Class Explo
 
                         If reponse <> "" Then
 
-                            If Directory.Exists(Chemin & "\" & reponse) = False Then
-                                Directory.CreateDirectory(Chemin & "\" & reponse)
+                            If Directory.Exists(IO.Path.Combine(Chemin, reponse)) = False Then
+                                Directory.CreateDirectory(IO.Path.Combine(Chemin, reponse))
                                 ' The new node is plain text, with no icon and no placeholder.
                                 MyTreeNode.Nodes.Add(reponse)
                             End If
@@ -1848,7 +1850,7 @@ Public Class Explo
                             Dim Cd As String
                             ' Cd is the parent folder with its trailing backslash: "C:\Data\Old"
                             ' gives "C:\Data\".
-                            Cd = Chemin.Substring(0, Chemin.LastIndexOf("\") + 1)
+                            Cd = Chemin.Substring(0, Chemin.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                             If Directory.Exists(Cd & reponse) = False Then
                                 Directory.Move(Chemin, Cd & reponse)
                                 MyTreeNode.Parent.Nodes.Add(reponse)

@@ -22,7 +22,7 @@ Namespace Formes
         End Sub
 
         Protected Overridable Sub DemandeLicence()
-            Dim F As New Selrazo.Config.DemandeDeLicence
+            Dim F As New Formes.DemandeDeLicence
             F.ShowDialog()
         End Sub
 
@@ -30,7 +30,8 @@ Namespace Formes
         ''' The key-entry form of the licence, which stores what is typed in it.
         ''' </summary>
         Protected Overridable Sub SaisieLicence()
-            Selrazo.Config.MyLicenceProvider.MyLicence.SetLicence(False)
+            Dim F As New Formes.SaisieLicence
+            F.ShowDialog()
         End Sub
     End Class
 

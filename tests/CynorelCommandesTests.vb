@@ -1,0 +1,194 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports Microsoft.Win32
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Xunit
+
+''' <summary>
+''' The main window as Main makes it (MyStart.Suite, then shown), on a data folder recorded in the
+''' registry as the installers record it. Each test gives it a command as the user gives it: files
+''' named on the command line, the Aide menu, the options dialog. Its modal dialogs are answered from
+''' a timer, as the user would answer them.
+''' </summary>
+<Collection("Cynorel")>
+Public Class CynorelCommandesTests
+    Implements IDisposable
+
+    Private ReadOnly Cle As New CleCynorel
+    Private ReadOnly Donnees As String = Path.Combine(Path.GetTempPath(), "cynorel-commandes-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly CultureUI As CultureInfo = Thread.CurrentThread.CurrentUICulture
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Maman As Cynorel.MyParent
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Donnees)
+        Using K As RegistryKey = Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
+            K.SetValue("DataPath", Donnees)
+        End Using
+        Déclarations.CONFIG = New MyCONFIG()
+        Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
+        Demarrage.Suite()
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        Maman = Cynorel.Champs.Maman
+        Maman.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Closing the main window would dispose its colour split buttons (008), which Mono refuses:
+        ' its windows are closed and it is hidden, as the end of Main leaves it undisposed.
+        For Each F As Form In Maman.MdiChildren
+            F.Close()
+        Next
+        Maman.Hide()
+        Gardien.Stop()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Thread.CurrentThread.CurrentUICulture = CultureUI
+        Cle.Dispose()
+        Try
+            Directory.Delete(Donnees, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            ' The waiting screen of a run belongs to its own thread, which closes it.
+            If Not F.Modal OrElse Not F.Visible OrElse F.InvokeRequired OrElse F.Tag Is Me Then Continue For
+            F.Tag = Me
+            Dim T = F.Controls.Find("Texte", True)
+            Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                F.BeginInvoke(Sub() R(F))
+            Else
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Control, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    ''' <summary>The arguments as the command line hands them to the main window.</summary>
+    Private Sub LigneDeCommande(ByVal ParamArray Arguments() As String)
+        Dim Liste As ArrayList = CType(GetType(Cynorel.MyParent).GetField("ArrayCommandLineExterne", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Maman), ArrayList)
+        Liste.Clear()
+        Liste.AddRange(Arguments)
+        GetType(Cynorel.MyParent).GetMethod("TraiteLigneDeCommande", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Maman, Nothing)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A table of two rows written by a script: the .mat file that does it, run or not.</summary>
+    Private Function Script() As String
+        Dim Fichier As String = Path.Combine(Donnees, "carres.mat")
+        File.WriteAllText(Fichier, "Tab Work.Carres ;" & vbCrLf & " X = 3 ; Y = X * X ; Stock ;" & vbCrLf & " X = 4 ; Y = X * X ; Stock ;" & vbCrLf & "FinTab ;" & vbCrLf)
+        Return Fichier
+    End Function
+
+    ''' <summary>The Aide menu of the menu bar, which every child window builds.</summary>
+    Private Function MenuAide() As ToolStripMenuItem
+        Return Maman.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).Last
+    End Function
+
+    ''' <summary>An entry of the Aide menu, clicked in the opened menu.</summary>
+    Private Sub Aide(ByVal Position As Integer)
+        MenuAide().ShowDropDown()
+        MenuAide().DropDownItems(Position).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub ScriptAndTableNamedOnTheCommandLineOpenAndTheScriptRunsWith1()
+        Dim Carres As String = Path.Combine(Donnees, "WORK", "Carres.selrazo")
+        LigneDeCommande(Script())
+        Assert.Equal(1, Cynorel.Champs.PGM.Count)
+        Assert.False(File.Exists(Carres))
+
+        LigneDeCommande(Script(), "1")
+        Assert.Equal(2, Cynorel.Champs.PGM.Count)
+        Assert.True(File.Exists(Carres))
+        ' The run leaves the main window usable.
+        Assert.True(Maman.Enabled)
+
+        LigneDeCommande(Carres)
+        Assert.Equal(1, Cynorel.Champs.DonC.Count)
+        Dim Tableau As Selrazo.Data.DonneeControl = Champ(Of Selrazo.Data.DonneeControl)(Cynorel.Champs.DonC(0), "DC")
+        Assert.Equal(Carres, Tableau.Fichier())
+        Assert.Equal(2, Tableau.Table.N)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsOkSavesWhatTheDialogShows()
+        Reponses(GetType(Cynorel.FOptions)) = Sub(F)
+                                                    Champ(Of Control)(F, "AutoFile").Text = Path.Combine(Donnees, "auto.mat")
+                                                    Champ(Of Control)(F, "Serveur").Text = "serveur-sql"
+                                                    Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+                                                End Sub
+        Maman.OuvreOPTIONS()
+        Dim Texte As String = File.ReadAllText(Path.Combine(Donnees, "Cynorel.Config.xml"))
+        Assert.Contains(Path.Combine(Donnees, "auto.mat"), Texte)
+        Assert.Contains("serveur-sql", Texte)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateCheckFindsTheServersNewerVersion()
+        Dim Update As String = Path.Combine(Application.StartupPath, "Update")
+        Dim Cree As Boolean = Not Directory.Exists(Update)
+        Directory.CreateDirectory(Update)
+        File.Copy(GetType(SolbeZo.MyMain).Assembly.Location, Path.Combine(Update, "SolbeZo.exe"), True)
+        Try
+            Using Serveur As New ServeurLocal
+                ' The proxy setting of the options points the program's host names at the stand-in server.
+                Déclarations.CONFIG.GENERAL.mInternet.ProxyAddress = CType(Net.WebRequest.DefaultWebProxy, Net.WebProxy).Address.ToString
+                File.WriteAllText(Path.Combine(Serveur.Site, "version.txt"), "10.0.10" & vbCrLf)
+                LigneDeCommande(Script())
+                ' The answer Cancel leaves the update for later: the updater is not started.
+                Aide(5)
+                Assert.Contains("/fichiers/install/version.txt", Serveur.Requetes())
+            End Using
+            Assert.Contains(Messages, Function(m) m.StartsWith("MajDispo:") AndAlso m.Contains("La mise à jour 10.0.10 est disponible"))
+        Finally
+            If Cree Then Directory.Delete(Update, True) Else File.Delete(Path.Combine(Update, "SolbeZo.exe"))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EnglishChosenInTheAideMenuIsSavedInTheConfiguration()
+        LigneDeCommande(Script())
+        Aide(8)
+        Assert.Contains("<Culture>en-US</Culture>", File.ReadAllText(Path.Combine(Donnees, "Cynorel.Config.xml")))
+        ' The menus built from now on are in English.
+        LigneDeCommande(Script())
+        Assert.Equal("Help", MenuAide().Text)
+    End Sub
+
+    <Fact>
+    Public Sub MissingHelpFileIsReportedAndAKeyTypedInTheLicenceFormLeavesTheEvaluation()
+        LigneDeCommande(Script())
+        Aide(0)
+        Assert.Contains(Messages, Function(m) m.Contains("Fichier d'aide non disponible."))
+
+        Reponses(GetType(Cynorel.Formes.SaisieLicence)) = Sub(F)
+                                                              Champ(Of Control)(F, "User").Text = "Jeanne"
+                                                              Champ(Of Control)(F, "T1").Text = "ABCD1234EFGH5678IJKL9012"
+                                                              Champ(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
+                                                          End Sub
+        Aide(4)
+        Assert.Equal("ABCD1234EFGH5678IJKL9012", MyLicenceProvider.MyLicence.GetLicenceKey())
+        ' The next start finds the key invalid: the program stays in its evaluation.
+        Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
+        Dim Licence = CType(System.ComponentModel.LicenseManager.Validate(GetType(Cynorel.ONE_INSTANCE_APP.MyStart), Demarrage), MyLicenceProvider.MyLicence)
+        Assert.Equal(Déclarations.TypeAcces.Evaluation, Licence.AccesCynorel)
+    End Sub
+
+End Class
