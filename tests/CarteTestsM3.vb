@@ -503,3 +503,166 @@ Public Class CarteAnalysesM3
         Assert.Equal(Attendu, Double.Parse(V2(3)), 1)
     End Sub
 End Class
+
+''' <summary>
+''' The program as Champs.Main starts it (MyStart.Suite) on a new data folder, its main window shown, then
+''' Fenêtres > GPS (MyParent.AfficheGPS: a 016 GPS window hosting a GPSControl), once for the GPS tests. Web tiles come
+''' from the stand-in server. Dialogs are answered from Reponses; any other modal window is closed and its text kept in
+''' Messages.
+''' </summary>
+Public Class ProgrammeGPS
+    Implements IDisposable
+
+    Private ReadOnly Cle As New CleCynorel
+    Private ReadOnly Tuiles As New ServeurLocal
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "gpsm3-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Public ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Repondus As New HashSet(Of Form)
+    Public ReadOnly Fenetre As Cynorel.GPS
+    Public ReadOnly Sources As String
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Using R As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
+            R.SetValue("DataPath", Dossier)
+        End Using
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        Call New Cynorel.ONE_INSTANCE_APP.MyStart().Suite()
+        ' The trace in the SOURCES library, where the open dialog starts.
+        Sources = Directory.CreateDirectory(Déclarations.CONFIG.GENERAL.mLibs("SOURCES")).FullName
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "trace.gpx"), Path.Combine(Sources, "trace.gpx"))
+        Cynorel.Champs.Maman.Show()
+        Application.DoEvents()
+        ' Fenêtres, the main window's own menu (MergeIndex 31 in MyParent.AddParentMenu), entry 1: GPS.
+        Dim Fen = CType(Barre().Items.Cast(Of ToolStripItem).Single(Function(M) M.MergeIndex = 31), ToolStripMenuItem)
+        Fen.DropDown.PerformLayout()
+        Fen.DropDownItems(1).PerformClick()
+        Application.DoEvents()
+        Fenetre = Cynorel.Champs.GPSC.SelectedGPS
+        ' A new install's map window, opened at the start, asks for a map: cancelled.
+        Messages.Remove("OpenFile: Ouverture de fichier")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program ends as its main window closes.
+        Cynorel.Champs.Maman.Close()
+        Application.DoEvents()
+        Gardien.Stop()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Tuiles.Dispose()
+        Cle.Dispose()
+        ' The next start makes its own libraries, as in a new process.
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal OrElse Repondus.Contains(F) Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                Repondus.Add(F)
+                F.BeginInvoke(Sub() R(F))
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The main window's menu strip, where the GPS window puts its menus.</summary>
+    Public Shared Function Barre() As MenuStrip
+        Return CType(Cynorel.Champs.Maman.Controls.Find("MenuStrip1", True)(0), MenuStrip)
+    End Function
+End Class
+
+''' <summary>The GPS window's jobs (J15), each started from the window's own menus (GPS.CreeMenu on the main menu strip).</summary>
+<Collection("Cynorel")>
+Public Class CarteGPSM3
+    Implements IClassFixture(Of ProgrammeGPS)
+
+    Private ReadOnly Prog As ProgrammeGPS
+
+    Public Sub New(ByVal Prog As ProgrammeGPS)
+        Me.Prog = Prog
+        Prog.Messages.Clear()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+    End Sub
+
+    ''' <summary>Clicks an entry of the GPS window's menus (the five first of the strip; indexes as the handlers count).</summary>
+    Private Shared Sub Clic(ByVal Menu As Integer, ByVal ParamArray Index() As Integer)
+        Dim M As ToolStripMenuItem = ProgrammeGPS.Barre().Items.OfType(Of ToolStripMenuItem).Where(Function(I) I.GetType Is GetType(ToolStripMenuItem)).ElementAt(Menu)
+        For Each i As Integer In Index
+            M.DropDown.PerformLayout()
+            M = CType(M.DropDownItems(i), ToolStripMenuItem)
+        Next
+        M.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Fichier > Ouvrir GPX: the open dialog answered with a file of the SOURCES library.</summary>
+    Private Sub OuvreGPX(ByVal Nom As String)
+        Prog.Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
+            Sub(F)
+                F.Controls.Find("Nom", True)(0).Text = Nom
+                CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+            End Sub
+        Clic(0, 1)
+    End Sub
+
+    Private ReadOnly Property GPS As Couches.Traces.GPSControl
+        Get
+            Return CType(Prog.Fenetre.Controls.Find("CartesControl1", True)(0), Couches.Traces.GPSControl)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The trace of tests/data runs 0.2 degree north and 0.1 degree east from 2.3 E 48.8 N, in the view a new install opens:
+    ''' 23.4 km on the ellipsoid. Opened, it is the selected trace.
+    ''' </summary>
+    <Fact>
+    Public Sub OuvreUneTraceGPXEtLitSaLongueur()
+        OuvreGPX("trace.gpx")
+        Assert.Empty(Prog.Messages)
+        Dim Trace As Couches.Traces.MyTraceGPS = GPS.SelectedTrace
+        Assert.Same(GPS.mCarte.mTracesGPS(GPS.mCarte.mTracesGPS.Count - 1), Trace)
+        Assert.Equal("Montee", Trace.mLibelle)
+        Assert.Equal(3, Trace.mOp.Count)
+        Assert.Equal(23.4, Trace.InfosParcours.DistTot, 1)
+        Assert.Equal(" Km", Trace.InfosParcours.Unite)
+        Dim Cadre As Drawing.RectangleF = Trace.GetCarteBounds.ToRectangleF
+        Assert.True(New Drawing.RectangleF(0, 0, GPS.P.Width, GPS.P.Height).Contains(Cadre), Cadre.ToString)
+    End Sub
+
+    ''' <summary>Fichier > Sauver trace in the program's own format (.mgp), then the saved file opened again: the same trace.</summary>
+    <Fact>
+    Public Sub EnregistreLesTracesEtLesRouvre()
+        OuvreGPX("trace.gpx")
+        Dim Trace As Couches.Traces.MyTraceGPS = GPS.SelectedTrace
+        Prog.Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                CType(F.Controls.Find("FiltreItem", True)(0), ComboBox).SelectedIndex = 0
+                F.Controls.Find("Nom", True)(0).Text = "sauvee"
+                CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+            End Sub
+        Clic(0, 3)
+        Assert.True(File.Exists(Path.Combine(Prog.Sources, "sauvee.mgp")))
+        OuvreGPX("sauvee.mgp")
+        Assert.Empty(Prog.Messages)
+        Dim Relue As Couches.Traces.MyTraceGPS = GPS.SelectedTrace
+        Assert.NotSame(Trace, Relue)
+        Assert.Equal("Montee", Relue.mLibelle)
+        Assert.Equal(3, Relue.mOp.Count)
+        Assert.Equal(Trace.InfosParcours.DistTot, Relue.InfosParcours.DistTot, 6)
+    End Sub
+End Class

@@ -253,7 +253,7 @@ Partial Public Class Cartes
             Dim myToolBar As ToolStrip
             myToolBar = ct
             If myToolBar.Items.ContainsKey("C_LISTE_COUCHES") Then
-                If Not MenuCarte.MyMenuManager.CarteControl Is Nothing Then
+                If Not MenuCarte.MyMenuManager.CarteControl Is Nothing AndAlso MenuCarte.MyMenuManager.CarteControl.mCarte IsNot Nothing Then
                     Dim CB As Windows.Forms.ToolStripComboBox
                     Dim l As New List(Of String)
                     If MenuCarte.MyMenuManager.CarteControl.mCarte.Count > 0 Then

@@ -15,17 +15,19 @@ Public Class Carte
 
     Public IsFond As Boolean  'carte vectorielle
     Public IsRaster As Boolean  'image de fond
+    ' A new install opens the tiles, place and zoom level the options dialog (ConfigOPTIONS) proposes: the first
+    ' tile type, 2.3 E 48.9 N, level 7.
     ''' <summary>
     ''' Saved as the "Raster" child of "Fond", next to the IsFond and IsRaster flags.
     ''' </summary>
-    Public OpenRaster As String  'nom du fichier image
+    Public OpenRaster As String = "OpenStreetMap"  'nom du fichier image
 
-    Public Lon1 As Single
-    Public Lat1 As Single
+    Public Lon1 As Single = 2.3
+    Public Lat1 As Single = 48.9
     ''' <summary>
     ''' Saved as ZoomLevel in the "LL" group, together with Lon1 and Lat1.
     ''' </summary>
-    Public zLevel As Single
+    Public zLevel As Single = 7
 
     Public HereApiID As String
     Public HereApiCode As String

@@ -14,8 +14,9 @@ Public Class MyTraceGraph
     Implements IDockable
     Public mBMPGraph As Bitmap
     Private mTempBmp As Bitmap
-    Public mGr As MyGraph
-    Private mBoundsGraph As Rectangle
+    Public mGr As New MyGraph
+    ' A new chart has the size the chart editor (GraphTraceGPS) previews it at.
+    Private mBoundsGraph As New Rectangle(0, 0, 764, 229)
 
     'bounds reels en coordonnes du graph
     Public mBoundsReel As MyRectangleF
@@ -40,14 +41,15 @@ Public Class MyTraceGraph
     Public mVarX As String
     Public mVarY As String
 
-    Public mCadre As String
-    Public mSpline As String
-    Public mBarre As String
-    Public mBord As String
-    Public mTexteGauche As String
-    Public mTexteBas As String
-    Public mTitreGauche As String
-    Public mTitreBas As String
+    ' A new chart draws with the built-in presets of the Graph part (Defaut of each kind).
+    Public mCadre As String = "Defaut"
+    Public mSpline As String = "Defaut"
+    Public mBarre As String = "Defaut"
+    Public mBord As String = "Defaut"
+    Public mTexteGauche As String = "Defaut"
+    Public mTexteBas As String = "Defaut"
+    Public mTitreGauche As String = "Defaut"
+    Public mTitreBas As String = "Defaut"
     Public mAncre As AncreEnum
     Public mCadreDispo As Rectangle
     Public mIsAffiche As Boolean
@@ -421,9 +423,10 @@ Public Class MyTraceGraph
             Dim tt As New ArrayList
             ' The tick step is at least a twentieth of the X range, so the axis carries about 21
             ' ticks at most. With a range of 0 to 1000 and mPasX 10, the step is 50. The loop
-            ' variable is an Integer, so ticks fall on whole values. They stop at the last X value
+            ' variable is an Integer, so ticks fall on whole values, one apart at least (a step under 1
+            ' rounded to 0 and never ended). They stop at the last X value
             ' of the series, not at mMaxX.
-            For i As Integer = mMinX To fin Step Math.Max((mMaxX - mMinX) / 20, mPasX)
+            For i As Integer = mMinX To fin Step Math.Max(Math.Max((mMaxX - mMinX) / 20, mPasX), 1)
                 tt.Add(i)
             Next
             Dim axeX As New MyOrdonnee(mBord)
@@ -459,7 +462,7 @@ Public Class MyTraceGraph
             'Ajout manuel de l'objet mGr.mItems.mobjet 3DGraphReal de l'axe des ordonnes
             Dim fin2 As Double = serieY.GetMaxValue
             Dim tt2 As New ArrayList
-            For i As Integer = mMinY To fin2 Step Math.Max((mMaxY - mMinY) / 20, mPasY)
+            For i As Integer = mMinY To fin2 Step Math.Max(Math.Max((mMaxY - mMinY) / 20, mPasY), 1)
                 tt2.Add(i)
             Next
             Dim axeY As New MyAbscisse(mBord)
@@ -615,7 +618,7 @@ Public Class MyTraceGraph
             'Ajout manuel de l'objet mGr.mItems.mobjet 3DGraphReal de l'axe des ordonnes
             Dim fin2 As Double = yserie.GetMaxValue
             Dim yabs As New ArrayList
-            For i As Integer = mMinY To fin2 Step Math.Max((mMaxY - mMinY) / 20, mPasY)
+            For i As Integer = mMinY To fin2 Step Math.Max(Math.Max((mMaxY - mMinY) / 20, mPasY), 1)
                 yabs.Add(i)
             Next
             Dim axeY As New MyAbscisse(mBord)
@@ -800,7 +803,7 @@ Public Class MyTraceGraph
     Private disposedValue As Boolean
     Public mIsAutoAxe As Boolean
     Public mTypeGraph As TypeGraph
-    Public mTexteTitre As String
+    Public mTexteTitre As String = "Defaut"
     Public mTitre As String
     Public mIsTitre As Boolean
     Public mIntervalleTemps As Double

@@ -248,9 +248,7 @@ Namespace Dessin.Colors.ToolStripControllerHosts
     Protected Overrides Sub Dispose(disposing As Boolean)
       If disposing Then
         If _dropDown IsNot Nothing Then
-          ' Detached first so MyBase.Dispose below no longer reaches the disposed drop-down.
-          DropDown = Nothing
-
+          ' Not detached: Mono refuses a drop-down of Nothing, and disposing it twice is harmless.
           _dropDown.Dispose()
           RemoveHandler _dropDown.ColorChanged, AddressOf DropDownColorChangedHandler
           _dropDown = Nothing
