@@ -14,7 +14,7 @@ Public Class MyTraceGraph
     Implements IDockable
     Public mBMPGraph As Bitmap
     Private mTempBmp As Bitmap
-    Public mGr As MyGraph
+    Public mGr As New MyGraph
     Private mBoundsGraph As Rectangle
 
     'bounds reels en coordonnes du graph
@@ -40,14 +40,15 @@ Public Class MyTraceGraph
     Public mVarX As String
     Public mVarY As String
 
-    Public mCadre As String
-    Public mSpline As String
-    Public mBarre As String
-    Public mBord As String
-    Public mTexteGauche As String
-    Public mTexteBas As String
-    Public mTitreGauche As String
-    Public mTitreBas As String
+    ' Names of the graph presets drawn with; a name with no preset draws the graph's defaults.
+    Public mCadre As String = ""
+    Public mSpline As String = ""
+    Public mBarre As String = ""
+    Public mBord As String = ""
+    Public mTexteGauche As String = ""
+    Public mTexteBas As String = ""
+    Public mTitreGauche As String = ""
+    Public mTitreBas As String = ""
     Public mAncre As AncreEnum
     Public mCadreDispo As Rectangle
     Public mIsAffiche As Boolean

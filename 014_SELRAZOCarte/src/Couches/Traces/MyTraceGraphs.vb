@@ -18,7 +18,7 @@ Namespace Couches.Traces
         ''' One entry per drawing position, each holding an index into the underlying list;
         ''' Item(Integer) reads it to map position to graph.
         ''' </summary>
-        Public mOrderDraw As Selrazo.Config.Index.MyRowIDArray
+        Public mOrderDraw As New Selrazo.Config.Index.MyRowIDArray
         Public mIsAutoAxe As Boolean
         Public mAncre As Selrazo.Carte.Base.Divers.AncreEnum = Selrazo.Carte.Base.Divers.AncreEnum.HautGauche
 

@@ -40,6 +40,7 @@ Namespace Couches.Zoom
 
         ' Steps of the preview animation, one a timer tick.
         Private Const NbPas As Integer = 10
+        Private mPasFaits As Integer
 
         ''' <summary>
         ''' One zoom or move on the map or GPS control CC. Mode chooses the preview shown while the
@@ -131,6 +132,7 @@ Namespace Couches.Zoom
                 mCC.Carte.Draw(g)
             End Using
             mDelta = New PointF(0, 0)
+            mPasFaits = 0
             mDeltaPas = New PointF(CSng((mPointFin.X - mPointDeb.X) / NbPas), CSng((mPointFin.Y - mPointDeb.Y) / NbPas))
         End Sub
 
@@ -159,20 +161,16 @@ Namespace Couches.Zoom
         End Sub
 
         ''' <summary>
-        ''' One step of the preview: the scale and the shift move a tenth of the way to the new view.
-        ''' Once the redraw is over and the steps are done, the preview ends.
+        ''' One step of the preview: the scale and the shift move a tenth of the way to the new view,
+        ''' counted in steps so that the tenth step lands on it. Once the redraw is over and the steps
+        ''' are done, the preview ends.
         ''' </summary>
         Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mTimer.Tick
-            Dim Fini As Boolean = True
-            If Math.Abs(mZoomRapport) < Math.Abs(mZoomRapportFin - mZoomRapportDeb) And mMode = ModeEnum.Zoom Then
-                mZoomRapport += mZoomRapportPas
-                Fini = False
-            End If
-            If Math.Abs(mDelta.X) < Math.Abs(mPointFin.X - mPointDeb.X) Or Math.Abs(mDelta.Y) < Math.Abs(mPointFin.Y - mPointDeb.Y) Then
-                mDelta = New PointF(mDelta.X + mDeltaPas.X, mDelta.Y + mDeltaPas.Y)
-                Fini = False
-            End If
-            If Fini And mRedrawFinished Then
+            If mPasFaits < NbPas Then
+                mPasFaits += 1
+                If mMode = ModeEnum.Zoom Then mZoomRapport = mZoomRapportPas * mPasFaits
+                mDelta = New PointF(mDeltaPas.X * mPasFaits, mDeltaPas.Y * mPasFaits)
+            ElseIf mRedrawFinished Then
                 mTimer.Stop()
                 mOperationEnCours = False
             End If

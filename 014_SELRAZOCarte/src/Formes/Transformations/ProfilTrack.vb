@@ -371,6 +371,8 @@ Public Class ProfilTrack
     ''' in the zoom modes a click zooms in or out about the point clicked.
     ''' </summary>
     Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' A press gives the route the focus, where the wheel's turns are sent.
+        P2.Focus()
         If e.Button <> MouseButtons.Left Then Exit Sub
         mPointP2 = e.Location
         mPointP2_2 = e.Location

@@ -492,6 +492,8 @@ Partial Public Class DessinImagesRasters
                         Ras.Dispose()
                     End If
                 End If
+                ' The image draws the list the pairs are added to.
+                P.mPts = mPts
                 P.Invalidate()
             End If
         End If

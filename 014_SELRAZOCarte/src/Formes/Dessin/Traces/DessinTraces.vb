@@ -389,6 +389,8 @@ Partial Public Class DessinTraces
     ''' clicked, which becomes the centre; the wheel zooms the same way in any mode.
     ''' </summary>
     Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseDown
+        ' A press gives the drawing the focus, where the wheel's turns are sent.
+        Me.P.Focus()
         If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
         Me.mPointP2 = e.Location
         Me.mPointP2_2 = e.Location

@@ -501,6 +501,8 @@ Public Class ProfilTraceGPS
     ''' modes; the wheel zooms about the pointer.
     ''' </summary>
     Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseDown
+        ' A press gives the map the focus, where the wheel's turns are sent.
+        P2.Focus()
         If e.Button <> MouseButtons.Left Then Exit Sub
         mPointP2 = e.Location
         mPointP2_2 = e.Location
