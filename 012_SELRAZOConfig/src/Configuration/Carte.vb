@@ -146,7 +146,7 @@ Public Class Carte
     Public GRCouleurLoi As Color
     Public GRParamLoi1 As Double
     Public GRParamLoi2 As Double
-    Public GRNbClasses As Integer
+    Public GRNbClasses As Integer = 20 ' as the report chart dialog starts (DessinRapportGraph)
 
     Public GRCouleurTransparent As Color
     Public GRIsCouleurTransparent As Boolean
