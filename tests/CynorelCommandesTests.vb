@@ -35,6 +35,10 @@ Public Class CynorelCommandesTests
         Déclarations.CONFIG = New MyCONFIG()
         Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
         Demarrage.Suite()
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
         AddHandler Gardien.Tick, AddressOf Repondre
         Gardien.Start()
         Maman = Cynorel.Champs.Maman
@@ -43,12 +47,9 @@ Public Class CynorelCommandesTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Closing the main window would dispose its colour split buttons (008), which Mono refuses:
-        ' its windows are closed and it is hidden, as the end of Main leaves it undisposed.
-        For Each F As Form In Maman.MdiChildren
-            F.Close()
-        Next
-        Maman.Hide()
+        Maman.Close()
+        ' As in a new process: the databases' end of loading waits for the next main window.
+        Cynorel.Champs.Maman = Nothing
         Gardien.Stop()
         Thread.CurrentThread.CurrentCulture = Culture
         Thread.CurrentThread.CurrentUICulture = CultureUI
@@ -176,7 +177,7 @@ Public Class CynorelCommandesTests
     Public Sub MissingHelpFileIsReportedAndAKeyTypedInTheLicenceFormLeavesTheEvaluation()
         LigneDeCommande(Script())
         Aide(0)
-        Assert.Contains(Messages, Function(m) m.Contains("Fichier d'aide non disponible."))
+        Assert.Contains(Messages, Function(m) m.StartsWith("MyAvertissement:") AndAlso m.Contains(Déclarations.LANGMESSAGES.GetStringByNumber("Config.20")))
 
         Reponses(GetType(Cynorel.Formes.SaisieLicence)) = Sub(F)
                                                               Champ(Of Control)(F, "User").Text = "Jeanne"
