@@ -17,7 +17,7 @@ Public Class FOptions
         Next
         AutoFile.Text = CONFIG.GENERAL.AutoExec
         ' Shown only; the Apply handler never writes this field back.
-        ConfigFile.Text = CONFIG.GENERAL.mAppRacine & "\Config.dat"
+        ConfigFile.Text = IO.Path.Combine(CONFIG.GENERAL.mAppRacine, "Config.dat")
         ' Pilote is an editable combo box, so a stored provider missing from the list still shows
         ' as text.
         Pilote.Text = CONFIG.GENERAL.mSQLParms.Provider
@@ -35,7 +35,7 @@ Public Class FOptions
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim F As New ChangeDataPath
         F.ShowDialog()
-        ConfigFile.Text = CONFIG.GENERAL.mAppRacine & "\Config.dat"
+        ConfigFile.Text = IO.Path.Combine(CONFIG.GENERAL.mAppRacine, "Config.dat")
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click

@@ -649,6 +649,8 @@ Public Class MyParent
         Me.Activate()
         If CONFIG.GENERAL.IsMessageMAJ Then
             ONE_INSTANCE_APP.MyStart.CheckForMiseAjour(False)
+            ' An update accepted here has ended the program, whose files the updater replaces.
+            If Me.IsDisposed Then Exit Sub
         End If
         Mother_MdiChildActivate(Nothing, Nothing)
         ' The active child is maximised only after activation has set up its toolbars and panels.

@@ -1157,6 +1157,8 @@ Public Class Explo
             ' Skips "Bureau\Poste de travail\" (24 characters). Drive nodes carry texts like "C:"
             ' without the backslash, so "...\C:\Data" becomes "C:\Data\".
             Chemin = (Parent.FullPath.Substring(24) & "\").Replace("\"c, IO.Path.DirectorySeparatorChar)
+            ' The root "/" of a Linux drive list would double the separator.
+            If Chemin.StartsWith(IO.Path.DirectorySeparatorChar & IO.Path.DirectorySeparatorChar) Then Chemin = Chemin.Substring(1)
         Else
             Chemin = ""
         End If
@@ -1796,6 +1798,7 @@ Public Class Explo
             ' Strips "Bureau\Poste de travail\" (24 characters): "...\C:\Data" gives "C:\Data"
             ' with no trailing backslash, so the paths built below add "\" themselves.
             Chemin = MyTreeNode.FullPath.Substring(24).Replace("\"c, IO.Path.DirectorySeparatorChar)
+            If Chemin.StartsWith(IO.Path.DirectorySeparatorChar & IO.Path.DirectorySeparatorChar) Then Chemin = Chemin.Substring(1)
 
             If Directory.Exists(Chemin) Then
                 Dim MyToolStripMenuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
