@@ -86,7 +86,8 @@ Public Class CarteTestsM2
 
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If Not F.Modal OrElse Repondus.Contains(F) Then Continue For
+            ' A window of another thread (the program's wait screen) closes itself.
+            If F.InvokeRequired OrElse Not F.Modal OrElse Repondus.Contains(F) Then Continue For
             Dim R As Action(Of Form) = Nothing
             If Reponses.TryGetValue(F.GetType, R) Then
                 Reponses.Remove(F.GetType)

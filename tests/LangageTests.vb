@@ -38,6 +38,8 @@ Public Class LangageTests
             If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
         End SyncLock
         DeclareBases()
+        ' The language of a new process: a program started earlier in this test process keeps its windows on the old one.
+        m_FonctionsDivers.TextPRG = New ClasseLangage
         AddHandler TextPRG.InfoLog, AddressOf Journal.Add
         AddHandler TextPRG.OuvreDonnees, AddressOf Ouvertes.Add
     End Sub
@@ -215,11 +217,12 @@ Public Class LangageTests
         Carte.AddProjectionZoomControl(New Selrazo.Carte.Formes.Transformations.Geo.ProjectionsControl, New Selrazo.Carte.Formes.Zoom.ZoomControl, New SELRAZO.Windows.Forms.MySplitterHorizontal)
         AddHandler Carte.Compile, AddressOf TextPRG.Compile
         AddHandler TextPRG.GetActiveCarteControl, AddressOf DonneCarte
-        ' A message box the map opens goes to the journal as an error, and is closed.
+        ' A message box the map opens goes to the journal as an error, and is closed (the program's wait screen, of
+        ' another thread, closes itself).
         Dim Gardien As New System.Windows.Forms.Timer With {.Interval = 200}
         AddHandler Gardien.Tick,
             Sub()
-                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToArray
+                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso Not x.InvokeRequired).ToArray
                     Journal.Add("ERREUR:" & vbTab & String.Join(" ", Controles(F).Select(Function(c) c.Text)))
                     F.Close()
                 Next
