@@ -532,6 +532,8 @@ Public Class ProgrammeGPS
         End Using
         AddHandler Gardien.Tick, AddressOf Repondre
         Gardien.Start()
+        ' A new process holds no libraries: the configuration of the new data folder makes them.
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
         Call New Cynorel.ONE_INSTANCE_APP.MyStart().Suite()
         ' The trace in the SOURCES library, where the open dialog starts.
         Sources = Directory.CreateDirectory(Déclarations.CONFIG.GENERAL.mLibs("SOURCES")).FullName
