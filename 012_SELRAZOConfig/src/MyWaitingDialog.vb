@@ -7,7 +7,6 @@ Public Class MyWaitingDialog
     Public Event Interruption()
 
     Private Thread1 As Thread
-    Private mWaiting As Waiting
 
     Enum ParentTraitement
         Aucun
@@ -26,28 +25,37 @@ Public Class MyWaitingDialog
     Private rct, bForm As Rectangle
 
     ''' <summary>
-    ''' Shows the waiting screen, centred on Mother (or on the screen), until CloseWaitScreen is
-    ''' called for the same treatment; it can be interrupted only when someone handles Interruption.
+    ''' Shows the waiting screen on its own thread (under Mono on this one), centred on Mother (or on
+    ''' the screen), until CloseWaitScreen is called for the same treatment. The thread name carries the message and
+    ''' whether the treatment can be interrupted (only when someone handles Interruption).
     ''' </summary>
     Public Sub ShowWaitScreen(ByVal strMessage As String, ByVal traitement As ParentTraitement, ByVal Mother As Windows.Forms.Form)
 
         IsWaitingDemarre = True
         mParentTraitement = traitement
         bForm = If(Mother IsNot Nothing, Mother.Bounds, Screen.PrimaryScreen.WorkingArea)
-        ' Shown on the calling thread: under Mono the message loop of a second thread took the X events that a
-        ' scroll of the program's windows waits for, and the program hung.
-        mWaiting = New Waiting
+        Thread1 = New Thread(AddressOf MakeItHappen)
+        Thread1.Name = strMessage & ";" & (InterruptionEvent IsNot Nothing).ToString
+        Thread1.IsBackground = True
+        ' Mono's X11 driver hangs when two threads run windows (a scroll on one waits for an expose
+        ' event that the other reads): there the screen is shown on the calling thread.
+        mSurPlace = Environment.OSVersion.Platform <> PlatformID.Win32NT
+        If Not mSurPlace Then
+            Thread1.Start(strMessage)
+            Exit Sub
+        End If
+        mWaiting = New Waiting With {.StartPosition = FormStartPosition.Manual}
         mWaiting.SetMessage(strMessage, InterruptionEvent IsNot Nothing)
-        mWaiting.Top = (bForm.Top - mWaiting.Height / 2) + ((bForm.Bottom - bForm.Top) / 2)
-        mWaiting.Left = (bForm.Left - mWaiting.Width / 2) + ((bForm.Right - bForm.Left) / 2)
-        mWaiting.StartPosition = FormStartPosition.Manual
+        mWaiting.Location = New Point(bForm.Left + (bForm.Width - mWaiting.Width) \ 2, bForm.Top + (bForm.Height - mWaiting.Height) \ 2)
         AddHandler mWaiting.Interruption, AddressOf onInterruption
-        AddHandler mWaiting.FinInit, AddressOf onFinInitialisationFenetre
         mWaiting.Show()
+        mWaiting.Refresh()
     End Sub
 
     Private mIsStarted As Boolean = False
     Private mIsOpened As Boolean = False
+    Private mWaiting As Waiting
+    Private mSurPlace As Boolean
 
 
     Private HDeb As Date
@@ -100,8 +108,11 @@ Public Class MyWaitingDialog
             'Annule le traitement
             mParentTraitement = ParentTraitement.Aucun
             IsWaitingDemarre = False
-            mWaiting.Close()
-            mWaiting.Dispose()
+            If mSurPlace Then
+                mWaiting.Close()
+            Else
+                Thread1.Abort(Nothing)
+            End If
         End If
     End Sub
 
