@@ -534,7 +534,14 @@ Public Class ProgrammeGPS
         Gardien.Start()
         ' A new process holds no libraries: the configuration of the new data folder makes them.
         Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        ' and a new language, whose events only this start handles.
+        Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
         Call New Cynorel.ONE_INSTANCE_APP.MyStart().Suite()
+        ' The databases end their loading on another thread, into this main window.
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
         ' The trace in the SOURCES library, where the open dialog starts.
         Sources = Directory.CreateDirectory(Déclarations.CONFIG.GENERAL.mLibs("SOURCES")).FullName
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "trace.gpx"), Path.Combine(Sources, "trace.gpx"))
@@ -554,6 +561,8 @@ Public Class ProgrammeGPS
         ' The program ends as its main window closes.
         Cynorel.Champs.Maman.Close()
         Application.DoEvents()
+        ' As in a new process: the databases' end of loading waits for the next main window.
+        Cynorel.Champs.Maman = Nothing
         Gardien.Stop()
         Thread.CurrentThread.CurrentCulture = Culture
         Tuiles.Dispose()

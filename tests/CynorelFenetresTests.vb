@@ -35,6 +35,8 @@ Public Class CynorelFenetresTests
         Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
         ' A new process holds no libraries: the configuration of the new data folder makes them.
         Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        ' and a new language, whose events only this start handles.
+        Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
         Demarrage.Suite()
         Dim Fin As Date = Now.AddSeconds(20)
         While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin

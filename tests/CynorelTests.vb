@@ -20,6 +20,7 @@ Public Class CynorelTests
             End Using
             ' A new process starts from an empty configuration (earlier tests of this process filled its libraries).
             Déclarations.CONFIG = New Configuration.MyCONFIG()
+            Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
             Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
             Assert.True(Demarrage.Start())
             Demarrage.Suite()
