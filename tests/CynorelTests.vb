@@ -24,6 +24,11 @@ Public Class CynorelTests
             Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
             Assert.True(Demarrage.Start())
             Demarrage.Suite()
+            ' The databases end their loading on another thread, into this main window.
+            Dim Fin As Date = Now.AddSeconds(20)
+            While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+                Threading.Thread.Sleep(50)
+            End While
 
             Assert.NotNull(Cynorel.Champs.Maman)
             Assert.Equal(0, Cynorel.Champs.CC.Count + Cynorel.Champs.GPSC.Count + Cynorel.Champs.BDD.Count + Cynorel.Champs.BDDData.Count + Cynorel.Champs.DonC.Count + Cynorel.Champs.ProjetC.Count + Cynorel.Champs.PGM.Count)
@@ -42,6 +47,9 @@ Public Class CynorelTests
                     If Not Second.HasExited Then Second.Kill()
                 End Try
             End Using
+            ' As in a new process: the next start's main window is its own.
+            Cynorel.Champs.Maman.Close()
+            Cynorel.Champs.Maman = Nothing
         End Using
     End Sub
 
