@@ -340,8 +340,9 @@ Public Class EvenementsTests
             Messages.Clear()
             Try
                 Dim Z As New Couches.Zoom.MyZoom(CC, Couches.Zoom.MyZoom.ModeEnum.Zoom)
+                ' To a factor one higher: ten steps of a tenth, which a running sum falls short of.
                 Dim Depart As Double = CC.mCarte.ZoomFactor
-                Z.ZoomTo(200, True)
+                Z.ZoomTo((Depart + 1) * 100, True)
                 ' The timer's own ticks are replaced by the test's, once the map is redrawn.
                 Dim Minuterie = CType(Prive(Z, "_mTimer"), System.Windows.Forms.Timer)
                 Minuterie.Stop()
@@ -352,14 +353,14 @@ Public Class EvenementsTests
                     Lance(Minuterie, "OnTick", EventArgs.Empty)
                     ' Each tick a tenth of the way; the tenth lands on the new view, and the preview stops there.
                     Dim Pas As Integer = Math.Min(i, 10)
-                    Assert.Equal(Depart + (2 - Depart) * Pas / 10, Depart + CDbl(Prive(Z, "mZoomRapport")), 9)
+                    Assert.Equal(Pas / 10, CDbl(Prive(Z, "mZoomRapport")), 9)
                     Dim Delta = CType(Prive(Z, "mDelta"), PointF)
                     Assert.Equal((Fin.X - Deb.X) * Pas / 10, Delta.X, 3)
                     Assert.Equal((Fin.Y - Deb.Y) * Pas / 10, Delta.Y, 3)
                 Next
                 Assert.False(CBool(Prive(Z, "mOperationEnCours")))
                 Z.Dispose()
-                Assert.Equal(2, CC.mCarte.ZoomFactor, 6)
+                Assert.Equal(Depart + 1, CC.mCarte.ZoomFactor, 6)
             Finally
                 Déclarations.AccesCynorel = Acces
             End Try
