@@ -230,6 +230,40 @@ Public Class EvenementsTests
     End Sub
 
     <Fact>
+    Public Sub TracesDeplaceesEtZoomeesALaSouris()
+        Ouvre()
+        CC.OuvreGPX(Path.Combine(Dossier, "trace.gpx"), True)
+        Dim Avant, Deplace, Zoome As MyRectangleF
+        Dim Centre As PointF
+        Dim Milieu As Point
+        Reponses(GetType(Formes.Dessin.Traces.DessinTraces)) =
+            Sub(F)
+                Dim D = CType(F, Formes.Dessin.Traces.DessinTraces)
+                Dim P As Control = Champ(Of Control)(F, "P")
+                Attend(F)
+                Avant = D.CadreBounds.Clone
+                Glisse(P, 100, 100, 130, 110)
+                Deplace = D.CadreBounds.Clone
+                Attend(F)
+                ' The point under the wheel comes to the middle of the drawing.
+                Dim Sous As MyTriPoint = D.GetReelCoordonneesFromPTPBox(50, 60)
+                Souris(P, "OnMouseWheel", 50, 60, MouseButtons.None, 120)
+                Zoome = D.CadreBounds.Clone
+                Centre = D.GetPTPBoxFromReelCoordonnees(Sous)
+                Milieu = New Point(CInt(P.Width / 2), CInt(P.Height / 2))
+                Attend(F)
+                F.Close()
+            End Sub
+        CC.DessinTraces()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Avant.X + 30, Deplace.X, 3)
+        Assert.Equal(Avant.Y + 10, Deplace.Y, 3)
+        Assert.Equal(Deplace.Width * 1.1, Zoome.Width, 1)
+        Assert.Equal(Milieu.X, Centre.X, 0)
+        Assert.Equal(Milieu.Y, Centre.Y, 0)
+    End Sub
+
+    <Fact>
     Public Sub EditionDUnPointDeLaTrace()
         Dim Pixel As PointF
         Dim Place As New Point(200, 150)

@@ -584,10 +584,11 @@ Namespace Couches.Rasters
                         Dim url As String = GetURL(x, y, z)
                         Dim fnLock As String = Path.Combine(ra, y.ToString & ".lck")
                         ' If the lock already exists, another download owns this tile, and it is
-                        ' not touched here.
+                        ' not touched here; the lock is made only where none is, so of two draws
+                        ' fetching the tile at once, one does.
                         If Not File.Exists(fnLock) Then
                             Try
-                                Dim fs As New FileStream(fnLock, FileMode.Create)
+                                Dim fs As New FileStream(fnLock, FileMode.CreateNew)
                                 Dim bs As New BinaryWriter(fs)
                                 bs.Write(CByte(1))
                                 bs.Close()
