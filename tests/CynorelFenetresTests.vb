@@ -33,8 +33,10 @@ Public Class CynorelFenetresTests
         AddHandler Gardien.Tick, AddressOf Repondre
         Gardien.Start()
         Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
-        ' A new process starts from an empty configuration (earlier tests of this process filled its libraries).
+        ' A new process starts from an empty configuration (earlier tests of this process filled its libraries)
         Déclarations.CONFIG = New Configuration.MyCONFIG()
+        ' and a new language, whose events only this start handles.
+        Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
         Demarrage.Suite()
         Dim Fin As Date = Now.AddSeconds(20)
         While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin

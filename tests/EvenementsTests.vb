@@ -230,6 +230,40 @@ Public Class EvenementsTests
     End Sub
 
     <Fact>
+    Public Sub TracesDeplaceesEtZoomeesALaSouris()
+        Ouvre()
+        CC.OuvreGPX(Path.Combine(Dossier, "trace.gpx"), True)
+        Dim Avant, Deplace, Zoome As MyRectangleF
+        Dim Centre As PointF
+        Dim Milieu As Point
+        Reponses(GetType(Formes.Dessin.Traces.DessinTraces)) =
+            Sub(F)
+                Dim D = CType(F, Formes.Dessin.Traces.DessinTraces)
+                Dim P As Control = Champ(Of Control)(F, "P")
+                Attend(F)
+                Avant = D.CadreBounds.Clone
+                Glisse(P, 100, 100, 130, 110)
+                Deplace = D.CadreBounds.Clone
+                Attend(F)
+                ' The point under the wheel comes to the middle of the drawing.
+                Dim Sous As MyTriPoint = D.GetReelCoordonneesFromPTPBox(50, 60)
+                Souris(P, "OnMouseWheel", 50, 60, MouseButtons.None, 120)
+                Zoome = D.CadreBounds.Clone
+                Centre = D.GetPTPBoxFromReelCoordonnees(Sous)
+                Milieu = New Point(CInt(P.Width / 2), CInt(P.Height / 2))
+                Attend(F)
+                F.Close()
+            End Sub
+        CC.DessinTraces()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Avant.X + 30, Deplace.X, 3)
+        Assert.Equal(Avant.Y + 10, Deplace.Y, 3)
+        Assert.Equal(Deplace.Width * 1.1, Zoome.Width, 1)
+        Assert.Equal(Milieu.X, Centre.X, 0)
+        Assert.Equal(Milieu.Y, Centre.Y, 0)
+    End Sub
+
+    <Fact>
     Public Sub EditionDUnPointDeLaTrace()
         Dim Pixel As PointF
         Dim Place As New Point(200, 150)
@@ -340,8 +374,9 @@ Public Class EvenementsTests
             Messages.Clear()
             Try
                 Dim Z As New Couches.Zoom.MyZoom(CC, Couches.Zoom.MyZoom.ModeEnum.Zoom)
+                ' To a factor one higher: ten steps of a tenth, which a running sum falls short of.
                 Dim Depart As Double = CC.mCarte.ZoomFactor
-                Z.ZoomTo(200, True)
+                Z.ZoomTo((Depart + 1) * 100, True)
                 ' The timer's own ticks are replaced by the test's, once the map is redrawn.
                 Dim Minuterie = CType(Prive(Z, "_mTimer"), System.Windows.Forms.Timer)
                 Minuterie.Stop()
@@ -352,14 +387,14 @@ Public Class EvenementsTests
                     Lance(Minuterie, "OnTick", EventArgs.Empty)
                     ' Each tick a tenth of the way; the tenth lands on the new view, and the preview stops there.
                     Dim Pas As Integer = Math.Min(i, 10)
-                    Assert.Equal(Depart + (2 - Depart) * Pas / 10, Depart + CDbl(Prive(Z, "mZoomRapport")), 9)
+                    Assert.Equal(Pas / 10, CDbl(Prive(Z, "mZoomRapport")), 9)
                     Dim Delta = CType(Prive(Z, "mDelta"), PointF)
                     Assert.Equal((Fin.X - Deb.X) * Pas / 10, Delta.X, 3)
                     Assert.Equal((Fin.Y - Deb.Y) * Pas / 10, Delta.Y, 3)
                 Next
                 Assert.False(CBool(Prive(Z, "mOperationEnCours")))
                 Z.Dispose()
-                Assert.Equal(2, CC.mCarte.ZoomFactor, 6)
+                Assert.Equal(Depart + 1, CC.mCarte.ZoomFactor, 6)
             Finally
                 Déclarations.AccesCynorel = Acces
             End Try
