@@ -1,4 +1,4 @@
-Imports Selrazo.Config
+﻿Imports Selrazo.Config
 Imports Selrazo.Langage
 
 Module Fonctions
@@ -103,7 +103,9 @@ Module Fonctions
 
 
     Public Sub GraphStart(ByRef GR As Selrazo.Graph.GraphControl)
-        ' Graph must already exist; this only hands back its control through GR.
+        ' Opens the chart window as Fenêtre > Graphique does when none is open yet, then hands
+        ' back its control through GR.
+        If Graph Is Nothing Then Maman.NouvelleFENETREGraphique()
         GR = Graph.GR
     End Sub
 
