@@ -213,11 +213,8 @@ Imports Selrazo.Config
             mPoliceAbscisses.SetXMLAll(Ito)
         End If
 
-        ' Series and data source both read from the same node.
-        If WithData Then
-            mSeries.SetXML(It.Current)
-            mDataSource.SetXML(It.Current)
-        End If
+        ' Series and data source both read from the same node; a table source refills the series.
+        If WithData Then SetXMLData(It)
     End Sub
 
     ''' <summary>
