@@ -1,4 +1,4 @@
-Imports System.Globalization
+﻿Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
 Imports System.Threading
@@ -33,6 +33,8 @@ Public Class CynorelCommandesTests
             K.SetValue("DataPath", Donnees)
         End Using
         Déclarations.CONFIG = New MyCONFIG()
+        ' A new language, whose events only this start handles.
+        Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
         Dim Demarrage As New Cynorel.ONE_INSTANCE_APP.MyStart
         Demarrage.Suite()
         Dim Fin As Date = Now.AddSeconds(20)
@@ -48,8 +50,11 @@ Public Class CynorelCommandesTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Maman.Close()
-        ' As in a new process: the databases' end of loading waits for the next main window.
+        ' A chart window only hides itself when asked to close, which keeps the main window open.
+        Maman.Dispose()
+        ' As in a new process: the databases' end of loading waits for the next main window; no chart window.
         Cynorel.Champs.Maman = Nothing
+        Cynorel.Champs.Graph = Nothing
         Gardien.Stop()
         Thread.CurrentThread.CurrentCulture = Culture
         Thread.CurrentThread.CurrentUICulture = CultureUI
@@ -126,6 +131,47 @@ Public Class CynorelCommandesTests
         Dim Tableau As Selrazo.Data.DonneeControl = Champ(Of Selrazo.Data.DonneeControl)(Cynorel.Champs.DonC(0), "DC")
         Assert.Equal(Carres, Tableau.Fichier())
         Assert.Equal(2, Tableau.Table.N)
+    End Sub
+
+    ''' <summary>The bars of the chart shown in the chart window.</summary>
+    Private Shared Function Barres() As SELRAZO.Graph.MyBarre
+        Return CType(Champ(Of SELRAZO.Graph.GraphControl)(Cynorel.Champs.Graph, "GR").Graph.mItems.GetGraphItem(SELRAZO.Graph.IGraphItem.TypeItem.Barre, 0), SELRAZO.Graph.MyBarre)
+    End Function
+
+    <Fact>
+    Public Sub ChartOfAScriptRunWith1OpensTheChartWindowAndItsMmgOpensInIt()
+        Dim Fichier As String = Path.Combine(Donnees, "graphique.mat")
+        File.WriteAllText(Fichier, "Tab Work.P ; A = 1 ; B = 2 ; C = 3 ; Stock ; A = 2 ; B = 1 ; C = 5 ; Stock ; FinTab ;" & vbCrLf &
+                          "Proc Graph ; Graph New ; Series Type=Barre Table=Work.P Vars=A,B VarX=C ; SaveAs Fichier=WORK.ventes MMG ; FinProc ;" & vbCrLf)
+        Assert.Null(Cynorel.Champs.Graph)
+        LigneDeCommande(Fichier, "1")
+        Assert.NotNull(Cynorel.Champs.Graph)
+        Assert.Equal(2, Barres().mSeries.mSeries.Count)
+
+        ' The saved chart reads its series again from the table.
+        LigneDeCommande(Path.Combine(Donnees, "WORK", "ventes.mmg"))
+        Assert.Equal(2, Champ(Of SELRAZO.Graph.GraphControl)(Cynorel.Champs.Graph, "GR").GraphCollec.Count)
+        Assert.Equal(2, Barres().mSeries.mSeries.Count)
+        Assert.Equal("2,1", Barres().mSeries.mSeries.Item("B").GetListeValues)
+    End Sub
+
+    <Fact>
+    Public Sub MapSavedAsMicOpensInANewMapWindow()
+        Dim Sources As String = Déclarations.CONFIG.GENERAL.mLibs("SOURCES")
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Sources, Path.GetFileName(F)), True)
+        Next
+        Dim Conversion As New Selrazo.Carte.Formats.Externes.MyMIFtoMSH(Path.Combine(Sources, "zones.mif"), Path.Combine(Sources, "zones.msh"))
+        LigneDeCommande(Path.Combine(Sources, "zones.msh"))
+        Dim Carte As Selrazo.Carte.CartesControl = Champ(Of Selrazo.Carte.CartesControl)(Cynorel.Champs.CC(Cynorel.Champs.CC.Count - 1), "CartesControl1")
+        ' What ExportImage.Exporter runs for a .mic behind its licence gate (a new install here is not Complet).
+        Carte.mCarte.SavePathSELRAZO(False)
+        Carte.mCarte.SaveXML(Path.Combine(Sources, "zones.mic"))
+        Dim Fenetres As Integer = Cynorel.Champs.CC.Count
+
+        LigneDeCommande(Path.Combine(Sources, "zones.mic"))
+        Assert.Equal(Fenetres + 1, Cynorel.Champs.CC.Count)
+        Assert.Equal(9, Champ(Of Selrazo.Carte.CartesControl)(Cynorel.Champs.CC(Cynorel.Champs.CC.Count - 1), "CartesControl1").mCarte.Count)
     End Sub
 
     <Fact>
