@@ -175,6 +175,27 @@ Public Class CynorelCommandesTests
     End Sub
 
     <Fact>
+    Public Sub ProjectSavedAsMipOpensInANewProjectWindowAndRunsWith1()
+        Dim Mip As String = Path.Combine(Donnees, "projet.mip")
+        Dim Carres As String = Path.Combine(Donnees, "WORK", "Carres.selrazo")
+        ' A Code tool on a new project's canvas, its script typed in its editor.
+        Maman.NouvelleFENETREProjet()
+        Dim Canevas = Champ(Of Selrazo.Projet.Formes.Controls.MyOrganControl)(Cynorel.Champs.ProjetC(0), "MyOrganControl1")
+        Canevas.AddOutil(Selrazo.Projet.TypeOutil.Code)
+        Reponses(GetType(Selrazo.Projet.Formes.Code)) = Sub(F)
+                                                           CType(F, Selrazo.Projet.Formes.Code).Editeur.Text1.Text = File.ReadAllText(Script())
+                                                           F.DialogResult = DialogResult.OK
+                                                       End Sub
+        Canevas.mSelOutil.SetProprietes()
+        Canevas.EnregistrerSous(Mip)
+
+        LigneDeCommande(Mip, "1")
+        Assert.Equal(2, Cynorel.Champs.ProjetC.Count)
+        Assert.Equal(1, Champ(Of Selrazo.Projet.Formes.Controls.MyOrganControl)(Cynorel.Champs.ProjetC(1), "MyOrganControl1").mOutils.Count)
+        Assert.True(File.Exists(Carres))
+    End Sub
+
+    <Fact>
     Public Sub OptionsOkSavesWhatTheDialogShows()
         Reponses(GetType(Cynorel.FOptions)) = Sub(F)
                                                     Champ(Of Control)(F, "AutoFile").Text = Path.Combine(Donnees, "auto.mat")
