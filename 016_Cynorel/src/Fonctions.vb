@@ -1,4 +1,4 @@
-﻿Imports Selrazo.Config
+Imports Selrazo.Config
 Imports Selrazo.Langage
 
 Module Fonctions
