@@ -612,7 +612,7 @@ Partial Public Class MyCartes
 
     Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte Implements Selrazo.Carte.Base.Divers.ICarte.GetCarteMercator
         Dim MercatorCarte As New MyCartes
-        MercatorCarte.Projection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
+        MercatorCarte.Projection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019).Clone
         MercatorCarte.Projection.AngleUnite = IProjection.UniteAngle.DEGRESDECIMAUX
         MercatorCarte.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 

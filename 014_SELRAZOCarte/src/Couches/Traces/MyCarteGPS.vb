@@ -1010,7 +1010,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Function GetCarteMercator(ByVal ROrigineBounds As MyRectangleF, ByVal ProjSoucre As IProjection, ByVal T As MyOpenStreetMap.TileTypeEnum) As ICarte Implements ICarte.GetCarteMercator
             Dim C As New MyCarteGPS
-            C.mProjection = Projections.ProjByID(1019)
+            C.mProjection = Projections.ProjByID(1019).Clone
             C.mProjection.AngleUnite = IProjection.UniteAngle.DEGRESDECIMAUX
             C.mProjection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
             C.OrigineBounds = CType(ROrigineBounds.Clone().ToMyTripointArray.GetTransfromProjection(ProjSoucre, C.mProjection).Bounds, MyRectangleF)

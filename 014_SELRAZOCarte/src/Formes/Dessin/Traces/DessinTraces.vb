@@ -152,10 +152,10 @@ Partial Public Class DessinTraces
         Else
             ' With no trace, the default bounds are converted from projection 1000 in radians to
             ' projection 1019 in metres before the frame is fitted.
-            Dim mProjLB As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000)
+            Dim mProjLB As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone
             mProjLB.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
-            Dim mProjWM2 As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019)
+            Dim mProjWM2 As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(1019).Clone
             mProjWM2.TypeCoord = IProjection.TypeCoordonnees.PROJECTION_EST_NORD
 
             Me.OrigineBounds = DefaultOrigineBounds.Clone.ToMyTripointArray.GetTransfromProjection(mProjLB, mProjWM2).Bounds
