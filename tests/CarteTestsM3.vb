@@ -611,7 +611,7 @@ Public Class CarteGPSM3
     End Sub
 
     ''' <summary>Clicks an entry of the GPS window's menus (the five first of the strip; indexes as the handlers count).</summary>
-    Private Shared Sub Clic(ByVal Menu As Integer, ByVal ParamArray Index() As Integer)
+    Friend Shared Sub Clic(ByVal Menu As Integer, ByVal ParamArray Index() As Integer)
         Dim M As ToolStripMenuItem = ProgrammeGPS.Barre().Items.OfType(Of ToolStripMenuItem).Where(Function(I) I.GetType Is GetType(ToolStripMenuItem)).ElementAt(Menu)
         For Each i As Integer In Index
             M.DropDown.PerformLayout()
@@ -675,5 +675,66 @@ Public Class CarteGPSM3
         Assert.Equal("Montee", Relue.mLibelle)
         Assert.Equal(3, Relue.mOp.Count)
         Assert.Equal(Trace.InfosParcours.DistTot, Relue.InfosParcours.DistTot, 6)
+    End Sub
+
+    ''' <summary>
+    ''' Traces > Profil of the opened trace: the elevation chart is on the screen, read back from the display (a
+    ''' 24-bit chart image filling the box drew nothing under Mono).
+    ''' </summary>
+    <Fact>
+    Public Sub ProfilDeLaTraceAfficheLeGraphique()
+        OuvreGPX("trace.gpx")
+        Dim Couleurs As Integer = 0
+        Prog.Reponses(GetType(Formes.Dessin.Traces.ProfilTraceGPS)) =
+            Sub(F)
+                Dim P As Control = F.Controls.Find("P", True)(0)
+                For i As Integer = 1 To 10
+                    Application.DoEvents()
+                    Thread.Sleep(50)
+                Next
+                Using B As New Drawing.Bitmap(P.Width, P.Height), G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
+                    G.CopyFromScreen(P.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, P.Size)
+                    Couleurs = Enumerable.Range(0, P.Width * P.Height).Select(Function(i) B.GetPixel(i Mod P.Width, i \ P.Width)).Distinct.Count
+                End Using
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        Clic(1, 1)
+        Assert.Empty(Prog.Messages)
+        Assert.True(Couleurs > 10, Couleurs.ToString)
+    End Sub
+End Class
+
+''' <summary>The GPS window of a new start, with no trace open (J15).</summary>
+<Collection("Cynorel")>
+Public Class CarteGPSSansTrace
+    Implements IClassFixture(Of ProgrammeGPS)
+
+    Private ReadOnly Prog As ProgrammeGPS
+
+    Public Sub New(ByVal Prog As ProgrammeGPS)
+        Me.Prog = Prog
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+    End Sub
+
+    ''' <summary>
+    ''' Fichier > Nouvelle trace with no trace: the traces window shows the GPS window's view, in degrees (its tile
+    ''' map once took the view in metres for degrees, the shared projection 1019 changed under it).
+    ''' </summary>
+    <Fact>
+    Public Sub GestionDesTracesMontreLaVueDeLaFenetre()
+        Dim Vue As MyRectangleF = Nothing
+        Dim Centre As MyTriPoint = Nothing
+        Prog.Reponses(GetType(Formes.Dessin.Traces.DessinTraces)) =
+            Sub(F)
+                Dim D = CType(F, Formes.Dessin.Traces.DessinTraces)
+                Dim P As Control = F.Controls.Find("P", True)(0)
+                Vue = D.DefaultOrigineBounds
+                Centre = D.GetReelCoordonneesFromPTPBox(P.Width \ 2, P.Height \ 2)
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        CarteGPSM3.Clic(0, 2)
+        Assert.Empty(Prog.Messages)
+        Assert.InRange(Centre.X, Vue.X, Vue.X + Vue.Width)
+        Assert.InRange(Centre.Y, Vue.Y, Vue.Y + Vue.Height)
     End Sub
 End Class

@@ -307,11 +307,11 @@ Partial Public Class MyGraph
         InitMinMax(MinX, MinY, MaxX, MaxY)
     End Sub
     ''' <summary>
-    ''' Composites the layers as last drawn, without redrawing them, onto an opaque 24-bit white
-    ''' background.
+    ''' Composites the layers as last drawn, without redrawing them, onto an opaque white
+    ''' background. 32-bit: under Mono a 24-bit image that fills a window's paint area draws nothing.
     ''' </summary>
     Public Function GetBitmap(ByVal Width As Integer, ByVal Height As Integer) As Bitmap
-        Dim tmpResult As Bitmap = New Bitmap(Width, Height, Imaging.PixelFormat.Format24bppRgb)
+        Dim tmpResult As Bitmap = New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
         tmpResult.SetResolution(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution, Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ImageResolution)
         Dim myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(tmpResult)
         myGraphics.Clear(Drawing.Color.White)
