@@ -256,6 +256,31 @@ Public Class CarteTestsM2
     End Sub
 
     ''' <summary>
+    ''' The scale bar (one unit of the map's coordinates), shown at a place of the map from the Map menu: drawn where
+    ''' its bounds say.
+    ''' </summary>
+    <Fact>
+    Public Sub EchelleDessineeSurLaCarte()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, IProjection)
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Proprietes.DefEchelle)) =
+            Sub(F)
+                Champ(Of CheckBox)(F, "IsEchelle").Checked = True
+                Champ(Of Control)(F, "VMax").Text = "1"
+                Champ(Of Control)(F, "X").Text = "300"
+                Champ(Of Control)(F, "Y").Text = "300"
+                Champ(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+            End Sub
+        Clic(MenuCarte, 15)
+
+        Assert.Empty(Messages)
+        Dim Echelle = CC.mCarte.mEchelle
+        Assert.True(Echelle.IsAffiche)
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Echelle.Bounds) > 100)
+    End Sub
+
+    ''' <summary>
     ''' A towns layer from a table of coordinates (Layers > Points, open a table of longitudes and latitudes, as the
     ''' entry hands the chosen file on): one point per row, at its coordinates, drawn over the zones.
     ''' </summary>

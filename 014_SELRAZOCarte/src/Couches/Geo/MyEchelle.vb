@@ -443,6 +443,14 @@ Public Class MyEchelle
 
     Public Function GetBounds() As Rectangle
 
+        ' Size is the room Draw takes around Center: the bar, the labels above it, the last label and
+        ' the unit past its ends.
+        If oC IsNot Nothing Then
+            Using B As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(B)
+                Dim T As SizeF = g.MeasureString(Format(VFinal, VFormat) & MyProjectionFactory.ToStringUnite(Unit), mTexte.F)
+                Size = New Size(GetWidth() + 2 * (CInt(T.Width) + Epaisseur), 2 * (CInt(T.Height) + Epaisseur + 4))
+            End Using
+        End If
         Dim Bounds As Rectangle
         ' Center is the midpoint, and the halves are rounded to Integer. For Center (100,50) and
         ' Size (41,20), X is 79.5, which rounds to 80.
