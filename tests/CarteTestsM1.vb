@@ -148,7 +148,10 @@ Public Class CarteTestsM1
 
     <Fact>
     Public Sub EnregistreLaCarteEnMICEtLaRouvre()
+        ' As 016's map window holds it: not docked, the size the opened map gives it.
+        CC.Dock = DockStyle.None
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Taille As Size = CC.Size
         Dim Fichier As String = Path.Combine(Sources, "zones.mic")
         ' What ExportImage.Exporter runs for a .mic behind its licence gate (a new install here is not Complet).
         CC.mCarte.SavePathSELRAZO(False)
@@ -157,8 +160,11 @@ Public Class CarteTestsM1
 
         ' Fichier > Ouvrir > Carte on an open map: "save the current one?" answered No.
         Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.No
+        ' The size of a new map window's control.
+        CC.Size = New Size(680, 557)
         MyMenuManager.MenuOuvreCARTE(Fichier)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Taille, CC.Size)
         Assert.Equal(9, CC.mCarte.Count)
         Assert.Equal(Path.Combine(Sources, "zones.selrazo"), CC.mCarte.TableSELRAZO.Fichier)
     End Sub

@@ -308,6 +308,8 @@ Partial Public Class MyCartes
         If I.MoveNext Then mWidth = Integer.Parse(I.Current.Value)
         I = It.Current.Select("Height")
         If I.MoveNext Then mHeight = Integer.Parse(I.Current.Value)
+        ' The control takes the map's saved size, as an MSH opening sizes it to the map's frame.
+        SetTailleCadreSansRedraw(mWidth, mHeight)
         OrigineBounds = GetXMLRectangle(It, "OrigineBounds")
         Bounds = GetXMLRectangle(It, "Bounds")
         I = It.Current.Select("ArrierePlan")
