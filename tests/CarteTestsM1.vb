@@ -298,6 +298,8 @@ Public Class CarteTestsM1
         ' The quintiles of the nine zones: the smallest value (Z7) alone in the first class.
         Assert.Equal({1, 2, 2, 2, 2}, Effectifs)
         Assert.Equal(15000.0, CC.mCarte.Intervals(4).Stat.Max)
+        ' A new install's legend gives each class its bounds.
+        Assert.Equal("9800 - 15001", CC.mCarte.Intervals.mLegends(4).GetTexte(False, True))
     End Sub
 
     <Fact>

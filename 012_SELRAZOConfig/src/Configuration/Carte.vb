@@ -118,7 +118,9 @@ Public Class Carte
     Public LegOrientation As Integer
     Public LegIsAfficheLabel As Boolean
     Public LegTexteGlobal As String
-    Public LegMacroTexte As String
+    ' A new install's class legends show each class's bounds, the interval macros that a switch to categories
+    ' replaces with "&categorie &n" (MyCoucheFactory.AppliquerCategoriesSansRedraw).
+    Public LegMacroTexte As String = "&borneinf - &bornesup"
     Public LegFirstMacroTexte As String
     Public LegLastMacroTexte As String
     Public LegGraphTop As Integer
