@@ -126,6 +126,18 @@ Public Class CynorelCommandesTests
         Dim Tableau As Selrazo.Data.DonneeControl = Champ(Of Selrazo.Data.DonneeControl)(Cynorel.Champs.DonC(0), "DC")
         Assert.Equal(Carres, Tableau.Fichier())
         Assert.Equal(2, Tableau.Table.N)
+        ' The grid draws its rows: the picture it paints holds the text of Y on row 2 (16,00).
+        Application.DoEvents()
+        Dim Image As Bitmap = CType(GetType(Selrazo.Data.DonneeControl).GetField("mBMP", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Tableau), Bitmap)
+        Dim Cellule As Selrazo.Data.Cellule = Tableau.mTabs.mCols("Y").cells.Cast(Of Selrazo.Data.Cellule).Single(Function(C) C.NumLigne = 2)
+        Assert.Equal("16,00", Cellule.TextF)
+        Dim Encre As Integer = 0
+        For x As Integer = Cellule.Rect.Left + 2 To Cellule.Rect.Right - 3
+            For y As Integer = Cellule.Rect.Top + 2 To Cellule.Rect.Bottom - 3
+                If Image.GetPixel(x, y).GetBrightness < 0.3 Then Encre += 1
+            Next
+        Next
+        Assert.True(Encre > 10, "row 2 of the grid is blank")
     End Sub
 
     <Fact>
