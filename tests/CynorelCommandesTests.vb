@@ -141,6 +141,24 @@ Public Class CynorelCommandesTests
     End Sub
 
     <Fact>
+    Public Sub ExportAssistantOfTheFichierMenuWritesTheFileWhoseNameIsTyped()
+        LigneDeCommande(Script(), "1")
+        LigneDeCommande(Path.Combine(Donnees, "WORK", "Carres.selrazo"))
+        Reponses(GetType(Selrazo.Data.AssistEXPORTER)) = Sub(F)
+                                                             Champ(Of System.Windows.Forms.Button)(F, "Suivant").PerformClick()
+                                                             Champ(Of Control)(F, "Base").Text = "WORK.carres.csv"
+                                                             Champ(Of System.Windows.Forms.Button)(F, "Fin").PerformClick()
+                                                         End Sub
+        ' Fichier > Exporter of the data window, in the main window's menu bar.
+        Dim Fichier As ToolStripMenuItem = Maman.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First
+        Fichier.ShowDropDown()
+        Fichier.DropDownItems(4).PerformClick()
+        Application.DoEvents()
+        Assert.Contains(Messages, Function(m) m.StartsWith("AssistEXPORTER:"))
+        Assert.Equal({"X,Y", "3,9", "4,16"}, File.ReadAllLines(Path.Combine(Donnees, "WORK", "carres.csv")).Select(Function(L) L.Replace(" ", "")).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub OptionsOkSavesWhatTheDialogShows()
         Reponses(GetType(Cynorel.FOptions)) = Sub(F)
                                                     Champ(Of Control)(F, "AutoFile").Text = Path.Combine(Donnees, "auto.mat")

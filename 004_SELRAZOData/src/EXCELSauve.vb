@@ -19,8 +19,8 @@ Public Class EXCELSauve
     End Sub
 
     ''' <summary>
-    ''' Set only when the dialog returns OK. A cancelled dialog keeps the previous values, which
-    ''' start as Nothing.
+    ''' Set when the dialog returns OK or a name is typed in Base. A cancelled dialog keeps the
+    ''' previous values, which start as Nothing.
     ''' </summary>
     Public Nom As String
     Public Librairie As String
@@ -46,6 +46,15 @@ Public Class EXCELSauve
             End If
             Librairie = xy.InitialLibrairie
         End If
+    End Sub
+
+    ''' <summary>A name typed as the dialog writes it, LIB.name.ext (no extension: xls), sets the same values.</summary>
+    Private Sub Base_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Base.TextChanged
+        Dim F As String = Config.Fonctions.RenvoiFichier(Base.Text, "xls", False)
+        If F = Nothing Then Return
+        Librairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(IO.Path.GetDirectoryName(F))
+        Nom = IO.Path.GetFileNameWithoutExtension(F)
+        Ext = IO.Path.GetExtension(F).Substring(1).ToLower
     End Sub
 
     Friend ReadOnly Property Fichier() As String
