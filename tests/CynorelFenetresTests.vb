@@ -204,8 +204,9 @@ Public Class CynorelFenetresTests
         MenusSont("PGM.1", "PGM.2", "PGM.3", "PGM.4")
         Dim RT = Controle(Of Selrazo.Editeur.EditeurControl_old)(Cynorel.Champs.PGM(0), "RT")
         RT.Text1.Text = "Tab Work.Essai ; X = 6 ; Y = X * 7 ; Stock ; FinTab ;"
-        ' Outils > Exécuter (F8)
-        Clic(NEWLANG("PGM.3"), 0)
+        ' F8 (Outils > Exécuter), as the message loop hands the key down to the editor
+        Dim Touche As Message = Message.Create(RT.Text1.Handle, &H100, New IntPtr(Keys.F8), IntPtr.Zero)
+        Assert.True(RT.Text1.PreProcessMessage(Touche))
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim T As New Selrazo.Data.MyTable
         T.Fichier = Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "Essai.selrazo")

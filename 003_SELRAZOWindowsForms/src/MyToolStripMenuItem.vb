@@ -12,10 +12,13 @@ Public Class MyToolStripMenuItem
     End Sub
     Sub New(ByVal text As String, Strbmp As String, onClick As System.EventHandler, shortcut As System.Windows.Forms.Keys)
         MyBase.New(text, Nothing, onClick, shortcut)
+        ' Mono's base constructor drops its shortcut argument: the key is set here, as on .NET.
+        ShortcutKeys = shortcut
         ImageString = Strbmp
     End Sub
     Sub New(lang As MyLangueItem, Optional onClick As System.EventHandler = Nothing, Optional shortcut As System.Windows.Forms.Keys = Keys.None)
         MyBase.New(lang.ToString, Nothing, onClick, shortcut)
+        ShortcutKeys = shortcut
         ImageString = lang.ImageString
         If Not String.IsNullOrEmpty(lang.Key) Then
             Name = lang.Key
@@ -32,6 +35,7 @@ Public Class MyToolStripMenuItem
     End Sub
     Sub New(lang As MyLangueItem, bmp As Bitmap, onClick As System.EventHandler, shortcut As System.Windows.Forms.Keys)
         MyBase.New(lang.ToString, Nothing, onClick, shortcut)
+        ShortcutKeys = shortcut
         m_Bmp = bmp
 
         If Not String.IsNullOrEmpty(lang.Key) Then
@@ -42,8 +46,17 @@ Public Class MyToolStripMenuItem
     End Sub
     Sub New(ByVal text As String, onClick As System.EventHandler, Optional shortcut As System.Windows.Forms.Keys = Keys.None)
         MyBase.New(text, Nothing, onClick, shortcut)
+        ShortcutKeys = shortcut
 
     End Sub
+    ''' <summary>
+    ''' The menus' handlers find the item's position through GetCurrentParent, which Mono sets only when the drop-down
+    ''' is laid out: a shortcut pressed before its menu was ever opened lays it out first.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef m As Message, keyData As Keys) As Boolean
+        If keyData = ShortcutKeys AndAlso GetCurrentParent() Is Nothing AndAlso Owner IsNot Nothing Then Owner.PerformLayout()
+        Return MyBase.ProcessCmdKey(m, keyData)
+    End Function
     Private m_Bmp As Bitmap
 
     Private mText As String
