@@ -213,6 +213,16 @@ Public Class CynorelFenetresTests
         Assert.Equal(1, T.N)
         Assert.Equal("42", T.RecupLigneTexte(1)(1).Trim)
         T.CloseTable()
+        ' Ctrl+S (Fichier > Enregistrer) saves the script, not the map of the map window opened at start, whose
+        ' hidden toolbar has the same key.
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Controle(Of Control)(F, "Nom").Text = "essai"
+                Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Dim Arguments() As Object = {Message.Create(RT.Text1.Handle, &H100, New IntPtr(Keys.S), IntPtr.Zero), Keys.Control Or Keys.S}
+        Assert.True(CBool(GetType(Control).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(RT.Text1, Arguments)))
+        Assert.Contains("Stock ; FinTab", File.ReadAllText(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("PGM"), "essai.mat")))
     End Sub
 
     ''' <summary>The script editor's Assistants > Macros: a macro saved there is called by the next script.</summary>

@@ -50,11 +50,20 @@ Public Class MyToolStripMenuItem
 
     End Sub
     ''' <summary>
-    ''' The menus' handlers find the item's position through GetCurrentParent, which Mono sets only when the drop-down
-    ''' is laid out: a shortcut pressed before its menu was ever opened lays it out first.
+    ''' Mono offers a shortcut to every item of the window that has it, in the order they were made: the hidden toolbars
+    ''' of the main window's other child windows come first, so only an item of a shown menu or toolbar takes it. The
+    ''' menus' handlers find the item's position through GetCurrentParent, which Mono sets only when the drop-down is
+    ''' laid out: a shortcut pressed before its menu was ever opened lays it out first.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef m As Message, keyData As Keys) As Boolean
-        If keyData = ShortcutKeys AndAlso GetCurrentParent() Is Nothing AndAlso Owner IsNot Nothing Then Owner.PerformLayout()
+        If keyData = ShortcutKeys Then
+            Dim Racine As ToolStripItem = Me
+            While Racine.OwnerItem IsNot Nothing
+                Racine = Racine.OwnerItem
+            End While
+            If Racine.Owner IsNot Nothing AndAlso Not Racine.Owner.Visible Then Return False
+            If GetCurrentParent() Is Nothing AndAlso Owner IsNot Nothing Then Owner.PerformLayout()
+        End If
         Return MyBase.ProcessCmdKey(m, keyData)
     End Function
     Private m_Bmp As Bitmap
