@@ -204,14 +204,25 @@ Public Class CynorelFenetresTests
         MenusSont("PGM.1", "PGM.2", "PGM.3", "PGM.4")
         Dim RT = Controle(Of Selrazo.Editeur.EditeurControl_old)(Cynorel.Champs.PGM(0), "RT")
         RT.Text1.Text = "Tab Work.Essai ; X = 6 ; Y = X * 7 ; Stock ; FinTab ;"
-        ' Outils > Exécuter (F8)
-        Clic(NEWLANG("PGM.3"), 0)
+        ' F8 (Outils > Exécuter), as the message loop hands the key down to the editor
+        Dim Touche As Message = Message.Create(RT.Text1.Handle, &H100, New IntPtr(Keys.F8), IntPtr.Zero)
+        Assert.True(RT.Text1.PreProcessMessage(Touche))
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim T As New Selrazo.Data.MyTable
         T.Fichier = Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "Essai.selrazo")
         Assert.Equal(1, T.N)
         Assert.Equal("42", T.RecupLigneTexte(1)(1).Trim)
         T.CloseTable()
+        ' Ctrl+S (Fichier > Enregistrer) saves the script, not the map of the map window opened at start, whose
+        ' hidden toolbar has the same key.
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Controle(Of Control)(F, "Nom").Text = "essai"
+                Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Dim Arguments() As Object = {Message.Create(RT.Text1.Handle, &H100, New IntPtr(Keys.S), IntPtr.Zero), Keys.Control Or Keys.S}
+        Assert.True(CBool(GetType(Control).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(RT.Text1, Arguments)))
+        Assert.Contains("Stock ; FinTab", File.ReadAllText(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("PGM"), "essai.mat")))
     End Sub
 
     ''' <summary>The script editor's Assistants > Macros: a macro saved there is called by the next script.</summary>
