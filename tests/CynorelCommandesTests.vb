@@ -45,7 +45,13 @@ Public Class CynorelCommandesTests
         Gardien.Start()
         Maman = Cynorel.Champs.Maman
         Maman.Show()
-        Application.DoEvents()
+        ' The databases' end of loading looks for the main window each second, then fills the explorer:
+        ' done before the test, so that it never meets the next test's window.
+        Fin = Now.AddMilliseconds(2500)
+        While Now < Fin
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
