@@ -190,15 +190,22 @@ Namespace ONE_INSTANCE_APP
   End Function
 
   Public Shared Sub DB_FinChargement()
-   ' Waits for the main window's own window: the database tree is filled on its thread below.
+   ' Waits for the main window's own window: the trees are filled on its thread. Mono's InvokeRequired does not
+   ' ask the parents of a hidden tree: filled on this loading thread, X hung the main thread's windows.
    While Champs.Maman Is Nothing OrElse Not Champs.Maman.IsHandleCreated
     System.Threading.Thread.Sleep(1000)
    End While
+   If Champs.Maman.InvokeRequired Then
+    Try
+     Champs.Maman.Invoke(New MethodInvoker(AddressOf DB_FinChargement))
+    Catch ex As InvalidOperationException
+     ' The main window was closed before the loading ended.
+    End Try
+    Exit Sub
+   End If
    If Not Champs.Maman Is Nothing Then
     Try
-     ' Mono's InvokeRequired does not ask the parents of the hidden tree: it was filled on this loading thread
-     ' and its scroll hung in X.
-     Champs.Maman.Invoke(New MethodInvoker(AddressOf Champs.Maman.TreeBDD.Init_Explorateur))
+     Champs.Maman.TreeBDD.Init_Explorateur()
     Catch ex As Exception
      LANGMESSAGES.GetAvertissement("Mother.14", "N", "1")
     End Try
