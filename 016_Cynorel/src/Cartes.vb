@@ -253,19 +253,16 @@ Partial Public Class Cartes
             Dim myToolBar As ToolStrip
             myToolBar = ct
             If myToolBar.Items.ContainsKey("C_LISTE_COUCHES") Then
+                ' A map window whose map is not opened yet (its opening dialog cancelled) has no map: its list is left as is.
                 If Not MenuCarte.MyMenuManager.CarteControl Is Nothing AndAlso MenuCarte.MyMenuManager.CarteControl.mCarte IsNot Nothing Then
                     Dim CB As Windows.Forms.ToolStripComboBox
                     Dim l As New List(Of String)
-                    ' A map window whose map is not opened yet (its opening dialog cancelled) has no map: an empty list.
-                    Dim Carte = MenuCarte.MyMenuManager.CarteControl.mCarte
-                    If Carte IsNot Nothing AndAlso Carte.Count > 0 Then
+                    If MenuCarte.MyMenuManager.CarteControl.mCarte.Count > 0 Then
                         l.Add("Carte")
                     End If
-                    If Carte IsNot Nothing Then
-                        For Each nomCouche As KeyValuePair(Of String, MyCoucheFactory) In Carte.mListeCouches
-                            l.Add(nomCouche.Key)
-                        Next
-                    End If
+                    For Each nomCouche As KeyValuePair(Of String, MyCoucheFactory) In MenuCarte.MyMenuManager.CarteControl.mCarte.mListeCouches
+                        l.Add(nomCouche.Key)
+                    Next
                     CB = CType(myToolBar.Items("C_LISTE_COUCHES"), Windows.Forms.ToolStripComboBox)
                     ' Unhooked while the items and the selection are rewritten. Otherwise each
                     ' change would run TBAR_CARTE_STRIP and activate a layer as a side effect of
