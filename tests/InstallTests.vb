@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.IO.Compression
 Imports Microsoft.Win32
 Imports Xunit
 
@@ -34,23 +33,17 @@ Public Class InstallTests
 
     <Fact>
     Public Sub InstallPutsThePayloadBesideTheInstallerIntoTheChosenFolders()
-        Using Zip As ZipArchive = ZipFile.Open(Path.Combine(Installeur, "Cynorel.zip"), ZipArchiveMode.Create)
-            For Each Nom As String In {"Cynorel.exe", "Aide/aide.txt", "Donnees/Cartes/exemple.mic"}
-                Using W As New StreamWriter(Zip.CreateEntry(Nom).Open())
-                    W.Write(Nom)
-                End Using
-            Next
-        End Using
+        ' The payload the build makes from 016's output, as it lies beside the installer.
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Cynorel.zip"), Path.Combine(Installeur, "Cynorel.zip"))
         SELRAZO.Install.Main.InstallPath = Installeur & Path.DirectorySeparatorChar
         SELRAZO.Install.Main.ExtractPath = Path.Combine(Installeur, "Extract") & Path.DirectorySeparatorChar
         SELRAZO.Install.Main.IsOK = True
 
         Assert.True(SELRAZO.Install.Main.LanceInstall(New SELRAZO.Install.Chemins, Programme, Donnees))
 
-        Assert.Equal("Aide/aide.txt", File.ReadAllText(Path.Combine(Programme, "Aide", "aide.txt")))
         Assert.True(File.Exists(Path.Combine(Programme, "Cynorel.exe")))
+        Assert.True(File.Exists(Path.Combine(Programme, "SELRAZOConfig.dll")))
         Assert.True(File.Exists(Path.Combine(Programme, "selrazo.ico")))
-        Assert.Equal("Donnees/Cartes/exemple.mic", File.ReadAllText(Path.Combine(Donnees, "Cartes", "exemple.mic")))
         Assert.False(Directory.Exists(Path.Combine(Programme, "Donnees")))
         Assert.False(Directory.Exists(Path.Combine(Installeur, "Extract")))
         Assert.Equal(Programme & "|" & Donnees, CheminsEnregistres())
@@ -66,6 +59,7 @@ Public Class InstallTests
 
         Assert.True(SELRAZO.Install2.Main.LanceInstall(New SELRAZO.Install2.Chemins, Programme, Donnees))
 
+        Assert.True(File.Exists(Path.Combine(Programme, "Cynorel.exe")))
         Assert.True(File.Exists(Path.Combine(Programme, "msh.ico")))
         Assert.False(Directory.Exists(Path.Combine(Programme, "Donnees")))
         Assert.False(File.Exists(Path.Combine(Installeur, "Cynorel.zip")))

@@ -197,7 +197,9 @@ Public Class LangageTests
     ''' to the language; the zones and towns of tests/data made base maps Work.zones and Work.villes by PROC MIFTOMSH.
     ''' </summary>
     Private Function FenetreCarte() As Form
-        Dim Donnees As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+        ' tests/data is a library, so that the scripts name its files LIB.name.ext: a full path through a folder whose
+        ' name holds a dot would read as LIB.sub\name.
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
         Dim Fenetre As New Form
         Carte = New Selrazo.Carte.CartesControl With {.Dock = DockStyle.Fill}
         Fenetre.Controls.Add(Carte)
@@ -234,8 +236,8 @@ Public Class LangageTests
                 RemoveHandler TextPRG.GetActiveCarteControl, AddressOf DonneCarte
             End Sub
         TextPRG.Compile(
-            "Proc MifToMsh ; FichierMif " & Path.Combine(Donnees, "zones.mif") & " ; FichierMsh " & Fonctions.RenvoiFichier("Work.zones", ".msh") & " ; FinProc ;" &
-            "Proc MifToMsh ; FichierMif " & Path.Combine(Donnees, "villes.mif") & " ; FichierMsh " & Fonctions.RenvoiFichier("Work.villes", ".msh") & " ; FinProc ;")
+            "Proc MifToMsh ; FichierMif Essai.zones.mif ; FichierMsh Work.zones.msh ; FinProc ;" &
+            "Proc MifToMsh ; FichierMif Essai.villes.mif ; FichierMsh Work.villes.msh ; FinProc ;")
         Return Fenetre
     End Function
 

@@ -68,8 +68,8 @@ Public Class Chemins
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
         ' Launching needs a successful install, an existing Cynorel.exe and the box checked. The
         ' box can only be changed after an install attempt.
-        If Me.IsInstall AndAlso (File.Exists(Me.PGMPath.Text & "\Cynorel.exe") And Me.IsLaunch.Checked) Then
-            Process.Start(Me.PGMPath.Text & "\Cynorel.exe")
+        If Me.IsInstall AndAlso (File.Exists(Path.Combine(Me.PGMPath.Text, "Cynorel.exe")) And Me.IsLaunch.Checked) Then
+            Process.Start(Path.Combine(Me.PGMPath.Text, "Cynorel.exe"))
         End If
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub

@@ -68,8 +68,8 @@ Public Class Chemins
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ' The program is started only after a successful installation, when its executable exists
         ' and the box is checked.
-        If IsInstall AndAlso (File.Exists(PGMPath.Text + "\Cynorel.exe") And IsLaunch.Checked) Then
-            Process.Start(PGMPath.Text + "\Cynorel.exe")
+        If IsInstall AndAlso (File.Exists(Path.Combine(PGMPath.Text, "Cynorel.exe")) And IsLaunch.Checked) Then
+            Process.Start(Path.Combine(PGMPath.Text, "Cynorel.exe"))
         End If
         Close()
     End Sub
