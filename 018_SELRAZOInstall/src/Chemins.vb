@@ -94,17 +94,17 @@ Public Class Chemins
         DataPath.Text = GetCurrentPathData()
         ' An empty result falls back to a Cynorel folder in the user's application data.
         If DataPath.Text = "" Then
-            DataPath.Text = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\Cynorel"
+            DataPath.Text = Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Cynorel")
         End If
 
         PGMPath.Text = GetCurrentPGMPath()
         If PGMPath.Text = "" Then
-            PGMPath.Text = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + "\Cynorel"
+            PGMPath.Text = Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), "Cynorel")
         End If
         ' When the program folder is not writable, the program goes under the user's application
         ' data folder instead.
         If Not CheckWritePermission(PGMPath.Text) Then
-            PGMPath.Text = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\Cynorel\Program"
+            PGMPath.Text = Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Cynorel", "Program")
         End If
 
     End Sub

@@ -36,12 +36,12 @@ Public Class Main
         Dim CheminArchive As String = InstallPath & "Cynorel.zip"
 
         ' Later paths are built by plain concatenation, such as PathPGM & "Cynorel.exe", so both
-        ' folders need the trailing backslash.
-        If PathPGM.EndsWith("\") = False Then
-            PathPGM = PathPGM & "\"
+        ' folders need the trailing separator.
+        If PathPGM.EndsWith(Path.DirectorySeparatorChar) = False Then
+            PathPGM = PathPGM & Path.DirectorySeparatorChar
         End If
-        If PathData.EndsWith("\") = False Then
-            PathData = PathData & "\"
+        If PathData.EndsWith(Path.DirectorySeparatorChar) = False Then
+            PathData = PathData & Path.DirectorySeparatorChar
         End If
 
 
@@ -250,7 +250,7 @@ Public Class Main
 
         For Each tdi As DirectoryInfo In di.GetDirectories
 
-            CopieFichiers(FInstall, tdi, DestPath & tdi.Name & "\")
+            CopieFichiers(FInstall, tdi, Path.Combine(DestPath, tdi.Name) & Path.DirectorySeparatorChar)
         Next
 
     End Sub

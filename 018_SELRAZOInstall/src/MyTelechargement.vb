@@ -94,10 +94,10 @@ Public Class MyTelechargement
                 Machine = Registry.CurrentUser.OpenSubKey(GetCheminCleLicence, True)
             End Try
 
-            If DataPath.EndsWith("\") = True Then
+            If DataPath.EndsWith(IO.Path.DirectorySeparatorChar) = True Then
                 DataPath = DataPath.Remove(DataPath.Length - 1, 1)
             End If
-            If PGMPath.EndsWith("\") = True Then
+            If PGMPath.EndsWith(IO.Path.DirectorySeparatorChar) = True Then
                 PGMPath = PGMPath.Remove(PGMPath.Length - 1, 1)
             End If
 
