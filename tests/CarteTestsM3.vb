@@ -558,9 +558,15 @@ Public Class ProgrammeGPS
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' The program ends as its main window closes.
+        ' The program ends as its main window closes, once its windows' messages are handled (as the other starts'
+        ' tests end it): a message left for its closed GPS window broke the next start's first DoEvents.
+        Dim Fin As Date = Now.AddMilliseconds(500)
+        While Now < Fin
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
         Cynorel.Champs.Maman.Close()
-        Application.DoEvents()
+        Cynorel.Champs.Maman.Dispose()
         ' As in a new process: the databases' end of loading waits for the next main window.
         Cynorel.Champs.Maman = Nothing
         Gardien.Stop()
