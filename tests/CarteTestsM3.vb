@@ -546,7 +546,7 @@ Public Class ProgrammeGPS
         Sources = Directory.CreateDirectory(Déclarations.CONFIG.GENERAL.mLibs("SOURCES")).FullName
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "trace.gpx"), Path.Combine(Sources, "trace.gpx"))
         Cynorel.Champs.Maman.Show()
-        Application.DoEvents()
+        Attendre(100)
         ' Fenêtres, the main window's own menu (MergeIndex 31 in MyParent.AddParentMenu), entry 1: GPS.
         Dim Fen = CType(Barre().Items.Cast(Of ToolStripItem).Single(Function(M) M.MergeIndex = 31), ToolStripMenuItem)
         Fen.DropDown.PerformLayout()
@@ -559,14 +559,11 @@ Public Class ProgrammeGPS
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' The program ends as its main window closes, once its windows' messages are handled (as the other starts'
-        ' tests end it): a message left for its closed GPS window broke the next start's first DoEvents.
-        Dim Fin As Date = Now.AddMilliseconds(500)
-        While Now < Fin
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
+        ' tests end it).
+        Attendre(500)
         Cynorel.Champs.Maman.Close()
         Cynorel.Champs.Maman.Dispose()
+        Attendre(500)
         ' As in a new process: the databases' end of loading waits for the next main window.
         Cynorel.Champs.Maman = Nothing
         Gardien.Stop()

@@ -47,17 +47,14 @@ Public Class CynorelCommandesTests
         Maman.Show()
         ' The databases' end of loading looks for the main window each second, then fills the explorer:
         ' done before the test, so that it never meets the next test's window.
-        Fin = Now.AddMilliseconds(2500)
-        While Now < Fin
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
+        Attendre(2500)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Maman.Close()
         ' A chart window only hides itself when asked to close, which keeps the main window open.
         Maman.Dispose()
+        Attendre(500)
         ' As in a new process: the databases' end of loading waits for the next main window; no chart window.
         Cynorel.Champs.Maman = Nothing
         Cynorel.Champs.Graph = Nothing

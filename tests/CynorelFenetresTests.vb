@@ -62,20 +62,13 @@ Public Class CynorelFenetresTests
         Cynorel.Champs.Maman.Close()
         ' A chart window only hides itself when asked to close, which keeps the main window open.
         Cynorel.Champs.Maman.Dispose()
+        Attendre(500)
         Gardien.Stop()
         ' As in a new process: no main window yet (the databases' end of loading waits for it), no chart window.
         Cynorel.Champs.Maman = Nothing
         Cynorel.Champs.Graph = Nothing
         Thread.CurrentThread.CurrentCulture = Culture
         Cle.Dispose()
-    End Sub
-
-    Private Shared Sub Attendre(ByVal Millisecondes As Integer)
-        Dim Fin As Date = Now.AddMilliseconds(Millisecondes)
-        While Now < Fin
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
     End Sub
 
     Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)

@@ -44,6 +44,24 @@ Public Class ServeurLocal
 End Class
 
 ''' <summary>
+''' The window messages of a start of the program in this process, handled for a while. Under Mono an X event owed to
+''' a window of an earlier start of this process, already disposed, can still come and ask that window's control for its
+''' handle: it is dropped, as a new process never sees it.
+''' </summary>
+Public Module FenetresDuProgramme
+    Public Sub Attendre(ByVal Millisecondes As Integer)
+        Dim Fin As Date = Now.AddMilliseconds(Millisecondes)
+        While Now < Fin
+            Try
+                System.Windows.Forms.Application.DoEvents()
+            Catch ex As ObjectDisposedException
+            End Try
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+End Module
+
+''' <summary>
 ''' Puts HKCU\Software\Cynorel (licence, install paths) back as it was before the test.
 ''' </summary>
 Public Class CleCynorel
