@@ -564,6 +564,7 @@ Public Class ProgrammeGPS
         Cynorel.Champs.Maman.Close()
         Cynorel.Champs.Maman.Dispose()
         Attendre(500)
+        OublieLesMenus()
         ' As in a new process: the databases' end of loading waits for the next main window.
         Cynorel.Champs.Maman = Nothing
         Gardien.Stop()

@@ -55,6 +55,7 @@ Public Class CynorelCommandesTests
         ' A chart window only hides itself when asked to close, which keeps the main window open.
         Maman.Dispose()
         Attendre(500)
+        OublieLesMenus()
         ' As in a new process: the databases' end of loading waits for the next main window; no chart window.
         Cynorel.Champs.Maman = Nothing
         Cynorel.Champs.Graph = Nothing

@@ -63,6 +63,7 @@ Public Class CynorelFenetresTests
         ' A chart window only hides itself when asked to close, which keeps the main window open.
         Cynorel.Champs.Maman.Dispose()
         Attendre(500)
+        OublieLesMenus()
         Gardien.Stop()
         ' As in a new process: no main window yet (the databases' end of loading waits for it), no chart window.
         Cynorel.Champs.Maman = Nothing

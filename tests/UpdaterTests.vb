@@ -59,6 +59,16 @@ Public Module FenetresDuProgramme
             Threading.Thread.Sleep(20)
         End While
     End Sub
+
+    ''' <summary>
+    ''' As in a new process, Mono's menu tracker holds no drop-down: one left in it by an earlier start (hidden without
+    ''' being closed, its item since taken off the menu strip) threw at the next click of a window.
+    ''' </summary>
+    Public Sub OublieLesMenus()
+        For Each Nom As String In {"AppClicked", "AppFocusChange"}
+            GetType(System.Windows.Forms.ToolStripManager).GetField(Nom, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)?.SetValue(Nothing, Nothing)
+        Next
+    End Sub
 End Module
 
 ''' <summary>
