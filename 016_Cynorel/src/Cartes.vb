@@ -1063,6 +1063,8 @@ Partial Public Class Cartes
         Dim OUTILS As System.Windows.Forms.ToolStripMenuItem = Champs.Maman.MenuStrip1.Items(9)
 
         Selrazo.Carte.MenuCarte.MyMenuManager.SetMenuFichier(FICHIER, Me.CartesControl1)
+        ' Fichier > Nouvelle carte (Ctrl+N) does what the toolbar's new-map button does.
+        FICHIER.DropDownItems(0).Tag = "C_NOUVEAU" : AddHandler FICHIER.DropDownItems(0).Click, AddressOf TBAR_CARTE_STRIP
         Selrazo.Carte.MenuCarte.MyMenuManager.SetMenuValeur(VALEURS, Me.CartesControl1)
         Selrazo.Carte.MenuCarte.MyMenuManager.SetMenuAttributs(ATTRIBUTS, Me.CartesControl1)
         Selrazo.Carte.MenuCarte.MyMenuManager.SetMenuAnalyses(ANALYSES, Me.CartesControl1)

@@ -219,6 +219,9 @@ End Enum
   Dim n, Inh As System.Xml.XPath.XPathNodeIterator
   Dim sNom As String
 
+  ' An element without a name holds the whole bullet: the name of the one read over is dropped, as the
+  ' background and border readers drop theirs (SetXMLAll took a stale name for a colour name).
+  Nom = ""
   sNom = It.Current.GetAttribute("Nom", "")
   If sNom <> "" Then
    Me.Nom = sNom

@@ -2069,6 +2069,8 @@ Namespace Dessin
   Public Overrides Sub SetXMLBulk(ByVal It As XPathNodeIterator)
     Dim Nav As XPathNodeIterator
     Dim NomTexte As String
+    ' As for a bullet, an element without a name holds the whole text: the name read over is dropped.
+    Nom = ""
     NomTexte = It.Current.GetAttribute("Nom", "")
     If NomTexte <> "" Then
       Nom = NomTexte

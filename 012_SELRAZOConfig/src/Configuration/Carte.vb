@@ -42,7 +42,7 @@ Public Class Carte
     Public BackRapport As String = "Defaut"
 
     Public Legende As String = "Defaut"
-    Public Etiquette As String = ""
+    Public Etiquette As String = "Etiquette"
     Public Titre As String = ""
 
     Public DefautZone As String = "DefautCarte"
@@ -130,7 +130,8 @@ Public Class Carte
 
 
     Public RappPosition As Point
-    Public RappSize As Size
+    ' A new install's statistics report holds its seven default lines (MyCoucheFactory.SetRapportStatistique).
+    Public RappSize As Size = New Size(160, 125)
     Public RappIsPlein As Boolean
     Public RappIsBord As Boolean
     Public RappColBack As Color

@@ -587,6 +587,8 @@ Partial Public MustInherit Class MyCoucheFactory
         End If
 
         FichierSortie.RempliFin()
+        ' The layer's table is released once read, so that its file can be written over (line editor, data window).
+        TableSELRAZO.CloseTable()
 
         Return FichierSortie
     End Function

@@ -407,9 +407,10 @@ Partial Public MustInherit Class MyCoucheFactory
                 Next
 
 
-                ' The parser's spatial index is reused, so no rebuild is needed after the items
-                ' are copied.
-                Me.TreeQuadIndex = NewItem.TreeQuadIndex
+                ' The index is built on this layer once its items are in, as an MSH opening builds
+                ' it on the layer it opens (the parser's own, built on another thread for a map,
+                ' was often not there yet when it was copied).
+                Me.ReBuildSpatialIndex()
 
                 ' This runs after all items are added so each one gets the map.
                 Me.SetParentCarte(Me.Carte)

@@ -15,7 +15,8 @@ Public Class MyEtiquette
     Public mNom As String   'Nomde l'étiquette
 
     Public mLabel As String
-    Public mT As New Selrazo.Utilities.Dessin.MyTexte(False)
+    ''' <summary>A new label takes the map's label style (a shown, black text), as set in the options.</summary>
+    Public mT As New Selrazo.Utilities.Dessin.MyTexte(Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.Etiquette)
     Public mIsChevauchement As Boolean = True
     ''' <summary>
     ''' This is the label rectangle, centred on (0,0) in most Draw paths.
@@ -677,6 +678,8 @@ Public Class MyEtiquette
             If Not IsAffiche Then Exit Sub
             mT.TaSELRAZO = it.Parent.TableSELRAZO
             mT.IndexPositionDansFichier = it.IndexPostionDansFichier
+            ' The text is the macro's for this item's row, as the merge target's is below.
+            Texte = mT.GetTexte(MacroTexte)
             ' Only a label with a macro text is drawn here. A label that has only Texte still goes
             ' through the filter step but is not drawn.
             If MacroTexte <> "" Then

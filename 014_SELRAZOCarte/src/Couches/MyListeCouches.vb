@@ -47,7 +47,7 @@ Public Class MyListeCouches
         'Legende
         It1 = It2.Current.Select("Legendes")
         If It1.MoveNext Then
-            mLegend.SetXML(It2)
+            mLegend.SetXML(It1)
         End If
 
         'Visible Certaines couches peuvent ne pas être visibles;
