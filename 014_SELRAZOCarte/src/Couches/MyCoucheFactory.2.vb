@@ -831,6 +831,8 @@ Namespace Couches
                 It.ColNom = Color.Black
                 It.mBack = New Utilities.Dessin.MyBackground(False)
                 It.Aligne = StringAlignment.Near
+                ' Relative is the line's top-left corner, 5 pixels inside the box.
+                It.mTypPositionRelative = Rapports.MyRapportStatistique.MyItem.TypePositionRelative.TopLeft
                 It.Bounds = New Rectangle(0, 0, RS.Size.Width - 10, 14)
                 It.Relative = New Point(5 - RS.Size.Width \ 2, 5 - RS.Size.Height \ 2 + 16 * i)
                 RS.Items.Add(It)
