@@ -7,13 +7,13 @@
 Public Class Library
     Inherits MyToolBoxStyle
 
-    Friend WithEvents Liste As New System.Windows.Forms.ListView With {.View = View.Details, .FullRowSelect = True, .HideSelection = False, .MultiSelect = False, .Location = New Point(8, 8), .Size = New Size(354, 150)}
-    Friend WithEvents Nom As New System.Windows.Forms.TextBox With {.Location = New Point(8, 166), .Size = New Size(100, 20)}
-    Friend WithEvents Chemin As New System.Windows.Forms.TextBox With {.Location = New Point(112, 166), .Size = New Size(220, 20)}
-    Friend WithEvents Parcourir As New Button With {.Text = "...", .Location = New Point(336, 164), .Size = New Size(26, 24)}
-    Friend WithEvents Ajouter As New Button With {.Text = "Ajouter", .Location = New Point(8, 196), .Size = New Size(96, 24)}
-    Friend WithEvents Supprimer As New Button With {.Text = "Supprimer", .Location = New Point(112, 196), .Size = New Size(96, 24)}
-    Friend WithEvents Fermer As New Button With {.Text = "Fermer", .Location = New Point(266, 196), .Size = New Size(96, 24)}
+    Friend WithEvents Liste As New System.Windows.Forms.ListView With {.Name = "Liste", .View = View.Details, .FullRowSelect = True, .HideSelection = False, .MultiSelect = False, .Location = New Point(8, 8), .Size = New Size(354, 150)}
+    Friend WithEvents Nom As New System.Windows.Forms.TextBox With {.Name = "Nom", .Location = New Point(8, 166), .Size = New Size(100, 20)}
+    Friend WithEvents Chemin As New System.Windows.Forms.TextBox With {.Name = "Chemin", .Location = New Point(112, 166), .Size = New Size(220, 20)}
+    Friend WithEvents Parcourir As New Button With {.Name = "Parcourir", .Text = "...", .Location = New Point(336, 164), .Size = New Size(26, 24)}
+    Friend WithEvents Ajouter As New Button With {.Name = "Ajouter", .Text = "Ajouter", .Location = New Point(8, 196), .Size = New Size(96, 24)}
+    Friend WithEvents Supprimer As New Button With {.Name = "Supprimer", .Text = "Supprimer", .Location = New Point(112, 196), .Size = New Size(96, 24)}
+    Friend WithEvents Fermer As New Button With {.Name = "Fermer", .Text = "Fermer", .Location = New Point(266, 196), .Size = New Size(96, 24)}
 
     Public Sub New()
         Name = "Library"

@@ -14,6 +14,8 @@ Public Class SymbolesBibliotheque
         ' Cet appel est requis par le Concepteur Windows Form.
         InitializeComponent()
         Path.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
+        ' The field holds a library name, which a folder is not: it opens on the symbols' library.
+        If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.NomExist(Path.Text) Then Path.Text = "SYMBOLES"
 
     End Sub
 
