@@ -106,8 +106,9 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
                 Dim fic As New StreamReader(Path)
                 Dim Code As String = fic.ReadToEnd()
                 fic.Close()
-                ' Replacing the selection of all text swaps in the whole file.
-                RT.SelectAll()
+                ' Replacing the selection of all text swaps in the whole file (Mono's SelectAll selects
+                ' nothing while the caret stands on the empty line after a closing line break).
+                RT.Select(0, RT.TextLength)
                 RT.SelectedText = Code
             Else
                 Exit Sub
