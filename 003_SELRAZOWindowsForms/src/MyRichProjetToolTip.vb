@@ -115,6 +115,9 @@ Partial Public Class MyRichProjetToolTip : Inherits Panel
             ' Topmost, tool window and no activation, as in the other floating tips.
             Params.ExStyle = Params.ExStyle Or &H8 Or &H80 Or &H8000000
             Params.Parent = Selrazo.Config.Déclarations.ToolBarProjetIntPtr
+            ' With no parent window the tip is a pop-up (WS_POPUP in place of WS_CHILD) placed in screen
+            ' coordinates; with one, a child of that window.
+            If Params.Parent = IntPtr.Zero Then Params.Style = Params.Style And Not &H40000000 Or &H80000000
             Return Params
         End Get
     End Property
@@ -134,8 +137,8 @@ Partial Public Class MyRichProjetToolTip : Inherits Panel
             Me.CreateControl()
         End If
         ' 1 is SW_SHOWNORMAL. The window is shown, then re-parented under ToolBarProjetIntPtr.
-        ShowWindow(Me.Handle, 1)
-        SetParent(Me.Handle, Selrazo.Config.Déclarations.ToolBarProjetIntPtr)
+        Show()
+        Parent = Control.FromHandle(Selrazo.Config.Déclarations.ToolBarProjetIntPtr) : BringToFront()
     End Sub
 
 End Class
