@@ -326,6 +326,7 @@ Namespace Dessin
       Texte = ""
       mFormat = ""
       mFiltre = ""
+      WrapCount = 15 ' characters a line when IsWrap, within the text dialog's 1 to 1000 and its starting value
       Align = StringAlignment.Center
       F = New Font("Arial", 10)
       Arc = New MyTexteArc
