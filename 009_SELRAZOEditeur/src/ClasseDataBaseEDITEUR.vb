@@ -833,7 +833,8 @@ Public Class ClasseDatabaseEDITEUR
             Case Keys.Delete
                 BackOrDelMoveOnly(mText.SelectionStart)
             Case Keys.OemPeriod
-                If e.Shift = True Then
+                ' The key types ';' on the French keyboard; on others '.' or '>', which end no statement.
+                If e.Shift = True Or Not mText.Text.Substring(0, mText.SelectionStart).EndsWith(";") Then
                     ArrowMoveOnly(mText.SelectionStart)
                 Else
                     InsertLigne(mText.SelectionStart)
