@@ -165,7 +165,7 @@ Public Class CreationTable
                 Dim Valeurs() As String
 
                 For i2 As Integer = 0 To lines.Length - 1
-                    Valeurs = lines(i2).Split(CChar(SepVar))
+                    Valeurs = Decoupe(lines(i2))
                     If Valeurs.Length < VTypes.Length Then
                         ReDim Preserve Valeurs(VTypes.Length - 1)
                     End If
@@ -258,6 +258,10 @@ Public Class CreationTable
             ' Widths are sized to the name count, which already includes the "0 " slot when called
             ' from InitialisationDeLaTable.
             ReDim Longueur(ListeVars.Split(" ").Length - 1)
+            ' Inline rows (Tableau ... FinTableau) are measured line by line as a file's are, then
+            ' given back to RempliTable.
+            Dim Lignes As String = Me.Tableau
+            If FichierSource = "" Then FRead = New System.IO.StreamReader(New System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(Lignes))) Else _
             FRead = New System.IO.StreamReader(FichierSource, System.Text.Encoding.GetEncoding("iso-8859-1"))
             Try
                 Tableau = "VALUE"
@@ -271,7 +275,7 @@ Public Class CreationTable
                     Dim Valeurs() As String
 
                     For i2 As Integer = 0 To lines.Length - 1
-                        Valeurs = lines(i2).Split(CChar(SepVar))
+                        Valeurs = Decoupe(lines(i2))
                         ' A row with more fields than there are names makes the width array grow,
                         ' so every field index stays in range.
                         If Longueur.Length < Valeurs.Length Then
@@ -296,6 +300,7 @@ Public Class CreationTable
             Catch ex As Exception
             Finally
                 FRead.Close()
+                If FichierSource = "" Then Me.Tableau = Lignes
             End Try
         End If
     End Sub
@@ -515,7 +520,7 @@ Public Class CreationTable
     Private Sub RempliTableFichier()
 
         'Recup les valeurs
-        Dim Valeurs() As String = Tableau.Split(CChar(SepVar))
+        Dim Valeurs() As String = Decoupe(Tableau)
         For y As Integer = 0 To Valeurs.Length - 1
             ' Surrounding double quotes are removed. The length check leaves a lone quote
             ' character as it is.
@@ -529,6 +534,15 @@ Public Class CreationTable
         Ta.RempliTab(Vars, False)
 
     End Sub
+
+    ''' <summary>
+    ''' Cuts a line of the source file at each SepVar outside double quotes: the export quotes a
+    ''' value that holds the separator ("513,3" with a comma).
+    ''' </summary>
+    Private Function Decoupe(ByVal Ligne As String) As String()
+        If Not Ligne.Contains("""") Then Return Ligne.Split(CChar(SepVar))
+        Return System.Text.RegularExpressions.Regex.Split(Ligne, System.Text.RegularExpressions.Regex.Escape(CChar(SepVar)) & "(?=(?:[^""]*""[^""]*"")*[^""]*$)")
+    End Function
 
     Private Sub RempliTableFichierFin()
         'Fermeture & Suppression des fichiers temporaires

@@ -88,7 +88,7 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Public Function Fichier() As String
-        Return mLib & "\" & mFile
+        Return System.IO.Path.Combine(mLib, mFile)
     End Function
 
     Public ReadOnly Property HasChanges As Boolean
@@ -136,12 +136,9 @@ Partial Public Class DonneeControlLight
     End Sub
 
     Private Sub PathEtFile(ByVal Chemin As String)
-        Dim Pos As String
-        ' The path must contain a backslash. Without one, Pos is -1 and Substring(0, -1) throws.
         ' Fichier rebuilds the path from the two parts.
-        Pos = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(Pos + 1)
-        mLib = Chemin.Substring(0, Pos)
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mLib = System.IO.Path.GetDirectoryName(Chemin)
     End Sub
 
     Public Sub Close()

@@ -54,7 +54,7 @@ Public Class EXCELSauve
         If F = Nothing Then Return
         Librairie = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.GetNomLibrairieFromPath(IO.Path.GetDirectoryName(F))
         Nom = IO.Path.GetFileNameWithoutExtension(F)
-        Ext = IO.Path.GetExtension(F).Substring(1).ToLower
+        Ext = IO.Path.GetExtension(F).TrimStart("."c).ToLower
     End Sub
 
     Friend ReadOnly Property Fichier() As String

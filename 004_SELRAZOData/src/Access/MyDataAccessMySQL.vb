@@ -187,6 +187,7 @@ Namespace Access
 		''' <remarks></remarks>
 		Public Overrides Sub ListeDesTables()
 			dsTables = New DataSet()
+			LTables = New List(Of String)
 
 			Dim myConnection As New MySqlConnection()
 			myConnection.ConnectionString = GetConnectionString()
@@ -205,7 +206,6 @@ Namespace Access
 
 				Dim i As Integer
 				For i = 0 To dsTables.Tables(0).Rows.Count - 1
-					' LTables is never cleared here, so each call appends the table names again.
 					LTables.Add(dsTables.Tables(0).Rows(i)(0).ToString())
 				Next
 

@@ -33,7 +33,7 @@ Namespace Access
                 Dim Lignes As New List(Of Object())
                 For Each L As String In File.ReadAllLines(Fic, Text.Encoding.Default)
                     If L = "" Then Continue For
-                    Dim Vals() As Object = Split(L, Separateur)
+                    Dim Vals() As Object = Split(L, Separateur).Cast(Of Object).ToArray
                     For c As Integer = 0 To Vals.Length - 1
                         Dim d As Double
                         If (Lignes.Count > 0 Or Not HeaderForExcel) AndAlso Double.TryParse(CStr(Vals(c)), d) Then Vals(c) = d
@@ -86,7 +86,8 @@ Namespace Access
 
         ''' <summary>
         ''' Une ligne par observation, valeurs séparées par Sep ; KEEP (noms séparés par des
-        ''' espaces) limite et ordonne les variables, l'en-tête donne leurs noms.
+        ''' espaces) limite et ordonne les variables, l'en-tête donne leurs noms. Une valeur qui contient
+        ''' Sep (513,3 avec une virgule) s'écrit entre guillemets.
         ''' </summary>
         Public Sub CreateTextFileFromMMTTable(ByVal FichierTable As String, ByVal FichierTexte As String, ByVal KeepVars As String, ByVal Sep As String, ByVal AvecEntete As Boolean)
             Dim Ta As New MyTable
@@ -108,7 +109,7 @@ Namespace Access
                 If AvecEntete Then W.WriteLine(String.Join(Sep, Cols.Select(Function(c) Vars(c).Nom)))
                 For r As Integer = 1 To Ta.N
                     Dim L() As String = Ta.RecupLigneTexte(r)
-                    W.WriteLine(String.Join(Sep, Cols.Select(Function(c) L(c))))
+                    W.WriteLine(String.Join(Sep, Cols.Select(Function(c) If(L(c).Contains(Sep), """" & L(c) & """", L(c)))))
                 Next
             End Using
             Ta.CloseTable()

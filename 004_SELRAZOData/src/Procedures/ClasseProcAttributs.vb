@@ -156,6 +156,11 @@ Public Class ClasseProcAttributs
         Next
         'ON RECOMPARE DU COUP LES VARIABLES
         Dim AVars2 As MyVariables = TabTemp.mVariables.Clone
+        ' An added variable with a default keeps it: it is left out of the copy by name below
+        ' (added last, so the other columns keep their places).
+        For i As Integer = 0 To Me.AToAdd.Count - 1
+            If Me.AToAdd(i).Valeur IsNot Nothing Then AVars2.Remove(Me.AToAdd(i).Nom)
+        Next
         'ON RENOMME LES VARIABLES
         Dim AllVars As New MyVariables
         ' AVars2 is the column layout of TabTemp after the drops and adds and is used to read each
@@ -168,6 +173,9 @@ Public Class ClasseProcAttributs
         For i As Integer = 0 To Me.AOri.Count - 1
             If AllVars.VariableExiste(Me.AOri(i).Nom) Then
                 Dim v As MyVariable = AllVars.Variable(Me.AOri(i).Nom)
+                ' The row read keeps the old layout; its variable takes the new name too, so the
+                ' copy by name still finds it.
+                If AVars2.VariableExiste(Me.AOri(i).Nom) Then AVars2.Variable(Me.AOri(i).Nom).Nom = Me.ADest(i).Nom
                 v.Nom = Me.ADest(i).Nom
                 v.mFormat = Me.ADest(i).mFormat
                 v.mType = Me.ADest(i).mType
