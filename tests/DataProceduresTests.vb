@@ -129,31 +129,47 @@ Public Class DataProceduresTests
     End Sub
 
     ''' <summary>
-    ''' The query assistant's Connexion button on a MySQL base lists its tables (the base of
-    ''' tests/mariadb.env, which .ci/run makes).
+    ''' The query assistant (Données > Requête SQL, shown as a dialog) on a MySQL base, the base of
+    ''' tests/mariadb.env that .ci/run makes: Connexion lists its tables, Lancer runs the query it
+    ''' writes and gives the window under it back.
     ''' </summary>
     <Fact>
-    Public Sub AssistantRequeteListeLesTablesMySQL()
+    Public Sub AssistantRequeteMySQLListeLesTablesEtLance()
         Dim M As Dictionary(Of String, String) = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mariadb.env")).
             Where(Function(L) L.Contains("=") And Not L.StartsWith("#")).ToDictionary(Function(L) L.Split("="c)(0), Function(L) L.Substring(L.IndexOf("=") + 1))
         Using Cn As New MySql.Data.MySqlClient.MySqlConnection("Server=" & M("SERVEUR") & ";Database=" & M("BASE") & ";Uid=" & M("UTILISATEUR") & ";Pwd=" & M("MOTDEPASSE"))
             Cn.Open()
             Dim Cmd As MySql.Data.MySqlClient.MySqlCommand = Cn.CreateCommand
-            Cmd.CommandText = "CREATE TABLE IF NOT EXISTS communes (nom VARCHAR(20))" : Cmd.ExecuteNonQuery()
+            Cmd.CommandText = "DROP TABLE IF EXISTS communes" : Cmd.ExecuteNonQuery()
+            Cmd.CommandText = "CREATE TABLE communes (nom VARCHAR(20))" : Cmd.ExecuteNonQuery()
+            Cmd.CommandText = "INSERT INTO communes VALUES ('Lyon')" : Cmd.ExecuteNonQuery()
         End Using
-        Using F As New Form, T As New TabSQL
-            F.Controls.Add(T)
-            F.Show()
-            Dim Champ = Function(Nom As String) T.Controls.Find(Nom, True).Single
-            Champ("Pilote").Text = "MYSQL"
-            Champ("Serveur").Text = M("SERVEUR")
-            Champ("Base").Text = M("BASE")
-            Champ("ID").Text = M("UTILISATEUR")
-            Champ("PWD").Text = M("MOTDEPASSE")
-            DirectCast(Champ("Button3"), System.Windows.Forms.Button).PerformClick()
-            Dim Liste As Selrazo.Windows.Forms.ListView = DirectCast(Champ("Liste"), Selrazo.Windows.Forms.ListView)
-            Assert.Contains("communes", Liste.Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
+        Dim Tables As String() = Nothing
+        Using Maman As New Form, R As New AssistREQ, Minuteur As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler R.Compile, Sub(Code) TextPRG.Compile(Code)
+            AddHandler Minuteur.Tick, Sub()
+                                          Minuteur.Stop()
+                                          Dim T As Control = R.Controls.Find("TabSQL1", True).Single
+                                          Dim Champ = Function(Nom As String) T.Controls.Find(Nom, True).Single
+                                          Champ("Pilote").Text = "MYSQL"
+                                          Champ("Serveur").Text = M("SERVEUR")
+                                          Champ("Base").Text = M("BASE")
+                                          Champ("ID").Text = M("UTILISATEUR")
+                                          Champ("PWD").Text = M("MOTDEPASSE")
+                                          DirectCast(Champ("Button3"), System.Windows.Forms.Button).PerformClick()
+                                          Tables = DirectCast(Champ("Liste"), Selrazo.Windows.Forms.ListView).Items.Cast(Of ListViewItem).Select(Function(I) I.Text).ToArray
+                                          Champ("From").Text = "communes"
+                                          Champ("TableSELRAZO").Text = "Work.Communes"
+                                          R.Controls.Find("Button2", True).OfType(Of System.Windows.Forms.Button).Single(Function(B) Not T.Contains(B)).PerformClick()
+                                      End Sub
+            Maman.Show()
+            Minuteur.Start()
+            R.ShowDialog()
+            Assert.Contains("communes", Tables)
+            Assert.True(Maman.Enabled)
         End Using
+        Assert.Equal({"NOM"}, Noms("Work.Communes"))
+        Assert.Equal({"Lyon"}, Lignes("Work.Communes"))
     End Sub
 
     ''' <summary>

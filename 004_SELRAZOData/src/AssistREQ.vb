@@ -6,7 +6,8 @@ Public Class AssistREQ
     End Sub
     ''' <summary>
     ''' Runs the query: the header comment is prepended, Compile is raised before AffichePGM, then
-    ''' the form is disposed. Empty syntax only shows the warning and leaves the form open.
+    ''' the dialog ends with OK (disposed inside its ShowDialog, it left the main window disabled
+    ''' under Mono). Empty syntax only shows the warning and leaves the form open.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim StrCode As String
@@ -15,7 +16,7 @@ Public Class AssistREQ
             StrCode = "$ Code généré le " & Now.ToLongDateString & " à " & Now.ToShortTimeString & " ;" & vbCrLf & vbCrLf & StrCode
             onCompile(StrCode)
             onAffichePGM(StrCode)
-            Me.Dispose()
+            Me.DialogResult = DialogResult.OK
         Else
             Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement("Data.23")
         End If
