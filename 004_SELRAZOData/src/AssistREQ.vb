@@ -6,8 +6,8 @@ Public Class AssistREQ
     End Sub
     ''' <summary>
     ''' Runs the query: the header comment is prepended, Compile is raised before AffichePGM, then
-    ''' the dialog ends with OK (disposed inside its ShowDialog, it left the main window disabled
-    ''' under Mono). Empty syntax only shows the warning and leaves the form open.
+    ''' the dialog ends with OK, which gives the windows under it back. Empty syntax only shows the
+    ''' warning and leaves the form open.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim StrCode As String
