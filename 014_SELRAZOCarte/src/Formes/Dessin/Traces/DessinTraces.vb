@@ -303,6 +303,8 @@ Partial Public Class DessinTraces
                 Threading.Thread.Sleep(5)
             Loop
             LockBMP = True
+            ' The lock is given back whatever happens in the drawing: left set, it held the window's thread forever.
+            Try
 
             ' The new image already reflects the current frame, so the drag offset is cleared
             ' before drawing.
@@ -341,7 +343,9 @@ Partial Public Class DessinTraces
             Dim G1 As Graphics = Graphics.FromImage(mBMPCarte)
             G1.DrawImage(mBMP, 0, 0)
             G1.Dispose()
+            Finally
             LockBMP = False
+            End Try
             Me.P.Invalidate()
             mBMP.Dispose()
         End If
