@@ -702,7 +702,9 @@ Public Class MyParent
         Me.ZoomControl.LockRedraw = True
         Me.TabControl3.SuspendLayout()
         ' All tab pages are removed first, then each branch adds back only its own pages. The
-        ' order of the Add calls is the order of the tabs.
+        ' order of the Add calls is the order of the tabs. A focus left in a page goes to the tab
+        ' control first: Mono hands it on from a removed page before lowering the selected index.
+        If Me.TabControl3.Contains(Me.PanelExplo.ActiveControl) Then Me.TabControl3.Select()
         Me.TabControl3.Controls.Remove(Me.TabPage20)
         Me.TabControl3.Controls.Remove(Me.TabPage22)
         Me.TabControl3.Controls.Remove(Me.TabPage23)

@@ -1,0 +1,46 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Selrazo.Config
+Imports Xunit
+
+''' <summary>
+''' Cynorel's windows used as a user uses them, on the main window started as Main starts it (the fixture of
+''' CynorelFenetresTests): switching windows, the data folder, the data window's sort, the database tree's menu,
+''' the chart editor and its .mmg, the project window's shortcuts.
+''' </summary>
+<Collection("Cynorel")>
+Public Class CynorelUsageTests
+    Implements IDisposable
+
+    Private ReadOnly Fenetres As New CynorelFenetresTests
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Fenetres.Dispose()
+    End Sub
+
+    ''' <summary>The main window's Fenêtre menu, then the explorer's double click on a .mat, as the user opens it.</summary>
+    ''' <summary>
+    ''' The project window's Explorateur tab chosen and the explorer's list of files clicked, then another window is
+    ''' activated from the window bar: the main window changes its tab pages for that window's own.
+    ''' </summary>
+    <Fact>
+    Public Sub WindowSwitchedWithTheFocusInTheProjectsExplorerTab()
+        Fenetres.Fenetre(3)
+        Fenetres.Fenetre(6)
+        Dim Maman As Cynorel.MyParent = Cynorel.Champs.Maman
+        CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.MyDockFormPanelNew)(Maman, "PanelExplo").Agrandit()
+        Dim Onglets = CynorelFenetresTests.Controle(Of TabControl)(Maman, "TabControl3")
+        Onglets.SelectedIndex = 1
+        Maman.ActiveControl = CynorelFenetresTests.Controle(Of Control)(Maman, "ListView1")
+        ' What the window bar's click raises, the focus still in the list as the click leaves it.
+        GetType(Form).GetMethod("OnMdiChildActivate", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Maman, {EventArgs.Empty})
+        Assert.Equal(0, Onglets.SelectedIndex)
+        CynorelFenetresTests.Controle(Of ToolStrip)(Maman, "ToolStripFenetre").Items.Cast(Of ToolStripItem).First(Function(I) I.Text.StartsWith("Programme")).PerformClick()
+        Application.DoEvents()
+        Assert.Same(Cynorel.Champs.PGM(0), Maman.ActiveMdiChild)
+        Assert.Equal({"Explorateur"}, Onglets.TabPages.Cast(Of TabPage).Select(Function(P) P.Text))
+        Assert.Equal(0, Onglets.SelectedIndex)
+    End Sub
+
+End Class
