@@ -43,4 +43,33 @@ Public Class CynorelUsageTests
         Assert.Equal(0, Onglets.SelectedIndex)
     End Sub
 
+    ''' <summary>Options > Parcourir beside the configuration file: the data folder changed for a folder named in mixed case.</summary>
+    <Fact>
+    Public Sub DataFolderChangedInTheOptionsIsTakenAsChosen()
+        Dim Nouveau As String = Path.Combine(Path.GetTempPath(), "Cynorel-NouvellesDonnees-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Nouveau)
+        Fenetres.Reponses(GetType(Cynorel.FOptions)) = Sub(F)
+                                                          CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                                                          F.DialogResult = DialogResult.Cancel
+                                                      End Sub
+        Fenetres.Reponses(GetType(Cynorel.ChangeDataPath)) = Sub(F)
+                                                                 CynorelFenetresTests.Controle(Of Control)(F, "NewDataPath").Text = Nouveau
+                                                                 CynorelFenetresTests.Controle(Of CheckBox)(F, "IsCopier").Checked = True
+                                                                 Try
+                                                                     CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                                                                 Catch ex As Exception
+                                                                     Fenetres.Messages.Add(ex.Message)
+                                                                     F.Close()
+                                                                 End Try
+                                                             End Sub
+        Fenetres.Reponses(GetType(MyAvertissement)) = Sub(F) F.DialogResult = DialogResult.OK
+        Cynorel.Champs.Maman.OuvreOPTIONS()
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Assert.Equal(Nouveau, Déclarations.AppRacine)
+        Assert.Equal(Nouveau, MyLicenceProvider.MyLicence.GetDataPath())
+        Assert.Equal(Path.Combine(Nouveau, "DonneesSources"), Déclarations.CONFIG.GENERAL.mLibs("SOURCES"))
+        Assert.True(File.Exists(Path.Combine(Nouveau, "Cynorel.Config.xml")))
+        Assert.True(File.Exists(Path.Combine(Nouveau, "DonneesSources", "zones.mif")))
+    End Sub
+
 End Class

@@ -49,11 +49,13 @@ Public Class ChangeDataPath
                             Exit Sub
                         End If
                     End If
-                    ' Upper-cased so that the prefix test below ignores case, as Windows paths do.
-                    Dim L As String = AppRacine.ToUpper
+                    ' Upper-cased so that the prefix test below ignores case, as Windows paths do; the
+                    ' files are copied from the old folder as it is named.
+                    Dim Ancien As String = AppRacine
+                    Dim L As String = Ancien.ToUpper
                     AppRacine = Me.NewDataPath.Text
                     CONFIG.GENERAL.mAppRacine = Me.NewDataPath.Text
-                    Selrazo.Config.Fonctions.CopieRepertoire(Me.NewDataPath.Text, L, "", False)
+                    Selrazo.Config.Fonctions.CopieRepertoire(Me.NewDataPath.Text, Ancien, "", False)
                     ' New paths are collected here and added to mLibs only after the loop ends.
                     Dim LibsTmp As New Hashtable
                     For Each K As KeyValuePair(Of String, String) In CONFIG.GENERAL.Libs
