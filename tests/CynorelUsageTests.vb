@@ -72,4 +72,25 @@ Public Class CynorelUsageTests
         Assert.True(File.Exists(Path.Combine(Nouveau, "DonneesSources", "zones.mif")))
     End Sub
 
+    ''' <summary>The data window's context menu, Trier...: the table sorted by the variable chosen in the sort dialog.</summary>
+    <Fact>
+    Public Sub TrierInTheDataWindowSortsTheTableByTheChosenVariable()
+        Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Tab Work.Tri ; X = 3 ; Stock ; X = 1 ; Stock ; X = 2 ; Stock ; FinTab ;", True)
+        Fenetres.Fenetre(2)
+        Cynorel.Champs.DonC(0).OuvreDONNEES(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "Tri.selrazo"))
+        Fenetres.Reponses(GetType(Selrazo.Carte.Formes.Variables.MMTChoixByVars)) = Sub(F)
+                                                                                        CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.ListView)(F, "ListVar").Items(0).Selected = True
+                                                                                        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+                                                                                        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                                                                                    End Sub
+        ' The grid's context menu as a right click builds it.
+        Dim DC = CynorelFenetresTests.Controle(Of Selrazo.Data.DonneeControl)(Cynorel.Champs.DonC(0), "DC")
+        DC.ContexteMenu()
+        Dim Menu As ContextMenuStrip = CynorelFenetresTests.Controle(Of Control)(DC, "Pold").ContextMenuStrip
+        Menu.Show(DC, Point.Empty)
+        Menu.Items(5).PerformClick()
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Assert.Equal({"1", "2", "3"}, Enumerable.Range(1, 3).Select(Function(I) DC.Table.RecupLigneTexte(I)(0).Trim))
+    End Sub
+
 End Class

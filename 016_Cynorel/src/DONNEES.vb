@@ -371,6 +371,17 @@ Public Class Donnees : Implements IMyForm
     Private Sub DC_Recherche() Handles DC.Recherche
         Me.DC.Rechercher(Maman)
     End Sub
+    ''' <summary>
+    ''' Trier...: the table is sorted in place by the variables chosen in the sort dialog (PROC
+    ''' TRI), then shown again.
+    ''' </summary>
+    Private Sub DC_Trier() Handles DC.Trier
+        Dim F As New Selrazo.Carte.Formes.Variables.MMTChoixByVars(Me.DC.Table.mVariables)
+        If F.ShowDialog = DialogResult.OK AndAlso F.ByVars <> "" Then
+            TextPRG.Compile("Proc TRI; Table " & Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.DC.Fichier) & "; By " & F.ByVars & "; Finproc;", True)
+            Me.DC.OuvreDonnees(Me.DC.Fichier)
+        End If
+    End Sub
     Private Sub DC_Exporter(ByVal Path As String) Handles DC.Exporter
         Maman.AssistantExporter(Path)
     End Sub

@@ -118,8 +118,8 @@ Public Class MMTChoixByVars
     End Sub
 
     ''' <summary>
-    ''' A name already in ListeTri is skipped. Only types whose text is "N" or "C" are added; any
-    ''' other type adds nothing.
+    ''' A name already in ListeTri is skipped. Numeric and string variables are added; any other
+    ''' type adds nothing.
     ''' </summary>
     Private Sub TryAdd(ByVal NomVar As String)
         If VarExiste(NomVar) = False Then
@@ -132,7 +132,7 @@ Public Class MMTChoixByVars
             ltem.SubItems.Add(SousItem)
             ltem.SubItems.Add(v.mFormat)
             ltem.SubItems.Add(v.Label)
-            If SousItem = "N" Then
+            If Selrazo.Parseur.MyVariable.IsTypeNumeric(v.mType) Then
                 Me.ListeTri.Items.Add(ltem).ImageIndex = 0
             ElseIf SousItem = "C" Then
                 Me.ListeTri.Items.Add(ltem).ImageIndex = 1
