@@ -93,4 +93,27 @@ Public Class CynorelUsageTests
         Assert.Equal({"1", "2", "3"}, Enumerable.Range(1, 3).Select(Function(I) DC.Table.RecupLigneTexte(I)(0).Trim))
     End Sub
 
+    ''' <summary>
+    ''' The database window's tree: a right click on the base (Actualiser shows the table a script created), then on
+    ''' the table (Ouvrir la table opens its view).
+    ''' </summary>
+    <Fact>
+    Public Sub TableViewOpensFromTheDatabaseTreesMenu()
+        Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Database SOURCES ; CREATE TABLE VILLES (NOM VARCHAR(20), POP DOUBLE) ; INSERT INTO VILLES (NOM,POP) VALUES ('Lyon',513.3) ; FinDatabase ;", True)
+        Fenetres.Fenetre(4)
+        Dim Arbre = CynorelFenetresTests.Controle(Of Selrazo.Data.Formes.Database.DatabaseExplo)(Cynorel.Champs.Maman, "TreeBDD").TreeView1
+        Dim Menu = Function(N As TreeNode, Entree As Integer)
+                       N.EnsureVisible()
+                       Application.DoEvents()
+                       GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Arbre, {New MouseEventArgs(MouseButtons.Right, 1, N.Bounds.X + 2, N.Bounds.Y + 2, 0)})
+                       Arbre.ContextMenuStrip.Items(Entree).PerformClick()
+                       Return N
+                   End Function
+        Dim Base As TreeNode = Menu(Arbre.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "SOURCES"), 5)
+        Menu(Base.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "VILLES"), 1)
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Assert.Equal(1, Cynorel.Champs.BDDData.Count)
+        Assert.Equal("SOURCES.VILLES", Cynorel.Champs.BDDData(0).Text)
+    End Sub
+
 End Class

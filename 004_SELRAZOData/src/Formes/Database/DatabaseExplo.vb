@@ -854,7 +854,7 @@ Public Class DatabaseExplo
             ProvN.SetContextMenuStrip()
             ' The point is in the tree's client coordinates, relative to the control that raised
             ' MouseDown.
-            TreeView1.ContextMenu.Show(sender, New Point(e.X, e.Y))
+            TreeView1.ContextMenuStrip.Show(sender, New Point(e.X, e.Y))
         End If
     End Sub
 
