@@ -116,4 +116,22 @@ Public Class CynorelUsageTests
         Assert.Equal("SOURCES.VILLES", Cynorel.Champs.BDDData(0).Text)
     End Sub
 
+    ''' <summary>
+    ''' The chart window of a PROC GRAPH: a click on the chart selects its item; the pie saved as .mmg opens with its
+    ''' radius and its series legend where they were saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ChartItemClickedAndAPieAndItsLegendSavedAsMmgOpenAsSaved()
+        Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Tab Work.Parts ; A = 1 ; C = 1 ; Stock ; A = 3 ; C = 2 ; Stock ; FinTab ;" &
+            "Proc Graph ; Graph New ; Series Type=Pie Table=Work.Parts Vars=A VarX=C ; Pie Rayon=25 ; SeriesLegend X=40 Y=60 IsLegende ; SaveAs Fichier=WORK.camembert MMG ; FinProc ;", True)
+        Dim GR = CynorelFenetresTests.Controle(Of SELRAZO.Graph.GraphControl)(Cynorel.Champs.Graph, "GR")
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(GR.P, {New MouseEventArgs(MouseButtons.Left, 1, GR.P.Width \ 2, GR.P.Height \ 2, 0)})
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Cynorel.Champs.Graph.LoadATTRIBUTS(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("WORK"), "camembert.mmg"))
+        Dim Pie = CType(GR.Graph.mItems.GetGraphItem(SELRAZO.Graph.IGraphItem.TypeItem.Pie, 0), SELRAZO.Graph.MyPie)
+        Assert.Equal(2, GR.GraphCollec.Count)
+        Assert.Equal(25.0F, Pie.Rayon)
+        Assert.Equal(New Point(40, 60), Pie.mLegend.mPosition)
+    End Sub
+
 End Class

@@ -633,7 +633,9 @@ Imports System.IO
     End Function
 
     ''' <summary>
-    ''' niveau sets the indentation in tabs: 2 gives two tabs before the element.
+    ''' niveau sets the indentation in tabs: 2 gives two tabs before the element. The position,
+    ''' which is not part of the style (Egale leaves it out), is written inside the element, and
+    ''' SetXML reads it after the style.
     ''' </summary>
     Public Function GetXMLNamed(ByVal niveau As Integer) As String
         Dim r As String = ""
@@ -644,7 +646,9 @@ Imports System.IO
             SP &= vbTab
         Next
 
-        r &= SP & "<Legende Nom=" & """" & Me.Nom & """" & "/>" & vbCrLf
+        r &= SP & "<Legende Nom=" & """" & Me.Nom & """" & ">" & vbCrLf
+        r &= SP & vbTab & "<Position>" & Config.MyXML.GetXMLPoint(Me.mPosition) & "</Position>" & vbCrLf
+        r &= SP & "</Legende>" & vbCrLf
         Return r
     End Function
     ''' <summary>

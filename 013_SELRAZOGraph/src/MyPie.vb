@@ -171,6 +171,8 @@ Partial Public Class MyPie
                     SetXMLData(It)
                     Dim IIt As XPath.XPathNodeIterator = It.Current.Select("Centre")
                     If IIt.MoveNext Then Me.Coord1 = MyXML.GetPointFFromXML(IIt.Current.Value)
+                    IIt = It.Current.Select("Rayon")
+                    If IIt.MoveNext Then mR = Single.Parse(IIt.Current.Value)
                 End If
             End If
         Else
@@ -202,6 +204,8 @@ Partial Public Class MyPie
             If WithData Then
                 IIt = It.Current.Select("Centre")
                 If IIt.MoveNext Then Me.Coord1 = MyXML.GetPointFFromXML(IIt.Current.Value)
+                IIt = It.Current.Select("Rayon")
+                If IIt.MoveNext Then mR = Single.Parse(IIt.Current.Value)
             End If
         End If
     End Sub
@@ -218,7 +222,7 @@ Partial Public Class MyPie
     End Sub
 
     ''' <summary>
-    ''' Style files are written with WithData False, so they hold no series data and no centre.
+    ''' Style files are written with WithData False, so they hold no series data, centre or radius.
     ''' </summary>
     Public Overrides Function GetXML(ByVal IsHeader As Boolean, ByVal niveau As Integer, ByVal WithData As Boolean) As String
         Dim sXML As New StringBuilder
@@ -243,6 +247,7 @@ Partial Public Class MyPie
             ' Point takes integers, so the centre is rounded to whole units: 12.5 is written as 12
             ' and 13.5 as 14.
             MyXML.SetBalise(sXML, niveau + 1, "Centre", MyXML.GetXMLPointF(New Point(Coord1.X, Coord1.Y)))
+            MyXML.SetBalise(sXML, niveau + 1, "Rayon", mR.ToString)
         End If
         MyXML.SetBaliseFerme(sXML, niveau, "Slice")
         Return sXML.ToString
@@ -261,6 +266,7 @@ Partial Public Class MyPie
             sXML.Append(Tab & "<Slice Nom=""" & Nom & """>" & ControlChars.NewLine)
             sXML.Append(GetXMLData(niveau + 1))
             MyXML.SetBalise(sXML, niveau + 1, "Centre", MyXML.GetXMLPointF(New Point(Coord1.X, Coord1.Y)))
+            MyXML.SetBalise(sXML, niveau + 1, "Rayon", mR.ToString)
             MyXML.SetBaliseFerme(sXML, niveau, "Slice")
         Else
             sXML.Append(Tab & "<Slice Nom=""" & Nom & """/>" & ControlChars.NewLine)

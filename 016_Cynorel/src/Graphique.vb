@@ -139,7 +139,7 @@ Public Class Graphique
 
     End Sub
     Private Sub onSelectObjet(ByVal ob As Selrazo.Graph.IGraphItem)
-        Dim mm As Selrazo.Windows.Forms.MyToolStripMenuItem
+        Dim mm As ToolStripMenuItem
         ' Items(3) is the Objects menu built by CreeMenu. These drop-down positions match
         ' MenuObjet_Click: 0 to 3 are copy, paste, delete and image copy, 5 and 6 are undo and
         ' redo, 8 to 11 are the selected-object commands, and 4 and 7 are separators.
