@@ -134,4 +134,22 @@ Public Class CynorelUsageTests
         Assert.Equal(New Point(40, 60), Pie.mLegend.mPosition)
     End Sub
 
+    ''' <summary>The project window's Fichier shortcuts, as the message loop hands the keys to its canvas.</summary>
+    <Fact>
+    Public Sub ProjectWindowsCtrlNMakesANewProjectAndCtrlOOpensOne()
+        Fenetres.Fenetre(6)
+        Dim Touche = Sub(K As Keys)
+                         Dim Canevas = CynorelFenetresTests.Controle(Of Control)(Cynorel.Champs.Maman.ActiveMdiChild, "MyOrganControl1")
+                         Dim Arguments() As Object = {Message.Create(Canevas.Handle, &H100, New IntPtr(K And Keys.KeyCode), IntPtr.Zero), K}
+                         Assert.True(CBool(GetType(Control).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Canevas, Arguments)))
+                         Application.DoEvents()
+                     End Sub
+        Touche(Keys.Control Or Keys.N)
+        Assert.Equal(2, Cynorel.Champs.ProjetC.Count)
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Touche(Keys.Control Or Keys.O)
+        Assert.Equal(2, Cynorel.Champs.ProjetC.Count)
+        Assert.Contains(Fenetres.Messages, Function(M) M.StartsWith("OpenFile:"))
+    End Sub
+
 End Class

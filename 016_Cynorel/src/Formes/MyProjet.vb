@@ -247,8 +247,8 @@ Namespace Formes
             Dim MenuStonFile As ToolStripMenuItem = CType(Champs.Maman.MenuStrip1.Items(0), ToolStripMenuItem)
             Dim MenuStonOutil As ToolStripMenuItem = CType(Champs.Maman.MenuStrip1.Items(1), ToolStripMenuItem)
 
-            MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.1"), New EventHandler(AddressOf MenuFichier_Click), Keys.Control + Keys.N))
-            MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.2"), New EventHandler(AddressOf MenuFichier_Click), Keys.Control + Keys.O))
+            MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.1"), New EventHandler(AddressOf MenuFichier_Click), Keys.Control + Keys.O))
+            MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.2"), New EventHandler(AddressOf MenuFichier_Click), Keys.Control + Keys.N))
             MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.3"), New EventHandler(AddressOf MenuFichier_Click), Keys.Control + Keys.S))
             MenuStonFile.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PROJET.1.4"), New EventHandler(AddressOf MenuFichier_Click), Keys.None))
             MenuStonFile.DropDownItems.Add(New ToolStripSeparator)
