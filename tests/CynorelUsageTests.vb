@@ -19,7 +19,6 @@ Public Class CynorelUsageTests
         Fenetres.Dispose()
     End Sub
 
-    ''' <summary>The main window's Fenêtre menu, then the explorer's double click on a .mat, as the user opens it.</summary>
     ''' <summary>
     ''' The project window's Explorateur tab chosen and the explorer's list of files clicked, then another window is
     ''' activated from the window bar: the main window changes its tab pages for that window's own.
