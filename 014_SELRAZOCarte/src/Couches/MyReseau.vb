@@ -761,6 +761,10 @@ Namespace Couches
             Dim mPath As GraphicsPath = Me.GetPath
             If mPath Is Nothing Then Exit Sub
             If IsNothing(mPath.PathPoints) Then Exit Sub
+            ' g draws in map units: the names are drawn in pixels, at the path's ends on the image.
+            mPath.Transform(g.Transform)
+            Dim Etat As GraphicsState = g.Save()
+            g.ResetTransform()
             Dim mBounds As RectangleF = mPath.GetBounds
             Dim PtA As PointF = mPath.PathPoints(0)
             Dim PtB As PointF = mPath.PathPoints(mPath.PathPoints.Length - 1)
@@ -800,6 +804,7 @@ Namespace Couches
                 Me.EtiquetteB.F = Config.Déclarations.CONFIG.CARTE.GetFontDessin(Me.EtiquetteB.F)
 
             End If
+            g.Restore(Etat)
 
         End Sub
 
@@ -823,6 +828,10 @@ Namespace Couches
             Dim mPath As GraphicsPath = Me.GetPath
             If mPath Is Nothing Then Exit Sub
             If IsNothing(mPath.PathPoints) Then Exit Sub
+            ' g draws in map units: the arrows are drawn in pixels, at the path's place on the image.
+            mPath.Transform(g.Transform)
+            Dim Etat As GraphicsState = g.Save()
+            g.ResetTransform()
             Dim mBounds As RectangleF = mPath.GetBounds
             Dim PtA As PointF
             Dim PtB As PointF
@@ -898,6 +907,7 @@ Namespace Couches
                 Call DrawFleche(g, 1, Pts11, AAC, B1)
                 B1.Dispose()
             End If
+            g.Restore(Etat)
 
         End Sub
 
@@ -939,6 +949,10 @@ Namespace Couches
             Me.OpenPTS()
             Dim mPath As GraphicsPath = Me.GetPath
             If mPath Is Nothing Then Exit Sub
+            ' g draws in map units: the flows are written in pixels, at the path's place on the image.
+            mPath.Transform(g.Transform)
+            Dim Etat As GraphicsState = g.Save()
+            g.ResetTransform()
             Dim mBounds As RectangleF = mPath.GetBounds
             Dim PtsM As PointF
             Dim PtA As PointF
@@ -1018,6 +1032,7 @@ Namespace Couches
                 End If
                 Me.EtiquetteB.F = Config.Déclarations.CONFIG.CARTE.GetFontDessin(Me.EtiquetteB.F)
             End If
+            g.Restore(Etat)
 
         End Sub
 

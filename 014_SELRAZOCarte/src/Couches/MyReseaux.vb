@@ -785,13 +785,13 @@ Fin:
                     ' Endpoints are matched with p.Contains, so each new endpoint is compared with
                     ' every endpoint already found.
                     If p.Contains(pori) Then
-                        R.mNoeudOri = CStr(p.IndexOf(pori) + 1)
+                        R.mNoeudOri = CStr(p.GetIndexTriPoint(pori) + 1)
                     Else
                         p.Add(pori)
                         R.mNoeudOri = CStr(p.Count)
                     End If
                     If p.Contains(pdest) Then
-                        R.mNoeudDest = CStr(p.IndexOf(pdest) + 1)
+                        R.mNoeudDest = CStr(p.GetIndexTriPoint(pdest) + 1)
                     Else
                         p.Add(pdest)
                         R.mNoeudDest = CStr(p.Count)

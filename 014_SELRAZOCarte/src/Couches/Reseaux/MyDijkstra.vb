@@ -493,15 +493,18 @@ Partial Public Class MyDijkstra
                 End If
             Else
                 ' In all-points mode the weight is the straight length between the segment's two
-                ' coordinates, ignoring the table columns.
+                ' coordinates, ignoring the table columns; on a map without a projection it stays
+                ' in the map's units.
                 Dim D As Double
                 D = Base.MyIntersection.Distance(CoordA, CoordB)
                 ' The length is passed as both X and Y of a point because the conversion routines
                 ' take points. X then carries the length, converted from the map's unit into
                 ' metres.
-                Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(D, D), Rs.Carte.Projection.Unite)
-                Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.METRES)
-                D = Pt.X
+                If Rs.Carte.Projection IsNot Nothing Then
+                    Dim Pt As MyTriPoint = MyDISTANCE.ConversionDistancesEntree(New MyTriPoint(D, D), Rs.Carte.Projection.Unite)
+                    Pt = MyDISTANCE.ConversionDistancesSortie(Pt, IProjection.UniteLongueur.METRES)
+                    D = Pt.X
+                End If
                 Valeur = D
                 IsValeur = True
             End If

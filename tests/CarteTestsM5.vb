@@ -1,0 +1,151 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Selrazo.Parseur.GeoProjections
+Imports Xunit
+
+''' <summary>
+''' The network analyses (J11) on a network converted from a MIF, through CartesControl hosted as 016's map window hosts
+''' it, each started from its menu entry (Couches > Réseaux), tests/data in a new data folder that is a library, in the
+''' fr-FR culture. Any modal window is closed and its text kept in Messages, as is an exception of a window's event.
+''' </summary>
+<Collection("Config")>
+Public Class CarteReseauxM5
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem5-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Drawing.Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly MenuCouches As New ToolStripMenuItem
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        AddHandler Application.ThreadException, AddressOf Erreur
+        Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.Add(MenuCouches)
+        Fenetre.Controls.Add(Barre)
+        Fenetre.Show()
+        Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        Dim Calques As New Formes.Calques.CalqueControl With {.Dock = DockStyle.Right}
+        Fenetre.Controls.Add(Calques)
+        CC.AddCalqueControl(Calques)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuCouches(MenuCouches, CC)
+        Application.DoEvents()
+    End Sub
+
+    Private Sub Erreur(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        Messages.Add(e.Exception.ToString)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Erreur
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            F.Close()
+        Next
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not F.Modal Then Continue For
+            Dim T = F.Controls.Find("Texte", True)
+            Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+            F.DialogResult = DialogResult.Cancel
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    ''' <summary>Couches > Réseaux > entry Index (as MenuReseaux_Click counts).</summary>
+    Private Sub Reseaux(ByVal Index As Integer)
+        MenuCouches.ShowDropDown()
+        Dim M = CType(MenuCouches.DropDownItems(2), ToolStripMenuItem)
+        M.ShowDropDown()
+        M.DropDownItems(Index).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The zones and the network of tests/data, converted by the program's MIF converter and opened.</summary>
+    Private Function Ouvre() As Couches.MyReseaux
+        For Each N As String In {"zones", "reseau"}
+            Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, N & ".mif"), Path.Combine(Dossier, N & ".msh"))
+        Next
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {Path.Combine(Dossier, "zones.msh"), Path.Combine(Dossier, "reseau.msh")})
+        Dim C As Couches.MyReseaux = CC.mCarte.Reseaux("reseau")
+        C.ActiverCouche()
+        Return C
+    End Function
+
+    ''' <summary>Réseaux > Dijkstra on the network as converted: its MIF gives no projection the program reads.</summary>
+    <Fact>
+    Public Sub DijkstraSurUnReseauSansProjection()
+        Ouvre()
+        Reseaux(8)
+        Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Reseaux.Dijkstra).Single
+        Champ(Of ComboBox)(F, "Variables").Text = "COUT"
+        Champ(Of ComboBox)(F, "NoeudA").Text = New MyTriPoint(2.5, 47.5).ToString
+        Champ(Of ComboBox)(F, "NoeudB").Text = New MyTriPoint(4.5, 45.5).ToString
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Empty(Messages)
+        Dim Chemin As ListViewItem = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
+        Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
+        Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
+    End Sub
+
+    ''' <summary>
+    ''' Réseaux > Créer les noeuds, then Ford-Fulkerson on the network as converted (in degrees): the window opens on the
+    ''' five numbered ends, named on the map, and gives the maximal flow from V1 (node 1) to V3 (node 3).
+    ''' </summary>
+    <Fact>
+    Public Sub FordFulkersonSurLesNoeudsCrees()
+        Ouvre()
+        Reseaux(11)
+        Reseaux(9)
+        Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Reseaux.FordFulkerson).Single
+        Assert.Equal(5, Champ(Of ComboBox)(F, "NoeudA").Items.Count)
+        Champ(Of ComboBox)(F, "NoeudA").Text = "1"
+        Champ(Of System.Windows.Forms.Button)(F, "AddA").PerformClick()
+        Champ(Of ComboBox)(F, "NoeudB").Text = "3"
+        Champ(Of System.Windows.Forms.Button)(F, "AddB").PerformClick()
+        Champ(Of ComboBox)(F, "VariableAversB").Text = "COUT"
+        Champ(Of ComboBox)(F, "VariableBversA").Text = "COUT"
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' The cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
+        Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
+    End Sub
+End Class
