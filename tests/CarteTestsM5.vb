@@ -10,12 +10,13 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The network analyses (J11) on a network converted from a MIF, through CartesControl hosted as 016's map window hosts
-''' it, each started from its menu entry (Couches > Réseaux), tests/data in a new data folder that is a library, in the
-''' fr-FR culture. Any modal window is closed and its text kept in Messages, as is an exception of a window's event.
+''' The network analyses (J11) and the Google Maps page (J14) on the maps of tests/data converted from MIF, through
+''' CartesControl hosted as 016's map window hosts it, each started from its menu entry or run as the script language
+''' runs its PROC, in a new data folder that is a library, in the fr-FR culture. Any modal window is closed and its text
+''' kept in Messages, as is an exception of a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteReseauxM5
+Public Class CarteTestsM5
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem5-" & Guid.NewGuid.ToString("N"))
@@ -147,5 +148,35 @@ Public Class CarteReseauxM5
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         ' The cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
         Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
+    End Sub
+    ''' <summary>
+    ''' PROC GOOGLEMAPJS on the zones map, as ClasseLangage.ProcGOOGLEMAPJS runs it: the page's numbers are written with a
+    ''' decimal point; a variable of LISTEVARS that the table lacks is named in the journal.
+    ''' </summary>
+    <Fact>
+    Public Sub PageGoogleMapsDesZones()
+        Dim Journal As New List(Of String)
+        Dim Page As String = Path.Combine(Dossier, "zones.js")
+        Dim Lance = Sub(Variables As String)
+                        Dim Proc As New Procedures.ClasseProcGOOGLEMAPJS(CC)
+                        AddHandler Proc.InfoLog, AddressOf Journal.Add
+                        Dim Options As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("GOOGLEMAPJS").Clone(), MyProc)
+                        Options.AddLignes({"JAVASCRIPT OPACITE=50", "SAVEAS NOM=ESSAI.zones", "DATAS LISTEVARS=" & Variables})
+                        Try
+                            Proc.SetProcOptions(Options)
+                        Catch ex As Exception
+                            Journal.Add(ex.Message)
+                        End Try
+                    End Sub
+        Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, "zones.mif"), Path.Combine(Dossier, "zones.msh"))
+        MyMenuManager.MenuOuvreMSH(Path.Combine(Dossier, "zones.msh"))
+        Lance("CODE")
+        Dim Texte As String = File.ReadAllText(Page)
+        ' Minified: the script parsed (the minifier hands back a script that does not parse as it is).
+        Assert.DoesNotContain("Création du polygone", Texte)
+        Assert.Matches("strokeWeight:\d*\.\d+,", Texte)
+        Assert.Contains("fillOpacity:.5", Texte)
+        Lance("ABSENTE")
+        Assert.Contains(Journal, Function(L) L.Contains("La variable ABSENTE n'existe pas"))
     End Sub
 End Class

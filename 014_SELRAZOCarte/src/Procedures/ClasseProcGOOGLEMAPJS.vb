@@ -124,12 +124,12 @@ Namespace Procedures
                                         Vars = ("INDEX " & Data).Split(New Char() {" "c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                                         For I As Integer = 1 To Vars.Length - 1
                                             If Not (IA.TableSELRAZO.VariablesAttributs.VariableExiste(Vars(I))) Then
-                                                Throw New MyErreurException("La variable " & Vars(I) & " n'existe pas dans le tableau de données !", P("DATA"))
+                                                Throw New MyErreurException("La variable " & Vars(I) & " n'existe pas dans le tableau de données !", P("DATAS"))
                                             End If
                                         Next
                                     End If
                                 Else
-                                    Throw New MyErreurException("Vous devez renseigner des variables pour l'argument LISTEVARS !", P("DATA"))
+                                    Throw New MyErreurException("Vous devez renseigner des variables pour l'argument LISTEVARS !", P("DATAS"))
                                 End If
                             End If
 
@@ -187,7 +187,7 @@ Namespace Procedures
                                     DataStr += ControlChars.Tab & ControlChars.Tab & "paths: " & NomVarListe & "," & ControlChars.CrLf
                                     DataStr += ControlChars.Tab & ControlChars.Tab & "strokeColor: """ & cLB & """," & ControlChars.CrLf
                                     DataStr += ControlChars.Tab & ControlChars.Tab & "strokeOpacity: " & Opacite.ToString.Replace(",", ".") & "," & ControlChars.CrLf
-                                    DataStr += ControlChars.Tab & ControlChars.Tab & "strokeWeight: " & Ca.Back.Bord.DWidth1.ToString & "," & ControlChars.CrLf
+                                    DataStr += ControlChars.Tab & ControlChars.Tab & "strokeWeight: " & Ca.Back.Bord.DWidth1.ToString.Replace(",", ".") & "," & ControlChars.CrLf
                                     DataStr += ControlChars.Tab & ControlChars.Tab & "fillColor: """ & cLF & """," & ControlChars.CrLf
                                     DataStr += ControlChars.Tab & ControlChars.Tab & "fillOpacity: " & Opacite.ToString.Replace(",", ".") & "," & ControlChars.CrLf
                                     ' indexID is the item index I, shared by all parts of one
@@ -228,7 +228,7 @@ Namespace Procedures
                                 End If
                             Next
 
-                            DataStr += ControlChars.CrLf
+                            DataStr += "}" & ControlChars.CrLf
                             ' CrunchAll renames local names. The top-level array and function
                             ' names chosen above are what the page uses to call the script.
                             Dim MinScript As New Minifier
