@@ -368,6 +368,7 @@ Partial Public Class MyAItoMSH
         C.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom, False)
         C.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom, False)
         C.mPts("0").AddPoint(Bounds.Left, Bounds.Top, True)
+        C.SetReelBounds()
         Cs.Add(C, False)
         ' Called after the frame has been added, so the frame is already in Cs at this point.
         Cs.SetOrigineBounds()

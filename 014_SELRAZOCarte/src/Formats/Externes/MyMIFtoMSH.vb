@@ -369,6 +369,7 @@ Partial Public Class MyMIFtoMSH
     TmpC.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom, False)
     TmpC.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom, False)
     TmpC.mPts("0").AddPoint(Bounds.Left, Bounds.Top, True)
+    TmpC.SetReelBounds()
     Cs.Add(TmpC, False)
 
     Cs.SetOrigineBounds()

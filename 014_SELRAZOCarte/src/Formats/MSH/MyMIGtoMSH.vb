@@ -1334,7 +1334,8 @@ Namespace Formats.MSH
                 If (IsOpenPTS = False) Then P.ClosePTS()
             Next
             If (IsOpenPTS = False) Then Ps.ClosePTS()
-            TaPolygones.SetOrigineBounds()
+            ' The header holds the bounds the caller gives (its items have none of their own).
+            TaPolygones.OrigineBounds = PolBounds
             Save(Path, TaPolygones, ShapesEnum.Polygon, IsSelrazo)
             TaPolygones.Dispose()
             CloseFiles(False, IsSelrazo)
@@ -1444,7 +1445,7 @@ Namespace Formats.MSH
                 Pol.mPts("0").AddPoint(V.GetPosition, False)
                 TaPolygones.Add(Pol, False)
             Next
-            TaPolygones.SetOrigineBounds()
+            TaPolygones.OrigineBounds = OrigineBounds
             Save(Path, TaPolygones, ShapesEnum.Point, IsSelrazo)
             TaPolygones.Dispose()
             CloseFiles(False, IsSelrazo)
@@ -1468,7 +1469,7 @@ Namespace Formats.MSH
                 If (IsOpenPTS = False) Then R.ClosePTS()
             Next
             If (IsOpenPTS = False) Then Rs.ClosePTS()
-            TaPolygones.SetOrigineBounds()
+            TaPolygones.OrigineBounds = PolBounds
             Shape = ShapesEnum.PolyLine
             ' 3D networks use PolyLine3D, so each point carries Z.
             If (Rs.mIs3D = True) Then Shape = ShapesEnum.PolyLine3D
