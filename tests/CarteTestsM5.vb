@@ -180,3 +180,136 @@ Public Class CarteTestsM5
         Assert.Contains(Journal, Function(L) L.Contains("La variable ABSENTE n'existe pas"))
     End Sub
 End Class
+
+''' <summary>
+''' The format conversions (J14), each PROC run as the script language runs PROC name ... FINPROC (the option template
+''' cloned from the catalogue, the block's lines added, SetProcOptions), on tests/data copied into a new data folder that
+''' is a library, in the fr-FR culture.
+''' </summary>
+<Collection("Config")>
+Public Class CarteFormatsM5
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem5f-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Journal As New List(Of String)
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        ' The databases the program declares at its start, which the TAB step looks its output up in.
+        If Selrazo.Data.Declarations.DataBases Is Nothing Then Selrazo.Data.Declarations.DataBases = New Selrazo.Data.Database.MyDatabases
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Thread.Sleep(50)
+        End While
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Thread.CurrentThread.CurrentCulture = Culture
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Function Fichier(ByVal Nom As String) As String
+        Return Path.Combine(Dossier, Nom)
+    End Function
+
+    ''' <summary>A file of the data folder as a script names it, in its library.</summary>
+    Private Shared Function Essai(ByVal Nom As String) As String
+        Return "ESSAI." & Nom
+    End Function
+
+    ''' <summary>Runs PROC Nom with the given lines, its journal kept in Journal.</summary>
+    Private Sub Proc(ByVal Nom As String, ByVal ParamArray Lignes() As String)
+        Dim P As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs(Nom).Clone(), MyProc)
+        P.AddLignes(Lignes)
+        Select Case Nom
+            Case "MIFTOMSH"
+                Dim C As New Procedures.ClasseProcMIFTOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "MSHTOSHP"
+                Dim C As New Procedures.ClasseProcMSHTOSHP
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "E00TOMSH"
+                Dim C As New Procedures.ClasseProcE00TOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "AITOMSH"
+                Dim C As New Procedures.ClasseProcAITOMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                C.SetProcOptions(P)
+            Case "FUSIONMSH"
+                Dim C As New Procedures.ClasseProcFUSIONMSH
+                AddHandler C.Infolog, AddressOf Journal.Add
+                ' The script it writes runs in the language, as ClasseLangage.ProcFUSIONMSH hands it on.
+                AddHandler C.Compile, Sub(Code, Silencieux, Force) Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile(Code, Silencieux, Force)
+                C.SetProcOptions(P)
+        End Select
+    End Sub
+
+    ''' <summary>The box of a .msh header (four doubles from byte 36) or of a .shp header (from byte 36 too).</summary>
+    Private Function Boite(ByVal Nom As String) As Double()
+        Dim B() As Byte = File.ReadAllBytes(Fichier(Nom))
+        Return Enumerable.Range(0, 4).Select(Function(i) BitConverter.ToDouble(B, 36 + 8 * i)).ToArray
+    End Function
+
+    <Fact>
+    Public Sub FusionDeDeuxFichiersMsh()
+        For Each N As String In {"nord", "sud"}
+            Proc("MIFTOMSH", "FICHIERMIF " & Essai("zones.mif"), "FICHIERMSH " & Essai(N & ".msh"))
+        Next
+        Proc("FUSIONMSH", "FICHIER1MSH " & Essai("nord.msh"), "FICHIER2MSH " & Essai("sud.msh"), "SORTIE FICHIER=" & Essai("fusion.msh"))
+        Assert.DoesNotContain(Journal, Function(L) L.Contains("Object reference"))
+        Dim Lecteur As New Formats.MSH.MyMSH
+        Lecteur.Lance(Fichier("fusion.msh"), "", False)
+        ' The zones of both files, the second file's identifiers made free again, and their rows.
+        Assert.Equal(18, Lecteur.Cs.Count)
+        Assert.Equal(18, Enumerable.Range(0, 18).Select(Function(i) Lecteur.Cs.Item(i).Identifiant).Distinct.Count)
+        Assert.Equal(18, Lecteur.Cs.TableSELRAZO.N)
+    End Sub
+
+    ''' <summary>MIF, E00 and AI to MSH, then MSH to SHP: each header holds the shapes' box (the zones span 2-5 E, 45-48 N).</summary>
+    <Fact>
+    Public Sub BoitesDesEnTetesConverties()
+        Proc("MIFTOMSH", "FICHIERMIF " & Essai("zones.mif"), "FICHIERMSH " & Essai("zones.msh"))
+        Assert.Equal({2.0, 45, 5, 48}, Boite("zones.msh"))
+        Proc("MSHTOSHP", "FICHIERMSH " & Essai("zones.msh"), "FICHIERSHP " & Essai("zones.shp"))
+        Assert.Equal({2.0, 45, 5, 48}, Boite("zones.shp"))
+        File.WriteAllLines(Fichier("arcs.e00"), {
+            "EXP  0 /ESSAI/ARCS.E00",
+            "ARC  2",
+            "         1         1         0         0         1         2         3",
+            " 2.0000000E+00 4.7000000E+01 3.0000000E+00 4.7000000E+01",
+            " 4.0000000E+00 4.7000000E+01",
+            "         2         2         0         0         2         3         2",
+            " 4.0000000E+00 4.7000000E+01 4.0000000E+00 4.6000000E+01",
+            "        -1         0         0         0         0         0         0",
+            "EOS"})
+        Proc("E00TOMSH", "FICHIERE00 " & Essai("arcs.e00"), "FICHIERMSH " & Essai("arcs.msh"))
+        Assert.Equal({2.0, 46, 4, 47}, Boite("arcs.msh"))
+        File.WriteAllLines(Fichier("plan.ai"), {
+            "%!PS-Adobe-3.0", "%%Creator: Adobe Illustrator(R) 8.0", "%%EndComments",
+            "%AI5_BeginLayer", "1 1 1 1 0 0 0 79 128 255 0 50 Lb", "(Zones) Ln",
+            "%AI3_Note:A1", "0 0 m", "10 0 l", "10 10 l", "0 10 l", "f",
+            "%AI3_Note:A2", "10 0 m", "20 0 l", "20 10 l", "10 10 l", "f",
+            "LB", "%AI5_EndLayer--", "%%EOF"})
+        Directory.CreateDirectory(Fichier("ai"))
+        Proc("AITOMSH", "FICHIERAI " & Essai("plan.ai"), "REPDEST " & Fichier("ai"))
+        Assert.Equal({0.0, 0, 20, 10}, Boite(Path.Combine("ai", "Zones.msh")))
+    End Sub
+End Class

@@ -41,7 +41,9 @@ Public Class MyFusionMSH
 
         Dim T = MyRectangleF.Union(O1.Cs.OrigineBounds, O2.Cs.OrigineBounds)
 
-        O1.Cs.Add(O2.Cs.CloneSansSpatialIndex, True)
+        ' Forced: a zone of the second file whose identifier the first holds is added under a free one, so the zones
+        ' stay in step with the two tables stacked below.
+        O1.Cs.Add(O2.Cs.CloneSansSpatialIndex, True, True)
         ' Bounds are recomputed after the append so the saved mesh covers both sources.
         O1.Cs.SetOrigineBounds()
 
@@ -70,6 +72,8 @@ Public Class MyFusionMSH
         Dim M As New MyMSH
         Try
             M.Lance(Fic, "", False)
+            ' The zones belong to the map read, as a map opened from the menus (their clones need it).
+            M.Cs.SetParentCarte()
             M.Cs.SetOrigineBounds()
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement(ex.Message)
