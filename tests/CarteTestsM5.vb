@@ -313,3 +313,111 @@ Public Class CarteFormatsM5
         Assert.Equal({0.0, 0, 20, 10}, Boite(Path.Combine("ai", "Zones.msh")))
     End Sub
 End Class
+
+''' <summary>The GPS window's trace editor and profile (J15), started from the window's own menus, on the trace of tests/data.</summary>
+<Collection("Cynorel")>
+Public Class CarteGPSM5
+    Implements IClassFixture(Of ProgrammeGPS)
+
+    Private ReadOnly Prog As ProgrammeGPS
+
+    Public Sub New(ByVal Prog As ProgrammeGPS)
+        Me.Prog = Prog
+        Prog.Messages.Clear()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+    End Sub
+
+    Private ReadOnly Property GPS As Couches.Traces.GPSControl
+        Get
+            Return CType(Prog.Fenetre.Controls.Find("CartesControl1", True)(0), Couches.Traces.GPSControl)
+        End Get
+    End Property
+
+    ''' <summary>Fichier > Ouvrir GPX on the trace of tests/data.</summary>
+    Private Sub OuvreTrace()
+        Prog.Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
+            Sub(F)
+                F.Controls.Find("Nom", True)(0).Text = "trace.gpx"
+                CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+            End Sub
+        CarteGPSM3.Clic(0, 1)
+    End Sub
+
+    ''' <summary>The pixels of a window's control as the screen shows them.</summary>
+    Private Shared Function Ecran(ByVal C As Control) As Drawing.Bitmap
+        For i As Integer = 1 To 10
+            Application.DoEvents()
+            Thread.Sleep(50)
+        Next
+        Dim B As New Drawing.Bitmap(C.Width, C.Height)
+        Using G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
+            G.CopyFromScreen(C.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, C.Size)
+        End Using
+        Return B
+    End Function
+
+    ''' <summary>A click of the left button on a control, at a pixel.</summary>
+    Private Shared Sub Clique(ByVal C As Control, ByVal Pt As Drawing.PointF)
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {New MouseEventArgs(MouseButtons.Left, 1, CInt(Pt.X), CInt(Pt.Y), 0)})
+    End Sub
+
+    ''' <summary>
+    ''' Fichier > Nouvelle trace, Modifier on the opened trace: its middle point moved with the mouse keeps its elevation
+    ''' (250 m), then the last point is deleted (the attributes were rebuilt over the old point count).
+    ''' </summary>
+    <Fact>
+    Public Sub EditeurDeplaceEtSupprimeDesPoints()
+        OuvreTrace()
+        Dim Trace As Couches.Traces.MyTraceGPS = GPS.SelectedTrace
+        Prog.Reponses(GetType(Formes.Dessin.Traces.EditTraceGPS)) =
+            Sub(F)
+                Dim E = CType(F, Formes.Dessin.Traces.EditTraceGPS)
+                Dim P2 As Control = F.Controls.Find("P2", True)(0)
+                Dim Points = CType(GetType(Formes.Dessin.Traces.EditTraceGPS).GetField("mSelPoints", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), MyTriPointArray)
+                Dim Bouton = Sub(Tag As String) CType(F.Controls.Find("HBBand1", True)(0).Controls.Cast(Of Control).Single(Function(B) CStr(B.Tag) = Tag), Selrazo.Windows.Forms.HoverGradientButton).PerformClick()
+                Try
+                    Bouton("C_DEPLACER")
+                    Dim Milieu As Drawing.PointF = E.GetPTPBoxFromReelCoordonnees(Points(1))
+                    Clique(P2, Milieu)
+                    Clique(P2, New Drawing.PointF(Milieu.X + 20, Milieu.Y))
+                    Bouton("C_SUPPRPT")
+                    Clique(P2, E.GetPTPBoxFromReelCoordonnees(Points(2)))
+                    CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+                Catch ex As Exception
+                    Prog.Messages.Add(ex.ToString)
+                    F.DialogResult = DialogResult.Cancel
+                End Try
+            End Sub
+        Prog.Reponses(GetType(Formes.Dessin.Traces.DessinTraces)) =
+            Sub(F)
+                CType(F.Controls.Find("Button4", True)(0), System.Windows.Forms.Button).PerformClick()
+                CType(F.Controls.Find("Fermer", True)(0), System.Windows.Forms.Button).PerformClick()
+            End Sub
+        CarteGPSM3.Clic(0, 2)
+        Assert.True(Prog.Messages.Count = 0, String.Join(vbLf, Prog.Messages))
+        Assert.Equal({200.0, 250}, Trace.mOp.Cast(Of MyTriPoint).Select(Function(P) Math.Round(P.Z, 3)))
+        Assert.True(Trace.mOp(1).X > 2.35, Trace.mOp(1).X.ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Trace active > Profil: the map pane beside the chart draws the trace's line (its default style Rouge2 was no
+    ''' border of the library, so only the points' dots were drawn).
+    ''' </summary>
+    <Fact>
+    Public Sub ProfilMontreLaTraceSurSaCarte()
+        OuvreTrace()
+        Dim Traces As Integer = 0
+        Prog.Reponses(GetType(Formes.Dessin.Traces.ProfilTraceGPS)) =
+            Sub(F)
+                Using B As Drawing.Bitmap = Ecran(F.Controls.Find("P2", True)(0))
+                    ' Above the zoom buttons of the pane's foot.
+                    Dim Fond As Drawing.Color = B.GetPixel(0, 0)
+                    Traces = Enumerable.Range(0, B.Width * (B.Height - 40)).Count(Function(i) B.GetPixel(i Mod B.Width, i \ B.Width) <> Fond)
+                End Using
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        CarteGPSM3.Clic(1, 1)
+        Assert.Empty(Prog.Messages)
+        Assert.True(Traces > 300, Traces.ToString)
+    End Sub
+End Class

@@ -341,8 +341,7 @@ Namespace Couches.Traces
 
         ''' <summary>
         ''' Same computation from Pts instead of mOp, without recomputing speed. GetPente(Pts, i)
-        ''' reads the distances just built from Pts. The smoothed-altitude loop runs to mOp.Count,
-        ''' so Pts needs at least as many points as mOp.
+        ''' reads the distances just built from Pts.
         ''' </summary>
         Public Sub SetAttributsData(ByVal Pts As MyTriPointArray)
             If Pts.Count <= 0 Then Exit Sub
@@ -393,7 +392,7 @@ Namespace Couches.Traces
                 Dim p As Double = GetPente(Pts, i)
                 sert.Add(New Utilities.MyValue(p.ToString, TypeDeVariable.Numeric))
             Next
-            For i As Integer = 0 To mOp.Count - 1
+            For i As Integer = 0 To Pts.Count - 1
                 Dim k = GetAltitudeLissee(Pts, i)
                 sera.Add(New Utilities.MyValue(k.ToString, TypeDeVariable.Numeric))
             Next

@@ -351,6 +351,8 @@ Namespace Formes.Dessin.Traces
                 Dim p2 As MyTriPoint
                 p2 = Pt.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource)
                 mTrace.mAttributeSeries.InsertRow(IndexPointAfter, p2)
+                ' The point takes the altitude its row got from the elevation service.
+                Pt.Z = mTrace.mAttributeSeries.Altitude(IndexPointAfter)
                 mTrace.SetAttributsData(mSelPoints.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource))
             End If
 
@@ -685,7 +687,10 @@ Namespace Formes.Dessin.Traces
             If Mode = ModeEnum.Main AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
                 mPointP2_2 = e.Location
             ElseIf Mode = ModeEnum.Deplacer2 AndAlso IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
-                mSelPoints(IndexPointBefore) = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+                ' The point moved keeps its elevation.
+                Dim Pt As MyTriPoint = GetReelCoordonneesFromPTPBox(e.X, e.Y)
+                Pt.Z = mSelPoints(IndexPointBefore).Z
+                mSelPoints(IndexPointBefore) = Pt
             Else
                 Dim i As Integer = GetSelPointIndex(e.X, e.Y)
                 If i > -1 Then
@@ -727,6 +732,7 @@ Namespace Formes.Dessin.Traces
                     End If
                 Case ModeEnum.Deplacer2
                     If IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
+                        Pt.Z = mSelPoints(IndexPointBefore).Z
                         mSelPoints(IndexPointBefore) = Pt
                         mTrace.SetAttributsData(mSelPoints.GetTransfromProjection(mCarte.Projection, mTrace.mProjectionSource))
                     End If
