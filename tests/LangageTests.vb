@@ -327,7 +327,7 @@ Public Class LangageTests
             Assert.Empty(Erreurs())
             Dim Script As String = File.ReadAllText(Fonctions.RenvoiFichier("Work.gm", ".js"))
             Assert.Equal(9, Script.Split({"polys.push("}, StringSplitOptions.None).Length - 1)
-            Assert.Contains("'NOM' : 'Sud-Est'", Script)
+            Assert.Contains("NOM:""Sud-Est""", Script)
         End Using
     End Sub
 
