@@ -343,16 +343,12 @@ Public Class CarteGPSM5
         CarteGPSM3.Clic(0, 1)
     End Sub
 
-    ''' <summary>The pixels of a window's control as the screen shows them.</summary>
-    Private Shared Function Ecran(ByVal C As Control) As Drawing.Bitmap
-        For i As Integer = 1 To 10
-            Application.DoEvents()
-            Thread.Sleep(50)
-        Next
+    ''' <summary>The pixels of a window's control as it paints them.</summary>
+    Private Shared Function Image(ByVal C As Control) As Drawing.Bitmap
+        Application.DoEvents()
+        Thread.Sleep(50)
         Dim B As New Drawing.Bitmap(C.Width, C.Height)
-        Using G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
-            G.CopyFromScreen(C.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, C.Size)
-        End Using
+        C.DrawToBitmap(B, New Drawing.Rectangle(0, 0, C.Width, C.Height))
         Return B
     End Function
 
@@ -409,11 +405,15 @@ Public Class CarteGPSM5
         Dim Traces As Integer = 0
         Prog.Reponses(GetType(Formes.Dessin.Traces.ProfilTraceGPS)) =
             Sub(F)
-                Using B As Drawing.Bitmap = Ecran(F.Controls.Find("P2", True)(0))
-                    ' Above the zoom buttons of the pane's foot.
-                    Dim Fond As Drawing.Color = B.GetPixel(0, 0)
-                    Traces = Enumerable.Range(0, B.Width * (B.Height - 40)).Count(Function(i) B.GetPixel(i Mod B.Width, i \ B.Width) <> Fond)
-                End Using
+                ' The pane is drawn by a thread of its own: looked at until the line shows, for 10 seconds at most.
+                Dim Fin As Date = Now.AddSeconds(10)
+                While Traces <= 300 And Now < Fin
+                    Using B As Drawing.Bitmap = Image(F.Controls.Find("P2", True)(0))
+                        ' Above the zoom buttons of the pane's foot.
+                        Dim Fond As Drawing.Color = B.GetPixel(0, 0)
+                        Traces = Enumerable.Range(0, B.Width * (B.Height - 40)).Count(Function(i) B.GetPixel(i Mod B.Width, i \ B.Width) <> Fond)
+                    End Using
+                End While
                 F.DialogResult = DialogResult.Cancel
             End Sub
         CarteGPSM3.Clic(1, 1)
