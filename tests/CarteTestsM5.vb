@@ -325,6 +325,9 @@ Public Class CarteGPSM5
         Me.Prog = Prog
         Prog.Messages.Clear()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        ' The border library of this start's data folder, as a new process reads it (a test of another class may have
+        ' read the one of another folder first).
+        Selrazo.Utilities.Dessin.MyBords.Instance.Load()
     End Sub
 
     Private ReadOnly Property GPS As Couches.Traces.GPSControl
