@@ -5,6 +5,7 @@
 ''' </summary>
 Public Class HoverButtonBand
     Inherits GradientPanelXP
+    Implements System.ComponentModel.ISupportInitialize
 
     ''' <summary>
     ''' Horizontal is 1 and Vertical 2: the bands of XML tool windows set the orientation of their
@@ -39,6 +40,12 @@ Public Class HoverButtonBand
     Public Function AddBoutonBand(ByVal Tag As String) As HoverGradientButton
         Return AddBoutonBand("", 26, Tag, "")
     End Function
+
+    ''' <summary>The designers of the bands' windows bracket their settings with these; a band needs nothing done.</summary>
+    Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+    End Sub
+    Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+    End Sub
 
     Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
         MyBase.OnLayout(levent)

@@ -244,11 +244,17 @@ Namespace Dessin
         End Sub
         ''' <summary>
         ''' Same steps as above, with AAC as the end cap. The caller keeps AAC and disposes it.
+        ''' Under a scaling transform (a map's coordinates), the path is drawn in pixels, its
+        ''' width scaled with it: libgdiplus sizes the cap as if the pen were at least 2 units wide.
         ''' </summary>
-        Public Sub DrawFleche(ByVal g As Graphics, ByVal Epaisseur As Integer, ByVal oP() As PointF, ByVal AAC As AdjustableArrowCap)
+        Public Sub DrawFleche(ByVal g As Graphics, ByVal Epaisseur As Single, ByVal oP() As PointF, ByVal AAC As AdjustableArrowCap)
             If Epaisseur = 0 Then Exit Sub
             Dim GP As New GraphicsPath()
             GP.AddCurve(oP, mTension / 100)
+            Dim M As Matrix = g.Transform
+            GP.Transform(M)
+            Epaisseur *= CSng(Math.Sqrt(Math.Abs(M.Elements(0) * M.Elements(3) - M.Elements(1) * M.Elements(2))))
+            g.ResetTransform()
             Dim r As RectangleF = GP.GetBounds()
             r.Inflate(Epaisseur, Epaisseur)
             r.Offset(-Epaisseur / 2.0F, -Epaisseur / 2.0F)
@@ -256,6 +262,7 @@ Namespace Dessin
             Dim myPen As New Pen(b, Epaisseur)
             myPen.CustomEndCap = AAC
             g.DrawPath(myPen, GP)
+            g.Transform = M
             GP.Dispose() : b.Dispose()
             myPen.Dispose()
         End Sub

@@ -527,7 +527,7 @@ Partial Public Class MyFlu
         Fleche.DrawFleche(g, CInt(Math.Min(GetEpaisseur(Fleche.Width), R.Height)), Pts, Cap)
         Cap.Dispose()
     End Sub
-    Sub DrawCourbe(ByVal g As Drawing.Graphics, ByVal Epaisseur As Integer, ByVal PtOri As PointF, ByVal PtDest As PointF)
+    Sub DrawCourbe(ByVal g As Drawing.Graphics, ByVal Epaisseur As Single, ByVal PtOri As PointF, ByVal PtDest As PointF)
         Dim Cap As Drawing2D.AdjustableArrowCap
         Dim Fle As MyFleche, Arc As MyArc, Pts() As PointF
 
@@ -575,7 +575,7 @@ Partial Public Class MyFlu
         ' The cap is disposed after drawing, so DrawFleche must not keep a reference to it.
         Cap.Dispose()
     End Sub
-    Sub DrawChemin(ByVal g As System.Drawing.Graphics, ByVal Epaisseur As Integer)
+    Sub DrawChemin(ByVal g As System.Drawing.Graphics, ByVal Epaisseur As Single)
         Dim Cap As Drawing2D.AdjustableArrowCap
         g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.HighQuality
 

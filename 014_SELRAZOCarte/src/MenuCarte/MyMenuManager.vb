@@ -1192,12 +1192,12 @@ Partial Public Class MyMenuManager
     End Sub
 
     Private Shared Sub MenuCouches_Click(ByVal sender As Object, ByVal e As EventArgs)
-        ' The submenu parents share this handler. A click on entries 7 and 15 runs the cases below
-        ' as well as opening their dropdowns.
+        ' The submenu parents share this handler. A click on entry 15 runs its case below as well
+        ' as opening its dropdown.
         Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
             Case 0
                 mCC.GestionCouches()
-            Case 7
+            Case 8
                 mCC.DessinIcones()
             Case 9
                 mCC.DessinGestionRapport()

@@ -249,7 +249,8 @@ Partial Public Class MyEncart
     Public mAncre As AncreEnum
     Public mIsCadre As Boolean
     Private mCadreDispo As Rectangle
-    Public mIsAffiche As Boolean
+    ''' <summary>An inset is shown from its making: no window of the program sets it.</summary>
+    Public mIsAffiche As Boolean = True
 
     Public mLibelle As String
     Public Centre As Parseur.GeoProjections.MyTriPoint

@@ -40,7 +40,8 @@ Public Class MyTitre2
     ''' <remarks></remarks>
     Private mCadreDispo As Rectangle
 
-    Public mIsAffiche As Boolean
+    ''' <summary>A title is shown from its making: no window of the program sets it.</summary>
+    Public mIsAffiche As Boolean = True
     ''' <summary>
     ''' Dimension du titre
     ''' mbounds.location ne doit pas servir

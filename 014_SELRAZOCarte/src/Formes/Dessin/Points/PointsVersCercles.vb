@@ -106,6 +106,9 @@ Public Class PointsVersCercles
                 ' The column index can come from the source table because the new layer's file is
                 ' now a copy of it.
                 NewC.mRayonIndex = Vs.TableSELRAZO.VariablesAttributs.IndiceVariable(VPoids.Text)
+                ' The layer's variables are those of the copied table, where that index points.
+                NewC.Variables = New Base.Variables.MyVariables
+                NewC.Variables.AddImport(Vs.TableSELRAZO.VariablesAttributs)
 
                 'C'est OK pour la carte en cours mais il faudrait ouvrir le fichier enregistré pour que le export se 
                 'fasse sur des données à jour et non en mémoire. Au prochain chargement, le fichier exporté sera 

@@ -44,6 +44,9 @@ Partial Public Class DessinTitres
         If mTitres.Count > 0 Then
             ' A new title copies the last one's style. With 3 titles, it is named "Titre 4".
             m = mTitres.Item(mTitres.Count - 1).Clone
+        Else
+            ' The first title takes the text style of the titles' preset.
+            m.mT = New Selrazo.Utilities.Dessin.MyTexte("Titre")
         End If
         m.mT.mMacroTexte = "Titre " & (mTitres.Count + 1).ToString
 

@@ -1,0 +1,322 @@
+Imports System.Drawing
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Selrazo.Carte
+Imports Selrazo.Carte.MenuCarte
+Imports Selrazo.Config
+Imports Selrazo.Config.Configuration
+Imports Xunit
+
+''' <summary>
+''' The map's layers and layout added from the map window's menus (J7, J8), through CartesControl hosted as 016's map
+''' window hosts it: the zones of tests/data as the map, the towns as a layer, in a new data folder that is a library,
+''' in the fr-FR culture. A job's own dialogs are answered by the test (Reponses); any other modal window is closed and
+''' its text kept in Messages, as is an exception raised in a window's event.
+''' </summary>
+<Collection("Config")>
+Public Class CarteCouchesM6
+    Implements IDisposable
+
+    Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem6-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly Fenetre As New Form With {.Size = New Size(900, 700)}
+    Private ReadOnly CC As New CartesControl With {.Dock = DockStyle.Fill}
+    Private ReadOnly Messages As New List(Of String)
+    Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly Reponses As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly Repondus As New HashSet(Of Form)
+    ''' <summary>The map window's menus, filled as 016's Cartes.CreeMenu fills them.</summary>
+    Private ReadOnly MenuCarte, MenuCouches As New ToolStripMenuItem
+    Private ReadOnly Cle As New CleCynorel
+    Private ReadOnly Acces As Déclarations.TypeAcces = Déclarations.AccesCynorel
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Directory.CreateDirectory(Dossier)
+        Déclarations.AppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mAppRacine = Dossier
+        Déclarations.CONFIG.GENERAL.mLibs.Clear()
+        MyCONFIG.Load()
+        MyCONFIG.LoadProcedures()
+        Selrazo.Utilities.MyInstanceFactory.Instance(Selrazo.Utilities.MyInstanceFactory.TypeXMLObject.Background).Load()
+        Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Directory.CreateDirectory(Path.Combine(Dossier, "Temp")).FullName)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("ESSAI", Dossier)
+        For Each F As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"))
+            File.Copy(F, Path.Combine(Dossier, Path.GetFileName(F)))
+        Next
+        AddHandler Gardien.Tick, AddressOf Repondre
+        Gardien.Start()
+        AddHandler Application.ThreadException, AddressOf Erreur
+        ' The licence checked as the program's start checks it, on a new install: the evaluation (its warning closed).
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Cynorel", False)
+        Déclarations.AccesCynorel = CType(System.ComponentModel.LicenseManager.Validate(GetType(Cynorel.ONE_INSTANCE_APP.MyStart), Nothing), MyLicenceProvider.MyLicence).AccesCynorel
+        Messages.Clear()
+
+        Fenetre.Controls.Add(CC)
+        Dim Barre As New MenuStrip
+        Barre.Items.AddRange({MenuCarte, MenuCouches})
+        Fenetre.Controls.Add(Barre)
+        Fenetre.Show()
+        Dim Panel As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew
+        Dim DC As New Selrazo.Data.DonneeControl
+        Panel.AddControl(DC)
+        CC.LoadControle(Fenetre, Panel, DC, True, False)
+        Dim Calques As New Formes.Calques.CalqueControl With {.Dock = DockStyle.Right}
+        Fenetre.Controls.Add(Calques)
+        CC.AddCalqueControl(Calques)
+        CC.AddProjectionZoomControl(New Formes.Transformations.Geo.ProjectionsControl, New Formes.Zoom.ZoomControl, New Selrazo.Windows.Forms.MySplitterHorizontal)
+        MyMenuManager.SetMenuFichier(New ToolStripMenuItem, CC)
+        MyMenuManager.SetMenuCarte(MenuCarte, CC)
+        MyMenuManager.SetMenuCouches(MenuCouches, CC)
+        Application.DoEvents()
+    End Sub
+
+    Private Sub Erreur(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        Messages.Add(e.Exception.ToString)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Gardien.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Erreur
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            F.Close()
+        Next
+        Fenetre.Dispose()
+        Thread.CurrentThread.CurrentCulture = Culture
+        Déclarations.AccesCynorel = Acces
+        Cle.Dispose()
+        Try
+            Directory.Delete(Dossier, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Private Sub Repondre(ByVal sender As Object, ByVal e As EventArgs)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If F.InvokeRequired OrElse Not F.Modal OrElse Repondus.Contains(F) Then Continue For
+            Dim R As Action(Of Form) = Nothing
+            If Reponses.TryGetValue(F.GetType, R) Then
+                Reponses.Remove(F.GetType)
+                Repondus.Add(F)
+                ' An answer that fails closes its window, so that the test goes on to its asserts.
+                F.BeginInvoke(Sub()
+                                  Try
+                                      R(F)
+                                  Catch ex As Exception
+                                      Messages.Add(F.GetType.Name & ": " & ex.ToString)
+                                      F.DialogResult = DialogResult.Cancel
+                                  End Try
+                              End Sub)
+            Else
+                Dim T = F.Controls.Find("Texte", True)
+                Messages.Add(F.GetType.Name & ": " & If(T.Length > 0, T(0).Text, F.Text))
+                F.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Champ(Of T As Control)(ByVal F As Control, ByVal Nom As String) As T
+        Return CType(F.Controls.Find(Nom, True)(0), T)
+    End Function
+
+    Private Shared Sub Clique(ByVal F As Control, ByVal Nom As String)
+        Champ(Of System.Windows.Forms.Button)(F, Nom).PerformClick()
+    End Sub
+
+    ''' <summary>Clicks an entry of a menu that MyMenuManager filled, through its submenus (indexes as the handlers count).</summary>
+    Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal ParamArray Index() As Integer)
+        For Each i As Integer In Index
+            Menu.ShowDropDown()
+            Menu = CType(Menu.DropDownItems(i), ToolStripMenuItem)
+        Next
+        Menu.PerformClick()
+    End Sub
+
+    ''' <summary>The tool windows of that type the job opened.</summary>
+    Private Shared Function Outils(Of T As Form)() As T()
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T).ToArray
+    End Function
+
+    Private Function MSH(ByVal Nom As String) As String
+        Dim Fichier As String = Path.Combine(Dossier, Nom & ".msh")
+        Dim Conv As New Formats.Externes.MyMIFtoMSH(Path.Combine(Dossier, Nom & ".mif"), Fichier)
+        Return Fichier
+    End Function
+
+    ''' <summary>The zones as the map, the towns over them, made the active layer.</summary>
+    Private Function OuvreVilles() As Couches.MyVilles
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("villes")})
+        Dim C As Couches.MyVilles = CType(CC.mCarte.mListeCouches("villes"), Couches.MyVilles)
+        C.ActiverCouche()
+        Return C
+    End Function
+
+    ''' <summary>Pixels that differ between two images of the map, within a rectangle.</summary>
+    Private Shared Function Differences(ByVal A As Bitmap, ByVal B As Bitmap, ByVal R As Rectangle) As Integer
+        R.Intersect(New Rectangle(0, 0, A.Width, A.Height))
+        Dim N As Integer = 0
+        For x As Integer = R.Left To R.Right - 1
+            For y As Integer = R.Top To R.Bottom - 1
+                If A.GetPixel(x, y) <> B.GetPixel(x, y) Then N += 1
+            Next
+        Next
+        Return N
+    End Function
+
+    ''' <summary>A table of the data folder, written as the data window writes one.</summary>
+    Private Function Table(ByVal Nom As String, ByVal Vars As Selrazo.Parseur.MyVariables, ByVal ParamArray Lignes()() As String) As String
+        Dim Fichier As String = Path.Combine(Dossier, Nom & ".selrazo")
+        Dim T As New Selrazo.Data.MyTable
+        T.NouveauFichier = Fichier
+        T.InitTab(Vars)
+        For Each L As String() In Lignes
+            Vars.SetValues(L)
+            T.RempliTab(Vars, False)
+        Next
+        T.RempliFin()
+        T.CloseTable()
+        Return Fichier
+    End Function
+
+    ''' <summary>
+    ''' Couches > Flux > Ajouter des flux on a table of four flows between the towns, their ends taken from the towns
+    ''' layer: a line drawn between V1 and V3, and each flow, the biggest (60) too, in a class of the legend.
+    ''' </summary>
+    <Fact>
+    Public Sub FluxEntreLesVillesDessines()
+        OuvreVilles()
+        Dim Vars As New Selrazo.Parseur.MyVariables
+        Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("ORI", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("DEST", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("VOLUME", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
+        Dim Fichier As String = Table("flux", Vars, {"F1", "V1", "V3", "60"}, {"F2", "V2", "V4", "30"}, {"F3", "V4", "V5", "20"}, {"F4", "V5", "V2", "10"})
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Variables.MMTChoixFlux)) =
+            Sub(F)
+                Champ(Of Control)(F, "Base").Text = "ESSAI.flux"
+                Clique(F, "Suivant")
+                For Each Bout As String In {"ORI", "DEST"}
+                    Champ(Of ComboBox)(F, "Parent" & Bout).Text = "Point"
+                Next
+                Champ(Of ComboBox)(F, "GRORI").Text = "villes"
+                Champ(Of ComboBox)(F, "GRDest").Text = "villes"
+                ' Each column picked in the list of variables, then given its part by its button.
+                Dim Liste = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListVar")
+                For Each Choix As String() In {New String() {"ID", "AddID"}, New String() {"ORI", "AddIDOri"}, New String() {"DEST", "AddIDDest"}, New String() {"VOLUME", "AddValeur"}}
+                    For Each L As ListViewItem In Liste.Items
+                        L.Selected = L.Text = Choix(0)
+                    Next
+                    Clique(F, Choix(1))
+                Next
+                Champ(Of RadioButton)(F, "Discretisation").Checked = True
+                Clique(F, "Fin")
+            End Sub
+        Clic(MenuCouches, 4, 0)
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Flux = CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux)
+        Assert.Equal(4, Flux.Count)
+        ' Halfway between V1 (2.5, 47.5) and V3 (4.5, 45.5), the line over the map drawn before.
+        Dim Milieu As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New Selrazo.Parseur.GeoProjections.MyTriPoint(3.75, 46.25))
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Milieu.X) - 3, CInt(Milieu.Y) - 3, 6, 6)) > 3)
+        Assert.Equal(4, Enumerable.Range(0, Flux.Intervals.Count).Sum(Function(k) Flux.Intervals(k).Stat.N))
+        Assert.Equal(60.0, Enumerable.Range(0, Flux.Intervals.Count).Max(Function(k) Flux.Intervals(k).Stat.Max))
+    End Sub
+
+    ''' <summary>Couches > Icônes... opens the icons window, Couches > Rasters does not.</summary>
+    <Fact>
+    Public Sub EntreeIconesOuvreLaFenetreDesIcones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        MenuCouches.ShowDropDown()
+        MenuCouches.DropDownItems(7).PerformClick()
+        Assert.Empty(Outils(Of Formes.Dessin.Icones.DessinIcones))
+        Clic(MenuCouches, 8)
+        Assert.Single(Outils(Of Formes.Dessin.Icones.DessinIcones))
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+    End Sub
+
+    ''' <summary>
+    ''' Couches > Encarts, a new inset named and added: its window opens on it, its size and place are typed, and
+    ''' closed, the inset is kept and drawn on the map where it was placed.
+    ''' </summary>
+    <Fact>
+    Public Sub EncartAjouteDepuisSaFenetre()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Clic(MenuCouches, 13)
+        Dim Liste = Outils(Of Formes.Dessin.Duplication.DessinEncarts).Single
+        Champ(Of Control)(Liste, "AddGR").Text = "Paris"
+        Clique(Liste, "Button1")
+        ' Its size and place typed in its window, then closed.
+        Dim Encart = Outils(Of Formes.Dessin.Duplication.DessinEncart).Single
+        For Each Valeur In {Tuple.Create("L", 200), Tuple.Create("H", 150), Tuple.Create("X", 300), Tuple.Create("Y", 250)}
+            Champ(Of NumericUpDown)(Encart, Valeur.Item1).Value = Valeur.Item2
+        Next
+        Clique(Encart, "Button2")
+        Application.DoEvents()
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(1, CC.mCarte.mEncart.Count)
+        Assert.Equal("X = 300 ; Y = 250 ; Width = 200 ; Height = 150", CC.mCarte.mEncart(0).ScreenBounds.ToString)
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), CC.mCarte.mEncart(0).ScreenBounds.ToRectangle) > 100)
+    End Sub
+
+    ''' <summary>
+    ''' Carte > Titres, Ajouter with no title yet: the title's dialog opens on "Titre 1", its size and place typed, and
+    ''' OK adds it, drawn where it was placed.
+    ''' </summary>
+    <Fact>
+    Public Sub PremierTitreAjoute()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Libelle As String = Nothing
+        Reponses(GetType(Formes.Dessin.Titres.DessinTitres)) =
+            Sub(F)
+                Reponses(GetType(Formes.Dessin.Titres.DessinTitre)) =
+                    Sub(T)
+                        Libelle = Champ(Of Control)(T, "Libelle").Text
+                        ' Its size and centre typed.
+                        For Each Valeur In {Tuple.Create("Largeur", 300), Tuple.Create("Hauteur", 60), Tuple.Create("OffsetX", 350), Tuple.Create("OffsetY", 200)}
+                            Champ(Of NumericUpDown)(T, Valeur.Item1).Value = Valeur.Item2
+                        Next
+                        Clique(T, "Button5")
+                    End Sub
+                Clique(F, "Button1")
+                Clique(F, "Button4")
+            End Sub
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Clic(MenuCarte, 2)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal("Titre 1", Libelle)
+        Assert.Equal(1, CC.mCarte.mTitre2.Count)
+        Dim Cadre As Rectangle = CC.mCarte.mTitre2(0).GetBounds
+        Assert.Equal(New Rectangle(200, 170, 300, 60), Cadre)
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Cadre) > 100)
+    End Sub
+
+    ''' <summary>
+    ''' Couches > Points > Exporter les points vers des cercles, radius POP, saved under a name: a layer of circles,
+    ''' bound to its table, its radius variable POP.
+    ''' </summary>
+    <Fact>
+    Public Sub CerclesDepuisLesPoints()
+        OuvreVilles()
+        Reponses(GetType(Formes.Dessin.Points.PointsVersCercles)) =
+            Sub(F)
+                Champ(Of ComboBox)(F, "VPoids").Text = "POP"
+                Clique(F, "Appliquer")
+            End Sub
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "cercles"
+                Clique(F, "Button2")
+            End Sub
+        Clic(MenuCouches, 3, 16)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Cercles = CType(CC.mCarte.mListeCouches("villes_CERCLES1"), Couches.MyCercles)
+        Assert.Equal(5, Cercles.Count)
+        Assert.Equal("POP", Cercles.TableSELRAZO.VariablesAttributs()(Cercles.mRayonIndex).Nom)
+    End Sub
+End Class
