@@ -319,4 +319,34 @@ Public Class CarteCouchesM6
         Assert.Equal(5, Cercles.Count)
         Assert.Equal("POP", Cercles.TableSELRAZO.VariablesAttributs()(Cercles.mRayonIndex).Nom)
     End Sub
+
+    ''' <summary>
+    ''' Couches > Graphiques, Ajouter on a chart saved as .mmg (bars, by PROC GRAPH): the chart is drawn in its place
+    ''' on the map as soon as the window is closed.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphiqueDessineDesSonAjout()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim GR As New Selrazo.Graph.GraphControl
+        GR.NouveauGraph()
+        Dim Options As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("GRAPH").Clone(), MyProc)
+        Options.AddLignes({"MinMax XMin=0 XMax=4 YMin=0 YMax=10", "Series Type=Barre YValues=4,6,8"})
+        Call New Selrazo.Graph.ClasseGPLOT(GR).SetProcOptions(Options)
+        GR.Graph.SaveAs(Path.Combine(Déclarations.CONFIG.GENERAL.mLibs("SOURCES"), "barres.mmg"))
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Dessin.Graphiques.DessinGraphiques)) =
+            Sub(F)
+                Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
+                    Sub(O)
+                        Champ(Of Control)(O, "Nom").Text = "barres.mmg"
+                        Clique(O, "Button2")
+                    End Sub
+                Clique(F, "Ajouter")
+                Clique(F, "Fermer")
+            End Sub
+        Clic(MenuCouches, 12)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Cadre As Rectangle = CC.mCarte.mGraphiques(0).GetBounds
+        Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Cadre) > 1000)
+    End Sub
 End Class

@@ -296,6 +296,8 @@ Partial Public Class MyCartes
    Public Sub RedrawGraphiques(ByVal ID As String)
       Dim vGraphique As MyGraphique = mGraphiques(ID)
       If vGraphique Is Nothing Then Exit Sub
+      ' The chart is read from its file, or fitted to its new size, before it is drawn.
+      vGraphique.Redraw()
 
       Dim Cle As String
       Dim NbImagesX, i As Integer
