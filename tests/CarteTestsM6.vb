@@ -349,4 +349,54 @@ Public Class CarteCouchesM6
         Dim Cadre As Rectangle = CC.mCarte.mGraphiques(0).GetBounds
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), Cadre) > 1000)
     End Sub
+
+    ''' <summary>
+    ''' Couches > Zones de chalandise from one town at the centre of Z5, bounds 60 and 120 minutes, on the map's zones
+    ''' (the stand-in isoline service draws the circle driven at 80 km/h): the centres of Z4, Z5 and Z6 (76 km at most)
+    ''' lie within 60 minutes, those of the other zones (111 to 134 km away) within 120, and each zone takes the class
+    ''' of its isoline.
+    ''' </summary>
+    <Fact>
+    Public Sub ZonesDeChalandiseDansLaClasseDeLeurIsochrone()
+        File.WriteAllText(Path.Combine(Dossier, "centre.mif"), "Version 300" & vbCrLf & "Delimiter "",""" & vbCrLf & "CoordSys Earth Projection 1, 104" & vbCrLf &
+                          "Columns 1" & vbCrLf & "  CODE Char(4)" & vbCrLf & "Data" & vbCrLf & vbCrLf & "Point 3.5 46.5" & vbCrLf & "    Symbol (35,0,12)" & vbCrLf)
+        File.WriteAllText(Path.Combine(Dossier, "centre.mid"), """C1""" & vbCrLf)
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("centre")})
+        ' Longitudes and latitudes, as the Coordinates menu sets them; the service's codes, as the address search sets them.
+        CC.mCarte.Projection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, Selrazo.Parseur.GeoProjections.IProjection)
+        CC.mCarte.Projection.TypeCoord = Selrazo.Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+        Dim Codes() As String = {Déclarations.CONFIG.CARTE.HereApiID, Déclarations.CONFIG.CARTE.HereApiCode}
+        Déclarations.CONFIG.CARTE.HereApiID = "essai"
+        Déclarations.CONFIG.CARTE.HereApiCode = "essai"
+        Reponses(GetType(Formes.Dessin.Isochrones.DessinIsochrones)) =
+            Sub(F)
+                Reponses(GetType(Formes.Dessin.Isochrones.DessinIsochrone)) =
+                    Sub(D)
+                        Champ(Of ComboBox)(D, "ListeVilles").Text = "centre"
+                        Champ(Of ComboBox)(D, "ListePolysCibles").Text = "CARTE"
+                        Champ(Of CheckBox)(D, "IsPolysCible").Checked = True
+                        Champ(Of Control)(D, "Bornes").Text = "60;120"
+                        Clique(D, "Button1")
+                    End Sub
+                Champ(Of Control)(F, "AddGR").Text = "Chalandise"
+                Clique(F, "Button1")
+                Clique(F, "Button3")
+                Clique(F, "Fermer")
+            End Sub
+        Using Serveur As New ServeurLocal
+            Try
+                Clic(MenuCouches, 14)
+            Finally
+                Déclarations.CONFIG.CARTE.HereApiID = Codes(0)
+                Déclarations.CONFIG.CARTE.HereApiCode = Codes(1)
+            End Try
+            Assert.Contains("calculateisoline", Serveur.Requetes())
+        End Using
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim T = CC.mCarte.TableSELRAZO
+        Dim Code As Integer = T.VariablesAttributs.IndiceVariable("CODE")
+        Dim Mini As Integer = T.VariablesAttributs.IndiceVariable("MINI")
+        Dim Classes = Enumerable.Range(1, T.N).ToDictionary(Function(i) T.Cell(i, Code + 1).Trim, Function(i) T.Cell(i, Mini + 1).Trim)
+        Assert.Equal({"120", "120", "120", "60", "60", "60", "120", "120", "120"}, Enumerable.Range(1, 9).Select(Function(k) Classes("Z" & k)))
+    End Sub
 End Class
