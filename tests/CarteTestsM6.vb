@@ -399,4 +399,35 @@ Public Class CarteCouchesM6
         Dim Classes = Enumerable.Range(1, T.N).ToDictionary(Function(i) T.Cell(i, Code + 1).Trim, Function(i) T.Cell(i, Mini + 1).Trim)
         Assert.Equal({"120", "120", "120", "60", "60", "60", "120", "120", "120"}, Enumerable.Range(1, 9).Select(Function(k) Classes("Z" & k)))
     End Sub
+
+    ''' <summary>
+    ''' Carte > Vue 3D on the zones in longitude/latitude: the view shows the nine zones' outlines across its picture,
+    ''' read back from the screen (it drew the coordinates as pixels, one dot).
+    ''' </summary>
+    <Fact>
+    Public Sub VueEn3DMontreLesZones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim Traits As Integer = -1
+        Dim Colonnes As Integer = 0
+        Reponses(GetType(Formes.Transformations.MyVueRotation)) =
+            Sub(F)
+                Dim P As Control = F.Controls.Find("P", True)(0)
+                For i As Integer = 1 To 10
+                    Application.DoEvents()
+                    Thread.Sleep(50)
+                Next
+                Using B As New Bitmap(P.Width, P.Height), G As Graphics = Graphics.FromImage(B)
+                    G.CopyFromScreen(P.PointToScreen(Point.Empty), Point.Empty, P.Size)
+                    Dim Sombres = Enumerable.Range(0, P.Width * P.Height).Where(Function(i) B.GetPixel(i Mod P.Width, i \ P.Width).GetBrightness < 0.8).ToList
+                    Traits = Sombres.Count
+                    Colonnes = Sombres.Select(Function(i) i Mod P.Width).Distinct.Count
+                End Using
+                Clique(F, "Button1")
+            End Sub
+        Clic(MenuCarte, 20)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' The outlines, grey over white, across more than a third of the picture's width.
+        Assert.True(Traits > 500, Traits.ToString)
+        Assert.True(Colonnes > 200, Colonnes.ToString)
+    End Sub
 End Class

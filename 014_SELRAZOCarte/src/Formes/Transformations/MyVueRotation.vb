@@ -169,6 +169,15 @@ Namespace Formes.Transformations
             Next
 
             SetBoundsSansRedraw()
+            ' The fit changes the map's bounds only: the points are turned into the view's pixels
+            ' through them, about the centre of P, before they are raised and rotated.
+            For Each MyC As Carte.Base.MyCarte In mCarte.mCarte
+                For Each Pt As Carte.Base.MyPoint In MyC.mPts
+                    For n As Integer = 0 To Pt.mOp.Count - 1
+                        Pt.mOp(n) = New MyTriPoint(CsSave.GetPTPBoxFromReelCoordonnees(Pt.mOp(n)))
+                    Next
+                Next
+            Next
 
             ' Moves the origin to the centre of P, matching the bounds set in SetBoundsSansRedraw.
             e.Graphics.TranslateTransform(P.Width / 2, P.Height / 2)
