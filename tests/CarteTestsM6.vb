@@ -167,10 +167,9 @@ Public Class CarteCouchesM6
     End Function
 
     ''' <summary>A table of the data folder, written as the data window writes one.</summary>
-    Private Function Table(ByVal Nom As String, ByVal Vars As Selrazo.Parseur.MyVariables, ByVal ParamArray Lignes()() As String) As String
-        Dim Fichier As String = Path.Combine(Dossier, Nom & ".selrazo")
+    Private Sub Table(ByVal Nom As String, ByVal Vars As Selrazo.Parseur.MyVariables, ByVal ParamArray Lignes()() As String)
         Dim T As New Selrazo.Data.MyTable
-        T.NouveauFichier = Fichier
+        T.NouveauFichier = Path.Combine(Dossier, Nom & ".selrazo")
         T.InitTab(Vars)
         For Each L As String() In Lignes
             Vars.SetValues(L)
@@ -178,8 +177,7 @@ Public Class CarteCouchesM6
         Next
         T.RempliFin()
         T.CloseTable()
-        Return Fichier
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Couches > Flux > Ajouter des flux on a table of four flows between the towns, their ends taken from the towns
@@ -193,7 +191,7 @@ Public Class CarteCouchesM6
         Vars.Add("ORI", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
         Vars.Add("DEST", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
         Vars.Add("VOLUME", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
-        Dim Fichier As String = Table("flux", Vars, {"F1", "V1", "V3", "60"}, {"F2", "V2", "V4", "30"}, {"F3", "V4", "V5", "20"}, {"F4", "V5", "V2", "10"})
+        Table("flux", Vars, {"F1", "V1", "V3", "60"}, {"F2", "V2", "V4", "30"}, {"F3", "V4", "V5", "20"}, {"F4", "V5", "V2", "10"})
         Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
         Reponses(GetType(Formes.Variables.MMTChoixFlux)) =
             Sub(F)
@@ -220,7 +218,7 @@ Public Class CarteCouchesM6
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim Flux = CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux)
         Assert.Equal(4, Flux.Count)
-        ' Halfway between V1 (2.5, 47.5) and V3 (4.5, 45.5), the line over the map drawn before.
+        ' On the way from V1 (2.5, 47.5) to V3 (4.5, 45.5), away from the towns, the line over the map drawn before.
         Dim Milieu As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New Selrazo.Parseur.GeoProjections.MyTriPoint(3.75, 46.25))
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Milieu.X) - 3, CInt(Milieu.Y) - 3, 6, 6)) > 3)
         Assert.Equal(4, Enumerable.Range(0, Flux.Intervals.Count).Sum(Function(k) Flux.Intervals(k).Stat.N))

@@ -41,7 +41,10 @@ Public Class HoverButtonBand
         Return AddBoutonBand("", 26, Tag, "")
     End Function
 
-    ''' <summary>The designers of the bands' windows bracket their settings with these; a band needs nothing done.</summary>
+    ''' <summary>
+    ''' The designers of the bands' windows bracket their settings with these; a band needs
+    ''' nothing done.
+    ''' </summary>
     Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
     End Sub
     Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit

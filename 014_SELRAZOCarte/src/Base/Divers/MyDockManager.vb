@@ -318,7 +318,8 @@ Namespace Base.Divers
                 Next
             Else
                 For i As Integer = 0 To Me.Count - 1
-                    ' As in Redraw(Cs, L): an item that moved, or one with no layer yet (a title just added).
+                    ' As in Redraw(Cs, L): an item that moved, or one with no layer yet (a title
+                    ' just added).
                     If Me(i).Bounds.Equals(Lb(i)) = False Or Not oC.BmpListe.Contains(Me(i).Calque) Then
                         Redraw(GetOrder(Me(i)))
                     End If
