@@ -710,7 +710,7 @@ Partial Public Class CartesControl
 
         pcsrc = mCarte.Projection
         pcdst = Projections.ProjByID(1000)
-        pcdst.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
+        pcdst.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         t.ProjectionSource = pcsrc
         t.ProjectionDestination = pcdst
@@ -743,7 +743,7 @@ Partial Public Class CartesControl
         Dim res As MyTriPoint
 
         pcdst = Projections.ProjByID(1000)
-        pcdst.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
+        pcdst.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         pcsrc = mCarte.Projection
 

@@ -148,7 +148,7 @@ Public Class MyVille
 
             Dim P As MyTriPoint
             Dim Proj As IProjection = Projections.ProjByID(1000)
-            Proj.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
+            Proj.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             P = Coord.GetTransfromProjection(ParentCarte.Projection, Proj)
             Coord.Z = MyTraceGPS.getAltitude(P.X, P.Y)

@@ -578,12 +578,12 @@ Public Class MyFlecheNord
             oProjC = Me.oC.Projection.Clone
 
             ' The source matches the long/lat form that GetLongLat produces: projection 1000 in
-            ' GRAPH coordinates, with the map's unit and angle unit.
+            ' longitudes and latitudes, with the map's unit and angle unit.
             oProjC = Declarations.Projections.ProjByID(1000).Clone
             oProjC.TypeCoord = Me.oC.Projection.TypeCoord
             oProjC.Unite = Me.oC.Projection.Unite
             oProjC.AngleUnite = Me.oC.Projection.AngleUnite
-            oProjC.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
+            oProjC.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
             oProjDest = oC.Projection.Clone
 
@@ -617,7 +617,7 @@ Public Class MyFlecheNord
         Dim mPT As New MyProjectionTransform
         mProjSrc = Me.Carte.Projection
         mProjDest = Declarations.Projections.ProjByID(1000)
-        mProjDest.TypeCoord = IProjection.TypeCoordonnees.CARTESIENNES
+        mProjDest.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
         Return Pt.GetTransfromProjection(mProjSrc, mProjDest)
     End Function

@@ -324,13 +324,13 @@ Namespace Couches.Rasters
         Public Sub Open(ByVal Rep As String, ByVal Cs As Selrazo.Carte.Base.Divers.ICarte, ByVal AddGroupe As Boolean, ByVal Groupe As String)
             Dim Root As New DirectoryInfo(Rep)
 
-            Dim MIR() As FileInfo = Root.GetFiles("*.MIR")
-            Dim TIFF() As FileInfo = Root.GetFiles("*.TIFF")
-            Dim TIF() As FileInfo = Root.GetFiles("*.TIF")
-            Dim TAB() As FileInfo = Root.GetFiles("*.TAB")
-            Dim MAP() As FileInfo = Root.GetFiles("*.MAP")
+            Dim MIR() As FileInfo = MyRasters.GetFichiers(Root, "*.MIR")
+            Dim TIFF() As FileInfo = MyRasters.GetFichiers(Root, "*.TIFF")
+            Dim TIF() As FileInfo = MyRasters.GetFichiers(Root, "*.TIF")
+            Dim TAB() As FileInfo = MyRasters.GetFichiers(Root, "*.TAB")
+            Dim MAP() As FileInfo = MyRasters.GetFichiers(Root, "*.MAP")
             ' This pattern matches world-file extensions such as .tfw or .jgw.
-            Dim EXEW() As FileInfo = Root.GetFiles("*.*W")
+            Dim EXEW() As FileInfo = MyRasters.GetFichiers(Root, "*.*W")
             Dim SousGroupe As String = GetFreeGroupe(Root.Name)
             If AddGroupe = True Then
                 ' Only the top-level call creates a group. Recursive calls pass AddGroupe False,

@@ -126,7 +126,7 @@ Public Class MyRaster
                     Dim DIR As New System.IO.DirectoryInfo(Repertoire)
                     ' The world-file extension letters rebuild the image pattern: for name.tfw it
                     ' is name.t*f, which matches .tif and .tiff.
-                    Dim Files() As System.IO.FileInfo = DIR.GetFiles(NomFichier & "." & Ext1 & "*" & Ext2)
+                    Dim Files() As System.IO.FileInfo = MyRasters.GetFichiers(DIR, NomFichier & "." & Ext1 & "*" & Ext2)
                     If Files.Length >= 1 Then
                         For i As Integer = 0 To Files.Length - 1
                             ImageFile = Files(i)
@@ -237,7 +237,7 @@ Public Class MyRaster
             If Ligne <> "" Then
                 Ligne = Ligne.TrimStart(New Char() {})
                 If Ligne.ToUpper.StartsWith("FICHIER") Then
-                    Dim NomFic As String = Ligne.ToUpper.Replace("FICHIER ", "").Replace("""", "")
+                    Dim NomFic As String = Mid(Ligne, 9).Replace("""", "")
                     If System.IO.File.Exists(Repertoire & "\" & NomFic) Then
                         TrouveFichier = True
                         ImageFile = New System.IO.FileInfo(Repertoire & "\" & NomFic)
@@ -312,7 +312,7 @@ Public Class MyRaster
                     Dim Ext1 As String = Extension.Substring(0, 1)
                     Dim Ext2 As String = Extension.Substring(1, 1)
                     Dim DIR As New System.IO.DirectoryInfo(Repertoire)
-                    Dim Files() As System.IO.FileInfo = DIR.GetFiles(NomFichier & "." & Ext1 & "*" & Ext2)
+                    Dim Files() As System.IO.FileInfo = MyRasters.GetFichiers(DIR, NomFichier & "." & Ext1 & "*" & Ext2)
                     If Files.Length >= 1 Then
                         For i As Integer = 0 To Files.Length - 1
                             ImageFile = Files(i)
@@ -428,7 +428,7 @@ Public Class MyRaster
             If Ligne <> "" Then
                 Ligne = Ligne.TrimStart(New Char() {})
                 If Ligne.ToUpper.StartsWith("FICHIER") Then
-                    Dim NomFic As String = Ligne.ToUpper.Replace("FICHIER ", "").Replace("""", "")
+                    Dim NomFic As String = Mid(Ligne, 9).Replace("""", "")
                     If System.IO.File.Exists(Repertoire & "\" & NomFic) Then
                         TrouveFichier = True
                         ImageFile = New System.IO.FileInfo(Repertoire & "\" & NomFic)
@@ -759,7 +759,7 @@ Public Class MyRaster
                     ' MAP points are WGS 84 degrees, so the extent is converted from there into
                     ' the raster's projection.
                     Dim SD As Selrazo.Parseur.GeoProjections.IProjection = Selrazo.Parseur.GeoProjections.Declarations.Projections.Item("WGS_84")
-                    SD.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.CARTESIENNES
+                    SD.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                     SD.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                     Dim SS As Selrazo.Parseur.GeoProjections.IProjection
                     SS = mProjection
@@ -830,7 +830,7 @@ Public Class MyRaster
 
             ' Written only when every coordinate has a pixel position. With Recreer False an
             ' existing .mir is left as is.
-            Dim NomImage As String = ImageFile.FullName.Substring(ImageFile.FullName.LastIndexOf("\") + 1)
+            Dim NomImage As String = ImageFile.Name
             If Not System.IO.File.Exists(FullPath.Substring(0, FullPath.LastIndexOf(".")) & ".mir") Or Recreer Then
                 Dim FS As New System.IO.FileStream(FullPath.Substring(0, FullPath.LastIndexOf(".")) & ".mir", System.IO.FileMode.Create)
                 Dim SW As New System.IO.StreamWriter(FS, System.Text.Encoding.GetEncoding("iso-8859-1"))

@@ -45,6 +45,15 @@ Public Class MyRasters
         End Get
     End Property
 
+    ''' <summary>
+    ''' The files of Rep whose name fits Motif (* and ?) in any case, as Windows finds them: Mono's
+    ''' GetFiles tells the case of a pattern apart.
+    ''' </summary>
+    Friend Shared Function GetFichiers(ByVal Rep As DirectoryInfo, ByVal Motif As String) As FileInfo()
+        Dim R As New RegularExpressions.Regex("^" & RegularExpressions.Regex.Escape(Motif).Replace("\*", ".*").Replace("\?", ".") & "$", RegularExpressions.RegexOptions.IgnoreCase)
+        Return Array.FindAll(Rep.GetFiles, Function(F) R.IsMatch(F.Name))
+    End Function
+
     Public Overloads Sub Add(ByVal Lig As MyRaster)
         ' Sets the back-reference so the raster can reach this collection and its map.
         Lig.oP = Me
@@ -60,12 +69,12 @@ Public Class MyRasters
         Dim R As MyRaster
         ' suppression de l'extension
         Dim St As String = FichierImage.Substring(0, FichierImage.LastIndexOf("."))
-        Dim StrRep As String = St.Substring(0, St.LastIndexOf("\"))
-        St = St.Substring(St.LastIndexOf("\") + 1)
+        Dim StrRep As String = Path.GetDirectoryName(St)
+        St = Path.GetFileName(St)
         Dim ext As String = FichierImage.Substring(FichierImage.LastIndexOf(".") + 1)
         Dim Repertoire As New DirectoryInfo(StrRep)
 
-        Dim FicsMIR() As FileInfo = Repertoire.GetFiles(St & ".MIR")
+        Dim FicsMIR() As FileInfo = GetFichiers(Repertoire, St & ".MIR")
         ' recherche des fichiers .MIR
         If FicsMIR.Length = 1 AndAlso IsMIRRasterFile(FicsMIR(0)) Then
             R = New MyRaster(FicsMIR(0).FullName, Me)
@@ -75,7 +84,7 @@ Public Class MyRasters
             End If
         End If
 
-        Dim FicsTAB() As FileInfo = Repertoire.GetFiles(St & ".TAB")
+        Dim FicsTAB() As FileInfo = GetFichiers(Repertoire, St & ".TAB")
         ' recherche des fichiers .TAB
         If FicsTAB.Length = 1 AndAlso IsTABRasterFile(FicsTAB(0)) Then
             R = New MyRaster(FicsTAB(0).FullName, Me)
@@ -85,7 +94,7 @@ Public Class MyRasters
             End If
         End If
         'recherche des fichiers  .*w 
-        Dim Fics() As FileInfo = Repertoire.GetFiles(St & "." & ext.Substring(0, 1) & "*" & ext.Substring(ext.Length - 1, 1) & "w")
+        Dim Fics() As FileInfo = GetFichiers(Repertoire, St & "." & ext.Substring(0, 1) & "*" & ext.Substring(ext.Length - 1, 1) & "w")
         If Fics.Length > 0 AndAlso Not RasterExiste(Fics(0).FullName) Then
             R = New MyRaster(Fics(0).FullName, Me)
             If Not (IsRasterAlreadyExist(R.ImageFile.FullName)) Then
@@ -94,7 +103,7 @@ Public Class MyRasters
             End If
         End If
         'recherche des fichiers  .map 
-        Dim FicsMAP() As FileInfo = Repertoire.GetFiles(St & ".MAP")
+        Dim FicsMAP() As FileInfo = GetFichiers(Repertoire, St & ".MAP")
         ' MAP and GeoTIFF references are only used once a map with a projection is attached.
         If FicsMAP.Length > 0 AndAlso IsMAPRasterFile(FicsMAP(0)) AndAlso Not RasterExiste(FicsMAP(0).FullName) AndAlso Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing Then
             R = New MyRaster(FicsMAP(0).FullName, Me)
@@ -104,7 +113,7 @@ Public Class MyRasters
             End If
         End If
         'recherche des fichiers  .tif 
-        Dim FicsTIF() As FileInfo = Repertoire.GetFiles(St & ".TIF")
+        Dim FicsTIF() As FileInfo = GetFichiers(Repertoire, St & ".TIF")
         If FicsTIF.Length > 0 AndAlso IsGEOTIFFFile(FicsTIF(0).FullName) AndAlso Not RasterExiste(FicsTIF(0).FullName) AndAlso Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing Then
             R = New MyRaster(FicsTIF(0).FullName, Me)
             If Not (IsRasterAlreadyExist(R.ImageFile.FullName)) Then
@@ -113,7 +122,7 @@ Public Class MyRasters
             End If
         End If
         'recherche des fichiers  .tiff 
-        Dim FicsTIFF() As FileInfo = Repertoire.GetFiles(St & ".TIFF")
+        Dim FicsTIFF() As FileInfo = GetFichiers(Repertoire, St & ".TIFF")
         If FicsTIFF.Length > 0 AndAlso IsGEOTIFFFile(FicsTIFF(0).FullName) AndAlso Not RasterExiste(FicsTIFF(0).FullName) AndAlso Me.oC IsNot Nothing AndAlso Me.oC.Projection IsNot Nothing Then
             R = New MyRaster(FicsTIFF(0).FullName, Me)
             If Not (IsRasterAlreadyExist(R.ImageFile.FullName)) Then
@@ -148,9 +157,9 @@ Public Class MyRasters
         Dim i As Integer
         Dim Repertoire As New DirectoryInfo(Rep)
 
-        ' GetFiles with a three-letter extension also returns longer extensions that start with
-        ' it, such as .TIFF for *.TIF. The Extension tests below keep only the exact extension.
-        Dim FicsMIR() As FileInfo = Repertoire.GetFiles("*.MIR")
+        ' GetFichiers matches the whole name in any case; the Extension tests below keep only the
+        ' exact extension, as Windows' GetFiles also returned .TIFF for *.TIF.
+        Dim FicsMIR() As FileInfo = GetFichiers(Repertoire, "*.MIR")
         Cs.onInitialiseProgressBar(FicsMIR.Length)
         Cs.onDemarreProgress()
         Me.oC = Cs
@@ -171,7 +180,7 @@ Public Class MyRasters
         Cs.onFinProgress()
 
         ' recherche des fichiers .TAB
-        Dim FicsTAB() As FileInfo = Repertoire.GetFiles("*.TAB")
+        Dim FicsTAB() As FileInfo = GetFichiers(Repertoire, "*.TAB")
         Cs.onInitialiseProgressBar(FicsTAB.Length)
         Cs.onDemarreProgress()
         For i = 0 To FicsTAB.Length - 1
@@ -186,7 +195,7 @@ Public Class MyRasters
         Next
         Cs.onFinProgress()
         ' recherche des fichiers .MAP
-        Dim FicsMAP() As FileInfo = Repertoire.GetFiles("*.MAP")
+        Dim FicsMAP() As FileInfo = GetFichiers(Repertoire, "*.MAP")
         For i = 0 To FicsMAP.Length - 1
             If FicsMAP(i).Extension.ToUpper = ".MAP" AndAlso IsMAPRasterFile(FicsMAP(i)) AndAlso Cs IsNot Nothing AndAlso Cs.Projection IsNot Nothing Then
                 Me.oC = Cs
@@ -197,7 +206,7 @@ Public Class MyRasters
             End If
         Next
         ' recherche des fichiers .world
-        FicsMAP = Repertoire.GetFiles("*.*W")
+        FicsMAP = GetFichiers(Repertoire, "*.*W")
         If FicsMAP.Length > 0 Then
             Cs.onInitialiseProgressBar(FicsMAP.Length)
             Cs.onDemarreProgress()
@@ -213,15 +222,14 @@ Public Class MyRasters
         End If
 
         ' recherche des fichiers.TIF 
-        FicsMAP = Repertoire.GetFiles("*.TIF")
+        FicsMAP = GetFichiers(Repertoire, "*.TIF")
         If FicsMAP.Length > 0 Then
             Cs.onInitialiseProgressBar(FicsMAP.Length)
             Cs.onDemarreProgress()
             For i = 0 To FicsMAP.Length - 1
                 Cs.onProgressInfoText(FicsMAP(i).FullName)
                 Cs.onPerformStep()
-                ' Checks for duplicates on the TIF path itself before a raster is built. A .tiff
-                ' file returned by the *.TIF search is therefore skipped later in the TIFF pass.
+                ' Checks for duplicates on the TIF path itself before a raster is built.
                 If Not (IsRasterAlreadyExist(FicsMAP(i).FullName)) AndAlso IsGEOTIFFFile(FicsMAP(i).FullName) Then
                     Dim R As New MyRaster(FicsMAP(i).FullName, Me)
                     Me.Add(R)
@@ -231,7 +239,7 @@ Public Class MyRasters
             Cs.onFinProgress()
         End If
         ' recherche des fichiers.TIFF 
-        FicsMAP = Repertoire.GetFiles("*.TIFF")
+        FicsMAP = GetFichiers(Repertoire, "*.TIFF")
         If FicsMAP.Length > 0 Then
             Cs.onInitialiseProgressBar(FicsMAP.Length)
             Cs.onDemarreProgress()
@@ -283,9 +291,7 @@ Public Class MyRasters
             If St = "" Then Continue For
             St = St.TrimStart(Nothing)
             If St.ToUpper.StartsWith("FICHIER") Then
-                ' The name is upper-cased before the lookup. This relies on the file system
-                ' ignoring case.
-                Dim Fichier As String = St.ToUpper.Replace("FICHIER ", "").Replace("""", "")
+                Dim Fichier As String = Mid(St, 9).Replace("""", "")
                 If IO.File.Exists(Fic.DirectoryName & "\" & Fichier) Then
                     Ret = True
                 End If

@@ -18,8 +18,9 @@ Public Class Rotation : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         Me.Rot.Text = Me.Rot.Items.Item(0)
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' Hides instead of closing, so the instance and its selection stay available.
-        Me.Hide()
+        ' Ends the dialog as Translation does (Mono's modal loop does not end on Hide); the
+        ' instance and its selection stay available to Rotate, which closes it.
+        DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
 #End Region
