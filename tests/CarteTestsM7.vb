@@ -265,4 +265,83 @@ Public Class CarteTestsM7
         Assert.True(Fenetre.Enabled)
         Assert.Empty(Application.OpenForms.OfType(Of Formes.Transformations.Rotation))
     End Sub
+
+    ''' <summary>
+    ''' The entry of the selection's context menu, Retoucher (its last menu) > Index, on zone Z1 selected from the data
+    ''' panel's first row.
+    ''' </summary>
+    Private Sub Retoucher(ByVal Index As Integer)
+        Dim Ligne As New Selrazo.Data.Database.Index.MyRowIDArray
+        Ligne.Add(1)
+        CC.SelectLignes(Ligne)
+        CC.ContexteMenuSELECTION()
+        Dim Contexte As ContextMenuStrip = CC.Picture.ContextMenuStrip
+        Contexte.Show(CC.Picture, New Point(50, 50))
+        Clic(CType(Contexte.Items(Contexte.Items.Count - 1), ToolStripMenuItem), Index)
+        Contexte.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Z1 split along its diagonal (Retoucher > Découper: a click on corner (2 47), one inside, Dernier point, a click
+    ''' on corner (3 48), Appliquer, not saved under another name): the map written in place holds both halves, and
+    ''' draws the new outline at once.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneDecoupeeRedessinee()
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Retoucher(1)
+        Dim F = Outil(Of Formes.Dessin.Polygones.DessinPolygonesScinder)()
+        Dim Clique = Sub(Lon As Double, Lat As Double)
+                         Dim Pt As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(Lon, Lat))
+                         Souris(CC.Picture, "OnMouseUp", CInt(Pt.X), CInt(Pt.Y), MouseButtons.Left)
+                     End Sub
+        Champ(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
+        Clique(2, 47)
+        Clique(2.5, 47.5)
+        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Clique(3, 48)
+        Reponses(GetType(MyAvertissement)) = Sub(A) A.DialogResult = DialogResult.No
+        Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+
+        Assert.Empty(Messages)
+        ' The map written in place holds the two halves of Z1 beside the other eight zones.
+        Dim Lecteur As New Formats.MSH.MyMSH
+        Lecteur.Lance(CC.mCarte.FichierSourceMSH, "", False)
+        Assert.Equal({"Z2", "Z3", "Z4", "Z5", "Z6", "Z7", "Z8", "Z9", "01", "02"}, Enumerable.Range(0, 10).Select(Function(i) Lecteur.Cs.Item(i).Identifiant))
+        ' On the cut, a quarter of the way: the new outline over the zone's white.
+        Dim Coupe As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(2.25, 47.25))
+        Dim Apres As Bitmap = CC.mCarte.GetBitmap(False)
+        Dim x As Integer = CInt(Coupe.X), y As Integer = CInt(Coupe.Y)
+        Assert.True(Enumerable.Range(-1, 3).Any(Function(d) Apres.GetPixel(x + d, y) <> Avant.GetPixel(x + d, y)))
+    End Sub
+
+    ''' <summary>
+    ''' The merge dialog on Z1 (Retoucher > Regrouper), on the zones in metres (their degrees times 100 000), as the
+    ''' dialog draws outlines and vertices in map units: the zone filled in the selection's green, its neighbour Z2
+    ''' in blue.
+    ''' </summary>
+    <Fact>
+    Public Sub FusionDeZonesDessineLesContours()
+        File.WriteAllLines(Path.Combine(Dossier, "metres.mif"), File.ReadAllLines(Path.Combine(Dossier, "zones.mif")).Select(
+                           Function(L) If(System.Text.RegularExpressions.Regex.IsMatch(L, "^\d+ \d+$"), String.Join(" ", L.Split(" "c).Select(Function(N) N & "00000")), L)))
+        File.Copy(Path.Combine(Dossier, "zones.mid"), Path.Combine(Dossier, "metres.mid"))
+        CC.OuvreMSH(MSH("metres"), "", False)
+        Dim Vert, Bleu As Color
+        Reponses(GetType(Formes.Transformations.MyFusionZones)) =
+            Sub(F)
+                Dim D = CType(F, Formes.Transformations.MyFusionZones)
+                ' The drawing the dialog shows (its picture paints this image).
+                Dim B = CType(GetType(Formes.Transformations.MyFusionZones).GetField("mBmp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), Bitmap)
+                Dim Z1 As PointF = D.GetPTPBoxFromReelCoordonnees(New MyTriPoint(220000, 4780000))
+                Dim Z2 As PointF = D.GetPTPBoxFromReelCoordonnees(New MyTriPoint(380000, 4720000))
+                Vert = B.GetPixel(CInt(Z1.X), CInt(Z1.Y))
+                Bleu = B.GetPixel(CInt(Z2.X), CInt(Z2.Y))
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        Retoucher(3)
+
+        Assert.Empty(Messages)
+        Assert.True(Vert.G > Vert.R + 50 And Vert.G > Vert.B + 50, Vert.ToString)
+        Assert.True(Bleu.B > Bleu.R + 50 And Bleu.B > Bleu.G + 50, Bleu.ToString)
+    End Sub
 End Class

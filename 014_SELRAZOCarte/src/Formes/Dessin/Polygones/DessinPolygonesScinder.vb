@@ -109,6 +109,8 @@ Public Class DessinPolygonesScinder
             Select Case mType
                 Case TypeDePolygone.Carte
                     CreerCartes()
+                    ' The map draws the zones its spatial index finds: the two new ones, not the old.
+                    mCC.mCarte.ReBuildSpatialIndex()
                     mCC.InitialiseProgressBar(2)
                     mCC.onDemarreProgress()
 
@@ -575,6 +577,9 @@ Public Class DessinPolygonesScinder
         Next
         '--------------------------------------------
 
+        ' The two zones hold their points in memory: the map is saved from them.
+        C1.IsOpenPTS = True
+        C2.IsOpenPTS = True
         C1.mPts("1").mOp = mPts1
         ' The ring is closed by repeating its first point when the last one differs.
         If mPts1(mPts1.Count - 1).Equals(mPts1(0)) = False Then
@@ -596,6 +601,8 @@ Public Class DessinPolygonesScinder
                 End If
             Next
         End If
+        C1.Bounds = C1.mPts.GetBounds
+        C2.Bounds = C2.mPts.GetBounds
 
         '--------------------------------------------
 
