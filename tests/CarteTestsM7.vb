@@ -283,8 +283,8 @@ Public Class CarteTestsM7
 
     ''' <summary>
     ''' Z1 split along its diagonal (Retoucher > Découper: a click on corner (2 47), one inside, Dernier point, a click
-    ''' on corner (3 48), Appliquer, not saved under another name): the map written in place holds both halves, and
-    ''' draws the new outline at once.
+    ''' on corner (3 48), Appliquer, saved under a new name): the map written holds both halves, and draws the new
+    ''' outline at once.
     ''' </summary>
     <Fact>
     Public Sub ZoneDecoupeeRedessinee()
@@ -300,14 +300,21 @@ Public Class CarteTestsM7
         Clique(2.5, 47.5)
         Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Clique(3, 48)
-        Reponses(GetType(MyAvertissement)) = Sub(A) A.DialogResult = DialogResult.No
+        Reponses(GetType(MyAvertissement)) = Sub(A) A.DialogResult = DialogResult.Yes
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(S)
+                Champ(Of Control)(S, "Nom").Text = "decoupees"
+                Champ(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
+            End Sub
         Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
 
         Assert.Empty(Messages)
-        ' The map written in place holds the two halves of Z1 beside the other eight zones.
+        ' The map written under the new name holds the two halves of Z1 beside the other eight zones.
+        Assert.EndsWith("decoupees.msh", CC.mCarte.FichierSourceMSH)
         Dim Lecteur As New Formats.MSH.MyMSH
         Lecteur.Lance(CC.mCarte.FichierSourceMSH, "", False)
         Assert.Equal({"Z2", "Z3", "Z4", "Z5", "Z6", "Z7", "Z8", "Z9", "01", "02"}, Enumerable.Range(0, 10).Select(Function(i) Lecteur.Cs.Item(i).Identifiant))
+        Assert.Equal("X = 3 ; Y = 47 ; Width = 1 ; Height = 1", CType(Lecteur.Cs.Item(0), Base.MyCarte).mPts(0).mOp.Bounds.ToString)
         ' On the cut, a quarter of the way: the new outline over the zone's white.
         Dim Coupe As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(2.25, 47.25))
         Dim Apres As Bitmap = CC.mCarte.GetBitmap(False)

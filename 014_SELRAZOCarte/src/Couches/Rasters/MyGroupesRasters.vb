@@ -347,9 +347,9 @@ Namespace Couches.Rasters
             For i As Integer = 0 To Dirs.Length - 1
                 Open(Dirs(i).FullName, Cs, False, SousGroupe)
             Next
-            ' A group that holds no raster at this point is removed, which also clears its cache
-            ' entry.
-            If Me(SousGroupe) IsNot Nothing AndAlso Me(SousGroupe).Count = 0 Then Me.Remove(SousGroupe)
+            ' A group that holds no raster once its whole tree is read is removed, which also clears
+            ' its cache entry (a subfolder's call shares the group and leaves it to the top call).
+            If AddGroupe AndAlso Me(SousGroupe) IsNot Nothing AndAlso Me(SousGroupe).Count = 0 Then Me.Remove(SousGroupe)
         End Sub
         ''' <summary>
         ''' The first group seeds the extent and the others are unioned into it. With no groups,
