@@ -87,10 +87,6 @@ Public Class CarteTestsM5
         Next
     End Sub
 
-    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
-        Return CType(F.Controls.Find(Nom, True)(0), T)
-    End Function
-
     ''' <summary>Couches > Réseaux > entry Index (as MenuReseaux_Click counts).</summary>
     Private Sub Reseaux(ByVal Index As Integer)
         MenuCouches.ShowDropDown()
@@ -117,12 +113,12 @@ Public Class CarteTestsM5
         Ouvre()
         Reseaux(8)
         Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Reseaux.Dijkstra).Single
-        Champ(Of ComboBox)(F, "Variables").Text = "COUT"
-        Champ(Of ComboBox)(F, "NoeudA").Text = New MyTriPoint(2.5, 47.5).ToString
-        Champ(Of ComboBox)(F, "NoeudB").Text = New MyTriPoint(4.5, 45.5).ToString
-        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "Variables").Text = "COUT"
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "NoeudA").Text = New MyTriPoint(2.5, 47.5).ToString
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "NoeudB").Text = New MyTriPoint(4.5, 45.5).ToString
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Assert.Empty(Messages)
-        Dim Chemin As ListViewItem = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
+        Dim Chemin As ListViewItem = CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
         Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
         Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
     End Sub
@@ -137,17 +133,17 @@ Public Class CarteTestsM5
         Reseaux(11)
         Reseaux(9)
         Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Reseaux.FordFulkerson).Single
-        Assert.Equal(5, Champ(Of ComboBox)(F, "NoeudA").Items.Count)
-        Champ(Of ComboBox)(F, "NoeudA").Text = "1"
-        Champ(Of System.Windows.Forms.Button)(F, "AddA").PerformClick()
-        Champ(Of ComboBox)(F, "NoeudB").Text = "3"
-        Champ(Of System.Windows.Forms.Button)(F, "AddB").PerformClick()
-        Champ(Of ComboBox)(F, "VariableAversB").Text = "COUT"
-        Champ(Of ComboBox)(F, "VariableBversA").Text = "COUT"
-        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        Assert.Equal(5, CynorelFenetresTests.Controle(Of ComboBox)(F, "NoeudA").Items.Count)
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "NoeudA").Text = "1"
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "AddA").PerformClick()
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "NoeudB").Text = "3"
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "AddB").PerformClick()
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "VariableAversB").Text = "COUT"
+        CynorelFenetresTests.Controle(Of ComboBox)(F, "VariableBversA").Text = "COUT"
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         ' The cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
-        Assert.Contains("47", Champ(Of Label)(F, "Resultat").Text)
+        Assert.Contains("47", CynorelFenetresTests.Controle(Of Label)(F, "Resultat").Text)
     End Sub
     ''' <summary>
     ''' PROC GOOGLEMAPJS on the zones map, as ClasseLangage.ProcGOOGLEMAPJS runs it: the page's numbers are written with a

@@ -117,12 +117,8 @@ Public Class CarteCouchesM6
         Next
     End Sub
 
-    Private Shared Function Champ(Of T As Control)(ByVal F As Control, ByVal Nom As String) As T
-        Return CType(F.Controls.Find(Nom, True)(0), T)
-    End Function
-
     Private Shared Sub Clique(ByVal F As Control, ByVal Nom As String)
-        Champ(Of System.Windows.Forms.Button)(F, Nom).PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, Nom).PerformClick()
     End Sub
 
     ''' <summary>Clicks an entry of a menu that MyMenuManager filled, through its submenus (indexes as the handlers count).</summary>
@@ -195,22 +191,22 @@ Public Class CarteCouchesM6
         Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
         Reponses(GetType(Formes.Variables.MMTChoixFlux)) =
             Sub(F)
-                Champ(Of Control)(F, "Base").Text = "ESSAI.flux"
+                CynorelFenetresTests.Controle(Of Control)(F, "Base").Text = "ESSAI.flux"
                 Clique(F, "Suivant")
                 For Each Bout As String In {"ORI", "DEST"}
-                    Champ(Of ComboBox)(F, "Parent" & Bout).Text = "Point"
+                    CynorelFenetresTests.Controle(Of ComboBox)(F, "Parent" & Bout).Text = "Point"
                 Next
-                Champ(Of ComboBox)(F, "GRORI").Text = "villes"
-                Champ(Of ComboBox)(F, "GRDest").Text = "villes"
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "GRORI").Text = "villes"
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "GRDest").Text = "villes"
                 ' Each column picked in the list of variables, then given its part by its button.
-                Dim Liste = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListVar")
+                Dim Liste = CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.ListView)(F, "ListVar")
                 For Each Choix As String() In {New String() {"ID", "AddID"}, New String() {"ORI", "AddIDOri"}, New String() {"DEST", "AddIDDest"}, New String() {"VOLUME", "AddValeur"}}
                     For Each L As ListViewItem In Liste.Items
                         L.Selected = L.Text = Choix(0)
                     Next
                     Clique(F, Choix(1))
                 Next
-                Champ(Of RadioButton)(F, "Discretisation").Checked = True
+                CynorelFenetresTests.Controle(Of RadioButton)(F, "Discretisation").Checked = True
                 Clique(F, "Fin")
             End Sub
         Clic(MenuCouches, 4, 0)
@@ -247,12 +243,12 @@ Public Class CarteCouchesM6
         Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
         Clic(MenuCouches, 13)
         Dim Liste = Outils(Of Formes.Dessin.Duplication.DessinEncarts).Single
-        Champ(Of Control)(Liste, "AddGR").Text = "Paris"
+        CynorelFenetresTests.Controle(Of Control)(Liste, "AddGR").Text = "Paris"
         Clique(Liste, "Button1")
         ' Its size and place typed in its window, then closed.
         Dim Encart = Outils(Of Formes.Dessin.Duplication.DessinEncart).Single
         For Each Valeur In {Tuple.Create("L", 200), Tuple.Create("H", 150), Tuple.Create("X", 300), Tuple.Create("Y", 250)}
-            Champ(Of NumericUpDown)(Encart, Valeur.Item1).Value = Valeur.Item2
+            CynorelFenetresTests.Controle(Of NumericUpDown)(Encart, Valeur.Item1).Value = Valeur.Item2
         Next
         Clique(Encart, "Button2")
         Application.DoEvents()
@@ -274,10 +270,10 @@ Public Class CarteCouchesM6
             Sub(F)
                 Reponses(GetType(Formes.Dessin.Titres.DessinTitre)) =
                     Sub(T)
-                        Libelle = Champ(Of Control)(T, "Libelle").Text
+                        Libelle = CynorelFenetresTests.Controle(Of Control)(T, "Libelle").Text
                         ' Its size and centre typed.
                         For Each Valeur In {Tuple.Create("Largeur", 300), Tuple.Create("Hauteur", 60), Tuple.Create("OffsetX", 350), Tuple.Create("OffsetY", 200)}
-                            Champ(Of NumericUpDown)(T, Valeur.Item1).Value = Valeur.Item2
+                            CynorelFenetresTests.Controle(Of NumericUpDown)(T, Valeur.Item1).Value = Valeur.Item2
                         Next
                         Clique(T, "Button5")
                     End Sub
@@ -303,12 +299,12 @@ Public Class CarteCouchesM6
         OuvreVilles()
         Reponses(GetType(Formes.Dessin.Points.PointsVersCercles)) =
             Sub(F)
-                Champ(Of ComboBox)(F, "VPoids").Text = "POP"
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "VPoids").Text = "POP"
                 Clique(F, "Appliquer")
             End Sub
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
             Sub(F)
-                Champ(Of Control)(F, "Nom").Text = "cercles"
+                CynorelFenetresTests.Controle(Of Control)(F, "Nom").Text = "cercles"
                 Clique(F, "Button2")
             End Sub
         Clic(MenuCouches, 3, 16)
@@ -336,7 +332,7 @@ Public Class CarteCouchesM6
             Sub(F)
                 Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
                     Sub(O)
-                        Champ(Of Control)(O, "Nom").Text = "barres.mmg"
+                        CynorelFenetresTests.Controle(Of Control)(O, "Nom").Text = "barres.mmg"
                         Clique(O, "Button2")
                     End Sub
                 Clique(F, "Ajouter")
@@ -370,13 +366,13 @@ Public Class CarteCouchesM6
             Sub(F)
                 Reponses(GetType(Formes.Dessin.Isochrones.DessinIsochrone)) =
                     Sub(D)
-                        Champ(Of ComboBox)(D, "ListeVilles").Text = "centre"
-                        Champ(Of ComboBox)(D, "ListePolysCibles").Text = "CARTE"
-                        Champ(Of CheckBox)(D, "IsPolysCible").Checked = True
-                        Champ(Of Control)(D, "Bornes").Text = "60;120"
+                        CynorelFenetresTests.Controle(Of ComboBox)(D, "ListeVilles").Text = "centre"
+                        CynorelFenetresTests.Controle(Of ComboBox)(D, "ListePolysCibles").Text = "CARTE"
+                        CynorelFenetresTests.Controle(Of CheckBox)(D, "IsPolysCible").Checked = True
+                        CynorelFenetresTests.Controle(Of Control)(D, "Bornes").Text = "60;120"
                         Clique(D, "Button1")
                     End Sub
-                Champ(Of Control)(F, "AddGR").Text = "Chalandise"
+                CynorelFenetresTests.Controle(Of Control)(F, "AddGR").Text = "Chalandise"
                 Clique(F, "Button1")
                 Clique(F, "Button3")
                 Clique(F, "Fermer")

@@ -96,10 +96,6 @@ Public Class CarteTestsM7
         Next
     End Sub
 
-    Private Shared Function Champ(Of T As Control)(ByVal F As Form, ByVal Nom As String) As T
-        Return CType(F.Controls.Find(Nom, True)(0), T)
-    End Function
-
     ''' <summary>Clicks the entry of a menu that MyMenuManager filled (Index as the handler counts it).</summary>
     Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal Index As Integer)
         Menu.ShowDropDown()
@@ -145,10 +141,10 @@ Public Class CarteTestsM7
         ' The map's projection given as the user gives it (Coordonnées > Projection).
         Reponses(GetType(Formes.Transformations.ChoixProjection)) =
             Sub(F)
-                Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
-                Champ(Of ComboBox)(F, "CoordDestination").Text = "LONGITUDES_LATITUDES"
-                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "CoordDestination").Text = "LONGITUDES_LATITUDES"
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
             End Sub
         MenuCoordonnees.ShowDropDown()
         Clic(CType(MenuCoordonnees.DropDownItems(0), ToolStripMenuItem), 0)
@@ -166,16 +162,16 @@ Public Class CarteTestsM7
         Using Serveur As New ServeurLocal
             CC.RechercherAdresses()
             Dim F = Outil(Of Formes.Geocodage.RechercheAdresse)()
-            Champ(Of Control)(F, "Ville").Text = "Lille"
+            CynorelFenetresTests.Controle(Of Control)(F, "Ville").Text = "Lille"
             ' No isoline: HERE's asks for the user's own codes.
-            Champ(Of CheckBox)(F, "IsIsoline").Checked = False
+            CynorelFenetresTests.Controle(Of CheckBox)(F, "IsIsoline").Checked = False
             Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
                 Sub(S)
-                    Champ(Of Control)(S, "Nom").Text = "lille"
-                    Champ(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
+                    CynorelFenetresTests.Controle(Of Control)(S, "Nom").Text = "lille"
+                    CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
                 End Sub
-            Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-            Champ(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
+            CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
         End Using
         Assert.Empty(Messages)
         Dim Point As MyTriPoint = CType(CC.mCarte.mListeCouches("POINTS"), Couches.MyVilles).GetPoints(0)
@@ -210,31 +206,31 @@ Public Class CarteTestsM7
         Déclarations.CONFIG.GENERAL.mLibs.Add("IMAGES", Path.GetDirectoryName(Png))
         CC.GeoReferencerImage()
         Dim F = Outil(Of Formes.Dessin.Images.DessinImagesRasters)()
-        Champ(Of CheckBox)(F, "msg").Checked = False
+        CynorelFenetresTests.Controle(Of CheckBox)(F, "msg").Checked = False
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
             Sub(D)
-                Champ(Of Control)(D, "Nom").Text = "fond.png"
-                Champ(Of System.Windows.Forms.Button)(D, "Button2").PerformClick()
+                CynorelFenetresTests.Controle(Of Control)(D, "Nom").Text = "fond.png"
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(D, "Button2").PerformClick()
             End Sub
-        Champ(Of System.Windows.Forms.Button)(F, "Button6").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button6").PerformClick()
         ' A click on the image, the map point typed, then Ajouter: a pair.
-        Dim P As Control = Champ(Of Control)(F, "P")
+        Dim P As Control = CynorelFenetresTests.Controle(Of Control)(F, "P")
         For Each Paire In {({10, 10}, "2,1", "47,9"), ({90, 90}, "2,9", "47,1"), ({50, 20}, "2,7", "47,5")}
             Souris(P, "OnMouseMove", Paire.Item1(0), Paire.Item1(1), MouseButtons.None)
             Souris(P, "OnMouseUp", Paire.Item1(0), Paire.Item1(1), MouseButtons.Left)
-            Champ(Of Control)(F, "XDest").Text = Paire.Item2
-            Champ(Of Control)(F, "YDest").Text = Paire.Item3
-            Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            CynorelFenetresTests.Controle(Of Control)(F, "XDest").Text = Paire.Item2
+            CynorelFenetresTests.Controle(Of Control)(F, "YDest").Text = Paire.Item3
+            CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Next
-        Champ(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
             Sub(S)
-                Champ(Of Control)(S, "Nom").Text = "fondgeo"
-                Champ(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
+                CynorelFenetresTests.Controle(Of Control)(S, "Nom").Text = "fondgeo"
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
             End Sub
         ' "Le raster est créé, souhaitez-vous l'importer maintenant ?": OK.
         Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
-        Champ(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
 
         Assert.Empty(Messages)
         Dim Mir As String = Path.Combine(Path.GetDirectoryName(Png), "fondgeo.mir")
@@ -256,8 +252,8 @@ Public Class CarteTestsM7
     Public Sub RotationRendLaFenetre()
         Reponses(GetType(Formes.Transformations.Rotation)) =
             Sub(F)
-                Champ(Of ComboBox)(F, "Rot").Text = "Flip180"
-                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "Rot").Text = "Flip180"
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
             End Sub
         Clic(MenuCoordonnees, 8)
 
@@ -295,18 +291,18 @@ Public Class CarteTestsM7
                          Dim Pt As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(Lon, Lat))
                          Souris(CC.Picture, "OnMouseUp", CInt(Pt.X), CInt(Pt.Y), MouseButtons.Left)
                      End Sub
-        Champ(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
         Clique(2, 47)
         Clique(2.5, 47.5)
-        Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Clique(3, 48)
         Reponses(GetType(MyAvertissement)) = Sub(A) A.DialogResult = DialogResult.Yes
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
             Sub(S)
-                Champ(Of Control)(S, "Nom").Text = "decoupees"
-                Champ(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
+                CynorelFenetresTests.Controle(Of Control)(S, "Nom").Text = "decoupees"
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
             End Sub
-        Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
 
         Assert.Empty(Messages)
         ' The map written under the new name holds the two halves of Z1 beside the other eight zones.
