@@ -126,10 +126,11 @@ Public Class MyVariable
     End Function
     ''' <summary>
     ''' A retained variable keeps its value across records. Otherwise numeric types are reset to the
-    ''' "," missing marker, Boolean to "0" and text to "".
+    ''' "," missing marker, Boolean to "0" and text to "", and a value read as bytes is dropped.
     ''' </summary>
     Public Sub Clear()
         If IsRetain Then Exit Sub
+        IsByte = False
         If mType = TypeDeVariable.C Then
             Valeur = ""
         ElseIf mType = TypeDeVariable.Boolean Then

@@ -222,6 +222,15 @@ Namespace Outils
                 L.Destination = Me.Item(L.Destination.Cle)
             End If
         Next
+        ' The tools' own lists of linked tools are repointed the same way, so that a project saved
+        ' again holds only its own tools.
+        For Each D As DictionaryEntry In Me
+            For Each A As ArrayList In {CType(D.Value, IOutil).Fils, CType(D.Value, IOutil).Peres}
+                For i = 0 To A.Count - 1
+                    If CleExiste(CType(A(i), IOutil).Cle) Then A(i) = Me.Item(CType(A(i), IOutil).Cle)
+                Next
+            Next
+        Next
     End Sub
 
     Friend Sub AddLien(ByVal IOin As IOutil, ByVal IOout As IOutil)
