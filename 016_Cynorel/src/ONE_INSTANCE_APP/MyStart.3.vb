@@ -195,14 +195,16 @@ Namespace ONE_INSTANCE_APP
    While Champs.Maman Is Nothing OrElse Not Champs.Maman.IsHandleCreated
     System.Threading.Thread.Sleep(1000)
    End While
-   If Champs.Maman.InvokeRequired Then
-    Try
-     Champs.Maman.Invoke(New MethodInvoker(AddressOf DB_FinChargement))
-    Catch ex As InvalidOperationException
-     ' The main window was closed before the loading ended.
-    End Try
-    Exit Sub
-   End If
+   ' BeginInvoke queues the filling on the window's thread even while Maman_Load runs (under Mono inside the
+   ' window's creation, where InvokeRequired still answers False); waited for, as Invoke waits.
+   Try
+    Champs.Maman.EndInvoke(Champs.Maman.BeginInvoke(New MethodInvoker(AddressOf DB_RemplitArbres)))
+   Catch ex As InvalidOperationException
+    ' The main window was closed before the loading ended.
+   End Try
+  End Sub
+
+  Private Shared Sub DB_RemplitArbres()
    If Not Champs.Maman Is Nothing Then
     Try
      Champs.Maman.TreeBDD.Init_Explorateur()
