@@ -1882,10 +1882,10 @@ err:
     End Function
 
     ''' <summary>
-    ''' Only a lone FINDATABASE word matches.
+    ''' Only a lone FINDATABASE word matches, with or without the ';' that ends its statement.
     ''' </summary>
     Private Function IsFINDATABASE(ByVal St As String) As Boolean
-        Dim Tab() As String = St.ToUpper.Split(" ")
+        Dim Tab() As String = St.ToUpper.Replace(";", "").Trim.Split(" ")
         If Tab.Length = 1 Then
             If Tab(0) = "FINDATABASE" Then
                 Return True
