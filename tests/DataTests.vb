@@ -328,7 +328,7 @@ Public Class DataTests
     ''' <summary>
     ''' The connection to the local MariaDB: tests/mariadb.env, which .ci/run also reads.
     ''' </summary>
-    Private Shared Function MariaDB() As Dictionary(Of String, String)
+    Friend Shared Function MariaDB() As Dictionary(Of String, String)
         Return File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mariadb.env")).Where(Function(L) L.Contains("=") And Not L.StartsWith("#")).
             ToDictionary(Function(L) L.Substring(0, L.IndexOf("=")), Function(L) L.Substring(L.IndexOf("=") + 1))
     End Function

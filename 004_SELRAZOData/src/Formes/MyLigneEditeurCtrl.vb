@@ -118,8 +118,9 @@ Public Class MyLigneEditeurCtrl
             Fichier = mTa.Fichier
             Call StructureVars_Load(Nothing, Nothing)
         Else
-            ' File names are compared without regard to case.
-            If (Fichier.ToUpper <> Ta.Fichier.ToUpper) Then
+            ' File names are compared without regard to case; a table without a file (the map's
+            ' data panel before any data is attached) counts as another file.
+            If (UCase(Fichier) <> UCase(Ta.Fichier)) Then
                 mVars = Ta.VariablesAttributs().Clone
                 mTa = Ta
                 Fichier = mTa.Fichier
