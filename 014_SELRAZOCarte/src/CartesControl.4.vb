@@ -640,11 +640,9 @@ Partial Public Class CartesControl
             Next
             With New Formes.Dessin.Titres.DessinTitres(mCarte.Titres)
                 If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                    ' Dock redraws are locked while the titles redraw, and a single RedrawAll
-                    ' follows once the lock is released.
-                    mCarte.mDockManager.LockRedraw = True
+                    ' Each title redraws its own layer, changed in place or not moved (RedrawAll
+                    ' redraws only the items that moved or have no layer yet).
                     mCarte.RedrawTitres()
-                    mCarte.mDockManager.LockRedraw = False
                     mCarte.mDockManager.RedrawAll()
                     mCarte.RedrawBMPFinal()
                     P.Invalidate()

@@ -617,10 +617,10 @@ Partial Public Class MyCartes
                            For Each UneCarte As MyCarte In Me
                               Dim path As Drawing2D.GraphicsPath() = UneCarte.GetPath
 
-                              Dim boundsMaj As Parseur.GeoProjections.MyRectangleF = UneCarte.GetBoundsMajeur(path)
+                              Dim boundsMaj As New Parseur.GeoProjections.MyRectangleF(GetBoundsPBoxFromReelCoordonnees(UneCarte.GetBoundsMajeur(path)))
 
-                              ' Icons sit at the centre of the major bounds. With X = 10 and Width
-                              ' = 40, the point x is 10 + 20 = 30.
+                              ' Icons sit at the centre of the major bounds, in the map's pixels.
+                              ' With X = 10 and Width = 40, the point x is 10 + 20 = 30.
                               Dim Pt As Drawing.Point = New Drawing.Point(boundsMaj.X + boundsMaj.Width / 2, boundsMaj.Y + boundsMaj.Height / 2)
 
                               Icone.Draw(G, Me.TableSELRAZO, UneCarte.IndexPostionDansFichier, Pt)
@@ -639,7 +639,7 @@ Partial Public Class MyCartes
 
                                  Dim uneVille As MyVille, Pt As Drawing.Point
                                  For Each uneVille In Points
-                                    Pt = New Drawing.Point(uneVille.GetPosition.X, uneVille.GetPosition.Y)
+                                    Pt = uneVille.GetPositionCarte
                                     Icone.Draw(G, Points.TableSELRAZO, uneVille.IndexPostionDansFichier, Pt)
                                  Next
 
@@ -663,9 +663,9 @@ Partial Public Class MyCartes
 
                                  Dim uneVille As MyPolygone, Pt As Drawing.Point
                                  For Each uneVille In polys
-                                    Dim bounds As Parseur.GeoProjections.MyRectangleF = uneVille.Bounds
-                                    ' Each polygon's icon goes at the centre of its bounds. With Y
-                                    ' = 100 and Height = 50, the point y is 125.
+                                    Dim bounds As Parseur.GeoProjections.MyRectangleF = uneVille.GetCarteBounds
+                                    ' Each polygon's icon goes at the centre of its bounds in the
+                                    ' map's pixels. With Y = 100 and Height = 50, the point y is 125.
                                     Pt = New Drawing.Point(bounds.X + bounds.Width / 2, bounds.Y + bounds.Height / 2)
                                     Icone.Draw(G, polys.TableSELRAZO, uneVille.IndexPostionDansFichier, Pt)
                                  Next
@@ -696,7 +696,7 @@ Partial Public Class MyCartes
                                     Dim vec As Parseur.GeoProjections.MyTriPoint = uneVille.mPts(0).mOp(CInt(Math.Floor(uneVille.mPts(0).mOp.Length / 2)))
                                     uneVille.ClosePTS()
 
-                                    Pt = New Drawing.Point(vec.X, vec.Y)
+                                    Pt = Drawing.Point.Round(GetPTPBoxFromReelCoordonnees(vec))
                                     Icone.Draw(G, rsxs.TableSELRAZO, uneVille.IndexPostionDansFichier, Pt)
                                  Next
 

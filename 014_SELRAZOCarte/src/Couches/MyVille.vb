@@ -208,6 +208,15 @@ Public Class MyVille
         ' With proportional analysis the plain symbol is always used, sized by Epaisseur.
         If Me.PuceSchema Is Nothing = False And Parent.TypeAnalyse <> MyCoucheFactory.TypeAnalyseEnum.Proportionnelle Then
             PuceSchema.draw(g, tmp.X, tmp.Y, New RectangleF(-Epaisseur / 2, -Epaisseur / 2, Epaisseur, Epaisseur))
+        ElseIf Puce.mPuce.IsSymbol Then
+            ' g draws in map units: a symbol is drawn in pixels, at the point's place on the image,
+            ' at the bullet's size in pixels (R map units to a pixel).
+            Dim Pixel() As PointF = {New PointF(tmp.X, tmp.Y)}
+            g.Transform.TransformPoints(Pixel)
+            Dim Etat As Drawing2D.GraphicsState = g.Save()
+            g.ResetTransform()
+            Puce.Draw(g, Pixel(0).X, Pixel(0).Y, New RectangleF(-Epaisseur / R / 2, -Epaisseur / R / 2, Epaisseur / R, Epaisseur / R))
+            g.Restore(Etat)
         Else
             TmpClip = g.VisibleClipBounds
             Puce.Draw(g, tmp.X, tmp.Y, New RectangleF(-Epaisseur / 2, -Epaisseur / 2, Epaisseur, Epaisseur))

@@ -467,6 +467,8 @@ Public Class MyTitre2
         ' centre, which is why R is laid out around the origin.
         g.TranslateTransform(Centre.X, Centre.Y)
         g.RotateTransform(mT.Angle)
+        ' The text drawn is the title's own, its macros expanded, as DrawCalque draws it.
+        mT.Texte = mT.GetTexte(mT.MacroTexte)
         mT.Draw(g, mT.MacroTexte, R)
         ' Restoring the saved state keeps the translation and rotation from carrying over into
         ' later drawing on g.

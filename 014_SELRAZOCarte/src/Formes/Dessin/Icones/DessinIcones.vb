@@ -364,6 +364,7 @@ Namespace Formes.Dessin.Icones
             Ico.Height = CInt(H.Value)
             Ico.IsTransparent = IsTransparent.Checked
             Ico.ColorTransparent = PTrans.BackColor
+            Ico.Opacite = CShort(Opac.Value)
             Try
                 Ico.IconeDest = CType([Enum].Parse(GetType(SELRAZO.Carte.Fonctions.TypeDeParent), IconeDest.Text), SELRAZO.Carte.Fonctions.TypeDeParent)
             Catch ex As Exception

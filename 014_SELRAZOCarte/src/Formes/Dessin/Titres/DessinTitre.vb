@@ -62,6 +62,13 @@ Public Class DessinTitre
         End If
     End Sub
 
+    Private Sub Libelle_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Libelle.TextChanged
+        If IsLock Then Return
+        ' The text typed in the top box is the title's.
+        mTitre.mT.MacroTexte = Libelle.Text
+        P.Invalidate()
+    End Sub
+
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         OuvreXML()
     End Sub
