@@ -156,7 +156,7 @@ Public Class DataTests
     ''' Each statement of a DATABASE step goes alone to a new ClasseProcDATABASE, on the base the
     ''' last USE chose, as 006 ExecuteDatabaseStr hands it on.
     ''' </summary>
-    Private Sub Sql(ParamArray Instructions() As String)
+    Friend Sub Sql(ParamArray Instructions() As String)
         For Each I As String In Instructions
             Dim P As New SELRAZO.Data.Database.ClasseProcDATABASE
             P.Database = Base
@@ -170,12 +170,12 @@ Public Class DataTests
     ''' <summary>
     ''' Rows of the last SELECT, which the step shows through PROC AFFICHE.
     ''' </summary>
-    Private Function Resultat() As List(Of String())
+    Friend Function Resultat() As List(Of String())
         Dim Code As String = Codes.Last(Function(c) c.StartsWith("Proc AFFICHE"))
         Return Lit(Fonctions.RenvoiFichier(Code.Split(";"c)(1).Substring(6), ".selrazo", False))
     End Function
 
-    Private Sub NouvellesBases()
+    Friend Sub NouvellesBases()
         Declarations.DataBases = New SELRAZO.Data.Database.MyDatabases
         Dim Fin As Date = Now.AddSeconds(20)
         While Declarations.DataBases.IsLoad And Now < Fin

@@ -246,7 +246,15 @@ Public Class MyIndexVariableCondition
         Return TypeOperation.Aucun
     End Function
 
+    ''' <summary>
+    ''' True when a second bound on the same variable closes a range with this one (x &gt; 2 then x
+    ''' &lt; 10), so AddOp merges the two into one Between condition.
+    ''' </summary>
     Public Function IsMergeableOperateur(ByVal Op As TypeOperation) As Boolean
+        Select Case GetOperation(mOperation, Op)
+            Case TypeOperation.BetweenOuEqual, TypeOperation.BetweenStrict, TypeOperation.BetweenStrictEqual, TypeOperation.BetweenEqualStrict
+                Return True
+        End Select
         Return False
     End Function
 

@@ -689,57 +689,56 @@ Namespace Database.Solver
         End Sub
         ''' <summary>
         ''' Builds temporary ascending indexes over the variables that no existing index covered,
-        ''' one for DT and one for DT2. Variables not found in the table are skipped. No index is
-        ''' created when none remain.
+        ''' one for each variable of DT and of DT2. Variables not found in the table are skipped. No
+        ''' index is created when none remain.
         ''' </summary>
         Public Sub CreeIndexNotSwitch()
             ' Construction du masque 
-            Dim m As New MyVariables
             Dim IndexMask As ArrayList
             Dim bits As MyOrderValueArray
             IndexMask = New ArrayList
             bits = New MyOrderValueArray
-            Dim m2 As New MyVariables
             Dim IndexMask2 As ArrayList
             Dim bits2 As MyOrderValueArray
             IndexMask2 = New ArrayList
             bits2 = New MyOrderValueArray
             Dim i As Integer
+            ' One index a variable: on a key of several columns a bound on the second column is
+            ' ordered after the first column's values, so RAYON = 'FRU' And PRIX > 3 searched as
+            ' the key (FRU, 3) also gave every row of a later RAYON.
             For i = 0 To Me.ListeVarsNotSwithable.Count - 1
                 If Me.DT.Table.mVariables.VariableExiste(Me.ListeVarsNotSwithable(i).Nom) Then
-                    m.Add(Me.ListeVarsNotSwithable(i))
+                    IndexMask = New ArrayList
+                    bits = New MyOrderValueArray
                     ' Mask entries are one-based column positions. Example: a variable at
                     ' IndiceVariable 2 is stored as 3.
                     IndexMask.Add(Me.DT.Table.mVariables.IndiceVariable(Me.ListeVarsNotSwithable(i).Nom) + 1)
                     bits.Add(MyIndexValue.SortOrder.Asc)
+                    Dim idx As New MyDatabaseIndex(Me.DT.DataBase, Me.DT.DataBase.Indexs.GetFreeKeyName(Me.DT.TableName), Me.DT.DataBase.Indexs.GetFreeID, Me.DT.ID_OBJECT, IndexMask, bits, False)
+                    idx.ConstruitIndex(True)
+                    ' The index is registered in the database and the system file is saved.
+                    ' IXToDrop records it so that Dispose can remove it again.
+                    Me.DT.DataBase.Indexs.Add(idx.ID_OBJECT, idx)
+                    Me.DT.DataBase.Indexs.SaveSystemFile()
+                    Me.IXUsableArrayNotSwitch.Add(idx)
+                    Me.IXToDrop.Add(idx)
                 End If
             Next
             If Me.DT2 IsNot Nothing Then
                 For i = 0 To Me.ListeVarsNotSwithable2.Count - 1
                     If Me.DT2.Table.mVariables.VariableExiste(Me.ListeVarsNotSwithable2(i).Nom) Then
-                        m2.Add(Me.ListeVarsNotSwithable2(i))
+                        IndexMask2 = New ArrayList
+                        bits2 = New MyOrderValueArray
                         IndexMask2.Add(Me.DT2.Table.mVariables.IndiceVariable(Me.ListeVarsNotSwithable2(i).Nom) + 1)
                         bits2.Add(MyIndexValue.SortOrder.Asc)
+                        Dim idx2 As New MyDatabaseIndex(Me.DT2.DataBase, Me.DT2.DataBase.Indexs.GetFreeKeyName(Me.DT2.TableName), Me.DT2.DataBase.Indexs.GetFreeID, Me.DT2.ID_OBJECT, IndexMask2, bits2, False)
+                        idx2.ConstruitIndex(True)
+                        Me.DT2.DataBase.Indexs.Add(idx2.ID_OBJECT, idx2)
+                        Me.DT2.DataBase.Indexs.SaveSystemFile()
+                        Me.IXUsableArrayNotSwitch2.Add(idx2)
+                        Me.IXToDrop.Add(idx2)
                     End If
                 Next
-            End If
-            If m.Count > 0 Then
-                Dim idx As New MyDatabaseIndex(Me.DT.DataBase, Me.DT.DataBase.Indexs.GetFreeKeyName(Me.DT.TableName), Me.DT.DataBase.Indexs.GetFreeID, Me.DT.ID_OBJECT, IndexMask, bits, False)
-                idx.ConstruitIndex(True)
-                ' The index is registered in the database and the system file is saved. IXToDrop
-                ' records it so that Dispose can remove it again.
-                Me.DT.DataBase.Indexs.Add(idx.ID_OBJECT, idx)
-                Me.DT.DataBase.Indexs.SaveSystemFile()
-                Me.IXUsableArrayNotSwitch.Add(idx)
-                Me.IXToDrop.Add(idx)
-            End If
-            If m2.Count > 0 Then
-                Dim idx2 As New MyDatabaseIndex(Me.DT2.DataBase, Me.DT2.DataBase.Indexs.GetFreeKeyName(Me.DT2.TableName), Me.DT2.DataBase.Indexs.GetFreeID, Me.DT2.ID_OBJECT, IndexMask2, bits2, False)
-                idx2.ConstruitIndex(True)
-                Me.DT2.DataBase.Indexs.Add(idx2.ID_OBJECT, idx2)
-                Me.DT2.DataBase.Indexs.SaveSystemFile()
-                Me.IXUsableArrayNotSwitch2.Add(idx2)
-                Me.IXToDrop.Add(idx2)
             End If
             ' Both lists are emptied before the callback, so ConstruitIVCsNotSwitch does not build
             ' the same index again.

@@ -1,0 +1,33 @@
+Imports System.IO
+Imports SELRAZO.Config
+Imports Xunit
+
+''' <summary>
+''' Issue 35: AND in a WHERE of the embedded database, Enter in the SQL editor, Undo and Redo of the
+''' chart window.
+''' </summary>
+<Collection("Config")>
+Public Class BaseEditeurGraphTests
+
+    <Fact>
+    Public Sub UnWhereAvecAndDonneLesLignesQuiRepondentAuxDeuxConditions()
+        Dim T As New DataTests
+        T.NouvellesBases()
+        Dim Dossier As String = Path.Combine(Déclarations.AppRacine, "Magasins")
+        Directory.CreateDirectory(Dossier)
+        T.Sql("CREATE DATABASE MAGASINS PATH '" & Dossier & "'", "USE MAGASINS",
+              "CREATE TABLE PRODUITS (REF VARCHAR(3), LIBELLE VARCHAR(20), PRIX DOUBLE, RAYON VARCHAR(3))",
+              "ALTER TABLE PRODUITS ADD INDEX IDX_REF (REF)",
+              "INSERT INTO PRODUITS (REF,LIBELLE,PRIX,RAYON) VALUES ('P01','Pomme',2.35,'FRU')",
+              "INSERT INTO PRODUITS (REF,LIBELLE,PRIX,RAYON) VALUES ('P02','Poire',3.3,'FRU')",
+              "INSERT INTO PRODUITS (REF,LIBELLE,PRIX,RAYON) VALUES ('P03','Savon',4.5,'HYG')",
+              "INSERT INTO PRODUITS (REF,LIBELLE,PRIX,RAYON) VALUES ('P04','Lessive',12.9,'HYG')")
+        For Each Cas As String() In {New String() {"PRIX > 2 And PRIX < 10", "Pomme Poire Savon"},
+                                      New String() {"RAYON = 'FRU' And PRIX > 3", "Poire"},
+                                      New String() {"PRIX < 10 And PRIX > 2", "Pomme Poire Savon"},
+                                      New String() {"PRIX >= 2.35 And PRIX <= 4.5", "Pomme Poire Savon"}}
+            T.Sql("SELECT LIBELLE FROM PRODUITS WHERE " & Cas(0))
+            Assert.Equal(Cas(1), String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+        Next
+    End Sub
+End Class
