@@ -1,5 +1,7 @@
 Imports System.IO
+Imports System.Windows.Forms
 Imports SELRAZO.Config
+Imports SELRAZO.Editeur
 Imports Xunit
 
 ''' <summary>
@@ -28,6 +30,26 @@ Public Class BaseEditeurGraphTests
                                       New String() {"PRIX >= 2.35 And PRIX <= 4.5", "Pomme Poire Savon"}}
             T.Sql("SELECT LIBELLE FROM PRODUITS WHERE " & Cas(0))
             Assert.Equal(Cas(1), String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+        Next
+    End Sub
+    ''' <summary>
+    ''' Statements typed line by line, ';' on an American keyboard (OemSemicolon) and on a French
+    ''' one (OemPeriod), each text box event raised as a key press raises it.
+    ''' </summary>
+    <Fact>
+    Public Sub DansLEditeurSqlEntreeApresUneInstructionOuvreUneNouvelleLigne()
+        Dim Lignes() As String = {"Select REF, LIBELLE From PRODUITS Where RAYON = 'HYG' ;", vbLf, "Select LIBELLE From PRODUITS Where PRIX < 3 ;", vbLf}
+        For Each PointVirgule As Keys In {Keys.OemSemicolon, Keys.OemPeriod}
+            Dim RT As RichTextBox = Affiche(New DatabaseEditeurControl).Text1
+            For Each Saisie As String In Lignes
+                Dim K As Keys = If(Saisie = vbLf, Keys.Enter, PointVirgule)
+                Touche(RT, "OnKeyDown", K)
+                RT.Select(RT.Text.Length, 0)
+                RT.SelectedText = Saisie
+                Touche(RT, "OnKeyUp", K)
+            Next
+            Assert.Equal(String.Concat(Lignes), RT.Text, ignoreCase:=True)
+            RT.FindForm.Dispose()
         Next
     End Sub
 End Class

@@ -188,7 +188,9 @@ Friend Class MyDatabaseLignes
         Me.Insert(Me.NumLigneEnCours, P)
         P = Me.Item(Me.NumLigneEnCours)
         RTOri.SuspendLayout()
-        ValideLigne(SelStart, P, True)
+        ' ValideLigne expects the offset just after the line's ';', where the caret stands when
+        ' ';' was typed but not after Enter.
+        ValideLigne(GetSelStartFinLigne(Li, Me.NumLigneEnCours) + 1, P, True)
         Long2 = P.TexteLigne.Length
         ' Moves the caret by the change in length from formatting. Example: "for i" (5) becoming 6
         ' characters adds 1 to SelStart.
