@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports SELRAZO.Config
 Imports SELRAZO.Editeur
+Imports SELRAZO.Graph
 Imports Xunit
 
 ''' <summary>
@@ -51,5 +52,30 @@ Public Class BaseEditeurGraphTests
             Assert.Equal(String.Concat(Lignes), RT.Text, ignoreCase:=True)
             RT.FindForm.Dispose()
         Next
+    End Sub
+
+    ''' <summary>
+    ''' A chart of PROC GRAPH saved as .mmg and opened as the chart window opens it; the bars' width
+    ''' changed and its snapshot taken as the property grid does, then Objets > Annuler and Rétablir.
+    ''' </summary>
+    <Fact>
+    Public Sub UnGraphiqueOuvertAnnuleEtRetablitSaPremiereModificationAvecSesCouleurs()
+        Dim D As String = GraphTests.Bibliotheque()
+        GraphTests.TableVentes(D)
+        GraphTests.ProcGraph(New GraphControl().NouveauGraph(), "MinMax XMin=2000 XMax=2004 YMin=0 YMax=14",
+                             "Series Type=Barre Table=WORK.ventes Vars=A,B VarX=X", "SaveAs Fichier=WORK.ventes MMG")
+        Dim GR As New GraphControl
+        GR.OuvrirGraph(Path.Combine(D, "ventes.mmg"))
+        Dim Barres As Func(Of MyBarre) = Function() CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Barre, 0), MyBarre)
+        Dim Largeur As Double = Barres().Largeur
+        Dim Couleurs As String = Barres().Schema.GetXMLAll(0)
+        Barres().Largeur = 0.6
+        GR.Graph.SaveSnapshot()
+        GR.Undo()
+        Assert.Equal(Largeur, Barres().Largeur)
+        Assert.Equal(Couleurs, Barres().Schema.GetXMLAll(0))
+        GR.Redo()
+        Assert.Equal(0.6, Barres().Largeur, 3)
+        Assert.Equal(Couleurs, Barres().Schema.GetXMLAll(0))
     End Sub
 End Class

@@ -21,7 +21,7 @@ Public Class GraphTests
     ''' Points the program's folder and the WORK, TEMP and COULEURS libraries at a new empty
     ''' folder, in the culture the program runs in.
     ''' </summary>
-    Private Shared Function Bibliotheque() As String
+    Friend Shared Function Bibliotheque() As String
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
         Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoGraph_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(D)
@@ -37,7 +37,7 @@ Public Class GraphTests
     ''' <summary>
     ''' WORK.ventes: a year X and two sales columns A and B.
     ''' </summary>
-    Private Shared Sub TableVentes(ByVal D As String)
+    Friend Shared Sub TableVentes(ByVal D As String)
         Dim Vars As New MyVariables
         Vars.Add("X", MyVariable.TypeDeVariable.[Double], "0", "")
         Vars.Add("A", MyVariable.TypeDeVariable.[Double], "0", "")
@@ -55,7 +55,7 @@ Public Class GraphTests
     ''' <summary>
     ''' The lines of a PROC GRAPH block, run as ClasseLangage.ProcGRAPH runs them.
     ''' </summary>
-    Private Shared Sub ProcGraph(ByVal GR As GraphControl, ByVal ParamArray Lignes As String())
+    Friend Shared Sub ProcGraph(ByVal GR As GraphControl, ByVal ParamArray Lignes As String())
         MyCONFIG.LoadProcedures()
         Dim Options As MyProc = CType(Déclarations.CONFIG.GENERAL.mProcs("GRAPH").Clone(), MyProc)
         Options.AddLignes(Lignes)

@@ -281,6 +281,8 @@ Public Class GraphControl
         If Gr IsNot Nothing Then
             ' An unreadable file is ignored silently here, whereas SuperposeGraph shows a message.
             Me.AddGraphToCollec(Gr)
+            ' The chart as opened is the first snapshot, so the first change can be undone.
+            Gr.SaveSnapshot()
         End If
 
     End Sub

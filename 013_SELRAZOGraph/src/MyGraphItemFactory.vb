@@ -783,8 +783,11 @@ Imports System.Xml.XPath
             CType(Me, ISerie).Series.WriteBytes(FW)
             CType(Me, ISerie).PoliceAbscisses.WriteBytes(FW)
             CType(Me, ISerie).PoliceValeurs.WriteBytes(FW)
-            ' The schema name is written as an Int16 length, then two bytes per character.
-            WriteStringBytes(FW, CType(CType(Me, ISerie).Schema, Selrazo.Utilities.MyXMLObjectFactory).Nom)
+            ' The schema name is written as an Int16 length, then two bytes per character. A
+            ' scheme that no preset names (PROC GRAPH's, a read .mmg's) is written whole, as its
+            ' XML, in the same place.
+            Dim Sc As Schemas.MySchemaCouleur = CType(Me, ISerie).Schema
+            WriteStringBytes(FW, If(Sc.IsNamed, Sc.Nom, Sc.GetXMLAll(0)))
             Dim B1(7) As Boolean
             B1(0) = CType(Me, ISerie).IsAbscisseLabel
             B1(1) = CType(Me, ISerie).IsValuesLabel
@@ -924,7 +927,14 @@ Imports System.Xml.XPath
             Index = S.PoliceValeurs.GetFromBytes(B, Index)
             Dim NomSchema As String = ""
             Index = GetStringFromBytes(B, Index, NomSchema)
-            S.Schema = New Schemas.MySchemaCouleur(NomSchema)
+            If NomSchema.StartsWith("<") Then
+                S.Schema = New Schemas.MySchemaCouleur(False)
+                Dim It As XPathNodeIterator = New XPathDocument(New IO.StringReader(NomSchema)).CreateNavigator.Select("Schema")
+                It.MoveNext()
+                S.Schema.SetXMLAll(It)
+            Else
+                S.Schema = New Schemas.MySchemaCouleur(NomSchema)
+            End If
             Dim F() As Boolean = MyConvert.GetBool(B(Index))
             S.IsAbscisseLabel = F(0)
             S.IsValuesLabel = F(1)
