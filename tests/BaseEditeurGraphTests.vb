@@ -77,5 +77,11 @@ Public Class BaseEditeurGraphTests
         GR.Redo()
         Assert.Equal(0.6, Barres().Largeur, 3)
         Assert.Equal(Couleurs, Barres().Schema.GetXMLAll(0))
+        ' A change made after an Undo replaces the undone one: its own Undo gives the chart as opened.
+        GR.Undo()
+        Barres().Largeur = 0.8
+        GR.Graph.SaveSnapshot()
+        GR.Undo()
+        Assert.Equal(Largeur, Barres().Largeur)
     End Sub
 End Class

@@ -1552,9 +1552,10 @@ Partial Public Class MyGraph
         ' Batch edits set mLockSnapShot so that a single snapshot, taken at the end, covers the
         ' whole operation.
         If mLockSnapShot Then Exit Sub
-        ' Trims the stack to m_CurrentSnapshot + 1 entries by removing at the current index,
-        ' discarding the redo branch before the new state is appended.
-        Do While (m_CurrentSnapshot < m_UndoStack.Count - 1)
+        ' Trims the stack to m_CurrentSnapshot entries (the one shown is Item(m_CurrentSnapshot),
+        ' 1-based) by removing at the current index, discarding the redo branch before the new
+        ' state is appended.
+        Do While (m_CurrentSnapshot < m_UndoStack.Count)
             m_UndoStack.Remove(m_CurrentSnapshot)
         Loop
         Dim sFic As MyUndoFile = Serialization
@@ -1571,8 +1572,9 @@ Partial Public Class MyGraph
 
     ' Ensures that the Undo and Redo buttons are enabled properly.
     Private Sub EnableUndo()
-        ' Undo is available whenever the index is above 0, redo while it is below the stack count.
-        mUndoEnabled = (m_CurrentSnapshot > 0)
+        ' Undo is available while a snapshot stands before the one shown, redo while the index is
+        ' below the stack count.
+        mUndoEnabled = (m_CurrentSnapshot > 1)
         mRedoEnabled = (m_CurrentSnapshot < m_UndoStack.Count)
     End Sub
     ''' <summary>
@@ -1580,7 +1582,7 @@ Partial Public Class MyGraph
     ''' the same requirement.
     ''' </summary>
     Friend Sub Undo()
-        If (m_CurrentSnapshot < 1) Then Exit Sub
+        If (m_CurrentSnapshot < 2) Then Exit Sub
 
         m_CurrentSnapshot = m_CurrentSnapshot - 1
         Dim sFic As MyUndoFile = m_UndoStack.Item(m_CurrentSnapshot)
