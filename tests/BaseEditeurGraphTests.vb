@@ -33,6 +33,7 @@ Public Class BaseEditeurGraphTests
             Assert.Equal(Cas(1), String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
         Next
     End Sub
+
     ''' <summary>
     ''' Statements typed line by line, ';' on an American keyboard (OemSemicolon) and on a French
     ''' one (OemPeriod), each text box event raised as a key press raises it.
