@@ -320,7 +320,7 @@ Public Class CarteTestsM1
     End Sub
 
     ''' <summary>Ticks a variable in a window's list of variables (the parser's or the map's), as a click on its box.</summary>
-    Private Shared Sub Coche(ByVal F As Control, ByVal Nom As String)
+    Friend Shared Sub Coche(ByVal F As Control, ByVal Nom As String)
         Dim Ligne = Controles(F).Single(Function(L) L.GetType.Name = "MyVariableCheckCtrl" AndAlso CObj(L).mVar.Nom = Nom)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ligne.Controls.Find("PanelCheck", True)(0), New Object() {EventArgs.Empty})
     End Sub

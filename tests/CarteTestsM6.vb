@@ -122,7 +122,7 @@ Public Class CarteCouchesM6
     End Sub
 
     ''' <summary>Clicks an entry of a menu that MyMenuManager filled, through its submenus (indexes as the handlers count).</summary>
-    Private Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal ParamArray Index() As Integer)
+    Friend Shared Sub Clic(ByVal Menu As ToolStripMenuItem, ByVal ParamArray Index() As Integer)
         For Each i As Integer In Index
             Menu.ShowDropDown()
             Menu = CType(Menu.DropDownItems(i), ToolStripMenuItem)
@@ -162,18 +162,53 @@ Public Class CarteCouchesM6
         Return N
     End Function
 
-    ''' <summary>A table of the data folder, written as the data window writes one.</summary>
-    Private Sub Table(ByVal Nom As String, ByVal Vars As Selrazo.Parseur.MyVariables, ByVal ParamArray Lignes()() As String)
+    ''' <summary>
+    ''' The table flux.selrazo of the data folder, written as the data window writes one: four flows between the towns (F1 V1
+    ''' to V3, F2 V2 to V4, F3 V4 to V5, F4 V5 to V2) and their VOLUME.
+    ''' </summary>
+    Friend Shared Sub TableDeFlux(ByVal Dossier As String, ByVal ParamArray Volumes() As String)
+        Dim Vars As New Selrazo.Parseur.MyVariables
+        Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("ORI", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("DEST", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
+        Vars.Add("VOLUME", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
         Dim T As New Selrazo.Data.MyTable
-        T.NouveauFichier = Path.Combine(Dossier, Nom & ".selrazo")
+        T.NouveauFichier = Path.Combine(Dossier, "flux.selrazo")
         T.InitTab(Vars)
-        For Each L As String() In Lignes
-            Vars.SetValues(L)
+        Dim Bouts = {({"F1", "V1", "V3"}), ({"F2", "V2", "V4"}), ({"F3", "V4", "V5"}), ({"F4", "V5", "V2"})}
+        For i As Integer = 0 To 3
+            Vars.SetValues(Bouts(i).Concat({Volumes(i)}).ToArray)
             T.RempliTab(Vars, False)
         Next
         T.RempliFin()
         T.CloseTable()
     End Sub
+
+    ''' <summary>
+    ''' The answer to Couches > Flux > Ajouter des flux on flux.selrazo of the ESSAI library: the flows' ends taken from the
+    ''' towns layer, VOLUME as their value, in classes.
+    ''' </summary>
+    Friend Shared Function ChoixFlux() As Action(Of Form)
+        Return Sub(F)
+                   CynorelFenetresTests.Controle(Of Control)(F, "Base").Text = "ESSAI.flux"
+                   Clique(F, "Suivant")
+                   For Each Bout As String In {"ORI", "DEST"}
+                       CynorelFenetresTests.Controle(Of ComboBox)(F, "Parent" & Bout).Text = "Point"
+                   Next
+                   CynorelFenetresTests.Controle(Of ComboBox)(F, "GRORI").Text = "villes"
+                   CynorelFenetresTests.Controle(Of ComboBox)(F, "GRDest").Text = "villes"
+                   ' Each column picked in the list of variables, then given its part by its button.
+                   Dim Liste = CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.ListView)(F, "ListVar")
+                   For Each Choix As String() In {New String() {"ID", "AddID"}, New String() {"ORI", "AddIDOri"}, New String() {"DEST", "AddIDDest"}, New String() {"VOLUME", "AddValeur"}}
+                       For Each L As ListViewItem In Liste.Items
+                           L.Selected = L.Text = Choix(0)
+                       Next
+                       Clique(F, Choix(1))
+                   Next
+                   CynorelFenetresTests.Controle(Of RadioButton)(F, "Discretisation").Checked = True
+                   Clique(F, "Fin")
+               End Sub
+    End Function
 
     ''' <summary>
     ''' Couches > Flux > Ajouter des flux on a table of four flows between the towns, their ends taken from the towns
@@ -182,33 +217,9 @@ Public Class CarteCouchesM6
     <Fact>
     Public Sub FluxEntreLesVillesDessines()
         OuvreVilles()
-        Dim Vars As New Selrazo.Parseur.MyVariables
-        Vars.Add("ID", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
-        Vars.Add("ORI", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
-        Vars.Add("DEST", Selrazo.Parseur.MyVariable.TypeDeVariable.C, "", "", 4)
-        Vars.Add("VOLUME", Selrazo.Parseur.MyVariable.TypeDeVariable.Double, "", "")
-        Table("flux", Vars, {"F1", "V1", "V3", "60"}, {"F2", "V2", "V4", "30"}, {"F3", "V4", "V5", "20"}, {"F4", "V5", "V2", "10"})
+        TableDeFlux(Dossier, "60", "30", "20", "10")
         Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
-        Reponses(GetType(Formes.Variables.MMTChoixFlux)) =
-            Sub(F)
-                CynorelFenetresTests.Controle(Of Control)(F, "Base").Text = "ESSAI.flux"
-                Clique(F, "Suivant")
-                For Each Bout As String In {"ORI", "DEST"}
-                    CynorelFenetresTests.Controle(Of ComboBox)(F, "Parent" & Bout).Text = "Point"
-                Next
-                CynorelFenetresTests.Controle(Of ComboBox)(F, "GRORI").Text = "villes"
-                CynorelFenetresTests.Controle(Of ComboBox)(F, "GRDest").Text = "villes"
-                ' Each column picked in the list of variables, then given its part by its button.
-                Dim Liste = CynorelFenetresTests.Controle(Of Selrazo.Windows.Forms.ListView)(F, "ListVar")
-                For Each Choix As String() In {New String() {"ID", "AddID"}, New String() {"ORI", "AddIDOri"}, New String() {"DEST", "AddIDDest"}, New String() {"VOLUME", "AddValeur"}}
-                    For Each L As ListViewItem In Liste.Items
-                        L.Selected = L.Text = Choix(0)
-                    Next
-                    Clique(F, Choix(1))
-                Next
-                CynorelFenetresTests.Controle(Of RadioButton)(F, "Discretisation").Checked = True
-                Clique(F, "Fin")
-            End Sub
+        Reponses(GetType(Formes.Variables.MMTChoixFlux)) = ChoixFlux()
         Clic(MenuCouches, 4, 0)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))

@@ -266,7 +266,7 @@ Public Class CarteTestsM7
     ''' The entry of the selection's context menu, Retoucher (its last menu) > Index, on zone Z1 selected from the data
     ''' panel's first row.
     ''' </summary>
-    Private Sub Retoucher(ByVal Index As Integer)
+    Friend Shared Sub Retoucher(ByVal CC As CartesControl, ByVal Index As Integer)
         Dim Ligne As New Selrazo.Data.Database.Index.MyRowIDArray
         Ligne.Add(1)
         CC.SelectLignes(Ligne)
@@ -285,7 +285,7 @@ Public Class CarteTestsM7
     <Fact>
     Public Sub ZoneDecoupeeRedessinee()
         Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
-        Retoucher(1)
+        Retoucher(CC, 1)
         Dim F = Outil(Of Formes.Dessin.Polygones.DessinPolygonesScinder)()
         Dim Clique = Sub(Lon As Double, Lat As Double)
                          Dim Pt As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(Lon, Lat))
@@ -316,35 +316,5 @@ Public Class CarteTestsM7
         Dim Apres As Bitmap = CC.mCarte.GetBitmap(False)
         Dim x As Integer = CInt(Coupe.X), y As Integer = CInt(Coupe.Y)
         Assert.True(Enumerable.Range(-1, 3).Any(Function(d) Apres.GetPixel(x + d, y) <> Avant.GetPixel(x + d, y)))
-    End Sub
-
-    ''' <summary>
-    ''' The merge dialog on Z1 (Retoucher > Regrouper), on the zones in metres (their degrees times 100 000), as the
-    ''' dialog draws outlines and vertices in map units: the zone filled in the selection's green, its neighbour Z2
-    ''' in blue.
-    ''' </summary>
-    <Fact>
-    Public Sub FusionDeZonesDessineLesContours()
-        File.WriteAllLines(Path.Combine(Dossier, "metres.mif"), File.ReadAllLines(Path.Combine(Dossier, "zones.mif")).Select(
-                           Function(L) If(System.Text.RegularExpressions.Regex.IsMatch(L, "^\d+ \d+$"), String.Join(" ", L.Split(" "c).Select(Function(N) N & "00000")), L)))
-        File.Copy(Path.Combine(Dossier, "zones.mid"), Path.Combine(Dossier, "metres.mid"))
-        CC.OuvreMSH(MSH("metres"), "", False)
-        Dim Vert, Bleu As Color
-        Reponses(GetType(Formes.Transformations.MyFusionZones)) =
-            Sub(F)
-                Dim D = CType(F, Formes.Transformations.MyFusionZones)
-                ' The drawing the dialog shows (its picture paints this image).
-                Dim B = CType(GetType(Formes.Transformations.MyFusionZones).GetField("mBmp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), Bitmap)
-                Dim Z1 As PointF = D.GetPTPBoxFromReelCoordonnees(New MyTriPoint(220000, 4780000))
-                Dim Z2 As PointF = D.GetPTPBoxFromReelCoordonnees(New MyTriPoint(380000, 4720000))
-                Vert = B.GetPixel(CInt(Z1.X), CInt(Z1.Y))
-                Bleu = B.GetPixel(CInt(Z2.X), CInt(Z2.Y))
-                F.DialogResult = DialogResult.Cancel
-            End Sub
-        Retoucher(3)
-
-        Assert.Empty(Messages)
-        Assert.True(Vert.G > Vert.R + 50 And Vert.G > Vert.B + 50, Vert.ToString)
-        Assert.True(Bleu.B > Bleu.R + 50 And Bleu.B > Bleu.G + 50, Bleu.ToString)
     End Sub
 End Class

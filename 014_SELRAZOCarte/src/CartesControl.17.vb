@@ -370,7 +370,11 @@ Partial Public Class CartesControl
                     ' The first selected zone is passed to the merge dialog as its starting zone.
                     Dim aFrm As New MyFusionZones(Me, mCarte, mCarte.Item(aCoucheFactory.SelectedIDs(0)))
                     If aFrm.ShowDialog = DialogResult.OK Then
-                        ' The redraw runs only when the merge dialog returns OK.
+                        ' The redraw runs only when the merge dialog returns OK: the map draws the
+                        ' zones its spatial index finds, and the extent the dialog set again is
+                        ' fitted to the drawing frame.
+                        mCarte.ReBuildSpatialIndex()
+                        mCarte.AjusterRapportSansRedraw()
                         aCoucheFactory.ReDrawIA()
                         mCarte.RedrawBMPFinal()
                         P.Invalidate()

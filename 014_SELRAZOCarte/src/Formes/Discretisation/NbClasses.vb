@@ -747,10 +747,12 @@ Public Class NbClasses
                 Dim L As Double
                 L = Me.Stat.Max - Me.Stat.Min
                 Dim N As Integer
-                ' The number of classes comes from the range and the step, and CInt rounds to
-                ' nearest. Example: min 0, max 100, step 25 gives N = 5 and bounds 0, 25, ...,
-                ' 125. A zero range gives N = 1. The count is capped at Nb.Maximum.
-                N = CInt(L / P + 1)
+                ' The number of classes comes from the range and the step: the whole steps in
+                ' the range, plus one, so that the top bound is the first one above the maximum.
+                ' Example: min 0, max 100, step 25 gives N = 5 and bounds 0, 25, ..., 125; min 20,
+                ' max 400, step 100 gives N = 4 and bounds 20, ..., 420. A zero range gives N = 1.
+                ' The count is capped at Nb.Maximum.
+                N = CInt(Int(L / P) + 1)
                 If N > Nb.Maximum Then
                     ' Nb is set before Clear, so the mBornes.Init raised by its ValueChanged is
                     ' discarded when the list is rebuilt below.

@@ -209,6 +209,8 @@ SUITE:
                 mOp.CalculBounds()
                 mC1.mPts(i1).mOp = mOp
             Next
+            ' Each map's bounds follow its new rings, as the spatial index files it by them.
+            mC1.SetReelBounds()
             For i1 = 0 To mVoisins.Count - 1
                 Dim mC As MyCarte = mVoisins(i1)
                 ' Neighbour and other maps are rebuilt from scratch: one new MyPoint per working
@@ -227,6 +229,7 @@ SUITE:
                     mC.mPts.Add(mPt)
                     mC.mPts(i2).mOp = mOp
                 Next
+                mC.SetReelBounds()
             Next
             For i1 = 0 To mCarteNonVisibles.Count - 1
                 Dim mC As MyCarte = mCarteNonVisibles(i1)
@@ -243,6 +246,7 @@ SUITE:
                     mC.mPts.Add(mPt)
                     mC.mPts(i2).mOp = mOp
                 Next
+                mC.SetReelBounds()
             Next
             ' All three groups are written back before the extent is recomputed and SauverMSH
             ' writes the whole file.
@@ -405,6 +409,14 @@ SUITE:
         Return res
     End Function
 
+    ''' <summary>
+    ''' The square of Demi pixels each side of a vertex, in the picture's pixels.
+    ''' </summary>
+    Private Function GetRectanglePixels(ByVal Pt As MyTriPoint, ByVal Demi As Integer) As Rectangle
+        Dim Centre As PointF = GetPTPBoxFromReelCoordonnees(Pt)
+        Return New Rectangle(CInt(Centre.X) - Demi, CInt(Centre.Y) - Demi, 2 * Demi, 2 * Demi)
+    End Function
+
     Public Function GetTransformMatrix() As Drawing2D.Matrix
         Dim M As New Drawing2D.Matrix
         ' Order matters: move the origin, flip Y because map Y grows upwards, scale to the frame,
@@ -518,16 +530,17 @@ SUITE:
             CC.mCarte.mOpenRaster.GetFirstActiveRaster().Draw(g, P.Width, P.Height, AddressOf Me.GetReelCoordonneesFromPTPBox, AddressOf Me.GetPTPBoxFromReelCoordonnees)
         End If
 
+        ' Outlines and vertices are drawn in the picture's pixels, the rings' paths turned by the
+        ' map transform, so that pens and discs keep their size in pixels whatever the map's unit.
         Dim M As Drawing2D.Matrix = GetTransformMatrix()
-        g.Transform = M
         Dim State1 As GraphicsState = g.Save()
 
-        Dim Rap As Single = GetTransformRapportTrait()
         g.SmoothingMode = SmoothingMode.AntiAlias
         ' The selected ring is filled first at full opacity and skipped in the loops below, so the
         ' others draw over it.
         If Not mSelPoints Is Nothing Then
             Dim Op As Drawing2D.GraphicsPath = mSelPoints.GetPath()
+            Op.Transform(M)
             BSel.Interieur.Opacite = 100
             BSel.Interieur.Draw(g, Op)
             BSel.Bord.Draw(g, Op, True)
@@ -536,34 +549,29 @@ SUITE:
             Dim mOp As MyTriPointArray = mCadreOp1(i1)
             If Not mOp Is mSelPoints Then
                 Dim Op As Drawing2D.GraphicsPath = mOp.GetPath()
+                Op.Transform(M)
                 B1.Interieur.Draw(g, Op)
                 B1.Bord.Draw(g, Op, True)
             End If
             For i2 As Integer = 0 To mOp.Count - 1
                 'Affichage du numéro
                 If IsEtiquette.Checked = True AndAlso (i2 = 0 Or i2 = 1) Then
-                    ' Text is drawn with the identity transform, since under M it would be flipped
-                    ' and scaled; M is restored right after.
-                    g.Transform = New Drawing2D.Matrix(1, 0, 0, 1, 0, 0)
                     Dim pt As PointF = GetPTPBoxFromReelCoordonnees(mOp(i2))
                     pt = New PointF(pt.X + 5, pt.Y)
                     g.DrawString(i2.ToString(), New Font("Arial", 7, FontStyle.Regular), New SolidBrush(Color.Red), pt)
-                    g.Transform = M
                 End If
-                Dim rect As New Rectangle(mOp(i2).X - 2 * Rap, mOp(i2).Y - 2 * Rap, 4 * Rap, 4 * Rap)
+                Dim rect As Rectangle = GetRectanglePixels(mOp(i2), 2)
                 B1.Interieur.DrawDisque(g, rect)
                 B1.Bord.DrawDisque(g, rect)
             Next
 
             'Affichage de l'étiquette
             If IsEtiquette.Checked = True Then
-                g.Transform = New Drawing2D.Matrix(1, 0, 0, 1, 0, 0)
                 ' The label "Identifiant/index" uses the same index as the Zone list entries.
                 Dim SizeF1 As SizeF = g.MeasureString(mC1.Identifiant & "/" & i1.ToString, New Font("Arial", 10, FontStyle.Bold))
                 Dim pt2 As PointF = GetPTPBoxFromReelCoordonnees(mOp.Centroid)
                 pt2 = New PointF(pt2.X - SizeF1.Width / 2, pt2.Y - SizeF1.Height / 2)
                 g.DrawString(mC1.Identifiant & "/" & i1.ToString, New Font("Arial", 10, FontStyle.Bold), New SolidBrush(Color.Brown), pt2)
-                g.Transform = M
             End If
         Next
 
@@ -573,32 +581,29 @@ SUITE:
                 Dim mOp As MyTriPointArray = mCadreOp2(i1)(i2)
                 If Not mOp Is mSelPoints Then
                     Dim Op As Drawing2D.GraphicsPath = mOp.GetPath()
+                    Op.Transform(M)
                     B2.Interieur.Draw(g, Op)
                     B2.Bord.Draw(g, Op, True)
                 End If
                 For i3 As Integer = 0 To mOp.Count - 1
                     If IsEtiquette.Checked = True AndAlso (i3 = 0 Or i3 = 1) Then
-                        g.Transform = New Drawing2D.Matrix(1, 0, 0, 1, 0, 0)
                         Dim pt As PointF = GetPTPBoxFromReelCoordonnees(mOp(i3))
                         ' Neighbour numbers sit left of the vertex while main ones sit right, so a
                         ' shared vertex shows both.
                         pt = New PointF(pt.X - 10, pt.Y)
                         g.DrawString(i3.ToString(), New Font("Arial", 7, FontStyle.Regular), New SolidBrush(Color.Red), pt)
-                        g.Transform = M
                     End If
-                    Dim rect As New Rectangle(mOp(i3).X - 2 * Rap, mOp(i3).Y - 2 * Rap, 4 * Rap, 4 * Rap)
+                    Dim rect As Rectangle = GetRectanglePixels(mOp(i3), 2)
                     B2.Interieur.DrawDisque(g, rect)
                     B2.Bord.DrawDisque(g, rect)
                 Next
 
                 'Affichage de l'étiquette
                 If IsEtiquette.Checked = True Then
-                    g.Transform = New Drawing2D.Matrix(1, 0, 0, 1, 0, 0)
                     Dim SizeF1 As SizeF = g.MeasureString(mC.Identifiant & "/" & i2.ToString, New Font("Arial", 10, FontStyle.Bold))
                     Dim pt2 As PointF = GetPTPBoxFromReelCoordonnees(mOp.Centroid)
                     pt2 = New PointF(pt2.X - SizeF1.Width / 2, pt2.Y - SizeF1.Height / 2)
                     g.DrawString(mC.Identifiant & "/" & i2.ToString, New Font("Arial", 10, FontStyle.Bold), New SolidBrush(Color.Navy), pt2)
-                    g.Transform = M
                 End If
             Next
         Next
@@ -611,13 +616,13 @@ SUITE:
                 ' with several gets the larger Puce3 marker, and an unshared one gets none.
                 Dim mPts_O As List(Of MyTriPoint) = GetOtherPointsExact(pt)
                 If mPts_O.Count > 0 Then
-                    Dim rect As Rectangle = New Rectangle(pt.X - 2 * Rap, pt.Y - 2 * Rap, 4 * Rap, 4 * Rap)
+                    Dim rect As Rectangle = GetRectanglePixels(pt, 2)
                     Dim Puce As Utilities.Dessin.MyPuce
                     If mPts_O.Count = 1 Then
                         Puce = Puce2
                     Else
                         Puce = Puce3
-                        rect = New Rectangle(pt.X - 3 * Rap, pt.Y - 3 * Rap, 6 * Rap, 6 * Rap)
+                        rect = GetRectanglePixels(pt, 3)
                     End If
                     Puce.Back.Interieur.DrawDisque(g, rect)
                     Puce.Back.Bord.DrawDisque(g, rect)
@@ -632,12 +637,7 @@ SUITE:
 
     Private Sub DrawPoints(ByVal g As Graphics)
 
-        'mode translation avec la souris main
-        Dim M As Drawing2D.Matrix = GetTransformMatrix()
-        g.Transform = M
-
         Dim Puce As Utilities.Dessin.MyPuce
-        Dim Rap As Single = GetTransformRapportTrait()
         'Dessiné le point précédent
         If Not mSelPoints Is Nothing Then
             If Mode = ModeEnum.InsererPointAfter1 Or
@@ -649,14 +649,14 @@ SUITE:
                     ' since they were set.
                     If IndexPointAfter > -1 AndAlso IndexPointAfter < mSelPoints.Count Then
                         Dim pt As MyTriPoint = mSelPoints(IndexPointAfter)
-                        Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+                        Dim rect As Rectangle = GetRectanglePixels(pt, 4)
                         Puce = Puce3
                         Puce.Back.Interieur.DrawDisque(g, rect)
                         Puce.Back.Bord.DrawDisque(g, rect)
                     End If
                     If IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
                         Dim pt As MyTriPoint = mSelPoints(IndexPointBefore)
-                        Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+                        Dim rect As Rectangle = GetRectanglePixels(pt, 4)
                         Puce = Puce2
                         Puce.Back.Interieur.DrawDisque(g, rect)
                         Puce.Back.Bord.DrawDisque(g, rect)
@@ -667,7 +667,7 @@ SUITE:
                 If IndexPointBefore > -1 Then
                     If IndexPointBefore < mSelPoints.Count Then
                         Dim pt As MyTriPoint = mSelPoints(IndexPointBefore)
-                        Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+                        Dim rect As Rectangle = GetRectanglePixels(pt, 4)
                         Puce = Puce1
                         ' Puce1 when no coincident point was found, Puce2 for one, Puce3 for
                         ' several.
@@ -686,7 +686,7 @@ SUITE:
                 'dessine le point qui va se déplacer
                 If IndexPointBefore > -1 AndAlso IndexPointBefore < mSelPoints.Count Then
                     Dim pt As MyTriPoint = mSelPoints(IndexPointBefore)
-                    Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+                    Dim rect As Rectangle = GetRectanglePixels(pt, 4)
                     Puce = Puce3
                     Puce.Back.Interieur.DrawDisque(g, rect)
                     Puce.Back.Bord.DrawDisque(g, rect)
@@ -698,7 +698,7 @@ SUITE:
         If Not mPtsIsoles Is Nothing Then
             For i As Integer = 0 To mPtsIsoles.Count - 1
                 Dim pt As MyTriPoint = mPtsIsoles(i)
-                Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+                Dim rect As Rectangle = GetRectanglePixels(pt, 4)
                 Puce = Puce3
                 Puce.Back.Interieur.DrawDisque(g, rect)
                 Puce.Back.Bord.DrawDisque(g, rect)
@@ -708,7 +708,7 @@ SUITE:
         'affichage du pointSel en blanc
         If Not mSelPoint Is Nothing Then
             Dim pt As MyTriPoint = mSelPoint
-            Dim rect As Rectangle = New Rectangle(pt.X - 4 * Rap, pt.Y - 4 * Rap, 8 * Rap, 8 * Rap)
+            Dim rect As Rectangle = GetRectanglePixels(pt, 4)
             Puce = Puce3
             Puce.Back.Interieur.DrawDisque(g, rect)
             Puce.Back.Bord.DrawDisque(g, rect)
