@@ -155,9 +155,9 @@ Public Class CarteTestsM10
     End Sub
 
     ''' <summary>
-    ''' Couches > Flux > Ajouter des flux on four flows between the towns, VOLUME 120, 300, 75, 500 (the minimum not in the first
-    ''' row), in classes; then the layer's properties applied, which build its classes again: they start at the minimum,
-    ''' and each flow lies in one of them.
+    ''' Couches > Flux > Ajouter des flux on four flows between the towns, VOLUME 120, 300, 75, 500 (the minimum not in
+    ''' the first row), in classes; then the layer's properties applied, which build its classes again: they start at
+    ''' the minimum, and each flow lies in one of them.
     ''' </summary>
     <Fact>
     Public Sub FluxClassesDepuisLeMinimum()
@@ -177,10 +177,11 @@ Public Class CarteTestsM10
             Assert.Equal(1, Enumerable.Range(0, Classes.Count).Count(Function(k) Classes(k).Stat.VraiMin <= V And V < Classes(k).Stat.VraiMax))
         Next
     End Sub
+
     ''' <summary>
     ''' The merge dialog on Z1 (Retoucher > Regrouper) of the zones in degrees: Z1 filled in the selection's green, its
     ''' neighbour Z2 in blue, a disc on the vertex the four zones share; Appliquer, confirmed: the map drawn again at once,
-    ''' its outlines where they were.
+    ''' fitted to its frame.
     ''' </summary>
     <Fact>
     Public Sub FusionDeZonesDessineEtRedessineLaCarte()
@@ -189,8 +190,13 @@ Public Class CarteTestsM10
         Reponses(GetType(Formes.Transformations.MyFusionZones)) =
             Sub(F)
                 Dim D = CType(F, Formes.Transformations.MyFusionZones)
-                ' The drawing the dialog shows (its picture paints this image).
-                Dim B = CType(GetType(Formes.Transformations.MyFusionZones).GetField("mBmp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), Bitmap)
+                ' The drawing the dialog shows (its picture paints this image), read once the redraw the dialog starts on a
+                ' thread of its own as it opens has ended.
+                Dim Champ = Function(Nom As String) GetType(Formes.Transformations.MyFusionZones).GetField(Nom, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F)
+                Do
+                    FenetresDuProgramme.Attendre(100)
+                Loop While CBool(Champ("LockBMP"))
+                Dim B = CType(Champ("mBmp"), Bitmap)
                 Dim Pixel = Function(Lon As Double, Lat As Double)
                                 Dim Pt As PointF = D.GetPTPBoxFromReelCoordonnees(New MyTriPoint(Lon, Lat))
                                 Return B.GetPixel(CInt(Pt.X), CInt(Pt.Y))
