@@ -425,10 +425,10 @@ Public Class CarteAnalysesM3
         Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
         Assert.Empty(Messages)
         Dim Chemin As ListViewItem = Champ(Of Selrazo.Windows.Forms.ListView)(F, "ListeChemin").Items(0)
-        ' V1 - V2 - V3, the diagonal (2 x 1.41 m against 4 m by V4 or V5), in minutes at the default 90 (1.9, shown as COUT: 0 decimals).
+        ' V1 - V2 - V3, the diagonal (2 x 1.41 m against 4 m by V4 or V5), in minutes at the default 90, with its decimals.
         Dim Villes = {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(4.5, 45.5)}
         Assert.Equal(String.Join("->", Villes.Select(Function(V) V.ToString)), Chemin.SubItems(2).Text)
-        Assert.Equal("2", Chemin.SubItems(1).Text)
+        Assert.Equal("1,89", Chemin.SubItems(1).Text)
     End Sub
 
     <Fact>

@@ -840,7 +840,8 @@ Partial Public Class MyFordFulkerson
                         Dim O As MySommet = mSommets.Item(Succ.Item(I2))
                         If O.Etat = MySommet.EtatEnum.Normal Then
                             Dim M As MyArete = mAretes.GetArete(S.Noeud, O.Noeud)
-                            If M.IsSature(O.Noeud) Then
+                            ' A backward label needs flow from O toward S, which it can take back.
+                            If Not M.IsAntiSature(O.Noeud) Then
                                 O.MarqueSommet(MySommet.SensMarque.Moins, S.Noeud)
                             End If
                         End If

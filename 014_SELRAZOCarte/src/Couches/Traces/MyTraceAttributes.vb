@@ -30,7 +30,7 @@ Namespace Couches.Traces
                 End If
             Next
             Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", Altitudes)
-            ' The time series is named HEURE here; Count and the row methods use TEMPS.
+            ' Count uses TEMPS, the elapsed times that the trace builds from HEURE.
             Dim mSerieH As New MySerie("HEURE", TypeDeVariable.Datetime, "HH:mm", "", Heures)
             Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", Frequences)
             mSeries.Add(mSerieA)
@@ -130,7 +130,7 @@ Namespace Couches.Traces
         Public Sub AddRow(ByVal Altitude As Double, ByVal Time As Double, ByVal Freq As Integer)
             If mIsInit = False Then
                 Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", New ArrayList)
-                Dim mSerieT As New MySerie("TEMPS", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
+                Dim mSerieT As New MySerie("HEURE", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
                 Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", New ArrayList)
                 mSeries.Add(mSerieA)
                 mSeries.Add(mSerieT)
@@ -140,7 +140,7 @@ Namespace Couches.Traces
             ' One value goes into each of the three base series; any other series does not grow
             ' here.
             mSeries("ALTITUDE").Add(New MyValue(Altitude.ToString(), mSeries("ALTITUDE").mT))
-            mSeries("TEMPS").Add(New MyValue(Time.ToString(), mSeries("TEMPS").mT))
+            mSeries("HEURE").Add(New MyValue(Time.ToString(), mSeries("HEURE").mT))
             mSeries("FREQUENCE").Add(New MyValue(Freq.ToString(), mSeries("FREQUENCE").mT))
         End Sub
 
@@ -150,10 +150,10 @@ Namespace Couches.Traces
             Dim myAltitude As Double = MyTraceGPS.getAltitude(ll.X, ll.Y)
             Dim myTemps As Double = Now.ToOADate
             Dim myFrequence As Integer = 0
-            ' Only ALTITUDE is checked for rows before TEMPS and FREQUENCE are read at their own
+            ' Only ALTITUDE is checked for rows before HEURE and FREQUENCE are read at their own
             ' last index.
             If mSeries.Contains("ALTITUDE") AndAlso mSeries("ALTITUDE").Count() > 0 Then
-                myTemps = mSeries("TEMPS")(mSeries("TEMPS").Count - 1).Valeur
+                myTemps = mSeries("HEURE")(mSeries("HEURE").Count - 1).Valeur
                 myFrequence = mSeries("FREQUENCE")(mSeries("FREQUENCE").Count - 1).Valeur
             End If
             AddRow(myAltitude, myTemps, myFrequence)
@@ -168,7 +168,7 @@ Namespace Couches.Traces
             Dim myTemps As Double = Now.ToOADate
             Dim myFrequence As Integer = 0
             If mSeries.Contains("ALTITUDE") AndAlso mSeries("ALTITUDE").Count() > 0 Then
-                myTemps = mSeries("TEMPS")(mSeries("TEMPS").Count - 1).Valeur
+                myTemps = mSeries("HEURE")(mSeries("HEURE").Count - 1).Valeur
                 myFrequence = mSeries("FREQUENCE")(mSeries("FREQUENCE").Count - 1).Valeur
             End If
             InsertRow(Index, myAltitude, myTemps, myFrequence)
@@ -177,7 +177,7 @@ Namespace Couches.Traces
         Public Sub InsertRow(ByVal Index As Integer, ByVal Altitude As Double, ByVal Time As Double, ByVal Freq As Integer)
             If mIsInit = False Then
                 Dim mSerieA As New MySerie("ALTITUDE", TypeDeVariable.Numeric, "0.0 m", "", New ArrayList)
-                Dim mSerieH As New MySerie("TEMPS", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
+                Dim mSerieH As New MySerie("HEURE", TypeDeVariable.Datetime, "HH:mm", "", New ArrayList)
                 Dim mSerieF As New MySerie("FREQUENCE", TypeDeVariable.Int32, "0", "", New ArrayList)
                 mSeries.Add(mSerieA)
                 mSeries.Add(mSerieH)
@@ -186,7 +186,7 @@ Namespace Couches.Traces
             End If
             ' The same Index, from 0 to the row count, is used in all three series.
             mSeries("ALTITUDE").Insert(Index, New MyValue(Altitude.ToString(), mSeries("ALTITUDE").mT))
-            mSeries("TEMPS").Insert(Index, New MyValue(Time.ToString(), mSeries("TEMPS").mT))
+            mSeries("HEURE").Insert(Index, New MyValue(Time.ToString(), mSeries("HEURE").mT))
             mSeries("FREQUENCE").Insert(Index, New MyValue(Freq.ToString(), mSeries("FREQUENCE").mT))
         End Sub
 

@@ -29,7 +29,7 @@ Namespace Couches.Traces
         Public Shared Function getAltitude(ByVal longitude As Double, ByVal latitude As Double) As Double
             Dim Altitude As Double = 0
             Dim g = Geocodage.MyNetElevationFactory.GetInstance(Geocodage.MyNetElevationFactory.TypeGeocodeAPI.GOOGLE)
-            g.ChercheAltitude(longitude, latitude)
+            g.ChercheAltitude(latitude, longitude)
             If g.IsOK Then
                 Altitude = g.Height
             End If
@@ -252,7 +252,7 @@ Namespace Couches.Traces
             ser.Clear()
             sert2.Clear()
             Dim tabv As New ArrayList
-            For i As Integer = 0 To mOp.Count - 1
+            For i As Integer = 0 To mAttributeSeries(VAR_HEURE).Count - 1
                 Dim v As Double = GetVitesse(i)
                 ser.Add(New Utilities.MyValue(v.ToString, TypeDeVariable.Numeric))
                 Dim hprec = mAttributeSeries.Heure(i)
@@ -340,7 +340,7 @@ Namespace Couches.Traces
         End Sub
 
         ''' <summary>
-        ''' Same computation from Pts instead of mOp, without recomputing speed. GetPente(Pts, i)
+        ''' Same computation from Pts instead of mOp, the points being edited. GetPente(Pts, i)
         ''' reads the distances just built from Pts.
         ''' </summary>
         Public Sub SetAttributsData(ByVal Pts As MyTriPointArray)
@@ -402,6 +402,7 @@ Namespace Couches.Traces
             If graph IsNot Nothing Then
                 graph.SetReelsBounds()
             End If
+            Me.SetVitesse()
             Me.SetInfoParcours()
         End Sub
 
@@ -729,7 +730,7 @@ Namespace Couches.Traces
             Else
                 hprec = mAttributeSeries.Heure(index)
             End If
-            If index < mOp.Count - 1 Then
+            If index < mAttributeSeries(VAR_HEURE).Count - 1 Then
                 hsuivant = mAttributeSeries.Heure(index + 1)
             Else
                 hsuivant = mAttributeSeries.Heure(index)
@@ -759,7 +760,7 @@ Namespace Couches.Traces
                 Dim dsuivant As Date = mAttributeSeries.Heure(index)
                 ' At a track end the index on that side stops moving. The loop stops once both
                 ' sides are at the ends, so a track shorter than the minimum uses all its points.
-                While j1 > 0 Or (j2 < mOp.Count - 1)
+                While j1 > 0 Or (j2 < mAttributeSeries(VAR_HEURE).Count - 1)
                     itmp = itmp + 1
                     If index - itmp >= 0 Then
                         j1 = index - itmp
@@ -769,7 +770,7 @@ Namespace Couches.Traces
                     If di >= mMinIntervalleTemps Then
                         Exit While
                     End If
-                    If index + itmp < mOp.Count Then
+                    If index + itmp < mAttributeSeries(VAR_HEURE).Count Then
                         j2 = index + itmp
                         dsuivant = mAttributeSeries.Heure(j2)
                     End If

@@ -126,7 +126,11 @@ Partial Public Class Dijkstra
                 If Ch.Length > 1 Then
                     Dim mItem As New ListViewItem(Variables.Text)
                     Dim Var As MyVariable = Dij.oRs.TableSELRAZO.VariablesAttributs.Variable(Variables.Text)
-                    If Var IsNot Nothing Then
+                    If Dij.IsAllPoints Then
+                        ' In all-points mode the value is the segments' length, not the
+                        ' variable's, so it keeps its decimals.
+                        mItem.SubItems.Add(Format(CDbl(Ch(0)), "0.00"))
+                    ElseIf Var IsNot Nothing Then
                         ' Writes the raw distance into the table variable so that
                         ' GetFormattedValue applies that variable's display format. This
                         ' overwrites the variable's current Valeur.
@@ -149,8 +153,33 @@ Partial Public Class Dijkstra
         ListeChemin.EndUpdate()
     End Sub
 
+    ''' <summary>
+    ''' Writes the list's rows, variable, distance and path, to a .selrazo table chosen in the save
+    ''' dialog.
+    ''' </summary>
     Private Sub ExporterListe()
-
+        If ListeChemin.Items.Count = 0 Then Exit Sub
+        Dim SV As New Selrazo.Windows.Forms.Librairies.SaveFile
+        SV.Filter = LANGMESSAGES.GetStringByNumber("Filtre.8")
+        If SV.ShowDialog <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+        Dim Lv As Integer = 1, Lc As Integer = 1
+        For Each It As ListViewItem In ListeChemin.Items
+            Lv = Math.Max(Lv, It.Text.Length)
+            Lc = Math.Max(Lc, It.SubItems(2).Text.Length)
+        Next
+        Dim Vars As New MyVariables
+        Vars.Add("VARIABLE", MyVariable.TypeDeVariable.C, "", LANGMESSAGES.GetStringByNumber("Colonne.Variable"), Lv)
+        Vars.Add("DISTANCE", MyVariable.TypeDeVariable.Numeric, "0.00", LANGMESSAGES.GetStringByNumber("Colonne.Distance"))
+        Vars.Add("CHEMIN", MyVariable.TypeDeVariable.C, "", LANGMESSAGES.GetStringByNumber("Colonne.Path"), Lc)
+        Dim Ta As New Selrazo.Data.MyTable
+        Ta.NouveauFichier = SV.FileName
+        Ta.InitTab(Vars)
+        For Each It As ListViewItem In ListeChemin.Items
+            Vars.SetValues(New String() {It.Text, It.SubItems(1).Text, It.SubItems(2).Text})
+            Ta.RempliTab(Vars, False)
+        Next
+        Ta.RempliFin()
+        Ta.CloseTable()
     End Sub
 
     Public Sub AfficheChemin(ByVal Noeud1 As String, ByVal Noeud2 As String, ByVal VDist As String, ByVal VVit As String)
