@@ -127,8 +127,8 @@ Partial Public Class Dijkstra
                     Dim mItem As New ListViewItem(Variables.Text)
                     Dim Var As MyVariable = Dij.oRs.TableSELRAZO.VariablesAttributs.Variable(Variables.Text)
                     If Dij.IsAllPoints Then
-                        ' In all-points mode the value is the segments' length, not the
-                        ' variable's, so it keeps its decimals.
+                        ' In all-points mode the value comes from the segments' lengths, not
+                        ' from the variable, so it keeps its decimals.
                         mItem.SubItems.Add(Format(CDbl(Ch(0)), "0.00"))
                     ElseIf Var IsNot Nothing Then
                         ' Writes the raw distance into the table variable so that
