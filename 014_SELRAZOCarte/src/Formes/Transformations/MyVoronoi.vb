@@ -297,6 +297,9 @@ Public Class MyVoronoi
                     mPolygones.DataBind(False)
                     ' Uses the same identifier column as the towns layer.
                     mPolygones.SetIDIndex(Me.mVs.IDIndex)
+                    ' The zones take the layer's style, as a layer opened from its file does (a new
+                    ' zone has neither border nor fill).
+                    mPolygones.ChangeProprietesItems()
                     mPolygones.ReDrawIA()
                     CC.mCarte.RedrawBMPFinal()
                     CC.P.Invalidate()
