@@ -39,4 +39,39 @@ Partial Public Class CarteCouchesM6
         Dim Bord As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(3.5, 47.7))
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), New Rectangle(CInt(Bord.X) - 3, CInt(Bord.Y) - 3, 7, 7)) > 0)
     End Sub
+
+    ''' <summary>
+    ''' Carte > Échelle, the bar anchored BasDroite, and Carte > Flèche du nord, 40 high at its anchor HautGauche, on the
+    ''' towns over the zones in longitude/latitude: each drawn at its anchor, inside the map (the bar stayed at the place
+    ''' typed, the rose was centred on the map's corner).
+    ''' </summary>
+    <Fact>
+    Public Sub EchelleEtFlecheDessineesAleurAncre()
+        OuvreVilles()
+        CC.mCarte.Projection = CType(Declarations.Projections.ProjByID(1000).Clone, IProjection)
+        Dim Avant As Bitmap = CC.mCarte.GetBitmap(False)
+        Reponses(GetType(Formes.Proprietes.DefEchelle)) =
+            Sub(F)
+                CynorelFenetresTests.Controle(Of CheckBox)(F, "IsEchelle").Checked = True
+                CynorelFenetresTests.Controle(Of Control)(F, "VMax").Text = "1"
+                CynorelFenetresTests.Controle(Of Control)(F, "X").Text = "350"
+                CynorelFenetresTests.Controle(Of Control)(F, "Y").Text = "300"
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "Ancrage").SelectedItem = "BasDroite"
+                Clique(F, "Button3")
+            End Sub
+        Clic(MenuCarte, 15)
+        Reponses(GetType(Formes.Transformations.FlecheNord)) =
+            Sub(F)
+                CynorelFenetresTests.Controle(Of CheckBox)(F, "IsAffiche").Checked = True
+                CynorelFenetresTests.Controle(Of NumericUpDown)(F, "Hauteur").Value = 40
+                Clique(F, "Button1")
+            End Sub
+        Clic(MenuCarte, 16)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Apres As Bitmap = CC.mCarte.GetBitmap(False)
+        ' The bar's right end and its unit in the map's bottom right corner; the rose's lower right quarter, below and
+        ' right of its centre, in the top left one.
+        Assert.True(Differences(Avant, Apres, New Rectangle(CC.mCarte.mWidth - 60, CC.mCarte.mHeight - 40, 60, 40)) > 20)
+        Assert.True(Differences(Avant, Apres, New Rectangle(64, 64, 40, 40)) > 20)
+    End Sub
 End Class

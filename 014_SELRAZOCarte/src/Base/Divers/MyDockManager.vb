@@ -858,6 +858,28 @@ Namespace Base.Divers
             Return B
         End Function
         ''' <summary>
+        ''' The place of an anchored item of size S in the room GetBoundsDisponibles leaves it:
+        ''' against its anchor's corner or edge, centred along an edge.
+        ''' </summary>
+        Public Function GetBoundsAncre(ByVal It As IDockable, ByVal S As Size) As Rectangle
+            Dim B As Rectangle = GetBoundsDisponibles(It, It.Ancre)
+            Dim X As Integer = B.X + (B.Width - S.Width) \ 2
+            Dim Y As Integer = B.Y + (B.Height - S.Height) \ 2
+            Select Case It.Ancre
+                Case AncreEnum.HautGauche, AncreEnum.Gauche, AncreEnum.BasGauche
+                    X = B.X
+                Case AncreEnum.HautDroite, AncreEnum.Droite, AncreEnum.BasDroite
+                    X = B.Right - S.Width
+            End Select
+            Select Case It.Ancre
+                Case AncreEnum.HautGauche, AncreEnum.Haut, AncreEnum.HautDroite
+                    Y = B.Y
+                Case AncreEnum.BasGauche, AncreEnum.Bas, AncreEnum.BasDroite
+                    Y = B.Bottom - S.Height
+            End Select
+            Return New Rectangle(X, Y, S.Width, S.Height)
+        End Function
+        ''' <summary>
         ''' Items are placed in rank order, because each item's available area depends on the items
         ''' ranked before it.
         ''' </summary>

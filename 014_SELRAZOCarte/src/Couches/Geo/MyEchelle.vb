@@ -562,6 +562,11 @@ Public Class MyEchelle
             Return GetBounds()
         End Get
         Set(ByVal value As System.Drawing.Rectangle)
+            ' Anchored, the bar goes where the dock manager places it; floating, where it is put (a
+            ' drag). Its size stays the one its values give.
+            Dim B As Rectangle = GetBounds()
+            If mAncre <> Base.Divers.AncreEnum.Flottant AndAlso mManager IsNot Nothing Then value = mManager.GetBoundsAncre(Me, B.Size)
+            Center = New Point(Center.X + value.X - B.X, Center.Y + value.Y - B.Y)
         End Set
     End Property
 

@@ -267,13 +267,17 @@ Public Class MyFlecheNord
 
 
     ''' <summary>
-    ''' Always computed from Position, Hauteur and label size; an assigned value is discarded.
+    ''' Computed from Position, Hauteur and label size. Set, it moves the arrow: anchored, where
+    ''' the dock manager places it; floating, where it is put (a drag).
     ''' </summary>
     Public Property Bounds As Rectangle Implements IDockable.Bounds
         Get
             Return GetBounds()
         End Get
         Set(ByVal value As Rectangle)
+            Dim B As Rectangle = GetBounds()
+            If mAncre <> AncreEnum.Flottant AndAlso mManager IsNot Nothing Then value = mManager.GetBoundsAncre(Me, B.Size)
+            Position = New PointF(Position.X + value.X - B.X, Position.Y + value.Y - B.Y)
         End Set
     End Property
 
