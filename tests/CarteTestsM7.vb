@@ -103,7 +103,7 @@ Public Class CarteTestsM7
     End Sub
 
     ''' <summary>Raises the mouse event as the control does, through its protected On... method.</summary>
-    Private Shared Sub Souris(ByVal C As Control, ByVal Methode As String, ByVal x As Integer, ByVal y As Integer, ByVal Bouton As MouseButtons)
+    Friend Shared Sub Souris(ByVal C As Control, ByVal Methode As String, ByVal x As Integer, ByVal y As Integer, ByVal Bouton As MouseButtons)
         Dim e As New MouseEventArgs(Bouton, If(Bouton = MouseButtons.None, 0, 1), x, y, 0)
         GetType(Control).GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {e})
     End Sub

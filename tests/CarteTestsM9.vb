@@ -74,4 +74,42 @@ Partial Public Class CarteCouchesM6
         Assert.True(Differences(Avant, Apres, New Rectangle(CC.mCarte.mWidth - 60, CC.mCarte.mHeight - 40, 60, 40)) > 20)
         Assert.True(Differences(Avant, Apres, New Rectangle(64, 64, 40, 40)) > 20)
     End Sub
+
+    ''' <summary>
+    ''' Carte > Vue 3D on the zones in longitude/latitude, turned about X by one step of 45° (XMoins held down), then
+    ''' Appliquer à la carte: the map's 3D layer shows the zones across the map (it drew one dot at its centre).
+    ''' </summary>
+    <Fact>
+    Public Sub VueEn3DAppliqueeALaCarte()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Reponses(GetType(Formes.Transformations.MyVueRotation)) =
+            Sub(F)
+                CynorelFenetresTests.Controle(Of NumericUpDown)(F, "Pas").Value = 45
+                Dim Moins As Control = CynorelFenetresTests.Controle(Of Control)(F, "XMoins")
+                Dim RX As Control = CynorelFenetresTests.Controle(Of Control)(F, "RX")
+                CarteTestsM7.Souris(Moins, "OnMouseDown", 1, 1, MouseButtons.Left)
+                For i As Integer = 1 To 100
+                    If RX.Text <> "0" Then Exit For
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Next
+                CarteTestsM7.Souris(Moins, "OnMouseUp", 1, 1, MouseButtons.Left)
+                Clique(F, "Button3")
+            End Sub
+        Clic(MenuCarte, 20)
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.True(CC.mCarte.mCarte3D.IsAffiche)
+        ' The map's 3D layer alone, its tiles drawn side by side.
+        Dim Calque = CType(CC.mCarte.ListeBMP("REPRESENTATION 3D"), Base.Divers.MyBMPCalque)
+        Using B As New Bitmap(CC.mCarte.mWidth, CC.mCarte.mHeight), G As Graphics = Graphics.FromImage(B)
+            For t As Integer = 0 To Calque.Fichier.Count - 1
+                Calque.Draw(G, t, 0, 0)
+            Next
+            Dim Traits = Enumerable.Range(0, B.Width * B.Height).Where(Function(i) B.GetPixel(i Mod B.Width, i \ B.Width).A > 0).ToList
+            ' Across more than half of the map's width; the zones, that fill its height when flat, turned about its
+            ' centre: their top edge lower than an eighth of the height.
+            Assert.True(Traits.Select(Function(i) i Mod B.Width).Distinct.Count > B.Width \ 2)
+            Assert.True(Traits.Min \ B.Width > B.Height \ 8)
+        End Using
+    End Sub
 End Class

@@ -43,9 +43,9 @@ Namespace Couches.Carte3D
             ' the bounds are restored at the end of Draw.
             oC.SetBoundsSansRedraw(New MyRectangleF(-oC.Bounds.Width / 2.0F, -oC.Bounds.Height / 2.0F, oC.Bounds.Width, oC.Bounds.Height))
             GS = g.Save
-            ' Move the drawing back from the centred origin to the layer, plus its position
-            ' offset.
-            g.TranslateTransform(oC.Bounds.Width / 2 + mPositionRelative.X, oC.Bounds.Height / 2 + mPositionRelative.Y)
+            ' Move the drawing back from the centred origin to the map's centre on the layer, plus
+            ' its position offset.
+            g.TranslateTransform(R.X + R.Width / 2 + mPositionRelative.X, R.Y + R.Height / 2 + mPositionRelative.Y)
             SetOrderDraw()
             ' TOrderDraw lists shape indices from smallest to largest centre Y, so back shapes are
             ' painted first.
@@ -55,6 +55,13 @@ Namespace Couches.Carte3D
                 ' Work on a copy of the real points so rotating and lifting them never alters the
                 ' geometry held by oC.
                 Carte_Clone.mPts = Carte_Reel.mPts.Clone()
+                ' The points are turned into pixels through the recentred bounds, about the map
+                ' centre, before they are raised and rotated, as the 3D view draws them.
+                For Each Pt As MyPoint In Carte_Clone.mPts
+                    For n As Integer = 0 To Pt.mOp.Count - 1
+                        Pt.mOp(n) = New MyTriPoint(oC.GetPTPBoxFromReelCoordonnees(Pt.mOp(n)))
+                    Next
+                Next
                 For j As Integer = 0 To Carte_Clone.mPts.Count - 1
                     Dim p As MyPoint = Carte_Clone.mPts(j)
                     Dim P1 As MyTriPoint = Nothing
