@@ -76,12 +76,15 @@ Partial Public Class CarteCouchesM6
     End Sub
 
     ''' <summary>
-    ''' Carte > Vue 3D on the zones in longitude/latitude, turned about X by one step of 45° (XMoins held down), then
-    ''' Appliquer à la carte: the map's 3D layer shows the zones across the map (it drew one dot at its centre).
+    ''' Carte > Vue 3D on the zones in longitude/latitude, raised by their variable SURFACE, turned about X by one step of
+    ''' 45° (XMoins held down), then Appliquer à la carte: the map's 3D layer shows the zones across the map, raised as
+    ''' the view raises them (it drew one dot at its centre; raised by their values, their faces covered the map).
     ''' </summary>
     <Fact>
     Public Sub VueEn3DAppliqueeALaCarte()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        ' The zones' variable SURFACE (10000 to 10800) gives the heights.
+        CC.mCarte.SetValeurIndex(2)
         Reponses(GetType(Formes.Transformations.MyVueRotation)) =
             Sub(F)
                 CynorelFenetresTests.Controle(Of NumericUpDown)(F, "Pas").Value = 45

@@ -71,11 +71,11 @@ Namespace Couches.Carte3D
 
 
                     ' Each edge becomes one side face from its base points (stored Z) to its top
-                    ' points (Z = Valeur), both rotated.
+                    ' points (Z = -Valeur, raised as the 3D view raises them), both rotated.
                     For k As Integer = 1 To p.mOp.Count - 1
                         If P2 Is Nothing Then
                             P1 = Rotate(p.mOp(k - 1), RotationVecteur)
-                            p.mOp(k - 1).Z = Carte_Clone.Valeur
+                            p.mOp(k - 1).Z = -CDbl(Carte_Clone.Valeur)
                             P1B = Rotate(p.mOp(k - 1), RotationVecteur)
                             ' The top point replaces the stored point, so the interior and contour
                             ' are drawn on the raised top.
@@ -87,7 +87,7 @@ Namespace Couches.Carte3D
                             P1B = P2B
                         End If
                         P2 = Rotate(p.mOp(k), RotationVecteur)
-                        p.mOp(k).Z = Carte_Clone.Valeur
+                        p.mOp(k).Z = -CDbl(Carte_Clone.Valeur)
                         P2B = Rotate(p.mOp(k), RotationVecteur)
 
                         p.mOp(k) = P2B
@@ -180,7 +180,31 @@ Namespace Couches.Carte3D
     Public Sub SetParentCarte(ByVal Cs As MyCartes)
         oC = Cs
         mCarte = Cs.CloneSansSpatialIndex
+        ' The heights the 3D view showed when it was applied.
+        AffecteZ(Hauteur3D)
+    End Sub
 
+    ''' <summary>
+    ''' Heights are derived only from a numeric value field; otherwise Valeur is used as it is.
+    ''' Scales values linearly to 0..H: with Min 10, Max 30 and H 100, a value of 20 becomes 50.
+    ''' Missing values become 0. When Max equals Min, values are left as they are.
+    ''' </summary>
+    Friend Sub AffecteZ(ByVal H As Integer)
+        If mCarte.ValeurIndex = -1 OrElse mCarte.ValueType <> Fonctions.TypeValeur.Numerique Then Exit Sub
+        mCarte.CalculeSTATS()
+        Dim MaxStat As Double = mCarte.Stat.Max
+        Dim MinStat As Double = mCarte.Stat.Min
+
+        If MaxStat > MinStat Then
+            For Each C As MyCarte In mCarte
+                Dim Value As Double = 0
+                If Not C.IsMissing Then
+                    Dim ValTmp As Double = CDbl(C.Valeur)
+                    Value = ((ValTmp - MinStat) / (MaxStat - MinStat)) * H
+                End If
+                C.Valeur = CStr(Value)
+            Next
+        End If
     End Sub
 
     ''' <summary>

@@ -51,37 +51,13 @@ Namespace Formes.Transformations
     End Sub
 
     Private Sub MyVueRotation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Heights are derived only from a numeric value field; otherwise Valeur is used as it is.
-        If mCarte.mCarte.ValeurIndex > -1 AndAlso mCarte.mCarte.ValueType = Fonctions.TypeValeur.Numerique Then
-            AffecteZ()
-        End If
+        mCarte.AffecteZ(HValue)
 
         PFaces.BackColor = mCarte.ColorFace
 
         MyVueRotation_Resize(Nothing, Nothing)
 
         SetText()
-    End Sub
-
-    ''' <summary>
-    ''' Scales values linearly to 0..HValue: with Min 10, Max 30 and HValue 100, a value of 20
-    ''' becomes 50. Missing values become 0. When Max equals Min, values are left as they are.
-    ''' </summary>
-    Private Sub AffecteZ()
-        mCarte.mCarte.CalculeSTATS()
-        Dim MaxStat As Double = mCarte.mCarte.Stat.Max
-        Dim MinStat As Double = mCarte.mCarte.Stat.Min
-
-        If MaxStat > MinStat Then
-            For Each C As Base.MyCarte In mCarte.mCarte
-                Dim Value As Double = 0
-                If Not C.IsMissing Then
-                    Dim ValTmp As Double = CDbl(C.Valeur)
-                    Value = ((ValTmp - MinStat) / (MaxStat - MinStat)) * HValue
-                End If
-                C.Valeur = CStr(Value)
-            Next
-        End If
     End Sub
 
     ''' <summary>
