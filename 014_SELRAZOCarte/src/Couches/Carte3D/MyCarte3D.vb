@@ -43,9 +43,9 @@ Namespace Couches.Carte3D
             ' the bounds are restored at the end of Draw.
             oC.SetBoundsSansRedraw(New MyRectangleF(-oC.Bounds.Width / 2.0F, -oC.Bounds.Height / 2.0F, oC.Bounds.Width, oC.Bounds.Height))
             GS = g.Save
-            ' Move the drawing back from the centred origin to the layer, plus its position
-            ' offset.
-            g.TranslateTransform(oC.Bounds.Width / 2 + mPositionRelative.X, oC.Bounds.Height / 2 + mPositionRelative.Y)
+            ' Move the drawing back from the centred origin to the map's centre on the layer, plus
+            ' its position offset.
+            g.TranslateTransform(R.X + R.Width / 2 + mPositionRelative.X, R.Y + R.Height / 2 + mPositionRelative.Y)
             SetOrderDraw()
             ' TOrderDraw lists shape indices from smallest to largest centre Y, so back shapes are
             ' painted first.
@@ -55,6 +55,13 @@ Namespace Couches.Carte3D
                 ' Work on a copy of the real points so rotating and lifting them never alters the
                 ' geometry held by oC.
                 Carte_Clone.mPts = Carte_Reel.mPts.Clone()
+                ' The points are turned into pixels through the recentred bounds, about the map
+                ' centre, before they are raised and rotated, as the 3D view draws them.
+                For Each Pt As MyPoint In Carte_Clone.mPts
+                    For n As Integer = 0 To Pt.mOp.Count - 1
+                        Pt.mOp(n) = New MyTriPoint(oC.GetPTPBoxFromReelCoordonnees(Pt.mOp(n)))
+                    Next
+                Next
                 For j As Integer = 0 To Carte_Clone.mPts.Count - 1
                     Dim p As MyPoint = Carte_Clone.mPts(j)
                     Dim P1 As MyTriPoint = Nothing
@@ -64,11 +71,11 @@ Namespace Couches.Carte3D
 
 
                     ' Each edge becomes one side face from its base points (stored Z) to its top
-                    ' points (Z = Valeur), both rotated.
+                    ' points (Z = -Valeur, raised as the 3D view raises them), both rotated.
                     For k As Integer = 1 To p.mOp.Count - 1
                         If P2 Is Nothing Then
                             P1 = Rotate(p.mOp(k - 1), RotationVecteur)
-                            p.mOp(k - 1).Z = Carte_Clone.Valeur
+                            p.mOp(k - 1).Z = -CDbl(Carte_Clone.Valeur)
                             P1B = Rotate(p.mOp(k - 1), RotationVecteur)
                             ' The top point replaces the stored point, so the interior and contour
                             ' are drawn on the raised top.
@@ -80,7 +87,7 @@ Namespace Couches.Carte3D
                             P1B = P2B
                         End If
                         P2 = Rotate(p.mOp(k), RotationVecteur)
-                        p.mOp(k).Z = Carte_Clone.Valeur
+                        p.mOp(k).Z = -CDbl(Carte_Clone.Valeur)
                         P2B = Rotate(p.mOp(k), RotationVecteur)
 
                         p.mOp(k) = P2B
@@ -173,7 +180,31 @@ Namespace Couches.Carte3D
     Public Sub SetParentCarte(ByVal Cs As MyCartes)
         oC = Cs
         mCarte = Cs.CloneSansSpatialIndex
+        ' The heights the 3D view showed when it was applied.
+        AffecteZ(Hauteur3D)
+    End Sub
 
+    ''' <summary>
+    ''' Heights are derived only from a numeric value field; otherwise Valeur is used as it is.
+    ''' Scales values linearly to 0..H: with Min 10, Max 30 and H 100, a value of 20 becomes 50.
+    ''' Missing values become 0. When Max equals Min, values are left as they are.
+    ''' </summary>
+    Friend Sub AffecteZ(ByVal H As Integer)
+        If mCarte.ValeurIndex = -1 OrElse mCarte.ValueType <> Fonctions.TypeValeur.Numerique Then Exit Sub
+        mCarte.CalculeSTATS()
+        Dim MaxStat As Double = mCarte.Stat.Max
+        Dim MinStat As Double = mCarte.Stat.Min
+
+        If MaxStat > MinStat Then
+            For Each C As MyCarte In mCarte
+                Dim Value As Double = 0
+                If Not C.IsMissing Then
+                    Dim ValTmp As Double = CDbl(C.Valeur)
+                    Value = ((ValTmp - MinStat) / (MaxStat - MinStat)) * H
+                End If
+                C.Valeur = CStr(Value)
+            Next
+        End If
     End Sub
 
     ''' <summary>
