@@ -508,7 +508,8 @@ Partial Public Class MyMIFtoMSH
       TmpP.mPts(J.ToString).CalculCentre()
 
       J += 1
-      St = FReadMif.ReadLine
+      ' At the end of the file (a last region without Pen or Brush lines) an empty line stands in.
+      St = If(FReadMif.ReadLine, "")
       If Not IsNumeric(St.Trim) Then Exit While
       Ns = CInt(St.Trim)
       ' A numeric line here is the point count of the next part, which is stored under key J.
