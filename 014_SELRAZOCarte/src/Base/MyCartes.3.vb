@@ -388,7 +388,7 @@ Partial Public Class MyCartes
         Return mCadreDessin
 
     End Function
-    Public Function GetRegion() As Drawing.Region
+    Public Function GetRegion(Optional ByVal M As Matrix = Nothing) As Drawing.Region
 
         Dim RgCarte As Drawing.Region = New Drawing.Region()
         RgCarte.MakeEmpty()
@@ -396,6 +396,10 @@ Partial Public Class MyCartes
             Dim GetRg() As GraphicsPath = MyItem.GetPath
 
             For Each P As GraphicsPath In GetRg
+                ' Each outline is closed, and turned by M, before the union: Mono's regions leave out open outlines and keep
+                ' a union of outlines on a grid of whole units (too coarse in map units).
+                P.CloseAllFigures()
+                If M IsNot Nothing Then P.Transform(M)
                 RgCarte.Union(P)
             Next
 
@@ -405,11 +409,7 @@ Partial Public Class MyCartes
     End Function
     Public Function GetRegionPBox() As System.Drawing.Region Implements Selrazo.Carte.Base.Divers.ICarte.GetRegionPBox
 
-        Dim Rg As Region = Me.GetRegion
-
-        Rg.Transform(Me.GetTransformMatrix)
-
-        Return Rg
+        Return Me.GetRegion(Me.GetTransformMatrix)
     End Function
 
     Public Function GetTransformRapportTrait() As Single Implements Selrazo.Carte.Base.Divers.ICarte.GetTransformRapportTrait

@@ -541,10 +541,10 @@ Partial Public Class MyCartes
 
       Dim Region As Drawing.Region
 
-      ' The map region is built only when icons are clipped to it, and it is disposed once after
+      ' The map region, in the map's pixels as the icons' positions, is built only when icons are clipped to it, and it is disposed once after
       ' all groups are drawn.
       If mIcones.IsDrawOnlyIntersect = True Then
-         Region = Me.GetRegion
+         Region = Me.GetRegionPBox
       End If
 
       ' Icons are drawn only when there is at least one group and TableSELRAZO is set. Otherwise X
