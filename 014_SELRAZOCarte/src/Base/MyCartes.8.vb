@@ -541,8 +541,8 @@ Partial Public Class MyCartes
 
       Dim Region As Drawing.Region
 
-      ' The map region, in the map's pixels as the icons' positions, is built only when icons are clipped to it, and it is disposed once after
-      ' all groups are drawn.
+      ' The map region, in the map's pixels as the icons' positions, is built only when icons are
+      ' clipped to it, and it is disposed once after all groups are drawn.
       If mIcones.IsDrawOnlyIntersect = True Then
          Region = Me.GetRegionPBox
       End If
