@@ -1221,12 +1221,12 @@ Namespace Legendes
         End Sub
 
         ''' <summary>
-        ''' Centered on Center with Size, so it covers the legend rectangle. The fill is drawn
-        ''' before the border so the border stays on top.
+        ''' Covers the legend rectangle, all its columns (GetBounds). The fill is drawn before the
+        ''' border so the border stays on top.
         ''' </summary>
         Private Sub DrawCadre(ByVal g As System.Drawing.Graphics, ByVal Center As System.Drawing.PointF)
 
-            Dim Rec As New RectangleF(CType(Center.X - Me.Size.Width / 2, Single), CType(Center.Y - Me.Size.Height / 2, Single), CType(Me.Size.Width, Single), CType(Me.Size.Height, Single))
+            Dim Rec As RectangleF = GetBounds()
             mLeg.Back.Interieur.DrawRectangle(g, Rec)
             mLeg.Back.Bord.DrawRectangle(g, Rec)
 
@@ -1335,14 +1335,15 @@ Namespace Legendes
         End Property
 
         ''' <summary>
-        ''' Reading recomputes the size through GetBounds. Writing stores position and size
-        ''' directly.
+        ''' Reading recomputes the size through GetBounds. Writing moves the legend: anchored, where
+        ''' the dock manager places it; floating, where it is put (a drag).
         ''' </summary>
         Public Property Bounds() As System.Drawing.Rectangle Implements Selrazo.Carte.Base.Divers.IDockable.Bounds
             Get
                 Return GetBounds()
             End Get
             Set(ByVal value As System.Drawing.Rectangle)
+                If mAncre <> Selrazo.Carte.Base.Divers.AncreEnum.Flottant AndAlso mManager IsNot Nothing Then value = New Rectangle(mManager.GetBoundsAncre(Me, GetBounds.Size).Location, Size)
                 mLeg.mPosition = value.Location
                 Size = value.Size
             End Set
@@ -1467,12 +1468,16 @@ Namespace Legendes
         End Sub
 
         ''' <summary>
-        ''' SetBounds runs first so Size matches the current entries.
+        ''' SetBounds runs first so Size matches the current entries. The horizontal and multi-line
+        ''' layouts reach over all the columns Draw steps by Size.Width plus the bullet's width.
         ''' </summary>
         Public Function GetBounds() As System.Drawing.Rectangle
             Dim p As Point = mLeg.mPosition
             SetBounds()
-            Dim rr As New Rectangle(p.X, p.Y, Size.Width, Size.Height)
+            Dim Colonnes As Integer = 1
+            If Not mIsLegendAuto AndAlso Orientation = TypeOrientationLegende.Horizontale Then Colonnes = Count
+            If Not mIsLegendAuto AndAlso Orientation >= TypeOrientationLegende.DeuxLignes AndAlso Orientation <= TypeOrientationLegende.SixLignes Then Colonnes = CInt(Math.Ceiling(Count / CInt(Orientation)))
+            Dim rr As New Rectangle(p.X, p.Y, Size.Width + Math.Max(0, Colonnes - 1) * (Size.Width + mLeg.mSizePuce.Width), Size.Height)
             Return Rectangle.Round(rr)
         End Function
 

@@ -376,12 +376,14 @@ Namespace Base.Divers
         End Function
         ''' <summary>
         ''' Draws all items of one anchor into a single "ANCRE &lt;NAME&gt;" layer. Floating items
-        ''' never share a layer and are drawn one by one.
+        ''' never share a layer and are drawn one by one, as are the items of an anchor when the
+        ''' group does not group by dock (placed again first: one of them may have left it).
         ''' </summary>
         Public Sub RedrawByBlock(ByVal d As AncreEnum)
             If LockRedraw Then Exit Sub
+            If Not mGroupByDock And d <> AncreEnum.Flottant Then RecalculAncrage()
             Dim Lis As List(Of IDockable) = GetListByDock(d)
-            If d = AncreEnum.Flottant Then
+            If d = AncreEnum.Flottant Or Not mGroupByDock Then
                 For i = 0 To Lis.Count - 1
                     Redraw(GetOrder(Lis(i)))
                 Next
