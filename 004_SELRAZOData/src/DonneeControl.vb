@@ -28,9 +28,9 @@ Partial Public Class DonneeControl
     Public IsCercle As Boolean = False
     Public IsInLoad As Boolean = False
 
-    Public mFile As String
+    Public mFile As String = ""
     Public mPath As String
-    Public mLib As String
+    Public mLib As String = ""
     Dim mPoint As Point
     Dim mModif As New Modifs
     Dim mBMP As Bitmap
@@ -224,7 +224,7 @@ Partial Public Class DonneeControl
             If Not mta Is Nothing Then
                 mta.CloseTable()
             End If
-            ' Afterwards Fichier returns only a backslash.
+            ' Afterwards Fichier returns an empty path, as before any table was opened.
             mFile = ""
             mLib = ""
             Pold.Invalidate()

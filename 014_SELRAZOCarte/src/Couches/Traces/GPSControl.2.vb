@@ -251,9 +251,11 @@ Partial Public Class GPSControl
         mCalquesControl = CC
         mCalquesControl.SetCarteControl(Me)
 
-        ' CC must already sit two levels inside a MyDockFormPanelNew. Its FenetreFlottante event
-        ' is then handled here.
-        mPanelCalque = Me.mCalquesControl.Parent.Parent
+        ' mPanelCalque, whose FenetreFlottante event is handled here, is only replaced when CC sits
+        ' two levels inside a MyDockFormPanelNew: the Calques tool window may hold it instead.
+        If TypeOf Me.mCalquesControl.Parent.Parent Is MyDockFormPanelNew Then
+            mPanelCalque = Me.mCalquesControl.Parent.Parent
+        End If
     End Sub
     Private Sub mPanelCalque_FenetreFlottante() Handles mPanelCalque.FenetreFlottante
         AfficherCalques()

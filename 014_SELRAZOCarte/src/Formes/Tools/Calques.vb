@@ -37,12 +37,14 @@ Public Class Calques
     End Sub
 
     ''' <summary>
-    ''' The list stays in this window; only its Dock is reset and focus goes back to the map.
+    ''' The list goes back to the docked host it was taken from (closing this window disposes what it
+    ''' holds); its Dock is reset and focus goes back to the map.
     ''' </summary>
     Private Overloads Sub Calques_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If ICarteControl Is Nothing Then Exit Sub
 
         ICarteControl.CalquesControl.Dock = System.Windows.Forms.DockStyle.Fill
+        If ParentControl IsNot Nothing Then DirectCast(ParentControl, MyDockFormPanelNew).Panel1.Controls.Add(ICarteControl.CalquesControl)
         CType(ICarteControl, Control).Focus()
 
     End Sub

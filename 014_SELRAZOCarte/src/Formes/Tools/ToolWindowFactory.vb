@@ -136,7 +136,7 @@ Public Class ToolWindowFactory
         End If
         If DToolsCalques IsNot Nothing Then
             DToolsCalques.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesVisible
-            DToolsCalques.CarteControl = CC
+            DToolsCalques.ICarteControl = CC
         End If
         If DToolsDonnees IsNot Nothing Then
             DToolsDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible
