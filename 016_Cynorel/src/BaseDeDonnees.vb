@@ -72,25 +72,29 @@ Public Class BaseDeDonnees
     Private Delegate Sub MyInitSub()
     ''' <summary>
     ''' BeginInvoke queues the rebuild on the thread that owns the tool strip and returns without
-    ''' waiting; the rebuild is queued only when InvokeRequired is true.
+    ''' waiting; on that thread itself (a base created from the editor) the list is rebuilt at once.
     ''' </summary>
     Public Shared Sub RefreshDatabase()
         Dim HGButtonLISTE As ToolStripComboBox = GetButtonListeDB()
         If HGButtonLISTE.GetCurrentParent IsNot Nothing AndAlso HGButtonLISTE.GetCurrentParent.InvokeRequired Then
             Dim d As New MyInitSub(AddressOf RefreshDatabaseInvoked)
             HGButtonLISTE.GetCurrentParent.BeginInvoke(d)
+        Else
+            RefreshDatabaseInvoked()
         End If
     End Sub
 
     Public Shared Sub AddDatabase(ByVal DB As MyDatabase)
         RefreshDatabase()
         Dim HGButtonLISTE As ToolStripComboBox = GetButtonListeDB()
-        HGButtonLISTE.SelectedText = DB.DatabaseName
+        ' The base is picked in the list (SelectedText wrote into the box's text beside the name already shown, where
+        ' Mono leaves no selection).
+        HGButtonLISTE.Text = DB.DatabaseName
     End Sub
 
     Public Shared Sub UseDatabase(ByVal DB As MyDatabase)
         Dim HGButtonLISTE As ToolStripComboBox = GetButtonListeDB()
-        HGButtonLISTE.SelectedText = DB.DatabaseName
+        HGButtonLISTE.Text = DB.DatabaseName
     End Sub
 
     ''' <summary>
@@ -437,7 +441,8 @@ Public Class BaseDeDonnees
     End Sub
 
     Private Sub MenuBDDActive_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim NomDB As String = GetButtonListeDB().SelectedText
+        ' The name shown in the list: Mono keeps no selection in its box once the editor has the focus.
+        Dim NomDB As String = GetButtonListeDB().Text
         If DataBases.DatabaseExiste(NomDB) = True Then
             ' All four actions act on the database named in the toolbar list, not on this window's
             ' BaseActive.
