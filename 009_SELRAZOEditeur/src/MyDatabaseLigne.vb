@@ -869,16 +869,19 @@ Friend Class MyDatabaseLigne
     TabQ = Selrazo.Config.MyEditeurFonctions.InQuoteArray(St, "'")
     i = St.ToUpper.IndexOf(Fonc.ToUpper)
     Do While i >= 0
-      If i > 0 Then
+      ' A match is a whole word: followed by a character in ListeCharSpe or the end, unless it
+      ' ends with its "(". "on" in "RAYON" or "as" in "MAGASINS" is left alone.
+      Dim FinDeMot As Boolean = Fonc.EndsWith("(") OrElse i + Fonc.Length = St.Length OrElse ListeCharSpe.IndexOf(St.Chars(i + Fonc.Length)) > -1
+      If i > 0 And FinDeMot Then
         ' A match is rewritten only when it is preceded by a character in ListeCharSpe and is
         ' outside quotes. Example: in "x and y" the word becomes "And", but "band" is left
-        ' alone. The character after the match is not checked.
+        ' alone.
         If (ListeCharSpe.IndexOf(StRet.ToString.Substring(i - 1, 1)) > -1 _
             And Not TabQ(i)) Then
           StRet.Remove(i, Fonc.Length)
           StRet.Insert(i, Casse)
         End If
-      Else
+      ElseIf FinDeMot Then
         ' A match at position 0 has no preceding character, so it is always rewritten, without
         ' the quote test.
         StRet.Remove(0, Fonc.Length)
@@ -914,13 +917,13 @@ Friend Class MyDatabaseLigne
         ' elsewhere in the line is left untouched.
         Ligne = ReplaceCase(Ligne, "database", "Database", True)
         Ligne = ReplaceCase(Ligne, "use", "Use", True)
-        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "where", "Where")
-        Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, "rename", "Rename")
+        Ligne = ReplaceFonc(Ligne, "where", "Where")
+        Ligne = ReplaceFonc(Ligne, "rename", "Rename")
         Ligne = ReplaceFonc(Ligne, "and", "And")
         Ligne = ReplaceFonc(Ligne, "or", "Or")
         Ligne = ReplaceFonc(Ligne, "in", "In")
         For i = 0 To Me.MotCleDatabase.Length - 1
-          Ligne = Selrazo.Config.MyEditeurFonctions.ReplaceChaineCase(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
+          Ligne = ReplaceFonc(Ligne, Me.MotCleDatabase(i), Me.MotCleDatabase(i))
         Next
         ' Puts spaces around every "*", then restores "(*)". Example: "a*b" becomes "a * b", and
         ' "count(*)" stays "count(*)".
