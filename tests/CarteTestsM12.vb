@@ -61,4 +61,43 @@ Partial Public Class CynorelFenetresTests
             RemoveHandler Application.ThreadException, Erreur
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Modes > Zoom on a map window whose Sélection palette was saved as shown (it opens with the map), then Fenêtre >
+    ''' GPS: the window opens (both palettes were handed the GPS window as a map); Zoom follows it, Sélection, which works
+    ''' on a map's layers, is hidden and keeps its map; back on the map window both stand for it again.
+    ''' </summary>
+    <Fact>
+    Public Sub GPSOuvreApresLesPalettesDeLaCarte()
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
+            Sub(F)
+                Controle(Of Control)(F, "Nom").Text = "zones.msh"
+                Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Selrazo.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible = True
+        FermeFenetres()
+        Fenetre(0)
+        Dim Erreur As ThreadExceptionEventHandler = Sub(S, E) Messages.Add(E.Exception.ToString)
+        AddHandler Application.ThreadException, Erreur
+        Try
+            Barre("ToolBarCarte").SelectMany(Function(B) B.Items.Cast(Of ToolStripItem)).First(Function(I) CStr(I.Tag) = "C_TOOLS_ZOOM").PerformClick()
+            Application.DoEvents()
+            Dim Zoom = Formes.Tools.ToolWindowFactory.DToolsZoom, Selection = Formes.Tools.ToolWindowFactory.DToolsSelection
+            Dim Carte = Controle(Of CartesControl)(Cynorel.Champs.CC(0), "CartesControl1")
+            Fenetre(1)
+            Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+            Assert.Equal(1, Cynorel.Champs.GPSC.Count)
+            Assert.Same(Controle(Of Control)(Cynorel.Champs.GPSC(0), "CartesControl1"), Zoom.ICarteControl)
+            Assert.False(Selection.Visible)
+            Assert.Same(Carte, Selection.CarteControl)
+            Cynorel.Champs.CC(0).Activate()
+            Application.DoEvents()
+            Assert.Same(Carte, Zoom.ICarteControl)
+            Assert.True(Selection.Visible)
+        Finally
+            RemoveHandler Application.ThreadException, Erreur
+            Formes.Tools.ToolWindowFactory.CloseEvent(Formes.Tools.ToolWindowEnum.Zoom)
+            Formes.Tools.ToolWindowFactory.CloseEvent(Formes.Tools.ToolWindowEnum.Selection)
+        End Try
+    End Sub
 End Class

@@ -114,33 +114,36 @@ Public Class ToolWindowFactory
     Public Shared Sub ActivateTools(ByVal CC As Base.Divers.ICarteControl)
         ' Palettes that were never created stay Nothing; this only re-targets and re-shows
         ' existing ones. Visibility comes from the config flags, not from the current state.
+        ' Zoom, Distance and Calques work on any ICarteControl; the other palettes (and the data
+        ' panel below) need a CartesControl: for any other control they are hidden and keep their map.
+        Dim EstCarte As Boolean = TypeOf CC Is CartesControl
         If DToolsSelection IsNot Nothing Then
-            DToolsSelection.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible
-            DToolsSelection.CarteControl = CC
+            DToolsSelection.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolSelectionVisible AndAlso EstCarte
+            If EstCarte Then DToolsSelection.CarteControl = CC
         End If
         If DToolsDiagrammes IsNot Nothing Then
-            DToolsDiagrammes.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible
-            DToolsDiagrammes.CarteControl = CC
+            DToolsDiagrammes.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDiagrammesVisible AndAlso EstCarte
+            If EstCarte Then DToolsDiagrammes.CarteControl = CC
         End If
         If DToolsZoom IsNot Nothing Then
             DToolsZoom.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolZoomVisible
-            DToolsZoom.CarteControl = CC
+            DToolsZoom.ICarteControl = CC
         End If
         If DToolsDistance IsNot Nothing Then
             DToolsDistance.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDistanceVisible
-            DToolsDistance.CarteControl = CC
+            DToolsDistance.ICarteControl = CC
         End If
         If DToolsStats IsNot Nothing Then
-            DToolsStats.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible
-            DToolsStats.CarteControl = CC
+            DToolsStats.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible AndAlso EstCarte
+            If EstCarte Then DToolsStats.CarteControl = CC
         End If
         If DToolsCalques IsNot Nothing Then
             DToolsCalques.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolCalquesVisible
             DToolsCalques.ICarteControl = CC
         End If
         If DToolsDonnees IsNot Nothing Then
-            DToolsDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible
-            DToolsDonnees.CarteControl = CC
+            DToolsDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesVisible AndAlso EstCarte
+            If EstCarte Then DToolsDonnees.CarteControl = CC
         End If
         If DToolsDonneesPanel IsNot Nothing Then
             ' Only a CartesControl drives the data panel. For any other ICarteControl the panel is
@@ -153,12 +156,12 @@ Public Class ToolWindowFactory
             End If
         End If
         If DToolsRechercheDonnees IsNot Nothing Then
-            DToolsRechercheDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible
-            DToolsRechercheDonnees.CarteControl = CC
+            DToolsRechercheDonnees.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolRechercheDonneesVisible AndAlso EstCarte
+            If EstCarte Then DToolsRechercheDonnees.CarteControl = CC
         End If
         If DToolsDonneesEditeurLigne IsNot Nothing Then
-            DToolsDonneesEditeurLigne.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible
-            DToolsDonneesEditeurLigne.CarteControl = CC
+            DToolsDonneesEditeurLigne.Visible = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolDonneesEditeurLigneVisible AndAlso EstCarte
+            If EstCarte Then DToolsDonneesEditeurLigne.CarteControl = CC
         End If
 
         ' Visibility comes from IsVisibleDToolsXML. A bar whose key is missing there throws
@@ -167,8 +170,8 @@ Public Class ToolWindowFactory
         For Each band In DToolsXML
             If band.Value IsNot Nothing Then
                 Try
-                    band.Value.Visible = IsVisibleDToolsXML(band.Key)
-                    band.Value.CarteControl = CC
+                    band.Value.Visible = IsVisibleDToolsXML(band.Key) AndAlso EstCarte
+                    If EstCarte Then band.Value.CarteControl = CC
                 Catch ex As Exception
 
                 End Try

@@ -69,8 +69,8 @@ Partial Public Class Zoom
         Me.ICarteControl.SelPoint = New PointF(0, 0)
         Me.ICarteControl.Picture.Invalidate()
 
-        If CarteControl IsNot Nothing Then
-            CarteControl.Focus()
+        If ICarteControl IsNot Nothing Then
+            CType(ICarteControl, Control).Focus()
         End If
 
     End Sub
