@@ -96,7 +96,10 @@ Partial Public Class CynorelFenetresTests
             Assert.True(Selection.Visible)
         Finally
             RemoveHandler Application.ThreadException, Erreur
+            ' The Zoom palette only hides as it closes: disposed, so that no later test's Application.Exit closes it again.
+            Dim Palette = Formes.Tools.ToolWindowFactory.DToolsZoom
             Formes.Tools.ToolWindowFactory.CloseEvent(Formes.Tools.ToolWindowEnum.Zoom)
+            Palette?.Dispose()
             Formes.Tools.ToolWindowFactory.CloseEvent(Formes.Tools.ToolWindowEnum.Selection)
         End Try
     End Sub
