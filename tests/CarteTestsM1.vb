@@ -261,7 +261,7 @@ Public Class CarteTestsM1
     End Sub
 
     ''' <summary>
-    ''' After the join: Discrétisation > Choix des variables (POP ticked in the tool window), then Discrétisation >
+    ''' After the join: Discrétisation > Choix des variables (POP ticked in its dialog), then Discrétisation >
     ''' Discrétisation, whose window the test answers.
     ''' </summary>
     Private Sub DiscretisePOP(ByVal Reponse As Action(Of Form))
@@ -270,11 +270,12 @@ Public Class CarteTestsM1
         Analyses.ShowDropDown()
         Dim Discretisation = CType(Analyses.DropDownItems(0), ToolStripMenuItem)
         Discretisation.ShowDropDown()
+        Reponses(GetType(Selrazo.Carte.Formes.Discretisation.MMTChangeValeur)) =
+            Sub(Choix)
+                Coche(Choix, "POP")
+                Choix.Close()
+            End Sub
         Discretisation.DropDownItems(1).PerformClick()
-        Dim Choix As Form = Application.OpenForms.OfType(Of Selrazo.Carte.Formes.Discretisation.MMTChangeValeur).Single
-        Application.DoEvents()
-        Coche(Choix, "POP")
-        Choix.Close()
         Reponses(GetType(Selrazo.Carte.Formes.Discretisation.NbClasses)) = Reponse
         Discretisation.ShowDropDown()
         Discretisation.DropDownItems(0).PerformClick()

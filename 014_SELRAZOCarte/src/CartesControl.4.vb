@@ -608,6 +608,7 @@ Partial Public Class CartesControl
             If .ShowDialog() Then
             End If
             mCarte.ReDraw(Me.Width, Me.Height)
+            P.Invalidate()
         End With
     End Sub
 

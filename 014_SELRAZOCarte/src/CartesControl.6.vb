@@ -296,8 +296,9 @@ Partial Public Class CartesControl
         ' Each call creates and shows a new modeless window and replaces the DObjets reference.
         ' Nothing happens once IsExpire reports expiry.
         DObjets = New DessinObjets(AppliForm)
-        DObjets.SetCarteControl(Me)
+        ' Shown first: its Load sets the texts of the window's language file, the selected group's and identifier's labels among them.
         DObjets.Show()
+        DObjets.SetCarteControl(Me)
     End Function
     Public Sub SauverObjets(ByVal Path As String)
         Dim Parametres As MyVariables

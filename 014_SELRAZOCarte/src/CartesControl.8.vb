@@ -518,8 +518,9 @@ Partial Public Class CartesControl
 			LANGMESSAGES.GetAvertissement("Carte.1")
 		Else
 			DIcones = New Formes.Dessin.Icones.DessinIcones(AppliForm)
-			DIcones.SetCarteControl(Me)
+			' Shown first: its Load sets the texts of the window's language file, the selected group's label among them.
 			DIcones.Show()
+			DIcones.SetCarteControl(Me)
 		End If
 	End Function
 

@@ -516,7 +516,7 @@ Partial Public MustInherit Class MyCoucheFactory
 
 #Region "ExportShp"
     ''' <summary>
-    ''' Asks for another analysis variable of the layer (tool window MMTChangeValeur); the choice is
+    ''' Asks for another analysis variable of the layer (dialog MMTChangeValeur); the choice is
     ''' passed to the map control's onChangeValeur.
     ''' </summary>
     Public Sub ChangerDeVariableDAnalyse()
@@ -524,7 +524,7 @@ Partial Public MustInherit Class MyCoucheFactory
         If CC Is Nothing Then Exit Sub
         Dim F As New Global.SELRAZO.Carte.Formes.Discretisation.MMTChangeValeur(CC, Me)
         AddHandler F.ChangeValeur, AddressOf CC.onChangeValeur
-        F.Show()
+        F.ShowDialog()
     End Sub
 
     Public Sub SauverMSHSelection()
