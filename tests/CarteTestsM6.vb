@@ -283,6 +283,7 @@ Public Class CarteCouchesM6
                     Sub(T)
                         Libelle = CynorelFenetresTests.Controle(Of Control)(T, "Libelle").Text
                         ' Its size and centre typed.
+                        CynorelFenetresTests.Controle(Of ComboBox)(T, "TAncre").SelectedItem = "Flottant"
                         For Each Valeur In {Tuple.Create("Largeur", 300), Tuple.Create("Hauteur", 60), Tuple.Create("OffsetX", 350), Tuple.Create("OffsetY", 200)}
                             CynorelFenetresTests.Controle(Of NumericUpDown)(T, Valeur.Item1).Value = Valeur.Item2
                         Next

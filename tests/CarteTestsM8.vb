@@ -233,6 +233,7 @@ Public Class CarteTestsM8
                 Reponses(GetType(Formes.Dessin.Titres.DessinTitre)) =
                     Sub(T)
                         CynorelFenetresTests.Controle(Of Control)(T, "Libelle").Text = "Parcelles"
+                        CynorelFenetresTests.Controle(Of ComboBox)(T, "TAncre").SelectedItem = "Flottant"
                         For Each Valeur In {Tuple.Create("Largeur", 300), Tuple.Create("Hauteur", 60), Tuple.Create("OffsetX", 300), Tuple.Create("OffsetY", 40)}
                             CynorelFenetresTests.Controle(Of NumericUpDown)(T, Valeur.Item1).Value = Valeur.Item2
                         Next

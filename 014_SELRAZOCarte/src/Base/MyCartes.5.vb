@@ -428,6 +428,7 @@ Namespace Base
                 RedrawObjets()
                 RedrawCouches(False)
                 RedrawDiagrammes()
+                RedrawLegendeDiagrammes()
                 RedrawEtiquettes()
                 RedrawIcones()
                 RedrawTitres()

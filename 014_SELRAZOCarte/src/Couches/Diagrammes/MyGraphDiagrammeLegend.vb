@@ -351,11 +351,18 @@ Namespace Couches.Diagrammes
             End Set
         End Property
 
+        ''' <summary>
+        ''' Computed from CenterGraph and the values shown. Set, it moves the legend: anchored,
+        ''' where the dock manager places it; floating, where it is put (a drag).
+        ''' </summary>
         Property Bounds() As Rectangle Implements IDockable.Bounds
             Get
                 Return GetBounds()
             End Get
             Set(ByVal value As Rectangle)
+                Dim B As Rectangle = GetBounds()
+                If mAncre <> AncreEnum.Flottant AndAlso mManager IsNot Nothing Then value = mManager.GetBoundsAncre(Me, B.Size)
+                CenterGraph = New PointF(CenterGraph.X + value.X - B.X, CenterGraph.Y + value.Y - B.Y)
             End Set
         End Property
 

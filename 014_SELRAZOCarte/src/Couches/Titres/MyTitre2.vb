@@ -339,11 +339,16 @@ Public Class MyTitre2
         End Set
     End Property
 
+    ''' <summary>
+    ''' Set, it moves the title: anchored, where the dock manager places it at its size; floating,
+    ''' to the value given (a drag, a size typed).
+    ''' </summary>
     Public Property Bounds() As Rectangle Implements IDockable.Bounds
         Get
             Return GetBounds()
         End Get
         Set(ByVal value As Rectangle)
+            If mAncre <> AncreEnum.Flottant AndAlso mManager IsNot Nothing Then value = mManager.GetBoundsAncre(Me, value.Size)
             mBounds = value
         End Set
     End Property
