@@ -295,11 +295,11 @@ Public Class CarteTestsM1
                           Ctrl(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
                       End Sub)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
-        ' The quintiles of the nine zones: the smallest value (Z7) alone in the first class.
-        Assert.Equal({1, 2, 2, 2, 2}, Effectifs)
+        ' The quintiles of the nine zones: two zones a class, the largest value (Z5) alone in the last.
+        Assert.Equal({2, 2, 2, 2, 1}, Effectifs)
         Assert.Equal(15000.0, CC.mCarte.Intervals(4).Stat.Max)
         ' A new install's legend gives each class its bounds.
-        Assert.Equal("9800 - 15001", CC.mCarte.Intervals.mLegends(4).GetTexte(False, True))
+        Assert.Equal("15000 - 15001", CC.mCarte.Intervals.mLegends(4).GetTexte(False, True))
     End Sub
 
     <Fact>

@@ -167,7 +167,7 @@ Public Class CarteTestsM2
         Dim Sortie As String = Path.Combine(Dossier, "simplifiee.msh")
         Reponses(GetType(Formes.Transformations.MyDouglasPeuker)) =
             Sub(F)
-                Champ(Of TextBox)(F, "Tolerance").Text = "0,1"
+                Champ(Of TextBox)(F, "Tolerance").Text = "10"
                 Champ(Of Label)(F, "Fond").Text = Sortie
                 Champ(Of CheckBox)(F, "IsOuvre").Checked = True
                 Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()

@@ -219,7 +219,10 @@ Namespace Dessin
                     c(0) = 0
                     c(UBound(c)) = 1.01
                     For i As Integer = 1 To c.Length - 2
-                        B(i) = Stats.Quartile(Tableau, c(i))
+                        ' La borne est la valeur qui suit le quantile (rang ceil(N x p)) : celui-ci reste dans la
+                        ' classe du dessous, les classes prenant leur borne inférieure.
+                        Dim Q As Double = Stats.Quartile(Tableau, c(i))
+                        B(i) = If(Tableau.Any(Function(x) x > Q), Tableau.Where(Function(x) x > Q).Min, Q)
                     Next
                     ' The outer bounds are pinned to the data range rather than the stored ends.
                     ' Max + 1 keeps the largest value strictly below the top bound. With a single

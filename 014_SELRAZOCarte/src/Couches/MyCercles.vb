@@ -1115,7 +1115,7 @@ Namespace Couches
                                 For i = 0 To list.Count - 1
                                     Dim c2 As MyCercle
                                     c2 = list.Item(i)
-                                    If Bounds1.IntersectsWith(CType(AR.Item(i), MyRectangleF).ToRectangle) Then
+                                    If RBounds1.IntersectWith(CType(AR.Item(i), MyRectangleF)) Then
                                         c2.Draw(gr)
                                     End If
                                 Next

@@ -997,6 +997,8 @@ Partial Public Class MyFordFulkerson
 
             System.IO.File.Copy(TT.Fichier, oRs.TableSELRAZO.Fichier, True)
             System.IO.File.Delete(TT.Fichier)
+            ' La table relit l'en-tête du fichier élargi, pour que les capacités suivantes soient lues aux bonnes colonnes
+            oRs.TableSELRAZO.CalculN()
 
             CC.mDC.OuvreDonnees(oRs.TableSELRAZO.Fichier)
             CC.DCBind()

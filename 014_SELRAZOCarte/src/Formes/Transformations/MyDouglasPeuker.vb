@@ -32,6 +32,8 @@ Public Class MyDouglasPeuker
 
             ' on exécute l'algorithme de Douglas-Peuker
             Dim Tolerance As Double = CType(Me.Tolerance.Text.Replace(".", ","), Double)
+            ' Sans projection, la tolérance est en pixels de la carte affichée : convertie en unités de la carte
+            If CC.mCarte.Projection Is Nothing Then Tolerance = CC.mCarte.GetReelBoundsFromPTPBox(New RectangleF(0, 0, CSng(Tolerance), CSng(Tolerance))).Width
             ' Built once and then reused, so the progress handlers are attached only once and do
             ' not fire twice on a second Apply.
             If mDP Is Nothing Then

@@ -262,7 +262,7 @@ Partial Public Class DessinImagesRasters
         YOri.Text = Pt.Y.ToString
         P.Invalidate()
         If Me.msg.Checked Then
-            If PtRefEnCours IsNot Nothing AndAlso PtRefEnCours.X <> 0 And PtRefEnCours.Y <> 0 Then
+            If PtRefEnCours IsNot Nothing AndAlso PtRefEnCours.X <> 0 AndAlso PtRefEnCours.Y <> 0 Then
                 MsgBox("Vous pouvez désormais ajouter le point à la liste des points de référence.", MsgBoxStyle.Information, "Géoréférencement")
             Else
                 MsgBox("Vous devez maintenant définir un point de correspondance sur la carte.", MsgBoxStyle.Information, "Géoréférencement")
