@@ -159,11 +159,12 @@ Public Class CarteTestsM17
         Analyses.ShowDropDown()
         Dim Discretisation = CType(Analyses.DropDownItems(0), ToolStripMenuItem)
         Discretisation.ShowDropDown()
+        Reponses(GetType(Formes.Discretisation.MMTChangeValeur)) =
+            Sub(Choix)
+                CarteTestsM1.Coche(Choix, "V")
+                Choix.Close()
+            End Sub
         Discretisation.DropDownItems(1).PerformClick()
-        Dim Choix As Form = Application.OpenForms.OfType(Of Formes.Discretisation.MMTChangeValeur).Single
-        Application.DoEvents()
-        CarteTestsM1.Coche(Choix, "V")
-        Choix.Close()
         Reponses(GetType(Formes.Discretisation.NbClasses)) =
             Sub(F)
                 Champ(Of NumericUpDown)(F, "Nb").Value = 4
