@@ -276,12 +276,12 @@ Public Class GraphControl
         Dim Gr As MyGraph
 
         'On va vérifier si c'est un fichier mmg avec l'entete.
-        Gr = MyGraph.Open(Path, P.Width, P.Height, False)
+        Gr = MyGraph.Open(Path, P.Width, P.Height, True)
         'On traite le resultat
         If Gr IsNot Nothing Then
             ' An unreadable file is ignored silently here, whereas SuperposeGraph shows a message.
             Me.AddGraphToCollec(Gr)
-            ' The chart as opened is the first snapshot, so the first change can be undone.
+            ' Le graphique tel qu'ouvert, dessiné (ses calques et ses légendes faits), est le premier état : la première modification peut être annulée.
             Gr.SaveSnapshot()
         End If
 
@@ -291,7 +291,7 @@ Public Class GraphControl
         Dim Gr As MyGraph
 
         'On va vérifier si c'est un fichier mmg avec l'entete.
-        Gr = MyGraph.Open(Path, P.Width, P.Height, False)
+        Gr = MyGraph.Open(Path, P.Width, P.Height, True)
 
         'On traite le resultat
         If Gr IsNot Nothing Then

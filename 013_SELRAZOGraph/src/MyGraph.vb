@@ -500,6 +500,8 @@ Partial Public Class MyGraph
             If Not ListeBMP.Contains(cle) Then
                 ListeBMP.Add(cle, New MyBMPCalque(True, ObjCopie))
             End If
+            ' La légende a son propre calque, que Order nomme aussi (voir RedrawGroupe).
+            If TypeOf ObjCopie Is ILegende AndAlso Not ListeBMP.Contains("Legende " & cle) Then ListeBMP.Add("Legende " & cle, New MyBMPCalque(True, ObjCopie))
         Next
         ' Order and visibility apply only when Order names exactly as many layers as exist;
         ' otherwise the current order is kept.

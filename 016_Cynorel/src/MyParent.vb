@@ -2059,6 +2059,8 @@ Public Class MyParent
                         Case ".MMG"
                             If Champs.Graph Is Nothing Then
                                 NouvelleFENETREGraphique()
+                                ' Au démarrage, aucune fenêtre n'est encore agrandie : celle-ci, sans taille enregistrée, l'est avant l'ouverture, dont le graphique prend la taille d'export.
+                                If IsLoad Then Champs.Graph.WindowState = FormWindowState.Maximized
                             End If
                             Champs.Graph.LoadATTRIBUTS(CmdLine)
                             Champs.Graph.BringToFront()
