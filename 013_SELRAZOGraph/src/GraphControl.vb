@@ -291,7 +291,7 @@ Public Class GraphControl
         Dim Gr As MyGraph
 
         'On va vérifier si c'est un fichier mmg avec l'entete.
-        Gr = MyGraph.Open(Path, P.Width, P.Height, True)
+        Gr = MyGraph.Open(Path, P.Width, P.Height, False)
 
         'On traite le resultat
         If Gr IsNot Nothing Then
