@@ -88,6 +88,7 @@ Partial Class Rechercher
                     ' iDeb is passed in as the start row and comes back as the found row, or -1
                     ' when nothing more matches in that direction.
                     iDeb = IDC.RechercheUnElement(Variables.Text, Valeur.Text, iDeb, Bas.Checked, CaseSensitive.Checked, Not MotEntier.Checked)
+                    Ta.CloseTable()
                     If iDeb = -1 Then
                         If Bas.Checked Then
                             iDeb = 1

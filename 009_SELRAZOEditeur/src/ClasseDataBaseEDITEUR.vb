@@ -514,22 +514,21 @@ Public Class ClasseDatabaseEDITEUR
     End Sub
 
     Public Sub NouvelleLigne(ByVal SelStart As Integer)
-        Dim DebLenText As Integer
-        DebLenText = mText.TextLength
         Try
             Lignes.AddLigne(SelStart, mText.Text)
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement("NouvelleLigne" & vbCrLf & ex.Message)
         End Try
-        ' The caret moves by the change in length caused by AddLigne: with SelStart 40 and the
-        ' length going from 100 to 103, the caret ends at 43. This runs even when AddLigne failed,
-        ' whereas InsertLigne skips it in that case.
-        mText.SelectionStart = SelStart + mText.TextLength - DebLenText
+        ' AddLigne has already moved SelStart by the change in length of the line it formatted
+        ' before the caret: with SelStart 40 and that line going from 30 to 33 characters, the
+        ' caret ends at 43. This runs even when AddLigne failed, whereas InsertLigne skips it in
+        ' that case.
+        mText.SelectionStart = SelStart
         mText.SelectionLength = 0
     End Sub
 
     ''' <summary>
-    ''' Uses the same caret shift by length change as NouvelleLigne.
+    ''' The caret moves by the change in length of the whole text.
     ''' </summary>
     Public Sub ArrowMoveOnly(ByVal SelStart As Integer)
         Dim DebLenText As Integer
@@ -545,11 +544,9 @@ Public Class ClasseDatabaseEDITEUR
 
 
     Public Sub InsertLigne(ByVal SelStart As Integer)
-        Dim DebLenText As Integer
-        DebLenText = mText.TextLength
         Try
             Lignes.AddLigne(SelStart, mText.Text)
-            mText.SelectionStart = SelStart + mText.TextLength - DebLenText
+            mText.SelectionStart = SelStart
             mText.SelectionLength = 0
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement("InsertLigne" & vbCrLf & ex.Message)

@@ -869,9 +869,10 @@ Friend Class MyDatabaseLigne
     TabQ = Selrazo.Config.MyEditeurFonctions.InQuoteArray(St, "'")
     i = St.ToUpper.IndexOf(Fonc.ToUpper)
     Do While i >= 0
-      ' A match is a whole word: followed by a character in ListeCharSpe or the end, unless it
-      ' ends with its "(". "on" in "RAYON" or "as" in "MAGASINS" is left alone.
-      Dim FinDeMot As Boolean = Fonc.EndsWith("(") OrElse i + Fonc.Length = St.Length OrElse ListeCharSpe.IndexOf(St.Chars(i + Fonc.Length)) > -1
+      ' A match is a whole word: followed by a character in ListeCharSpe, unless it ends with its
+      ' "(". "on" in "RAYON" or "as" in "MAGASINS" is left alone, and so is a match at the end of
+      ' the line, which may be the first letters of a name being typed ("or" of "ORIGINES").
+      Dim FinDeMot As Boolean = Fonc.EndsWith("(") OrElse (i + Fonc.Length < St.Length AndAlso ListeCharSpe.IndexOf(St.Chars(i + Fonc.Length)) > -1)
       If i > 0 And FinDeMot Then
         ' A match is rewritten only when it is preceded by a character in ListeCharSpe and is
         ' outside quotes. Example: in "x and y" the word becomes "And", but "band" is left

@@ -1707,7 +1707,9 @@ Public Class MyDatabaseTable
                     ' the batches 1–10001, 10002–20002 and 20003–25000. An empty table writes no
                     ' data.
                     If n - i = 10000 Or n = mTa.N Then
-                        FW.Write(St & GetSQLDataSyntaxe(i, n))
+                        ' Written as characters, without the length prefix of Write(String): from 128 bytes on
+                        ' that prefix takes 2 bytes or more, of which the restore only skips one.
+                        FW.Write((St & GetSQLDataSyntaxe(i, n)).ToCharArray)
                         FW.Write(vbCrLf)
                         i = n + 1
                     End If
