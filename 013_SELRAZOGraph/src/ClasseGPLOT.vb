@@ -583,13 +583,13 @@ Partial Public Class ClasseGPLOT
                 ' The result is the union of the ranges of all VARS variables.
                 Dim ymin As Double = Double.MaxValue
                 Dim ymax As Double = Double.MinValue
-                ' A slice gets a square box of 1.1 times its radius on both axes: radius 100 gives
-                ' -110..110 for X and Y.
-                If TItem = IGraphItem.TypeItem.Slice Then
-                    ymax = CType(L, MySlice).Rayon * 1.1
-                    ymin = -(CType(L, MySlice).Rayon * 1.1)
-                    x1 = CType(L, MySlice).Rayon * 1.1
-                    x = -(CType(L, MySlice).Rayon * 1.1)
+                ' A slice or a pie gets a square box of 1.1 times its radius on both axes: radius
+                ' 100 gives -110..110 for X and Y.
+                If TItem = IGraphItem.TypeItem.Slice Or TItem = IGraphItem.TypeItem.Pie Then
+                    ymax = CType(L, Object).Rayon * 1.1
+                    ymin = -(CType(L, Object).Rayon * 1.1)
+                    x1 = CType(L, Object).Rayon * 1.1
+                    x = -(CType(L, Object).Rayon * 1.1)
                 Else
                     'VALEURS MIN MAX
                     For j = 0 To Src.Length - 1
@@ -656,11 +656,11 @@ Partial Public Class ClasseGPLOT
                 'GESTION DES MINMAX
                 ymin = Double.MaxValue
                 ymax = Double.MinValue
-                If TItem = IGraphItem.TypeItem.Slice Then
-                    ymax = CType(L, MySlice).Rayon * 1.1
-                    ymin = -(CType(L, MySlice).Rayon * 1.1)
-                    xmax = CType(L, MySlice).Rayon * 1.1
-                    xmin = -(CType(L, MySlice).Rayon * 1.1)
+                If TItem = IGraphItem.TypeItem.Slice Or TItem = IGraphItem.TypeItem.Pie Then
+                    ymax = CType(L, Object).Rayon * 1.1
+                    ymin = -(CType(L, Object).Rayon * 1.1)
+                    xmax = CType(L, Object).Rayon * 1.1
+                    xmin = -(CType(L, Object).Rayon * 1.1)
                 Else
                     'VALEURS MIN MAX
                     For j = 0 To Src.Length - 1

@@ -297,6 +297,7 @@ Public Class Graphique
     Public Sub SaveATTRIBUTSSous()
         Dim dial As New Selrazo.Windows.Forms.Librairies.SaveFile
         dial.Filter = "Fichier Bitmap (*.mmg)|*.mmg"
+        dial.IsFreeName = True
         If dial.ShowDialog = DialogResult.OK Then
             SaveATTRIBUTS(dial.FileName)
         End If
@@ -544,6 +545,7 @@ Public Class Graphique
     Public Sub ExporterGRAPH(ByVal Ext As String)
         Dim dial As New Selrazo.Windows.Forms.Librairies.SaveFile
         dial.Filter = "Graphique (*." & Ext.ToLower & ")|*." & Ext.ToLower
+        dial.IsFreeName = True
         If dial.ShowDialog = DialogResult.OK Then
             ' Bmp is the fallback for any extension not listed. The filter uses the lowercase
             ' extension, so "PNG" gives "Graphique (*.png)|*.png". Every string the menu handlers
@@ -567,6 +569,7 @@ Public Class Graphique
     Public Sub ExporterGRAPH(ByVal Ext As String, ByVal Width As Short, ByVal Height As Short)
         Dim dial As New Selrazo.Windows.Forms.Librairies.SaveFile
         dial.Filter = "Graphique (*." & Ext.ToLower & ")|*." & Ext.ToLower
+        dial.IsFreeName = True
         If dial.ShowDialog = DialogResult.OK Then
             Dim Typ As ImageFormat = ImageFormat.Bmp
             Select Case Ext.ToUpper

@@ -1911,6 +1911,9 @@ Public Class MyParent
         Champs.Graph.GR.Graph.mSelectedObj = ObjT
 
         ChangeGroupe(ObjT, Champs.Graph.GR.Graph)
+        ' La visibilité de l'objet est celle de son calque, comme dans le panneau des calques.
+        Dim Calque As Selrazo.Graph.Dessin.MyBMPCalque = Champs.Graph.GR.Graph.ListeBMP.Item(ObjT.Type.ToString & " " & ObjT.Groupe.ToString)
+        If Calque IsNot Nothing AndAlso e.ChangedItem?.PropertyDescriptor?.Name = "IsVisible" Then Calque.Visible = ObjT.IsVisible
         Champs.Graph.GR.Graph.SaveSnapshot()
         Champs.Graph.GR.Graph.ReDrawPartiel(ObjT.Groupe, ObjT.Type)
         Champs.Graph.GR.P.Invalidate()
