@@ -794,6 +794,7 @@ Public Class MyTable
                     End If
 
                 Next
+                Me.CloseTable()
             End If
 
         End If

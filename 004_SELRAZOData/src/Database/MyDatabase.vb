@@ -879,7 +879,8 @@ Namespace Database
         End Sub
         ''' <summary>
         ''' BinaryWriter.Write(String) writes a length-prefixed string, so each Write call here must
-        ''' be read back as one separate string. The database header comes first, then all tables,
+        ''' be read back as one separate string; with SQL syntax a view is written as characters, as the
+        ''' restore skips only one byte of that prefix. The database header comes first, then all tables,
         ''' then all views.
         ''' </summary>
         Public Sub Dump(ByVal FW As IO.BinaryWriter, ByVal WithData As Boolean, ByVal WithDrop As Boolean,ByVal WithDataBase As Boolean, ByVal WithSql As Boolean, ByVal Buffer As Integer)
@@ -900,7 +901,11 @@ Namespace Database
             Next
             For each DE in mVues
                 Dim oV as MyDatabaseVue = CType(DE.Value, MyDatabaseVue)
-                FW.Write(oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf)
+                If WithSql Then
+                    FW.Write((oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf).ToCharArray)
+                Else
+                    FW.Write(oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf)
+                End If
             Next
         End Sub
 

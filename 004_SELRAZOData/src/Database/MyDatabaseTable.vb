@@ -1581,10 +1581,9 @@ Public Class MyDatabaseTable
             If WithSQL Then
                 TST = Iduck.GetCreateSyntaxe(WithDrop) & vbCrLf
                 If FW IsNot Nothing Then
-                    ' BinaryWriter.Write(String) writes a length-prefixed string. The output
-                    ' therefore mixes prefixed text records with the raw file bytes that follow
-                    ' each "Length" header.
-                    FW.Write(TST)
+                    ' Written as characters, like the table's Insert block: the restore skips only one
+                    ' byte of Write(String)'s length prefix, which takes 2 from 128 bytes on.
+                    FW.Write(TST.ToCharArray)
                 End If
                 s &= TST
             Else
@@ -1686,7 +1685,7 @@ Public Class MyDatabaseTable
 
         ' Without SQL, only the optional drop statement comes before the raw .selrazo content.
         If WithSql Then
-            FW.Write(GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf)
+            FW.Write((GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf).ToCharArray)
         Else
             If WithDrop Then
                 FW.Write(GetDropSyntaxe() & vbCrLf & vbCrLf)
