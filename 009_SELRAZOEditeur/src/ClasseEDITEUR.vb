@@ -1485,11 +1485,10 @@ Public Class ClasseEDITEUR
     End Sub
 
     ''' <summary>
-    ''' Lignes.AddLigne may rewrite text before the caret, and the caret is moved by the resulting
-    ''' length change. On failure a warning is shown and the caret returns to SelStart.
+    ''' Lignes.AddLigne may rewrite text before the caret, and moves SelStart itself by the line's
+    ''' change in length. On failure a warning is shown and the caret returns to SelStart.
     ''' </summary>
     Public Sub NouvelleLigne(ByVal SelStart As Integer)
-        Dim LenText As Integer = mText.TextLength
         Try
             Lignes.AddLigne(SelStart, mText.Text, IsActive)
         Catch ex As Exception
@@ -1498,7 +1497,7 @@ Public Class ClasseEDITEUR
             mText.SelectionLength = 0
             Exit Sub
         End Try
-        mText.SelectionStart = SelStart + mText.TextLength - LenText
+        mText.SelectionStart = SelStart
         mText.SelectionLength = 0
     End Sub
 
@@ -1520,10 +1519,9 @@ Public Class ClasseEDITEUR
     ''' Unlike NouvelleLigne, the caret is left where it is when AddLigne fails.
     ''' </summary>
     Public Sub InsertLigne(ByVal SelStart As Integer)
-        Dim LenText As Integer = mText.TextLength
         Try
             Lignes.AddLigne(SelStart, mText.Text, IsActive)
-            mText.SelectionStart = SelStart + mText.TextLength - LenText
+            mText.SelectionStart = SelStart
             mText.SelectionLength = 0
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement("InsertLigne" & ControlChars.NewLine & ex.Message & ControlChars.NewLine & ex.StackTrace)

@@ -1104,17 +1104,21 @@ Friend Class MyLigne
         ' Every caller passes the same text in two spellings.
         k = St.ToUpper.IndexOf(Fonc.ToUpper)
         While k >= 0
-            If k > 0 Then
+            ' A match is a whole word: followed by a character in ListeCharSpe, unless it ends with
+            ' its "(". A match at the end of the line may be the first letters of a name being typed
+            ' ("in" of "INDICE") and is left alone.
+            Dim FinDeMot As Boolean = Fonc.EndsWith("(") OrElse (k + Fonc.Length < St.Length AndAlso ListeCharSpe.IndexOf(St.Chars(k + Fonc.Length)) > -1)
+            If k > 0 And FinDeMot Then
                 ' A match is recased only when the character before it is a line break, ';', an
-                ' operator, a bracket or a space, so 'and' inside 'band' is left alone. Only the
-                ' preceding character is tested. InQ is indexed by 1-based position as elsewhere
-                ' in this class, so InQ(k) is the flag of that preceding character.
+                ' operator, a bracket or a space, so 'and' inside 'band' is left alone. InQ is
+                ' indexed by 1-based position as elsewhere in this class, so InQ(k) is the flag of
+                ' that preceding character.
                 If ListeCharSpe.IndexOf(sb.ToString.Substring(k - 1, 1)) > -1 And InQ(k) = False Then
                     sb.Remove(k, Fonc.Length)
                     sb.Insert(k, Casse)
                 End If
-            Else
-                ' A match at offset 0 is recased without checking for a separator or a quote.
+            ElseIf FinDeMot Then
+                ' A match at offset 0 is recased without checking for a preceding separator or a quote.
                 sb.Remove(0, Fonc.Length)
                 sb.Insert(0, Casse)
             End If
