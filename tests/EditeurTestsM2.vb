@@ -47,4 +47,15 @@ Public Class EditeurTestsM2
             Assert.Equal("Tab ORIGINES ; INDICE = 1 ; ANDES = 2 ;", RT.Text.Replace("  ", " "))
         End Using
     End Sub
+
+    ''' <summary>Programme: "(" typed after a function of a TAB step shows the function's help tip (user32's ShowWindow ended the program).</summary>
+    <Fact>
+    Public Sub ParentheseApresUneFonctionAfficheSonAide()
+        Using Fenetres As New CynorelFenetresTests
+            Fenetres.Fenetre(3)
+            Tape("Tab ESSAI ;" & vbLf & "X = ABS (")
+            Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+            Assert.True(Cynorel.Champs.PGM(0).Controls.OfType(Of Selrazo.Windows.Forms.MyEditorFoncToolTip).Single.Visible)
+        End Using
+    End Sub
 End Class

@@ -133,9 +133,9 @@ ByVal nCmdShow As Integer) As Integer
         If (Me.Handle.Equals(IntPtr.Zero)) Then
             Me.CreateControl()
         End If
-        ' 1 is SW_SHOWNORMAL. The window is shown, then re-parented under EditeurIntPtr.
-        ShowWindow(Me.Handle, 1)
-        SetParent(Me.Handle, Selrazo.Config.Déclarations.EditeurIntPtr)
+        ' The window is shown, then re-parented under EditeurIntPtr.
+        Show()
+        Parent = Control.FromHandle(Selrazo.Config.Déclarations.EditeurIntPtr) : BringToFront()
     End Sub
 
 End Class
