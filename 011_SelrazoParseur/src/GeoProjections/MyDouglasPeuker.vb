@@ -386,7 +386,7 @@ Public Class MyDouglasPeuker
         Dim maxDistance As Double = 0
         Dim indexFarthest As Integer = 0
 
-        For index As Integer = firstPoint To (lastPoint - 1)
+        For index As Integer = firstPoint + 1 To (lastPoint - 1)
             Dim distance As Double = PerpendicularDistance(points(firstPoint), points(lastPoint), points(index))
             If (distance > maxDistance) Then
                 maxDistance = distance

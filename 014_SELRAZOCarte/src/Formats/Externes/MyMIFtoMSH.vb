@@ -611,7 +611,8 @@ Partial Public Class MyMIFtoMSH
       TmpR.mPts(J.ToString).CalculCentre()
       J += 1
 
-      St = FReadMif.ReadLine
+      ' At the end of the file (a last multiple polyline without Pen lines) an empty line stands in.
+      St = If(FReadMif.ReadLine, "")
       If Not IsNumeric(St.Trim) Then Exit While
       Ns = CInt(St.Trim)
       TmpR.mPts(J.ToString).mOp = New MyTriPointArray
