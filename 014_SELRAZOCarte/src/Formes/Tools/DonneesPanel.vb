@@ -147,9 +147,8 @@ Partial Public Class DonneesPanel
                 Next
 
         End Select
-        ' Item 0 is read from the docked panel's list, which must hold entries whenever this one
-        ' does.
-        If NomGroupe.Items.Count > 0 Then NomGroupe.Text = CarteControl.mPanelDC.NomGroupe.Items.Item(0)
+        ' The first group of the type is shown (the docked panel's list may not be filled yet).
+        If NomGroupe.Items.Count > 0 Then NomGroupe.Text = NomGroupe.Items.Item(0)
 
         Me.Focus()
     End Sub
