@@ -222,7 +222,7 @@ Namespace Dessin
                         ' La borne est la valeur qui suit le quantile (rang ceil(N x p)) : celui-ci reste dans la
                         ' classe du dessous, les classes prenant leur borne inférieure.
                         Dim Q As Double = Stats.Quartile(Tableau, c(i))
-                        B(i) = If(Tableau.Any(Function(x) x > Q), Tableau.Where(Function(x) x > Q).Min, Q)
+                        B(i) = Tableau.Where(Function(x) x > Q).DefaultIfEmpty(Q).Min
                     Next
                     ' The outer bounds are pinned to the data range rather than the stored ends.
                     ' Max + 1 keeps the largest value strictly below the top bound. With a single
