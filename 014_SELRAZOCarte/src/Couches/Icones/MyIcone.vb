@@ -244,8 +244,10 @@ Namespace Couches.Icones
                             ' Dots become commas before CDbl, so the text is read with a comma as
                             ' the decimal separator; e.g. "2.5" becomes "2,5".
                             Vfiltre = CDbl(Replace(FiltreValue, ".", ","))
+                        Else
+                            Vfiltre = FiltreValue
                         End If
-                        If IsNumeric(Vreel) Then
+                        If IsNumeric(Vreel) And IsNumeric(Vfiltre) Then
                             Vreel = CDbl(Replace(Vreel, ".", ","))
                         End If
                 End Select

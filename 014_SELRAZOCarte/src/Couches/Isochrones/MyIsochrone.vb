@@ -606,15 +606,15 @@ Namespace Couches.Isochrones
                 Dim iMi As Int32 = T.IndiceVar("MINI") - 1
                 Dim iMa As Int32 = T.IndiceVar("MAXI") - 1
                 If Cg IsNot Nothing Then
-                    ' The first isoline that contains the centroid, searching from the end of
-                    ' mIsolines, gives the polygon its row values (rows numbered from 1).
+                    ' Of the isolines of every point that contain the centroid, the one of the
+                    ' smallest level gives the polygon its row values (rows numbered from 1).
                     For ix As Int32 = Me.mIsolines.Count - 1 To 0 Step -1
                         If Me.mIsolines(ix).IsVisible(Cg) Then
                             Dim Li() As String = T.RecupLigneTexte(ix + 1)
+                            If CInt(Li([iN])) >= CInt(Ls(pvN)) Then Continue For
                             Ls(pvN) = Li([iN])
                             Ls(pvMi) = Li(iMi)
                             Ls(pvMa) = Li(iMa)
-                            Exit For
                         End If
                     Next
                 End If
