@@ -143,10 +143,25 @@ Partial Public Class MyMSHtoSHP
             Cframe.mPts("0").AddPoint(Bounds.Right, Bounds.Bottom, False)
             Cframe.mPts("0").AddPoint(Bounds.Left, Bounds.Bottom, False)
             Cframe.mPts("0").AddPoint(Bounds.Left, Bounds.Top, True)
+            Cframe.SetReelBounds()
             Cs.Add(Cframe, False)
             Cs.SetOrigineBounds()
 
             Me.AjouteMSH(RacineMSH & ".msh", "")
+            ' The file's lines or points, read as a layer of the frame's map, follow the frame as its items.
+            Dim Couche As Couches.MyCoucheFactory = Cs.mListeCouches.FirstOrNothing
+            Couche.OpenPTS()
+            For Each Item As Couches.MyCoucheItemFactory In Couche
+                Item.OpenPTS()
+                Dim C As New MyCarte
+                If TypeOf Item Is Couches.MyVille Then
+                    C.mPts("0").AddPoint(Item.GetPosition, True)
+                Else
+                    C.mPts = CType(Item, Couches.MyReseau).mPts
+                End If
+                C.SetReelBounds()
+                Cs.Add(C, False)
+            Next
         Else
             Me.OuvreMSH(RacineMSH & ".msh", "")
             ' If opening the .msh failed, a warning has been shown and Cs may be Nothing, so no
