@@ -355,6 +355,9 @@ Namespace Couches
                 Carte.SaveCalque(CarteImage, IDCurImage, nImages - 1)
                 CarteImage.Dispose()
             End If
+            ' The labels read their rows through the layer's table, kept open while they are drawn; closed
+            ' once drawn, as the table's other readers close it, so that its file can be rewritten.
+            If TableSELRAZO IsNot Nothing Then TableSELRAZO.CloseTable()
         End Sub
         Friend Sub RedrawEtiquettes(ByVal ID As String) Implements Base.Divers.IEtiquettable.RedrawEtiquettes
             If Carte Is Nothing Then Exit Sub
@@ -459,6 +462,8 @@ Namespace Couches
                             CarteImage.Dispose()
                         End If
                     Next
+                    ' As in the single-tile overload: the table the labels read is closed once they are drawn.
+                    If TableSELRAZO IsNot Nothing Then TableSELRAZO.CloseTable()
                 Else
                     Carte.ListeBMP.Remove(EtiquetteID)
                 End If
