@@ -13,7 +13,7 @@ Public Class DataTestsM3
     ''' <summary>
     ''' A map opened (zones.msh), Analyses > Étiquettes..., Ajouter, NOM, Appliquer; then Table attributaire >
     ''' Structure de la table..., a label changed, Appliquer: the file keeps its rows; the labels drawn again tile by tile
-    ''' still read their rows, and the structure changes again after them.
+    ''' still read their rows, and the structure changes again after them; a second label is added.
     ''' </summary>
     <Fact>
     Public Sub LaStructureSeChangeApresLeDessinDesEtiquettes()
@@ -27,17 +27,20 @@ Public Class DataTestsM3
             Fenetres.Fenetre(0)
             Dim CC = CynorelFenetresTests.Controle(Of Selrazo.Carte.CartesControl)(Cynorel.Champs.CC(0), "CartesControl1")
             ' Analyses > Étiquettes..., Ajouter, NOM, Appliquer.
-            Fenetres.Reponses(GetType(Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesProprietes)) =
-                Sub(F)
-                    CynorelFenetresTests.Controle(Of ComboBox)(F, "ListVar").SelectedItem = "NOM"
-                    CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
-                End Sub
-            Fenetres.Reponses(GetType(Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesModify)) =
-                Sub(F)
-                    CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-                    CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
-                End Sub
-            Fenetres.Clic(Déclarations.NEWLANG.GetItemByNumber("Carte.4").ToString, 3)
+            Dim AjouteUneEtiquette = Sub()
+                Fenetres.Reponses(GetType(Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesProprietes)) =
+                    Sub(F)
+                        CynorelFenetresTests.Controle(Of ComboBox)(F, "ListVar").SelectedItem = "NOM"
+                        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+                    End Sub
+                Fenetres.Reponses(GetType(Selrazo.Carte.Formes.Dessin.Etiquettes.DessinEtiquettesModify)) =
+                    Sub(F)
+                        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                        CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+                    End Sub
+                Fenetres.Clic(Déclarations.NEWLANG.GetItemByNumber("Carte.4").ToString, 3)
+            End Sub
+            AjouteUneEtiquette()
             Dim Centre As Selrazo.Carte.Base.MyCarte = CType(CC.mCarte.Item(4), Selrazo.Carte.Base.MyCarte)
             Assert.Equal("Centre", Centre.Etiquettes("ETIQUETTES 1").Texte)
             Dim Fichier As String = CC.mCarte.TableSELRAZO.Fichier
@@ -69,6 +72,10 @@ Public Class DataTestsM3
             Assert.True(CC.EtiquetteChanged("ETIQUETTES 1"))
             Assert.Equal("Centre", Centre.Etiquettes("ETIQUETTES 1").Texte)
             ChangeLaStructure("Code de zone")
+            ' A second label added beside the first: the label dialog lists the others to attach it to.
+            AjouteUneEtiquette()
+            Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+            Assert.Equal("Centre", Centre.Etiquettes("ETIQUETTES 2").Texte)
         End Using
     End Sub
 End Class

@@ -55,7 +55,7 @@ Public Class DessinEtiquettesProprietes
         For i = 0 To Lestr.Count - 1
             ' Skips this label and any label already attached to it, so two labels never end up
             ' attached to each other.
-            If mEtiquette.ID <> Lestr(i) AndAlso mParent.Item(Lestr(i)).FusionID <> mEtiquette.ID Then
+            If mEtiquette.ID <> Lestr(i) AndAlso mParent.Etiquette(Lestr(i)).FusionID <> mEtiquette.ID Then
                 LFusion.Items.Add(Lestr(i))
             End If
         Next i
@@ -150,7 +150,7 @@ Public Class DessinEtiquettesProprietes
     End Sub
     Private Sub LFusion_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LFusion.SelectedIndexChanged
         ' A selected item that is not found as a label on the parent clears the attachment.
-        If mParent.Item(LFusion.SelectedItem) IsNot Nothing Then
+        If mParent.Etiquette(LFusion.SelectedItem) IsNot Nothing Then
             mEtiquette.FusionID = LFusion.SelectedItem
         Else
             mEtiquette.FusionID = ""
