@@ -843,7 +843,13 @@ Public Class ClasseDatabaseEDITEUR
                     ArrowMoveOnly(mText.SelectionStart)
                 End If
             Case Else
-                ArrowMoveOnly(mText.SelectionStart)
+                ' Under Mono the ';' of the French layout comes as Oem1 or Oemcomma (by the layout read at
+                ' the start), not as OemPeriod: a ';' typed ends the statement there too.
+                If (e.KeyCode = Keys.Oem1 Or e.KeyCode = Keys.Oemcomma) AndAlso mText.Text.Substring(0, mText.SelectionStart).EndsWith(";") Then
+                    InsertLigne(mText.SelectionStart)
+                Else
+                    ArrowMoveOnly(mText.SelectionStart)
+                End If
                 IsAbbreviation()
                 IsListe()
 

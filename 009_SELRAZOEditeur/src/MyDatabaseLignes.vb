@@ -185,7 +185,8 @@ Friend Class MyDatabaseLignes
         P.TexteLigne = Li(Me.NumLigneEnCours)
         Long1 = P.TexteLigne.Length
         P.RT.Text = P.TexteLigne
-        Me.Insert(Me.NumLigneEnCours, P)
+        ' Enter after a ';' that InsertLigne already took adds no statement: the line is validated again.
+        If Me.Dictionary.Count < Li.Length Then Me.Insert(Me.NumLigneEnCours, P) Else Me.Item(Me.NumLigneEnCours) = P
         P = Me.Item(Me.NumLigneEnCours)
         RTOri.SuspendLayout()
         ' ValideLigne expects the offset just after the line's ';', where the caret stands when

@@ -153,7 +153,8 @@ Friend Class MyLignes
         P.TexteLigne = Li(NumLigneEnCours)
         Len = P.TexteLigne.Length
         P.RT.Text = P.TexteLigne
-        Insert(NumLigneEnCours, P)
+        ' Enter after a ';' that InsertLigne already took adds no statement: the line is validated again.
+        If Dictionary.Count < Li.Length Then Insert(NumLigneEnCours, P) Else Item(NumLigneEnCours) = P
         P = Item(NumLigneEnCours)
         RTOri.SuspendLayout()
         ' ValideLigne expects the offset just after the line's ';', where the caret stands when
