@@ -73,9 +73,9 @@ Namespace Database
         End Sub
 
         Public Shadows Sub Add(ByVal Parent As MyDatabase, ByVal KeyName As String, ByVal Table_ID As Integer, ByVal CheckConstraint As String)
-            If (Not Me.Dictionary.Contains(KeyName) AndAlso IsValideDefautValue(Table_ID, CheckConstraint)) Then
+            If (Not KeyNameExiste(KeyName) AndAlso IsValideDefautValue(Table_ID, CheckConstraint)) Then
                 Dim myTCheckConstraint As MyCheckConstraint = New MyCheckConstraint(Parent, GetFreeID(), KeyName, Table_ID, CheckConstraint)
-                Dictionary.Add(KeyName, myTCheckConstraint)
+                Dictionary.Add(myTCheckConstraint.ID_OBJECT, myTCheckConstraint)
             End If
         End Sub
 

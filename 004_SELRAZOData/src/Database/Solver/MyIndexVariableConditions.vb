@@ -291,10 +291,11 @@ Namespace Database.Solver
                             Case Else
                                 OP = C.mOperation
                         End Select
-                    Case MyIndexVariableCondition.TypeOperation.InferieurStrict, MyIndexVariableCondition.TypeOperation.SupeieurStrict, MyIndexVariableCondition.TypeOperation.InferieurOuEqual, MyIndexVariableCondition.TypeOperation.SuperieurOuEqual
+                    Case MyIndexVariableCondition.TypeOperation.InferieurStrict, MyIndexVariableCondition.TypeOperation.SupeieurStrict, MyIndexVariableCondition.TypeOperation.InferieurOuEqual, MyIndexVariableCondition.TypeOperation.SuperieurOuEqual, MyIndexVariableCondition.TypeOperation.Different
                         If FOP = False Then
                             Filtre = True
                             Select Case C.mOperation
+                                Case MyIndexVariableCondition.TypeOperation.Different : OP = C.mOperation
                                 Case MyIndexVariableCondition.TypeOperation.InferieurOuEqual
                                     Select Case OP
                                         Case MyIndexVariableCondition.TypeOperation.Equal : OP = MyIndexVariableCondition.TypeOperation.InferieurOuEqual
@@ -371,6 +372,8 @@ Namespace Database.Solver
                                 Return IX.SearchSuperieurStrict(TVF)
                             Case MyIndexVariableCondition.TypeOperation.SuperieurOuEqual
                                 Return IX.SearchSuperieurOuEgal(TVF)
+                            Case MyIndexVariableCondition.TypeOperation.Different
+                                Return MyRowIDArray.Union(IX.SearchInferieurStrict(TVF), IX.SearchSuperieurStrict(TVF))
                         End Select
                     Else
                         Return IX.SearchEgal(TVF, False)
@@ -409,6 +412,8 @@ Namespace Database.Solver
                                 Return IX.SearchSuperieurStrict(TVF)
                             Case MyIndexVariableCondition.TypeOperation.SuperieurOuEqual
                                 Return IX.SearchSuperieurOuEgal(TVF)
+                            Case MyIndexVariableCondition.TypeOperation.Different
+                                Return MyRowIDArray.Union(IX.SearchInferieurStrict(TVF), IX.SearchSuperieurStrict(TVF))
                         End Select
                     Else
                         Return IX.SearchEgal(TVF, False)
