@@ -39,19 +39,19 @@ Public Class EditeurSqlTestsM3
     End Sub
 
     ''' <summary>
-    ''' ALTER TABLE ... ADD CONSTRAINT ... CHECK: the constraint is kept, an INSERT that breaks it is refused and one
-    ''' that keeps it goes in.
+    ''' ALTER TABLE ... ADD CONSTRAINT ... CHECK, as the SQL editor writes it (MyDatabaseLigne.FormatLigne): the
+    ''' constraint is kept, an INSERT that breaks it is refused, one that keeps it goes in, and a SELECT (whose
+    ''' temporary table is dropped with its constraints) gives it.
     ''' </summary>
     <Fact>
     Public Sub UneContrainteCheckAjouteeRefuseUneLigneQuiLaViole()
         Dim T As DataTests = Articles()
         T.Sql("CREATE TABLE STOCKS (REF VARCHAR(3), QTE DOUBLE)",
-              "ALTER TABLE STOCKS ADD CONSTRAINT CK_Q CHECK (QTE >= 0)",
+              MyEditeurFonctions.NettoyeSyntaxe("Alter Table STOCKS Add Constraint CK_Q Check (QTE >= 0)", True),
               "INSERT INTO STOCKS (REF,QTE) VALUES ('A01',-1)",
-              "INSERT INTO STOCKS (REF,QTE) VALUES ('A02',5)")
-        Dim Base = SELRAZO.Data.Declarations.DataBases.Item("BOUTIQUE")
-        Assert.Equal("CK_Q", Base.CheckConstraints.Item("CK_Q").KeyName)
-        Assert.Equal(1, Base.Item("STOCKS").Table.N)
-        Assert.Equal("A02", Base.Item("STOCKS").Table.RecupLigneTexte(1)(0).Trim)
+              "INSERT INTO STOCKS (REF,QTE) VALUES ('A02',5)",
+              "SELECT REF FROM STOCKS")
+        Assert.Equal("CK_Q", SELRAZO.Data.Declarations.DataBases.Item("BOUTIQUE").CheckConstraints.Item("CK_Q").KeyName)
+        Assert.Equal("A02", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
     End Sub
 End Class

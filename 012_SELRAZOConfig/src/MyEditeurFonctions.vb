@@ -369,6 +369,7 @@ Public Class MyEditeurFonctions
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " NOT(", " Not (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " FROM(", " From (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " VALUES(", " Values (")
+        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " CHECK(", " Check (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " JOIN(", " Join (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " NOTIN(", " NotIn (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "=NOT(", "=Not (")

@@ -101,6 +101,7 @@ Namespace Database
             Begin = Now
 
             onInfoLog("NOTE:" & vbTab & "Début de l'étape DATABASE, " & Begin.ToLongDateString & " " & Begin.ToLongTimeString)
+            AddHandler Declarations.Databases.Message, AddressOf onInfoLog
             Try
                 'Exécution des instructions de la procédure Database
                 Dim i As Integer

@@ -223,7 +223,7 @@ Namespace Database
 
         Public Sub ClearCheck(ByVal TABLE_ID As Integer)
             Dim oDefaultValues As ArrayList = New ArrayList
-            Dim MyDefaultValue As MyDefaultValue
+            Dim MyDefaultValue As MyCheckConstraint
             For Each _Objet As DictionaryEntry In Me
                 MyDefaultValue = _Objet.Value
                 If MyDefaultValue.TableID = TABLE_ID Then
