@@ -73,9 +73,9 @@ Namespace Database
         End Sub
 
         Public Shadows Sub Add(ByVal Parent As MyDatabase, ByVal KeyName As String, ByVal Table_ID As Integer, ByVal CheckConstraint As String)
-            If (Not Me.Dictionary.Contains(KeyName) AndAlso IsValideDefautValue(Table_ID, CheckConstraint)) Then
+            If (Not KeyNameExiste(KeyName) AndAlso IsValideDefautValue(Table_ID, CheckConstraint)) Then
                 Dim myTCheckConstraint As MyCheckConstraint = New MyCheckConstraint(Parent, GetFreeID(), KeyName, Table_ID, CheckConstraint)
-                Dictionary.Add(KeyName, myTCheckConstraint)
+                Dictionary.Add(myTCheckConstraint.ID_OBJECT, myTCheckConstraint)
             End If
         End Sub
 
@@ -223,7 +223,7 @@ Namespace Database
 
         Public Sub ClearCheck(ByVal TABLE_ID As Integer)
             Dim oDefaultValues As ArrayList = New ArrayList
-            Dim MyDefaultValue As MyDefaultValue
+            Dim MyDefaultValue As MyCheckConstraint
             For Each _Objet As DictionaryEntry In Me
                 MyDefaultValue = _Objet.Value
                 If MyDefaultValue.TableID = TABLE_ID Then
