@@ -35,13 +35,12 @@ Partial Public Class CarteCouchesM6
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim LegCouches As Rectangle = Trace(CC.mCarte.mListeCouches.Legende)
         Dim LegFlux As Rectangle = Trace(CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux).Intervals.mLegends)
-        ' Against the right edge, a frame's border line a pixel past the bounds; one under the other, sharing that line at
-        ' most.
+        ' Against the right edge, inside the map; one under the other.
         For Each R As Rectangle In {LegCouches, LegFlux}
-            Assert.InRange(R.Right, CC.mCarte.mWidth - 30, CC.mCarte.mWidth + 1)
+            Assert.InRange(R.Right, CC.mCarte.mWidth - 30, CC.mCarte.mWidth)
         Next
         Assert.InRange(LegCouches.Top, 0, 5)
-        Assert.True(LegFlux.Top >= LegCouches.Bottom - 1, LegCouches.ToString & " " & LegFlux.ToString)
+        Assert.True(LegFlux.Top >= LegCouches.Bottom, LegCouches.ToString & " " & LegFlux.ToString)
         Assert.True(Differences(Avant, CC.mCarte.GetBitmap(False), LegFlux) > LegFlux.Width)
     End Sub
 

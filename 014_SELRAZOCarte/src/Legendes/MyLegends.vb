@@ -1222,13 +1222,14 @@ Namespace Legendes
 
         ''' <summary>
         ''' Covers the legend rectangle, all its columns (GetBounds). The fill is drawn before the
-        ''' border so the border stays on top.
+        ''' border so the border stays on top, stroked on the rectangle's last column and row (a pen's
+        ''' rectangle W wide covers W + 1 columns): at a right or bottom anchor it stays on the map.
         ''' </summary>
         Private Sub DrawCadre(ByVal g As System.Drawing.Graphics, ByVal Center As System.Drawing.PointF)
 
             Dim Rec As RectangleF = GetBounds()
             mLeg.Back.Interieur.DrawRectangle(g, Rec)
-            mLeg.Back.Bord.DrawRectangle(g, Rec)
+            mLeg.Back.Bord.DrawRectangle(g, New RectangleF(Rec.X, Rec.Y, Rec.Width - 1, Rec.Height - 1))
 
 
         End Sub

@@ -69,6 +69,9 @@ Partial Public Class DonneesPanel
             ' With no selected layer or table, the title is left unchanged.
             If cof Is Nothing Then Exit Sub
             If cof.TableSELRAZO Is Nothing Then Exit Sub
+            ' The grid is loaded here when the docked panel's event did not load it (its handlers are set only
+            ' while the map window is active).
+            If CarteControl.mDC.Fichier <> cof.TableSELRAZO.Fichier Then CarteControl.mPanelDC_GroupeChanged(ListeGroupe.Text, False)
             Me.Text = cof.TableSELRAZO.Fichier
 
         Else
@@ -82,6 +85,7 @@ Partial Public Class DonneesPanel
         Dim cof As MyCoucheFactory = CarteControl.GetCoucheFactorySelected
         If cof Is Nothing Then Exit Sub
         If cof.TableSELRAZO Is Nothing Then Exit Sub
+        If CarteControl.mDC.Fichier <> cof.TableSELRAZO.Fichier Then CarteControl.mPanelDC_NomGroupeChanged(NomGroupe.Text, False)
         Me.Text = cof.TableSELRAZO.Fichier
     End Sub
 
