@@ -175,7 +175,8 @@ Partial Public Class MyMSHtoSHP
             SetHEADERS()
             ' Offsets in the .shx are in 16-bit words, and the first record starts after the
             ' 100-byte header, at word 50. Example: a 136-byte record moves the next offset to 50
-            ' + 68 = 118.
+            ' + 68 = 118. Its content length, as in the .shp record header, is in words too and
+            ' leaves out the 8-byte record header: (136 - 8) / 2 = 64.
             Dim FirstByte As Integer = 50
             Dim i As Integer
 
@@ -189,7 +190,7 @@ Partial Public Class MyMSHtoSHP
 
                 FirstByte += (LenCarte / 2)
 
-                Dim TabByte2 As Byte() = BitConverter.GetBytes(LenCarte)
+                Dim TabByte2 As Byte() = BitConverter.GetBytes(CInt((LenCarte - 8) / 2))
                 Array.Reverse(TabByte2)
                 FWSHX.Write(TabByte2)
 
@@ -236,8 +237,8 @@ Partial Public Class MyMSHtoSHP
     End Function
 
     ''' <summary>
-    ''' Both files get the same 100-byte header and are created or truncated here. Bytes 4-23 and
-    ''' 68-99 stay zero.
+    ''' Both files get the same 100-byte header but for the file length, and are created or
+    ''' truncated here. Bytes 4-23 and 68-99 stay zero.
     ''' </summary>
     Private Sub SetHEADERS()
         FSSHP = New FileStream(RacineSHP & ".shp", FileMode.Create, FileAccess.Write)
@@ -302,6 +303,10 @@ Partial Public Class MyMSHtoSHP
         Next i
 
         FWSHP.Write(TabHDRSHP)
+        ' The .shx gives its own length in words: the header, then 8 bytes an entry.
+        TabByte = BitConverter.GetBytes(50 + 4 * Cs.Count)
+        Array.Reverse(TabByte)
+        Array.Copy(TabByte, 0, TabHDRSHP, 24, 4)
         FWSHX.Write(TabHDRSHP)
     End Sub
 
