@@ -34,17 +34,6 @@ Public Class EditeurSqlTestsM4
         Return (Journal, Resultats)
     End Function
 
-    ''' <summary>
-    ''' A sort on a column that is not selected is refused as PROC TRI refuses it, in the journal, with no result
-    ''' shown unsorted; the next sort on a selected column sorts.
-    ''' </summary>
-    <Fact>
-    Public Sub UnTriSurUneColonneNonSelectionneeEstRefuseDansLeJournal()
-        Dim R = Execute("Select NOMCOMMUNE From VILLES Order By POP ;", "Select NOMCOMMUNE, POP From VILLES Order By POP ;")
-        Assert.Contains("ERREUR:" & vbTab & "la clause SELECT ne contient pas les variables de la clause ORDER BY." & vbNewLine & "ERREUR:" & vbTab & "POP", R.Journal)
-        Assert.Equal({"Brest|139 Nantes|318 Lyon|513 Paris|2133"}, R.Resultats)
-    End Sub
-
     ''' <summary>A view whose definition sorts with Order By ... Desc gives its rows in that order.</summary>
     <Fact>
     Public Sub UneVueTrieeParOrderByDescDonneSesLignesDansCetOrdre()

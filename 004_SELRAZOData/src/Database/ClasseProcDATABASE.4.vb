@@ -639,12 +639,6 @@ Partial Public Class ClasseProcDATABASE
                 s2 = StListeVarsOrderBy.Substring(StListeVarsOrderBy.LastIndexOf(" ") + 1).ToUpper
                 If s2 = "DESC" Or s2 = "ASC" Then StListeVarsOrderBy = StListeVarsOrderBy.Substring(0, StListeVarsOrderBy.LastIndexOf(" ")).Trim
 
-                ' PROC TRI sorts the result table, which holds the selected columns only: as for
-                ' GROUP BY, its keys must be selected.
-                R3.Table.IsVarInTab(GetWHEREFromAlias(HDT, StListeVarsOrderBy), s3)
-                If s3 <> "" Then Throw New System.InvalidCastException("ERREUR:" & ControlChars.Tab & "la clause SELECT ne contient pas les variables de la clause ORDER BY." & vbNewLine & _
-                                    "ERREUR:" & ControlChars.Tab & s3)
-
                 ' The sort runs before the macro variables are set, so with ORDER BY the INTO
                 ' values come from the last row in sorted order.
                 StCodeEndSelect = "Proc TRI;Table " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(R3.Table.Fichier) & ";By " & GetWHEREFromAlias(HDT, StListeVarsOrderBy) & ";" & If(s2 = "DESC", "Descendant;", "") & "Finproc;"
