@@ -9,7 +9,7 @@ Imports Xunit
 Public Class EditeurSqlTestsM3
 
     ''' <summary>A base of 7 articles, one of RAYON 'BOU', indexed on REF.</summary>
-    Private Shared Function Articles() As DataTests
+    Friend Shared Function Articles() As DataTests
         Dim T As New DataTests
         T.NouvellesBases()
         Dim Dossier As String = Path.Combine(Déclarations.AppRacine, "Boutique")

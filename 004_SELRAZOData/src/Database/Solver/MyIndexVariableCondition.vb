@@ -248,9 +248,11 @@ Public Class MyIndexVariableCondition
 
     ''' <summary>
     ''' True when a second bound on the same variable closes a range with this one (x &gt; 2 then x
-    ''' &lt; 10), so AddOp merges the two into one Between condition.
+    ''' &lt; 10), so AddOp merges the two into one Between condition. A range already closed keeps
+    ''' its bounds (GetOperation gives it back as it is).
     ''' </summary>
     Public Function IsMergeableOperateur(ByVal Op As TypeOperation) As Boolean
+        If GetOperation(mOperation, Op) = mOperation Then Return False
         Select Case GetOperation(mOperation, Op)
             Case TypeOperation.BetweenOuEqual, TypeOperation.BetweenStrict, TypeOperation.BetweenStrictEqual, TypeOperation.BetweenEqualStrict
                 Return True

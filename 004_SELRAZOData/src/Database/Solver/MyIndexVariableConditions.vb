@@ -264,6 +264,19 @@ Namespace Database.Solver
         ''' searches, one per listed value.
         ''' </summary>
         Private Function Solve(ByVal IX As MyDatabaseIndex) As MyRowIDArray
+            ' A second condition on a variable, under its numbered key (GetFreeID), is solved in the
+            ' first one's place; the rows of the set without it and with it are intersected.
+            For Each DE As DictionaryEntry In Me
+                Dim C1 As MyIndexVariableCondition = DE.Value
+                If CStr(DE.Key) <> C1.Var.Nom.ToUpper Then
+                    Dim Sans As New MyIndexVariableConditions(IX), Avec As New MyIndexVariableConditions(IX)
+                    For Each DE2 As DictionaryEntry In Me
+                        If Not DE2.Key.Equals(DE.Key) Then Sans.Add(DE2.Key, DE2.Value) : Avec.Add(DE2.Key, DE2.Value)
+                    Next
+                    Avec(C1.Var.Nom.ToUpper) = C1
+                    Return MyRowIDArray.Intersect(Sans.Solve(IX), Avec.Solve(IX))
+                End If
+            Next DE
             Dim IDs As New MyRowIDArray
             Dim FOP As Boolean = False, Filtre As Boolean = False
             Dim VarsFrom As MyVariables = IX.mVariables.Clone
