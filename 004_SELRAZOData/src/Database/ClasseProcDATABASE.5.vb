@@ -425,7 +425,7 @@ Partial Public Class ClasseProcDATABASE
                     Dim VLI As New ArrayList
                     ' An index is copied only if every column it covers is present in the output
                     ' under its alias-prefixed name. VLI maps those columns to their new
-                    ' positions.
+                    ' column numbers, counted from 1 as an index's columns are.
                     For J As Integer = 0 To RIDX.mVariables.Count - 1
                         Dim NMV As String = RIDX.mVariables(J).Nom
                         If DT.Alias <> "" Then NMV = "__" & DT.Alias & "_" & NMV
@@ -433,7 +433,7 @@ Partial Public Class ClasseProcDATABASE
                             VL = False
                             Exit For
                         Else
-                            VLI.Add(Retour.Table.mVariables.IndiceVariable(NMV))
+                            VLI.Add(Retour.Table.mVariables.IndiceVariable(NMV) + 1)
                         End If
                     Next
                     If VL Then
