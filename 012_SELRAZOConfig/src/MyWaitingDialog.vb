@@ -44,6 +44,12 @@ Public Class MyWaitingDialog
             Thread1.Start(strMessage)
             Exit Sub
         End If
+        ' The screen takes the keyboard focus, and nothing gives it back when it closes (under Windows its
+        ' own thread ends and the main window gets it back): the focused control is kept for CloseWaitScreen.
+        mFocus = Mother
+        Do While TypeOf mFocus Is ContainerControl AndAlso CType(mFocus, ContainerControl).ActiveControl IsNot Nothing
+            mFocus = CType(mFocus, ContainerControl).ActiveControl
+        Loop
         mWaiting = New Waiting With {.StartPosition = FormStartPosition.Manual}
         mWaiting.SetMessage(strMessage, InterruptionEvent IsNot Nothing)
         mWaiting.Location = New Point(bForm.Left + (bForm.Width - mWaiting.Width) \ 2, bForm.Top + (bForm.Height - mWaiting.Height) \ 2)
@@ -56,6 +62,7 @@ Public Class MyWaitingDialog
     Private mIsOpened As Boolean = False
     Private mWaiting As Waiting
     Private mSurPlace As Boolean
+    Private mFocus As Control
 
 
     Private HDeb As Date
@@ -110,6 +117,7 @@ Public Class MyWaitingDialog
             IsWaitingDemarre = False
             If mSurPlace Then
                 mWaiting.Close()
+                If mFocus IsNot Nothing Then mFocus.Focus()
             Else
                 Thread1.Abort(Nothing)
             End If
