@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The Bases de données window of Cynorel started as Main starts it (the fixture of CynorelFenetresTests): Édition >
-''' Effacer tout after a run, then statements typed a key at a time.
+''' Effacer tout after a run, then statements typed a key at a time; a right click in the editors.
 ''' </summary>
 <Collection("Cynorel")>
 Public Class EditeurTestsM4
@@ -40,6 +40,21 @@ Public Class EditeurTestsM4
             Assert.True(RT.Focused)
             Tape(RT, "Create Table RAYONS (RAYON VARCHAR(3)) ;" & vbLf & "Select RAYON From RAYONS ;")
             Assert.Equal("Create Table RAYONS(RAYON VARCHAR(3)) ;" & vbLf & "Select RAYON From RAYONS ;", RT.Text)
+        End Using
+    End Sub
+
+    ''' <summary>A right click in the Programme and Bases de données editors opens their Édition menu at the mouse.</summary>
+    <Fact>
+    Public Sub UnClicDroitDansLesEditeursOuvreLeurMenu()
+        Using Fenetres As New CynorelFenetresTests
+            Fenetres.Fenetre(3)
+            Fenetres.Fenetre(4)
+            For Each RT As UserControl In {CynorelFenetresTests.Controle(Of EditeurControl_old)(Cynorel.Champs.PGM(0), "RT"), CynorelFenetresTests.Controle(Of DatabaseEditeurControl)(Cynorel.Champs.BDD(0), "RT")}
+                Dim Texte As RichTextBox = CType(RT.GetType.GetMethod("Text1").Invoke(RT, Nothing), RichTextBox)
+                GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Texte, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+                Assert.True(RT.ContextMenuStrip.Visible)
+                RT.ContextMenuStrip.Close()
+            Next
         End Using
     End Sub
 End Class

@@ -664,7 +664,7 @@ Public Class BaseDeDonnees
     Private Sub MyMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RT.MyMouseUp
         ' Only the right button opens the editor's context menu, at the mouse position within RT.
         If e.Button = System.Windows.Forms.MouseButtons.Right Then
-            Me.RT.ContextMenu.Show(RT, New System.Drawing.Point(e.X, e.Y))
+            Me.RT.ContextMenuStrip.Show(RT, New System.Drawing.Point(e.X, e.Y))
         End If
     End Sub
     Private Sub RT_MyTextChanged() Handles RT.MyTextChanged

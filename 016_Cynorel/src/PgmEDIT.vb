@@ -578,7 +578,7 @@ Public Class PgmEdit
 
     Private Sub MyMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RT.MyMouseUp
         If e.Button = MouseButtons.Right Then
-            Me.RT.ContextMenu.Show(RT, New System.Drawing.Point(e.X, e.Y))
+            Me.RT.ContextMenuStrip.Show(RT, New System.Drawing.Point(e.X, e.Y))
         End If
     End Sub
 
