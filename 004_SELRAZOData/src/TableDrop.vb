@@ -67,12 +67,10 @@ Public Class TableDrop
         ' Setting NomTab and NomLib below fires their TextChanged handlers; this flag stops them
         ' from calling back into PathEtFile while still letting them reload the list.
         PathFileInChanged = True
-        Dim mpos As String
-        ' Splits at the last backslash, e.g. "dir\sub\t.selrazo" gives mPath "dir\sub" and mFile
+        ' Splits into folder and file name, e.g. "dir\sub\t.selrazo" gives mPath "dir\sub" and mFile
         ' "t.selrazo".
-        mpos = Chemin.LastIndexOf("\")
-        mFile = Chemin.Substring(mpos + 1)
-        mPath = Chemin.Substring(0, mpos)
+        mFile = System.IO.Path.GetFileName(Chemin)
+        mPath = System.IO.Path.GetDirectoryName(Chemin)
         NomTab.Text = mFile.Substring(0, mFile.LastIndexOf("."))
         NomLib.Text = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Nom(mPath)
         PathFileInChanged = False

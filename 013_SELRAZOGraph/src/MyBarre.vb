@@ -990,7 +990,7 @@ Partial Public Class MyBarre
                 If S.Label <> "" Then nom = S.Label
                 ' Sets the text on the shared legend text object, so the last numeric name stays
                 ' set after measuring.
-                Me.mLegend.mT.MacroTexte = nom
+                Me.mLegend.mT.Texte = nom
                 Dim svalue As SizeF = Me.mLegend.mT.GetSize(g)
                 If MaxWidth < svalue.Width Then MaxWidth = svalue.Width
             End If

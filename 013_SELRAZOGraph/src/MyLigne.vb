@@ -812,8 +812,8 @@ Public Property BoundsLabels() As MySeries
             Dim ss As String = S.Nom
             If S.Label <> "" Then ss = S.Label
 
-            ' Measuring sets MacroTexte, so the last measured label stays on mT.
-            mLegend.mT.MacroTexte = ss
+            ' Measuring sets Texte, so the last measured label stays on mT.
+            mLegend.mT.Texte = ss
             Dim sz As SizeF = mLegend.mT.GetSize(g)
 
             If lw < sz.Width Then lw = CInt(sz.Width)

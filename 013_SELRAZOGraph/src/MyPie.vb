@@ -931,7 +931,7 @@ Partial Public Class MyPie
 
     ''' <summary>
     ''' Returns the width of the widest category text only; bullets and margins are not included.
-    ''' mLegend.mT.MacroTexte is left holding the last text measured.
+    ''' mLegend.mT.Texte is left holding the last text measured.
     ''' </summary>
     Public Function GetLegendWidth(ByVal g As Graphics) As Integer Implements ILegende.GetLegendWidth
         If mSeries.mSeries.Count = 0 Or mSeries.mX.Count = 0 Then Return 0
@@ -954,7 +954,7 @@ Partial Public Class MyPie
                     Dim val As MyValue = Serie(j)
                     If Not val.mIsMissing Then
                         Dim mBack As MyBackground = Me.GetBack(j).Clone
-                        mLegend.mT.MacroTexte = Xval.Valeur
+                        mLegend.mT.Texte = Xval.Valeur
                         Dim sz As SizeF = mLegend.mT.GetSize(g)
                         If LeWidth < sz.Width Then LeWidth = sz.Width
                     End If
