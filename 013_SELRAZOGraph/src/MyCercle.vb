@@ -675,9 +675,9 @@ Partial Public Class MyCercle
                 If Serie.Label <> "" Then
                     t = Serie.Label
                 End If
-                ' Measuring goes through MacroTexte, so the last measured label stays set
+                ' Measuring goes through Texte, so the last measured label stays set
                 ' there.
-                mLegend.mT.MacroTexte = t
+                mLegend.mT.Texte = t
 
                 Dim s As SizeF
                 s = mLegend.mT.GetSize(g)

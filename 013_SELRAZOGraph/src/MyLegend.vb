@@ -204,12 +204,12 @@ Imports System.IO
         Return r
     End Function
     ''' <summary>
-    ''' This leaves mT.MacroTexte set to "Item 1" after it returns.
+    ''' This leaves mT.Texte set to "Item 1" after it returns.
     ''' </summary>
     Public Function GetLegendWidthSample(ByVal g As Graphics)
         Dim w As Integer = 0
         Dim s As SizeF
-        Me.mT.MacroTexte = "Item 1"
+        Me.mT.Texte = "Item 1"
         s = Me.mT.GetSize(g)
         If w < s.Width Then
             w = s.Width

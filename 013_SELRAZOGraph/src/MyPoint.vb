@@ -879,7 +879,7 @@ Imports Selrazo.Config.Déclarations
                 Dim label As String
                 label = serie.Nom
                 If serie.Label <> "" Then label = serie.Label
-                mLegend.mT.MacroTexte = label
+                mLegend.mT.Texte = label
                 Dim si As SizeF
                 si = mLegend.mT.GetSize(g)
 

@@ -929,7 +929,7 @@ Editor(GetType(MySerieUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)
             If LaSerie.IsNumeric Then
                 Dim LegendText As String = LaSerie.Nom
                 If Not LaSerie.Label = "" Then LegendText = LaSerie.Label
-                Me.mLegend.mT.MacroTexte = LegendText
+                Me.mLegend.mT.Texte = LegendText
                 Dim FontSize As SizeF = Me.mLegend.mT.GetSize(g)
                 If Width < FontSize.Width Then Width = CInt(FontSize.Width)
             End If

@@ -951,7 +951,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                     Dim Valeur As MyValue = Serie(i)
                     If Not Valeur.mIsMissing Then
                         Dim Back As MyBackground = GetBack(i).Clone
-                        mLegend.mT.MacroTexte = Abs.Valeur.ToString
+                        mLegend.mT.Texte = Abs.Valeur.ToString
                         Dim size As SizeF = Me.mLegend.mT.GetSize(g)
                         If MaxWidth < size.Width Then MaxWidth = CInt(size.Width)
                     End If

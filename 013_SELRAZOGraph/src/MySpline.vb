@@ -755,7 +755,7 @@ Partial Public Class MySpline
             ' A default text style is created when the legend has none, so the width can still be
             ' measured.
             If mLegend.mT Is Nothing Then mLegend.mT = New MyTexte("Defaut")
-            mLegend.mT.MacroTexte = Nom
+            mLegend.mT.Texte = Nom
             Dim F As SizeF = mLegend.mT.GetSize(g)
             If mMax < F.Width Then mMax = CInt(F.Width)
         Next
