@@ -314,6 +314,13 @@ Partial Public Class MyCartes
         Bounds = GetXMLRectangle(It, "Bounds")
         I = It.Current.Select("ArrierePlan")
         If I.MoveNext Then mBackGround.SetXML(I)
+        I = It.Current.Select("CadreX")
+        If I.MoveNext Then
+            mCadreDessin = New Rectangle(I.Current.ValueAsInt, It.Current.SelectSingleNode("CadreY").ValueAsInt, It.Current.SelectSingleNode("CadreWidth").ValueAsInt, It.Current.SelectSingleNode("CadreHeight").ValueAsInt)
+        End If
+        I = It.Current.Select("Couche")
+        If I.MoveNext Then MyBase.SetXML(I)
+        ' Read after the zones, whose .msh gives its own projection: the map's is the one saved.
         I = It.Current.Select("Projection")
         If I.MoveNext Then
             Dim P As IProjection = Parseur.GeoProjections.Declarations.Projections.ProjByID(Integer.Parse(I.Current.SelectSingleNode("ProjID").Value))
@@ -325,12 +332,6 @@ Partial Public Class MyCartes
                 mProjection = P
             End If
         End If
-        I = It.Current.Select("CadreX")
-        If I.MoveNext Then
-            mCadreDessin = New Rectangle(I.Current.ValueAsInt, It.Current.SelectSingleNode("CadreY").ValueAsInt, It.Current.SelectSingleNode("CadreWidth").ValueAsInt, It.Current.SelectSingleNode("CadreHeight").ValueAsInt)
-        End If
-        I = It.Current.Select("Couche")
-        If I.MoveNext Then MyBase.SetXML(I)
         mListeCouches.Clear()
         I = It.Current.Select("Couches")
         If I.MoveNext Then mListeCouches.SetXML(I)
@@ -354,8 +355,10 @@ Partial Public Class MyCartes
         If I.MoveNext Then mIsochrone.SetXML(I)
         I = It.Current.Select("OpenRasters")
         If I.MoveNext Then mOpenRaster.SetXML(I)
-        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXML(It)
-        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXML(It)
+        I = It.Current.Select("FlecheNord")
+        If I.MoveNext Then mFlecheNord.SetXML(I)
+        I = It.Current.Select("Echelle")
+        If I.MoveNext Then mEchelle.SetXML(I)
         I = It.Current.Select("Fiche")
         If I.MoveNext Then onFiche.SetXML(I)
         mFiches.Clear()
@@ -391,8 +394,10 @@ Partial Public Class MyCartes
         If I.MoveNext Then mIsochrone.SetXMLStyle(I)
         I = It.Current.Select("OpenRasters")
         If I.MoveNext Then mOpenRaster.SetXMLStyle(I)
-        If It.Current.Select("FlecheNord").MoveNext Then mFlecheNord.SetXMLStyle(It)
-        If It.Current.Select("Echelle").MoveNext Then mEchelle.SetXMLStyle(It)
+        I = It.Current.Select("FlecheNord")
+        If I.MoveNext Then mFlecheNord.SetXMLStyle(I)
+        I = It.Current.Select("Echelle")
+        If I.MoveNext Then mEchelle.SetXMLStyle(I)
     End Sub
 
     ''' <summary>

@@ -1465,7 +1465,9 @@ Namespace Couches
                     Else
                         For i As Integer = 0 To Objects.Count - 1
                             Dim F As MyFlu = Objects(i)
-                            If ReelImageBounds.IntersectWith(ListRectReaux(i)) Then
+                            ' A flow whose ends share an X or a Y has bounds of no width or height, which meet no
+                            ' tile by IntersectWith: it is drawn in each tile, as MyFlu.IsDrawable lets it.
+                            If ListRectReaux(i).IsEmpty OrElse ReelImageBounds.IntersectWith(ListRectReaux(i)) Then
                                 F.Draw(G2, True)
                             End If
                         Next
