@@ -146,6 +146,29 @@ Public Class CarteTestsM23
     End Sub
 
     ''' <summary>
+    ''' PROC CARTE's TITRE AJOUTER TEXTE run by the script language for the active map window: the title is added with
+    ''' its text (a title made there had no text object: "Object reference not set", no title).
+    ''' </summary>
+    <Fact>
+    Public Sub ProcCarteAjouteUnTitre()
+        OuvreGrille()
+        If Selrazo.Langage.m_FonctionsDivers.TextPRG Is Nothing Then Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
+        Dim Langage As Selrazo.Langage.ClasseLangage = Selrazo.Langage.m_FonctionsDivers.TextPRG
+        Dim Active As Selrazo.Langage.ClasseLangage.GetActiveCarteControlEventHandler = Sub(ByRef C As CartesControl) C = CC
+        Dim Journal As New List(Of String)
+        AddHandler Langage.GetActiveCarteControl, Active
+        AddHandler Langage.InfoLog, AddressOf Journal.Add
+        Try
+            Langage.Compile("Proc Carte; Titre Ajouter Texte = 'Grille de six' PositionX = 300 PositionY = 40; FinProc;")
+        Finally
+            RemoveHandler Langage.GetActiveCarteControl, Active
+            RemoveHandler Langage.InfoLog, AddressOf Journal.Add
+        End Try
+        Assert.DoesNotContain(Journal, Function(L) L IsNot Nothing AndAlso L.StartsWith("ATTENTION"))
+        Assert.Equal({"Grille de six"}, CC.mCarte.mTitre2.Select(Function(T) T.mT.MacroTexte))
+    End Sub
+
+    ''' <summary>
     ''' A projection given to the map (Coordonnées > Projections, Appliquer sans transformer: Albers Europe, 1044), the
     ''' scale bar shown, 5 divisions up to 200, the north arrow shown; the map saved as .mic and opened again: both are
     ''' shown, the scale bar with its divisions and length, the map in its projection, which the arrow is drawn in (both

@@ -51,10 +51,10 @@ Public Class MyTitre2
     Public mBounds As RectangleF
 
     ''' <summary>
-    ''' This holds the text, angle and background. It must be set before loading, saving or drawing,
-    ''' because nothing in this class creates it.
+    ''' This holds the text, angle and background; a new title starts with the "Titre" text, as the
+    ''' title dialog makes it.
     ''' </summary>
-    Public mT As MyTexte
+    Public mT As New MyTexte("Titre")
 
     Public ReadOnly Property Centre As Point
         Get

@@ -19,7 +19,7 @@ Namespace Couches.Titres
 			Clear()
 			Dim It2 As XPathNodeIterator = It.Current.Select("Titre")
 			While It2.MoveNext
-				Dim Lig As New MyTitre2 With {.mT = New Selrazo.Utilities.Dessin.MyTexte("Titre")}
+				Dim Lig As New MyTitre2
 				Lig.SetXML(It2)
 				' Add renames each title, so layer names read from the XML are replaced by "TITRE
 				' n".
