@@ -136,7 +136,7 @@ Namespace Database
                 ' AIndiceVar2 map it into the output like any other column.
                 Dim Var1 As New Selrazo.Parseur.MyVariable
                 Var1.Nom = "__" & mTable1.Alias.ToUpper & "__N_"
-                Var1.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric
+                Var1.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Int32
                 Var1.mFormat = "0"
                 Var1.Label = "N°Ligne " & mTable1.Alias
                 mVars.Add(Var1)
@@ -144,7 +144,7 @@ Namespace Database
 
                 Dim Var2 = New Selrazo.Parseur.MyVariable
                 Var2.Nom = "__" & mTable2.Alias.ToUpper & "__N_"
-                Var2.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Numeric
+                Var2.mType = Selrazo.Parseur.MyVariable.TypeDeVariable.Int32
                 Var2.mFormat = "0"
                 Var2.Label = "N°Ligne " & mTable2.Alias
                 mVars.Add(Var2)

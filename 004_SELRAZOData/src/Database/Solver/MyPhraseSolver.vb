@@ -90,6 +90,10 @@ Namespace Database.Solver
                         ' fully resolved here contributes only through the union above.
                         If Msolver.GetPhraseFirstLevel <> "" Then Me.ArraySolver.Add(Msolver)
                     Else
+                        ' The rows of the parts solved so far are dropped: the caller's parser then
+                        ' reads the whole phrase.
+                        Me.RIDsNotSwitch = Nothing
+                        Me.RIDsNotSwitch2 = Nothing
                         Me.IsValide = False
                         Exit Sub
                     End If

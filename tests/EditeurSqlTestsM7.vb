@@ -1,0 +1,35 @@
+Imports Xunit
+
+''' <summary>
+''' A JOIN of the embedded database on a table with an index, and a WHERE whose OR joins a condition
+''' the index solves to an expression that only the parser reads.
+''' </summary>
+<Collection("Config")>
+Public Class EditeurSqlTestsM7
+
+    ''' <summary>
+    ''' With an index on a column of ON, the join copies each side's row as bytes, row number included:
+    ''' the row-number columns of the result are as wide as those bytes, so every row is read back whole.
+    ''' </summary>
+    <Fact>
+    Public Sub UneJointureSurUneTableIndexeeDonneDesLignesEntieres()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOMRAYON VARCHAR(20))", "ALTER TABLE RAYONS ADD INDEX IDX_RAYON (RAYON)")
+        For Each R As String In {"'FRU','Fruits'", "'HYG','Hygiene'", "'BOU','Boulangerie'"}
+            T.Sql("INSERT INTO RAYONS (RAYON,NOMRAYON) VALUES (" & R & ")")
+        Next
+        T.Sql("SELECT P.REF, R.NOMRAYON FROM ARTICLES AS P INNER JOIN RAYONS AS R ON P.RAYON = R.RAYON ORDER BY P.REF")
+        Assert.Equal("A01 Fruits|A02 Fruits|A03 Hygiene|A04 Hygiene|A05 Boulangerie",
+                     String.Join("|", T.Resultat().Select(Function(L) L(0).Trim & " " & L(1).Trim)))
+    End Sub
+
+    ''' <summary>
+    ''' An OR part that the solver can't read, after one it solves, leaves the whole WHERE to the parser.
+    ''' </summary>
+    <Fact>
+    Public Sub UnOuAvecUneExpressionGardeSesLignes()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("SELECT REF FROM ARTICLES WHERE RAYON = 'FRU' Or PRIX + 0 > 3")
+        Assert.Equal("A01 A02 A03 A04", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+    End Sub
+End Class
