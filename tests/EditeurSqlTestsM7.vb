@@ -9,7 +9,8 @@ Public Class EditeurSqlTestsM7
 
     ''' <summary>
     ''' With an index on a column of ON, the join copies each side's row as bytes, row number included:
-    ''' the row-number columns of the result are as wide as those bytes, so every row is read back whole.
+    ''' the row-number columns of the result are as wide as those bytes, so every row is read back whole,
+    ''' and UPDATE ... FROM finds its rows by them.
     ''' </summary>
     <Fact>
     Public Sub UneJointureSurUneTableIndexeeDonneDesLignesEntieres()
@@ -21,6 +22,10 @@ Public Class EditeurSqlTestsM7
         T.Sql("SELECT P.REF, R.NOMRAYON FROM ARTICLES AS P INNER JOIN RAYONS AS R ON P.RAYON = R.RAYON ORDER BY P.REF")
         Assert.Equal("A01 Fruits|A02 Fruits|A03 Hygiene|A04 Hygiene|A05 Boulangerie",
                      String.Join("|", T.Resultat().Select(Function(L) L(0).Trim & " " & L(1).Trim)))
+        ' UPDATE ... FROM finds the rows to change by the row-number column of its join, filtered by its WHERE.
+        T.Sql("UPDATE ARTICLES SET LIBELLE = 'X' FROM ARTICLES AS P INNER JOIN RAYONS AS R ON P.RAYON = R.RAYON WHERE R.NOMRAYON = 'Hygiene'",
+              "SELECT LIBELLE FROM ARTICLES")
+        Assert.Equal("Pomme Poire X X Pain Riz Sel", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
     End Sub
 
     ''' <summary>

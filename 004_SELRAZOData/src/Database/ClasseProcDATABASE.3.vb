@@ -121,7 +121,7 @@ Partial Public Class ClasseProcDATABASE
             Dim HDT As Hashtable = Nothing
             ' HDT is filled by GestionSELECT. It is later read by GetWHEREFromAlias and passed to
             ' ClearHDT on every error exit of this branch.
-            Dim TabSelect As MyDatabaseTable = GestionSELECT("Select * From " & StrJoin & " " & StrWhere, HDT)
+            Dim TabSelect As MyDatabaseTable = GestionSELECT("Select * From " & StrJoin & If(StrWhere = "", "", " Where " & StrWhere), HDT)
 
             If Not TabSelect Is Nothing Then
                 'A la lecture on a bien un multiple item suivant Join
