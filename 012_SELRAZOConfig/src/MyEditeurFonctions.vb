@@ -370,6 +370,7 @@ Public Class MyEditeurFonctions
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " FROM(", " From (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " VALUES(", " Values (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " CHECK(", " Check (")
+        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " DEFAULT(", " Default (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " JOIN(", " Join (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " NOTIN(", " NotIn (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "=NOT(", "=Not (")

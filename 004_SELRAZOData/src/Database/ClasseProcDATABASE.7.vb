@@ -22,7 +22,7 @@ Partial Public Class ClasseProcDATABASE
             onInfoLogATTENTION("La variable " & ConstVarName & " n'existe pas dans la table " & DT.TableName)
             TestValeur = False
         Else
-            IndDefinitionVariable = V.IndiceVariable(ConstVarName)
+            IndDefinitionVariable = V.IndiceVariable(ConstVarName) + 1
         End If
         If ConstValue = "" Then
             onInfoLogATTENTION("Aucune valeur n'est définie pour " & ConstName & ", table " & DT.TableName & ".")
@@ -34,6 +34,7 @@ Partial Public Class ClasseProcDATABASE
             ' instead of replacing the first.
             If DV Is Nothing Then
                 DB.DefaultValues.Add(DB, ConstName, DT.ID_OBJECT, IndDefinitionVariable, ConstValue)
+                DB.DefaultValues.SaveSystemFile()
                 DV = DB.DefaultValues.Item(ConstName)
                 If Not DV Is Nothing Then
                     onInfoLogNOTE("Ajout de la valeur par défaut " & ConstName & " à la table " & DT.TableName & ", valeur = " & ConstValue & ".")
@@ -61,6 +62,7 @@ Partial Public Class ClasseProcDATABASE
             ' A duplicate name throws, as for default values.
             If DV Is Nothing Then
                 DB.CheckConstraints.Add(DB, ConstName, DT.ID_OBJECT, ConstValue)
+                DB.CheckConstraints.SaveSystemFile()
                 DV = DB.CheckConstraints.Item(ConstName)
                 If Not DV Is Nothing Then
                     onInfoLogNOTE("Ajout de la contrainte d'intégrité " & ConstName & " à la table " & DT.TableName & ", contrainte = " & ConstValue & ".")
@@ -84,6 +86,7 @@ Partial Public Class ClasseProcDATABASE
                         'Vérifie d'abord que la contrainte de valeur par défaut 
                         'dépend de la table DT.
                         DB.DefaultValues.Remove(DV.ID_OBJECT)
+                        DB.DefaultValues.SaveSystemFile()
                         onInfoLogNOTE("La contrainte " & Temp(6) & " a été supprimée de la base.")
                         Exit Sub
                     Else
@@ -98,6 +101,7 @@ Partial Public Class ClasseProcDATABASE
                         'Vérifie d'abord que la contrainte d'intégrité
                         'dépend de la table DT.
                         DB.CheckConstraints.Remove(DV.ID_OBJECT)
+                        DB.CheckConstraints.SaveSystemFile()
                         onInfoLogNOTE("La contrainte " & Temp(6) & " a été supprimée de la base.")
                         Exit Sub
                     Else

@@ -94,6 +94,8 @@ Namespace ONE_INSTANCE_APP
    MyLicenceGPSProvider.MessageLicence = AddressOf SendMessageLicenceGPS
    AddHandler MyLicenceProvider.MyLicence.Compile, AddressOf DB_CompileSilent
 
+   ' The function table first: the bases, opened on their own thread, read their constraints and defaults with it.
+   LoadObjects()
    Dim DBs As New Selrazo.Data.Database.MyDatabases
    Selrazo.Data.Declarations.DataBases = DBs
    AddHandler DBs.FinChargement, AddressOf DB_FinChargement
@@ -107,7 +109,6 @@ Namespace ONE_INSTANCE_APP
    AddHandler Déclarations.CONFIG.GENERAL.mLibs.AddLib, AddressOf AddLib
    AddHandler Déclarations.CONFIG.GENERAL.mLibs.RemoveLib, AddressOf RemoveLib
 
-   LoadObjects()
    SetXMLWindows()
 
    Champs.CC = New CarteCollec

@@ -1,0 +1,86 @@
+Imports System.Threading
+Imports Microsoft.Win32
+Imports SELRAZO.Config
+Imports Xunit
+
+''' <summary>
+''' Issue 50 item 2: a CHECK or DEFAULT added by ALTER TABLE ... ADD CONSTRAINT, as the SQL editor writes it, is
+''' saved to the base's system files (and so is a DROP CONSTRAINT) and still in force once the bases are opened
+''' again, by the program's start too; a DEFAULT goes on its own column.
+''' </summary>
+<Collection("Config")>
+Public Class EditeurSqlTestsM8
+
+    ''' <summary>A CHECK added, then dropped, each time kept once the bases are opened again.</summary>
+    <Fact>
+    Public Sub UneContrainteCheckAjouteeResteApresReouverture()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("CREATE TABLE STOCKS (REF VARCHAR(3), QTE DOUBLE)",
+              MyEditeurFonctions.NettoyeSyntaxe("Alter Table STOCKS Add Constraint CK_Q Check (QTE >= 0)", True))
+        T.NouvellesBases()
+        T.Sql("USE BOUTIQUE", "INSERT INTO STOCKS (REF,QTE) VALUES ('A01',-2)", "INSERT INTO STOCKS (REF,QTE) VALUES ('A02',5)")
+        ' Dropped by ALTER TABLE, it stays dropped.
+        T.Sql("ALTER TABLE STOCKS DROP CONSTRAINT CHECK CK_Q")
+        T.NouvellesBases()
+        T.Sql("USE BOUTIQUE", "INSERT INTO STOCKS (REF,QTE) VALUES ('A03',-3)", "SELECT REF FROM STOCKS")
+        Assert.Equal("A02 A03", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+    End Sub
+
+    ''' <summary>
+    ''' A number on the second column and a text on the third, each filling its own column when it is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub UneValeurParDefautAjouteeVaSurSaColonneEtReste()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("CREATE TABLE STK2 (REF VARCHAR(3), QTE DOUBLE, DEPOT VARCHAR(10))",
+              MyEditeurFonctions.NettoyeSyntaxe("Alter Table STK2 Add Constraint DF_Q Default (0) For QTE", True),
+              MyEditeurFonctions.NettoyeSyntaxe("Alter Table STK2 Add Constraint DF_D Default ('Nord') For DEPOT", True))
+        T.NouvellesBases()
+        T.Sql("USE BOUTIQUE", "INSERT INTO STK2 (REF) VALUES ('B01')", "INSERT INTO STK2 (QTE,DEPOT) VALUES (4,'Sud')",
+              "SELECT REF, QTE, DEPOT FROM STK2")
+        Assert.Equal({"B01|0|Nord", "|4|Sud"}, T.Resultat().Select(Function(L) String.Join("|", L.Select(Function(x) x.Trim))).ToArray)
+    End Sub
+
+    ''' <summary>
+    ''' The program started again on the same data folder, as a new process (no function table loaded yet): the
+    ''' bases it opens at start read their constraints with the operators known, so QTE &lt; 100 lets 5 in.
+    ''' </summary>
+    <Fact>
+    Public Sub UneContrainteLueAuDemarrageDuProgrammeSApplique()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("CREATE TABLE STOCKS (REF VARCHAR(3), QTE DOUBLE)", "ALTER TABLE STOCKS ADD CONSTRAINT CK_Q CHECK (QTE < 100)")
+        ' What the start sets for the whole process, put back for the tests that follow.
+        Dim Etat As Object() = {Déclarations.CONFIG, Selrazo.Langage.m_FonctionsDivers.TextPRG, Déclarations.Encodings,
+                                Déclarations.AccesCynorel, Déclarations.AccesModuleGeocodage, Déclarations.AccesModuleOrganigramme, Déclarations.AccesModuleGPS, SELRAZO.Data.Declarations.DataBases}
+        Dim Retenues As String
+        Using Cle As New CleCynorel
+            Using R As RegistryKey = Registry.CurrentUser.CreateSubKey(MyLicenceProvider.MyLicence.GetCheminCleLicence())
+                R.SetValue("DataPath", Déclarations.AppRacine)
+            End Using
+            Déclarations.TabFonctions.Clear()
+            Déclarations.TabLogiques.Clear()
+            Déclarations.Encodings = New MyEncodings
+            Déclarations.CONFIG = New Configuration.MyCONFIG()
+            Selrazo.Langage.m_FonctionsDivers.TextPRG = New Selrazo.Langage.ClasseLangage
+            Call New Cynorel.ONE_INSTANCE_APP.MyStart().Suite()
+            Dim Fin As Date = Now.AddSeconds(20)
+            While SELRAZO.Data.Declarations.DataBases.IsLoad And Now < Fin
+                Thread.Sleep(50)
+            End While
+            T.Sql("USE BOUTIQUE", "INSERT INTO STOCKS (REF,QTE) VALUES ('A01',5)", "INSERT INTO STOCKS (REF,QTE) VALUES ('A02',150)",
+                  "SELECT REF FROM STOCKS")
+            Retenues = String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim))
+            Cynorel.Champs.Maman.Dispose()
+            Cynorel.Champs.Maman = Nothing
+        End Using
+        Déclarations.CONFIG = Etat(0)
+        Selrazo.Langage.m_FonctionsDivers.TextPRG = Etat(1)
+        Déclarations.Encodings = Etat(2)
+        Déclarations.AccesCynorel = Etat(3)
+        Déclarations.AccesModuleGeocodage = Etat(4)
+        Déclarations.AccesModuleOrganigramme = Etat(5)
+        Déclarations.AccesModuleGPS = Etat(6)
+        SELRAZO.Data.Declarations.DataBases = Etat(7)
+        Assert.Equal("A01", Retenues)
+    End Sub
+End Class
