@@ -87,6 +87,29 @@ Public Class GraphTests
         Assert.True(File.Exists(Path.Combine(D, "ventes.mmg")))
     End Sub
 
+    ''' <summary>
+    ''' A point chart of PROC GRAPH in the built-in Point style draws its points (the style's markers were 0 by 0).
+    ''' </summary>
+    <Fact>
+    Public Sub ProcGraphDessineLesPoints()
+        Dim D As String = Bibliotheque()
+        TableVentes(D)
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "MinMax XMin=2000 XMax=2004 YMin=0 YMax=14", "Series Type=Point Table=WORK.ventes Vars=A,B VarX=X",
+                      "SaveAs Fichier=WORK.points PNG Width=400 Height=300")
+        Dim Points As Integer = 0
+        Using Image As New Bitmap(Path.Combine(D, "points.png"))
+            ' The second series' fill of the built-in scheme, counted right of the legend, inside the frame.
+            For x As Integer = 100 To Image.Width - 1
+                For y As Integer = 0 To Image.Height - 1
+                    If Image.GetPixel(x, y).ToArgb = Color.FromArgb(179, 205, 227).ToArgb Then Points += 1
+                Next
+            Next
+        End Using
+        Assert.True(Points > 150, Points.ToString)
+    End Sub
+
     <Fact>
     Public Sub MmgEnregistrePuisRelu()
         Dim D As String = Bibliotheque()
