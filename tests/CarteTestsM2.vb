@@ -219,6 +219,44 @@ Public Class CarteTestsM2
         Assert.Contains(Coins, Function(P) Math.Abs(P.X - 849143.23) < 0.05 And Math.Abs(P.Y - 6768512.58) < 0.05)
     End Sub
 
+    ''' <summary>
+    ''' Issue 54: the zones turned into Lambert 93 and saved under a new name (zonesl93), then the map saved as .mic and
+    ''' opened again: the .mic names zonesl93.msh and its zones come back (it named the degree file, outside the frame).
+    ''' </summary>
+    <Fact>
+    Public Sub CarteProjeteeEnregistreeEnMICRouverteAvecSesZones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim N As Integer = CC.mCarte.Count
+        Reponses(GetType(Formes.Transformations.ChoixProjection)) =
+            Sub(F)
+                Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
+                Champ(Of ComboBox)(F, "CoordDestination").Text = "LONGITUDES_LATITUDES"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Lambert 93"
+                Champ(Of ComboBox)(F, "CoordDestination").Text = "PROJECTION_EST_NORD"
+                Champ(Of ComboBox)(F, "Unite").Text = "METRES"
+                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Champ(Of Control)(F, "Nom").Text = "zonesl93"
+                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+            End Sub
+        MenuCoordonnees.ShowDropDown()
+        Clic(CType(MenuCoordonnees.DropDownItems(0), ToolStripMenuItem), 0)
+        Dim Fichier As String = Path.Combine(Dossier, "l93.mic")
+        CC.mCarte.SavePathSELRAZO(False)
+        CC.mCarte.SaveXML(Fichier)
+        CC.mCarte = Nothing
+        MyMenuManager.MenuOuvreCARTE(Fichier)
+
+        Assert.Empty(Messages)
+        Assert.Equal("zonesl93.msh", Path.GetFileName(CC.mCarte.FichierSourceMSH))
+        Assert.Equal(N, CC.mCarte.Count)
+        Assert.InRange(CType(CC.mCarte.Item(0), Base.MyCarte).mPts(0).mOp(0).X, 100000.0, 1300000.0)
+    End Sub
+
     ''' <summary>Pixels that differ between two images of the map, within a rectangle.</summary>
     Private Shared Function Differences(ByVal A As Bitmap, ByVal B As Bitmap, ByVal R As Rectangle) As Integer
         R.Intersect(New Rectangle(0, 0, A.Width, A.Height))

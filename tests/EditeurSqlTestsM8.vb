@@ -41,6 +41,19 @@ Public Class EditeurSqlTestsM8
         Assert.Equal({"B01|0|Nord", "|4|Sud"}, T.Resultat().Select(Function(L) String.Join("|", L.Select(Function(x) x.Trim))).ToArray)
     End Sub
 
+    ''' <summary>Issue 55: a text default dumped with SQL syntax is in force again in the base restored from it.</summary>
+    <Fact>
+    Public Sub UneValeurParDefautTexteRevientDUnDumpSql()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim Dossier2 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique2")
+        IO.Directory.CreateDirectory(Dossier2)
+        T.Sql("CREATE TABLE STK4 (REF VARCHAR(3), DEPOT VARCHAR(10))", "ALTER TABLE STK4 ADD CONSTRAINT DF_S DEFAULT ('Sud') FOR DEPOT",
+              "DUMP DATABASE BOUTIQUE INTO 'WORK.boutique' NODATABASE SQL",
+              "RESTORE DATABASE BOUTIQUE2 PATH '" & Dossier2 & "' DUMP 'WORK.boutique'", "USE BOUTIQUE2",
+              "INSERT INTO STK4 (REF) VALUES ('X6')", "SELECT REF, DEPOT FROM STK4")
+        Assert.Equal("X6|Sud", String.Join("|", T.Resultat()(0).Select(Function(x) x.Trim)))
+    End Sub
+
     ''' <summary>
     ''' The program started again on the same data folder, as a new process (no function table loaded yet): the
     ''' bases it opens at start read their constraints with the operators known, so QTE &lt; 100 lets 5 in.

@@ -168,13 +168,9 @@ Public Class MyDefaultValue
 
             Str &= "Alter Table " & Table.TableName & " Add Constraint  " & Me.KeyName & " Default ("
 
-            ' Numeric columns get the value bare, others in single quotes, e.g. Default (12) or
-            ' Default ('abc').
-            If Selrazo.Parseur.MyVariable.IsTypeNumeric(V.mType) Then
-                Str &= mDefaultValue
-            Else
-                Str &= "'" & mDefaultValue & "'"
-            End If
+            ' The value is kept as the expression that ALTER TABLE and the database window read,
+            ' quotes included, e.g. Default (12) or Default ('abc').
+            Str &= mDefaultValue
             Str &= ") For " & V.Nom.ToUpper
 
             Str &= ";"
