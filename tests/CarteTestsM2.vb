@@ -190,23 +190,7 @@ Public Class CarteTestsM2
     <Fact>
     Public Sub ChangementDeProjectionVersLambert93()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        Reponses(GetType(Formes.Transformations.ChoixProjection)) =
-            Sub(F)
-                If Champ(Of Label)(F, "ProjectionSource").Text = "Aucune" Then
-                    Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
-                    Champ(Of ComboBox)(F, "CoordDestination").Text = "LONGITUDES_LATITUDES"
-                    Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-                End If
-                Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Lambert 93"
-                Champ(Of ComboBox)(F, "CoordDestination").Text = "PROJECTION_EST_NORD"
-                Champ(Of ComboBox)(F, "Unite").Text = "METRES"
-                Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
-                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
-            End Sub
-        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) = Sub(F) F.DialogResult = DialogResult.Cancel
-        Dim Projection = CType(MenuCoordonnees.DropDownItems(0), ToolStripMenuItem)
-        MenuCoordonnees.ShowDropDown()
-        Clic(Projection, 0)
+        ProjetteEnLambert93(Sub(F) F.DialogResult = DialogResult.Cancel)
 
         Assert.Empty(Messages)
         Assert.Equal("Lambert 93", CC.mCarte.Projection.Nom)
@@ -220,13 +204,10 @@ Public Class CarteTestsM2
     End Sub
 
     ''' <summary>
-    ''' Issue 54: the zones turned into Lambert 93 and saved under a new name (zonesl93), then the map saved as .mic and
-    ''' opened again: the .mic names zonesl93.msh and its zones come back (it named the degree file, outside the frame).
+    ''' Coordonnées > Projections > Projection...: the map in longitude/latitude (WGS84, Appliquer sans transformer),
+    ''' then turned into Lambert 93 (Appliquer); the save dialog of the projected zones answered by Sauver.
     ''' </summary>
-    <Fact>
-    Public Sub CarteProjeteeEnregistreeEnMICRouverteAvecSesZones()
-        MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        Dim N As Integer = CC.mCarte.Count
+    Private Sub ProjetteEnLambert93(ByVal Sauver As Action(Of Form))
         Reponses(GetType(Formes.Transformations.ChoixProjection)) =
             Sub(F)
                 Champ(Of ComboBox)(F, "ProjectionDestination").Text = "Longitude / Latitude (WGS84)"
@@ -238,13 +219,23 @@ Public Class CarteTestsM2
                 Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
                 Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
             End Sub
-        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
-            Sub(F)
-                Champ(Of Control)(F, "Nom").Text = "zonesl93"
-                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
-            End Sub
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) = Sauver
         MenuCoordonnees.ShowDropDown()
         Clic(CType(MenuCoordonnees.DropDownItems(0), ToolStripMenuItem), 0)
+    End Sub
+
+    ''' <summary>
+    ''' Issue 54: the zones turned into Lambert 93 and saved under a new name (zonesl93), then the map saved as .mic and
+    ''' opened again: the .mic names zonesl93.msh and its zones come back (it named the degree file, outside the frame).
+    ''' </summary>
+    <Fact>
+    Public Sub CarteProjeteeEnregistreeEnMICRouverteAvecSesZones()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Dim N As Integer = CC.mCarte.Count
+        ProjetteEnLambert93(Sub(F)
+                                Champ(Of Control)(F, "Nom").Text = "zonesl93"
+                                Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
+                            End Sub)
         Dim Fichier As String = Path.Combine(Dossier, "l93.mic")
         CC.mCarte.SavePathSELRAZO(False)
         CC.mCarte.SaveXML(Fichier)
