@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Selrazo.Config
+Imports Selrazo.Data.Formes.Database
 Imports Xunit
 
 ''' <summary>
@@ -100,19 +101,76 @@ Public Class CynorelUsageTests
     Public Sub TableViewOpensFromTheDatabaseTreesMenu()
         Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Database SOURCES ; CREATE TABLE VILLES (NOM VARCHAR(20), POP DOUBLE) ; INSERT INTO VILLES (NOM,POP) VALUES ('Lyon',513.3) ; FinDatabase ;", True)
         Fenetres.Fenetre(4)
-        Dim Arbre = CynorelFenetresTests.Controle(Of Selrazo.Data.Formes.Database.DatabaseExplo)(Cynorel.Champs.Maman, "TreeBDD").TreeView1
-        Dim Menu = Function(N As TreeNode, Entree As Integer)
-                       N.EnsureVisible()
-                       Application.DoEvents()
-                       GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Arbre, {New MouseEventArgs(MouseButtons.Right, 1, N.Bounds.X + 2, N.Bounds.Y + 2, 0)})
-                       Arbre.ContextMenuStrip.Items(Entree).PerformClick()
-                       Return N
-                   End Function
-        Dim Base As TreeNode = Menu(Arbre.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "SOURCES"), 5)
-        Menu(Base.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "VILLES"), 1)
+        Dim Base As TreeNode = MenuDeLArbre(ArbreDesBases.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "SOURCES"), 5)
+        MenuDeLArbre(Base.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "VILLES"), 1)
         Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
         Assert.Equal(1, Cynorel.Champs.BDDData.Count)
         Assert.Equal("SOURCES.VILLES", Cynorel.Champs.BDDData(0).Text)
+    End Sub
+
+    ''' <summary>The database window's tree.</summary>
+    Private Shared Function ArbreDesBases() As TreeView
+        Return CynorelFenetresTests.Controle(Of DatabaseExplo)(Cynorel.Champs.Maman, "TreeBDD").TreeView1
+    End Function
+
+    ''' <summary>A right click on a node of the database tree, then an entry of its menu (or of that entry's submenu).</summary>
+    Private Shared Function MenuDeLArbre(ByVal N As TreeNode, ByVal Entree As Integer, Optional ByVal Sous As Integer = -1) As TreeNode
+        N.EnsureVisible()
+        Application.DoEvents()
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(N.TreeView, {New MouseEventArgs(MouseButtons.Right, 1, N.Bounds.X + 2, N.Bounds.Y + 2, 0)})
+        Dim Item As ToolStripItem = N.TreeView.ContextMenuStrip.Items(Entree)
+        If Sous >= 0 Then
+            CType(Item, ToolStripMenuItem).ShowDropDown()
+            Item = CType(Item, ToolStripMenuItem).DropDownItems(Sous)
+        End If
+        Item.PerformClick()
+        Return N
+    End Function
+
+    ''' <summary>
+    ''' Issue 58: on a table of the database tree, Contraintes > Valeur par défaut... and Contrainte de vérification...
+    ''' act on the next insert of the same session; Supprimer on their nodes lasts once the bases are opened again.
+    ''' </summary>
+    <Fact>
+    Public Sub ConstraintsMadeInTheDatabaseTreeActAtOnceAndTheirDeletionLasts()
+        Dim Script = Sub(Sql As String) Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Database SOURCES ; " & Sql & " ; FinDatabase ;", True)
+        Script("CREATE TABLE LIVR (CODE VARCHAR(3), QTE DOUBLE, ZONE VARCHAR(12))")
+        Fenetres.Fenetre(4)
+        Dim Base = Function() ArbreDesBases.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "SOURCES")
+        MenuDeLArbre(Base(), 5)
+        Dim Table = Function() Base().Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "LIVR")
+        ' The form filled as typed (the column ticked by a click on its box), Appliquer; a form left open is closed.
+        Dim Remplit = Function(Texte As String, Colonne As String) Sub(F As Form)
+                                                                       CynorelFenetresTests.Controle(Of Control)(F, "Valeurdefaut").Text = Texte
+                                                                       For Each Ligne In F.Controls.Find("PanelCheck", True).Where(Function(P) CType(P.Parent, DatabaseVariableCheckCtrl).mVar.Nom = Colonne)
+                                                                           GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Ligne, {EventArgs.Empty})
+                                                                       Next
+                                                                       CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                                                                       If F.DialogResult = DialogResult.None Then F.DialogResult = DialogResult.Cancel
+                                                                   End Sub
+        Fenetres.Reponses(GetType(DatabaseDefault)) = Remplit("'Sud'", "ZONE")
+        MenuDeLArbre(Table(), 3, 3)
+        Fenetres.Reponses(GetType(DatabaseCheck)) = Remplit("QTE >= 0", "")
+        MenuDeLArbre(Table(), 3, 4)
+        Script("INSERT INTO LIVR (CODE,QTE) VALUES ('L04',6) ; INSERT INTO LIVR (CODE,QTE) VALUES ('L05',-3)")
+        Dim Lignes = Function()
+                         Dim Livr As Selrazo.Data.MyTable = Selrazo.Data.Declarations.DataBases("SOURCES")("LIVR").Table
+                         Return Enumerable.Range(1, Livr.N).Select(Function(I) String.Join("|", Livr.RecupLigneTexte(I).Select(Function(X) X.Trim))).ToArray
+                     End Function
+        Assert.Equal({"L04|6|Sud"}, Lignes())
+        ' Supprimer (OK to the question) on the default's node, then on the CHECK's; the bases opened again.
+        For Each Racine In {MyTreeNode.DatabaseType.RacineDefaultValue, MyTreeNode.DatabaseType.RacineCheckConstraint}
+            Fenetres.Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
+            MenuDeLArbre(Table().Nodes.Cast(Of MyTreeNode).Single(Function(N) N.TypeObjet = Racine).Nodes(0), 1)
+        Next
+        Selrazo.Data.Declarations.DataBases = New Selrazo.Data.Database.MyDatabases
+        Dim Fin As Date = Now.AddSeconds(20)
+        While Selrazo.Data.Declarations.DataBases.IsLoad And Now < Fin
+            Threading.Thread.Sleep(50)
+        End While
+        Script("INSERT INTO LIVR (CODE,QTE) VALUES ('L06',-2)")
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Assert.Equal("L06|-2|", Lignes().Last)
     End Sub
 
     ''' <summary>

@@ -55,6 +55,25 @@ Public Class EditeurSqlTestsM8
     End Sub
 
     ''' <summary>
+    ''' Issue 58: a dump with NODROP keeps a default and a CHECK whose lines are longer than 127 characters, and the
+    ''' base restored from it has them in force.
+    ''' </summary>
+    <Fact>
+    Public Sub UnDumpSansDropGardeLesLonguesContraintes()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim Dossier2 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique2")
+        IO.Directory.CreateDirectory(Dossier2)
+        T.Sql("CREATE TABLE LIVRAISONS_ENTREPOT_PORT (CODE VARCHAR(3), QUANTITE_LIVREE DOUBLE, ZONE_LIVRAISON VARCHAR(20))",
+              "ALTER TABLE LIVRAISONS_ENTREPOT_PORT ADD CONSTRAINT DF_LIVRAISONS_ENTREPOT_ZONE DEFAULT ('Zone Sud Ouest Port') FOR ZONE_LIVRAISON",
+              "ALTER TABLE LIVRAISONS_ENTREPOT_PORT ADD CONSTRAINT CK_LIVRAISONS_ENTREPOT_PORT_QUANTITE_MINIMALE CHECK (QUANTITE_LIVREE >= 0)",
+              "DUMP DATABASE BOUTIQUE INTO 'WORK.boutique' NODATABASE NODROP SQL",
+              "RESTORE DATABASE BOUTIQUE2 PATH '" & Dossier2 & "' DUMP 'WORK.boutique'", "USE BOUTIQUE2",
+              "INSERT INTO LIVRAISONS_ENTREPOT_PORT (CODE,QUANTITE_LIVREE) VALUES ('L01',-6)",
+              "INSERT INTO LIVRAISONS_ENTREPOT_PORT (CODE,QUANTITE_LIVREE) VALUES ('L02',6)", "SELECT CODE, ZONE_LIVRAISON FROM LIVRAISONS_ENTREPOT_PORT")
+        Assert.Equal({"L02|Zone Sud Ouest Port"}, T.Resultat().Select(Function(L) String.Join("|", L.Select(Function(x) x.Trim))).ToArray)
+    End Sub
+
+    ''' <summary>
     ''' The program started again on the same data folder, as a new process (no function table loaded yet): the
     ''' bases it opens at start read their constraints with the operators known, so QTE &lt; 100 lets 5 in.
     ''' </summary>

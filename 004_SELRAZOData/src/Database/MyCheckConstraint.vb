@@ -57,6 +57,8 @@ Namespace Database
             End Get
             Set(ByVal Value As String)
                 mCheckConstraint = Value
+                ' The parser takes the new rule at once, as in the constructor.
+                If oDB(mTableID) IsNot Nothing Then Calc.Phrase = mCheckConstraint
             End Set
         End Property
 

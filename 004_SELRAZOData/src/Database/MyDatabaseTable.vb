@@ -1629,7 +1629,7 @@ Public Class MyDatabaseTable
 
             TST = FKey.GetCreateSyntaxe(WithDrop) & vbCrLf
             If FW IsNot Nothing Then
-                FW.Write(TST)
+                FW.Write(TST.ToCharArray)
             End If
             s &= TST
         Next
@@ -1641,7 +1641,7 @@ Public Class MyDatabaseTable
 
             TST = DefV.GetCreateSyntaxe(WithDrop) & vbCrLf
             If FW IsNot Nothing Then
-                FW.Write(TST)
+                FW.Write(TST.ToCharArray)
             End If
             s &= TST
         Next
@@ -1653,7 +1653,7 @@ Public Class MyDatabaseTable
 
             TST = CkC.GetCreateSyntaxe(WithDrop) & vbCrLf
             If FW IsNot Nothing Then
-                FW.Write(TST)
+                FW.Write(TST.ToCharArray)
             End If
             s &= TST
         Next
@@ -1665,7 +1665,7 @@ Public Class MyDatabaseTable
 
             TST = Req.GetCreateSyntaxe(WithDrop) & vbCrLf
             If FW IsNot Nothing Then
-                FW.Write(TST)
+                FW.Write(TST.ToCharArray)
             End If
             s &= TST
         Next

@@ -72,6 +72,9 @@ Public Class MyDefaultValue
         End Get
         Set(value As String)
             mDefaultValue = value
+            ' The parser takes the new text at once, as in the constructor (the database window's
+            ' form sets it after building the default).
+            If oDB.Item(mTableID) IsNot Nothing Then Calc.Phrase = mDefaultValue
         End Set
     End Property
 

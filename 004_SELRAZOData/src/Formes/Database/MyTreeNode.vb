@@ -798,6 +798,7 @@ Public Class MyTreeNode
                     Case 1 'menu supprimer
                         If MsgBox("Etes-vous sûr de vouloir supprimer la valeur par défaut" & " " & DC.KeyName & " " & "de la base" & " " & DC.DataBase.DatabaseName & " " & "?", MsgBoxStyle.OkCancel, "Bases de données") = MsgBoxResult.Ok Then
                             DC.DataBase.DefaultValues.Remove(DC.ID_OBJECT)
+                            DC.DataBase.DefaultValues.SaveSystemFile()
                             oT.Tree.Nodes.Remove(Me)
                         End If
                 End Select
@@ -816,6 +817,7 @@ Public Class MyTreeNode
                     Case 1
                         If MsgBox("Etes-vous sûr de vouloir supprimer la contrainte d'intégrité" & " " & DC.KeyName & " " & "de la base" & " " & DC.DataBase.DatabaseName & " " & "?", MsgBoxStyle.OkCancel, "Bases de données") = MsgBoxResult.Ok Then
                             DC.DataBase.CheckConstraints.Remove(DC.ID_OBJECT)
+                            DC.DataBase.CheckConstraints.SaveSystemFile()
                             oT.Tree.Nodes.Remove(Me)
                         End If
                 End Select
