@@ -41,22 +41,9 @@ Public Class EditeurSqlTestsM8
         Assert.Equal({"B01|0|Nord", "|4|Sud"}, T.Resultat().Select(Function(L) String.Join("|", L.Select(Function(x) x.Trim))).ToArray)
     End Sub
 
-    ''' <summary>Issue 55: a text default dumped with SQL syntax is in force again in the base restored from it.</summary>
-    <Fact>
-    Public Sub UneValeurParDefautTexteRevientDUnDumpSql()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
-        Dim Dossier2 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique2")
-        IO.Directory.CreateDirectory(Dossier2)
-        T.Sql("CREATE TABLE STK4 (REF VARCHAR(3), DEPOT VARCHAR(10))", "ALTER TABLE STK4 ADD CONSTRAINT DF_S DEFAULT ('Sud') FOR DEPOT",
-              "DUMP DATABASE BOUTIQUE INTO 'WORK.boutique' NODATABASE SQL",
-              "RESTORE DATABASE BOUTIQUE2 PATH '" & Dossier2 & "' DUMP 'WORK.boutique'", "USE BOUTIQUE2",
-              "INSERT INTO STK4 (REF) VALUES ('X6')", "SELECT REF, DEPOT FROM STK4")
-        Assert.Equal("X6|Sud", String.Join("|", T.Resultat()(0).Select(Function(x) x.Trim)))
-    End Sub
-
     ''' <summary>
-    ''' Issue 58: a dump with NODROP keeps a default and a CHECK whose lines are longer than 127 characters, and the
-    ''' base restored from it has them in force.
+    ''' Issues 55 and 58: a dump with NODROP SQL keeps a text default and a CHECK whose lines are longer than 127
+    ''' characters, and the base restored from it has them in force (the default as the text it was).
     ''' </summary>
     <Fact>
     Public Sub UnDumpSansDropGardeLesLonguesContraintes()

@@ -174,8 +174,6 @@ Public Class ChoixProjection
                                 ' carte.msh gives carte.selrazo.
                                 CType(mCC, CartesControl).mCarte.PathTableSELRAZO = nomfichier.Substring(0, nomfichier.LastIndexOf(".")) & ".selrazo"
                                 CType(mCC, CartesControl).mCarte.SetLibrairieEtNom()
-                                ' The attached table follows: saving a .mic takes the paths from it.
-                                If CType(mCC, CartesControl).mCarte.TableSELRAZO IsNot Nothing Then CType(mCC, CartesControl).mCarte.TableSELRAZO.Fichier = CType(mCC, CartesControl).mCarte.PathTableSELRAZO
                             Else
                                 ' If the save dialog is cancelled, the data is still written, next
                                 ' to the source, with the projection id appended: carte.msh with
@@ -185,8 +183,9 @@ Public Class ChoixProjection
                                 nomfichier = (nomfichier & "_") & TP1.ProjID.ToString & ".msh"
                                 CType(mCC, CartesControl).mCarte.SauverMSH(nomfichier)
                                 CType(mCC, CartesControl).mCarte.FichierSourceMSH = nomfichier
-                                If CType(mCC, CartesControl).mCarte.TableSELRAZO IsNot Nothing Then CType(mCC, CartesControl).mCarte.TableSELRAZO.Fichier = IO.Path.ChangeExtension(nomfichier, ".selrazo")
                             End If
+                            ' The attached table follows the zones (saved with them): saving a .mic takes the paths from it.
+                            If CType(mCC, CartesControl).mCarte.TableSELRAZO IsNot Nothing Then CType(mCC, CartesControl).mCarte.TableSELRAZO.Fichier = IO.Path.ChangeExtension(nomfichier, ".selrazo")
                         End If
                     Else
                         If TypeOf mCC Is CartesControl Then CType(mCC, CartesControl).OuvreChoixMSH(CType(mCC, CartesControl).mCarte.FichierSourceMSH, False)
