@@ -61,6 +61,52 @@ Public Class EditeurSqlTestsM8
     End Sub
 
     ''' <summary>
+    ''' Issue 61: a binary dump with NODROP keeps a view and an index header longer than 127 characters, and the
+    ''' table dumped after that index; the restored base has all three.
+    ''' </summary>
+    <Fact>
+    Public Sub UnDumpBinaireSansDropGardeLaLongueVueEtLIndex()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim Dossier3 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique3")
+        IO.Directory.CreateDirectory(Dossier3)
+        T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOM VARCHAR(20))", "INSERT INTO RAYONS (RAYON,NOM) VALUES ('FRU','Fruits')",
+              "INSERT INTO RAYONS (RAYON,NOM) VALUES ('HYG','Hygiene')",
+              "CREATE TABLE LIVRAISONS_ENTREPOT_PRINCIPAL (CODE VARCHAR(3), DATE_LIVRAISON VARCHAR(10), ZONE_LIVRAISON VARCHAR(10))",
+              "INSERT INTO LIVRAISONS_ENTREPOT_PRINCIPAL (CODE,DATE_LIVRAISON,ZONE_LIVRAISON) VALUES ('L01','2026-12-01','Nord')",
+              "ALTER TABLE LIVRAISONS_ENTREPOT_PRINCIPAL ADD INDEX IDX_LIVRAISONS_ENTREPOT_PRINCIPAL_CODE_DATE_ZONE (CODE,DATE_LIVRAISON,ZONE_LIVRAISON)",
+              "CREATE VIEW V_ARTICLES_RAYONS_CHERS AS SELECT A.REF, A.LIBELLE, A.PRIX, R.NOM FROM ARTICLES AS A INNER JOIN RAYONS AS R ON A.RAYON = R.RAYON WHERE A.PRIX > 3",
+              "DUMP DATABASE BOUTIQUE INTO 'WORK.boutique3' NODATABASE NODROP",
+              "RESTORE DATABASE BOUTIQUE3 PATH '" & Dossier3 & "' DUMP 'WORK.boutique3'", "USE BOUTIQUE3", "SELECT REF FROM V_ARTICLES_RAYONS_CHERS")
+        Assert.Equal("A02 A03 A04", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim).OrderBy(Function(x) x)))
+        T.Sql("SELECT NOM FROM RAYONS")
+        Assert.Equal("Fruits Hygiene", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+        Assert.NotNull(SELRAZO.Data.Declarations.DataBases("BOUTIQUE3").Indexs("IDX_LIVRAISONS_ENTREPOT_PRINCIPAL_CODE_DATE_ZONE"))
+    End Sub
+
+    ''' <summary>
+    ''' Issue 61: a primary key and a foreign key made by ALTER TABLE are saved, carried by a dump (the child table,
+    ''' made after its parent, comes first in it), and the restored base, opened again, still refuses a duplicate
+    ''' key and a row with no parent.
+    ''' </summary>
+    <Fact>
+    Public Sub DesClesFaitesParScriptPassentLeDumpEtLaReouverture()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim Dossier4 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique4")
+        IO.Directory.CreateDirectory(Dossier4)
+        T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOM VARCHAR(20))", "CREATE TABLE PRODUITS (CODE VARCHAR(3), RAYON VARCHAR(3))",
+              "INSERT INTO RAYONS (RAYON,NOM) VALUES ('FRU','Fruits')", "ALTER TABLE RAYONS ADD PRIMARYKEY PK_RAYONS (RAYON)",
+              "ALTER TABLE PRODUITS ADD FOREIGNKEY FK_PRODUITS_RAYON (RAYON) REFERENCE RAYONS",
+              "DUMP DATABASE BOUTIQUE INTO 'WORK.boutique4' NODATABASE SQL",
+              "RESTORE DATABASE BOUTIQUE4 PATH '" & Dossier4 & "' DUMP 'WORK.boutique4'")
+        T.NouvellesBases()
+        T.Sql("USE BOUTIQUE4", "INSERT INTO RAYONS (RAYON,NOM) VALUES ('FRU','Doublon')", "INSERT INTO PRODUITS (CODE,RAYON) VALUES ('P01','FRU')",
+              "INSERT INTO PRODUITS (CODE,RAYON) VALUES ('P02','XXX')", "SELECT NOM FROM RAYONS")
+        Assert.Equal("Fruits", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+        T.Sql("SELECT CODE FROM PRODUITS")
+        Assert.Equal("P01", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+    End Sub
+
+    ''' <summary>
     ''' The program started again on the same data folder, as a new process (no function table loaded yet): the
     ''' bases it opens at start read their constraints with the operators known, so QTE &lt; 100 lets 5 in.
     ''' </summary>

@@ -371,6 +371,9 @@ Partial Public Class ClasseProcDATABASE
                 Ik.ModifyKey(Liste, Construit)
                 onInfoLogNOTE("Modification de la clé primaire " & S & " sur la table " & DT.TableName)
             End If
+            ' Saved as the Clé primaire form saves, so the key lasts past this session.
+            DB.PrimaryKeys.SaveSystemFile()
+            DB.Indexs.SaveSystemFile()
         End If
     End Sub
 
@@ -579,6 +582,7 @@ Partial Public Class ClasseProcDATABASE
                 ' The key links this table's one-based column positions to the referenced table's
                 ' ID. It relies on the referenced primary key for the matching columns.
                 DB.ForeignKeys.Add(DB, S, DT.ID_OBJECT, Liste, DT_REF.ID_OBJECT)
+                DB.ForeignKeys.SaveSystemFile()
                 FK = DB.ForeignKeys(S)
                 If FK IsNot Nothing Then
                     onInfoLogNOTE("Ajout de la clé étrangère " & S & " à la table " & DT.TableName & " en référence avec la table " & DT_REF.TableName & ".")
@@ -598,6 +602,7 @@ Partial Public Class ClasseProcDATABASE
             If PK IsNot Nothing Then
                 If PK.TableID = DT.ID_OBJECT Then
                     DB.ForeignKeys.Remove(PK.ID_OBJECT)
+                    DB.ForeignKeys.SaveSystemFile()
                     onInfoLogNOTE("La clé étrangère " & Temp(5) & " a été supprimée de la base.")
                 Else
                     onInfoLogATTENTION("La clé étrangère " & Temp(5) & " n'est pas associée à la table " & DT.TableName & ". Elle n'a pas été supprimée.")
@@ -617,6 +622,8 @@ Partial Public Class ClasseProcDATABASE
                 ' case, before it is removed.
                 If IK.KeyName.ToUpper = Temp(5).ToUpper Then
                     DB.PrimaryKeys.Remove(IK.ID_OBJECT)
+                    DB.PrimaryKeys.SaveSystemFile()
+                    DB.Indexs.SaveSystemFile()
                     onInfoLogNOTE("La clé primaire " & Temp(5) & " a été supprimée de la base.")
                 Else
                     onInfoLogATTENTION("La clé primaire " & Temp(5) & " n'est pas associée à la table " & DT.TableName & ". Elle n'a pas été supprimée.")

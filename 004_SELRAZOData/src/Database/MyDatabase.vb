@@ -878,10 +878,9 @@ Namespace Database
         Public Sub ExecuteNonQueury(ByVal sql as String)
         End Sub
         ''' <summary>
-        ''' BinaryWriter.Write(String) writes a length-prefixed string, so each Write call here must
-        ''' be read back as one separate string; with SQL syntax a view is written as characters, as the
-        ''' restore skips only one byte of that prefix. The database header comes first, then all tables,
-        ''' then all views.
+        ''' Text is written as characters, without the length prefix of BinaryWriter.Write(String): from
+        ''' 128 bytes on that prefix takes 2 bytes, of which the restore skips only one. The database
+        ''' header comes first, then all tables, then the foreign keys of all tables, then all views.
         ''' </summary>
         Public Sub Dump(ByVal FW As IO.BinaryWriter, ByVal WithData As Boolean, ByVal WithDrop As Boolean,ByVal WithDataBase As Boolean, ByVal WithSql As Boolean, ByVal Buffer As Integer)
             Dim S As String
@@ -891,7 +890,7 @@ Namespace Database
                     S &= GetDropSyntaxe() & vbCrLf
                 End If
                 S &= "Restore Database " & DatabaseName & " Path '" & Path & "' ;" & vbCrLf
-                FW.Write(S)
+                FW.Write(S.ToCharArray)
             End If
             Dim DE As DictionaryEntry
             Dim oT As MyDatabaseTable
@@ -899,13 +898,14 @@ Namespace Database
                 oT = CType(De.Value, MyDatabaseTable)
                 oT.Dump(FW, WithData, WithDrop, WithSql, Buffer)
             Next
+            For Each DE In Dictionary
+                For Each FKey As MyForeignKey In CType(DE.Value, MyDatabaseTable).GetArrayForeignKeys()
+                    FW.Write((FKey.GetCreateSyntaxe(WithDrop) & vbCrLf).ToCharArray)
+                Next
+            Next
             For each DE in mVues
                 Dim oV as MyDatabaseVue = CType(DE.Value, MyDatabaseVue)
-                If WithSql Then
-                    FW.Write((oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf).ToCharArray)
-                Else
-                    FW.Write(oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf)
-                End If
+                FW.Write((oV.GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf).ToCharArray)
             Next
         End Sub
 

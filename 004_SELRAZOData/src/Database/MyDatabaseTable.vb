@@ -1594,7 +1594,7 @@ Public Class MyDatabaseTable
                 TST = Iduck.GetCreateIDXSyntaxe & " Length " & FIN.Length.ToString() & " ;"
 
                 If FW IsNot Nothing Then
-                    FW.Write(TST)
+                    FW.Write(TST.ToCharArray)
                     SR = New IO.FileStream(Iduck.FichierINDEX.Substring(0, Iduck.FichierINDEX.Length - 4) & ".idx", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                     BR = New IO.BinaryReader(SR)
                     r = 1024 * Buffer
@@ -1627,10 +1627,9 @@ Public Class MyDatabaseTable
         For k = 0 To ARR.Count - 1
             FKey = ARR.Item(k)
 
+            ' A dump writes the foreign keys after all its tables (MyDatabase.Dump), so the tables they
+            ' reference are restored first.
             TST = FKey.GetCreateSyntaxe(WithDrop) & vbCrLf
-            If FW IsNot Nothing Then
-                FW.Write(TST.ToCharArray)
-            End If
             s &= TST
         Next
 
@@ -1688,7 +1687,7 @@ Public Class MyDatabaseTable
             FW.Write((GetCreateSyntaxe(WithDrop) & vbCrLf & vbCrLf).ToCharArray)
         Else
             If WithDrop Then
-                FW.Write(GetDropSyntaxe() & vbCrLf & vbCrLf)
+                FW.Write((GetDropSyntaxe() & vbCrLf & vbCrLf).ToCharArray)
             End If
         End If
 
@@ -1717,7 +1716,7 @@ Public Class MyDatabaseTable
                 Dim s As String = IO.Path.ChangeExtension(Fullpath, Nothing)
                 FQ = New IO.FileInfo(s & ".selrazo")
                 SyntQ = "Create SELRAZO " & TableName & " Length " & FQ.Length.ToString() & " ;"
-                FW.Write(SyntQ)
+                FW.Write(SyntQ.ToCharArray)
                 SR = New IO.FileStream(s & ".selrazo", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 BR = New IO.BinaryReader(SR)
                 n = 0
@@ -1751,7 +1750,7 @@ Public Class MyDatabaseTable
             FQ = New IO.FileInfo(s & ".msh")
             FQBIN = New IO.FileInfo(s & ".msx")
             SyntQ = "Create MSH " & TableName & " Length " & FQ.Length.ToString() & " LengthMSX " & FQBIN.Length.ToString() & " ;"
-            FW.Write(SyntQ)
+            FW.Write(SyntQ.ToCharArray)
             SR = New IO.FileStream(s & ".msh", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             BR = New IO.BinaryReader(SR)
             n = 0

@@ -202,7 +202,7 @@ Public Class MyForeignKey
             End If
 
             Str &= "Alter Table " & Table.TableName & " Add ForeignKey " & Me.KeyName & " ("
-            Dim V As MyVariables = Table.GetPrimaryKeyVariables
+            Dim V As MyVariables = Table.GetForeignKeyVariables(Me)
 
             For i As Integer = 0 To V.Count - 1
                 Dim Var As Parseur.MyVariable = CType(V.Item(i), MyVariable)

@@ -20,7 +20,7 @@ Public Class MyForeignKeys
         Open()
     End Sub
 
-    Public Property Item(ID As Integer) As MyForeignKey
+    Default Public Property Item(ID As Integer) As MyForeignKey
         Get
             ' Any failure during the lookup gives Nothing.
             Try
@@ -35,7 +35,7 @@ Public Class MyForeignKeys
             Me.Dictionary.Item(ID) = value
         End Set
     End Property
-    Public Property Item(KeyName As String) As MyForeignKey
+    Default Public Property Item(KeyName As String) As MyForeignKey
         Get
             ' Linear scan; names are compared upper-cased, so the match ignores case.
             For Each DictionaryEntry As DictionaryEntry In Me.Dictionary
@@ -64,10 +64,10 @@ Public Class MyForeignKeys
         Dictionary.Add(ID, P)
     End Sub
     Public Sub Add(Parent As MyDatabase, KeyName As String, Table_ID As Integer, ColumnIDs As ArrayList, Table_ID_REF As Integer)
-        If Not (Dictionary.Contains(KeyName)) Then
+        If Not KeyNameExiste(KeyName) Then
             If IsValideForeignKeyKey(Table_ID, ColumnIDs, Table_ID_REF) Then
                 Dim P As New MyForeignKey(Parent, GetFreeID(), KeyName, Table_ID, ColumnIDs, Table_ID_REF)
-                Dictionary.Add(KeyName, P)
+                Dictionary.Add(P.ID_OBJECT, P)
             End If
         End If
     End Sub
@@ -75,7 +75,7 @@ Public Class MyForeignKeys
         '
         ' La validité n'est pas vérifié sous MYSQL
         '
-        Return False
+        Return True
     End Function
     ''' <summary>
     ''' Takes the lowest free suffix. For table "orders" with FK_ORDERS_1 and FK_ORDERS_2 taken, it
