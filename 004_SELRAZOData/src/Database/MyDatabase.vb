@@ -898,10 +898,8 @@ Namespace Database
                 oT = CType(De.Value, MyDatabaseTable)
                 oT.Dump(FW, WithData, WithDrop, WithSql, Buffer)
             Next
-            For Each DE In Dictionary
-                For Each FKey As MyForeignKey In CType(DE.Value, MyDatabaseTable).GetArrayForeignKeys()
-                    FW.Write((FKey.GetCreateSyntaxe(WithDrop) & vbCrLf).ToCharArray)
-                Next
+            For Each DE In mForeignKeys
+                FW.Write((CType(DE.Value, MyForeignKey).GetCreateSyntaxe(WithDrop) & vbCrLf).ToCharArray)
             Next
             For each DE in mVues
                 Dim oV as MyDatabaseVue = CType(DE.Value, MyDatabaseVue)
