@@ -129,12 +129,14 @@ Public Class CynorelUsageTests
 
     ''' <summary>
     ''' Issue 58: on a table of the database tree, Contraintes > Valeur par défaut... and Contrainte de vérification...
-    ''' act on the next insert of the same session; Supprimer on their nodes lasts once the bases are opened again.
+    ''' act on the next insert of the same session; Supprimer on their nodes (issue 64: and on a foreign key's and a
+    ''' stored query's) lasts once the bases are opened again.
     ''' </summary>
     <Fact>
     Public Sub ConstraintsMadeInTheDatabaseTreeActAtOnceAndTheirDeletionLasts()
         Dim Script = Sub(Sql As String) Selrazo.Langage.m_FonctionsDivers.TextPRG.Compile("Database SOURCES ; " & Sql & " ; FinDatabase ;", True)
-        Script("CREATE TABLE LIVR (CODE VARCHAR(3), QTE DOUBLE, ZONE VARCHAR(12))")
+        Script("CREATE TABLE LIVR (CODE VARCHAR(3), QTE DOUBLE, ZONE VARCHAR(12)) ; CREATE TABLE ZONES (ZONE VARCHAR(12)) ; INSERT INTO ZONES (ZONE) VALUES ('Sud') ; " &
+               "ALTER TABLE ZONES ADD PRIMARYKEY PK_ZONES (ZONE) ; ALTER TABLE LIVR ADD FOREIGNKEY FK_LIVR (ZONE) REFERENCE ZONES")
         Fenetres.Fenetre(4)
         Dim Base = Function() ArbreDesBases.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = "SOURCES")
         MenuDeLArbre(Base(), 5)
@@ -152,16 +154,22 @@ Public Class CynorelUsageTests
         MenuDeLArbre(Table(), 3, 3)
         Fenetres.Reponses(GetType(DatabaseCheck)) = Remplit("QTE >= 0", "")
         MenuDeLArbre(Table(), 3, 4)
+        Fenetres.Reponses(GetType(DatabaseRequete)) = Sub(F As Form)
+                                                           CynorelFenetresTests.Controle(Of Control)(F, "NomCle").Text = "RQ_LIVR"
+                                                           CynorelFenetresTests.Controle(Of Selrazo.Editeur.DatabaseEditeurControl)(F, "RT").Text1.Text = "SELECT CODE FROM LIVR"
+                                                           CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+                                                       End Sub
+        MenuDeLArbre(Table(), 4)
         Script("INSERT INTO LIVR (CODE,QTE) VALUES ('L04',6) ; INSERT INTO LIVR (CODE,QTE) VALUES ('L05',-3)")
         Dim Lignes = Function()
                          Dim Livr As Selrazo.Data.MyTable = Selrazo.Data.Declarations.DataBases("SOURCES")("LIVR").Table
                          Return Enumerable.Range(1, Livr.N).Select(Function(I) String.Join("|", Livr.RecupLigneTexte(I).Select(Function(X) X.Trim))).ToArray
                      End Function
         Assert.Equal({"L04|6|Sud"}, Lignes())
-        ' Supprimer (OK to the question) on the default's node, then on the CHECK's; the bases opened again.
-        For Each Racine In {MyTreeNode.DatabaseType.RacineDefaultValue, MyTreeNode.DatabaseType.RacineCheckConstraint}
+        ' Supprimer (OK to the question) on the default's node, the CHECK's, the foreign key's and the query's; the bases opened again.
+        For Each Racine In {MyTreeNode.DatabaseType.RacineDefaultValue, MyTreeNode.DatabaseType.RacineCheckConstraint, MyTreeNode.DatabaseType.RacineForeignKey, MyTreeNode.DatabaseType.RacineRequete}
             Fenetres.Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
-            MenuDeLArbre(Table().Nodes.Cast(Of MyTreeNode).Single(Function(N) N.TypeObjet = Racine).Nodes(0), 1)
+            MenuDeLArbre(Table().Nodes.Cast(Of MyTreeNode).Single(Function(N) N.TypeObjet = Racine).Nodes(0), If(Racine = MyTreeNode.DatabaseType.RacineRequete, 2, 1))
         Next
         Selrazo.Data.Declarations.DataBases = New Selrazo.Data.Database.MyDatabases
         Dim Fin As Date = Now.AddSeconds(20)
@@ -169,8 +177,11 @@ Public Class CynorelUsageTests
             Threading.Thread.Sleep(50)
         End While
         Script("INSERT INTO LIVR (CODE,QTE) VALUES ('L06',-2)")
-        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
         Assert.Equal("L06|-2|", Lignes().Last)
+        Script("INSERT INTO LIVR (CODE,QTE,ZONE) VALUES ('L07',1,'Nord')")
+        Assert.True(Fenetres.Messages.Count = 0, String.Join(vbLf, Fenetres.Messages))
+        Assert.Equal("L07|1|Nord", Lignes().Last)
+        Assert.False(Selrazo.Data.Declarations.DataBases("SOURCES").Requetes.KeyNameExiste("RQ_LIVR"))
     End Sub
 
     ''' <summary>

@@ -739,6 +739,7 @@ Public Class MyTreeNode
                     Case 1 'menu supprimer
                         If MsgBox("Etes-vous sûr de vouloir supprimer la clé" & " " & DC.KeyName & " " & "de la base" & " " & DC.DataBase.DatabaseName & " " & "?", MsgBoxStyle.OkCancel, "Bases de données") = MsgBoxResult.Ok Then
                             DC.DataBase.ForeignKeys.Remove(DC.ID_OBJECT)
+                            DC.DataBase.ForeignKeys.SaveSystemFile()
                             oT.Tree.Nodes.Remove(Me)
                         End If
                 End Select
@@ -780,6 +781,7 @@ Public Class MyTreeNode
                     Case 2 'menu supprimer
                         If MsgBox("Etes-vous sûr de vouloir supprimer la requête" & " " & DC.KeyName & " " & "de la base" & " " & DC.DataBase.DatabaseName & " " & "?", MsgBoxStyle.OkCancel, "Bases de données") = MsgBoxResult.Ok Then
                             DC.DataBase.Requetes.Remove(DC.ID_OBJECT)
+                            DC.DataBase.Requetes.SaveSystemFile()
                             oT.Tree.Nodes.Remove(Me)
                         End If
                 End Select
