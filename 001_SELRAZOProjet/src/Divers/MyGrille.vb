@@ -38,10 +38,11 @@ Namespace Divers
         Opacite = G.Opacite
     End Sub
     Friend Sub SetProprietes()
-        Dim Prop As New Formes.Proprietes.Grille(Me)
-        If Prop.ShowDialog() = DialogResult.OK Then
-            GetProprieteFrom(Prop.mGrille)
-        End If
+        Using Prop As New Formes.Proprietes.Grille(Me)
+            If Prop.ShowDialog() = DialogResult.OK Then
+                GetProprieteFrom(Prop.mGrille)
+            End If
+        End Using
     End Sub
 
     ''' <summary>
