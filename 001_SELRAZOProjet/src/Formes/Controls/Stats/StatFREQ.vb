@@ -94,13 +94,13 @@ Public Class StatFREQ
         End If
         If TOut.Text = "" Then
             Declarations.AddCode(T, "  MatInTab F,temp._FREQ ;")
-            Declarations.AddCode(T, "  MatInTab FL,temp._FREQL ;")
-            Declarations.AddCode(T, "  MatInTab FC,temp._FREQC ;")
+            If FreqL.Checked Then Declarations.AddCode(T, "  MatInTab FL,temp._FREQL ;")
+            If FreqC.Checked Then Declarations.AddCode(T, "  MatInTab FC,temp._FREQC ;")
         Else
-            ' With output name RES, the tables are RES, RESL and RESC.
+            ' With output name RES, the tables are RES, then RESL and RESC when asked for.
             Declarations.AddCode(T, "  MatInTab F," & TOut.Text & " ;")
-            Declarations.AddCode(T, "  MatInTab FL," & TOut.Text & "L ;")
-            Declarations.AddCode(T, "  MatInTab FC," & TOut.Text & "C ;")
+            If FreqL.Checked Then Declarations.AddCode(T, "  MatInTab FL," & TOut.Text & "L ;")
+            If FreqC.Checked Then Declarations.AddCode(T, "  MatInTab FC," & TOut.Text & "C ;")
         End If
         Declarations.AddCode(T, "FinMatrix;")
         Declarations.AddCode(T, "")
