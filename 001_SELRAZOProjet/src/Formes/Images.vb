@@ -36,10 +36,11 @@ Public Class Images
         If fileform.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' The bitmap is loaded before Path is set, so a file that fails to load throws here
             ' and leaves the previous path and sizes in place.
-            Dim _IMG As Bitmap = New Bitmap(fileform.FileName)
-            Path.Text = fileform.FileName
-            TailleX.Text = _IMG.Width
-            TailleY.Text = _IMG.Height
+            Using _IMG As Bitmap = New Bitmap(fileform.FileName)
+                Path.Text = fileform.FileName
+                TailleX.Text = _IMG.Width
+                TailleY.Text = _IMG.Height
+            End Using
         End If
     End Sub
  
