@@ -33,7 +33,7 @@ Public Class MMTChoixCOMMCP
             Return MmtSelectCOMMCP.IsCOMMCP.Checked
         End Get
         Set(ByVal value As Boolean)
-            MmtSelectCOMMCP.IsCOMMCP.Checked = True
+            MmtSelectCOMMCP.IsCOMMCP.Checked = value
         End Set
         
     End Property
@@ -43,7 +43,7 @@ Public Class MMTChoixCOMMCP
 
         End Get
         Set(ByVal value As Boolean)
-            Me.MmtSelectCOMMCP.IsCODECOMM.Checked = True
+            Me.MmtSelectCOMMCP.IsCODECOMM.Checked = value
         End Set
     End Property
     Public Property IsCOMM() As Boolean
@@ -51,7 +51,7 @@ Public Class MMTChoixCOMMCP
             Return MmtSelectCOMMCP.IsCOMM.Checked
         End Get
         Set(ByVal value As Boolean)
-            MmtSelectCOMMCP.IsCOMM.Checked = True
+            MmtSelectCOMMCP.IsCOMM.Checked = value
         End Set
     End Property
 
@@ -60,7 +60,7 @@ Public Class MMTChoixCOMMCP
             Return MmtSelectCOMMCP.IsCOMMDEPT.Checked
         End Get
         Set(ByVal value As Boolean)
-            MmtSelectCOMMCP.IsCOMMDEPT.Checked = True
+            MmtSelectCOMMCP.IsCOMMDEPT.Checked = value
         End Set
     End Property
     Public Property Variables() As MyVariables
