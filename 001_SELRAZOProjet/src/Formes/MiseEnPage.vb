@@ -199,11 +199,15 @@ Partial Public Class MiseEnPage
             .Alignment = StringAlignment.Center
         End With
         'Les lignes du cadre
-        g.DrawRectangle(New Pen(Color.Black, 2), CadreRect)
+        Using Pn As New Pen(Color.Black, 2)
+            g.DrawRectangle(Pn, CadreRect)
+        End Using
         'Le texte et le fond coloré
         Dim c As Color = MyColor.OpacityColor(Color.Black, 20)
         Dim RectF As New RectangleF(CadreRect.X, CadreRect.Y, CadreRect.Width, CadreRect.Height)
-        g.DrawString("Cadre de la page", New Font("Arial", 14, FontStyle.Bold), New SolidBrush(c), RectF, StF)
+        Using Fnt As New Font("Arial", 14, FontStyle.Bold), Br As New SolidBrush(c)
+            g.DrawString("Cadre de la page", Fnt, Br, RectF, StF)
+        End Using
         StF.Dispose()
     End Sub
 
@@ -217,7 +221,9 @@ Partial Public Class MiseEnPage
         Dim RectCarte As New Rectangle(10 + (XC.Text / R), 10 + (YC.Text / R), (WC.Text / R), (HC.Text / R))
         Me.RectCarte = RectCarte
         'Les lignes de la carte
-        g.DrawRectangle(New Pen(Color.Blue, 1), RectCarte)
+        Using Pn As New Pen(Color.Blue, 1)
+            g.DrawRectangle(Pn, RectCarte)
+        End Using
         'Le texte et le fond coloré
         Dim StF As New StringFormat
         With StF
@@ -226,7 +232,9 @@ Partial Public Class MiseEnPage
         End With
         Dim RectF As New RectangleF(RectCarte.X, RectCarte.Y, RectCarte.Width, RectCarte.Height)
         Dim c As Color = MyColor.OpacityColor(Color.Blue, 20)
-        g.DrawString("Carte", New Font("Arial", 14, FontStyle.Bold), New SolidBrush(c), RectF, StF)
+        Using Fnt As New Font("Arial", 14, FontStyle.Bold), Br As New SolidBrush(c)
+            g.DrawString("Carte", Fnt, Br, RectF, StF)
+        End Using
         StF.Dispose()
     End Sub
 
@@ -263,7 +271,9 @@ Partial Public Class MiseEnPage
     End Sub
 
     Private Sub DrawCoin(ByVal g As Graphics, ByVal R As Rectangle)
-        g.DrawRectangle(New Pen(Color.LightCoral, 2), R)
+        Using Pn As New Pen(Color.LightCoral, 2)
+            g.DrawRectangle(Pn, R)
+        End Using
     End Sub
 
     Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseMove
@@ -333,8 +343,8 @@ Partial Public Class MiseEnPage
         Dim R As Single = GetRapport()
 
         'Les coordonnées du cadre
-        Y.Text = CInt(ySouris * R) - 10
-        X.Text = CInt(xSouris * R) - 10
+        Y.Text = CInt((ySouris - 10) * R)
+        X.Text = CInt((xSouris - 10) * R)
         LockTextChanged = False
 
         P.Invalidate()
@@ -353,36 +363,36 @@ Partial Public Class MiseEnPage
         'Calcul de l'opposé du cadre en fonction du coin déplacé
         Select Case mMode
             Case ModeDeplacement.CoinBasDroit
-                HC.Text = CInt(y * R) - CInt(YC.Text) - 20
-                WC.Text = CInt(x * R) - CInt(XC.Text) - 20
+                HC.Text = CInt((y - 10) * R) - CInt(YC.Text)
+                WC.Text = CInt((x - 10) * R) - CInt(XC.Text)
             Case ModeDeplacement.CoinBasGauche
-                HC.Text = CInt(y * R) - CInt(YC.Text) - 20
-                WC.Text = CInt(WC.Text) - (CInt(x * R) - 20 - CInt(XC.Text))
-                XC.Text = CInt(x * R) - 20
+                HC.Text = CInt((y - 10) * R) - CInt(YC.Text)
+                WC.Text = CInt(WC.Text) - (CInt((x - 10) * R) - CInt(XC.Text))
+                XC.Text = CInt((x - 10) * R)
             Case ModeDeplacement.CoinHautDroit
-                WC.Text = CInt(x * R) - CInt(XC.Text) - 20
-                HC.Text = CInt(HC.Text) - (CInt(y * R) - 20 - CInt(YC.Text))
-                YC.Text = CInt(y * R) - 20
+                WC.Text = CInt((x - 10) * R) - CInt(XC.Text)
+                HC.Text = CInt(HC.Text) - (CInt((y - 10) * R) - CInt(YC.Text))
+                YC.Text = CInt((y - 10) * R)
             Case ModeDeplacement.CoinHautGauche
-                HC.Text = CInt(HC.Text) - (CInt(y * R) - 20 - CInt(YC.Text))
-                YC.Text = CInt(y * R) - 20
-                WC.Text = CInt(WC.Text) - (CInt(x * R) - 20 - CInt(XC.Text))
-                XC.Text = CInt(x * R) - 20
+                HC.Text = CInt(HC.Text) - (CInt((y - 10) * R) - CInt(YC.Text))
+                YC.Text = CInt((y - 10) * R)
+                WC.Text = CInt(WC.Text) - (CInt((x - 10) * R) - CInt(XC.Text))
+                XC.Text = CInt((x - 10) * R)
 
             Case ModeDeplacement.MilieuBas
-                HC.Text = CInt(y * R) - CInt(YC.Text) - 20
+                HC.Text = CInt((y - 10) * R) - CInt(YC.Text)
             Case ModeDeplacement.MilieuDroit
-                WC.Text = CInt(x * R) - CInt(XC.Text) - 20
+                WC.Text = CInt((x - 10) * R) - CInt(XC.Text)
             Case ModeDeplacement.MilieuGauche
-                WC.Text = CInt(WC.Text) - (CInt(x * R) - 20 - CInt(XC.Text))
-                XC.Text = CInt(x * R) - 20
+                WC.Text = CInt(WC.Text) - (CInt((x - 10) * R) - CInt(XC.Text))
+                XC.Text = CInt((x - 10) * R)
             Case ModeDeplacement.MilieuHaut
-                HC.Text = CInt(HC.Text) - (CInt(y * R) - 20 - CInt(YC.Text))
-                YC.Text = CInt(y * R) - 20
+                HC.Text = CInt(HC.Text) - (CInt((y - 10) * R) - CInt(YC.Text))
+                YC.Text = CInt((y - 10) * R)
             Case ModeDeplacement.Milieu
                 ' This centres the map on the cursor by taking off half its size.
-                YC.Text = (CInt(y * R) - 20) - HC.Text / 2
-                XC.Text = (CInt(x * R) - 20) - WC.Text / 2
+                YC.Text = CInt((y - 10) * R) - HC.Text / 2
+                XC.Text = CInt((x - 10) * R) - WC.Text / 2
         End Select
     End Sub
 
