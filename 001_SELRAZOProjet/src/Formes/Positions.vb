@@ -8,8 +8,6 @@ Public Class Positions
         InitializeComponent()
         ' Without a tool, X and Y keep the designer default of 100, within 0 to 4000.
         If Not IO Is Nothing Then
-            X.Value = CDec(IO.PositionObjet.X)
-            Y.Value = CDec(IO.PositionObjet.Y)
             Text = "Position"
             Label7.Text = "X"
             Label1.Text = "Y"
@@ -19,6 +17,8 @@ Public Class Positions
 
             X.Maximum = 5000
             Y.Maximum = 5000
+            X.Value = CDec(IO.PositionObjet.X)
+            Y.Value = CDec(IO.PositionObjet.Y)
         End If
     End Sub
     
