@@ -24,6 +24,7 @@ Public Class Grille
     End Sub
 
     Private Sub Grille_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If mGrille Is Nothing Then Exit Sub
         ColorH.BackColor = mGrille.CH
         ColorV.BackColor = mGrille.CV
 
