@@ -20,7 +20,7 @@ Public Class Lien
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' An empty label leaves DialogResult unset, so the dialog stays open and mLien keeps its
         ' previous text.
-        If TLibelle.Text <> "" Then
+        If TLibelle.Text <> "" AndAlso mLien IsNot Nothing Then
             mLien.Texte = TLibelle.Text
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
@@ -32,7 +32,7 @@ Public Class Lien
 
     Private Sub Back_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Back.Click
         ' The button image is refreshed only when SetFlecheSimple returns True.
-        If mLien.F.SetFlecheSimple Then
+        If mLien IsNot Nothing AndAlso mLien.F.SetFlecheSimple Then
             Me.Back.Back = mLien.F.Interieur
         End If
     End Sub
