@@ -41,6 +41,7 @@ Public Class Selection
             Syntaxe.Text = frmAssistPHRASE.GetSyntaxe
         End If
         frmAssistPHRASE.Close()
+        frmAssistPHRASE.Dispose()
     End Sub
     Private Sub ParentORI_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ParentORI.SelectedIndexChanged
         BindNomGroupesORI()
