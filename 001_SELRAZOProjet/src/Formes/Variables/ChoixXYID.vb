@@ -134,9 +134,16 @@ Public Class ChoixXYID
                 End If
             End If
         End With
+        f.Dispose()
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        Dim msg As String = IsOKForSuivant()
+        If msg <> "" Then
+            System.Windows.Forms.MessageBox.Show(msg)
+            DialogResult = System.Windows.Forms.DialogResult.None
+            Return
+        End If
         DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
