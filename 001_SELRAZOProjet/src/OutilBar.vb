@@ -58,9 +58,12 @@ Public Class OutilBar
         oGroup.BackColor = Me.BackColor
         ' A group that opens or closes changes height, which restacks every group.
         AddHandler oGroup.Resize, AddressOf AfterItemResize
+        AfterItemResize(Me, EventArgs.Empty)
     End Sub
 
     Protected Overrides Sub OnControlRemoved(ByVal e As ControlEventArgs)
+        MyBase.OnControlRemoved(e)
+        RemoveHandler e.Control.Resize, AddressOf AfterItemResize
         ' Restacks the remaining groups so no gap is left where the removed one stood.
         AfterItemResize(Me, EventArgs.Empty)
     End Sub
@@ -164,6 +167,7 @@ Public Class OutilBar
         MyBase.OnDragDrop(e)
 
         mSelOutil = Nothing
+        Me.Invalidate()
 
     End Sub
 
