@@ -3,7 +3,7 @@ Imports Selrazo.Projet.Outils
 
 ''' <summary>
 ''' Collapsible group of tools drawn in a grid below a gradient title. The title toggles the
-''' open state, a tool click raises ItemClick, and pressing a tool starts a drag carrying its
+''' open state, a tool click raises ItemClick, and pressing and moving a tool starts a drag carrying its
 ''' tool name.
 ''' </summary>
 <System.Serializable(), _
@@ -27,6 +27,7 @@ Public Class OutilGroup
                 _bMoving As Boolean = False, _
                 IsOnOutil As Boolean = False
     Private mRectIsOn As Rectangle
+    Private mPtPresse As Point
     Private mSelOutil As Interfaces.IOutil
 
     Private _iHauteurItem As Integer = 48, _
@@ -80,7 +81,7 @@ Public Class OutilGroup
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim n As New OutilGroup(Text, Ouvert)
         For Each xp As OutilItem In _oCol
-            n.Items.Add(xp.Outil.Groupe)
+            n.Items.Add(xp.Outil.Outil)
         Next
         Return n
     End Function
@@ -292,6 +293,7 @@ Public Class OutilGroup
 
         tFont.Dispose()
         tSolidBrush.Dispose()
+        tStringF.Dispose()
     End Sub
 
     Private Sub DrawXPGroupRond(ByVal g As Graphics)
@@ -386,6 +388,8 @@ Public Class OutilGroup
             tSolidBrush.Dispose()
             i -= 65
         Loop While i >= 60
+        tMatrix.Dispose()
+        oPath.Dispose()
     End Sub
 
 
@@ -405,6 +409,7 @@ Public Class OutilGroup
         Dim tfPoints As Point() = New Point() {New Point(0, 0), New Point(0, MaxSize), New Point(Width - 1, MaxSize), New Point(Width - 1, 0)}
         Dim tSolidBrush As New SolidBrush(Me.BackItemsColor)
         g.FillRectangle(tSolidBrush, 1, 0, Me.Width - 2, MaxSize)
+        tSolidBrush.Dispose()
 
         g.DrawLines(tPen, tfPoints)
 
@@ -551,6 +556,13 @@ Public Class OutilGroup
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         MyBase.OnMouseMove(e)
 
+        ' Past the system's drag distance, the drag carries the tool pressed, wherever the pointer has gone since.
+        Dim Zone As New Rectangle(mPtPresse - New Size(SystemInformation.DragSize.Width \ 2, SystemInformation.DragSize.Height \ 2), SystemInformation.DragSize)
+        If _bMoving AndAlso e.Button = System.Windows.Forms.MouseButtons.Left AndAlso Not Zone.Contains(e.Location) Then
+            _bMoving = False
+            DoDragDrop(getHoverItem(mPtPresse.X, mPtPresse.Y).Outil.Outil.ToString, DragDropEffects.All)
+        End If
+
         ' Hover handling is skipped while any button is held, so a drag does not change
         ' highlighting or help.
         If e.Button <> System.Windows.Forms.MouseButtons.None Then Exit Sub
@@ -596,6 +608,9 @@ Public Class OutilGroup
 
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
         MyBase.OnMouseUp(e)
+        ' A press on a tool that started no drag is a click.
+        Dim Clic As Boolean = _bMoving
+        _bMoving = False
         ' A left click on the title toggles Ouvert unless a BeforeCollapse or BeforeExpand
         ' handler sets Cancel. The After events fire only once the state has changed.
         If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso e.Y <= HauteurTitre Then
@@ -619,7 +634,7 @@ Public Class OutilGroup
         End If
         ' getHoverItem is only called after IsOnItem succeeded, so the event argument always
         ' carries an item.
-        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso IsOnItem(e.X, e.Y) Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso Clic AndAlso IsOnItem(e.X, e.Y) Then
             OnItemClick(New XPItemEventArgs(getHoverItem(e.X, e.Y)))
         End If
     End Sub
@@ -654,19 +669,22 @@ Public Class OutilGroup
         If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso e.Clicks = 1 Then
             mToolObjet.Visible = False
             If IsOnItem(e.X, e.Y) Then
-                DoDragDrop(getHoverItem(e.X, e.Y).Outil.Outil.ToString, DragDropEffects.All)
+                _bMoving = True
+                mPtPresse = e.Location
             End If
         End If
     End Sub
     Protected Overrides Sub OnDragDrop(ByVal e As DragEventArgs)
         MyBase.OnDragDrop(e)
-        If IsOnItem(e.X, e.Y) Then
+        Dim PtC As Point = Me.PointToClient(New Point(e.X, e.Y))
+        If IsOnItem(PtC.X, PtC.Y) Then
             mToolObjet.Visible = False
-            DoDragDrop(getHoverItem(e.X, e.Y).Outil.Outil.ToString, DragDropEffects.All)
+            mSelOutil = Nothing
         Else
             mSelOutil = Nothing
 
         End If
+        Me.Invalidate()
     End Sub
     Protected Overrides Sub OnDragOver(ByVal e As DragEventArgs)
         MyBase.OnDragOver(e)

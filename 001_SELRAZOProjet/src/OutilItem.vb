@@ -92,10 +92,10 @@ Public Class OutilItem
     End Property
 
     ''' <summary>
-    ''' Builds a new item from the tool's Groupe only, so colours and the owning group are not
+    ''' Builds a new item from the tool's type only, so colours and the owning group are not
     ''' carried over. Outil must be set.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Return New OutilItem(Outil.Groupe)
+        Return New OutilItem(Outil.Outil)
     End Function
 End Class
