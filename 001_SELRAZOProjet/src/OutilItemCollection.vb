@@ -35,6 +35,17 @@ Public Class OutilItemCollection
     End Property
 
     Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
+        CType(value, OutilItem).setXPGroup(Nothing)
+        _oOutilGroup.Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnClear()
+        For Each oItem As OutilItem In InnerList
+            oItem.setXPGroup(Nothing)
+        Next
+    End Sub
+
+    Protected Overrides Sub OnClearComplete()
         _oOutilGroup.Invalidate()
     End Sub
 
