@@ -80,7 +80,7 @@ Namespace Outils
                 Else
                     MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information, "Choix de l'identifiant")
                 End If
-                frmID.Close()
+                frmID.Dispose()
             End If
         End Sub
 
@@ -222,7 +222,9 @@ Namespace Outils
             ElseIf IO.Groupe = GroupeOutil.CarteItem Then
                 ' Items are compared as objects, so linking the same item twice returns False.
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then
+                        mArrayCarteItems.Add(IO)
+                    End If
                     Return True
                 End If
             ElseIf IO.Groupe = GroupeOutil.Jointurable Then
@@ -550,6 +552,7 @@ Namespace Outils
                         mBack.GetProprietesFromBackground(Rapp.mBackground)
                     End If
                     FrmVRapp.Close()
+                    FrmVRapp.Dispose()
                 End If
             Else
                 MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information, "Choix de l'identifiant")
@@ -624,7 +627,7 @@ Namespace Outils
                 End If
             ElseIf IO.Groupe = GroupeOutil.CarteItem Then
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then mArrayCarteItems.Add(IO)
                     Return True
                 End If
             ElseIf IO.Groupe = GroupeOutil.Positionnable Then
