@@ -96,6 +96,7 @@ Public Class MyOutilACP
                 IsClassif = TheForm.StatACP1.Classif.Checked
             End If
             TheForm.Close()
+            TheForm.Dispose()
         End If
     End Sub
     
@@ -121,7 +122,7 @@ Public Class MyOutilACP
             Else
                 LibTemp = True
                 DS = "_TEMP1"
-                Codes = "Proc LIB ;" & vbCrLf
+                Codes &= "Proc LIB ;" & vbCrLf
                 Codes &= "  Chem " & tempDs.Directory.FullName & " ;" & vbCrLf
                 Codes &= "  Nom _TEMP1 ;" & vbCrLf
                 Codes &= "Finproc ;" & vbCrLf & vbCrLf
@@ -271,10 +272,10 @@ Public Class MyOutilACP
         End If
     End Sub
     Friend Overrides Sub RemoveLienOut(ByVal IO As Selrazo.Projet.Interfaces.IOutil)
-        If Not IO.Groupe = GroupeOutil.Jointurable OrElse Not Parent.CleExiste(IODonnees) Then Exit Sub
-
         'Supression du lien par la classe Mère
         MyBase.RemoveLienOut(IO)
+
+        If Not IO.Groupe = GroupeOutil.Jointurable OrElse Not Parent.CleExiste(IODonnees) Then Exit Sub
 
         'Suppression du lien commun
         If IODonnees = IO.Cle Then
@@ -291,7 +292,7 @@ Public Class MyOutilACP
             If IsValide() Then
                 ' The path comes from the output library and table, e.g. WORK._ACPRES; an invalid
                 ' step returns "".
-                Ficmis = Config.Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, ".selrazo", False)
+                Ficmis = Config.Fonctions.RenvoiFichier(If(mFicOut <> "", mLibOut & "." & mFicOut, "WORK._ACPRES"), ".selrazo", False)
             End If
             Return Ficmis
         End Get
@@ -367,7 +368,7 @@ Public Class MyOutilACP
         ' ArrayList.Clone is shallow, but LVar holds strings, so the copy can be edited without
         ' touching this step.
         d.LVar = LVar.Clone
-        d.LIndi = LIndi.Clone
+        d.LIndi = LIndi
         d.IsNorme = IsNorme
         d.IsClassif = IsClassif
         ' The copy shares the parent and key of this step.
