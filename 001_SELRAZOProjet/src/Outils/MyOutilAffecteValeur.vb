@@ -53,6 +53,7 @@ Namespace Outils
                         mValeur = mc.mV.Valeur
                     End If
                     mc.Close()
+                    mc.Dispose()
                 End If
             End If
         End Sub
