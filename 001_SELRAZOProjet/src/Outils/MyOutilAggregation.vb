@@ -108,6 +108,7 @@ Public Class MyOutilAggregation
                     Next
                 End If
                 fDESC.Close()
+                fDESC.Dispose()
             End If
         Else
             MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information, "Statistiques descriptives")
@@ -244,12 +245,7 @@ Public Class MyOutilAggregation
     End Sub
 
     Friend Overrides Sub RemoveLienOut(IO As IOutil)
-        If IO.Groupe = Declarations.GroupeOutil.Jointurable Then
-            If Parent.CleExiste(IODonnees) Then
-                MyBase.RemoveLienOut(IO)
-                If IODonnees = IO.Cle Then IODonnees = ""
-            End If
-        End If
+        MyBase.RemoveLienOut(IO)
     End Sub
 
     Public Property FichierSELRAZO() As String Implements IJointurable.FichierSELRAZO
@@ -258,7 +254,11 @@ Public Class MyOutilAggregation
             If IsValide() Then
                 ' Path of the result file, derived from library and table, e.g. WORK._STATRES with
                 ' extension .selrazo.
-                FichSELRAZO = Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, ".selrazo", False)
+                If mFicOut <> "" Then
+                    FichSELRAZO = Fonctions.RenvoiFichier(mLibOut & "." & mFicOut, ".selrazo", False)
+                Else
+                    FichSELRAZO = Fonctions.RenvoiFichier("TEMP._STATRES", ".selrazo", False)
+                End If
             End If
             Return FichSELRAZO
         End Get
