@@ -101,6 +101,7 @@ Public Class MyOutilAjouteVar
           Me.Label = Me.Vadd.Nom
         End If
         frm.Close()
+        frm.Dispose()
 
       End If
 
@@ -179,10 +180,10 @@ Public Class MyOutilAjouteVar
           If Me.Vadd.mType = MyVariable.TypeDeVariable.Numeric Then
             CodeAdd &= "  Length " & Me.Vadd.Nom & " = " & Me.Vadd.Longueur.ToString & " ;" & vbCrLf
           ElseIf Me.Vadd.mFormat <> "" Then
-            CodeAdd &= "  Format " & Me.Vadd.Nom & " = '" & Me.Vadd.mFormat & "' ;" & vbCrLf
+            CodeAdd &= "  Format " & Me.Vadd.Nom & " = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.mFormat) & "' ;" & vbCrLf
           End If
           If Me.Vadd.Label <> "" Then
-            CodeAdd &= "  Label " & Me.Vadd.Nom & " = '" & Me.Vadd.Label & "' ;" & vbCrLf
+            CodeAdd &= "  Label " & Me.Vadd.Nom & " = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Label) & "' ;" & vbCrLf
           End If
           CodeAdd &= "  " & Me.Vadd.Nom & " = " & Me.Syntaxe & " ;" & vbCrLf
           CodeAdd &= "Fintab ;" & vbCrLf
@@ -444,7 +445,7 @@ fin:
 
   Public Property Identifiant() As String Implements IDiscretisable.Identifiant
     Get
-      If Me.IsValide Then
+      If Me.Parent.CleExiste(Me.IOFond) AndAlso Me.IsValide Then
         Return Me.GetIOFond.Identifiant
       Else
         Return Nothing
