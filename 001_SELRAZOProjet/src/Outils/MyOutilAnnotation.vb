@@ -53,10 +53,11 @@ Namespace Outils
 #Region "Fonctionalites"
 
     Public Overrides Sub SetProprietes()
-        Dim Prop As New Formes.Annotations(Me)
-        If Prop.ShowDialog() = DialogResult.OK Then
-            GetProprietesFrom(Prop.mAnno)
-        End If
+        Using Prop As New Formes.Annotations(Me)
+            If Prop.ShowDialog() = DialogResult.OK Then
+                GetProprietesFrom(Prop.mAnno)
+            End If
+        End Using
     End Sub
     ''' <summary>
     ''' Takes a clone of the text, so later edits to the dialog's copy do not reach this tool. The
@@ -98,13 +99,20 @@ Namespace Outils
         If Not Parent Is Nothing Then
             FF = New Font(mT.F.FontFamily, mT.F.Size * (Parent.mZoom / 100), mT.F.Style, mT.F.Unit)
             PP = Position
-            P = New Rectangle(Bounds.X * (Parent.mZoom / 100), Bounds.Y * (Parent.mZoom / 100), Bounds.Width * (Parent.mZoom / 100), Bounds.Height * (Parent.mZoom / 100))
+            P = New Rectangle(Position.X - Bounds.Width * (Parent.mZoom / 200), Position.Y - Bounds.Height * (Parent.mZoom / 200), Bounds.Width * (Parent.mZoom / 100), Bounds.Height * (Parent.mZoom / 100))
         Else
             FF = mT.F
             PP = Position
             P = Bounds
         End If
-        mT.Draw(g, mT.MacroTexte, Bounds)
+        Dim Ancienne As Font = mT.F
+        mT.F = FF
+        Try
+            mT.Draw(g, mT.MacroTexte, P)
+        Finally
+            mT.F = Ancienne
+            If Not FF Is Ancienne Then FF.Dispose()
+        End Try
     End Sub
 
 #End Region
