@@ -56,6 +56,7 @@ Public Class MyOutilAttributs
           Me.Label = frm.TableMMT1.Nom.Text
         End If
         frm.Close()
+        frm.Dispose()
       End If
     End If
   End Sub
@@ -132,8 +133,8 @@ Public Class MyOutilAttributs
   Friend Overrides Sub RemoveLienOut(ByVal IO As IOutil)
 
     'libere le lien entre deux de nos objets
+    MyBase.RemoveLienOut(IO)
     If IO.Groupe = Declarations.GroupeOutil.Jointurable AndAlso Me.Parent.CleExiste(Me.IODonnees) Then
-      MyBase.RemoveLienOut(IO)
       If Me.IODonnees = IO.Cle Then
         Me.IODonnees = ""
       End If
