@@ -89,6 +89,7 @@ Namespace Outils
             End If
             ' The dialog is closed whichever button ended it.
             AssistMMT.Close()
+            AssistMMT.Dispose()
         End Sub
 
 
@@ -281,12 +282,12 @@ Namespace Outils
             End If
         End Sub
         Friend Overrides Sub RemoveLienOut(ByVal IO As Interfaces.IOutil)
+            MyBase.RemoveLienOut(IO)
             'Si on a le fond
             If IO.Groupe = Declarations.GroupeOutil.Discretisable Then
                 If Not Parent.CleExiste(IOFond) Then
                     Exit Sub
                 End If
-                MyBase.RemoveLienOut(IO)
                 If IOFond = IO.Cle Then
                     IOFond = ""
                 End If
