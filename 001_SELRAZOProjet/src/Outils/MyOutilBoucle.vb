@@ -146,11 +146,11 @@ Namespace Outils
             ' a tool that fills both slots is cleared from both.
             If GetIOFin IsNot Nothing AndAlso IO.Cle = IOFin Then
                 MyBase.RemoveLienIn(IO)
-                IOFin = ""
+                IOFin = Nothing
             End If
             If GetIODebut IsNot Nothing AndAlso IO.Cle = IODebut Then
                 MyBase.RemoveLienIn(IO)
-                IODebut = ""
+                IODebut = Nothing
             End If
         End Sub
 
