@@ -45,6 +45,7 @@ Namespace Outils
             If cod.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 mSyntaxe = cod.Editeur.Text1.Text
             End If
+            cod.Dispose()
         End Sub
 
 #End Region
@@ -116,7 +117,7 @@ Namespace Outils
                 ' When the step is not valid, an empty MyVariables is returned rather than
                 ' Nothing.
                 Dim v As New Parseur.MyVariables
-                If IsValide() = True Then
+                If IsValide() = True AndAlso Not IODonnees Is Nothing Then
                     v = IODonnees.Variables
                 End If
                 Return v
@@ -177,12 +178,7 @@ Namespace Outils
         End Sub
 
         Friend Overrides Sub RemoveLienOut(ByVal IO As IOutil)
-            If IO.Groupe = Declarations.GroupeOutil.Jointurable Then
-                If Not IODonnees Is Nothing Then
-                    MyBase.RemoveLienOut(IO)
-                    IODonnees = Nothing
-                End If
-            End If
+            MyBase.RemoveLienOut(IO)
         End Sub
 
 #End Region
