@@ -255,7 +255,10 @@ Namespace Outils
                 End If
             ElseIf IO.Groupe = GroupeOutil.CarteItem Then
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then
+                        mArrayCarteItems.Add(IO)
+                        MyBase.SetLienIN(IO, True)
+                    End If
                     Return True
                 End If
             ElseIf IO.Groupe = GroupeOutil.LegendeCouche Then
