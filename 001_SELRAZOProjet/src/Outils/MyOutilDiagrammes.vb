@@ -241,7 +241,7 @@ Namespace Outils
 	''' </summary>
 	Public Overrides Function Clone() As Object
 		Dim ca As New MyOutilDiagrammesBatons
-		ca.Vars = CType(Me.Vars.Clone, MyVariables)
+		If Me.Vars IsNot Nothing Then ca.Vars = CType(Me.Vars.Clone, MyVariables)
 		ca.IOFond = Me.IOFond
 		ca.IOLegendeDiag = Me.IOLegendeDiag
 
@@ -451,7 +451,7 @@ End Class
 
 	Public Overrides Function Clone() As Object
 		Dim ca As New MyOutilDiagrammesDisques
-		ca.Vars = CType(Me.Vars.Clone, MyVariables)
+		If Me.Vars IsNot Nothing Then ca.Vars = CType(Me.Vars.Clone, MyVariables)
 		ca.IOFond = Me.IOFond
 		ca.IOLegendeDiag = Me.IOLegendeDiag
 
@@ -664,7 +664,7 @@ End Class
 
 	Public Overrides Function Clone() As Object
 		Dim ca As New MyOutilDiagrammesSecteurs
-		ca.Vars = CType(Me.Vars.Clone, MyVariables)
+		If Me.Vars IsNot Nothing Then ca.Vars = CType(Me.Vars.Clone, MyVariables)
 		ca.IOFond = Me.IOFond
 		ca.IOLegendeDiag = Me.IOLegendeDiag
 
