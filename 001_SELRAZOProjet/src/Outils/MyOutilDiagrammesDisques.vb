@@ -57,13 +57,14 @@ Namespace Outils
                 varsFond.AddImport(GetIOFond.DicoFond.ActiveFond.Variables)
                 ' The dialog gets a new MyVariables filled from the map, not the map's own
                 ' collection.
-                Dim frm As New Formes.Diagramme(varsFond)
+                Using frm As New Formes.Diagramme(varsFond)
 
 
                 ' Only OK replaces Vars; cancelling keeps the previous selection.
                 If frm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     Me.Vars = frm.Vars.GetVarsSupPotentielles
                 End If
+                End Using
             End If
         End Sub
 
@@ -216,7 +217,7 @@ Namespace Outils
 
         Public Overrides Function Clone() As Object
             Dim n As New MyOutilDiagrammesDisques
-            n.Vars = Me.Vars.Clone
+            If Me.Vars IsNot Nothing Then n.Vars = Me.Vars.Clone
             n.IOFond = Me.IOFond
             n.IOLegendeDiag = Me.IOLegendeDiag
             n.mBack = Me.mBack.Clone
