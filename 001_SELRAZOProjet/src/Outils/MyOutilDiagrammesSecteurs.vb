@@ -226,7 +226,7 @@ Namespace Outils
 
         Public Overrides Function Clone() As Object
             Dim n As New MyOutilDiagrammesSecteurs
-            n.Vars = Me.Vars.Clone
+            If Me.Vars IsNot Nothing Then n.Vars = Me.Vars.Clone
 
             n.IOFond = Me.IOFond
             n.IOLegendeDiag = Me.IOLegendeDiag
