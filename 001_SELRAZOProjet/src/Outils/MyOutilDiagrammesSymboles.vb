@@ -210,6 +210,7 @@ Namespace Outils
             ' The label is centred on the node centre, over the symbol.
             g.DrawString(Label, Police, SB, 0, 0, st)
             SB.Dispose()
+            st.Dispose()
             ' This restores the transform saved before drawing.
             g.Restore(OldState)
         End Sub
