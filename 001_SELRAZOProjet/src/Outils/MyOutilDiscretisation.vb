@@ -111,8 +111,10 @@ Namespace Outils
                             SchemaCouleurs = f.SchCoul.Text
                             Bornes = f.TI.Text
                         End If
+                        f.Dispose()
                     End If
                     fvar.Close()
+                    fvar.Dispose()
                 End If
             Else
                 MsgBox("Vérifiez le lien de la source de données", MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "Choix de l'identifiant")
@@ -215,7 +217,10 @@ Namespace Outils
             ' A map item already present falls through to the later checks and ends up refused.
             If IO.Groupe = GroupeOutil.CarteItem Then
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then
+                        mArrayCarteItems.Add(IO)
+                        MyBase.SetLienIN(IO, True)
+                    End If
                     Return True
                 End If
             End If
