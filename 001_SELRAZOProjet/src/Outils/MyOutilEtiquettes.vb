@@ -162,6 +162,7 @@ Namespace Outils
             sf.LineAlignment = StringAlignment.Center
             g.DrawString(Label, F, s, 0, 0, sf)
             s.Dispose()
+            If Not F Is Et.F Then F.Dispose()
             Et.Back.Bord.DrawRectangle(g, r)
 
             g.Restore(lGraphicsState)
