@@ -207,7 +207,7 @@ Namespace Outils
             End If
             If IO.Groupe = GroupeOutil.CarteItem Then
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then mArrayCarteItems.Add(IO)
                     Return True
                 End If
             End If
