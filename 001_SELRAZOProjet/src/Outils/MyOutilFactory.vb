@@ -240,6 +240,7 @@ Namespace Outils
 					' Otherwise mIcon keeps its previous image.
 					If mis.Symbol Is Nothing = False And Me.mSizeIcon > 1 Then
 						' dessine le symbole au niveau du texte de l'objet
+						If mIcon IsNot Nothing Then mIcon.Dispose()
 						mIcon = New Bitmap(mSizeIcon, mSizeIcon, Imaging.PixelFormat.Format32bppArgb)
 						Dim g As Graphics = Graphics.FromImage(mIcon)
 						' The target rectangle is one pixel smaller than the bitmap, so with size
@@ -254,6 +255,7 @@ Namespace Outils
 
 				' The MIS branch ends here, so a symbol file never falls through to the raster
 				' path below.
+				If Flux IsNot Nothing Then Flux.Dispose()
 				Return
 
 			End If
@@ -263,14 +265,17 @@ Namespace Outils
 				' If the resource is not found, Flux is Nothing, this constructor throws, and the
 				' catch leaves mIcon unchanged.
 				Dim imgTemp As Bitmap = New Bitmap(Flux)
-				Me.mIcon = New Bitmap(imgTemp, mSizeIcon, mSizeIcon)
-				' The scaled copy on the line above no longer needs the source image, so the
+				Dim imgNew As Bitmap = New Bitmap(imgTemp, mSizeIcon, mSizeIcon)
+				If Me.mIcon IsNot Nothing Then Me.mIcon.Dispose()
+				Me.mIcon = imgNew
+				' The scaled copy above no longer needs the source image, so the
 				' source is released here.
 				imgTemp.Dispose()
 				' White pixels become transparent, so the icon blends with the editor background.
 				mIcon.MakeTransparent(Color.White)
 			Catch ex As Exception
 			End Try
+			If Flux IsNot Nothing Then Flux.Dispose()
 
 		End Sub
 
