@@ -108,6 +108,7 @@ Namespace Outils
                         End If
                     End If
                     Fm.Close()
+                    Fm.Dispose()
                 End If
             End If
 
@@ -175,12 +176,12 @@ Namespace Outils
             End If
         End Function
         ''' <summary>
-        ''' Builds a Proc LIB block naming the folder of the linked source's FichierSELRAZO as _TEMP and
+        ''' Builds a Proc LIB block naming the folder of Fichier as _TEMP and
         ''' NumLib. It returns "" when that folder is already a registered library or the path has
         ''' no directory separator past index 0.
         ''' </summary>
         Private Function GetStrLibIn(ByVal Fichier As String, ByVal NumLib As Integer) As String
-            Dim STemp As String = GetIODonnees.FichierSELRAZO
+            Dim STemp As String = Fichier
             Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
@@ -209,7 +210,7 @@ Namespace Outils
         ''' empty under the same conditions as GetStrLibIn.
         ''' </summary>
         Private Function GetStrLibOut(ByVal Fichier As String, ByVal NumLib As Integer) As String
-            Dim STemp As String = GetIODonnees.FichierSELRAZO
+            Dim STemp As String = Fichier
             Dim I As Integer = STemp.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim Chemin As String
             Dim NomLib As String
@@ -249,7 +250,7 @@ Namespace Outils
                     StrRes &= GetStrLibIn(GetIODonnees.FichierSELRAZO, 1)
                 End If
                 If Not IsLib(mFichierOUT) Then
-                    StrRes &= GetStrLibIn(mFichierOUT, 1)
+                    StrRes &= GetStrLibIn(mFichierOUT, 2)
                 End If
 
                 StrRes &= "Tab " & GetLibr(mFichierOUT, 2) & "." & GetFic(mFichierOUT) & " ;" & vbCrLf
@@ -266,7 +267,7 @@ Namespace Outils
                     StrRes &= GetStrLibOut(GetIODonnees.FichierSELRAZO, 1)
                 End If
                 If Not IsLib(mFichierOUT) Then
-                    StrRes &= GetStrLibOut(mFichierOUT, 1)
+                    StrRes &= GetStrLibOut(mFichierOUT, 2)
                 End If
 
                 Return StrRes
