@@ -145,6 +145,7 @@ Namespace Outils
             LANGMESSAGES.GetAvertissement(ex.Message)
             mFic = ""
             Label = "Fond de Carte"
+            lTmp.Dispose()
             Exit Sub
         End Try
         Select Case lTmp.Shape
@@ -189,6 +190,7 @@ Namespace Outils
                     End If
                 End If
                 TmpForm.ShowDialog()
+                TmpForm.Dispose()
             End If
         End If
 
