@@ -150,8 +150,10 @@ Namespace Outils
         ' The same map item object is never added twice.
         If IO.Groupe = GroupeOutil.CarteItem Then
             If Not Me.mArrayCarteItems.Contains(IO) Then
-                mArrayCarteItems.Add(IO)
-
+                If Affecte = True Then
+                    mArrayCarteItems.Add(IO)
+                    MyBase.SetLienIN(IO, Affecte)
+                End If
                 Return True
             End If
         End If
