@@ -117,6 +117,7 @@ Namespace Outils
             End If
 
             Fm.Close()
+            Fm.Dispose()
         End Sub
 
         ''' <summary>
@@ -363,8 +364,8 @@ Namespace Outils
         ''' <remarks></remarks>
         Friend Overloads Overrides Sub RemoveLienOut(ByVal IO As IOutil)
 
+            MyBase.RemoveLienOut(IO)
             If IO.Groupe = GroupeOutil.Jointurable AndAlso Me.Parent.CleExiste(IODonnees) Then
-                MyBase.RemoveLienOut(IO)
                 If IODonnees = IO.Cle Then
                     IODonnees = ""
                 End If
