@@ -157,6 +157,7 @@ Namespace Outils
             ' Drawing at 0,0 with centre alignment on both axes centres the text on Position.
             g.DrawString(Text, Police, br, 0, 0, f)
             br.Dispose()
+            f.Dispose()
 
             ' The border is drawn last so it stays on top of the fill and the text.
             mBack.Bord.DrawRectangle(g, Rectangle.Round(Rect))
@@ -307,7 +308,7 @@ Namespace Outils
             Str &= "  Position X = " & PosCarte.X.ToString
             Str &= " Y = " & PosCarte.Y.ToString
             Str &= " Width = " & Size.Width.ToString
-            Str &= " Height = " & Size.Height.ToString
+            Str &= " Height = " & Size.Height.ToString & " ;" & vbCrLf
             'On met une identifiant 'A' pour la carte afin d'eviter les erreurs au cas ou une carte de legende est associée à la carte principale.
             Str &= "  GraphExterne Fichier = '" & mLibOut & "." & mFicOut & "'"
             Str &= " Id = 'A'"
@@ -342,7 +343,9 @@ Namespace Outils
                 End If
             ElseIf IO.Groupe = Declarations.GroupeOutil.CarteItem Then
                 If Not mArrayCarteItems.Contains(IO) Then
-                    mArrayCarteItems.Add(IO)
+                    If Affecte Then
+                        mArrayCarteItems.Add(IO)
+                    End If
                     Return True
                 End If
             ElseIf IO.Groupe = Declarations.GroupeOutil.Positionnable Then
@@ -393,7 +396,7 @@ Namespace Outils
         Friend Overrides Sub RemoveLienOut(ByVal IO As Projet.Interfaces.IOutil)
             If IO.Groupe = Declarations.GroupeOutil.Discretisable AndAlso Me.Parent.CleExiste(IOFond) Then
                 MyBase.RemoveLienOut(IO)
-                IOFond = ""
+                If IO.Cle = IOFond Then IOFond = ""
             ElseIf IO.Groupe = Declarations.GroupeOutil.CarteItem AndAlso Me.mArrayCarteItems.Contains(IO) Then
                 MyBase.RemoveLienOut(IO)
                 mArrayCarteItems.Remove(IO)
