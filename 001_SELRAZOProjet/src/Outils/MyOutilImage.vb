@@ -249,6 +249,7 @@ Partial Public Class MyOutilImage
     Friend Overrides Sub RemoveLienOut(ByVal IO As Interfaces.IOutil)
         If IO.Groupe = GroupeOutil.Discretisable Then
             MyBase.RemoveLienOut(IO)
+            IOFond = ""
         End If
         If IO.Groupe = GroupeOutil.Positionnable Then
             If Parent.CleExiste(IOPosition) Then
