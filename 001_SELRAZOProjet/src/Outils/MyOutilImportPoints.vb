@@ -203,7 +203,9 @@ Namespace Outils
 				Str = Str & "  VarX " & Me.mVarX & " ;" & vbCrLf
 				Str = Str & "  VarY " & Me.mVarY & " ;" & vbCrLf
 				Str = Str & "  FichierMSH """ & MyCodeFonctions.SetEchappement(FichMSH & "." & Nom) & """ ;" & vbCrLf
-				Str = Str & "  SetProjection Id = " & mPr.ProjID.ToString & " Unite = " & mPr.Unite.ToString & " Angle = " & mPr.AngleUnite.ToString & " Coordonnees = " & mPr.TypeCoord.ToString & " ;" & vbCrLf
+				If Not mPr Is Nothing Then
+					Str = Str & "  SetProjection Id = " & mPr.ProjID.ToString & " Unite = " & mPr.Unite.ToString & " Angle = " & mPr.AngleUnite.ToString & " Coordonnees = " & mPr.TypeCoord.ToString & " ;" & vbCrLf
+				End If
 				Str = Str & "Finproc ;" & vbCrLf & vbCrLf
 
 				' Emitted only when _TEMP1 was declared above, and placed after IMPORTPOINTS,
@@ -308,8 +310,8 @@ Namespace Outils
 				If Not Me.Parent.CleExiste(IODonnees) Then
 					If Affecte Then
 						IODonnees = IO.Cle
+						MyBase.SetLienIN(IO, True)
 					End If
-					MyBase.SetLienIN(IO, True)
 					' A geocoding source presets the coordinate columns, replacing any earlier
 					' choice.
 					If TypeOf (Me.GetIODonnees) Is MyOutilGeocodage Then
@@ -322,7 +324,7 @@ Namespace Outils
 				End If
 			ElseIf IO.Groupe = Declarations.GroupeOutil.CarteItem Then
 				If Not mArrayCarteItems.Contains(IO) Then
-					mArrayCarteItems.Add(IO)
+					If Affecte Then mArrayCarteItems.Add(IO)
 					Return True
 				End If
 			ElseIf IO.Groupe = Declarations.GroupeOutil.LegendeCouche Then
