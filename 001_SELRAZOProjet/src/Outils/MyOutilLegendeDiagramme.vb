@@ -80,6 +80,7 @@ Partial Public Class MyOutilLegendeDiagramme
             Me.mIsSetProprietes = True
         End If
         F.Close()
+        F.Dispose()
     End Sub
     Public Function GenereSyntaxe() As String
         If IsValide() = True Then
