@@ -624,6 +624,7 @@ Public Class MyOutilPosition
         SF.LineAlignment = StringAlignment.Center
         g.DrawString(Me.Label, Me.Police, Sb, 0, 0, SF)
         Sb.Dispose()
+        SF.Dispose()
         g.Restore(State)
     End Sub
 
@@ -858,6 +859,7 @@ Public Class MyOutilTexte
             Ft = New Font(mT.F.FontFamily, mT.F.Size * (Parent.mZoom / 100), mT.F.Style, mT.F.Unit)
             Pt = Position
             Rc = New Rectangle(Bounds.X * (Parent.mZoom / 100), Bounds.Y * (Parent.mZoom / 100), Bounds.Width * (Parent.mZoom / 100), Bounds.Height * (Parent.mZoom / 100))
+            Ft.Dispose()
         Else
             Ft = mT.F
             Pt = Position
