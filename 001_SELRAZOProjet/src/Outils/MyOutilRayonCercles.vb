@@ -50,6 +50,7 @@ Namespace Outils
                 ' stored upper-cased, so "pop" becomes "POP".
                 If f_P.ShowDialog = DialogResult.OK Then mVar = f_P.VPoids.Text.ToUpper
                 f_P.Close()
+                f_P.Dispose()
             End If
 
         End Sub
