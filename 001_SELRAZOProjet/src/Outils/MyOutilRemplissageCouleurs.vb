@@ -117,6 +117,7 @@ Namespace Outils
             g.DrawString(Label, Police, br, Position.X, Position.Y, format)
 
             br.Dispose()
+            format.Dispose()
 
 
         End Sub
