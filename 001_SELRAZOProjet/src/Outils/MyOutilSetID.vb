@@ -189,7 +189,9 @@ Namespace Outils
                 Return False
             End If
         ElseIf IO.Groupe = Declarations.GroupeOutil.CarteItem AndAlso Not mArrayCarteItems.Contains(IO) Then
-            mArrayCarteItems.Add(IO)
+            If Affecte Then
+                mArrayCarteItems.Add(IO)
+            End If
             Return True
         ElseIf IO.Groupe = Declarations.GroupeOutil.LegendeCouche AndAlso Not Parent.CleExiste(IOLegende) Then
             If Affecte Then
