@@ -72,17 +72,17 @@ Namespace Outils
                     Case TypeZoom.Selection
                         Code &= "  Zoom Selection ;" & vbCrLf
                     Case TypeZoom.Coordonnees
-                        ' ToString follows the current culture, so the decimal separator follows
-                        ' the machine settings; for example, 12.5 can come out as "12,5".
-                        Code &= "  Zoom X = " & BoundsZoom.X.ToString & " Y = " & BoundsZoom.Y.ToString & _
-                                " Width = " & BoundsZoom.Width.ToString & " Height = " & BoundsZoom.Height.ToString & " ;" & vbCrLf
+                        ' ToString uses the invariant culture, so the decimal separator is always
+                        ' a dot whatever the machine settings; for example, 12.5 comes out as "12.5".
+                        Code &= "  Zoom X = " & BoundsZoom.X.ToString(Globalization.CultureInfo.InvariantCulture) & " Y = " & BoundsZoom.Y.ToString(Globalization.CultureInfo.InvariantCulture) & _
+                                " Width = " & BoundsZoom.Width.ToString(Globalization.CultureInfo.InvariantCulture) & " Height = " & BoundsZoom.Height.ToString(Globalization.CultureInfo.InvariantCulture) & " ;" & vbCrLf
                     Case TypeZoom.Centre_XY_PCT
                         ' Example: PointZoom (250, 120) with mPct 50 gives "  Zoom CentreX = 250
                         ' CentreY = 120 Pct = 50 ;".
-                        Code &= "  Zoom CentreX = " & PointZoom.X.ToString & " CentreY = " & PointZoom.Y.ToString & _
+                        Code &= "  Zoom CentreX = " & PointZoom.X.ToString(Globalization.CultureInfo.InvariantCulture) & " CentreY = " & PointZoom.Y.ToString(Globalization.CultureInfo.InvariantCulture) & _
                                 " Pct = " & mPct.ToString & " ;" & vbCrLf
                     Case TypeZoom.Centre_LL_PCT
-                        Code &= "  Zoom Longitude = " & PointZoom.X.ToString & " Latitude = " & PointZoom.Y.ToString & _
+                        Code &= "  Zoom Longitude = " & PointZoom.X.ToString(Globalization.CultureInfo.InvariantCulture) & " Latitude = " & PointZoom.Y.ToString(Globalization.CultureInfo.InvariantCulture) & _
                                 " Pct = " & mPct.ToString & " ;" & vbCrLf
 
                 End Select
@@ -129,8 +129,8 @@ Namespace Outils
             Select Case mType
                 Case TypeZoom.Selection
                 Case TypeZoom.Coordonnees
-                    ' Only a zero size throws here, while IsValide also rejects negative sizes.
-                    If BoundsZoom.Width = 0 Or BoundsZoom.Height = 0 Then _
+                    ' A zero or negative size throws here, as IsValide rejects both.
+                    If BoundsZoom.Width <= 0 Or BoundsZoom.Height <= 0 Then _
                         Throw New MyTransformerException("Les dimensions doivent être positives.", Me)
                 Case TypeZoom.Centre_XY_PCT
                     ' Same threshold as IsValide: 5 passes, 4 throws.
