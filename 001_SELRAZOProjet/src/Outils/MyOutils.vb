@@ -47,9 +47,11 @@ Namespace Outils
                         ' reports itself valid. Otherwise the previous settings stay.
                         Syntaxe = FrmImportXLS.GetSyntaxe
 
-                        mFichierOUT = RenvoiFichier(FrmImportXLS.FichierSELRAZOSortie, ".selrazo", False)
+                        Dim mSortie() As String = FrmImportXLS.FichierSELRAZOSortie.Split("."c)
+                        mLibrOUT = mSortie(0)
+                        mFichierOUT = mSortie(mSortie.Length - 1)
                         Dim mTable As New MyTable
-                        mTable.Fichier = mFichierOUT
+                        mTable.Fichier = RenvoiFichier(FrmImportXLS.FichierSELRAZOSortie, ".selrazo", False)
                         ' The variable list comes from the table built on the output file, which
                         ' is what linked tools will see.
                         mVars = mTable.VariablesAttributs
