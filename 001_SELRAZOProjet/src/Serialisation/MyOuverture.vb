@@ -33,6 +33,7 @@ Namespace Serialisation
                 Catch ex As Exception
                     MsgBox("Le fichier " & Path & " n'est pas un projet Cynorel valide", MsgBoxStyle.Information, "Attention")
                     ms.Close()
+                    Return Nothing
                 End Try
                 Return CType(mC.Clone(), Outils.MyOutils)
             Else

@@ -98,7 +98,10 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
                 EnregistrerSous()
             End If
         End If
-        mOutils = MyOuverture.LoadPROJET(Path)
+        Dim Charge As MyOutils = MyOuverture.LoadPROJET(Path)
+        ' A file that is not a project leaves the current one in place; the caller warns.
+        If Charge Is Nothing Then Throw New System.IO.InvalidDataException(Path)
+        mOutils = Charge
         ClearSelections()
         ' The loaded set does not carry the form reference, so it is set before the links are
         ' rebuilt.
