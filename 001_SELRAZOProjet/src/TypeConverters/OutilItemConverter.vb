@@ -20,13 +20,10 @@ Namespace TypeConverters
 
         Public Overrides Function ConvertTo(ByVal [context] As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
             If destinationType Is GetType(InstanceDescriptor) Then
-                Dim ci As ConstructorInfo = GetType(OutilItem).GetConstructor(New Type() {GetType(Color), Nothing, Nothing _
-                                                                            })
-                ' Only TextColor, the first argument, is filled in. The other two stay Nothing.
-                Dim paras(2) As Object
+                ' The item is rebuilt from its tool type, the one argument of its constructor.
+                Dim ci As ConstructorInfo = GetType(OutilItem).GetConstructor(New Type() {GetType(TypeOutil)})
                 Dim item As OutilItem = CType(value, OutilItem)
-                paras(0) = item.TextColor
-                Return New InstanceDescriptor(ci, paras)
+                Return New InstanceDescriptor(ci, New Object() {item.Outil.Outil})
             Else
                 ' Every other destination type is left to the base TypeConverter.
                 Return MyBase.ConvertTo(context, culture, value, destinationType)
