@@ -186,11 +186,11 @@ Public Module m_OperationsClasseMatrices
     End Sub
 
     ''' <summary>
-    ''' AA holds the running power because Prod_Tab cannot write into an operand. A Deg below 2 runs
-    ''' no product, so Expo gets A's size but none of its values.
+    ''' AA holds the running power because Prod_Tab cannot write into an operand. A Deg of 1 runs
+    ''' no product, and Expo gets a copy of A.
     ''' </summary>
     Public Sub Exp_Tab(ByVal A As ClasseMatrice, ByRef Expo As ClasseMatrice, ByVal Deg As Integer)
-        'Pre : A est une matrice carrée et Deg supérieur ou égale à 2
+        'Pre : A est une matrice carrée et Deg supérieur ou égal à 1
         Dim AA As ClasseMatrice = New ClasseMatrice()
         Dim iexp As Integer
 
@@ -202,6 +202,7 @@ Public Module m_OperationsClasseMatrices
             Call Prod_Tab(AA, A, Expo)
             Call permute(Expo, AA)
         Next iexp
+        Call permute(AA, Expo)
 
     End Sub
 

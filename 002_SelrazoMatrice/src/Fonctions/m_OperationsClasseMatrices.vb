@@ -18,6 +18,7 @@ Public Module m_OperationsClasseMatrices
             Prod_Tab(Temp, A, Expo)
             permute(Expo, Temp)
         Next
+        permute(Temp, Expo)
     End Sub
     Public Sub Corr_Tab(ByVal A As ClasseMatrice, ByRef Corr2 As ClasseMatrice)
         Dim Temp As New ClasseMatrice
