@@ -10,7 +10,7 @@ Public Module FonctionsDivers
                 If Ta(j) > Max Then Max = Ta(j)
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 End Module
