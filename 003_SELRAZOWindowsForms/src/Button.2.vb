@@ -84,6 +84,7 @@ Public Sub New()
     'Component overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
+            oTimer.Dispose()
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
@@ -234,23 +235,26 @@ Public Sub New()
 #Region "Events"
     Protected Overrides Sub OnMouseEnter(ByVal EventArgs As EventArgs)
         mIsOnMe = True
+        MyBase.OnMouseEnter(EventArgs)
         Invalidate()
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal EventArgs As EventArgs)
         mIsOnMe = False
+        MyBase.OnMouseLeave(EventArgs)
         Invalidate()
     End Sub
 
     ''' <summary>
-    ''' Only the left button reaches the base class, so MouseUp and MouseDown events are raised for
-    ''' the left button only.
+    ''' Only the left button changes the pressed state; every button reaches the base class.
     ''' </summary>
     Protected Overrides Sub OnMouseUp(ByVal mevent As System.Windows.Forms.MouseEventArgs)
         If mevent.Button = MouseButtons.Left Then
             mIsDown = False
             MyBase.OnMouseUp(mevent)
             Invalidate()
+        Else
+            MyBase.OnMouseUp(mevent)
         End If
     End Sub
 
@@ -259,14 +263,18 @@ Public Sub New()
             mIsDown = True
             MyBase.OnMouseDown(mevent)
             Invalidate()
+        Else
+            MyBase.OnMouseDown(mevent)
         End If
     End Sub
 
     ''' <summary>
     ''' Steps run in this order: clear, background, border, icon or text, caption. All geometry
-    ''' comes from ClipRectangle.
+    ''' comes from the client area.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
+        ' Layout uses the whole client area; the Graphics clip still limits output to the invalid part.
+        pevent = New System.Windows.Forms.PaintEventArgs(pevent.Graphics, Me.ClientRectangle)
 
         Dim oBounds As Rectangle
         Dim oBrush As LinearGradientBrush
@@ -294,7 +302,7 @@ Public Sub New()
             oRectF = New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
 
             oBrush = New LinearGradientBrush(oRectF, C2, C1, LinearGradientMode.ForwardDiagonal)
-            pevent.Graphics.FillRegion(oBrush, New Region(GetRectPath(pevent.ClipRectangle, 5)))
+            FillRectPath(pevent.Graphics, oBrush, pevent.ClipRectangle, 5)
             oBrush.Dispose()
 
             'draw border
@@ -314,7 +322,7 @@ Public Sub New()
             End If
 
             ' 80 percent opacity gives alpha 204.
-            pevent.Graphics.DrawPath(New Pen(OpacityColor(Color.Orange, 80), 2.0), GetRectPath(oBounds, 5))
+            DrawRectPath(pevent.Graphics, OpacityColor(Color.Orange, 80), 2.0F, oBounds, 5)
 
             oBounds = New Rectangle(pevent.ClipRectangle.X, _
                       pevent.ClipRectangle.Y, _
@@ -323,14 +331,14 @@ Public Sub New()
 
             ' Width and height minus 1 keep the 1 px outline's right and bottom edges inside the
             ' area.
-            pevent.Graphics.DrawPath(New Pen(C2, 1.0), GetRectPath(oBounds, 5))
+            DrawRectPath(pevent.Graphics, C2, 1.0F, oBounds, 5)
 
         Else
 
             'Draw background
             oRectF = New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
             oBrush = New LinearGradientBrush(oRectF, C1, C2, LinearGradientMode.ForwardDiagonal)
-            pevent.Graphics.FillRegion(oBrush, New Region(GetRectPath(pevent.ClipRectangle, 5)))
+            FillRectPath(pevent.Graphics, oBrush, pevent.ClipRectangle, 5)
             oBrush.Dispose()
 
 
@@ -344,7 +352,7 @@ Public Sub New()
             ' Darkens C2 by 10 per channel, clamped at 0, with full opacity. For example
             ' (50,5,200) becomes (40,0,190).
             C4 = Color.FromArgb(255, Math.Max(0, C2.R - 10), Math.Max(0, C2.G - 10), Math.Max(0, C2.B - 10))
-            pevent.Graphics.DrawPath(New Pen(C4, 2.0), GetRectPath(oBounds, 5))
+            DrawRectPath(pevent.Graphics, C4, 2.0F, oBounds, 5)
         End If
 
 
@@ -404,7 +412,9 @@ Public Sub New()
 
         ElseIf Not Me.Image Is Nothing Then
             ' A new 16x16 copy of Image is made on every paint.
-            pevent.Graphics.DrawImage(New Bitmap(MyBase.Image, 16, 16), 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
+            Using oIcon As New Bitmap(MyBase.Image, 16, 16)
+                pevent.Graphics.DrawImage(oIcon, 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
+            End Using
             oTextRectF = New RectangleF(pevent.ClipRectangle.X + 24, _
                         pevent.ClipRectangle.Y, _
                         pevent.ClipRectangle.Width - 24, _
@@ -417,7 +427,9 @@ Public Sub New()
             oStringF.Alignment = StringAlignment.Center
             oStringF.LineAlignment = StringAlignment.Center
 
-            pevent.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), oTextRectF, oStringF)
+            Using oTextBrush As New SolidBrush(Me.ForeColor)
+                pevent.Graphics.DrawString(Me.Text, Me.Font, oTextBrush, oTextRectF, oStringF)
+            End Using
             oStringF.Dispose()
         End If
 
@@ -442,6 +454,22 @@ Public Sub New()
         path.AddRectangle(rect)
         Return path
     End Function
+
+    Private Sub FillRectPath(ByVal g As Graphics, ByVal oFill As Brush, ByVal rect As Rectangle, ByVal radius As Integer)
+        Using oPath As GraphicsPath = GetRectPath(rect, radius)
+            Using oRegion As New Region(oPath)
+                g.FillRegion(oFill, oRegion)
+            End Using
+        End Using
+    End Sub
+
+    Private Sub DrawRectPath(ByVal g As Graphics, ByVal col As Color, ByVal penWidth As Single, ByVal rect As Rectangle, ByVal radius As Integer)
+        Using oPen As New Pen(col, penWidth)
+            Using oPath As GraphicsPath = GetRectPath(rect, radius)
+                g.DrawPath(oPen, oPath)
+            End Using
+        End Using
+    End Sub
 #End Region
 
 #Region "Sub"
