@@ -92,7 +92,11 @@ Public Class Button
 						' A load that throws is swallowed and leaves Image as it was.
 						Try
 							Dim oAssembly As Assembly = Assembly.GetExecutingAssembly()
-							MyBase.Image = New Bitmap(oAssembly.GetManifestResourceStream("Selrazo.Windows.Forms." & value & ".bmp"))
+							Dim ResName As String = oAssembly.GetName.Name & "." & value & ".bmp"
+							For Each ManifestResource As String In oAssembly.GetManifestResourceNames()
+								If ManifestResource.ToUpper = ResName.ToUpper Then ResName = ManifestResource
+							Next
+							MyBase.Image = New Bitmap(oAssembly.GetManifestResourceStream(ResName))
 						Catch ex As Exception
 
 						End Try
@@ -262,6 +266,7 @@ Public Class Button
 			Dim G As Graphics = Drawing.Graphics.FromImage(B)
 			mBack.Draw(G, gpath, True)
 			G.Dispose()
+			gpath.Dispose()
 			MyBase.Image = B
 		End If
 	End Sub
@@ -275,6 +280,7 @@ Public Class Button
 			Dim G As Graphics = Drawing.Graphics.FromImage(B)
 			mBord.Draw(G, gpath, True)
 			G.Dispose()
+			gpath.Dispose()
 			MyBase.Image = B
 		End If
 	End Sub
@@ -291,27 +297,32 @@ Public Class Button
 			mTexte.MacroTexte = "T"
 			mTexte.Draw(G, 8, 8)
 			G.Dispose()
+			gpath.Dispose()
 			MyBase.Image = B
 		End If
 	End Sub
 
 	Protected Overrides Sub OnMouseEnter(ByVal eventargs As System.EventArgs)
 		mIsOnMe = True
+		MyBase.OnMouseEnter(eventargs)
 		Invalidate()
 	End Sub
 
 	Protected Overrides Sub OnMouseLeave(ByVal eventargs As System.EventArgs)
 		mIsOnMe = False
+		MyBase.OnMouseLeave(eventargs)
 		Invalidate()
 	End Sub
 
 	Protected Overrides Sub OnMouseUp(ByVal mevent As System.Windows.Forms.MouseEventArgs)
-		' Only the left button changes the pressed state. Other buttons do not reach the base
-		' handler at all.
+		' Only the left button changes the pressed state. Other buttons go straight to the base
+		' handler.
 		If mevent.Button = System.Windows.Forms.MouseButtons.Left Then
 			mIsDown = False
 			MyBase.OnMouseUp(mevent)
 			Invalidate()
+		Else
+			MyBase.OnMouseUp(mevent)
 		End If
 	End Sub
 
@@ -320,6 +331,8 @@ Public Class Button
 			mIsDown = True
 			MyBase.OnMouseDown(mevent)
 			Invalidate()
+		Else
+			MyBase.OnMouseDown(mevent)
 		End If
 	End Sub
 
@@ -338,8 +351,8 @@ Public Class Button
 
 	Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
 		Dim lRectangleFrame1 As RectangleF = _
-		 New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, _
-						pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
+		 New RectangleF(Me.ClientRectangle.X, Me.ClientRectangle.Y, _
+						Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
 		pevent.Graphics.Clear(SystemColors.Control)
 		pevent.Graphics.SmoothingMode = SmoothingMode.AntiAlias
@@ -367,8 +380,8 @@ Public Class Button
 
 			' DrawRectangle covers Width+1 pixels, so shrinking by 2 keeps the frame inside. On a
 			' 75x23 area it spans 0..73 by 0..21.
-			Dim rect As New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, _
-						pevent.ClipRectangle.Width - 2, pevent.ClipRectangle.Height - 2)
+			Dim rect As New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, _
+						Me.ClientRectangle.Width - 2, Me.ClientRectangle.Height - 2)
 			Using p As Pen = New Pen(Color.SteelBlue, 1)
 				pevent.Graphics.DrawRectangle(p, rect)
 			End Using
@@ -384,8 +397,8 @@ Public Class Button
 			End Using
 
 			'Dessine une bonne fois un bord
-			Dim rect2 As New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, _
-						pevent.ClipRectangle.Width - 2, pevent.ClipRectangle.Height - 2)
+			Dim rect2 As New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, _
+						Me.ClientRectangle.Width - 2, Me.ClientRectangle.Height - 2)
 			Using p As Pen = New Pen([SystemColors].InactiveCaption)
 				pevent.Graphics.DrawRectangle(p, rect2)
 			End Using
@@ -395,9 +408,11 @@ Public Class Button
 		If Image IsNot Nothing Then
 			' The icon is drawn at 16x16 at x=4 and centred vertically. For height 23, CInt(3.5)
 			' rounds to 4. The caption then starts 24 px in to clear the 4+16 px icon.
-			pevent.Graphics.DrawImage(New Bitmap(Image, 16, 16), 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
-			lRectangleFrame1 = New RectangleF(pevent.ClipRectangle.X + 24, pevent.ClipRectangle.Y, _
-					 pevent.ClipRectangle.Width - 24, pevent.ClipRectangle.Height)
+			Using bmpIcon As New Bitmap(Image, 16, 16)
+				pevent.Graphics.DrawImage(bmpIcon, 4, CInt((Me.ClientRectangle.Height - 16) / 2))
+			End Using
+			lRectangleFrame1 = New RectangleF(Me.ClientRectangle.X + 24, Me.ClientRectangle.Y, _
+					 Me.ClientRectangle.Width - 24, Me.ClientRectangle.Height)
 		End If
 
 		Dim lFormat As StringFormat = New StringFormat()
@@ -405,8 +420,10 @@ Public Class Button
 		lFormat.LineAlignment = StringAlignment.Center
 
 		' Draw text using supplied font, formatting, clipping and brush.
-		pevent.Graphics.DrawString(Me.Text, Me.Font, _
-			New SolidBrush(ForeColor), lRectangleFrame1, lFormat)
+		Using textBrush As New SolidBrush(ForeColor)
+			pevent.Graphics.DrawString(Me.Text, Me.Font, _
+				textBrush, lRectangleFrame1, lFormat)
+		End Using
 
 		' Tidy up.
 		lFormat.Dispose()
