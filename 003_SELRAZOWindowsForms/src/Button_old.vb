@@ -165,11 +165,13 @@ Public Class Button_old
 
 	Protected Overrides Sub OnMouseEnter(ByVal eventargs As System.EventArgs)
 		mIsOnMe = True
+		MyBase.OnMouseEnter(eventargs)
 		Invalidate()
 	End Sub
 
 	Protected Overrides Sub OnMouseLeave(ByVal eventargs As System.EventArgs)
 		mIsOnMe = False
+		MyBase.OnMouseLeave(eventargs)
 		Invalidate()
 	End Sub
 
@@ -178,6 +180,8 @@ Public Class Button_old
 			mIsDown = False
 			MyBase.OnMouseUp(mevent)
 			Invalidate()
+		Else
+			MyBase.OnMouseUp(mevent)
 		End If
 	End Sub
 
@@ -186,6 +190,8 @@ Public Class Button_old
 			mIsDown = True
 			MyBase.OnMouseDown(mevent)
 			Invalidate()
+		Else
+			MyBase.OnMouseDown(mevent)
 		End If
 	End Sub
 
@@ -213,6 +219,8 @@ Public Class Button_old
 	''' <param name="pevent"></param>
 	''' <remarks></remarks>
 	Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
+		' Layout uses the whole client area; the Graphics keeps its own clip.
+		pevent = New PaintEventArgs(pevent.Graphics, Me.ClientRectangle)
 		Dim lRectangleFrame1 As RectangleF = _
 		 New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, _
 						pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
@@ -233,7 +241,11 @@ Public Class Button_old
 			Dim lineGrBrush2 As New LinearGradientBrush(rectF1, dColor2, dColor1, LinearGradientMode.ForwardDiagonal)
 
 
-			pevent.Graphics.FillRegion(lineGrBrush2, New Region(GetRectPath(pevent.ClipRectangle, 5)))
+			Using oPath As GraphicsPath = GetRectPath(pevent.ClipRectangle, 5)
+				Using oRegion As New Region(oPath)
+					pevent.Graphics.FillRegion(lineGrBrush2, oRegion)
+				End Using
+			End Using
 			lineGrBrush2.Dispose()
 
 			Dim Rect1 As Rectangle
@@ -250,11 +262,19 @@ Public Class Button_old
 			End If
 
 			' 80 percent opacity gives alpha 255*80/100 = 204.
-			pevent.Graphics.DrawPath(New Pen(OpacityColor(Color.SteelBlue, 80), 2), GetRectPath(Rect1, 5))
+			Using oPen As New Pen(OpacityColor(Color.SteelBlue, 80), 2)
+				Using oPath As GraphicsPath = GetRectPath(Rect1, 5)
+					pevent.Graphics.DrawPath(oPen, oPath)
+				End Using
+			End Using
 			Rect1 = New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, _
 										pevent.ClipRectangle.Width - 1, _
 										pevent.ClipRectangle.Height - 1)
-			pevent.Graphics.DrawPath(New Pen(dColor2, 1), GetRectPath(Rect1, 5))
+			Using oPen As New Pen(dColor2, 1)
+				Using oPath As GraphicsPath = GetRectPath(Rect1, 5)
+					pevent.Graphics.DrawPath(oPen, oPath)
+				End Using
+			End Using
 
 
 		Else
@@ -265,7 +285,11 @@ Public Class Button_old
 
 			Dim lineGrBrush1 As New LinearGradientBrush(rectF1, dColor1, dColor2, LinearGradientMode.ForwardDiagonal)
 
-			pevent.Graphics.FillRegion(lineGrBrush1, New Region(GetRectPath(pevent.ClipRectangle, 5)))
+			Using oPath As GraphicsPath = GetRectPath(pevent.ClipRectangle, 5)
+				Using oRegion As New Region(oPath)
+					pevent.Graphics.FillRegion(lineGrBrush1, oRegion)
+				End Using
+			End Using
 			lineGrBrush1.Dispose()
 
 			Dim rectT2 As Rectangle = _
@@ -276,7 +300,11 @@ Public Class Button_old
 
 			c = Color.Gray
 
-			pevent.Graphics.DrawPath(New Pen(c, 1), GetRectPath(rectT2, 5))
+			Using oPen As New Pen(c, 1)
+				Using oPath As GraphicsPath = GetRectPath(rectT2, 5)
+					pevent.Graphics.DrawPath(oPen, oPath)
+				End Using
+			End Using
 		End If
 
 		' Only the first matching source is drawn, and each one moves the caption 24 px right.
@@ -319,7 +347,9 @@ Public Class Button_old
 						pevent.ClipRectangle.Width - 24, pevent.ClipRectangle.Height)
 			End If
 		ElseIf Image IsNot Nothing Then
-			pevent.Graphics.DrawImage(New Bitmap(Image, 16, 16), 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
+			Using oBmp As New Bitmap(Image, 16, 16)
+				pevent.Graphics.DrawImage(oBmp, 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
+			End Using
 			lRectangleFrame1 = New RectangleF(pevent.ClipRectangle.X + 24, pevent.ClipRectangle.Y, _
 					 pevent.ClipRectangle.Width - 24, pevent.ClipRectangle.Height)
 		End If
@@ -331,8 +361,10 @@ Public Class Button_old
 			lFormat.LineAlignment = StringAlignment.Center
 
 			' Draw text using supplied font, formatting, clipping and brush.
-			pevent.Graphics.DrawString(Me.Text, Me.Font, _
-				  New SolidBrush(ForeColor), lRectangleFrame1, lFormat)
+			Using oBrush As New SolidBrush(ForeColor)
+				pevent.Graphics.DrawString(Me.Text, Me.Font, _
+					  oBrush, lRectangleFrame1, lFormat)
+			End Using
 
 			' Tidy up.
 			lFormat.Dispose()
@@ -371,5 +403,9 @@ Public Class Button_old
 
 	Private Sub oTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles oTimer.Tick
 		Invalidate()
+	End Sub
+
+	Private Sub Button_old_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+		oTimer.Dispose()
 	End Sub
 End Class
