@@ -13,6 +13,11 @@ Imports System.ComponentModel
     ''' </summary>
     Private oTimer As Timer
 
+    ''' <summary>
+    ''' True once Actif has been set to False, so leaving the control does not restart cycling.
+    ''' </summary>
+    Private _bArrete As Boolean
+
 #Region "Properties"
 
     Private _Links As New Links
@@ -27,6 +32,7 @@ Imports System.ComponentModel
             Return oTimer.Enabled
         End Get
         Set(ByVal Value As Boolean)
+            _bArrete = Not Value
             oTimer.Enabled = Value
         End Set
     End Property
@@ -89,8 +95,8 @@ Imports System.ComponentModel
 
 
     Private Sub Chenillard_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
-        ' This restarts cycling even when Actif was set to False.
-        oTimer.Enabled = True
+        ' This restarts cycling unless Actif was set to False.
+        If Not _bArrete Then oTimer.Enabled = True
     End Sub
 
 End Class
