@@ -133,7 +133,7 @@ Partial Public Class Explo_old2
                 ImageList2.Images.Add(New Bitmap(IL16.Images.Item(18)))
             End Try
             TreeView1.Nodes(0).ImageIndex = 0
-            TreeView1.Nodes(0).Nodes(0).ImageIndex = 2
+            TreeView1.Nodes(0).Nodes(0).ImageIndex = 1
             ' The text must be "Librairies" because every path test matches "Bureau\Librairies\".
             TreeView1.Nodes(0).Nodes(0).Text = "Librairies"
             ' In Librairies mode the drive branch is removed, so code that reaches
@@ -204,13 +204,14 @@ Partial Public Class Explo_old2
         Dim TmpLibrairies As ArrayList = CONFIG.GENERAL.Libs.GetSortedListeLibs
         TreeView1.Nodes(0).Nodes(0).Nodes.Clear()
         For i As Integer = 0 To TmpLibrairies.Count - 1
+            SousRepVerif(CONFIG.GENERAL.Libs.Chemin(TmpLibrairies(i)))
             Me.addnode(TmpLibrairies(i), TreeView1.Nodes(0).Nodes(0), CONFIG.GENERAL.Libs.Chemin(TmpLibrairies(i)))
         Next
     End Sub
     Function NodeExist(ByVal N As TreeNode, ByVal Text As String) As TreeNode
 
         For Each Nod As TreeNode In N.Nodes
-            If Nod.FullPath.ToUpper.EndsWith(Text.ToUpper) Then
+            If Nod.FullPath.ToUpper.EndsWith("\" & Text.ToUpper) Then
                 Return Nod
 
             End If
@@ -418,7 +419,7 @@ Partial Public Class Explo_old2
     Private Function AlReadyAdd(ByVal Parent As TreeNode, ByVal Chemin As String) As Boolean
         Dim N As TreeNode
         For Each N In Parent.Nodes
-            If N.Text.ToUpper.EndsWith(Chemin.ToUpper) Then Return True
+            If N.Text.ToUpper = Chemin.ToUpper Then Return True
         Next
         Return False
     End Function
@@ -520,6 +521,7 @@ Partial Public Class Explo_old2
 
             If TmpFils.Length = 0 Then
                 FIs2.Clear()
+                ListView1.Items.Clear()
                 Exit Sub
             End If
             Dim tmpIndex As Integer = 0
@@ -593,7 +595,13 @@ Partial Public Class Explo_old2
         ' Flag 257 is SHGFI_ICON plus SHGFI_SMALLICON (0x100 + 0x1), which asks for the small
         ' shell icon of the path.
         res = SHGetFileInfo(Filename, 0, tfi, Marshal.SizeOf(tfi), 257)
-        Return Icon.FromHandle(tfi.hIcon)
+        Dim Ico As Icon = CType(Icon.FromHandle(tfi.hIcon).Clone, Icon)
+        DestroyIcon(tfi.hIcon)
+        Return Ico
+    End Function
+
+    <DllImport("user32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
     End Function
 
 
@@ -773,6 +781,7 @@ Partial Public Class Explo_old2
                                 FIs2.Remove(NomFichier)
 
                             Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.Information, "Problème")
                             End Try
                         End If
                     End If
@@ -785,8 +794,13 @@ Partial Public Class Explo_old2
                         ' The new name is typed without an extension and the old extension is
                         ' kept; "plan.mic" and "plan2" give "plan2.mic". The file is copied, then
                         ' the original is deleted.
-                        IO.File.Copy(Chemin & NomFichier, Chemin & NewNom & NomFichier.Substring(NomFichier.LastIndexOf(".")))
-                        IO.File.Delete(Chemin & NomFichier)
+                        Try
+                            IO.File.Copy(Chemin & NomFichier, Chemin & NewNom & NomFichier.Substring(NomFichier.LastIndexOf(".")))
+                            IO.File.Delete(Chemin & NomFichier)
+                        Catch ex As Exception
+                            MsgBox(ex.Message, MsgBoxStyle.Information, "Problème")
+                            Exit Sub
+                        End Try
 
 
                         Me.ListView1.FocusedItem.Text = NewNom & NomFichier.Substring(NomFichier.LastIndexOf("."))
@@ -813,6 +827,7 @@ Partial Public Class Explo_old2
                         ' The name is checked in upper case, and an empty name adds nothing.
                         If Not CONFIG.GENERAL.Libs.NomExist(NomLib.ToUpper) And Not NomLib = "" Then
                             CONFIG.GENERAL.Libs.Add(NomLib, Chemin)
+                            RefreshLibrairies()
                             TreeView1.Refresh()
                         End If
                     Case 3
@@ -829,10 +844,10 @@ Partial Public Class Explo_old2
                         If Result = MsgBoxResult.Ok Then
                             Try
                                 IO.Directory.Delete(Chemin)
+                                TmpNode.Remove()
                             Catch ex As Exception
                                 MsgBox(ex.Message, MsgBoxStyle.Information, "Problème")
                             Finally
-                                TmpNode.Remove()
                                 TreeView1.Refresh()
                             End Try
 
@@ -878,6 +893,9 @@ Partial Public Class Explo_old2
                         If Not NomLib = "" Then
                             TmpNode.Remove()
                             CONFIG.GENERAL.Libs.Rename(Chemin, NomLib)
+                            ClasseCONFIG.Save()
+                            RaiseEvent RenameLibrairie(Chemin, NomLib)
+                            RefreshLibrairies()
                         End If
 
                 End Select
@@ -935,7 +953,9 @@ Partial Public Class Explo_old2
     Private Sub GestionFSW(ByVal Path As String)
 
         If IO.Directory.Exists(Path) Then
+            If FSW IsNot Nothing Then FSW.Dispose()
             FSW = New System.IO.FileSystemWatcher(Path, "*.*")
+            FSW.SynchronizingObject = Me
             ' The filter is cleared first, then set to FileName and LastWrite, so only file name
             ' changes and writes are reported.
             FSW.NotifyFilter = CType(0, System.IO.NotifyFilters)
