@@ -108,7 +108,7 @@ Public Class Explo_old2
 
             ' In this mode only three images were added, with indices 0 to 2.
             TreeView1.Nodes(0).ImageIndex = 0                                   'BUREAU
-            TreeView1.Nodes(0).Nodes(0).ImageIndex = 2                          'MES DOCUMENTS
+            TreeView1.Nodes(0).Nodes(0).ImageIndex = 1                          'MES DOCUMENTS
             TreeView1.Nodes(0).Nodes(0).Text = "Librairies"
             ' Removes the second desktop child, so only the libraries branch stays under the
             ' desktop.
@@ -209,6 +209,7 @@ Public Class Explo_old2
     Private mTri As SortType = SortType.Noms
     Private mTriOrdre As SortOrdre = SortOrdre.Ascending
     Private mMaxWidth As Integer = 200
+    Private mNodeMenu As TreeNode
 
     Private HashIco As New Hashtable
     Private HashIconeIndex As New Hashtable
@@ -282,15 +283,16 @@ Public Class Explo_old2
         TreeView1.Nodes(0).Nodes(0).Nodes.Clear()
         'AJOUT DES LIBRAIRIES
         For Each Kvp As KeyValuePair(Of String, String) In Déclarations.CONFIG.GENERAL.Libs
+            SousRepVerif(Kvp.Value)
             addnode(Kvp.Key, TreeView1.Nodes(0).Nodes(0), Kvp.Value)
         Next
     End Sub
 
     Function NodeExist(ByVal N As TreeNode, ByVal Text As String) As TreeNode
         For Each child As TreeNode In N.Nodes
-            ' This is a case-insensitive suffix match on FullPath, so "LIB" is also found as the
-            ' end of "MYLIB".
-            If child.FullPath.ToUpper.EndsWith(Text.ToUpper) Then Return child
+            ' This is a case-insensitive match on the whole node text, so "LIB" does not match
+            ' "MYLIB".
+            If child.Text.ToUpper = Text.ToUpper Then Return child
         Next
         Return Nothing
     End Function
@@ -573,7 +575,7 @@ Public Class Explo_old2
 
             mRepEnCours = Chemin
             'MAINTENANT, ON VÉRIFIE SI LES EXTENSIONS SELECTIONNÉES SONT PRÉSENTES
-            If FI.Length = 0 Then FIs2.Clear() : Exit Sub
+            If FI.Length = 0 Then FIs2.Clear() : ListView1.Items.Clear() : Exit Sub
             'DÉCLARATION DES FICHIERS PRÉSENTS
             Dim IconeIndex As Integer = 0
             For Each Fi_ As FileInfo In FI
@@ -655,6 +657,8 @@ Public Class Explo_old2
 
     End Function
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Private Function GetIcon(ByVal Filename As String) As Icon
         '///////////////////////////////////////////////////////////////////////////////////
         'BUT : RECUPERER L'ICONE D'UN FICHIER POUR L'AJOUTER A L'IMAGELIST DU LISTEVIEW
@@ -665,7 +669,9 @@ Public Class Explo_old2
         'TRANSFERT DE L'ICONE DU FICHIER DANS LA VARIBLE
         i = m_Explorateur.SHGetFileInfo(Filename, 0, shfi, Marshal.SizeOf(shfi), &H101)
         'RENVOIE L'ICONE DANS L'IMAGELIST
-        Return System.Drawing.Icon.FromHandle(shfi.hIcon)
+        Dim ico As Icon = CType(System.Drawing.Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+        DestroyIcon(shfi.hIcon)
+        Return ico
     End Function
 
     Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
@@ -805,6 +811,7 @@ Public Class Explo_old2
 #Region "MENUCONTEXTUELS"
     Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseUp
         Dim N As TreeNode = TreeView1.GetNodeAt(e.X, e.Y)
+        mNodeMenu = N
         If N Is Nothing Then Exit Sub
 
         Try
@@ -878,7 +885,12 @@ Public Class Explo_old2
                         ' The original extension is kept, and the file is copied and then deleted.
                         ' FIs2 is renamed in place because the file count does not change and no
                         ' rebuild would happen.
-                        File.Copy(Chemin & FichierZ, Chemin & NomItemA & FichierZ.Substring(FichierZ.LastIndexOf(".")))
+                        Try
+                            File.Copy(Chemin & FichierZ, Chemin & NomItemA & FichierZ.Substring(FichierZ.LastIndexOf(".")))
+                        Catch ex As Exception
+                            LANGMESSAGES.GetAvertissement(ex.Message)
+                            Exit Sub
+                        End Try
                         File.Delete(Chemin & FichierZ)
                         'Supprimer & Ajouter Libelle
                         ListView1.FocusedItem.Text = NomItemA + FichierZ.Substring(FichierZ.LastIndexOf("."))
@@ -893,7 +905,8 @@ Public Class Explo_old2
     End Sub
 
     Sub MenuTreeView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim N As TreeNode = TreeView1.SelectedNode
+        Dim N As TreeNode = mNodeMenu
+        If N Is Nothing Then Exit Sub
         Dim Chemin As String
 
         If N.FullPath.StartsWith("Bureau\Poste de travail\") Then
@@ -908,9 +921,8 @@ Public Class Explo_old2
                     If Déclarations.CONFIG.GENERAL.Libs.NomExist(NomItem.ToUpper) = True Then Exit Sub
                     If NomItem = "" Then Exit Sub
                     Déclarations.CONFIG.GENERAL.Libs.Add(NomItem, Chemin)
-                    ' Refresh only repaints the control; the new library appears in the tree when
-                    ' RefreshLibrairies next runs.
-                    TreeView1.Refresh()
+                    ' The library branch is rebuilt so the new library appears in the tree.
+                    RefreshLibrairies()
                 Case 3
                     Dim NomItem As String = InputBox("Entrez un nouveau nom de dossier", "Créer un dossier")
                     If Not NomItem = "" Then
@@ -923,12 +935,12 @@ Public Class Explo_old2
                     If LANGMESSAGES.GetOkCancel("Controls.8", "DOSSIER", Chemin) = DialogResult.OK Then
                         Try
                             ' Directory.Delete without a recursive flag throws on a folder that is
-                            ' not empty. The node is removed in Finally either way.
+                            ' not empty. The node is removed only when the delete succeeds.
                             Directory.Delete(Chemin)
+                            N.Remove()
                         Catch ex As Exception
                             LANGMESSAGES.GetAvertissement(ex.Message)
                         Finally
-                            N.Remove()
                             TreeView1.Refresh()
                         End Try
                     End If
@@ -967,6 +979,8 @@ Public Class Explo_old2
                     If Not NomItem = "" Then
                         N.Remove()
                         Déclarations.CONFIG.GENERAL.Libs.Rename(Chemin, NomItem)
+                        RaiseEvent RenameLibrairie(Chemin, NomItem)
+                        RefreshLibrairies()
                     End If
             End Select
         End If
@@ -1029,7 +1043,9 @@ Public Class Explo_old2
         If Directory.Exists(Path) Then
             ' Assigning a WithEvents field detaches the handlers from the previous watcher, so
             ' only the folder selected last raises events.
+            If FSW IsNot Nothing Then FSW.Dispose()
             FSW = New System.IO.FileSystemWatcher(Path, "*.*")
+            FSW.SynchronizingObject = Me
             FSW.NotifyFilter = CType(0, System.IO.NotifyFilters)
             ' With FileName and LastWrite only, files created, deleted, renamed or written are
             ' reported, but directory name changes are not.
