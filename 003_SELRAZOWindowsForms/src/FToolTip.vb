@@ -27,9 +27,10 @@ Public Class FToolTip
         e.Graphics.FillRectangle(sBrush, mrectangle)
         sBrush.Dispose()
 
-        ' Shifting the rectangle by -1 moves the border's right and bottom edges onto the last
+        ' Shrinking the rectangle by 1 keeps the border's right and bottom edges on the last
         ' visible pixel row and column.
-        mrectangle.Offset(-1, -1)
+        mrectangle.Width -= 1
+        mrectangle.Height -= 1
         Dim sPen As New Pen(Color.Black)
         e.Graphics.DrawRectangle(sPen, Rectangle.Round(mrectangle))
         sPen.Dispose()
