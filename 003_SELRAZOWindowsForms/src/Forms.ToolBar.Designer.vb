@@ -2,10 +2,10 @@ Partial Class ToolBar
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim tBarItem As ToolBarButton
-        For Each tBarItem In Items
-            tBarItem.Dispose()
-        Next tBarItem
         If disposing Then
+            For Each tBarItem In Items
+                tBarItem.Dispose()
+            Next tBarItem
             If Not components Is Nothing Then
                 components.Dispose()
             End If
