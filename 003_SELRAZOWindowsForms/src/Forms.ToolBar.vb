@@ -17,6 +17,7 @@ Public Class ToolBar
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        Me.components.Add(oTimer)
         ' Double buffering keeps the 100 ms repaint timer from flickering.
         Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.ResizeRedraw Or ControlStyles.DoubleBuffer, True)
         If SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolBarPetit Then
@@ -73,7 +74,7 @@ Public Class ToolBar
 
     <DescriptionAttribute("La hauteur des Items"), _
     CategoryAttribute("ItemApparence"), _
-    DefaultValue(GetType(Integer), "16")> _
+    DefaultValue(GetType(Integer), "32")> _
     Public Property LargeurItem() As Integer
         Get
             Return mLargeurItem
@@ -168,6 +169,7 @@ Public Class ToolBar
             If HautMax <= Items(i).Size.Height Then HautMax = Items(i).Size.Height
         Next i
 
+        mGraph.Dispose()
         Return HautMax + 2 * mMargeItem
     End Function
 
@@ -196,13 +198,13 @@ Public Class ToolBar
         ' On les va les Dessiner
         pX = mMargeItem
         For i = 0 To Items.Count - 1
-            Size = Items(i).MesureBouton(g)
+            Size = Items(i).Size
 
             ' The bar grows its own height to fit the tallest button. This fires Resize, which
             ' rebuilds the rounded Region.
             If Size.Height + 2 * mMargeItem > Height Then Height = Size.Height + 2 * MargeItem
             ' Centres the button vertically in the bar.
-            mRect.X = pX : mRect.Y = CInt((Height - Items(i).MesureBouton(g).height) / 2)
+            mRect.X = pX : mRect.Y = CInt((Height - Size.Height) / 2)
             mRect.Width = Size.Width : mRect.Height = Size.Height
             Items(i).Rectangle = mRect
             Items(i).Draw(g)
@@ -242,9 +244,9 @@ Public Class ToolBar
 
         MyBase.OnPaint(e)
 
-        ' Gradient and outline are sized from the clip rectangle. That is the whole control when
-        ' Invalidate() is called without arguments, as it is everywhere here.
-        Dim oLinearBrush As New System.Drawing.Drawing2D.LinearGradientBrush(e.ClipRectangle, SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+        ' Gradient and outline are sized from the client rectangle, so partial repaints keep them
+        ' in place.
+        Dim oLinearBrush As New System.Drawing.Drawing2D.LinearGradientBrush(Me.ClientRectangle, SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC2, SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         oLinearBrush.SetSigmaBellShape(0.7)
         e.Graphics.FillRectangle(oLinearBrush, e.ClipRectangle)
         oLinearBrush.Dispose()
@@ -254,7 +256,7 @@ Public Class ToolBar
         Dim oPen As Pen
         Dim oGP As System.Drawing.Drawing2D.GraphicsPath
         ' Width and height minus 1 keep the 1 px outline inside the drawable area.
-        oRect = New Rectangle(0, 0, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+        oRect = New Rectangle(0, 0, Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1)
         oPen = New Pen(SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, 1)
         oGP = GetRoundedRectPath(oRect, 6)
         e.Graphics.DrawPath(oPen, oGP)
@@ -327,7 +329,11 @@ Public Class ToolBar
                 Me.Invalidate()
             End If
         Catch ex As Exception
-
+            For Each tBarItem As ToolBarButton In Items
+                tBarItem.mIsDown = False
+            Next
+            Me.Invalidate()
+            Throw
         End Try
     End Sub
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
@@ -348,7 +354,11 @@ Public Class ToolBar
     Private Sub ToolBar_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
         ' Clips the control to a rounded outline of radius 6, rebuilt on every resize.
-        Me.Region = New Region(GetRoundedRectPath(New Rectangle(0, 0, Me.Width, Me.Height), 6))
+        Dim oGP As System.Drawing.Drawing2D.GraphicsPath = GetRoundedRectPath(New Rectangle(0, 0, Me.Width, Me.Height), 6)
+        Dim oOldRegion As Region = Me.Region
+        Me.Region = New Region(oGP)
+        oGP.Dispose()
+        If oOldRegion IsNot Nothing Then oOldRegion.Dispose()
     End Sub
 
     ''' <summary>
