@@ -98,6 +98,8 @@ Public Class HoverGradientButtonDeroulant
             Parent.Invalidate(True)
             mForm.BringToFront()
         End If
+        MyBase.OnClick(e)
+        If mDoClick Then RaiseEvent Click(Me, e)
     End Sub
 
 
