@@ -13,6 +13,7 @@ Public Class ImportDonnees
     Public Separateur As String = ";"
     Public NomsDansPremiereLigne As Boolean = True
     Private mF As New Font("Arial", 9, FontStyle.Regular)
+    Private mFGras As New Font(mF, FontStyle.Bold)
 
     Sub New(ByVal Container As IContainer)
         Me.New()
@@ -46,7 +47,7 @@ Public Class ImportDonnees
         ' with 4 cells gives 75. An Int16 holds it.
         Dim LargeurColonne As Int16 = Math.Max(20, CInt(Me.Width / Colonnes.Length))
         Dim CurX As Integer = LargeurColonne
-        Dim YLigneNoms As Int16
+        Dim YLigneNoms As Integer
         Dim RecNoms, RecValeurs As RectangleF
 
         ' Separators stop at the first one past the right edge.
@@ -72,13 +73,13 @@ Public Class ImportDonnees
                 ' names, "COL1", "COL2"… fill y 0 and row i goes in RecValeurs at 15*(i+1).
                 If NomsDansPremiereLigne = True Then
                     If i = 0 Then
-                        g.DrawString(Colonnes(m).ToUpper, New Font(mF, FontStyle.Bold), Brushes.Black, RecNoms, mSF)
+                        g.DrawString(Colonnes(m).ToUpper, mFGras, Brushes.Black, RecNoms, mSF)
                     Else
                         g.DrawString(Colonnes(m), mF, Brushes.Black, RecNoms, mSF)
                     End If
                 ElseIf NomsDansPremiereLigne = False Then
                     If i = 0 Then
-                        g.DrawString("COL" & (m + 1).ToString, New Font(mF, FontStyle.Bold), Brushes.Black, RecNoms, mSF)
+                        g.DrawString("COL" & (m + 1).ToString, mFGras, Brushes.Black, RecNoms, mSF)
                     End If
                     g.DrawString(Colonnes(m), mF, Brushes.Black, RecValeurs, mSF)
                 End If
@@ -88,6 +89,7 @@ Public Class ImportDonnees
                 If CurX > Me.Width Then Exit For
             Next
             YLigneNoms += 15
+            If YLigneNoms >= Me.Height Then Exit For
 
         Next
     End Sub
