@@ -11,6 +11,8 @@ Public Class OpenFile
     Public Declare Ansi Function SHGetFileInfo Lib "shell32.dll" Alias "SHGetFileInfoA" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, _
     ByVal cbSizeFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     ''' <summary>
     ''' The field sizes of 260 and 80 characters must match the native SHFILEINFO layout, because
     ''' Marshal.SizeOf of this structure is passed as cbSizeFileInfo.
@@ -376,7 +378,8 @@ Public Class OpenFile
         ' Only shfi.hIcon is used. An exception from here is caught by the caller, which
         ' substitutes mMissingBMP.
         hr = SHGetFileInfo(Filename, 0, shfi, System.Runtime.InteropServices.Marshal.SizeOf(shfi), SHGFI_ICON Or SHGFI_SMALLICON)
-        Dim ico As Icon = Icon.FromHandle(shfi.hIcon)
+        Dim ico As Icon = CType(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+        DestroyIcon(shfi.hIcon)
 
         Return ico
 
@@ -500,6 +503,7 @@ Public Class OpenFile
             Case 1 'Supprimer une librairie
                 If MsgBox("Voulez vous réellement supprimer cette librairie :" & vbNewLine & Liste.FocusedItem.Text, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                     SELRAZO.Config.CONFIG.GENERAL.Libs.Remove(Liste.FocusedItem.Text)
+                    InitListe()
                 End If
             Case 2 'Renommer une librairie
                 Dim NewName As String = InputBox("Entrez un nouveau nom de librairie à la place de " & Liste.FocusedItem.Text, "Renommer une librairie")
@@ -572,7 +576,7 @@ Public Class OpenFile
                                 ' the folder, so the next display reuses it instead of rebuilding.
                                 FIs2.Remove(fn)
                             Catch ex As Exception
-
+                                MsgBox(ex.Message)
                             End Try
                         End If
                     End If
@@ -580,8 +584,10 @@ Public Class OpenFile
             Case 2
                 'Renommer
                 Dim fn As String = ListFile.FocusedItem.Text
+                Dim pt As Integer = fn.LastIndexOf(".")
+                If pt < 0 Then pt = fn.Length
                 ' The prompt offers the name without its extension.
-                Dim rena As String = InputBox("Entrez le nouveau nom de fichier", "Renommer un fichier", fn.Substring(0, fn.LastIndexOf(".")))
+                Dim rena As String = InputBox("Entrez le nouveau nom de fichier", "Renommer un fichier", fn.Substring(0, pt))
 
                 mFileName = mLibrairie & "." & fn
                 mFileName = Fonctions.RenvoiFichier(mFileName)
@@ -589,13 +595,18 @@ Public Class OpenFile
                     ' File.Copy without overwrite throws when the target exists, and that happens
                     ' before the original is deleted. The old extension is kept; only the part
                     ' before the last dot is replaced.
-                    IO.File.Copy(mFileName, Fonctions.RenvoiFichier(mLibrairie & "." & rena, fn.Substring(fn.LastIndexOf("."))))
+                    Try
+                        IO.File.Copy(mFileName, Fonctions.RenvoiFichier(mLibrairie & "." & rena, fn.Substring(pt)))
+                    Catch ex As IO.IOException
+                        MsgBox(ex.Message)
+                        Exit Sub
+                    End Try
                     IO.File.Delete(mFileName)
-                    ListFile.FocusedItem.Text = rena & fn.Substring(fn.LastIndexOf("."))
+                    ListFile.FocusedItem.Text = rena & fn.Substring(pt)
                     Nom.Text = ListFile.FocusedItem.Text
                     ' A rename does not change the file count, so the cache would not be rebuilt.
                     ' Renaming the entry in FIs2 keeps the displayed names current.
-                    FIs2.Rename(fn, rena & fn.Substring(fn.LastIndexOf(".")))
+                    FIs2.Rename(fn, rena & fn.Substring(pt))
                 End If
 
             Case 4 'Rafraichir la liste

@@ -525,6 +525,7 @@ Public Class OpenFile
             Case 1
                 If LANGMESSAGES.GetOkCancel("Controls.11", "DOSSIER", Liste.FocusedItem.Text) = DialogResult.OK Then
                     Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Liste.FocusedItem.Text)
+                    InitListe()
                 End If
             Case 2
                 Dim nw As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.12", "DOSSIER", Liste.FocusedItem.Text), "Renommer une librairie", "")
@@ -602,6 +603,7 @@ Public Class OpenFile
                                 ' so the next refresh reuses the cache instead of rebuilding.
                                 FIs2.Remove(s)
                             Catch ex As Exception
+                                LANGMESSAGES.GetAvertissement(ex.Message)
                             End Try
                         End If
                     End If
@@ -609,9 +611,9 @@ Public Class OpenFile
             Case 2
                 Dim ob As String = ListFile.FocusedItem.Text
                 ' The proposed name drops the extension, and the original extension is
-                ' re-appended. For example, "roads.mat" renamed to "paths" gives "paths.mat". A
-                ' name without a dot makes Substring throw.
-                Dim nw As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.5"), "Renommer un fichier", ob.Substring(0, ob.LastIndexOf(".")))
+                ' re-appended. For example, "roads.mat" renamed to "paths" gives "paths.mat".
+                Dim ext As String = Path.GetExtension(ob)
+                Dim nw As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.5"), "Renommer un fichier", ob.Substring(0, ob.Length - ext.Length))
 
 
                 mFileName = mLibrairie & "." & Nom.Text
@@ -620,13 +622,18 @@ Public Class OpenFile
                 If File.Exists(mFileName) And nw <> "" Then
                     ' File.Copy without overwrite throws if the target exists. The delete then
                     ' never runs and the original stays.
-                    File.Copy(mFileName, RenvoiFichier(mLibrairie & "." & nw, ob.Substring(ob.LastIndexOf(".")), False))
+                    Try
+                        File.Copy(mFileName, RenvoiFichier(mLibrairie & "." & nw, ext, False))
+                    Catch ex As IOException
+                        LANGMESSAGES.GetAvertissement(ex.Message)
+                        Exit Sub
+                    End Try
                     File.Delete(mFileName)
-                    ListFile.FocusedItem.Text = nw & ob.Substring(ob.LastIndexOf("."))
+                    ListFile.FocusedItem.Text = nw & ext
                     Nom.Text = ListFile.FocusedItem.Text
                     ' Renaming keeps the file count unchanged, so no rebuild happens. The cache
                     ' must be renamed here, or the next sort shows the old name.
-                    FIs2.Rename(ob, nw & ob.Substring(ob.LastIndexOf(".")))
+                    FIs2.Rename(ob, nw & ext)
                 End If
             Case 4
                 IsLock = True
