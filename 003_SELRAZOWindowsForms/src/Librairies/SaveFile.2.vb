@@ -9,6 +9,7 @@ Public Class SaveFile
     ''' point and the ByValTStr fields below.
     ''' </summary>
     Public Declare Function SHGetFileInfo Lib "shell32.dll" Alias "SHGetFileInfoA" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbSizeFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     Public Const SHGFI_ICON = &H100
     Public Const SHGFI_SMALLICON = &H1
@@ -43,6 +44,7 @@ Public Class SaveFile
     ''' </summary>
     Private mFilter As String = "*.*"
     Private mFileName As String = ""
+    Private mFiltres As New ArrayList
     Private mLibrairie As String = "SOURCES"
 
     Private mIsValideNameCouche As Boolean = False
@@ -184,6 +186,7 @@ Public Class SaveFile
             IsLock = True
 
             FiltreItem.Items.Clear()
+            mFiltres.Clear()
 
             If Not Value = "" Then
 
@@ -198,6 +201,7 @@ Public Class SaveFile
                     mFilter = ""
                     For i As Integer = 1 To Params.Length - 1 Step 2
                         mFilter &= Params(i) & ";"
+                        mFiltres.Add(Params(i))
                         FiltreItem.Items.Add(Params(i - 1))
                     Next
                 End If
@@ -508,7 +512,9 @@ Public Class SaveFile
 
         hImg = SHGetFileInfo(Filename, 0, shFolderInfo, Runtime.InteropServices.Marshal.SizeOf(shFolderInfo), SHGFI_ICON Or SHGFI_SMALLICON)
 
-        Return System.Drawing.Icon.FromHandle(shFolderInfo.hIcon)
+        Dim Ico As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(shFolderInfo.hIcon).Clone(), System.Drawing.Icon)
+        DestroyIcon(shFolderInfo.hIcon)
+        Return Ico
 
     End Function
 
@@ -567,11 +573,19 @@ Public Class SaveFile
 
     Private Function GetActiveExtension() As String
 
-        ' The combo index is used directly as an index into the split extension list. The two line
-        ' up only when each pattern holds exactly one extension.
+        ' The combo index selects the pattern entry of that item, and its first extension is
+        ' returned. With no selection the active extension is empty.
         Dim Params() As String = mFilter.Replace("*", "").Split(";".ToCharArray())
+        Dim Index As Integer = FiltreItem.SelectedIndex
 
-        Return Params(FiltreItem.SelectedIndex)
+        If Index < 0 Then Return ""
+        If Index < mFiltres.Count Then
+            Params = CStr(mFiltres(Index)).Replace("*", "").Split(";".ToCharArray())
+            Index = 0
+        End If
+        If Index >= Params.Length Then Return ""
+
+        Return Params(Index)
 
     End Function
 
@@ -589,19 +603,17 @@ Public Class SaveFile
 
 
         If mIsValideNameCouche Then
-            ' Name rules are checked only when the typed name ends with the active extension, and
+            ' Name rules are always checked. When the typed name ends with the active extension,
             ' the extension is removed first: "route.gpx" with ".gpx" is checked as "route".
-            If Nom.Text.ToLower.EndsWith(ExtActiv.ToLower) Then
-                Dim NomCouche As String = Nom.Text
+            Dim NomCouche As String = Nom.Text
 
-                If ExtActiv.Length > 0 Then
-                    NomCouche = NomCouche.Remove(NomCouche.Length - ExtActiv.Length)
-                End If
+            If ExtActiv.Length > 0 AndAlso NomCouche.ToLower.EndsWith(ExtActiv.ToLower) Then
+                NomCouche = NomCouche.Remove(NomCouche.Length - ExtActiv.Length)
+            End If
 
-                If Not IsValidNomFichier(NomCouche) Then
-                    MsgBox("Le nom de fichier ne doit contenir ni espace ni caractères spéciaux." & vbCrLf & "Vous pouvez utiliser le underscore ('_').", MsgBoxStyle.Information, "Sauvegarde")
-                    Exit Sub
-                End If
+            If Not IsValidNomFichier(NomCouche) Then
+                MsgBox("Le nom de fichier ne doit contenir ni espace ni caractères spéciaux." & vbCrLf & "Vous pouvez utiliser le underscore ('_').", MsgBoxStyle.Information, "Sauvegarde")
+                Exit Sub
             End If
         End If
 
@@ -632,9 +644,9 @@ Public Class SaveFile
             End If
         Else
             If mFileName.IndexOf(".") > 0 Then
-                ' The extension is taken from the first dot, so it must be allowed by the filter
-                ' and also equal the active extension.
-                Dim Ext As String = mFileName.Substring(mFileName.IndexOf("."))
+                ' The extension is taken from the file name's last dot, so it must be allowed by
+                ' the filter and also equal the active extension.
+                Dim Ext As String = IO.Path.GetExtension(mFileName)
                 If IsExtensionOK(Ext) Then
                     If ExtActiv.ToLower = Ext.ToLower Then
                         Ok = True
@@ -800,9 +812,10 @@ Public Class SaveFile
 
             Case 2 ' renommer
                 Dim S As String = ListFile.FocusedItem.Text
+                Dim ExtS As String = If(S.LastIndexOf(".") >= 0, S.Substring(S.LastIndexOf(".")), "")
                 ' The prompt offers the name without its last extension, and the extension is
                 ' kept: "trace.v2.gpx" offers "trace.v2" and keeps ".gpx".
-                Dim S2 As String = InputBox("Entrez le nouveau nom de fichier", "Renommer un fichier", S.Substring(0, S.LastIndexOf(".")))
+                Dim S2 As String = InputBox("Entrez le nouveau nom de fichier", "Renommer un fichier", S.Substring(0, S.Length - ExtS.Length))
 
                 mFileName = mLibrairie & "." & ListFile.FocusedItem.Text
 
@@ -810,11 +823,16 @@ Public Class SaveFile
                 If IO.File.Exists(mFileName) And S2 <> "" Then
                     ' File.Copy without the overwrite flag throws if the target exists, so an
                     ' existing file is never replaced by a rename.
-                    IO.File.Copy(mFileName, RenvoiFichier(mLibrairie & "." & S2, S.Substring(S.LastIndexOf("."))))
+                    Try
+                        IO.File.Copy(mFileName, RenvoiFichier(mLibrairie & "." & S2, ExtS))
+                    Catch ex As Exception
+                        MsgBox("Impossible de renommer le fichier :" & vbCrLf & ex.Message, MsgBoxStyle.Information, "Renommer un fichier")
+                        Exit Sub
+                    End Try
                     IO.File.Delete(mFileName)
-                    ListFile.FocusedItem.Text = S2 + S.Substring(S.LastIndexOf("."))
+                    ListFile.FocusedItem.Text = S2 + ExtS
                     Nom.Text = ListFile.FocusedItem.Text
-                    FIs2.Rename(S, S2 + S.Substring(S.LastIndexOf(".")))
+                    FIs2.Rename(S, S2 + ExtS)
                 End If
 
 

@@ -415,6 +415,7 @@ Namespace Librairies
             ' This relies on mFilter groups and combo items being in the same order. Only the
             ' first pattern of the selected group is used, so "*.png;*.jpg" gives ".png".
             Dim Tab() As String = Me.mFilter.Replace("*", "").Split("|")
+            If Me.FiltreItem.SelectedIndex < 0 Then Return ""
             Dim Ext As String = Tab(Me.FiltreItem.SelectedIndex)
             Dim Tab1() As String = Ext.Split(";")
             Return Tab1(0)
@@ -426,12 +427,11 @@ Namespace Librairies
             Dim Tab() As String = Me.mFilter.Replace("*", "").Split("|")
             Dim ExtActif As String = Me.GetActiveExtension
 
-            ' The base name is checked only when this option is on and the typed name already ends
-            ' with the active extension. The extension is cut off first, so only the base name is
-            ' validated.
-            If Me.mIsValideNameCouche AndAlso Me.Nom.Text.ToLower.EndsWith(ExtActif.ToLower) Then
+            ' The base name is checked whenever this option is on. A typed active extension is cut
+            ' off first, so only the base name is validated.
+            If Me.mIsValideNameCouche Then
                 Dim Nom As String = Me.Nom.Text
-                If ExtActif.Length > 0 Then Nom = Nom.Remove(Nom.Length - ExtActif.Length)
+                If ExtActif.Length > 0 AndAlso Nom.ToLower.EndsWith(ExtActif.ToLower) Then Nom = Nom.Remove(Nom.Length - ExtActif.Length)
                 If Not Fonctions.IsValidNomFichier(Nom) Then
                     LANGMESSAGES.GetAvertissement("Carte.57")
                     Exit Sub
@@ -460,11 +460,11 @@ Namespace Librairies
                     IsExtValide = False
                 End If
             Else
-                ' With several pattern groups, the text from the first "." onward must be one of
-                ' the filter's extensions and equal the active one. A name with no dot gets the
-                ' active extension appended.
+                ' With several pattern groups, the text from the last "." of the file name must be
+                ' one of the filter's extensions and equal the active one. A name with no dot gets
+                ' the active extension appended.
                 If Me.mFileName.IndexOf(".") > 0 Then
-                    Dim S As String = Me.mFileName.Substring(Me.mFileName.IndexOf("."))
+                    Dim S As String = Path.GetExtension(Me.mFileName)
                     If Me.IsExtensionOK(S) Then
                         If ExtActif.ToLower = S.ToLower Then IsExtValide = True Else IsExtValide = False
                     End If
@@ -531,6 +531,7 @@ Namespace Librairies
                 Case 1 ''REMOVE
                     If LANGMESSAGES.GetOkCancel("Controls.11", "DOSSIER", Me.Liste.FocusedItem.Text) = DialogResult.OK Then
                         Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
+                        Me.InitListe()
                     End If
 
                 Case 2 'RENAME
@@ -604,6 +605,7 @@ Namespace Librairies
                                 ' rebuilding it.
                                 Me.FIs2.Remove(NomCouche)
                             Catch ex As Exception
+                                LANGMESSAGES.GetAvertissement(ex.Message)
                             End Try
                         End If
                     End If
@@ -611,8 +613,9 @@ Namespace Librairies
 
                 Case 2 ''RENAME
                     Dim NomCouche As String = Me.ListFile.FocusedItem.Text
+                    Dim Ext As String = Path.GetExtension(NomCouche)
                     ' The proposed default is the current name without its last extension.
-                    Dim RT As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.3"), "Renommer un fichier", NomCouche.Substring(0, NomCouche.LastIndexOf(".")))
+                    Dim RT As String = InputBox(LANGMESSAGES.GetStringByNumber("Controls.3"), "Renommer un fichier", NomCouche.Substring(0, NomCouche.Length - Ext.Length))
                     Me.mFileName = Me.mLibrairie & "." & Me.ListFile.FocusedItem.Text
                     Me.mFileName = Fonctions.RenvoiFichier(Me.mFileName, ".selrazo", False)
 
@@ -620,14 +623,19 @@ Namespace Librairies
                         ' The rename copies the file and then deletes the original. The old
                         ' extension is always kept and only the part before the last "." is
                         ' replaced.
-                        File.Copy(Me.mFileName, Fonctions.RenvoiFichier(Me.mLibrairie & "." & RT, NomCouche.Substring(NomCouche.LastIndexOf(".")), False))
+                        Try
+                            File.Copy(Me.mFileName, Fonctions.RenvoiFichier(Me.mLibrairie & "." & RT, Ext, False))
+                        Catch ex As IOException
+                            LANGMESSAGES.GetAvertissement(ex.Message)
+                            Exit Sub
+                        End Try
                         File.Delete(Me.mFileName)
-                        Me.ListFile.FocusedItem.Text = RT & NomCouche.Substring(NomCouche.LastIndexOf("."))
+                        Me.ListFile.FocusedItem.Text = RT & Ext
                         Me.Nom.Text = Me.ListFile.FocusedItem.Text
                         ' The file count does not change on rename, so no rebuild happens. The
                         ' cached entry must be renamed here or the old name would come back on the
                         ' next sort.
-                        Me.FIs2.Rename(NomCouche, RT & NomCouche.Substring(NomCouche.LastIndexOf(".")))
+                        Me.FIs2.Rename(NomCouche, RT & Ext)
                     End If
 
                 Case 4 'Raffraichir
