@@ -95,16 +95,19 @@ Public Class MyComboBox
         Dim dItem As New Rectangle
 
         dItem = e.Bounds 'Sans cela, il y a un débordement de dessin (symbole suivant)
+        Dim foreBrush As New SolidBrush(e.ForeColor)
+        Dim boldFont As Font = Nothing
         Try
             Dim font As Font = e.Font
 
             ' Only this exact flag combination gets white. Any other state, such as selected or
             ' focused, gets steel blue with bold text.
             If e.State = (DrawItemState.NoAccelerator Or DrawItemState.NoFocusRect) Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.White), dItem)
+                e.Graphics.FillRectangle(Brushes.White, dItem)
             Else
-                e.Graphics.FillRectangle(New SolidBrush(Color.SteelBlue), dItem)
-                font = New Font(font.FontFamily, font.Size, FontStyle.Bold)
+                e.Graphics.FillRectangle(Brushes.SteelBlue, dItem)
+                boldFont = New Font(font.FontFamily, font.Size, FontStyle.Bold)
+                font = boldFont
             End If
 
             If TypeOf (Items(e.Index)) Is MyComboBoxItem Then
@@ -115,17 +118,17 @@ Public Class MyComboBox
                     ' starts right after the image's width.
                     Dim siImageT As Size = AImages(e.Index).Size
                     e.Graphics.DrawImage(AImages(e.Index), dItem.Left, dItem.Top, AImages(e.Index).Width, ItemHeight)
-                    If mShowText = True Then e.Graphics.DrawString(item.Text, font, New SolidBrush(e.ForeColor), dItem.Left + siImageT.Width, dItem.Top)
+                    If mShowText = True Then e.Graphics.DrawString(item.Text, font, foreBrush, dItem.Left + siImageT.Width, dItem.Top)
                 Else
-                    e.Graphics.DrawString(item.Text, font, New SolidBrush(e.ForeColor), dItem.Left, dItem.Top)
+                    e.Graphics.DrawString(item.Text, font, foreBrush, dItem.Left, dItem.Top)
                 End If
             Else
                 ' Index -1 is the edit area when no item is selected, so the current Text is
                 ' drawn.
                 If e.Index <> -1 Then
-                    e.Graphics.DrawString(Items(e.Index).ToString(), font, New SolidBrush(e.ForeColor), dItem.Left, dItem.Top)
+                    e.Graphics.DrawString(Items(e.Index).ToString(), font, foreBrush, dItem.Left, dItem.Top)
                 Else
-                    e.Graphics.DrawString(Text, font, New SolidBrush(e.ForeColor), dItem.Left, dItem.Top)
+                    e.Graphics.DrawString(Text, font, foreBrush, dItem.Left, dItem.Top)
                 End If
             End If
 
@@ -135,11 +138,14 @@ Public Class MyComboBox
             ' Any drawing failure, such as a missing image, falls back to plain text in the
             ' original font.
             If e.Index <> -1 Then
-                e.Graphics.DrawString(Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), dItem.Left, dItem.Top)
+                e.Graphics.DrawString(Items(e.Index).ToString(), e.Font, foreBrush, dItem.Left, dItem.Top)
             Else
-                e.Graphics.DrawString([Text], e.Font, New SolidBrush(e.ForeColor), dItem.Left, dItem.Top)
+                e.Graphics.DrawString([Text], e.Font, foreBrush, dItem.Left, dItem.Top)
             End If
 
+        Finally
+            foreBrush.Dispose()
+            If boldFont IsNot Nothing Then boldFont.Dispose()
         End Try
 
         MyBase.OnDrawItem(e)
