@@ -66,7 +66,7 @@ Public Class MyListeSymbolesControl
 
     Private Sub SchCoul_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SchCoul.MouseWheel
         If IsLock Then Exit Sub
-        GetSymbole()
+        Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf GetSymbole))
         Panel1.Invalidate()
     End Sub
 
