@@ -225,6 +225,7 @@ Public Class MyDescProcToolTip
         ' limit the result.
         Dim Bmp As Bitmap = New Bitmap(200, 200)
         Dim g As Graphics = Graphics.FromImage(Bmp)
+        Dim fBold As New Font(mFont, FontStyle.Bold)
 
         If mProc Is Nothing = False Then
 
@@ -236,7 +237,7 @@ Public Class MyDescProcToolTip
             Dim w As Integer = 0
 
             For i As Integer = 0 To l.Length - 1
-                Taille = g.MeasureString(l(i), New Font(mFont, FontStyle.Bold))
+                Taille = g.MeasureString(l(i), fBold)
                 If w < Taille.Width Then w = Taille.Width
                 h += Taille.Height
             Next
@@ -245,14 +246,15 @@ Public Class MyDescProcToolTip
         ElseIf mSub Is Nothing = False Then
 
             Dim s As String = GetMacroSubText()
-            Taille = g.MeasureString(s, New Font(mFont, FontStyle.Bold))
+            Taille = g.MeasureString(s, fBold)
 
         ElseIf Not mFonc Is Nothing Then
 
             Dim s As String = GetFoncText()
-            Taille = g.MeasureString(s, New Font(mFont, FontStyle.Bold))
+            Taille = g.MeasureString(s, fBold)
 
         End If
+        fBold.Dispose()
 
         Me.Width = Taille.Width + 5 * 1
         Me.Height = Taille.Height + 5 * 1
@@ -398,6 +400,7 @@ Public Class MyDescProcToolTip
             ' makes its header draw as gray italic. A description line starting with one of these
             ' words is also drawn as a header.
             For i As Integer = 0 To txt.Length - 1
+                aBrush.Dispose()
                 If txt(i).StartsWith("Procédure ") = True Then
                     aBrush = New SolidBrush(Drawing.Color.Black)
                     Font = New Font(mFont, FontStyle.Bold)
@@ -418,6 +421,7 @@ Public Class MyDescProcToolTip
                 Size = Painter.MeasureString(txt(i), Font)
                 rf2 = New RectangleF(rf.X, rf.Y + mFontHeigth, rf.Width, Size.Height)
                 Painter.DrawString(txt(i), Font, aBrush, rf2, Mystringformat)
+                Font.Dispose()
 
                 ' Each line is placed under the previous one using its own measured height.
                 mFontHeigth += Size.Height
