@@ -261,7 +261,7 @@ Public Class MyDockFormPanelCarteNew
 
    Private Sub mTimerLeave_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimerLeave.Tick
       mTimerLeave.Stop()
-      Reduit()
+      If Dimension <> DimensionMin Then Reduit()
    End Sub
 
    Private Sub mTimerEnterButton_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimerEnterButton.Tick
@@ -695,14 +695,17 @@ Public Class MyDockFormPanelCarteNew
 
       ' A new menu is built on every call, so its items always reflect the current Dock and
       ' Flottant values.
+      If Sender.ContextMenu IsNot Nothing Then Sender.ContextMenu.Dispose()
       Sender.ContextMenu = MC
       Sender.ContextMenu.Show(Sender, New System.Drawing.Point(e.X, e.Y))
    End Sub
    Public Sub MenuOutils_Click(ByVal sender As Object, ByVal e As System.EventArgs)
       Dim m As MenuItem = CType(sender, MenuItem)
+      Dim I As Integer = m.Index
+      If Me.Dock <> DockStyle.Left And Me.Dock <> DockStyle.Right And Me.Dock <> DockStyle.Top And Me.Dock <> DockStyle.Bottom Then I += 1
 
       'NE PAS METTRE LES PROPRIETES A VISIBLE = FALSE
-      Select Case m.Index
+      Select Case I
          Case 0 'ancrage
             If Me.Dock = DockStyle.Top Then
                ' The drag bar is moved to the edge facing the rest of the form before the control
@@ -712,9 +715,15 @@ Public Class MyDockFormPanelCarteNew
             ElseIf Me.Dock = DockStyle.Bottom Then
                Splitter.Dock = DockStyle.Bottom
                Me.Dock = DockStyle.Top
+            ElseIf Me.Dock = DockStyle.Left Then
+               Splitter.Dock = DockStyle.Left
+               Me.Dock = DockStyle.Right
+            ElseIf Me.Dock = DockStyle.Right Then
+               Splitter.Dock = DockStyle.Right
+               Me.Dock = DockStyle.Left
             End If
          Case 1 ' masquer
-            Me.Visible = False
+            Me.SetVisibility(False)
          Case 2 ' devant
             Me.BringToFront()
          Case 3 ' charger points
