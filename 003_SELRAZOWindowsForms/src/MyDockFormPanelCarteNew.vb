@@ -228,13 +228,14 @@ Public Class MyDockFormPanelCarteNew
     End Sub
 
     Sub Reduit()
-        ' The height at the moment of collapse is stored as the height to restore.
+        ' The height at the moment of collapse is stored as the height to restore, unless the bar
+        ' is already collapsed.
         ' DeroulementEnCours blocks the hover timer and the collapsed-bar click from starting a
         ' second animation.
         DeroulementEnCours = True
         InfoTip.Visible = False
         mModeDeroulant = EtatBarre.Reduit
-        mMaxDim = Me.Dimension
+        If Me.Dimension > DimensionMin Then mMaxDim = Me.Dimension
         mTimer.Start()
     End Sub
     Sub Agrandit()
@@ -551,15 +552,14 @@ Public Class MyDockFormPanelCarteNew
     End Sub
     Private Sub Panel3_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel3.MouseMove
         Cursor = Cursors.Default
-        ' Reduit copies the current height into DimensionMax. Collapsing while already collapsed
-        ' therefore leaves max equal to min. Resetting max to ten times the minimum (200 with the
+        ' Should max ever equal min, resetting max to ten times the minimum (200 with the
         ' default 20) keeps the panel able to open again.
         If DimensionMin = DimensionMax Then DimensionMax = 10 * DimensionMin
 
         If Dimension <> DimensionMin Then
             ' While the panel is expanded, its current height becomes the height the next
             ' expansion restores. This is how a size set with the splitter survives a collapse.
-            DimensionMax = Dimension
+            If Not DeroulementEnCours Then DimensionMax = Dimension
             ' Hit areas are 16x16 at y 2, while the icons are drawn 14x14 at y 3. The offsets 20,
             ' 40, 60 and 80 from the right edge must stay identical here, in MouseUp and in
             ' DrawBarrePanel3.
@@ -780,6 +780,7 @@ Public Class MyDockFormPanelCarteNew
                                                        New EventHandler(AddressOf MenuOutils_Click), Keys.None))
         End If
 
+        If Sender.ContextMenuStrip IsNot Nothing Then Sender.ContextMenuStrip.Dispose()
         Sender.ContextMenuStrip = Contexte
         Sender.ContextMenuStrip.Show(Sender, New Point(e.X, e.Y))
     End Sub
@@ -787,11 +788,12 @@ Public Class MyDockFormPanelCarteNew
     ''' <summary>
     ''' Cases follow item positions in ContexteMenu, not the numbers in the text keys ("Dock.9" is
     ''' item 4 and "Dock.8" is item 5). When Dock is none of the four edges, no dock item is added
-    ''' and every position moves down by one. Any change to the menu order must be mirrored here.
+    ''' and every position moves down by one, which is offset below. Any change to the menu order must be mirrored here.
     ''' </summary>
     Public Sub MenuOutils_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim miSelect As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
         Dim indexSelect As Integer = miSelect.GetCurrentParent.Items.IndexOf(miSelect)
+        If Me.Dock = DockStyle.Fill OrElse Me.Dock = DockStyle.None Then indexSelect += 1
         Select Case indexSelect
             Case 0
                 ' Swapping the dock edge also moves the splitter, so it stays on the edge facing
@@ -804,8 +806,8 @@ Public Class MyDockFormPanelCarteNew
                     Me.Dock = DockStyle.Top
                 End If
             Case 1
-                ' Unlike the close button, this does not raise VisibleChange.
-                Me.Visible = False
+                ' Like the close button, this raises VisibleChange.
+                SetVisibility(False)
             Case 2
                 Me.BringToFront()
             Case 3
