@@ -296,7 +296,7 @@ Public Class MyDockFormPanelNew
         mModeDeroulant = EtatBarre.Reduit
         ' Remembers the current size so that Agrandit later restores it instead of the default
         ' 200.
-        mMaxDim = Me.Dimension
+        If Me.Dimension <> DimensionMin Then mMaxDim = Me.Dimension
         mTimer.Start()
     End Sub
 
@@ -644,8 +644,8 @@ Public Class MyDockFormPanelNew
                     End If
                 ElseIf R1.Contains(e.X, e.Y) Then
 
-                    ' Goes through SetVisibility so VisibleChange is raised, whereas the Masquer
-                    ' menu item sets Visible directly and raises nothing.
+                    ' Goes through SetVisibility so VisibleChange is raised, as the Masquer
+                    ' menu item does.
                     Me.SetVisibility(False)
                 End If
             End If
@@ -703,6 +703,7 @@ Public Class MyDockFormPanelNew
 
 
         ' A new menu replaces the sender's previous one on every call.
+        If Sender.ContextMenu IsNot Nothing Then Sender.ContextMenu.Dispose()
         Sender.ContextMenu = C
         Sender.ContextMenu.Show(Sender, New Point(e.X, e.Y))
 
@@ -710,13 +711,16 @@ Public Class MyDockFormPanelNew
     Public Sub MenuOutils_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Index is the item's position in the order ContexteMenu added it: 0 re-dock, 1 hide, 2
         ' bring to front, 3 float. Any change to the items or their order there must be mirrored
-        ' here. Item 3 exists only when IsFlottant is True.
-        Select Case CType(sender, MenuItem).Index
+        ' here. Item 3 exists only when IsFlottant is True. Item 0 exists only when docked on a
+        ' side, so the index is shifted otherwise.
+        Dim Index As Integer = CType(sender, MenuItem).Index
+        If Me.Dock = DockStyle.None OrElse Me.Dock = DockStyle.Fill Then Index += 1
+        Select Case Index
             Case 0
                 Me.ChangeDock()
 
             Case 1
-                Me.Visible = False
+                Me.SetVisibility(False)
             Case 2
                 Me.BringToFront()
             Case 3
