@@ -436,7 +436,7 @@ Public Class MyDockFormPanelNew
         InfoTip.Visible = False
         mModeDeroulant = EtatBarre.Reduit
         ' Remembers the open size before folding, so Agrandit returns to it.
-        mMaxDim = Dimension
+        If Dimension > DimensionMin Then mMaxDim = Dimension
         mTimer.Start()
     End Sub
     Public Sub Agrandit()
@@ -897,7 +897,9 @@ Public Class MyDockFormPanelNew
 
         ' A new menu is built on each click, so the items always match the current Dock and
         ' Flottant.
+        Dim OldMenu As ContextMenuStrip = Sender.ContextMenuStrip
         Sender.ContextMenuStrip = CShow
+        If OldMenu IsNot Nothing AndAlso OldMenu IsNot CShow Then OldMenu.Dispose()
         Sender.ContextMenuStrip.Show(Sender, New Point(e.X, e.Y))
     End Sub 'Procédure l'affichage du context menu
 
@@ -905,17 +907,18 @@ Public Class MyDockFormPanelNew
         Dim ClickedItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)     ' on récupère cet item
         ' The action is chosen by the item's position, not its text. ContexteMenu adds the dock
         ' item only when Dock is Left, Right, Top or Bottom; with any other Dock every later item
-        ' moves up one place. The floating item exists only when Flottant is True.
+        ' moves up one place, which is offset here. The floating item exists only when Flottant is True.
         Dim index As Integer = ClickedItem.GetCurrentParent.Items.IndexOf(ClickedItem)
+        If Dock = DockStyle.None OrElse Dock = DockStyle.Fill Then index += 1
 
         Select Case index
             Case 0      ' on permute les panel
                 ChangeDock()
                 Exit Select
             Case 1      ' on cache le titre
-                ' Unlike the close button, this does not go through SetVisibility, so
-                ' VisibleChange is not raised.
-                Me.Visible = False
+                ' Like the close button, this goes through SetVisibility, so VisibleChange is
+                ' raised.
+                SetVisibility(False)
                 Exit Select
             Case 2      ' on le met premier plan
                 Me.BringToFront()
