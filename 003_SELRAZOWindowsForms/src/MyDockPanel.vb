@@ -90,7 +90,7 @@ Partial Public Class MyDockPanel
 
     Public WriteOnly Property ChangeWidth() As Integer
         Set(ByVal Value As Integer)
-            mMaxWidth = Me.Width
+            mMaxWidth = Value
         End Set
     End Property
 
@@ -180,7 +180,9 @@ Partial Public Class MyDockPanel
 
     Private Sub mTimerLeave_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimerLeave.Tick
         mTimerLeave.Stop()
-        Reduit()
+        If Me.Width <> mMinWidth Then
+            Reduit()
+        End If
     End Sub
 
     Private Sub mTimerEnterButton_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimerEnterButton.Tick
@@ -375,6 +377,7 @@ Partial Public Class MyDockPanel
     End Sub
 
     Protected Overrides Sub OnResize(ByVal eventargs As System.EventArgs)
+        MyBase.OnResize(eventargs)
         ' Children are not laid out during the fold animation, a drag-resize or while folded, so
         ' they are never squeezed into the 20 px strip; a drag lays them out once on release.
         If Not (DeroulementEnCours Or ElargissementEnCours Or RetrecissementEnCours) AndAlso Me.Width <> mMinWidth Then
