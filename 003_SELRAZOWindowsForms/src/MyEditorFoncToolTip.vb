@@ -18,6 +18,8 @@ Public Class MyEditorFoncToolTip
 
     Private mText As RichTextBox
     Private mFont As Font
+    ' The text box keeps the fonts it is given, so they are released once its text is cleared.
+    Private mFonts As New List(Of Font)
 
     Private mWhereAreWe As String
     Private mIsTabFonc As Boolean
@@ -39,6 +41,8 @@ Public Class MyEditorFoncToolTip
             If Not (Me.components Is Nothing) Then
                 Me.components.Dispose()
             End If
+            If mFont IsNot Nothing Then mFont.Dispose()
+            LibereFonts()
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -89,21 +93,23 @@ Public Class MyEditorFoncToolTip
                        , ByVal ActiveParm As Integer)
         '----------------------------------------------
 
+        If mFont IsNot Nothing Then mFont.Dispose()
         mFont = New Font("Times New Roman", 9, FontStyle.Regular)
 
         'Affiche la fonction
         Me.Text = Nothing
+        LibereFonts()
         ' Each part is appended by moving the caret to the end and setting colour and font before
         ' SelectedText, so every run keeps its own style.
         Me.SelectionStart = 0
 
         Me.SelectionColor = Drawing.Color.Navy
-        Me.SelectionFont = New Font(mFont, FontStyle.Bold)
+        SetSelFont(FontStyle.Bold)
         Me.SelectedText = F.NomDeLaFonction
 
         Me.SelectionStart = Text.Length
         Me.SelectionColor = Drawing.Color.Black
-        Me.SelectionFont = New Font(mFont, FontStyle.Regular)
+        SetSelFont(FontStyle.Regular)
         Me.SelectedText = " ("
         Dim l As Short
         For i As Short = 0 To F.Parametres.Count - 1
@@ -113,12 +119,12 @@ Public Class MyEditorFoncToolTip
             ' ActiveParm is a zero-based index. With -1, or any index past the last parameter,
             ' every parameter stays regular.
             If ActiveParm = i Then
-                Me.SelectionFont = New Font(mFont, FontStyle.Bold)
+                SetSelFont(FontStyle.Bold)
             Else
-                Me.SelectionFont = New Font(mFont, FontStyle.Regular)
+                SetSelFont(FontStyle.Regular)
             End If
             Me.SelectedText = p.GetShortDescription
-            Me.SelectionFont = New Font(mFont, FontStyle.Regular)
+            SetSelFont(FontStyle.Regular)
             Me.SelectionStart = Text.Length
             If i < F.Parametres.Count - 1 Then Me.SelectedText = ", "
         Next
@@ -132,7 +138,7 @@ Public Class MyEditorFoncToolTip
         Me.SelectedText = F.ReturnTypeDeLaFonction
 
         Me.SelectionStart = Text.Length
-        Me.SelectionFont = New Font(mFont, FontStyle.Italic)
+        SetSelFont(FontStyle.Italic)
 
         Me.SelectionColor = Drawing.Color.Green
         Me.SelectedText = Chr(13) & Chr(10) & F.DefinitionDeLaFonction
@@ -143,7 +149,7 @@ Public Class MyEditorFoncToolTip
         Me.Height = 50
 
         Me.SelectionStart = Text.Length
-        Me.SelectionFont = New Font(mFont, FontStyle.Bold)
+        SetSelFont(FontStyle.Bold)
         Me.SelectionColor = Drawing.Color.Gray
         Me.SelectedText = Chr(13) & Chr(10) & "Fonction de type " & F.TypeDeLaFonction.ToString
 
@@ -151,7 +157,7 @@ Public Class MyEditorFoncToolTip
             ' Adds 10 px plus 10 px per commented parameter, so 3 comments give 50 + 40 = 90 px.
             Me.Height = Me.Height + (10 + (F.NbParamsComments * 10))
             Me.SelectionStart = Text.Length
-            Me.SelectionFont = New Font(mFont, FontStyle.Italic)
+            SetSelFont(FontStyle.Italic)
             Me.SelectionColor = Drawing.Color.Gray
             Me.SelectedText = Chr(13) & Chr(10) & F.CommentairesDesParametres
         End If
@@ -160,6 +166,18 @@ Public Class MyEditorFoncToolTip
         ' Turned off so that long lines stay whole instead of wrapping at the set width.
         WordWrap = False
 
+    End Sub
+
+    Private Sub SetSelFont(ByVal style As FontStyle)
+        mFonts.Add(New Font(mFont, style))
+        Me.SelectionFont = mFonts(mFonts.Count - 1)
+    End Sub
+
+    Private Sub LibereFonts()
+        For Each f As Font In mFonts
+            f.Dispose()
+        Next
+        mFonts.Clear()
     End Sub
 
     Private Function MesureLength() As Single
