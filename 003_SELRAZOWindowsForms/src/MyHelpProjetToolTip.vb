@@ -17,6 +17,10 @@ Public Class MyHelpProjetToolTip
 #Region "Membres"
     Private mText As RichTextBox
     Private mFont As Font
+    ' The text box keeps the fonts it is given, so they live as long as the tooltip.
+    Private FontTitre As Font = New Font("Times New Roman", 10, FontStyle.Bold)
+    Private FontText As Font = New Font("Times New Roman", 9, FontStyle.Regular)
+    Private FontInfo As Font = New Font("Times New Roman", 9, FontStyle.Bold)
 
     Sub New()
         Me.InitializeComponent()
@@ -33,6 +37,12 @@ Public Class MyHelpProjetToolTip
             If Not (Me.components Is Nothing) Then
                 Me.components.Dispose()
             End If
+            If mFont IsNot Nothing Then
+                mFont.Dispose()
+            End If
+            FontTitre.Dispose()
+            FontText.Dispose()
+            FontInfo.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -57,10 +67,6 @@ Public Class MyHelpProjetToolTip
                        , ByVal LienOut As String)
         '----------------------------------------------
 
-        Dim FontTitre As Font = New Font("Times New Roman", 10, FontStyle.Bold)
-        Dim FontText As Font = New Font("Times New Roman", 9, FontStyle.Regular)
-        Dim FontInfo As Font = New Font("Times New Roman", 9, FontStyle.Bold)
-
         'Affiche le Titre
         Me.Text = Nothing
         Me.SelectionStart = 0
@@ -69,6 +75,7 @@ Public Class MyHelpProjetToolTip
         Me.SelectionFont = FontTitre
         Me.SelectedText = Titre & Chr(13) & Chr(10)
 
+        If mFont IsNot Nothing Then mFont.Dispose()
         mFont = New Font("Times New Roman", 9, FontStyle.Regular)
         Me.SelectionStart = Text.Length
         Me.SelectionColor = Drawing.Color.Black
