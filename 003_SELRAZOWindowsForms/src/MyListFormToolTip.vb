@@ -89,8 +89,8 @@ Public Class MyListFormToolTip
     End Property
 
     ''' <summary>
-    ''' Measuring text needs a Graphics, so a throwaway bitmap supplies one. The width leaves a 20
-    ''' px margin, or 40 px when an icon is drawn. The height is one mPas row per window, so 3
+    ''' Measuring text needs a Graphics, so a throwaway bitmap supplies one. The width leaves a 40
+    ''' px margin, since the text always starts at x 24. The height is one mPas row per window, so 3
     ''' windows give 66 and an empty list gives 0.
     ''' </summary>
     Public Sub SetDimensions()
@@ -100,7 +100,7 @@ Public Class MyListFormToolTip
         mText = GetText()
         Dim mTextSize As SizeF = g.MeasureString(mText, mFont)
         If mImage Is Nothing Then
-            Width = CInt(mTextSize.Width + 20)
+            Width = CInt(mTextSize.Width + 40)
         Else
             Width = CInt(mTextSize.Width + 40)
         End If
@@ -109,7 +109,7 @@ Public Class MyListFormToolTip
 
         g.Dispose()
         mBmp.Dispose()
-        Invalidate()
+        Invalidate(True)
     End Sub
     Public Sub AddItem(ByVal F As IMyForm)
         mListForm.Add(F)
@@ -128,7 +128,9 @@ Public Class MyListFormToolTip
             If F2 Is F Then
 
                 mListForm.RemoveAt(I)
+                mSelectedIndex = -1
                 If mListForm.Count <= 0 Then
+                    SetDimensions()
                     Exit For
                 End If
                 SetDimensions()
@@ -148,7 +150,7 @@ Public Class MyListFormToolTip
         If mSelectedIndex > -1 Then
             DrawSelected(g)
         End If
-        Dim mPen As New Pen(Color.Orange, 2)
+        Dim mPen As New Pen(mBorderColor, 2)
 
         Dim mPen2 As New Pen(SystemColors.ActiveBorder, 1)
         Dim mPen3 As New Pen(SystemColors.InactiveCaption, 2)
@@ -170,14 +172,14 @@ Public Class MyListFormToolTip
     Private Sub DrawItem(ByVal g As Graphics, ByVal Index As Integer)
         Dim mRect As New RectangleF(0, mPas * Index, Width, mPas)
 
-        Dim mBrush2 As New SolidBrush(SystemColors.ActiveCaption)
+        Dim mBrush2 As New SolidBrush(mBackColor1)
         g.FillRectangle(mBrush2, mRect)
         mBrush2.Dispose()
         If mImage IsNot Nothing Then g.DrawImage(mImage, 4, mPas * Index + 2)
 
         Dim mText As String = CType(mListForm.Item(Index), Form).Text
         Dim mTextR As New RectangleF(24, mPas * Index, Width - 24, mPas)
-        Dim mBrush As New SolidBrush(SystemColors.ActiveCaptionText)
+        Dim mBrush As New SolidBrush(mTextColor)
         Dim mSF As New StringFormat
         mSF.LineAlignment = StringAlignment.Center
         mSF.Alignment = StringAlignment.Near
@@ -190,14 +192,14 @@ Public Class MyListFormToolTip
     Private Sub DrawSelected(ByVal g As Graphics)
         Dim mText As String = CType(mListForm.Item(mSelectedIndex), Form).Text
         Dim mTextR As New RectangleF(0, mSelectedIndex * mPas, Width, mPas)
-        Dim mBrush3 As New SolidBrush(SystemColors.InactiveCaption)
+        Dim mBrush3 As New SolidBrush(mBackColor2)
         g.FillRectangle(mBrush3, mTextR)
         mBrush3.Dispose()
         ' The icon sits 2 px further right than in DrawItem, so the hovered row visibly shifts.
         If mImage IsNot Nothing Then g.DrawImage(mImage, 6, mSelectedIndex * mPas + 2)
 
         Dim mRect As New RectangleF(24, mPas * mSelectedIndex, Width - 24, mPas)
-        Dim mBrush As New SolidBrush(SystemColors.ActiveCaptionText)
+        Dim mBrush As New SolidBrush(mTextColor)
         Dim mSF As New StringFormat
         mSF.LineAlignment = StringAlignment.Center
         mSF.Alignment = StringAlignment.Near
@@ -235,13 +237,13 @@ Public Class MyListFormToolTip
     End Function
 
     ''' <summary>
-    ''' Maps a y offset to a row of mPas pixels. With 22, y from 0 to 22 gives 0 and y from 23 to 44
+    ''' Maps a y offset to a row of mPas pixels. With 22, y from 0 to 21 gives 0 and y from 22 to 43
     ''' gives 1. The result is always at least 0, and a always ends on a multiple of mPas, so the
     ''' division is exact.
     ''' </summary>
     Private Function GetIndex(ByVal y As Integer) As Integer
         Dim a As Integer = mPas
-        While y > a
+        While y >= a
             a += mPas
         End While
         Return a / mPas - 1
