@@ -169,7 +169,7 @@ Public Class MyMenuItem
                     If IsAssemblyBMP(Me.mImageString) Then
                         Try
                             Dim ass As Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                            Me.m_Bmp = New Drawing.Bitmap(ass.GetManifestResourceStream("SELRAZO.Windows.Forms." & value & ".bmp"))
+                            Me.m_Bmp = New Drawing.Bitmap(ass.GetManifestResourceStream(Array.Find(ass.GetManifestResourceNames(), Function(n) n.ToUpper = "SELRAZO.WINDOWS.FORMS." & value.ToUpper & ".BMP")))
                         Catch exp As Exception
 
 
@@ -272,6 +272,7 @@ Public Class MyMenuItem
                 B = New SolidBrush(Color.Black)
             End If
             g.DrawString(tmp, MyFont, B, R, f)
+            B.Dispose()
 
 
             MyFont.Dispose()
@@ -322,6 +323,7 @@ Public Class MyMenuItem
 
                 g.DrawString(System.ComponentModel.TypeDescriptor.GetConverter(GetType(Keys)).ConvertToString(k), MyFont, B, R, f)
             End If
+            MyFont.Dispose()
         End If
         f.Dispose()
 
@@ -350,14 +352,15 @@ Public Class MyMenuItem
                     End If
 
                 ' The checked state is shown by swapping the symbol name before each paint.
-                ' IsMis is not recomputed here, so it keeps the value ImageString last gave
-                ' it.
+                ' IsMis is recomputed here so that it matches the swapped name.
                 Case StyleItem.CheckBox
                     If Checked Then
                         mImageString = "ValiderVert"
+                        IsMis = MySymbole.IsAssemblySymbol(mImageString)
                         DrawNormal(e)
                     Else
                         mImageString = ""
+                        IsMis = False
                         DrawNormal(e)
                     End If
 
@@ -385,7 +388,9 @@ Public Class MyMenuItem
         e.Graphics.FillRectangle(B, R2)
         B.Dispose()
         mText = GetRealText()
-        e.Graphics.DrawLine(New Pen(Color.Gray, 1), e.Bounds.X, e.Bounds.Y + 4, e.Bounds.Width, e.Bounds.Y + 4)
+        Dim P As New Pen(Color.Gray, 1)
+        e.Graphics.DrawLine(P, e.Bounds.X, e.Bounds.Y + 4, e.Bounds.Width, e.Bounds.Y + 4)
+        P.Dispose()
 
 
     End Sub
@@ -420,6 +425,7 @@ Public Class MyMenuItem
                 e.Graphics.FillRectangle(B, R)
 
 
+                G.Dispose()
                 G = New Drawing2D.LinearGradientBrush(R, OpacityColor(Color.Gold, 50), OpacityColor(Color.Orange, 50), Drawing2D.LinearGradientMode.Vertical)
                 ' The end colour, Orange, peaks 70% of the way down the rectangle and fades
                 ' back toward Gold at both edges.
@@ -471,6 +477,7 @@ Public Class MyMenuItem
 
         ' A disabled state takes precedence over selection. Only an enabled, selected entry
         ' uses the bold selected drawing.
+        B.Dispose()
         If Me.Enabled = False Then
             B = New SolidBrush(Color.Gray)
             Me.DrawText(e.Graphics, S, B)
