@@ -546,6 +546,7 @@ Partial Public Class MyDockPanel
     ''' The fold countdown starts only when unpinned and no fold or unfold is running.
     ''' </summary>
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
+        MyBase.OnMouseLeave(e)
         If Not IsEpingle Then
             If Not mTimer.Enabled Then
                 mTimerLeave.Start()
@@ -554,6 +555,7 @@ Partial Public Class MyDockPanel
     End Sub
 
     Protected Overrides Sub OnMouseEnter(ByVal e As System.EventArgs)
+        MyBase.OnMouseEnter(e)
         If Not IsEpingle Then
             mTimerLeave.Stop()
         End If

@@ -88,7 +88,7 @@ Partial Public Class MyDockPanel : Inherits Panel
         InfoTip.Visible = False
         mModeDeroulant = EtatBarre.Reduit
         ' Saves the current width so Agrandit expands back to it.
-        mMaxWidth = Width
+        If Width <> mMinWidth Then mMaxWidth = Width
         mTimer.Start()
     End Sub
     Public Sub Agrandit()
@@ -306,6 +306,7 @@ Partial Public Class MyDockPanel : Inherits Panel
 	''' collapsed, where they are hidden.
 	''' </summary>
 	Protected Overloads Overrides Sub OnResize(ByVal eventargs As System.EventArgs)
+		MyBase.OnResize(eventargs)
 		If Not (DeroulementEnCours Or 
                 ElargissementEnCours Or 
                 RetrecissementEnCours) Then
@@ -389,8 +390,8 @@ Partial Public Class MyDockPanel : Inherits Panel
         IsOnAgrandit = False
         IsOnCroix = False
         If Width <> mMinWidth Then
-            ' While expanded, any width change is taken as the new expanded width.
-            mMaxWidth = Width
+            ' While expanded and not animating, any width change is taken as the new expanded width.
+            If Not DeroulementEnCours Then mMaxWidth = Width
             Dim RectClosing As New RectangleF(Width - 20, 2, 16, 16)
             Dim RectEpingle As New RectangleF(Width - 40, 2, 16, 16)
             Dim RectTriangleRotraite As New RectangleF(Width - 70, 2, 10, 16)
@@ -440,12 +441,14 @@ Partial Public Class MyDockPanel : Inherits Panel
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
+        MyBase.OnMouseLeave(e)
         ' Auto-hide applies only when unpinned and never while an animation runs. The panel
         ' collapses after 1 s unless the mouse comes back.
         If Not IsEpingle AndAlso Not mTimer.Enabled Then mTimerLeave.Start()
     End Sub
 
     Protected Overrides Sub OnMouseEnter(ByVal e As System.EventArgs)
+        MyBase.OnMouseEnter(e)
         If Not IsEpingle Then mTimerLeave.Stop()
     End Sub
 
