@@ -90,7 +90,7 @@ ByVal nCmdShow As Integer) As Integer
             ' The caption is kept in Lab.Text. A PictureBox does not draw its own Text, so
             ' Lab_Paint renders it.
             Lab.Text = Value
-            Invalidate()
+            Lab.Invalidate()
         End Set
     End Property
 
@@ -149,6 +149,7 @@ ByVal nCmdShow As Integer) As Integer
     ''' px caption. Their sizes stay as the Designer set them.
     ''' </summary>
     Protected Overrides Sub OnResize(ByVal eventargs As EventArgs)
+        MyBase.OnResize(eventargs)
         Lab.Location = New Point(1, 1)
         PB.Location = New Point(1, 21)
     End Sub
