@@ -27,8 +27,9 @@ Public Class MyProgressStatus
             Return _progressBarPanel
         End Get
         Set(ByVal Value As Integer)
+            If _progressBarPanel > -1 AndAlso _progressBarPanel < Panels.Count Then Panels(_progressBarPanel).Style = StatusBarPanelStyle.Text
             _progressBarPanel = Value
-            If Value = -1 Then progressBar.Hide()
+            progressBar.Hide()
             If (_progressBarPanel > -1) Then
                 ' Owner-draw is what makes DrawItem fire for this panel, and DrawItem is the only
                 ' place the bar gets placed and shown.
@@ -41,6 +42,7 @@ Public Class MyProgressStatus
     ''' Bounds are in status bar client coordinates, the same space as the child bar's Location.
     ''' </summary>
     Private Sub Reposition(ByVal sender As Object, ByVal sbdevent As StatusBarDrawItemEventArgs)
+        If sbdevent.Index <> _progressBarPanel Then Return
         progressBar.Location = New Point(sbdevent.Bounds.X, sbdevent.Bounds.Y)
         progressBar.Size = New Size(sbdevent.Bounds.Width, sbdevent.Bounds.Height)
         progressBar.Show()
