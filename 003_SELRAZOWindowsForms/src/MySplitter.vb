@@ -53,9 +53,9 @@ Public Class MySplitter
     End Property
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        ' The origin moves to the clip rectangle's middle, 2 left and 25 up. With a 6 by 200 clip
-        ' the origin is (1, 75).
-        e.Graphics.TranslateTransform(e.ClipRectangle.Width / 2 - 2, e.ClipRectangle.Height / 2 - 25)
+        ' The origin moves to the client rectangle's middle, 2 left and 25 up. With a 6 by 200 client
+        ' area the origin is (1, 75).
+        e.Graphics.TranslateTransform(Me.ClientRectangle.Width / 2 - 2, Me.ClientRectangle.Height / 2 - 25)
 
         Dim aPoints(3) As PointF
 
@@ -126,6 +126,17 @@ Public Class MySplitter
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
         MyBase.OnMouseLeave(e)
         Cursor = Cursors.Default
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing Then
+                oTimer.Stop()
+                oTimer.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
     End Sub
 
     Private Sub oTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles oTimer.Tick
