@@ -53,9 +53,9 @@ Public Class MySplitterHorizontal
     End Property
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        ' The origin moves to the clip rectangle's middle, 25 left and 2 up. With a 200 by 6 clip
+        ' The origin moves to the control's middle, 25 left and 2 up. With a 200 by 6 control
         ' the origin is (75, 1).
-        e.Graphics.TranslateTransform(e.ClipRectangle.Width / 2 - 25, e.ClipRectangle.Height / 2 - 2)
+        e.Graphics.TranslateTransform(Me.Width / 2 - 25, Me.Height / 2 - 2)
 
         Dim aPoints(3) As PointF
 
@@ -128,6 +128,14 @@ Public Class MySplitterHorizontal
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
         MyBase.OnMouseLeave(e)
         Cursor = Cursors.Default
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            oTimer.Stop()
+            oTimer.Dispose()
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
     Private Sub oTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles oTimer.Tick
