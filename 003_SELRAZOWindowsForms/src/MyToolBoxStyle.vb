@@ -30,8 +30,7 @@ Public Class MyToolBoxStyle
         ' GetManifestResourceStream returns Nothing and the StreamReader constructor throws.
         Dim bitmapStream As New System.IO.StreamReader(ass.GetManifestResourceStream("Selrazo.Windows.Forms.BarreFenetre.bmp"))
 
-        ' mBitmap is released only in the Closing handler, and only when the title bar is
-        ' visible.
+        ' mBitmap is released in the Closing handler.
         mBitmap = New Bitmap(bitmapStream.BaseStream)
         bitmapStream.Close()
 
@@ -200,7 +199,7 @@ Public Class MyToolBoxStyle
             path = IO.Path.Combine(path, Me.GetType.FullName & ".xml")
 
             If IO.File.Exists(path) Then
-                myStream = New IO.FileStream(path, IO.FileMode.Open)
+                myStream = New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read)
             Else
                 ' With no file, ExportXMLControls may write a template from the current texts,
                 ' and nothing is applied on this call.
@@ -210,7 +209,12 @@ Public Class MyToolBoxStyle
         End If
 
         If Not myStream Is Nothing Then
-            Dim myXPathDocument As New Xml.XPath.XPathDocument(myStream)
+            Dim myXPathDocument As Xml.XPath.XPathDocument = Nothing
+            Try
+                myXPathDocument = New Xml.XPath.XPathDocument(myStream)
+            Finally
+                myStream.Close()
+            End Try
             Dim myXMLLangueManager As New MyLangueManager(MyLangueManager.TypeLang.Temp)
             myXMLLangueManager.SetXML(myXPathDocument)
 
@@ -343,11 +347,11 @@ Public Class MyToolBoxStyle
         Dim _ligne As String = xTabs & "<Item id=" & Chr(34) & Me.GetType.FullName & "." & GetFullNameControl(c) & Chr(34) & ">" & vbCrLf
         If TypeOf (c) Is IComboListe Then
             ' FR and EN both receive the same current text.
-            _ligne += xTabs & xTabs & "<FR>" & CType(c, IComboListe).LabelTexte & "</FR>" & vbCrLf
-            _ligne += xTabs & xTabs & "<EN>" & CType(c, IComboListe).LabelTexte & "</EN>" & vbCrLf
+            _ligne += xTabs & xTabs & "<FR>" & System.Security.SecurityElement.Escape(CType(c, IComboListe).LabelTexte) & "</FR>" & vbCrLf
+            _ligne += xTabs & xTabs & "<EN>" & System.Security.SecurityElement.Escape(CType(c, IComboListe).LabelTexte) & "</EN>" & vbCrLf
         Else
-            _ligne += xTabs & xTabs & "<FR>" & c.Text & "</FR>" & vbCrLf
-            _ligne += xTabs & xTabs & "<EN>" & c.Text & "</EN>" & vbCrLf
+            _ligne += xTabs & xTabs & "<FR>" & System.Security.SecurityElement.Escape(c.Text) & "</FR>" & vbCrLf
+            _ligne += xTabs & xTabs & "<EN>" & System.Security.SecurityElement.Escape(c.Text) & "</EN>" & vbCrLf
         End If
         If TypeOf (c) Is Button Then
             _ligne += xTabs & xTabs & "<mis>" & CType(c, Button).ImageString & "</mis>" & vbCrLf
@@ -357,8 +361,8 @@ Public Class MyToolBoxStyle
             ' The Tooltip block is written only when the tooltip is not empty.
             If CType(c, HoverGradientButton).ToolTipText <> "" Then
                 _ligne += xTabs & xTabs & "<Tooltip>" & vbCrLf
-                _ligne += xTabs & xTabs & xTabs & "<FR>" & CType(c, HoverGradientButton).ToolTipText & "</FR>" & vbCrLf
-                _ligne += xTabs & xTabs & xTabs & "<EN>" & CType(c, HoverGradientButton).ToolTipText & "</EN>" & vbCrLf
+                _ligne += xTabs & xTabs & xTabs & "<FR>" & System.Security.SecurityElement.Escape(CType(c, HoverGradientButton).ToolTipText) & "</FR>" & vbCrLf
+                _ligne += xTabs & xTabs & xTabs & "<EN>" & System.Security.SecurityElement.Escape(CType(c, HoverGradientButton).ToolTipText) & "</EN>" & vbCrLf
                 _ligne += xTabs & xTabs & "</Tooltip>" & vbCrLf
             End If
         End If
@@ -458,7 +462,9 @@ Public Class MyToolBoxStyle
             ' within 50 by Width - 120.
             Do While mytaille.Height > 50 Or mytaille.Width > Me.Width - 120
                 If myfont.Size - 2 > 0 Then
-                    myfont = New Font(Font.FontFamily, myfont.Size - 2, FontStyle.Bold)
+                    Dim nouvelleFont As Font = New Font(Font.FontFamily, myfont.Size - 2, FontStyle.Bold)
+                    myfont.Dispose()
+                    myfont = nouvelleFont
                     mytaille = g.MeasureString(Me.Text, myfont)
                 Else
                     Exit Do
@@ -495,7 +501,7 @@ Public Class MyToolBoxStyle
     End Sub
 
     Private Sub MyToolBoxStyle_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        If BarreTitre.Visible AndAlso Not mBitmap Is Nothing Then mBitmap.Dispose()
+        If Not mBitmap Is Nothing Then mBitmap.Dispose()
     End Sub
 
     Private Sub MyToolBoxStyle_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Move

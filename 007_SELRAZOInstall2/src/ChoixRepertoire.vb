@@ -178,8 +178,8 @@ Public Class ChoixRepertoire
         Next
         Dim s As String = tabulation & "<Item id=" & Chr(34) & Me.GetType.FullName & "." & c.Name & Chr(34) & ">" & vbCrLf
         ' FR and EN both start with the current text.
-        s &= tabulation & tabulation & "<FR>" & c.Text & "</FR>" & vbCrLf
-        s &= tabulation & tabulation & "<EN>" & c.Text & "</EN>" & vbCrLf
+        s &= tabulation & tabulation & "<FR>" & System.Security.SecurityElement.Escape(c.Text) & "</FR>" & vbCrLf
+        s &= tabulation & tabulation & "<EN>" & System.Security.SecurityElement.Escape(c.Text) & "</EN>" & vbCrLf
         s &= tabulation & "</Item>" & vbCrLf
 
         Return s
