@@ -100,7 +100,9 @@ Public Class ToolBar
 
         ' Clips the control to a radius-6 rounded shape. Pixels outside the corner arcs are
         ' neither painted nor hit by the mouse.
-        Me.Region = New Region(Me.GetRoundedRectPath(New Rectangle(0, 0, Me.Width, Me.Height), 6))
+        Dim oPath = Me.GetRoundedRectPath(New Rectangle(0, 0, Me.Width, Me.Height), 6)
+        Me.Region = New Region(oPath)
+        oPath.Dispose()
     End Sub
     ''' <summary>
     ''' Worked example: rect 0,0,100,30 with radius 6 gives 12x12 arcs at (0,0), (88,0), (88,18)
@@ -156,7 +158,7 @@ Public Class ToolBar
     ''' Hauteur des items
     ''' </summary>
     ''' -----------------------------------------------------------------------------
-    <System.ComponentModel.DefaultValue(GetType(Int32), "16"), _
+    <System.ComponentModel.DefaultValue(GetType(Int32), "32"), _
      System.ComponentModel.Description("La hauteur des Items"), _
      System.ComponentModel.Category("ItemApparence")> _
      Public Property LargeurItem() As Integer
@@ -234,6 +236,8 @@ Public Class ToolBar
             br.Dispose()
             A -= 65
         End While
+        aGP.Dispose()
+        mx.Dispose()
     End Sub
 
     Public Sub LockResize()
@@ -256,6 +260,7 @@ Public Class ToolBar
                 Haut = Items(I).Size.Height
             End If
         Next
+        G.Dispose()
         Return CInt(Haut + 2 * mMargeItem)
     End Function
 
@@ -367,7 +372,7 @@ Public Class ToolBar
 
 
         ' One pixel smaller so the right and bottom border stay inside the control.
-        Dim rrr = New Rectangle(0, 0, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+        Dim rrr = New Rectangle(0, 0, Me.Width - 1, Me.Height - 1)
         Dim Pen1 As Drawing.Pen = New Pen(Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsC1, 1)
         Dim GP = GetRoundedRectPath(rrr, 6)
         e.Graphics.DrawPath(Pen1, GP)
@@ -474,12 +479,14 @@ Public Class ToolBar
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim oBloc As ToolBarButton
-        ' Items are disposed on both paths, including when disposing is False.
-        For Each oBloc In Items
-            oBloc.Dispose()
-        Next
-
         If disposing Then
+            ' Items are disposed only when disposing is True.
+            For Each oBloc In Items
+                oBloc.Dispose()
+            Next
+            oTimer.Stop()
+            oTimer.Dispose()
+
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
