@@ -95,7 +95,7 @@ Namespace ToolStrip
                             Try
                                 Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
 
-                                Me.Image = New Bitmap(asm.GetManifestResourceStream("Selrazo.Windows.Forms." & value & ".bmp"))
+                                Me.Image = New Bitmap(asm.GetManifestResourceStream(FindAssemblyBMP(value)))
                             Catch ex As Exception
                             End Try
                         End If
@@ -117,6 +117,14 @@ Namespace ToolStrip
                 If s.ToUpper = A.GetName.Name.ToUpper & "." & Nom.ToUpper & ".BMP" Then Return True
             Next
             Return False
+        End Function
+
+        Private Shared Function FindAssemblyBMP(ByVal Nom As String) As String
+            Dim A As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
+            For Each s As String In A.GetManifestResourceNames
+                If s.ToUpper = A.GetName.Name.ToUpper & "." & Nom.ToUpper & ".BMP" Then Return s
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>
