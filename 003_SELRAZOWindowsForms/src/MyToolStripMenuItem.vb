@@ -99,11 +99,9 @@ Public Class MyToolStripMenuItem
                     If IsAssemblyBMP(mImageString) Then
                         Try
                             Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-                            ' The existence check matches on the assembly name as prefix,
-                            ' while this load uses the fixed namespace prefix. Both must name
-                            ' the same resource for the image to appear. Any load failure is
-                            ' swallowed and Image stays unchanged.
-                            Image = New Bitmap(assembly.GetManifestResourceStream("Selrazo.Windows.Forms." + value + ".bmp"))
+                            ' Loads the resource found by the same case-insensitive match
+                            ' as IsAssemblyBMP. Any load failure is swallowed and Image stays unchanged.
+                            Image = New Bitmap(assembly.GetManifestResourceStream(Array.Find(assembly.GetManifestResourceNames(), Function(n) n.ToUpper = assembly.GetName.Name.ToUpper + "." + value.ToUpper + ".BMP")))
                         Catch ex As Exception
 
                         End Try

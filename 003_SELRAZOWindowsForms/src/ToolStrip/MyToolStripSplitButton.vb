@@ -41,7 +41,7 @@ Namespace ToolStrip
             If b IsNot Nothing Then
                 Dim B2 = New Bitmap(24, 24)
                 Dim G = Graphics.FromImage(B2)
-                G.DrawImage(b, New Rectangle(0, 0, 23, 23))
+                G.DrawImage(b, New Rectangle(0, 0, 24, 24))
                 G.Dispose()
                 Image = B2
             End If
@@ -75,9 +75,10 @@ Namespace ToolStrip
                         If IsAssemblyBMP(mImageString) Then
                             Try
                                 Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-                                ' Loads only if the assembly name matches this fixed prefix, as
-                                ' checked by IsAssemblyBMP. Failures are swallowed.
-                                Image = New Bitmap(assembly.GetManifestResourceStream("Selrazo.Windows.Forms." + value + ".bmp"))
+                                ' Loads the resource found by the same case-insensitive match
+                                ' as IsAssemblyBMP. Failures are swallowed.
+                                Dim resName = Array.Find(assembly.GetManifestResourceNames(), Function(n) n.ToUpper = assembly.GetName.Name.ToUpper + "." + value.ToUpper + ".BMP")
+                                Image = New Bitmap(assembly.GetManifestResourceStream(resName))
                             Catch ex As Exception
 
                             End Try
