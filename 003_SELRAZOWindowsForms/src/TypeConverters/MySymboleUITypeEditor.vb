@@ -39,12 +39,13 @@ Public Class MySymboleUITypeEditor
         ' Without the editor service, as outside a property grid, the value comes back unchanged.
         If editorService IsNot Nothing Then
             ' Show the symbol list, preselecting the current symbol name.
-            Dim eChoice As New Selrazo.Windows.Forms.MyControl.MyListeSymbolesControl(DirectCast(value, MySymboleChoice).Nom)
+            Using eChoice As New Selrazo.Windows.Forms.MyControl.MyListeSymbolesControl(DirectCast(value, MySymboleChoice).Nom)
             ' This call blocks until the drop-down closes. Afterwards a new MySymboleChoice is
             ' always returned, even when no other name was picked.
             editorService.DropDownControl(eChoice)
 
             Return New MySymboleChoice(eChoice.SchCoul.Text)
+            End Using
         End If
         Return value
     End Function
