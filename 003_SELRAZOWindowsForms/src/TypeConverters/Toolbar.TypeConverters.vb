@@ -30,7 +30,7 @@ Public Class ToolBarConverter
         ByVal destinationType As System.Type) As Object
         Try
             If destinationType Is GetType(System.ComponentModel.Design.Serialization.InstanceDescriptor) Then
-                Dim ci As ConstructorInfo = GetType(ToolBar).GetConstructor(New Type() {GetType(String), GetType(XPItem())})
+                Dim ci As ConstructorInfo = GetType(ToolBar).GetConstructor(New Type() {GetType(String), GetType(ToolBarButton())})
 
                 Dim args(1) As Object
 
