@@ -28,19 +28,21 @@ Public Class XPItemConverter
 
             Dim ci As System.Reflection.ConstructorInfo
             Dim inputArgs As Object()
-            ' Only Text, TextColor and ImageIndex go into the generated constructor call. A
-            ' recreated item gets the default hover colour and an empty ImageString.
+            ' Text, TextColor, TextHoverColor and ImageIndex go into the generated constructor call.
+            ' The descriptor is not complete, so ImageString is serialized as a property.
             ci = GetType(XPItem).GetConstructor(New Type() {GetType(String), _
                                                            GetType(System.Drawing.Color), _
+                                                           GetType(System.Drawing.Color), _
                                                            GetType(Integer)})
-            inputArgs = New Object(2) {}
+            inputArgs = New Object(3) {}
             ' Throws InvalidCastException if the value is not an XPItem.
             With CType(value, XPItem)
                 inputArgs(0) = .Text
                 inputArgs(1) = .TextColor
-                inputArgs(2) = .ImageIndex
+                inputArgs(2) = .TextHoverColor
+                inputArgs(3) = .ImageIndex
             End With
-            Return (New System.ComponentModel.Design.Serialization.InstanceDescriptor(ci, inputArgs))
+            Return (New System.ComponentModel.Design.Serialization.InstanceDescriptor(ci, inputArgs, False))
         End If
 
         Return MyBase.ConvertTo(context, culture, value, destinationType)
@@ -116,7 +118,7 @@ ToolboxItem(False)> Public Class XPItem
 
 
     ''' <summary>
-    ''' Only the ImageString setter changes this flag. Clone does not copy it.
+    ''' The ImageString setter changes this flag. Clone copies it.
     ''' </summary>
     Public IsMis As Boolean = False
 #End Region
@@ -177,8 +179,7 @@ ToolboxItem(False)> Public Class XPItem
         End Get
         Set(ByVal value As String)
             mImageString = value
-            ' For a non-empty string that is not an assembly symbol, IsMis keeps its previous
-            ' value.
+            ' For a non-empty string that is not an assembly symbol, IsMis is False.
             If Me.mImageString <> "" Then
                 If Config.Symboles.MySymbole.IsAssemblySymbol(Me.mImageString) Then
                     Dim aSymbol As Config.Symboles.MySymbole = Config.Symboles.MySymbole.Open(mImageString, True)
@@ -187,6 +188,8 @@ ToolboxItem(False)> Public Class XPItem
                     Else
                         Me.IsMis = False
                     End If
+                Else
+                    Me.IsMis = False
                 End If
             Else
                 Me.IsMis = False
@@ -225,7 +228,7 @@ ToolboxItem(False)> Public Class XPItem
 
     Private _oTextHoverColor As System.Drawing.Color
     ''' <summary>
-    ''' Hidden from designer serialization, so only the constructor call carries the item's state.
+    ''' Hidden from designer serialization, so the constructor call carries this colour.
     ''' </summary>
     <CategoryAttribute("ItemApparence"), _
     DescriptionAttribute("La couleur du texte quand la souris est au dessus"), _
@@ -240,9 +243,12 @@ ToolboxItem(False)> Public Class XPItem
     End Property
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        ' Uses the index constructor, so the clone has an empty ImageString and IsMis is False.
-        Return New XPItem(Me.Text, Me.TextColor, Me.TextHoverColor, _
+        ' Uses the index constructor, then copies ImageString and IsMis.
+        Dim oClone As New XPItem(Me.Text, Me.TextColor, Me.TextHoverColor, _
                           Me.ImageIndex)
+        oClone.mImageString = Me.mImageString
+        oClone.IsMis = Me.IsMis
+        Return oClone
     End Function
 
 #End Region

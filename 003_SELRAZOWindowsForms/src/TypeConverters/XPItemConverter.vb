@@ -28,22 +28,23 @@ Public Class XPItemConverter
 			Dim oArgs As Object()
 			Dim oCI As ConstructorInfo
 
-			' The type list must match XPItem's (String, Color, Integer) constructor. Integer
+			' The type list must match XPItem's (String, Color, Color, Integer) constructor. Integer
 			' selects the image-index overload rather than the ImageString one.
-			oTypes = New Type(2) {}
+			oTypes = New Type(3) {}
 			oTypes(0) = GetType(String)
 			oTypes(1) = GetType(Color)
-            oTypes(2) = GetType(Integer)
+			oTypes(2) = GetType(Color)
+            oTypes(3) = GetType(Integer)
 			oCI = GetType(XPItem).GetConstructor(oTypes)
 
-			oArgs = New [Object](2) {}
+			oArgs = New [Object](3) {}
 			Dim oXPI As XPItem = CType(value, XPItem)
 			oArgs(0) = oXPI.Text
 			oArgs(1) = oXPI.TextColor
-            ' Hover colour and ImageString are not passed, so items rebuilt from designer code get
-            ' the default hover colour and no symbol.
-            oArgs(2) = oXPI.ImageIndex
-            Return New InstanceDescriptor(oCI, oArgs)
+			oArgs(2) = oXPI.TextHoverColor
+            ' The descriptor is not complete, so ImageString is serialized as a property.
+            oArgs(3) = oXPI.ImageIndex
+            Return New InstanceDescriptor(oCI, oArgs, False)
 		End If
 		Return MyBase.ConvertTo(context, culture, value, destinationType)
 	End Function
