@@ -53,6 +53,10 @@ Partial Public Class XPBar : Inherits ScrollableControl
     ''' Lorsqu'un contrôle est supprimé du groupe, on redessine 
     ''' tout ce petit monde...
     Protected Overrides Sub OnControlRemoved(ByVal e As System.Windows.Forms.ControlEventArgs)
+        MyBase.OnControlRemoved(e)
+        If GetType(XPGroup) Is e.Control.GetType Then
+            RemoveHandler DirectCast(e.Control, XPGroup).Resize, AddressOf Me.AfterItemResize
+        End If
         ' Re-lays out the remaining groups so the gap left by the removed one closes.
         Me.AfterItemResize(Me, EventArgs.Empty)
     End Sub
