@@ -77,12 +77,13 @@ Public Class XPGroup
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        ' Only Text and Ouvert are copied, plus each item's Text, TextColor and ImageIndex.
-        ' Colours, sizes and the ImageList are not copied.
+        ' Only Text, Ouvert and the ImageList are copied, plus each item's Text, TextColor and ImageIndex.
+        ' Colours and sizes are not copied.
         Dim oNew As XPGroup = New XPGroup(Me.Text, Ouvert)
         For Each oOld As XPItem In _oCol
             oNew.Items.Add(oOld.Text, oOld.TextColor, oOld.ImageIndex)
         Next
+        oNew.ImageList = _oImageList
         Return oNew
     End Function
 
@@ -439,6 +440,8 @@ Public Class XPGroup
 
             iAlpha -= 65
         Loop While iAlpha >= 60
+        OMatrix.Dispose()
+        oWorkGP.Dispose()
 
     End Sub
 
@@ -461,6 +464,7 @@ Public Class XPGroup
 
         Dim oSB As New SolidBrush(Me.BackItemsColor)
         g.FillRectangle(oSB, 1, 0, Width - 2, iHauteurTotale)
+        oSB.Dispose()
 
         Dim oBloc As New Pen(Me.TitleLeftColor)
         g.DrawLines(oBloc, pointsArr)
@@ -556,6 +560,7 @@ Public Class XPGroup
 
         'Disposer du Brush
         oBrush.Dispose()
+        oFont.Dispose()
 
     End Sub
 
