@@ -6,8 +6,8 @@ Imports System.ComponentModel.Design
 Imports Selrazo.Windows.Forms.TypeConverters
 
 ''' <summary>
-''' The designer serializes each item through XPItemConverter, which writes only the text, text
-''' colour and image index.
+''' The designer serializes each item through XPItemConverter, which writes the text, text
+''' colours and image index, then ImageString as a property.
 ''' </summary>
 <TypeConverterAttribute(GetType(XPItemConverter)), _
 ToolboxItem(False), DesignTimeVisible(False)> _
@@ -22,7 +22,7 @@ Private _sText As String = ""
 Private _iImageIndex As Integer = -1
 Private mImageString As String = ""
 ''' <summary>
-''' Only the ImageString setter changes this flag. It is True when the symbol string opened as
+''' The ImageString setter changes this flag and Clone copies it. It is True when the symbol string opened as
 ''' an assembly symbol.
 ''' </summary>
 Public IsMis As Boolean = False
@@ -69,12 +69,13 @@ End Property
 Public ReadOnly Property Index() As Integer
 	Get
 		' The item must already be in a group's collection, because XPGroup is Nothing until
-		' insertion. If no entry matches, the loop ends and the default 0 is returned.
+		' insertion. If no entry matches, the loop ends and -1 is returned.
 		For i As Integer = 0 To XPGroup.Items.Count - 1
 			If XPGroup.Items(i) Is Me Then
 				Return i
 			End If
 		Next
+		Return -1
 	End Get
 End Property
 
@@ -143,7 +144,7 @@ Public Property ImageString() As String
 	Set(ByVal value As String)
 		mImageString = value
 		' An empty string clears IsMis. A non-empty string that is not an assembly symbol
-		' leaves IsMis at its previous value.
+		' also clears IsMis.
 		If mImageString <> "" Then
                If Config.Symboles.MySymbole.IsAssemblySymbol(mImageString) Then
                    Dim bmp As Config.Symboles.MySymbole = Config.Symboles.MySymbole.Open(mImageString, True)
@@ -152,6 +153,8 @@ Public Property ImageString() As String
                    Else
                        IsMis = False
                    End If
+               Else
+                   IsMis = False
                End If
            Else
                IsMis = False
@@ -203,11 +206,14 @@ End Property
 #Region "Méthodes publics"
 
 ''' <summary>
-''' The copy carries text, colours and image index only. ImageString and IsMis are not copied.
+''' The copy carries text, colours, image index, ImageString and IsMis.
 ''' The group and image list are set again when the copy is inserted.
 ''' </summary>
 Public Function Clone() As Object Implements System.ICloneable.Clone
-	Return New XPItem(Text, TextColor, TextHoverColor, ImageIndex)
+	Dim oClone As New XPItem(Text, TextColor, TextHoverColor, ImageIndex)
+	oClone.mImageString = mImageString
+	oClone.IsMis = IsMis
+	Return oClone
 End Function
 
 #End Region
