@@ -76,10 +76,14 @@ Public Class XPItemCollection
 #Region "Surcharge des fonctions de base"
 
 	''' <summary>
-	''' CollectionBase.Clear does not call this method, so clearing the list does not invalidate the
-	''' group here. A removed item keeps its XPGroup and ImageList.
+	''' CollectionBase.Clear does not call this method, so OnClearComplete invalidates the group
+	''' instead. A removed item keeps its XPGroup and ImageList.
 	''' </summary>
 	Protected Overrides Sub OnRemoveComplete(ByVal [index] As Integer, ByVal [value] As Object)
+		_oXPGroup.Invalidate()
+	End Sub
+
+	Protected Overrides Sub OnClearComplete()
 		_oXPGroup.Invalidate()
 	End Sub
 
