@@ -14,8 +14,8 @@ Public Module m_Explorateur
         Public hIcon As IntPtr
         Public iIcon As Integer
         Public dwAttributes As Integer
-        Public szDisplayName As String
-        Public szTypeName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     End Structure
 
     ''' <summary>
