@@ -159,7 +159,7 @@ Namespace Access
             If Not IsRSActivated Then
                 ListeDesTables()
             End If
-            If Not IsRSActivated Then Return ""
+            If Me.LTables Is Nothing Then Return ""
             If Me.LTables.Count > 0 Then
                 Return Me.LTables(0)
             End If
@@ -191,11 +191,12 @@ Namespace Access
                     Throw New InvalidCastException("ERREUR:" & vbTab & "Problème de lecture des données.")
                 End If
             Catch ee As InvalidCastException
-                ' Only InvalidCastException reaches the caller. Any other failure is only logged,
-                ' and the import goes on as if it had succeeded.
+                ' Only InvalidCastException reaches the caller. Any other failure is logged, then
+                ' reported to the caller as an InvalidCastException.
                 Throw New InvalidCastException(ee.Message)
             Catch ex As Exception
                 onInfolog("ERREUR:" & vbTab & "Problème de lecture des données " & vbCrLf & Err.Description)
+                Throw New InvalidCastException(ex.Message)
             End Try
         End Sub
         Private Function GetMaxLengthVar(ByVal dt As DataTable, ByVal i As Integer) As Integer
@@ -397,6 +398,7 @@ Namespace Access
             If dbfc.LTables.Count > 0 Then
                 ''Et faire un select * dessus
                 Dim str As String = "Select * From " & dbfc.LTables(0)
+                dbfc.Base = Path.Substring(0, Path.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1) & dbfc.LTables(0)
                 dbfc.Table = New MyTable
                 Dim NewFilename As String = GetFreeFile("TEMP", "ImportDBF", ".selrazo")
                 dbfc.Table.NouveauFichier = NewFilename
@@ -553,10 +555,10 @@ Namespace Access
                         Dim str As String = System.Text.Encoding.ASCII.GetString(recReader.ReadBytes(Var.fieldLen))
                         Select Case Var.fieldType
                             Case "N"c
-                                ' A numeric column's type is decided by the first record alone: a
-                                ' dot there gives Decimal, otherwise Int32. With no records the
-                                ' sample is empty, so every N column becomes Int32.
-                                If str.IndexOf(".") > -1 Then
+                                ' A numeric column is Decimal when its descriptor declares
+                                ' decimals, when it is too wide for Int32, or when the first
+                                ' record holds a dot. Otherwise it is Int32.
+                                If Var.count > 0 OrElse Var.fieldLen > 9 OrElse str.IndexOf(".") > -1 Then
                                     Colonne = New DataColumn(Var.fieldName, GetType(Decimal))
                                 Else
                                     Colonne = New DataColumn(Var.fieldName, GetType(Int32))
@@ -571,6 +573,8 @@ Namespace Access
                                 Colonne = New DataColumn(Var.fieldName, GetType(Boolean))
                             Case "F"c
                                 Colonne = New DataColumn(Var.fieldName, GetType(Double))
+                            Case Else
+                                Colonne = New DataColumn(Var.fieldName, GetType(String))
                         End Select
                         dbfTable.Columns.Add(Colonne)
                     Next
@@ -610,7 +614,7 @@ Namespace Access
                                             ' decimal separator.
                                             row(columnIndex) = Decimal.Parse(recordData.Trim().Replace(".", ","))
                                         Else
-                                            row(columnIndex) = Int32.Parse(recordData.Trim())
+                                            row(columnIndex) = Decimal.Parse(recordData.Trim())
                                         End If
                                     Else
                                         ' A blank or non-numeric N field is stored as 0, not as
@@ -618,7 +622,7 @@ Namespace Access
                                         row(columnIndex) = 0
                                     End If
                                 Case "C"c
-                                    row(columnIndex) = System.Text.Encoding.ASCII.GetString(recReader.ReadBytes(Var.fieldLen))
+                                    row(columnIndex) = System.Text.Encoding.GetEncoding(1252).GetString(recReader.ReadBytes(Var.fieldLen))
                                 Case "D"c
                                     ' D fields are 8 ASCII bytes in year, month, day order. A year
                                     ' of 1900 or earlier, a non-numeric part or an impossible date
@@ -641,12 +645,16 @@ Namespace Access
                                     ' 1 ms is 10,000 ticks, so 3,600,000 ms (one hour) adds
                                     ' 36,000,000,000 ticks.
                                     julianTicks = recReader.ReadInt32() * 10000L
-                                    dateData = JulianToDateTime(julianDays)
-                                    row(columnIndex) = dateData.AddTicks(julianTicks)
+                                    If julianDays = 0 Then
+                                        row(columnIndex) = DBNull.Value
+                                    Else
+                                        dateData = JulianToDateTime(julianDays)
+                                        row(columnIndex) = dateData.AddTicks(julianTicks)
+                                    End If
                                 Case "L"c
-                                    ' Only an uppercase "Y" byte gives True. Every other byte,
+                                    ' A "Y", "y", "T" or "t" byte gives True. Every other byte,
                                     ' including a blank, gives False.
-                                    If Convert.ToByte("Y"c) = recReader.ReadByte() Then
+                                    If "YyTt".IndexOf(Convert.ToChar(recReader.ReadByte())) > -1 Then
                                         row(columnIndex) = True
                                     Else
                                         row(columnIndex) = False
@@ -654,10 +662,13 @@ Namespace Access
                                 Case "F"c
                                     recordData = System.Text.Encoding.ASCII.GetString(recReader.ReadBytes(Var.fieldLen))
                                     If IsNumber(recordData) Then
-                                        row(columnIndex) = Double.Parse(recordData)
+                                        row(columnIndex) = Double.Parse(recordData, System.Globalization.CultureInfo.InvariantCulture)
                                     Else
                                         row(columnIndex) = 0.0F
                                     End If
+                                Case Else
+                                    ' Other field types are skipped so later fields keep their offsets.
+                                    recReader.ReadBytes(Var.fieldLen)
                             End Select
                             columnIndex += 1
                         Next
@@ -712,7 +723,7 @@ Namespace Access
                         Dim str As String = System.Text.Encoding.ASCII.GetString(recReader.ReadBytes(Var.fieldLen))
                         Select Case Var.fieldType
                             Case "N"c
-                                If str.IndexOf(".") > -1 Then
+                                If Var.count > 0 OrElse Var.fieldLen > 9 OrElse str.IndexOf(".") > -1 Then
                                     Colonne = New DataColumn(Var.fieldName, GetType(Decimal))
                                 Else
                                     Colonne = New DataColumn(Var.fieldName, GetType(Int32))
@@ -727,6 +738,8 @@ Namespace Access
                                 Colonne = New DataColumn(Var.fieldName, GetType(Boolean))
                             Case "F"c
                                 Colonne = New DataColumn(Var.fieldName, GetType(Double))
+                            Case Else
+                                Colonne = New DataColumn(Var.fieldName, GetType(String))
                         End Select
                         dbfTable.Columns.Add(Colonne)
                     Next
@@ -746,15 +759,16 @@ Namespace Access
                 Return dbfTable
             End Function
             ''' <summary>
-            ''' True only for strings made of digits, dots and spaces that hold at least one digit
-            ''' and at most one dot. For example "  12.50" passes, while "-3", "1.2.3" and "   "
-            ''' fail, so those values are stored as 0.
+            ''' True only for strings made of digits, dots, spaces and minus signs that hold at least
+            ''' one digit, at most one dot and at most one minus sign. For example "  12.50" and "-3"
+            ''' pass, while "1.2.3" and "   " fail, so those values are stored as 0.
             ''' </summary>
             Public Shared Function IsNumber(ByVal numberString As String) As Boolean
                 Dim Chars() As Char = numberString.ToCharArray()
                 Dim numberCount As Integer = 0
                 Dim dotCount As Integer = 0
                 Dim spaceCount As Integer = 0
+                Dim minusCount As Integer = 0
                 For Each currChar As Char In Chars
                     If Convert.ToByte(currChar) >= Convert.ToByte("0"c) AndAlso Convert.ToByte(currChar) <= Convert.ToByte("9"c) Then
                         numberCount += 1
@@ -762,11 +776,13 @@ Namespace Access
                         dotCount += 1
                     ElseIf Convert.ToByte(currChar) = Convert.ToByte(" "c) Then
                         spaceCount += 1
+                    ElseIf currChar = "-"c Then
+                        minusCount += 1
                     Else
                         Return False
                     End If
                 Next
-                If numberCount <= 0 OrElse dotCount >= 2 Then
+                If numberCount <= 0 OrElse dotCount >= 2 OrElse minusCount >= 2 Then
                     Return False
                 Else
                     Return True
