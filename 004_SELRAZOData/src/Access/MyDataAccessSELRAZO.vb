@@ -119,7 +119,7 @@ Public Class MyDataAccessSELRAZO
 
     Public Overrides Function GetFirstSheetName() As String
         If Not IsRSActivated Then ListeDesTables()
-        If Not IsRSActivated Then Return ""
+        If LTables Is Nothing Then Return ""
         If LTables.Count > 0 Then
             Return LTables(0)
         End If
