@@ -165,7 +165,7 @@ Namespace Access
 					Return MyVariable.TypeDeVariable.[Double]
 				Case "System.DateTime"
 					Return MyVariable.TypeDeVariable.Datetime
-				Case "System.Time"
+				Case "System.TimeSpan"
 					Return MyVariable.TypeDeVariable.Time
 				Case "System.[SByte]"
 					Return MyVariable.TypeDeVariable.[SByte]

@@ -164,7 +164,7 @@ Namespace Access
                     Return MyVariable.TypeDeVariable.Numeric
                 Case "System.DateTime"
                     Return MyVariable.TypeDeVariable.Datetime
-                Case "System.Time"
+                Case "System.TimeSpan"
                     Return MyVariable.TypeDeVariable.Time
                 Case "System.[SByte]"
                     Return MyVariable.TypeDeVariable.C
@@ -228,7 +228,7 @@ Namespace Access
             Dim LCol As New List(Of DataColumn)
             ' TOP 1 is enough here, because only the column definitions of the result are used.
             RequeteSql("SELECT TOP 1 * FROM " & table)
-            If dsData Is Nothing = False Then
+            If dsData Is Nothing = False AndAlso dsData.Tables.Count > 0 Then
                 With dsData.Tables(0)
                     For Each lcolumn As DataColumn In .Columns
                         LCol.Add(lcolumn)
@@ -274,7 +274,7 @@ Namespace Access
             ' A successful RequeteSql leaves IsRSActivated True, which skips this reload. In that
             ' case dsTables is whatever an earlier listing left.
             If IsRSActivated = False Then ListeDesTables()
-            If dsTables IsNot Nothing Then
+            If dsTables IsNot Nothing AndAlso dsTables.Tables.Count > 0 Then
                 If dsTables.Tables(0).Rows.Count > 0 Then
                     ' When no table is found, nothing is returned and the result is Nothing.
                     Return dsTables.Tables(0).Rows(0)("TABLE_NAME").ToString
