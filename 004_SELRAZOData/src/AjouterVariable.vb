@@ -108,8 +108,8 @@ Public Class AjouterVariable
 
         ChangeType = MyVariable.GetTypeVariable(VType.Text)
 
-        ' The Change flags below are only ever set to True, so they stay set across repeated
-        ' Valide calls; ChangeNom is recomputed each time.
+        ' The Change flags below, except ChangeSynt, are only ever set to True, so they stay set
+        ' across repeated Valide calls; ChangeNom and ChangeSynt are recomputed each time.
         If Label.Text <> "" Then
             ChangeLabel = True
         End If
@@ -131,6 +131,8 @@ Public Class AjouterVariable
 
         If Synt.Text <> "" Then
             ChangeSynt = True
+        Else
+            ChangeSynt = False
         End If
 
     End Sub
@@ -145,6 +147,7 @@ Public Class AjouterVariable
             Synt.Text = A.GetSyntaxe()
         End If
         A.Close()
+        A.Dispose()
     End Sub
 
     Private Sub VType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VType.SelectedIndexChanged
