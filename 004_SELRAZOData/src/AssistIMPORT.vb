@@ -46,7 +46,10 @@ Public Class AssistIMPORT
                 c += 1
                 ' The preview is capped at 201 lines, since c is tested after each line is
                 ' appended.
-                If c > 200 Then Exit Do
+                If c > 200 Then
+                    If Not IsNothing(Ligne) Then ID.Tableau &= vbLf
+                    Exit Do
+                End If
             Loop
         Catch ex As Exception
         Finally
@@ -56,7 +59,7 @@ Public Class AssistIMPORT
         ' When the file ends before the cap, the final ReadLine returns Nothing, which still
         ' appends a lone vbLf. The two characters dropped are then the last line's vbLf and that
         ' extra one.
-        ID.Tableau = ID.Tableau.Substring(0, ID.Tableau.Length - 2)
+        ID.Tableau = ID.Tableau.Substring(0, Math.Max(0, ID.Tableau.Length - 2))
         ID.Invalidate()
     End Sub
     Private Sub NinFirstL_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NinFirstL.CheckedChanged
