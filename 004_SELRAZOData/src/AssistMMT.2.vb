@@ -49,7 +49,7 @@ Public Class AssistMMT
         SetState()
     End Sub
     Private Sub SetState()
-        Me.Text = "Attributs de table : étape " & (Etape + 1).ToString & " / 5"
+        Me.Text = "Attributs de table : étape " & (Etape + 1).ToString & " / 6"
         Select Case Etape
             Case EtapeEnum.OuvreMMT
                 ' Control height plus button bar plus 20, for example 96 + 40 + 20 = 156 for the
