@@ -60,7 +60,7 @@ Partial Public Class AssistMMT
 	End Sub
 
 	Private Sub SetState()
-		Me.Text = "Attributs de table : étape " & (Etape + 1).ToString & " / 5"
+		Me.Text = "Attributs de table : étape " & (Etape + 1).ToString & " / " & (EtapeEnum.TableMMT + 1).ToString
 		Select Case Etape
 			Case EtapeEnum.OuvreMMT
 				' The form height fits the shown control plus the button bar, for example 96 + 42
