@@ -358,6 +358,7 @@ Public Class Colonne
     Else
       s = g.MeasureString(mNom, New Font(mF.FontFamily, mF.Size, FontStyle.Bold))
     End If
+    g.Dispose()
     mHeight = s.Height
     If mHeight < 24 Then mHeight = 24
     Return mHeight
