@@ -181,6 +181,9 @@ Public Class Colonnes
 
         ' The list is rebuilt in variable order, so column index J matches variable J and column J
         ' of T.
+        For Each C As Colonne In List
+            C.Dispose()
+        Next
         List.Clear()
         For J = 0 To mVars.Count - 1
             Var = mVars.Item(J)
@@ -358,6 +361,7 @@ Public Class Colonnes
         Dim J As Short
         ' The end bound is read once, so removing index 0 Count times empties the list.
         For J = 0 To List.Count - 1
+            CType(List(0), Colonne).Dispose()
             List.RemoveAt(0)
         Next
     End Sub
