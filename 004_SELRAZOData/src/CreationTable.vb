@@ -79,6 +79,7 @@ Public Class CreationTable
             ' Inline data takes priority. The source file is read only when Tableau is empty.
             If Tableau = "" And Not FichierSource = "" Then
                 OuvreFichierSource()
+                If Not IsValide Then Exit Sub
                 TraiteSyntaxe()
             ElseIf Not Tableau = "" Then  'Remplissage du fichier cible
                 IsValide = ValideProperties()
@@ -121,6 +122,7 @@ Public Class CreationTable
                 ReDim Preserve Valeurs(VTypes.Length - 1)
             End If
             For y As Integer = 0 To VTypes.Length - 1
+                If Valeurs(y) Is Nothing Then Continue For
                 ' Dots become commas so that values are tested with a comma as decimal mark, as
                 ' they are when filled.
                 Valeurs(y) = Valeurs(y).Replace(".", ",")
@@ -136,7 +138,7 @@ Public Class CreationTable
 
         ListeTypes = ""
         For i As Integer = 0 To VTypes.Length - 1
-            ListeTypes = ListeTypes & VTypes(i) & " "
+            ListeTypes = ListeTypes & If(VTypes(i), "C") & " "
         Next
         ListeTypes = ListeTypes.Trim.ToUpper
 
@@ -170,6 +172,7 @@ Public Class CreationTable
                         ReDim Preserve Valeurs(VTypes.Length - 1)
                     End If
                     For y As Integer = 0 To VTypes.Length - 1
+                        If Valeurs(y) Is Nothing Then Continue For
                         Valeurs(y) = Valeurs(y).Replace(".", ",")
                         If Valeurs(y).StartsWith("""") And Valeurs(y).EndsWith("""") And Valeurs(y).Length > 1 Then
                             Valeurs(y) = Valeurs(y).Substring(1, Valeurs(y).Length - 2)
@@ -191,7 +194,7 @@ Public Class CreationTable
 
         ListeTypes = ""
         For i2 As Integer = 0 To VTypes.Length - 1
-            ListeTypes = ListeTypes & VTypes(i2) & " "
+            ListeTypes = ListeTypes & If(VTypes(i2), "C") & " "
         Next
         ListeTypes = ListeTypes.Trim.ToUpper
 
@@ -261,7 +264,7 @@ Public Class CreationTable
             ' Inline rows (Tableau ... FinTableau) are measured line by line as a file's are, then
             ' given back to RempliTable.
             Dim Lignes As String = Me.Tableau
-            If FichierSource = "" Then FRead = New System.IO.StreamReader(New System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(Lignes))) Else _
+            If Lignes <> "" Then FRead = New System.IO.StreamReader(New System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(Lignes))) Else _
             FRead = New System.IO.StreamReader(FichierSource, System.Text.Encoding.GetEncoding("iso-8859-1"))
             Try
                 Tableau = "VALUE"
@@ -300,7 +303,7 @@ Public Class CreationTable
             Catch ex As Exception
             Finally
                 FRead.Close()
-                If FichierSource = "" Then Me.Tableau = Lignes
+                If Lignes <> "" Then Me.Tableau = Lignes
             End Try
         End If
     End Sub
@@ -342,6 +345,7 @@ Public Class CreationTable
                 Me.RempliTableFichier()
             Loop
         Catch ex As Exception
+            Throw
         Finally
             ' The table is finished and closed even when reading fails part way.
             Ta.RempliFin()
