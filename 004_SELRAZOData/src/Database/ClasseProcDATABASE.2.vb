@@ -157,6 +157,7 @@ Namespace Database
                     Dim J As Integer
                     For J = 0 To STAliases.Count - 1
                         If Not HDT.Contains(STAliases.Item(J)) Then
+                            ClearHDT(HDT, Nothing)
                             Throw New InvalidCastException("ERREUR:" & vbTab & "problème delete, " & STAliases.Item(J) & " non reconnu dans la requête")
                         Else
                             ' Temporary tables are dropped before throwing when a row-number
@@ -214,6 +215,14 @@ Namespace Database
                         ' table has been rewritten.
                         DB.Indexs.Remove(IND.ID_OBJECT)
                         DT2.Table.Fichier = DT2.Table.Fichier
+                        If CC > 0 Then
+                            Dim AI2 As ArrayList = DT2.GetArrayIndexs
+                            Dim K As Integer
+                            For K = 0 To AI2.Count - 1
+                                Dim INDEX2 As Database.Index.MyDatabaseIndex = AI2.Item(K)
+                                INDEX2.ConstruitIndex(False)
+                            Next
+                        End If
                         onInfoLog(CC.ToString & " lignes ont été supprimée de la table " & STT.Item(L) & " dans la base " & DB.DatabaseName)
                     Next
                     ClearHDT(HDT, Nothing)
@@ -298,21 +307,29 @@ Namespace Database
                             For I = 1 To DT.Table.N
                                 If I1 < ARID1.Count Then
                                     If ARID1.Item(I1) = I Then
-                                        Dim STT2() As String = DT.Table.RecupLigneTexte(I)
-                                        DT.Table.mVariables.SetValues(STT2)
-                                        ' When the expression uses no column, the result computed
-                                        ' once at the parse step is reused for every candidate
-                                        ' row.
-                                        If PRS.IsUseVariable Then
-                                            PRS.PasseVariablesValues(DT.Table.mVariables)
-                                            PRS.Calcule()
-                                        End If
+                                        Try
+                                            Dim STT2() As String = DT.Table.RecupLigneTexte(I)
+                                            DT.Table.mVariables.SetValues(STT2)
+                                            ' When the expression uses no column, the result computed
+                                            ' once at the parse step is reused for every candidate
+                                            ' row.
+                                            If PRS.IsUseVariable Then
+                                                PRS.PasseVariablesValues(DT.Table.mVariables)
+                                                PRS.Calcule()
+                                            End If
 
-                                        If Not CBool(PRS.Resultat) Then
-                                            Tab.RempliBrut(DT.Table.RecupLigne(I))
-                                        Else
-                                            II += 1
-                                        End If
+                                            If Not CBool(PRS.Resultat) Then
+                                                Tab.RempliBrut(DT.Table.RecupLigne(I))
+                                            Else
+                                                II += 1
+                                            End If
+                                        Catch ex As Exception
+                                            S.Dispose()
+                                            Tab.RempliFin()
+                                            Tab.CloseTable()
+                                            If System.IO.File.Exists(FichierTemp) Then System.IO.File.Delete(FichierTemp)
+                                            Throw
+                                        End Try
                                         I1 += 1
                                     Else
                                         Tab.RempliBrut(DT.Table.RecupLigne(I))
