@@ -53,6 +53,7 @@ Partial Public Class ClasseProcDATABASE
             IO.File.Copy(Idx.FichierINDEX, FichierIDX, True)
             TButil.Add(Idx.KeyName, FichierIDX)
         Next
+        Try
 
         'On regarde s'il y a une clause FROM ..JOIN..
 
@@ -78,7 +79,7 @@ Partial Public Class ClasseProcDATABASE
         Dim RowResults As New Index.MyRowIDArray
         Dim Check As New MyBooleanArray
         Dim j As Integer
-        For j = 0 To Cols.Count - 1
+        For j = 0 To ALC.Count - 1
             Check.Add(False)
         Next
         Dim ALKeyWord As New ArrayList
@@ -520,6 +521,7 @@ Partial Public Class ClasseProcDATABASE
                                     Tb.CloseTable()
                                     Table.Table.RempliFin()
                                     Table.Table.CloseTable()
+                                    PH.Dispose()
                                     GoTo SORTIE
                                 End If
                             Next
@@ -593,6 +595,7 @@ Partial Public Class ClasseProcDATABASE
                                         Tb.CloseTable()
                                         Table.Table.RempliFin()
                                         Table.Table.CloseTable()
+                                        PH.Dispose()
                                         GoTo SORTIE
                                     End If
                                 Next
@@ -629,7 +632,7 @@ Partial Public Class ClasseProcDATABASE
         For i = 0 To AL.Count - 1
             Dim Idx As Index.MyDatabaseIndex = CType(AL(i), Index.MyDatabaseIndex)
             For j = 0 To Cols.Count - 1
-                If Idx.mVariables.VariableExiste(Cols(j)) Then
+                If Idx.mVariables.VariableExiste(MyCodeFonctions.GetArrayValues(Cols(j), "=")(0).Trim) Then
                     Try
                         Idx.ConstruitIndex(False)
                     Catch ex As Exception
@@ -640,6 +643,13 @@ Partial Public Class ClasseProcDATABASE
                 End If
             Next
         Next
+        Catch
+            IO.File.Delete(FichierCSV)
+            For Each FichierBackup As Object In TButil.Values
+                IO.File.Delete(CStr(FichierBackup))
+            Next
+            Throw
+        End Try
         ' 
         'Efface les fichiers externes
         IO.File.Delete(FichierCSV)
