@@ -59,7 +59,7 @@ Partial Public Class ClasseProcDATABASE
         '      à partir de la commande select from dual
         '------------------------------------------------
 
-        TabRes = StCrt3.Split(",")
+        TabRes = MyCodeFonctions.GetArrayValues(StCrt3, ",").ToArray
 
         ' Items without a usable alias are named VAR plus their position, so the third item
         ' becomes VAR2. The label keeps the item text so the column still shows what was selected.
@@ -80,7 +80,7 @@ Partial Public Class ClasseProcDATABASE
 
                 Else
 
-                    Librairie = Librairie & "Label VAR" & i.ToString & " = '" & iStr(0) & "';"
+                    Librairie = Librairie & "Label VAR" & i.ToString & " = '" & iStr(0).Replace("'", "\'") & "';"
 
                 End If
 
@@ -110,7 +110,7 @@ Partial Public Class ClasseProcDATABASE
 
                     Else
 
-                        Librairie = Librairie & "Label VAR" & i.ToString & " = '" & iStr(0) & "';"
+                        Librairie = Librairie & "Label VAR" & i.ToString & " = '" & iStr(0).Replace("'", "\'") & "';"
 
                     End If
 
@@ -616,7 +616,7 @@ Partial Public Class ClasseProcDATABASE
                                 oT1.Add(MyIndexValue.SortOrder.Asc)
                             Next
 
-                            DB.Indexs.Add(DB, DB.Indexs.GetFreeKeyName(Tb1), DB.Indexs.GetFreeID, R3.ID_OBJECT, md1, oT1, True)
+                            R3.DataBase.Indexs.Add(R3.DataBase, R3.DataBase.Indexs.GetFreeKeyName(Tb1), R3.DataBase.Indexs.GetFreeID, R3.ID_OBJECT, md1, oT1, True)
 
                         End If
 
@@ -705,7 +705,6 @@ Partial Public Class ClasseProcDATABASE
 
             If Not BaseTrouvee Is Nothing Then
 
-                If BaseTrouvee.TableExiste(par(1)) Then
                     If BaseTrouvee.TableExiste(par(1)) Then
                         Obj = BaseTrouvee(par(1))
                     ElseIf BaseTrouvee.Vues.KeyNameExiste(par(1)) Then
@@ -717,7 +716,6 @@ Partial Public Class ClasseProcDATABASE
                     If Tb.Length = 3 Then If Tb(1).ToUpper = "AS" Then Obj.Alias = Tb(2).ToUpper
 
                     Return GestionFromSimple(Listevars, Obj, StWhere, Nothing)
-                End If
             End If
         Else
 
