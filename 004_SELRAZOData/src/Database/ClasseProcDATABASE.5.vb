@@ -301,6 +301,7 @@ Partial Public Class ClasseProcDATABASE
                 TMPTABLE.EncodeOUT = DB.Encoding
                 TMPTABLE.EncodeIN = DB.Encoding
 
+                Dim SansWHERE As Boolean = (StWhere = "")
                 Dim SCHA() As String
                 If StWhere <> "" Then
                     Dim SPH As New MyPhraseSolver(DT, Nothing, StWhere)
@@ -417,7 +418,7 @@ Partial Public Class ClasseProcDATABASE
                 DT.DataBase.AttacheTableTemporaire(TMPTABLE, names)
 
                 'Gestion des indexs
-                Dim Retour As MyDatabaseTable = DB(names)
+                Dim Retour As MyDatabaseTable = DT.DataBase(names)
                 Dim ARIDX As ArrayList = DT.GetArrayIndexs()
                 For I As Integer = 0 To ARIDX.Count - 1
                     Dim RIDX As MyDatabaseIndex = CType(ARIDX(I), MyDatabaseIndex)
@@ -441,7 +442,7 @@ Partial Public Class ClasseProcDATABASE
                         Dim Add_IDX As MyDatabaseIndex
                         ' False only when every source row was kept, matching the copy flag used
                         ' for a full copy.
-                        If StWhere = "" Then
+                        If SansWHERE Then
                             Add_IDX = RIDX.GetCopy(Retour.ID_OBJECT, VLI, False)
                         Else
                             Add_IDX = RIDX.GetCopy(Retour.ID_OBJECT, VLI, True)
