@@ -151,6 +151,7 @@ Partial Public Class ClasseProcDATABASE
                     End If
                     Liste.Clear()
                     Liste.Add("AFTER")
+                    Liste.Add("FIRST")
                     F = MyCodeFonctions.GetStringAfterWordBeforeWords(St, "LABEL", Liste, True)
                     If F <> "" Then
                         If F.StartsWith("'") And F.EndsWith("'") Then F = F.Substring(1, F.Length - 2)
@@ -412,15 +413,15 @@ Partial Public Class ClasseProcDATABASE
                 ' Index columns are also stored one-based, in the order they are listed, with one
                 ' sort order per column in TSAV.
                 Liste.Add(Vars.IndiceVariable(VS(0)) + 1)
-                If VS.Length = 1 Then
+                If VS.Length <> 2 Then
                     TSAV.Add(MyIndexValue.SortOrder.Asc)
                 ElseIf VS.Length = 2 Then
                     SAV = MyIndexValue.SortOrder.Asc
                     Try
-                        ' Enum.Parse is case-sensitive here, so the suffix must match a member
-                        ' name exactly, such as Asc. Any suffix that fails to parse is swallowed
+                        ' Enum.Parse ignores case here, so the suffix must match a member
+                        ' name in any case, such as Asc or ASC. Any suffix that fails to parse is swallowed
                         ' and the column falls back to Asc.
-                        SAV = CType(System.Enum.Parse(GetType(MyIndexValue.SortOrder), VS(1)), MyIndexValue.SortOrder)
+                        SAV = CType(System.Enum.Parse(GetType(MyIndexValue.SortOrder), VS(1), True), MyIndexValue.SortOrder)
                     Catch ex As Exception
                         E = ex
                     End Try
