@@ -115,7 +115,7 @@ Partial Public Class ClasseProcDATABASE
         End If
         ' Reached when the command has another token count, when the name is not found, or after
         ' the syntax warning.
-        onInfoLogATTENTION("La contrainte " & Temp(5) & " n'existe pas dans la base.")
+        onInfoLogATTENTION("La contrainte " & Temp(Temp.Length - 1) & " n'existe pas dans la base.")
     End Sub
 
     Private Sub GestionCreateTable(ByVal St As String)
