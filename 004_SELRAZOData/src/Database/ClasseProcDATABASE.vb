@@ -652,14 +652,14 @@ Namespace Database
                                 For K = 0 To TabVal.Count - 1
                                     'si c'est une chaine, on renlève les guillemets
                                     'si c'est un date, il n'y a rien à faire car le ByFormat est renseigné
-                                    If MyVariable.IsTypeNumeric(DT.Table.mVariables.Item(K).mType) Then
-                                        DT.Table.mVariables.Item(K).Valeur = TabVal(K)
+                                    If MyVariable.IsTypeNumeric(DT.Table.mVariables.Variable(TabVariables.Item(K).Nom).mType) Then
+                                        DT.Table.mVariables.Variable(TabVariables.Item(K).Nom).Valeur = TabVal(K)
                                     Else
                                         Value = TabVal(K).Trim
                                         If Value.StartsWith("'") And Value.EndsWith("'") Then
                                             Value = Value.Substring(1, Value.Length - 2)
                                         End If
-                                        DT.Table.mVariables.Item(K).Valeur = Value
+                                        DT.Table.mVariables.Variable(TabVariables.Item(K).Nom).Valeur = Value
                                     End If
                                 Next K
 
