@@ -425,6 +425,9 @@ Public Class MyBPlusTreePage
 				Else
 					Exit Do
 				End If
+			Else
+				i += 1
+				fistTemp = GetFils(i)
 			End If
 		Loop
 		Return res2
@@ -480,6 +483,9 @@ Public Class MyBPlusTreePage
 				Else
 					Exit Do
 				End If
+			Else
+				i += 1
+				fistTemp = GetFils(i)
 			End If
 		Loop
 		Return res2
@@ -535,6 +541,9 @@ Public Class MyBPlusTreePage
 				Else
 					Exit Do
 				End If
+			Else
+				i += 1
+				fistTemp = GetFils(i)
 			End If
 		Loop
 		Return res2
@@ -590,6 +599,9 @@ Public Class MyBPlusTreePage
 				Else
 					Exit Do
 				End If
+			Else
+				i += 1
+				fistTemp = GetFils(i)
 			End If
 		Loop
 		Return res2
@@ -639,6 +651,9 @@ Public Class MyBPlusTreePage
 					Else
 						Exit Do
 					End If
+				Else
+					i += 1
+					fistTemp = GetFils(i)
 				End If
 			Loop
 			Return res2
@@ -690,6 +705,9 @@ Public Class MyBPlusTreePage
 					Else
 						Exit Do
 					End If
+				Else
+					i += 1
+					fistTemp = GetFils(i)
 				End If
 			Loop
 			Return res2
@@ -740,6 +758,9 @@ Public Class MyBPlusTreePage
 			If fistTemp.keys.Count > 0 Then
 				i += 1
 				fistTemp = GetFils(i)
+			Else
+				i += 1
+				fistTemp = GetFils(i)
 			End If
 		Loop
 		Return res2
@@ -784,6 +805,9 @@ Public Class MyBPlusTreePage
 			Dim resTemp As MyRowIDArray = fistTemp.SearchSuperieurStrict(ValeurMin)
 			res2.Add(resTemp)
 			If fistTemp.keys.Count > 0 Then
+				i += 1
+				fistTemp = GetFils(i)
+			Else
 				i += 1
 				fistTemp = GetFils(i)
 			End If
@@ -992,15 +1016,15 @@ Public Class MyBPlusTreePage
 					changeA2 = True
 					ResChoix.RemoveValeur(Pos, Valeur)
 					'change Index..
-					If Pos = 0 Then
+					If Pos = 0 And ResChoix.keys.Count > 0 Then
 						If Not ResChoix.Parent Is Nothing Then
 							ResChoix.Parent.SwitchValeur(Valeur, ResChoix.keys(0))
 						End If
 					End If
-					' On an inner page, the child to the right of the removed separator is
+					' On an inner page below the root, the child to the right of the removed separator is
 					' dropped. After a merge that child's contents already sit in its left
 					' neighbour.
-					If Not ResChoix.IsLeaf Then
+					If Not ResChoix.IsLeaf And Not ResChoix.Parent Is Nothing Then
 						'Suppression du filsId de droite, donc plus unique
 						Dim Fils As MyBPlusTreePage = ResChoix.GetFils(Pos + 1)
 						If Not Fils Is Nothing Then ResChoix.removeNoeud(Fils)
@@ -1110,8 +1134,8 @@ Public Class MyBPlusTreePage
 			right.ChargeAllFils
 			Diff = System.Math.Floor((left.keys.Count - right.keys.Count) / 2)
 			If Not (left.IsLeaf Or right.IsLeaf) Then
-				If LeftIndex + 1 < parent.keys.Count Then
-					right.keys.Insert(0, parent.keys(LeftIndex + 1))
+				If LeftIndex < parent.keys.Count Then
+					right.keys.Insert(0, parent.keys(LeftIndex))
 					right.InsertNoeud(0, left.GetFils(left.fils.Count - 1))
 					right.fils(0).Parent = right
 					left.fils.RemoveAt(left.fils.Count - 1)
@@ -1133,6 +1157,8 @@ Public Class MyBPlusTreePage
 				parent.SwitchValeur(parent.keys(LeftIndex), right.keys(0))
 			End If
 		ElseIf left.keys.Count < right.keys.Count Then
+			left.ChargeAllFils
+			right.ChargeAllFils
 			Diff = System.Math.Floor((right.keys.Count - left.keys.Count) / 2)
 			If Not (left.IsLeaf Or right.IsLeaf) Then
 				left.keys.Add(parent.keys(LeftIndex))
