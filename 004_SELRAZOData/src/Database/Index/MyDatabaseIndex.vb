@@ -976,7 +976,7 @@ Public Class MyDatabaseIndex
     ''' Header and pages go to a temporary file, which is then copied over the index file and
     ''' reopened. The old file stays readable during SetPages, which needs it for pages not held in
     ''' memory. If the temporary file cannot be created nothing is written, and errors after that
-    ''' are swallowed.
+    ''' are passed on to the caller.
     ''' </summary>
     Public Sub Save()
         CloseFS()
@@ -1003,11 +1003,14 @@ Public Class MyDatabaseIndex
             OuvreFichier()
 
         Catch ex As Exception
+            CloseFSOUT()
+            File.Delete(FicINDEXTEMP)
+            Throw
         End Try
 
     End Sub
     Public Sub SetHeader()
-        LongueurHeader = GetHeaderLength()
+        Dim NouvelleLongueurHeader As Integer = GetHeaderLength()
         ' The four 255 bytes mark a file that carries a code page. GetVariablesFromHeader uses
         ' them to tell it apart from files without the marker.
         FWrite.Write(CByte(255))
@@ -1015,7 +1018,7 @@ Public Class MyDatabaseIndex
         FWrite.Write(CByte(255))
         FWrite.Write(CByte(255))
         FWrite.Write(Selrazo.Config.MyEncoding.GetCodePageFromEncoding(Me.EncodeOUT))
-        FWrite.Write(LongueurHeader)
+        FWrite.Write(NouvelleLongueurHeader)
         FWrite.Write(Now.ToOADate)
         FWrite.Write(PageSize)
         FWrite.Write(Tree.GetRacineID)
@@ -1238,6 +1241,7 @@ Public Class MyDatabaseIndex
     End Sub
     Public Sub CloseFSOUT()
         On Error Resume Next
+        If Not FsOUT Is Nothing Then FsOUT.Close()
         FRead.Close()
         mNbRecup = 0
         If Not Fs Is Nothing Then Fs.Close()
