@@ -42,7 +42,8 @@ Public Class MyDatabaseIndexs
             For Each OneEntry In Me.Dictionary
                 P = Me.Item(OneEntry.Key)
                 If P.KeyName.ToUpper = KeyName.ToUpper Then
-                    P = value
+                    Me.Dictionary.Item(OneEntry.Key) = value
+                    Exit Property
                 End If
             Next
         End Set
