@@ -442,7 +442,7 @@ Namespace Database.Index
         ''' </summary>
         Public Sub SetCurseur(ByVal index As Integer)
             mCursor = index
-            En = MyBase.GetEnumerator()
+            En = MyBase.GetEnumerator(index, Count - index)
         End Sub
 
         Public Function GetNextItem() As Integer
