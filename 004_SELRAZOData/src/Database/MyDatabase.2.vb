@@ -296,7 +296,8 @@ Namespace Database
                 For Each DE In Me
                     oTab = DirectCast(DE.Value, MyDatabaseTable)
                     If oTab.TableName.ToUpper() = TableName.ToUpper() Then
-                        oTab = value
+                        Dictionary(DE.Key) = value
+                        Exit For
                     End If
                 Next
             End Set
@@ -578,6 +579,7 @@ Namespace Database
                                 Add(NewTableID, NewDTable, Save)
                             End If
                         End If
+                        oTab.CloseTable()
                     End If
                 End If
             End If
@@ -675,12 +677,12 @@ Namespace Database
             Dim Cpt As Integer = 0
             For i = 0 To Res.Length - 1
                 Dim FileInfo As FileInfo = Res(i)
-                ' Files whose names start with "MIGDB." are skipped, and so are names already
+                ' Files whose names start with "SELRAZODB." are skipped, and so are names already
                 ' attached. TABLES and the column file are saved once, after the loop.
-                If Not FileInfo.Name.ToUpper.StartsWith("MIGDB.") Then
+                If Not FileInfo.Name.ToUpper.StartsWith("SELRAZODB.") Then
                     Dim TableName As String = FileInfo.Name
                     If TableName.ToUpper.EndsWith(".SELRAZO") Then
-                        TableName = TableName.Remove(TableName.Length - 4, 4)
+                        TableName = TableName.Remove(TableName.Length - 8, 8)
                     End If
                     If Not TableExiste(TableName) Then
                         AddTable(TableName, Nothing, False, False)
@@ -878,6 +880,7 @@ Namespace Database
             If File.Exists(Path & "\SelrazoDB.Vues.selrazo") Then
                 File.Delete(Path & "\SelrazoDB.Vues.selrazo")
             End If
+            Return True
         End Function
 
         ''' <summary>
@@ -1025,9 +1028,10 @@ Namespace Database
                                     ' whose encoding differs is converted to the base encoding
                                     ' while opening, and a warning is sent to the parent.
                                     If Table.Table.EncodeIN.BodyName.ToUpper <> Encoding.BodyName.ToUpper Then
+                                        Dim OldEncodingName As String = Table.Table.EncodeIN.BodyName
                                         Table.ChangeEncoding(Encoding)
                                         onMessageAttention("Changement de l'encodage de la table " & Table.TableName)
-                                        onMessageAttention("Ancien encodage : " & Table.Table.EncodeIN.BodyName & " ;  Nouvel encodage : " & Encoding.BodyName & ".")
+                                        onMessageAttention("Ancien encodage : " & OldEncodingName & " ;  Nouvel encodage : " & Encoding.BodyName & ".")
                                     End If
 
                                     Dictionary.Add(CInt(TableID), Table)

@@ -68,7 +68,8 @@ Namespace Database
                 For Each de In Me
                     t = CType(de.Value, MyDatabaseTable)
                     If t.TableName.ToUpper = TableName.ToUpper Then
-                        t = Value
+                        Dictionary(de.Key) = Value
+                        Exit For
                     End If
                 Next
             End Set
@@ -416,6 +417,7 @@ Namespace Database
                                 Add(ID, oT2, save)
                             End If
                         End If
+                        ot.CloseTable()
                     End If
                 End If
             End If
@@ -483,7 +485,7 @@ Namespace Database
 			OnChange()
 		End Sub
 		''' <summary>
-		''' Every *.selrazo file not yet registered is added. Files whose name starts with MIGDB.
+		''' Every *.selrazo file not yet registered is added. Files whose name starts with SELRAZODB.
 		''' are skipped.
 		''' </summary>
 		Public Sub ImportTables()
@@ -495,9 +497,9 @@ Namespace Database
             Dim NomTable As String
 			For I=  0 to Fichiers.Length - 1
 				Fichier = Fichiers(I)
-                If Not Fichier.Name.ToUpper.StartsWith("MIGDB.") Then
+                If Not Fichier.Name.ToUpper.StartsWith("SELRAZODB.") Then
                     NomTable = Fichier.Name
-                    If NomTable.ToUpper.EndsWith(".SELRAZO") Then NomTable = NomTable.Remove(NomTable.Length - 4, 4)
+                    If NomTable.ToUpper.EndsWith(".SELRAZO") Then NomTable = NomTable.Remove(NomTable.Length - 8, 8)
                     If Not TableExiste(NomTable) Then
                         AddTable(NomTable , Nothing , False , False)
                         Compte += 1
@@ -636,7 +638,7 @@ Namespace Database
             If IO.File.Exists(IO.Path.Combine(Path, "SelrazoDB.Vues.selrazo")) Then
                 IO.File.Delete(IO.Path.Combine(Path, "SelrazoDB.Vues.selrazo"))
             End If
-            Return Nothing
+            Return True
         End Function
         ''' <summary>
         ''' All nine system files must exist. When any one is missing the result is False, which
@@ -738,9 +740,10 @@ Namespace Database
                                     ' converted while loading, and a warning is reported. The
                                     ' comparison is made on upper-cased BodyName.
                                     If oTableV.Table.EncodeIN.BodyName.ToUpper <> Encoding.BodyName.ToUpper Then
+                                        Dim AncienEncodage As String = oTableV.Table.EncodeIN.BodyName
                                         oTableV.ChangeEncoding(Encoding)
                                         onMessageAttention("Changement de l'encodage de la table " & oTableV.TableName)
-                                        onMessageAttention("Ancien encodage : " & oTableV.Table.EncodeIN.BodyName & " ;  Nouvel encodage : " & Encoding.BodyName & ".")
+                                        onMessageAttention("Ancien encodage : " & AncienEncodage & " ;  Nouvel encodage : " & Encoding.BodyName & ".")
                                     End If
                                     Dictionary.Add(CType(ID,Integer), oTableV)
                                 Else
