@@ -311,6 +311,27 @@ Public Class DataTests
         Assert.Equal({"Lyon|513,3", "Brest|139", "Paris|2133"}, Textes(Lit(Fonctions.RenvoiFichier("WORK.RELUE", ".selrazo", False))))
     End Sub
 
+    ''' <summary>
+    ''' A negative number and an accented name, written in code page 1252 by the export, come back whole.
+    ''' </summary>
+    <Fact>
+    Public Sub DbfRelueGardeLesNegatifsEtLesAccents()
+        Dim T As New MyTable
+        T.NouveauFichier = Fonctions.RenvoiFichier("VILLES", ".selrazo", False)
+        Dim V As New MyVariables
+        V.Add("NOM", "C", "", "Nom", 10)
+        V.Add("SOLDE", "N", "", "Solde")
+        T.InitTab(V)
+        V.SetValues({"Évry", "-3,5"})
+        T.RempliTab(V, False)
+        T.RempliFin()
+        T.CloseTable()
+        Executer("Proc EXPORT; Table WORK.VILLES; Fichier Nom = 'villes' Librairie = WORK Extension = DBF; Finproc;")
+        Dim Dbf As String = Fonctions.RenvoiFichier("WORK.villes", ".dbf", False)
+        Executer(Modele("ImportDBF", "##SORTIE##", "WORK.RELUE", "##SOURCE##", Fonctions.Get_Librairie_Dot_Nom_FromFile(Dbf)))
+        Assert.Equal({"Évry|-3,5"}, Textes(Lit(Fonctions.RenvoiFichier("WORK.RELUE", ".selrazo", False))))
+    End Sub
+
     <Fact>
     Public Sub XlsExporteePuisRelueParExcelDataReader()
         Villes()

@@ -29,6 +29,49 @@ Public Class EditeurSqlTestsM7
     End Sub
 
     ''' <summary>
+    ''' UPDATE of the indexed column rebuilds the index, so a WHERE on the new value finds the row.
+    ''' </summary>
+    <Fact>
+    Public Sub UnUpdateDeLaColonneIndexeeEstTrouveParLIndex()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("UPDATE ARTICLES SET REF = 'A99' WHERE LIBELLE = 'Pomme'", "SELECT LIBELLE FROM ARTICLES WHERE REF = 'A99'")
+        Assert.Equal("Pomme", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+    End Sub
+
+    ''' <summary>
+    ''' BULK VALUES fills the columns named in its list, in that list's order.
+    ''' </summary>
+    <Fact>
+    Public Sub UnBulkValuesSuitLOrdreDesColonnesListees()
+        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        T.Sql("INSERT INTO ARTICLES (LIBELLE,RAYON,REF,PRIX) BULK VALUES ('Miel','EPI','A08',6)",
+              "SELECT REF, LIBELLE FROM ARTICLES WHERE RAYON = 'EPI'")
+        Assert.Equal("A06 Riz|A07 Sel|A08 Miel", String.Join("|", T.Resultat().Select(Function(L) L(0).Trim & " " & L(1).Trim)))
+    End Sub
+
+    ''' <summary>
+    ''' CREATE DATABASE on a folder that already holds a table file takes that table in.
+    ''' </summary>
+    <Fact>
+    Public Sub UneBaseCreeeSurUnDossierPrendSesTables()
+        Dim T As New DataTests
+        T.NouvellesBases()
+        Dim Dossier As String = IO.Path.Combine(SELRAZO.Config.Déclarations.AppRacine, "Stock")
+        IO.Directory.CreateDirectory(Dossier)
+        Dim Ta As New SELRAZO.Data.MyTable
+        Ta.NouveauFichier = IO.Path.Combine(Dossier, "PRODUITS.selrazo")
+        Dim V As New SELRAZO.Parseur.MyVariables
+        V.Add("NOM", "C", "", "Nom", 10)
+        Ta.InitTab(V)
+        V.SetValues({"Miel"})
+        Ta.RempliTab(V, False)
+        Ta.RempliFin()
+        Ta.CloseTable()
+        T.Sql("CREATE DATABASE STOCK PATH '" & Dossier & "'", "USE STOCK", "SELECT NOM FROM PRODUITS")
+        Assert.Equal("Miel", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
+    End Sub
+
+    ''' <summary>
     ''' An OR part that the solver can't read, after one it solves, leaves the whole WHERE to the parser.
     ''' </summary>
     <Fact>

@@ -55,6 +55,22 @@ Partial Public Class ProjetTests
         Assert.Equal(New FileInfo(Mip(1)).Length, New FileInfo(Mip(2)).Length)
     End Sub
 
+    ''' <summary>
+    ''' A file that is not a project is refused with its message, and the project in place stays.
+    ''' </summary>
+    <Fact>
+    Public Sub UnFichierQuiNEstPasUnProjetLaisseLeProjetOuvert()
+        Dim Minuterie As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Minuterie.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(x) x.Text = "Attention" OrElse x.Text = "Sauvegarde").ToList.ForEach(Sub(F) F.Close())
+        Minuterie.Start()
+        Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Faux As String = Path.Combine(D, "Faux.mip")
+        File.WriteAllText(Faux, "pas un projet")
+        Assert.Throws(Of InvalidDataException)(Sub() Canevas.Ouvrir(Faux))
+        Minuterie.Stop()
+        Assert.Equal(1, Canevas.mOutils.Count)
+    End Sub
+
 End Class
 
 Partial Public Class DataProceduresTests

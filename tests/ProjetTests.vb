@@ -174,6 +174,34 @@ Public Class ProjetTests
     End Sub
 
     ''' <summary>
+    ''' A filter whose output lies in a folder that is no library declares that folder as _TEMP2
+    ''' for its Tab step and drops it after.
+    ''' </summary>
+    <Fact>
+    Public Sub FiltreVersUnDossierHorsLibrairie()
+        Dim Table As MyTable = Villes()
+        Dim Don As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Filtre As IOutil = Ajoute(TypeOutil.Filtre, 220, 60)
+        CType(Don, IJointurable).FichierSELRAZO = Table.Fichier
+        CType(Don, IJointurable).Variables = Table.VariablesAttributs
+        Lie(Don, Filtre)
+        Dim Sortie As String = Path.Combine(D, "Sortie")
+        Directory.CreateDirectory(Sortie)
+        Repondre(Of Formes.Filtre)(Sub(F)
+                                       F.Syntaxe.Text = "POP > 200"
+                                       F.TOut.Nom.Text = Path.Combine(Sortie, "GRANDES")
+                                   End Sub)
+        Filtre.SetProprietes()
+
+        Selrazo.Langage.TextPRG.Compile(Canevas.GetSyntaxe, False)
+        Dim Grandes As New MyTable
+        Grandes.Fichier = Path.Combine(Sortie, "GRANDES.selrazo")
+        Assert.Equal(2, Grandes.N)
+        Grandes.CloseTable()
+        Assert.False(Déclarations.CONFIG.GENERAL.mLibs.NomExist("_TEMP2"))
+    End Sub
+
+    ''' <summary>
     ''' A statistics tool with no data source is refused by the validation with the reason; a
     ''' second data source refused by the filter leaves no link.
     ''' </summary>
@@ -191,6 +219,31 @@ Public Class ProjetTests
         Lie(Don2, Filtre)
         Assert.Equal(1, Canevas.mOutils.mLiens.Count)
         Assert.Empty(Don2.Fils)
+    End Sub
+
+    ''' <summary>
+    ''' A statistics tool whose output table name is cleared writes TEMP._STATRES, and gives later
+    ''' steps the file that the run wrote.
+    ''' </summary>
+    <Fact>
+    Public Sub StatistiquesSansNomDeTableDonnentLeFichierEcrit()
+        Dim Table As MyTable = Villes()
+        Dim Don As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Stat As IOutil = Ajoute(TypeOutil.Aggregation, 220, 60)
+        CType(Don, IJointurable).FichierSELRAZO = Table.Fichier
+        CType(Don, IJointurable).Variables = Table.VariablesAttributs
+        Lie(Don, Stat)
+        Repondre(Of Formes.Stats.Descriptives)(Sub(F)
+                                                   Controle(Of SELRAZO.Windows.Forms.ListView)(F, "LVar").Items.Add("POP")
+                                                   Controle(Of RadioButton)(F, "SUM").Checked = True
+                                                   Controle(Of SELRAZO.Data.EXCELTableMMT)(F, "TOut").Nom.Text = ""
+                                               End Sub)
+        Stat.SetProprietes()
+        Selrazo.Langage.TextPRG.Compile(Canevas.GetSyntaxe, False)
+        Dim Stats As New MyTable
+        Stats.Fichier = CType(Stat, IJointurable).FichierSELRAZO
+        Assert.Equal(2785, CDbl(Stats.CellCol("POP", 1)))
+        Stats.CloseTable()
     End Sub
 
     ''' <summary>
@@ -219,6 +272,30 @@ Public Class ProjetTests
         Assert.Equal("", Canevas.GetSyntaxe)
         Minuterie.Stop()
         Assert.Equal(2, Messages.Count)
+    End Sub
+
+    ''' <summary>
+    ''' The page layout preview at 4 frame pixels a preview pixel: the map's bottom-right handle
+    ''' dragged 40 px right and 20 px down stays under the pointer.
+    ''' </summary>
+    <Fact>
+    Public Sub MiseEnPageLeCoinDeLaCarteSuitLePointeur()
+        Using F As New Formes.MiseEnPage
+            Dim P As Control = Controle(Of PictureBox)(F, "P")
+            P.Size = New Size(420, 320)
+            For Each V As String() In {New String() {"X", "1600"}, New String() {"Y", "1200"}, New String() {"XC", "200"}, New String() {"YC", "200"}, New String() {"WC", "400"}, New String() {"HC", "200"}}
+                Controle(Of Control)(F, V(0)).Text = V(1)
+            Next
+            Using B As New Bitmap(420, 320), g As Graphics = Graphics.FromImage(B)
+                GetType(Control).GetMethod("OnPaint", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(P, {New PaintEventArgs(g, New Rectangle(0, 0, 420, 320))})
+            End Using
+            For Each E As String In {"OnMouseDown", "OnMouseMove"}
+                Dim Pt As Point = If(E = "OnMouseDown", New Point(160, 110), New Point(200, 130))
+                GetType(Control).GetMethod(E, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(P, {New MouseEventArgs(MouseButtons.Left, 1, Pt.X, Pt.Y, 0)})
+            Next
+            Assert.Equal("560", Controle(Of Control)(F, "WC").Text)
+            Assert.Equal("280", Controle(Of Control)(F, "HC").Text)
+        End Using
     End Sub
 
 End Class

@@ -80,6 +80,36 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' The import assistant's preview draws a table of more lines than a 16-bit offset holds.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportDonneesDessineUneLongueTable()
+        Using P As New Selrazo.Windows.Forms.ImportDonnees
+            P.Size = New Size(400, 300)
+            P.Tableau = String.Join(vbLf, Enumerable.Repeat("Lyon;69", 3000))
+            Using B As New Bitmap(400, 300)
+                P.DrawToBitmap(B, New Rectangle(0, 0, 400, 300))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' On a floating (Fill) data panel, which has no dock item, the menu's first item hides it.
+    ''' </summary>
+    <Fact>
+    Public Sub PanneauFlottantMasqueParSonMenu()
+        Using F As New Form, P As New Selrazo.Windows.Forms.MyDockFormPanelCarteNew, M As New Selrazo.Windows.Forms.MyPanel
+            P.Dock = DockStyle.Fill
+            F.Controls.Add(P)
+            F.Controls.Add(M)
+            F.Show()
+            P.ContexteMenu(M, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            M.ContextMenuStrip.Items(0).PerformClick()
+            Assert.False(P.Visible)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The DIALOG procedure's window gives back one %Let line an input, a number kept within its
     ''' bounds.
     ''' </summary>
@@ -93,5 +123,67 @@ Public Class WindowsFormsTests
             F.AddControl(Selrazo.Windows.Forms.MyDialog.TypeControl.YesNo, "OK", New Point(10, 90), 300, 40, "", "Continuer", False)
             Assert.Equal("%Let VILLE = Lyon ;" & vbCrLf & "%Let N = 10 ;" & vbCrLf & "%Let OK = 1 ;" & vbCrLf, F.GetSyntaxe)
         End Using
+    End Sub
+
+    ''' <summary>A window that a taskbar button lists.</summary>
+    Private Class Fenetre
+        Inherits Form
+        Implements Selrazo.Windows.Forms.IMyForm
+        Public Property ImageString As String Implements Selrazo.Windows.Forms.IMyForm.ImageString
+        Public Property Texte As String Implements Selrazo.Windows.Forms.IMyForm.Texte
+        Public ReadOnly Property TypeFenetre As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre Implements Selrazo.Windows.Forms.IMyForm.TypeFenetre
+    End Class
+
+    Private Shared Sub Appelle(ByVal C As Control, ByVal Methode As String, ByVal E As EventArgs)
+        C.GetType.GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {E})
+    End Sub
+
+    ''' <summary>
+    ''' The list of a taskbar button's windows: a click on the top pixel of the second row gives
+    ''' the second window, and the list still paints once the hovered last window is closed.
+    ''' </summary>
+    <Fact>
+    Public Sub ListeDesFenetresDonneLaFenetreDeLaLigne()
+        Using T As New Selrazo.Windows.Forms.MyListFormToolTip, A As New Fenetre With {.Text = "Carte"}, B As New Fenetre With {.Text = "Table"}
+            T.AddItem(A)
+            T.AddItem(B)
+            Dim Clic As Form = Nothing
+            AddHandler T.Click, Sub(F As Form) Clic = F
+            Dim P = T.Controls.OfType(Of PictureBox).Single
+            Appelle(P, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 22, 0))
+            Assert.Same(B, Clic)
+            Appelle(P, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 30, 0))
+            T.RemoveItem(B)
+            Using Bmp As New Bitmap(100, 50), G = Graphics.FromImage(Bmp)
+                Appelle(P, "OnPaint", New PaintEventArgs(G, New Rectangle(0, 0, 100, 50)))
+            End Using
+        End Using
+    End Sub
+
+    Private Class Fiche
+        Inherits Selrazo.Windows.Forms.MyToolBoxStyle
+    End Class
+
+    ''' <summary>
+    ''' A window's texts written to its language file come back from it, an ampersand included.
+    ''' </summary>
+    <Fact>
+    Public Sub FichierDeLangueRendLesTextesEcrits()
+        Dim Racine As String = Déclarations.AppRacine
+        Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoXml_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(D, "XML"))
+        Déclarations.AppRacine = D
+        Try
+            Using F As New Fiche
+                Dim L As New Label With {.Name = "Villes", .Text = "Villes & communes"}
+                F.PanelControls.Controls.Add(L)
+                F.LoadLangues(True)
+                L.Text = ""
+                F.LoadLangues(False)
+                Assert.Equal("Villes & communes", L.Text)
+            End Using
+        Finally
+            Déclarations.AppRacine = Racine
+        End Try
     End Sub
 End Class
