@@ -120,6 +120,12 @@ Public Class DialoguesTests
         Assert.True(Aide.Visible)
         Assert.NotEqual("", Aide.Text)
         Assert.Same(Control.FromHandle(Déclarations.ToolBarProjetIntPtr), Aide.Parent)
+        ' The Outils group opened and painted draws its position tool, background included.
+        Dim Outils = CynorelFenetresTests.Controle(Of Selrazo.Projet.OutilGroup)(Cynorel.Champs.Maman, "OutilTool")
+        Outils.Ouvert = True
+        Using B As New Bitmap(Outils.Width, Outils.Height)
+            Outils.DrawToBitmap(B, New Rectangle(0, 0, B.Width, B.Height))
+        End Using
     End Sub
 
     ''' <summary>A title's text dialog (Paramètres > police, couleur) opens on the Titre preset.</summary>

@@ -598,7 +598,7 @@ Public Class MyOutilPosition
 
 #Region "Dessin"
 
-    Friend mBack As MyBackground
+    Friend mBack As New MyBackground
     Friend Align As StringAlignment
     Friend ForeColor As Color
 
@@ -614,7 +614,6 @@ Public Class MyOutilPosition
         Dim r As New RectangleF((0 - Me.Bounds.Width) / 2, (0 - Me.Bounds.Height) / 2, Me.Bounds.Width, Me.Bounds.Height)
         Dim P As New System.Drawing.Drawing2D.GraphicsPath
         P.AddRectangle(r)
-        ' mBack must be set before Draw is called.
         Me.mBack.Draw(g, P, True)
         P.Dispose()
         Dim Sb As New SolidBrush(Me.ForeColor)
