@@ -289,10 +289,8 @@ Public Class ProjetTests
             Using B As New Bitmap(420, 320), g As Graphics = Graphics.FromImage(B)
                 GetType(Control).GetMethod("OnPaint", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(P, {New PaintEventArgs(g, New Rectangle(0, 0, 420, 320))})
             End Using
-            For Each E As String In {"OnMouseDown", "OnMouseMove"}
-                Dim Pt As Point = If(E = "OnMouseDown", New Point(160, 110), New Point(200, 130))
-                GetType(Control).GetMethod(E, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(P, {New MouseEventArgs(MouseButtons.Left, 1, Pt.X, Pt.Y, 0)})
-            Next
+            CarteTestsM7.Souris(P, "OnMouseDown", 160, 110, MouseButtons.Left)
+            CarteTestsM7.Souris(P, "OnMouseMove", 200, 130, MouseButtons.Left)
             Assert.Equal("560", Controle(Of Control)(F, "WC").Text)
             Assert.Equal("280", Controle(Of Control)(F, "HC").Text)
         End Using

@@ -134,10 +134,6 @@ Public Class WindowsFormsTests
         Public ReadOnly Property TypeFenetre As Selrazo.Windows.Forms.ToolStrip.TypeDeFenetre Implements Selrazo.Windows.Forms.IMyForm.TypeFenetre
     End Class
 
-    Private Shared Sub Appelle(ByVal C As Control, ByVal Methode As String, ByVal E As EventArgs)
-        C.GetType.GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, {E})
-    End Sub
-
     ''' <summary>
     ''' The list of a taskbar button's windows: a click on the top pixel of the second row gives
     ''' the second window, and the list still paints once the hovered last window is closed.
@@ -150,12 +146,12 @@ Public Class WindowsFormsTests
             Dim Clic As Form = Nothing
             AddHandler T.Click, Sub(F As Form) Clic = F
             Dim P = T.Controls.OfType(Of PictureBox).Single
-            Appelle(P, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 22, 0))
+            CarteTestsM7.Souris(P, "OnMouseDown", 5, 22, MouseButtons.Left)
             Assert.Same(B, Clic)
-            Appelle(P, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 30, 0))
+            CarteTestsM7.Souris(P, "OnMouseMove", 5, 30, MouseButtons.None)
             T.RemoveItem(B)
             Using Bmp As New Bitmap(100, 50), G = Graphics.FromImage(Bmp)
-                Appelle(P, "OnPaint", New PaintEventArgs(G, New Rectangle(0, 0, 100, 50)))
+                GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(P, {New PaintEventArgs(G, New Rectangle(0, 0, 100, 50))})
             End Using
         End Using
     End Sub
