@@ -90,7 +90,7 @@ Public Class MyDatabaseColumn : Implements IDatabaseObject
         End Set
     End Property
 
-    Public ReadOnly Property TableName As Integer
+    Public ReadOnly Property TableName As String
         Get
             Return oDB.GetTableNameByID(mTableID)
         End Get
