@@ -126,12 +126,14 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
                 Dim P As MyDatabaseColumn = CType(de.Value, MyDatabaseColumn)
                 If TABLE_ID > -1 Then
                     If P.TableID = TABLE_ID And P.OrdinalPosition = OrdinalPosition Then
-                        P = value
+                        Dictionary.Item(de.Key) = value
+                        Exit Property
                     End If
                 End If
                 If VUE_ID > -1 Then
                     If P.VueID = VUE_ID And P.OrdinalPosition = OrdinalPosition Then
-                        P = value
+                        Dictionary.Item(de.Key) = value
+                        Exit Property
                     End If
                 End If
             Next
@@ -192,8 +194,8 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
         Dim COLUMN_FORMAT As String
         Dim COLUMN_LABEL As String
 
-        Try
             For i As Integer = 1 To MD.N
+        Try
                 Dim Ts() As String = MD.RecupLigneTexte(i)
                 COLUMN_ID = Ts(0)
                 TABLE_ID = Ts(1)
@@ -261,9 +263,10 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
                 Else
                     onMessageErreur("Problème dans la table système COLUMNS: Ligne " & i.ToString & ", ID = " & COLUMN_ID)
                 End If
-            Next
         Catch ex As Exception
+            onMessageErreur("Problème dans la table système COLUMNS: Ligne " & i.ToString & ". " & ex.Message)
         End Try
+            Next
 
         MD.CloseTable()
         ' After loading, each table's columns are brought in line with its structure. The file is
@@ -427,6 +430,7 @@ Public Class MyDatabaseColumns : Inherits DictionaryBase
             SelrazoSys.RempliFin()
             SelrazoSys.CloseTable()
             File.Delete(SelrazoSys.Fichier)
+            onMessageErreur("Problème lors de l'enregistrement de la table système COLUMNS: " & ex.Message)
 
         End Try
 
