@@ -48,7 +48,8 @@ Public Class MyDatabaseVues
             For Each DE As DictionaryEntry In Dictionary
                 Dim P As MyDatabaseVue = Me.Item(DE.Key)
                 If P.KeyName.ToUpper = KeyName.ToUpper Then
-                    P = Value
+                    Dictionary.Item(DE.Key) = Value
+                    Exit For
                 End If
             Next
         End Set
@@ -231,6 +232,7 @@ Public Class MyDatabaseVues
             IO.File.Delete(Tab.Fichier)
             oDB.onChange()
         Catch ex As Exception
+            onMessageErreur("Problème lors de la sauvegarde de la table système VUES: " & ex.Message)
             Tab.RempliFin()
             Tab.CloseTable()
             IO.File.Delete(Tab.Fichier)
