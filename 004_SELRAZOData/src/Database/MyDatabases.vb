@@ -373,6 +373,7 @@ Namespace Database
                 ' Each row is ID, name, path and an optional code page. A row with three columns
                 ' gets the iso-8859-1 code page.
                 For Ligne As Integer = 1 To FS.N
+                    Try
                     Dim t = FS.RecupLigneTexte(Ligne)
                     Dim vID As String = t(0)
                     Dim vDB As String = t(1)
@@ -423,6 +424,10 @@ Namespace Database
                         onMessage("Problème dans la table système DATABASES: " _
                         & "Ligne " & Ligne.ToString & ", ID = " & vID)
                     End If
+                    Catch exLigne As Exception
+                        onMessage("Problème dans la table système DATABASES: " _
+                        & "Ligne " & Ligne.ToString & ". " & exLigne.Message)
+                    End Try
                 Next Ligne
             Catch ex As Exception
             End Try
@@ -471,6 +476,7 @@ Namespace Database
                     onChange(Nothing)
                 End If
             Catch ex As Exception
+                onMessage("Problème d'enregistrement de la table système DATABASES: " & ex.Message)
                 MT.RempliFin()
                 MT.CloseTable()
                 File.Delete(MT.Fichier)
