@@ -42,7 +42,8 @@ Public Class MyDefaultValues
             For Each DE As DictionaryEntry In Dictionary
                 Dim df As MyDefaultValue = Me.Item(DE.Key)
                 If df.KeyName.ToUpper = KeyName.ToUpper Then
-                    df = Value
+                    Dictionary.Item(DE.Key) = Value
+                    Exit For
                 End If
             Next
         End Set
@@ -165,8 +166,8 @@ Public Class MyDefaultValues
         Me.Clear()
         Dim Tab As New MyTable
         Tab.Fichier = FichierDEFAULT
-        Try
             For i As Integer = 1 To Tab.N
+        Try
                 Dim Ligne() As String = Tab.RecupLigneTexte(i)
                 Dim ID_OBJECT As String = Ligne(0)
                 Dim Name As String = Ligne(1)
@@ -187,9 +188,10 @@ Public Class MyDefaultValues
                 Else
                     onMessageErreur("Problème dans la table système DEFAULT: Ligne " & i.ToString & ", ID = " & ID_OBJECT)
                 End If
-            Next
         Catch ex As Exception
+            onMessageErreur("Problème dans la table système DEFAULT: Ligne " & i.ToString & ". " & ex.Message)
         End Try
+            Next
         Tab.CloseTable()
         ' Rewriting right after loading removes the rejected rows from disk.
         SaveSystemFile()
@@ -248,6 +250,7 @@ Public Class MyDefaultValues
             IO.File.Delete(Tab.Fichier)
             oDB.onChange()
         Catch ex As Exception
+            onMessageErreur("Problème lors de l'enregistrement de la table système DEFAULT: " & ex.Message)
             Tab.RempliFin()
             Tab.CloseTable()
             IO.File.Delete(Tab.Fichier)
