@@ -42,7 +42,8 @@ Namespace Database
                 For Each de As DictionaryEntry In Dictionary
                     pk = Me.Item(de.Key)
                     If pk.KeyName.ToUpper = KeyName.ToUpper Then
-                        pk = Value
+                        Dictionary.Item(de.Key) = Value
+                        Exit For
                     End If
                 Next
             End Set
@@ -155,6 +156,7 @@ Namespace Database
                 Dim I As Integer
 
                 For I = 1 To T.N
+                    Try
                     Dim s() As String = T.RecupLigneTexte(I)
                     Key = s(0)
                     KEY_ID = s(1)
@@ -171,8 +173,7 @@ Namespace Database
                                 ' The name comparison is case-sensitive. Rows "PK_A" and "pk_a"
                                 ' start two separate keys.
                                 If Not Key = ID And Not ID = "" Then
-                                    Dim Prim As New MyPrimaryKey(oDB, ID, TABLE_ID, ColumnIDs, True)
-                                    Me.Add(TABLE_ID, Prim)
+                                    Me.Add(oDB, ID, TABLE_ID, ColumnIDs)
                                     ColumnIDs = New ArrayList
                                     ID = Key
                                     TABLE_ID = KEY_ID
@@ -197,10 +198,12 @@ Namespace Database
                                         ", ID = " & KEY_ID)
                     End If
 
+                    Catch ex As Exception
+                        onMessageErreur("Problème dans la table système PRIMARY: Ligne " & I.ToString & ", " & ex.Message)
+                    End Try
                 Next
                 If ColumnIDs.Count > 0 Then
-                    Dim Prim As New MyPrimaryKey(oDB, ID, TABLE_ID, ColumnIDs, True)
-                    Me.Add(TABLE_ID, Prim)
+                    Me.Add(oDB, ID, TABLE_ID, ColumnIDs)
                 End If
 
             Catch ex As Exception
@@ -311,6 +314,7 @@ Namespace Database
                 T.RempliFin()
                 T.CloseTable()
                 IO.File.Delete(T.Fichier)
+                onMessageErreur("Problème lors de l'enregistrement de la table système PRIMARY: " & ex.Message)
             End Try
 
         End Sub
@@ -422,7 +426,7 @@ Namespace Database
                 Return IX.IsSameKeyValues(OldRow, NewRow)
             End If
             For i As Integer = 0 To mColumnIDs.Count - 1
-                If OldRow(mColumnIDs.Item(i)) <> NewRow(mColumnIDs.Item(i)) Then Return False
+                If OldRow(mColumnIDs.Item(i) - 1) <> NewRow(mColumnIDs.Item(i) - 1) Then Return False
             Next
             Return True
         End Function
