@@ -101,6 +101,7 @@ Public Class MyAndPhraseSimpleArray
                     End If
                 Else
                     IsValide = False
+                    Exit Sub
                 End If
             End If
         Next
