@@ -79,13 +79,15 @@ Public Class MyIndexVariableCondition
             End If
             Dim ls As MyStringArray = MyCodeFonctions.GetArrayValues(Value, ",")
             For i As Integer = 0 To ls.Count - 1
-                ls(i) = ls(i).Substring(1, ls(i).Length - 2)
-                LValues.Add(MyVariable.GetValue(ls(i), Var.mType))
-                LValuesToSolve.Add(MyVariable.GetValue(ls(i), Var.mType))
+                If ls(i).StartsWith("'") And ls(i).EndsWith("'") Then
+                    ls(i) = ls(i).Substring(1, ls(i).Length - 2)
+                End If
+                LValues.Add(Convert.ToInt32(CDbl(ls(i))))
+                LValuesToSolve.Add(LValues(LValues.Count - 1))
             Next
         Else
             If IsNumeric(Value) Then
-                mValue1 = Convert.ToInt32(Value)
+                mValue1 = Convert.ToInt32(CDbl(Value))
                 mValueToSolve1 = mValue1
             Else
                 mValue1 = Convert.ToInt32(0)
@@ -95,13 +97,17 @@ Public Class MyIndexVariableCondition
     End Sub
 
     ''' <summary>
-    ''' Adds the second bound of a range. Under IsN the value is kept as raw text; otherwise it is
-    ''' converted to Var's type.
+    ''' Adds the second bound of a range. Under IsN the value is converted to an integer as in the
+    ''' IsN constructor; otherwise it is converted to Var's type.
     ''' </summary>
     Public Sub AddOp(ByVal Op As TypeOperation, ByVal Value As String)
 
         If IsN Then
-            mValue2 = Value
+            If IsNumeric(Value) Then
+                mValue2 = Convert.ToInt32(CDbl(Value))
+            Else
+                mValue2 = Convert.ToInt32(0)
+            End If
             mValueToSolve2 = mValue2
         Else
             mValue2 = MyVariable.GetValue(Value, Var.mType)
@@ -176,6 +182,7 @@ Public Class MyIndexVariableCondition
             Case Else
                 Return Op1
         End Select
+        Return Op1
     End Function
 
     Public Enum TypeOperation
@@ -271,11 +278,13 @@ Public Class MyIndexVariableCondition
         Dim IsSimpleOperateur As Boolean = False
 
         lOP = Me.mOperation
-        IsBetween = False
-        IsSimpleOperateur = False
+        IsBetween = (lOP = TypeOperation.BetweenOuEqual OrElse lOP = TypeOperation.BetweenStrict OrElse _
+            lOP = TypeOperation.BetweenStrictEqual OrElse lOP = TypeOperation.BetweenEqualStrict)
+        IsSimpleOperateur = (lOP = TypeOperation.InferieurOuEqual OrElse lOP = TypeOperation.InferieurStrict OrElse _
+            lOP = TypeOperation.SupeieurStrict OrElse lOP = TypeOperation.SuperieurOuEqual)
 
         VS1.Variable(Me.Var.Nom).Valeur = mValueToSolve1
-        VS2.Variable(Me.Var.Nom).Valeur = mValueToSolve1
+        VS2.Variable(Me.Var.Nom).Valeur = mValueToSolve2
 
         ' A unique index keys on all its columns; otherwise the last column is left out of the key
         ' (Count - 2).
