@@ -185,7 +185,9 @@ Namespace Database.Solver
                         Dim RID As New MyRowIDArray
                         For I = 0 To C.LValues.Count - 1
                             Dim C2 As New MyIndexVariableCondition(True, MyIndexVariableCondition.TypeOperation.Equal, CStr(C.LValues.Item(I)))
-                            RID = MyRowIDArray.Union(RID, Solve(DT))
+                            Dim S2 As New MyIndexVariableConditions(DT)
+                            S2.Add("_N_", C2)
+                            RID = MyRowIDArray.Union(RID, S2.Solve(DT))
                         Next I
                         Return RID
                     Case Else
