@@ -73,7 +73,7 @@ Public Class MyPhraseSimple
         Next
 
         ' A leading NOT is taken only when exactly four tokens remain.
-        If lsOperation(0).ToUpper = "NOT" And lsOperation.Count = 4 Then
+        If lsOperation.Count = 4 AndAlso lsOperation(0).ToUpper = "NOT" Then
             [IsNot] = True
             lsOperation.RemoveAt(0)
         End If
