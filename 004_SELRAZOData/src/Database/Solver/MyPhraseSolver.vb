@@ -50,6 +50,7 @@ Namespace Database.Solver
 
         Public RIDsNotSwitch As MyRowIDArray
         Public RIDsNotSwitch2 As MyRowIDArray
+        Private RIDsOrResolved As MyRowIDArray
 
         Public Sub New(ByVal DT As MyDatabaseTable, ByVal DT2 As MyDatabaseTable, ByVal Where As String)
 
@@ -87,8 +88,14 @@ Namespace Database.Solver
                             End If
                         End If
                         ' A part is kept for Solve only when some run-time work remains. A part
-                        ' fully resolved here contributes only through the union above.
-                        If Msolver.GetPhraseFirstLevel <> "" Then Me.ArraySolver.Add(Msolver)
+                        ' fully resolved here contributes its rows through RIDsOrResolved.
+                        If Msolver.GetPhraseFirstLevel <> "" Then
+                            Me.ArraySolver.Add(Msolver)
+                        ElseIf Me.RIDsOrResolved Is Nothing Then
+                            Me.RIDsOrResolved = Msolver.RIDsNotSwitch
+                        ElseIf Msolver.RIDsNotSwitch IsNot Nothing Then
+                            Me.RIDsOrResolved = MyRowIDArray.Union(Me.RIDsOrResolved, Msolver.RIDsNotSwitch)
+                        End If
                     Else
                         ' The rows of the parts solved so far are dropped: the caller's parser then
                         ' reads the whole phrase.
@@ -233,7 +240,7 @@ Namespace Database.Solver
             End If
             ' Only switchable N conditions are left to evaluate, so IVCsN is enough and index
             ' matching is skipped.
-            If Me.HasNClause And Me.ListeVars.Count = 0 Then
+            If Me.HasNClause And Me.ListeVars.Count = 0 And Me.ListeVarsNotSwithable.Count = 0 And Me.ListeVarsNotSwithable2.Count = 0 Then
                 Me.IsValide = True
                 Me.ConstruitIVCsN()
                 Exit Sub
@@ -437,9 +444,11 @@ Namespace Database.Solver
         End Function
 
         ''' <summary>
-        ''' For OR children the results are unioned. Otherwise the N conditions, the NOT solvers,
+        ''' For OR children the results are unioned, with the rows of parts resolved at construction.
+        ''' Otherwise the N conditions, the NOT solvers,
         ''' the nested solvers still holding run-time work and the index conditions are intersected.
-        ''' The result is then intersected with RIDsNotSwitch, and complemented for a NOT clause.
+        ''' Without children the result is then intersected with RIDsNotSwitch. It is complemented
+        ''' for a NOT clause.
         ''' Nothing means no part applied. RIDsNotSwitch2 is not used here; it is read through
         ''' GetFirstLevelRIDs2.
         ''' </summary>
@@ -456,6 +465,7 @@ Namespace Database.Solver
                         RidArray = MyRowIDArray.Union(RidArray, Me.ArraySolver(i).Solve)
                     End If
                 Next
+                If Me.RIDsOrResolved IsNot Nothing Then RidArray = MyRowIDArray.Union(RidArray, Me.RIDsOrResolved)
             Else
                 If Me.HasNClause Then
                     RidArray = Me.IVCsN.Solve
@@ -489,7 +499,7 @@ Namespace Database.Solver
 
                 End If
             End If
-            If Me.RIDsNotSwitch IsNot Nothing Then
+            If Me.RIDsNotSwitch IsNot Nothing AndAlso Me.ArraySolver.Count = 0 Then
                 If RidArray Is Nothing Then
                     RidArray = Me.RIDsNotSwitch
                 Else
@@ -779,7 +789,7 @@ Namespace Database.Solver
 
         ''' <summary>
         ''' Removes every temporary index this solver registered. It recurses into the OR and NOT
-        ''' children and into the NOT solvers of the AND array, then signals a change to the
+        ''' children and into the NOT and nested solvers of the AND array, then signals a change to the
         ''' database. If it is not called, the temporary indexes stay registered.
         ''' </summary>
         Public Sub Dispose()
@@ -794,6 +804,9 @@ Namespace Database.Solver
             If Me.ArrayAndPhrasesSimples IsNot Nothing Then
                 For i = 0 To Me.ArrayAndPhrasesSimples.NotArraySolver.Count - 1
                     Me.ArrayAndPhrasesSimples.NotArraySolver(i).Dispose()
+                Next
+                For i = 0 To Me.ArrayAndPhrasesSimples.InArraySolver.Count - 1
+                    Me.ArrayAndPhrasesSimples.InArraySolver(i).Dispose()
                 Next
             End If
             ' The list is cleared so that a second call does not try to remove the same indexes
