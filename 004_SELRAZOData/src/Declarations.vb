@@ -26,7 +26,7 @@ Public Module Declarations
         H = Math.Floor(TSpan.TotalHours)
         On_ = Math.Floor(TSpan.TotalMinutes) - (H * 60)
         Mi = Math.Floor(TSpan.TotalSeconds) - (H * 3600) - (On_ * 60)
-        Ms = Math.Floor(TSpan.TotalMilliseconds) - (H * 3600 * 1000) - (On_ * 60 * 1000) - (Mi * 1000)
+        Ms = Math.Floor(TSpan.TotalMilliseconds) - (H * 3600L * 1000) - (On_ * 60 * 1000) - (Mi * 1000)
         SH = H.ToString
         SmI = On_.ToString
         SS = Mi.ToString
