@@ -28,7 +28,7 @@ Partial Public Class ValeursDistinct : Inherits MyToolBoxStyle
             End If
         Next
         ' The warning passes the full count as N, even though the list shows at most 10,000.
-        If mT.Count >= 10000 Then
+        If mT.Count > 10000 Then
             LANGMESSAGES.GetAvertissement("Data.19", "N", mT.Count.ToString)
         End If
         Me.Liste.ResumeLayout(False)
@@ -61,9 +61,10 @@ Partial Public Class ValeursDistinctDC : Inherits MyToolBoxStyle
                 Me.Liste.Items.Add(mT(i))
             End If
         Next
-        If mT.Count >= 10000 Then
+        If mT.Count > 10000 Then
             LANGMESSAGES.GetAvertissement("Data.19", "N", mT.Count.ToString)
         End If
+        Me.Liste.ResumeLayout(False)
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Fermer.Click
