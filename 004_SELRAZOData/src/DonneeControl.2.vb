@@ -12,9 +12,9 @@ Partial Public Class DonneeControl
         InitializeComponent()
         Me.ResizeRedraw = True
         Me.SetStyle(ControlStyles.DoubleBuffer _
-         And ControlStyles.OptimizedDoubleBuffer _
-         And ControlStyles.UserPaint _
-         And ControlStyles.AllPaintingInWmPaint, True)
+         Or ControlStyles.OptimizedDoubleBuffer _
+         Or ControlStyles.UserPaint _
+         Or ControlStyles.AllPaintingInWmPaint, True)
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
 
         AddHandler Pold.MouseDown, AddressOf P_MouseDown
@@ -62,11 +62,16 @@ Partial Public Class DonneeControl
 
         Try
 
+            If mBMP IsNot Nothing Then mBMP.Dispose()
             mBMP = Nothing
 
             mSelectedCol = Nothing
             mSelectedIJCells.Clear()
 
+            If mTabs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mCols.Dispose()
+            End If
             mTabs = Nothing
 
         Catch ex As Exception
@@ -118,16 +123,18 @@ Partial Public Class DonneeControl
 
     Public Sub Close()
         Try
-            ' If any step fails, the remaining steps are skipped by the empty Catch. When mTabs is
-            ' Nothing, CloseTable and clearing the names do not run.
-            mTabs.mObs.Dispose()
-            mTabs.mObs.Clear()
+            ' If any step fails, the remaining steps are skipped by the empty Catch. When mTabs or
+            ' mBMP is Nothing, its release is skipped and the other steps still run.
+            If mTabs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mObs.Clear()
 
-            mTabs.mCols.Dispose()
-            mTabs.mCols.Clear()
-            mTabs = Nothing
+                mTabs.mCols.Dispose()
+                mTabs.mCols.Clear()
+                mTabs = Nothing
+            End If
 
-            mBMP.Dispose()
+            If mBMP IsNot Nothing Then mBMP.Dispose()
 
             If mta IsNot Nothing Then mta.CloseTable()
 
@@ -173,7 +180,9 @@ Partial Public Class DonneeControl
 
     Public Sub CollerDuPressePapier()
         Dim delimiterChars() As Char = {" ", vbTab, vbLf}
-        Dim CP As String = Clipboard.GetDataObject.GetData("System.String", True).ToString
+        Dim DataCP As Object = Clipboard.GetDataObject.GetData("System.String", True)
+        If DataCP Is Nothing Then Exit Sub
+        Dim CP As String = DataCP.ToString
         ' The text is placed inside a generated script whose statements end with " ;", so a
         ' semicolon in the data would end a statement early. Percent signs are also replaced
         ' before the text enters the script.
@@ -202,10 +211,10 @@ Partial Public Class DonneeControl
         If C.Length > 1 Then
             For j = 1 To C.Length - 1
                 Tc = C(j).Replace(vbLf, "").Split(vbTab)
-                ' Runs over every data row. The first call sizes Ty from that row and fills it
+                ' Runs over every non-empty data row. The first call sizes Ty from that row and fills it
                 ' with "N". After that, one non-numeric value turns a column into "C" for good,
                 ' because a "C" is never reset.
-                GetTypeFromTab(Tc, Ty)
+                If C(j).Replace(vbLf, "").Replace(vbCr, "") <> "" Then GetTypeFromTab(Tc, Ty)
             Next
             For k = 1 To C.Length - 1
                 If C(k).Replace(vbLf, "").Replace(vbCr, "") <> "" Then
@@ -227,9 +236,11 @@ Partial Public Class DonneeControl
 
         S &= "  FinTableau ;" & vbCrLf
         S &= "  ListeTypes "
-        For i = 0 To Ty.Length - 1
-            S &= Ty(i) & " "
-        Next
+        If Not Ty Is Nothing Then
+            For i = 0 To Ty.Length - 1
+                S &= Ty(i) & " "
+            Next
+        End If
         S &= ";" & vbCrLf
         S &= "FinProc ;" & vbCrLf
 
@@ -658,13 +669,14 @@ Partial Public Class DonneeControl
     Public Sub MenuVariable_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         ' Guards against a second menu action while the first is still running, for example behind
-        ' a modal dialog. The flag is cleared only after the chosen action returns.
+        ' a modal dialog. The flag is cleared once the chosen action ends.
         If IsOperationEnCours Then
             MsgBox("Un traitement est en cours, Veuillez patienter !", MsgBoxStyle.Information, "Traitement en cours ...")
             Exit Sub
         End If
 
         IsOperationEnCours = True
+        Try
 
         Select Case CType(sender, MenuItem).Index
             Case 0 'Propriétés Variable 
@@ -694,7 +706,9 @@ Partial Public Class DonneeControl
                 DefinirIdentifiantDEST()
         End Select
 
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
 
     End Sub
 
@@ -944,12 +958,14 @@ Partial Public Class DonneeControl
                 RaiseEvent CopieFicSansDecomp(PathC, Path, "")
                 IO.File.Delete(PathC)
             End If
+            TableTemp.CloseTable()
+            IO.File.Delete(PathB)
         Else
             Dim S As String
-            ' Four characters are cut to drop ".selrazo" from the temporary file name. For example
+            ' The extension is cut to drop ".selrazo" from the temporary file name. For example
             ' "X.selrazo" becomes the table name "X", which the script opens from the TEMP library.
-            S = "Tab TEMP." & FI.Name.Substring(0, FI.Name.Length - 4) & " ;"
-            S &= "  Ouvre TEMP." & FI.Name.Substring(0, FI.Name.Length - 4) & " ;"
+            S = "Tab TEMP." & FI.Name.Substring(0, FI.Name.Length - FI.Extension.Length) & " ;"
+            S &= "  Ouvre TEMP." & FI.Name.Substring(0, FI.Name.Length - FI.Extension.Length) & " ;"
             S &= mModif.GetSyntaxe
             S &= "Fintab ;"
 
@@ -984,8 +1000,8 @@ Partial Public Class DonneeControl
                 RaiseEvent CopieFicSansDecomp(Fichier, PathB, "")
                 Dim FI As New IO.FileInfo(PathB)
 
-                S = "Tab TEMP." & FI.Name.Substring(0, FI.Name.Length - 4) & " ;"
-                S &= "  Ouvre TEMP." & FI.Name.Substring(0, FI.Name.Length - 4) & " ;"
+                S = "Tab TEMP." & FI.Name.Substring(0, FI.Name.Length - FI.Extension.Length) & " ;"
+                S &= "  Ouvre TEMP." & FI.Name.Substring(0, FI.Name.Length - FI.Extension.Length) & " ;"
                 S &= mModif.GetSyntaxe
                 S &= "Fintab ;"
 
@@ -1139,8 +1155,12 @@ Partial Public Class DonneeControl
 
         Dim PathTemp As String = SELRAZO.Config.GetFreeFile("TEMP", "ChangeProprietes", ".selrazo")
 
-        ' Properties are edited on a temporary copy. The table file is overwritten only when the
-        ' dialog returns OK.
+        ' Properties are edited on a temporary copy, made after pending edits are written and the
+        ' table reopened. The table file is overwritten by the copy only when the dialog returns OK.
+        If HasChanges Then
+            AppliquerModifications()
+            OuvreDonnees(Fichier)
+        End If
         IO.File.Copy(Fichier, PathTemp, True)
         Dim T As New MyTable
         T.Fichier = PathTemp
@@ -1152,6 +1172,9 @@ Partial Public Class DonneeControl
             OuvreDonnees(Fichier)
             RaiseEvent Modified()
             RaiseEvent Saved()
+        Else
+            T.CloseTable()
+            IO.File.Delete(PathTemp)
         End If
 
     End Sub
@@ -1407,6 +1430,7 @@ Partial Public Class DonneeControl
 
         End If
 
+        Return -1
     End Function
 
     ''' <summary>Procédure renvoyant le vecteur d'index des valeurs d'une phrase de recherche composée de variable et de valeurs. Les opérateurs sont <,>,= et W</summary>
