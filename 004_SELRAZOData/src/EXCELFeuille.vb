@@ -79,10 +79,13 @@ Public Class EXCELFeuille
         If Liste.Items.Count > 0 AndAlso Not mBDD Is Nothing Then
             Try
                 NomFeuille.Text = Liste.FocusedItem.Text
+                ListVar.Items.Clear()
                 ListeVariables()
-                RaiseEvent OKForSuivant()
-                ' Leaving here keeps the success path from also raising NotOKForSuivant.
-                Exit Sub
+                If ListVar.Items.Count > 0 Then
+                    RaiseEvent OKForSuivant()
+                    ' Leaving here keeps the success path from also raising NotOKForSuivant.
+                    Exit Sub
+                End If
             Catch ex As Exception
                 NomFeuille.Text = ""
                 ListVar.Items.Clear()
@@ -172,6 +175,7 @@ Public Class EXCELFeuille
                         MsgBox("Un problème d'accès aux données Excel est survenu !" & vbCrLf & _
                                   "Essayer d'installer les pilotes correspondant à votre environnement (32 ou 64 bits) en suivant le lien ci-dessous :" & vbCrLf & _
                                   "http://www.microsoft.com/fr-FR/download/details.aspx?id=13255", MsgBoxStyle.Exclamation, "Accès aux données")
+                        ListVar.Items.Clear()
                     Finally
                         ' EndUpdate runs in Finally so the list redraws even after an error.
                         ListVar.EndUpdate()
