@@ -76,8 +76,9 @@ Public Class EXCELRenomme
                 ListVar.Columns.Add("LENGTH", 50, HorizontalAlignment.Left)
 
                 'Remplir la listview de la liste qui doit correspondre à la classe Variables
+                mRenomme.ListeAncienne.Clear()
                 For cpt = CType(0, Int16) To CType(liste.Count - 1, Int16)
-                    mRenomme.ListeAncienne.Add(liste(cpt).Nom)
+                    mRenomme.ListeAncienne.Add(liste(cpt).Nom.ToUpper)
                     Item = New ListViewItem(liste(cpt).Nom)
                     Item.SubItems.Add(liste(cpt).mType.ToString)
                     Item.SubItems.Add(liste(cpt).Longueur.ToString)
@@ -147,7 +148,7 @@ Public Class EXCELRenomme
         Dim Selection As String
         Selection = LOld.FocusedItem.Text
         If mRenomme.IsRenomme(Selection) Then
-            Dim obj As MyRenomme = mRenomme(Selection)
+            Dim obj As MyRenomme = mRenomme.ListeRenomme(LOld.FocusedItem.Index)
             TOld.Text = obj.Ancienne
             TNew.Text = obj.Nouvelle
         End If
@@ -217,7 +218,7 @@ Public Class EXCELRenomme
                 For cpt = 0 To ListeRenomme.Count - 1
                     Dim Z As MyRenomme = ListeRenomme(cpt)
                     If Z.Ancienne = OldVar.ToUpper Then
-                        Z = value
+                        ListeRenomme(cpt) = value
                     End If
                 Next
             End Set
@@ -239,7 +240,7 @@ Public Class EXCELRenomme
                 For cpt = 0 To ListeRenomme.Count - 1
                     Dim Z As MyRenomme = ListeRenomme(cpt)
                     If Z.Nouvelle = NewVar.ToUpper Then
-                        Z = value
+                        ListeRenomme(cpt) = value
                     End If
                 Next
             End Set
@@ -298,20 +299,24 @@ Public Class EXCELRenomme
         Friend Function Remove(ByVal OldVar As String, ByVal NewVar As String) As Boolean
 
             Dim cpt As Integer
+            Dim Trouve As MyRenomme = Nothing
             ' Walking backwards lets RemoveAt run without shifting entries still to visit.
             For cpt = ListeRenomme.Count - 1 To 0 Step -1
                 Dim z As MyRenomme = ListeRenomme(cpt)
-                    ' Only the first mapping for the old name is looked at; the new name must
-                    ' match it too.
+                    ' Every mapping for the old name is looked at; the new name must match one
+                    ' of them too.
                     If z.Ancienne = OldVar.ToUpper Then
                         If z.Nouvelle = NewVar.ToUpper Then
                             ListeRenomme.RemoveAt(cpt)
                             Throw New Exception("La variable " & OldVar.ToUpper & " a été supprimée de la liste des variables renommées.")
-                        Else
-                            Throw New Exception("Le nom de la nouvelle variable " & NewVar.ToUpper & " ne correspond pas à celui de la liste " & z.Nouvelle & ".")
+                        ElseIf Trouve Is Nothing Then
+                            Trouve = z
                         End If
                     End If
             Next
+            If Not Trouve Is Nothing Then
+                Throw New Exception("Le nom de la nouvelle variable " & NewVar.ToUpper & " ne correspond pas à celui de la liste " & Trouve.Nouvelle & ".")
+            End If
             Throw New Exception("Le nom de l'ancienne variable " & OldVar.ToUpper & " ne correspond à aucun élément de la liste des variables renommées")
         End Function
 
