@@ -37,7 +37,7 @@ Public Class EXCELSauve
                 Ext = xy.NomFichier.Substring(xy.NomFichier.LastIndexOf(".") + 1).ToLower
             Else
                 Nom = xy.NomFichier
-                If xy.FileName.IndexOf(".") > 0 Then
+                If xy.FileName.LastIndexOf(".") > Math.Max(0, xy.FileName.LastIndexOfAny(New Char() {"\"c, "/"c})) Then
                     Ext = xy.FileName.Substring(xy.FileName.LastIndexOf(".") + 1).ToLower
                 Else
                     Ext = "xls"
