@@ -59,7 +59,7 @@ Public Class EXCELTableMMT
         ElseIf mType = "selrazo" Then
             t.Filter = "Table Cynorel (*.selrazo)|*.selrazo"
         ElseIf mType = "xls" Or mType = "xlsx" Then
-            t.Filter = "Fichier Excel (*.xls,*.xlsx)|*.xls,.xlsx"
+            t.Filter = "Fichier Excel (*.xls;*.xlsx)|*.xls;*.xlsx"
         End If
 
         If t.ShowDialog = System.Windows.Forms.DialogResult.OK Then
