@@ -7,7 +7,7 @@ Imports Selrazo.Matrice
 Namespace Fonctions
 Public Module m_OperationsTables
     Public Sub Copie_Table(ByVal A As MyTable, ByRef B As MyTable, ByVal Fic As String)
-        System.IO.File.Copy(A.Fichier, B.Fichier, True)
+        System.IO.File.Copy(A.Fichier, RenvoiFichier(Fic, ".selrazo", False), True)
         B.Fichier = RenvoiFichier(Fic, ".selrazo", False)
         '-------end du travail
     End Sub
@@ -38,6 +38,7 @@ Public Module m_OperationsTables
                 Prod.RempliTab(var, True)
             Next j
             A.CloseTable()
+            B.CloseTable()
             Prod.RempliFin()
         End If
     End Sub
@@ -101,6 +102,7 @@ Public Module m_OperationsTables
             Freq.RempliTab(Var, True)
         Next i
 
+        A.CloseTable()
         Freq.RempliFin()
     End Sub
 
