@@ -35,10 +35,10 @@ Public Module m_VP_Tables
         ' 10) or after 499 decompositions.
         Do Until D <= 0.000000001 * (N_Diag ^ 2) Or Id >= 500
             Crout_Tab(A_Tab, R_Tab, Q_Tab, Err)
-            Prod_Tab(Q_Tab, R_Tab, A_Tab)
             If Err = 1 Then
                 Exit Do
             End If
+            Prod_Tab(Q_Tab, R_Tab, A_Tab)
             som = 0
             For col = 1 To N_Diag - 1
                 For Lig = col + 1 To N_Diag
@@ -203,6 +203,7 @@ Public Module m_VP_Tables
         Dim Cte_Id_Tab As New ClasseMatrice, A__cI_Tab As New ClasseMatrice, R_Tab As New ClasseMatrice, Res_Tab As New ClasseMatrice
         Dim C_Tab As New ClasseMatrice, AfcVP_Tab As New ClasseMatrice, AfcVectP_Tab As New ClasseMatrice, V1_Tab As New ClasseMatrice
         Dim Prec_Tab As New ClasseMatrice
+        Dim VPAfc_Tab As New ClasseMatrice
 
 
         Dim N As Integer
@@ -225,7 +226,7 @@ Public Module m_VP_Tables
         Cte_Id_Tab.P = A.P
         A__cI_Tab.P = A.P
         R_Tab.P = A.P
-        AfcVectP_Tab.P = N 'on enleve une valeur propre egale a 1 pour l'AFC
+        AfcVectP_Tab.P = N - 1 'on enleve une valeur propre egale a 1 pour l'AFC
         C_Tab.P = 1
 
 
@@ -253,14 +254,15 @@ Public Module m_VP_Tables
         Next
 
         'Calcul de la précision désirée
-        For Lig = 2 To N
+        For Lig = 2 To N - 1
             Prec_Tab.T(Lig - 1, 1) = (Math.Abs(AfcVP_Tab.T(Lig, 1) - AfcVP_Tab.T(Lig - 1, 1))) / (1000)
         Next Lig
+        Prec_Tab.T(Lig - 1, 1) = Prec_Tab.T(Lig - 2, 1)
         For Lig = 1 To N - 1
             Cte(Lig) = AfcVP_Tab.T(Lig, 1) - Prec_Tab.T(Lig, 1)
         Next
 
-        ' Only N - 1 vectors are computed, so column N of AfcVectP_Tab is never filled here.
+        ' Only N - 1 vectors are computed, one for each eigenvalue kept.
         For N1 = 1 To N - 1
             Id_Tab(Ident_Tab, N)
             cXTab(Cte(N1), Ident_Tab, Cte_Id_Tab)
@@ -311,7 +313,12 @@ Public Module m_VP_Tables
             ' routines do not overwrite each other's output.
             Fichier_Sort = (RenvoiFichier("TEMP.AFC_tempVP", ".selrazo", False))
         End If
-        Put_MatDansTable(AfcVP_Tab, VPOut, Fichier_Sort, "0.000", "VP", "N")
+        VPAfc_Tab.N = N - 1
+        VPAfc_Tab.P = 1
+        For Lig = 1 To N - 1
+            VPAfc_Tab.T(Lig, 1) = AfcVP_Tab.T(Lig, 1)
+        Next
+        Put_MatDansTable(VPAfc_Tab, VPOut, Fichier_Sort, "0.000", "VP", "N")
         If FicVectP <> "" Then
             Fichier_Sort = (RenvoiFichier(FicVectP, ".selrazo", False))
         Else
