@@ -36,6 +36,13 @@ Public Module FonctionsDivers
             'le nouvel élément est plus grand que son prédécesseur
             'on ne fait rien
         Next i
+        Dim V(UBound(U)) As MyFS
+        For i = 0 To UBound(U)
+            V(i) = U(T(i))
+        Next i
+        For i = 0 To UBound(U)
+            U(i) = V(i)
+        Next i
     End Sub
     ''' <summary>
     ''' Shell sort of an index array that only reads U. Each pass is an insertion sort over items e
