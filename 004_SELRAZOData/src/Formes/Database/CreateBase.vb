@@ -169,8 +169,9 @@ Public Class CreateBase
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
-        Dim dlg As New RestoreBase(mDBs)
-        dlg.ShowDialog()
+        Using dlg As New RestoreBase(mDBs)
+            dlg.ShowDialog()
+        End Using
         InitListe()
         InitInfosBase()
     End Sub
