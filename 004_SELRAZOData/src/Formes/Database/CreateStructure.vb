@@ -97,8 +97,9 @@ Partial Public Class CreateStructure
         Me.DialogResult = DialogResult.Cancel
     End Sub
     Private Sub Appliquer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Appliquer.Click
-        AppliquerChangements()
-        Me.DialogResult = DialogResult.OK
+        If AppliquerChangements() Then
+            Me.DialogResult = DialogResult.OK
+        End If
     End Sub
     Private Function AppliquerChangements() As Boolean
         If Not mDT Is Nothing Then
@@ -228,6 +229,8 @@ Partial Public Class CreateStructure
         Dim Ctl As New DatabaseVariableCtrl(NouvelleVariable, Vars, False, False)
         Ctl.Location = New System.Drawing.Point(0, Me.Panel1.Controls.Count * Ctl.Height)
         AddHandler Ctl.Suppression, AddressOf SuppressionVariable
+        AddHandler Ctl.Up, AddressOf UpVariable
+        AddHandler Ctl.Down, AddressOf DownVariable
         Me.Panel1.Controls.Add(Ctl)
         AVarsToAdd += 1
         Me.ResumeLayout()
