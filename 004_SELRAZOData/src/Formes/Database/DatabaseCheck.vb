@@ -73,7 +73,7 @@ Public Class DatabaseCheck
     End If
     ' A name is only rejected when it differs from the constraint's current name, so saving again
     ' under the same name passes.
-    If CK IsNot Nothing AndAlso CK.KeyName <> NomCle.Text AndAlso mDBTable.DataBase.ForeignKeys.KeyNameExiste(NomCle.Text) = True Then
+    If CK IsNot Nothing AndAlso CK.KeyName <> NomCle.Text AndAlso (mDBTable.DataBase.ForeignKeys.KeyNameExiste(NomCle.Text) = True OrElse mDBTable.DataBase.CheckConstraints.KeyNameExiste(NomCle.Text) = True) Then
       MsgBox("La clé " & NomCle.Text & " existe déjà dans la base", MsgBoxStyle.Information, "Contrainte d'intégrité")
       Return False
     End If
