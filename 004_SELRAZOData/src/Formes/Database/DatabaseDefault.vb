@@ -132,7 +132,7 @@ Public Class DatabaseDefault
             If DF.KeyName <> NomCle.Text Then
 
                 'test si nom de clé n'existe pas déjà
-                If mDBTable.DataBase.ForeignKeys.KeyNameExiste(NomCle.Text) Then
+                If mDBTable.DataBase.DefaultValues.KeyNameExiste(NomCle.Text) Then
                     MsgBox("La clé " & NomCle.Text & " existe déjà dans la base", MsgBoxStyle.Information, "Valeur par défaut")
                     Return False
                 End If
