@@ -89,9 +89,14 @@ Public Class DatabaseDonneeControl
         ' Reopening drops pending changes and any selection.
         mModif.Clear()
         Try
+            If mBMP IsNot Nothing Then mBMP.Dispose()
             mBMP = Nothing
             mSelectedCol = Nothing
             mSelectedIJCells.Clear()
+            If mTabs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mCols.Dispose()
+            End If
             mTabs = Nothing
         Catch ex As Exception
 
@@ -127,17 +132,19 @@ Public Class DatabaseDonneeControl
     End Sub
 
     ''' <summary>
-    ''' The steps run in order inside one Try with an empty Catch. The first exception silently
-    ''' skips the rest, including CloseTable and the clearing of mFile and mLib.
+    ''' The steps run in order inside one Try with an empty Catch. With no table open or nothing
+    ''' drawn, only that release is skipped.
     ''' </summary>
     Public Sub Close()
         Try
-            mTabs.mObs.Dispose()
-            mTabs.mObs.Clear()
-            mTabs.mCols.Dispose()
-            mTabs.mCols.Clear()
+            If mTabs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mObs.Clear()
+                mTabs.mCols.Dispose()
+                mTabs.mCols.Clear()
+            End If
             mTabs = Nothing
-            mBMP.Dispose()
+            If mBMP IsNot Nothing Then mBMP.Dispose()
 
             If mta IsNot Nothing Then
                 mta.CloseTable()
@@ -347,6 +354,7 @@ Public Class DatabaseDonneeControl
         End If
 
         IsOperationEnCours = True
+        Try
         Dim MenuClique As ToolStripMenuItem = sender
         ' The action is picked by the item's position in the menu built by ContexteMenu, where
         ' position 2 is the separator. Reordering or inserting items there changes which action
@@ -364,7 +372,9 @@ Public Class DatabaseDonneeControl
             Case 5
                 DeleteRow()
         End Select
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
 
     End Sub
 
@@ -507,9 +517,10 @@ Public Class DatabaseDonneeControl
 
     Public Sub ChangeProprieteVar()
         If mTabs Is Nothing Then Exit Sub
-        ' Structure changes are made on a temporary copy. The table file is overwritten and the
-        ' copy deleted only on OK. The table is then reopened, which clears pending changes and
-        ' the selection.
+        ' Structure changes are made on a temporary copy, once the pending row is written. The
+        ' table file is overwritten only on OK, and the copy is deleted in every case. The table
+        ' is then reopened, which clears the selection.
+        AppliquerModifications()
         Dim Tab As String = GetFreeFile("TEMP", "ChangeProprietes", ".selrazo")
         System.IO.File.Copy(Fichier(), Tab, True)
         Dim mtatabtmp As New MyTable
@@ -522,7 +533,10 @@ Public Class DatabaseDonneeControl
             OuvreDonnees(mDTTable)
             RaiseEvent Modified()
             RaiseEvent Saved()
+        Else
+            IO.File.Delete(Tab)
         End If
+        D.Dispose()
     End Sub
 
 #End Region
@@ -572,8 +586,7 @@ Public Class DatabaseDonneeControl
     End Function
 
     ''' <summary>
-    ''' When the variable is unknown, or the SQL branch finds no row, the function ends without a
-    ''' Return and yields 0. Only the text scan returns -1.
+    ''' Returns the one-based line found, or -1 when the variable is unknown or no row matches.
     ''' </summary>
     Public Function RechercheUnElement(ByVal Variable As String, ByVal Valeur As String, ByVal iDeb As Integer, ByVal VersLeBas As Boolean, ByVal CaseSensitive As Boolean, ByVal Partielle As Boolean) As Integer Implements IDonneesControl.RechercheUnElement
         Dim VARS As MyVariables = mta.VariablesAttributs()
@@ -595,7 +608,7 @@ Public Class DatabaseDonneeControl
                 Liste = mta.DataBaseTable.GetRowIDsFromWhereClause(strWhere)
                 If Not VersLeBas Then
                     For i = Liste.Count - 1 To 0 Step -1
-                        If Liste(i) <= iDeb Then
+                        If Liste(i) + 1 <= iDeb Then
                             ' The returned line and the scroll position are the row ID plus one.
                             VS.Value = Liste(i) + 1
                             Return Liste(i) + 1
@@ -604,7 +617,7 @@ Public Class DatabaseDonneeControl
                     Next
                 ElseIf VersLeBas = True Then
                     For i = 0 To Liste.Count - 1
-                        If Liste(i) >= iDeb Then
+                        If Liste(i) + 1 >= iDeb Then
                             VS.Value = Liste(i) + 1
                             Return Liste(i) + 1
                         End If
@@ -682,6 +695,7 @@ Public Class DatabaseDonneeControl
             End If
         End If
 
+        Return -1
     End Function
 
 
@@ -767,7 +781,7 @@ Public Class DatabaseDonneeControl
             T1.Start()
             Pointeur = VS.PointToClient(Control.MousePosition)
 
-            Label1.Font = New Drawing.Font("Arial", 9, FontStyle.Bold)
+            If Label1.Font.Name <> "Arial" OrElse Not Label1.Font.Bold OrElse Label1.Font.Size <> 9 Then Label1.Font = New Drawing.Font("Arial", 9, FontStyle.Bold)
             Label1.Left = VS.Left - 80
             Label1.Top = Pointeur.Y
             Label1.Width = 60
