@@ -44,7 +44,7 @@ Namespace Formes.Database
             InitializeComponent()
 
             ResizeRedraw = True
-            SetStyle(ControlStyles.AllPaintingInWmPaint And ControlStyles.ResizeRedraw, True)
+            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.ResizeRedraw, True)
 
             AddHandler MyBase.MouseDown, AddressOf DatabaseDonneeView_MouseDown
             AddHandler MyBase.MouseMove, AddressOf DatabaseDonneeView_MouseMove
@@ -86,6 +86,7 @@ Namespace Formes.Database
             Try
                 ' The previous table's bitmap, selection and grid are dropped so nothing from it
                 ' is painted during the load.
+                If mBMP IsNot Nothing Then mBMP.Dispose()
                 mBMP = Nothing
                 mSelectedCol = Nothing
                 mSelectedIJCells.Clear()
@@ -146,12 +147,14 @@ Namespace Formes.Database
         Public Sub Close()
             Try
 
-                mTabs.mObs.Dispose()
-                mTabs.mObs.Clear()
-                mTabs.mCols.Dispose()
-                mTabs.mCols.Clear()
+                If mTabs IsNot Nothing Then
+                    mTabs.mObs.Dispose()
+                    mTabs.mObs.Clear()
+                    mTabs.mCols.Dispose()
+                    mTabs.mCols.Clear()
+                End If
                 mTabs = Nothing
-                mBMP.Dispose()
+                If mBMP IsNot Nothing Then mBMP.Dispose()
 
                 If mta IsNot Nothing Then
                     mta.CloseTable()
@@ -365,6 +368,7 @@ Namespace Formes.Database
             Dim contextMenu As New ContextMenuStrip()
             contextMenu.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("DB.Context.1"), evh, Keys.None))
 
+            If Pold.ContextMenuStrip IsNot Nothing Then Pold.ContextMenuStrip.Dispose()
             Pold.ContextMenuStrip = contextMenu
 
             Return Nothing
@@ -467,7 +471,8 @@ Namespace Formes.Database
                 mTick = 0
                 T1.Start()
                 Dim pp As Point = VS.PointToClient(Control.MousePosition)
-                Label1.Font = New Font("Arial", 9, FontStyle.Bold)
+                If mFontLabel Is Nothing Then mFontLabel = New Font("Arial", 9, FontStyle.Bold)
+                Label1.Font = mFontLabel
 
                 Label1.Left = VS.Left - 80
                 Label1.Top = pp.Y
@@ -489,11 +494,11 @@ Namespace Formes.Database
             'Gestion  de la sourie
             If e.Delta < 0 Then
                 If e.Delta < -500 Then
-                    If VS.Value < VS.Maximum - 4 Then
+                    If VS.Value < VS.Maximum - VS.LargeChange + 1 - 4 Then
                         VS.Value += 5
                     End If
                 Else
-                    If VS.Value < VS.Maximum Then
+                    If VS.Value < VS.Maximum - VS.LargeChange + 1 Then
                         VS.Value += 1
                     End If
                 End If
@@ -517,6 +522,7 @@ Namespace Formes.Database
         End Sub
 
         Private mTick As Integer = 0
+        Private mFontLabel As Font
         Private Sub T1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles T1.Tick
             mTick += 1
             If mTick >= 200 Then
