@@ -139,10 +139,10 @@ Public Class DatabaseForeign
         If Me.NomCle.Text = "" Then
             MsgBox("Vous devez indiquer un nom de clé", MsgBoxStyle.Information, "Clé étrangère")
             Return False
-        ElseIf FK IsNot Nothing Then
-            ' The name is only checked for duplicates when it differs from the key's own name, so
-            ' keeping the name is not rejected.
-            If FK.KeyName <> Me.NomCle.Text Then
+        Else
+            ' The name is checked for duplicates when the key is new or the name differs from the
+            ' key's own name, so keeping the name is not rejected.
+            If FK Is Nothing OrElse FK.KeyName <> Me.NomCle.Text Then
                 If mDBTable.DataBase.ForeignKeys.KeyNameExiste(Me.NomCle.Text) Then
                     MsgBox("La clé " & Me.NomCle.Text & " existe déjà dans la base", MsgBoxStyle.Information, "Clé étrangère")
                     Return False
@@ -180,6 +180,7 @@ Public Class DatabaseForeign
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If CheckKey() Then
             FK.KeyName = Me.NomCle.Text
+            FK.ModifyKey(FK.ColumnIDs, mDBTableRef.ID_OBJECT)
             FK.ColumnIDs.Clear()
             For i = 0 To mVars.Count - 1
                 ' Each stored column ID is the variable's IndiceVariable result plus one, so a
