@@ -57,7 +57,10 @@ Public Class DatabaseIndex
 
             Me.MyListe.Open(mDBTable.Table.mVariables)
             If IX IsNot Nothing Then
-                mVars = IX.mVariables
+                mVars = New Selrazo.Parseur.MyVariables
+                For j As Integer = 0 To IX.mVariables.Count - 1
+                    mVars.Add(IX.mVariables(j))
+                Next
 
                 'Coche les variables de l'index
                 Dim i As Integer
@@ -113,20 +116,20 @@ Public Class DatabaseIndex
             Return False
         End If
 
-        ' A new index is only built here, once the name is known. It is not added to the database
-        ' until Appliquer succeeds.
-        If IX Is Nothing Then
-            IX = New Index.MyDatabaseIndex(mDBTable.DataBase, NomCle.Text, mDB.Indexs.GetFreeID, mDBTable.ID_OBJECT, New ArrayList, New Index.MyOrderValueArray, Me.IsUnique.Checked)
-        End If
-
         ' The name is tested only when it differs from the index's current name, so keeping an
         ' index's own name is accepted.
-        If IX.KeyName <> NomCle.Text Then
+        If IX Is Nothing OrElse IX.KeyName <> NomCle.Text Then
 
             If mDBTable.DataBase.Indexs.KeyNameExiste(NomCle.Text) = True Then
                 MsgBox("L'index " & NomCle.Text & " existe déjà dans la base", MsgBoxStyle.Information, "Index")
                 Return False
             End If
+        End If
+
+        ' A new index is only built here, once the name is known. It is not added to the database
+        ' until Appliquer succeeds.
+        If IX Is Nothing Then
+            IX = New Index.MyDatabaseIndex(mDBTable.DataBase, NomCle.Text, mDB.Indexs.GetFreeID, mDBTable.ID_OBJECT, New ArrayList, New Index.MyOrderValueArray, Me.IsUnique.Checked)
         End If
 
         If mVars.Count <= 0 Then
@@ -145,6 +148,7 @@ Public Class DatabaseIndex
             Me.IX.KeyName = Me.NomCle.Text
             Me.IX.IsUnique = Me.IsUnique.Checked
             Me.IX.ColumnIDs.Clear()
+            Me.IX.Orders.Clear()
             Dim i As Integer
             For i = 0 To mVars.Count - 1
                  ' Stored column IDs are IndiceVariable plus one, so a variable at position 2 is
