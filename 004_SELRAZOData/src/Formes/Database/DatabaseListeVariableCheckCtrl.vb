@@ -10,6 +10,7 @@ Public Class DatabaseListeVariableCheckCtrl
   Public Event Selected(ByVal Sender As DatabaseVariableCheckCtrl)
   Public Event CheckChanged(ByVal Sender As DatabaseVariableCheckCtrl)
   Dim IsLock As Boolean = True
+  Dim mSelectedCtrl As DatabaseVariableCheckCtrl = Nothing
   Public LockEventChargement As Boolean = False
 
   Public Sub New()
@@ -29,7 +30,11 @@ Public Class DatabaseListeVariableCheckCtrl
   ''' Clearing first means reopening replaces the rows instead of adding to them.
   ''' </summary>
   Private Sub ChargeCtrl()
+    For i As Integer = Panel1.Controls.Count - 1 To 0 Step -1
+      If TypeOf Panel1.Controls(i) Is DatabaseVariableCheckCtrl Then Panel1.Controls(i).Dispose()
+    Next
     Panel1.Controls.Clear()
+    mSelectedCtrl = Nothing
 
     If mVars IsNot Nothing Then
 
@@ -86,6 +91,7 @@ Public Class DatabaseListeVariableCheckCtrl
       End If
     Next
 
+    mSelectedCtrl = Sender
     RaiseEvent Selected(Sender)
   End Sub
 
@@ -93,6 +99,7 @@ Public Class DatabaseListeVariableCheckCtrl
     Dim ctrl As DatabaseVariableCheckCtrl = GetControlByNameVar(V.Nom)
     If ctrl IsNot Nothing Then
       ctrl.SelectItem()
+      mSelectedCtrl = ctrl
       ctrl.Checked = True
     End If
   End Sub
@@ -117,15 +124,9 @@ Public Class DatabaseListeVariableCheckCtrl
   <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
   Public Property SelectedItem() As String
     Get
-      If mVars IsNot Nothing Then
-        For i As Integer = 0 To mVars.Count - 1
-          Dim v As MyVariable = mVars.Item(i)
-          Dim ctrl As DatabaseVariableCheckCtrl = GetControlByNameVar(v.Nom)
-          ' This returns the Nom of the first variable flagged IsSupplementaire, not the
-          ' highlighted row. It returns "" when none is flagged or no list is open.
-          If ctrl.mVar.IsSupplementaire Then Return ctrl.mVar.Nom
-        Next
-      End If
+      ' This returns the Nom of the highlighted row. It returns "" when no row is selected or no
+      ' list is open.
+      If mVars IsNot Nothing AndAlso mSelectedCtrl IsNot Nothing Then Return mSelectedCtrl.mVar.Nom
       Return ""
     End Get
     Set(ByVal Value As String)
