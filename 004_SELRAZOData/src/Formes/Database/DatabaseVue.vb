@@ -82,19 +82,19 @@ Namespace Formes.Database
                 Return False
             End If
 
-            ' A new view is built here, so RQ is set before the name check below and before
-            ' Button1_Click uses it.
-            If RQ Is Nothing Then
-                RQ = New Selrazo.Data.Database.MyDatabaseVue(mDB, mDB.Vues.GetFreeID(), NomCle.Text, RT.Text1.Text)
-            End If
-
             ' The clash check runs only when the name differs from the view's current key, so
             ' keeping an existing view's name is accepted.
-            If RQ.KeyName <> NomCle.Text AndAlso _
+            If (RQ Is Nothing OrElse RQ.KeyName <> NomCle.Text) AndAlso _
                     (mDB.TableExiste(NomCle.Text) Or _
                     mDB.Vues.KeyNameExiste(NomCle.Text)) Then
                 MsgBox("Le nom de vue ou de table " & NomCle.Text & " existe déjà dans la base", MsgBoxStyle.Information, "Vues")
                 Return False
+            End If
+
+            ' A new view is built here, after the name check, so RQ is set before
+            ' Button1_Click uses it.
+            If RQ Is Nothing Then
+                RQ = New Selrazo.Data.Database.MyDatabaseVue(mDB, mDB.Vues.GetFreeID(), NomCle.Text, RT.Text1.Text)
             End If
 
             Return True
@@ -121,6 +121,7 @@ Namespace Formes.Database
                 If S Is Nothing Then
                     mDB.Vues.Remove(RQ.ID_OBJECT)
                     MsgBox("La vue comporte un problème de syntaxe", MsgBoxStyle.Information, "Vue " & NomCle.Text)
+                    Exit Sub
                 Else
                     ' The result table of a successful run is deleted, so only the view definition
                     ' remains.
