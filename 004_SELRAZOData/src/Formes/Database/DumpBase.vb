@@ -39,8 +39,8 @@ Public Class DumpBase
         If Me.Base.Text <> "" Then
             Try
                 ' Create overwrites any existing file.
-                Dim F As New FileStream(Me.Base.Text, FileMode.Create, FileAccess.Write, FileShare.ReadWrite, 4096)
-                Dim Writer As New BinaryWriter(F, mDB.Encoding())
+                Using F As New FileStream(Me.Base.Text, FileMode.Create, FileAccess.Write, FileShare.ReadWrite, 4096)
+                Using Writer As New BinaryWriter(F, mDB.Encoding())
                 ' Writes the code page as the 4 raw bytes of an Integer, in machine byte order,
                 ' ahead of the dump, so the file records its own encoding.
                 Dim buff() As Byte = BitConverter.GetBytes(mDB.Encoding.CodePage)
@@ -49,6 +49,8 @@ Public Class DumpBase
                 mDB.Dump(Writer, Me.IsDATA.Checked, Me.IsDROP.Checked, Me.IsDATABASE.Checked, Me.IsSQL.Checked, CInt(Me.Buffer.Value))
                 Writer.Close()
                 F.Close()
+                End Using
+                End Using
                 Dim F2 As New FileInfo(Me.Base.Text)
                 ' Length is in bytes, so 3072 bytes shows as 3 Ko.
                 Me.Sauvegarde.Text = "Taille du fichier : " & Format(F2.Length / 1024, "# ### ##0 Ko") & "."
