@@ -97,6 +97,8 @@ Partial Public Class ListeTables
         Liste.Items.Clear()
         ListeImport.Items.Clear()
 
+        If mDB Is Nothing Then Exit Sub
+
         For Each de As DictionaryEntry In mDB
             Dim DT As MyDatabaseTable = de.Value
             Liste.Items.Add(DT.TableName)
@@ -116,7 +118,7 @@ Partial Public Class ListeTables
                 NomTable = fi.Name
 
 
-                If NomTable.ToUpper.EndsWith(".SELRAZO") Then NomTable = NomTable.Remove(NomTable.Length - 4, 4)
+                If NomTable.ToUpper.EndsWith(".SELRAZO") Then NomTable = NomTable.Remove(NomTable.Length - 8, 8)
 
                 ' Only .selrazo files not already registered as tables are offered for import.
                 If Not mDB.TableExiste(NomTable) Then
@@ -376,7 +378,8 @@ Partial Public Class ListeTables
     Private Sub SaveEncoding()
 
         'Récupère le code page
-        Dim n As Integer = CInt(CodePage.Text)
+        Dim n As Integer
+        If Not Integer.TryParse(CodePage.Text, n) Then Exit Sub
 
         Dim E As System.Text.Encoding = System.Text.Encoding.GetEncoding(n)
 
