@@ -272,17 +272,22 @@ Namespace Formes.Database
                                     Me.Text = B.ToDatabaseString
                                 Else
                                     Me.Text = A.ToDatabaseString
+                                    e.CancelEdit = True
                                     MsgBox("La variable " & C.ColumnName & " n'a pas été renommée.", MsgBoxStyle.Information, "Table " & DT.DataBase.DatabaseName & "." & DT.TableName)
                                 End If
                             Else
                                 Me.Text = A.ToDatabaseString
+                                e.CancelEdit = True
                             End If
                         Else
                             Me.Text = A.ToDatabaseString
+                            e.CancelEdit = True
                             MsgBox("La variable " & NewName & " existe déjà dans la table.", MsgBoxStyle.Information, "Table " & DT.DataBase.DatabaseName & "." & DT.TableName)
                         End If
                     Catch ex As Exception
+                        DT.DataBase.LockChange = False
                         Me.Text = A.ToDatabaseString
+                        e.CancelEdit = True
                     End Try
                 Case Else
                     e.CancelEdit = True
@@ -756,12 +761,8 @@ Namespace Formes.Database
                             Dim F As New DatabaseVue(DB)
                             If F.ShowDialog() = DialogResult.OK Then
                                 If F.RQ Is Nothing = False Then
-                                    For Each N As MyTreeNode In Me.Nodes
-                                        If N.TypeObjet = DatabaseType.Vue Then
-                                            Dim NN As New MyTreeNode(F.RQ.KeyName, F.RQ.ID_OBJECT, DatabaseType.Vue, F.RQ, Me.oT, N)
-                                            N.Nodes.Add(NN)
-                                        End If
-                                    Next
+                                    Dim NN As New MyTreeNode(F.RQ.KeyName, F.RQ.ID_OBJECT, DatabaseType.Vue, F.RQ, Me.oT, Me)
+                                    Me.Nodes.Add(NN)
                                 End If
                             End If
                     End Select
@@ -821,7 +822,7 @@ Namespace Formes.Database
                             If F.ShowDialog() = DialogResult.OK Then
                                 If F.RQ Is Nothing = False Then
                                     For Each N As MyTreeNode In Me.Nodes
-                                        If N.TypeObjet = DatabaseType.Requete Then
+                                        If N.TypeObjet = DatabaseType.RacineRequete Then
                                             Dim NN As New MyTreeNode(F.RQ.KeyName, F.RQ.ID_OBJECT, DatabaseType.Requete, F.RQ, Me.oT, N)
                                             N.Nodes.Add(NN)
                                         End If
@@ -1034,7 +1035,7 @@ Namespace Formes.Database
             Dim N As New MyTreeNode
 
             For Each NN As MyTreeNode In Me.Nodes
-                N.Nodes.Add(NN)
+                N.Nodes.Add(CType(NN.Clone, MyTreeNode))
             Next
             N.Text = Me.Text
             N.ID = Me.ID
@@ -1073,7 +1074,7 @@ Namespace Formes.Database
                 Case DatabaseType.CheckConstraint, DatabaseType.RacineCheckConstraint : N.ImageIndex = 10
                 Case DatabaseType.Vue : N.ImageIndex = 12
             End Select
-            N.SelectedImageIndex = Me.ImageIndex
+            N.SelectedImageIndex = N.ImageIndex
 
             Return N
         End Function
