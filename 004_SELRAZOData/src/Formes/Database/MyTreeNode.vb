@@ -219,8 +219,11 @@ Public Class MyTreeNode
                             NewVar.Nom = NewName
                             ' LockChange is True only for the AlterColumn call.
                             DT.DataBase.LockChange = True
-                            DT.AlterColumn(OldVar, NewVar, Nothing, False)
-                            DT.DataBase.LockChange = False
+                            Try
+                                DT.AlterColumn(OldVar, NewVar, Nothing, False)
+                            Finally
+                                DT.DataBase.LockChange = False
+                            End Try
                             ' Success is judged by a variable with the new name existing
                             ' afterwards, not by AlterColumn returning. Only then is the column
                             ' model renamed.
@@ -229,17 +232,21 @@ Public Class MyTreeNode
                                 Text = NewVar.ToDatabaseString
                             Else
                                 Text = OldVar.ToDatabaseString
+                                e.CancelEdit = True
                                 MsgBox("La variable" & " " & DC.ColumnName & " " & "n'a pas été renommée.", MsgBoxStyle.Information, "Table" & " " & DT.DataBase.DatabaseName & "." & DT.TableName)
                             End If
                         Else
                             Text = OldVar.ToDatabaseString
+                            e.CancelEdit = True
                         End If
                     Else
                         Text = OldVar.ToDatabaseString
+                        e.CancelEdit = True
                         MsgBox("La variable" & " " & NewName & " " & "existe déjà dans la table.", MsgBoxStyle.Information, "Table" & " " & DT.DataBase.DatabaseName & "." & DT.TableName)
                     End If
                 Catch ex As Exception
                     Text = OldVar.ToDatabaseString
+                    e.CancelEdit = True
                 End Try
             Case Else
                 e.CancelEdit = True
@@ -491,7 +498,7 @@ Public Class MyTreeNode
                                         ' Assumes the primary key group already holds the key node
                                         ' as its first child.
                                         Dim NoI As MyTreeNode = No.Nodes(0)
-                                        If NoI IsNot Nothing Then NoI.Text = frmPrimary.PK.KeyName
+                                        If NoI IsNot Nothing AndAlso frmPrimary.PK IsNot Nothing Then NoI.Text = frmPrimary.PK.KeyName
                                     End If
                                 Next
                             End If
@@ -632,12 +639,8 @@ Public Class MyTreeNode
                         Dim frmVUE As New DatabaseVue(DT)
                         If frmVUE.ShowDialog = DialogResult.OK Then
                             If Not frmVUE.RQ Is Nothing Then
-                                For Each No As MyTreeNode In Nodes
-                                    If No.TypeObjet = DatabaseType.Vue Then
-                                        Dim NP As New MyTreeNode(frmVUE.RQ.KeyName, frmVUE.RQ.ID_OBJECT, DatabaseType.Vue, frmVUE.RQ, oT, No)
-                                        No.Nodes.Add(NP)
-                                    End If
-                                Next
+                                Dim NP As New MyTreeNode(frmVUE.RQ.KeyName, frmVUE.RQ.ID_OBJECT, DatabaseType.Vue, frmVUE.RQ, oT, Me)
+                                Nodes.Add(NP)
                             End If
                         End If
                 End Select
@@ -679,7 +682,7 @@ Public Class MyTreeNode
                             If FrmRequete.ShowDialog = DialogResult.OK Then
                                 If Not FrmRequete.RQ Is Nothing Then
                                     For Each No As MyTreeNode In Nodes
-                                        If No.TypeObjet = DatabaseType.Requete Then
+                                        If No.TypeObjet = DatabaseType.RacineRequete Then
                                             Dim NP As New MyTreeNode(FrmRequete.RQ.KeyName, FrmRequete.RQ.ID_OBJECT, DatabaseType.Requete, FrmRequete.RQ, oT, No)
                                             No.Nodes.Add(NP)
                                         End If
@@ -854,7 +857,7 @@ Public Class MyTreeNode
     Public Function Clone() As Object
         Dim newNode As New MyTreeNode
         For Each No As MyTreeNode In Nodes
-            newNode.Nodes.Add(No)
+            newNode.Nodes.Add(CType(No.Clone, MyTreeNode))
         Next
         newNode.Text = Text
         newNode.ID = ID
@@ -900,7 +903,7 @@ Public Class MyTreeNode
             Case DatabaseType.Vue
                 newNode.ImageIndex = 12
         End Select
-        newNode.SelectedImageIndex = ImageIndex
+        newNode.SelectedImageIndex = newNode.ImageIndex
         Return newNode
     End Function
 End Class
