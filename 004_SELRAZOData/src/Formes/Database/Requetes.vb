@@ -35,9 +35,9 @@ Namespace Formes.Database
             For Each e As DictionaryEntry In mReqs
                 Dim DT As MyDatabaseRequete
                 DT = e.Value
-                ' Only queries whose TABLE_ID matches this table are listed, so mDT must be set
-                ' even though the constructor accepts Nothing.
-                If DT.TABLE_ID = mDT.ID_OBJECT Then Liste.Items.Add(DT.KeyName)
+                ' Only queries whose TABLE_ID matches this table are listed; without a table
+                ' (the constructor accepts Nothing) none are listed.
+                If Not mDT Is Nothing AndAlso DT.TABLE_ID = mDT.ID_OBJECT Then Liste.Items.Add(DT.KeyName)
             Next
         End Sub
 
@@ -65,6 +65,7 @@ Namespace Formes.Database
                     ' The collection is keyed by ID_OBJECT, so the query found by name is removed
                     ' through its ID.
                     mReqs.Remove(DT.ID_OBJECT)
+                    mReqs.SaveSystemFile()
 
                     InitListe()
                 End If
@@ -72,8 +73,8 @@ Namespace Formes.Database
         End Sub
 
         Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
-            ' An empty name opens nothing.
-            If Not NomRequete.Text = "" Then
+            ' An empty name, or a form without a table, opens nothing.
+            If Not NomRequete.Text = "" AndAlso Not mDT Is Nothing Then
                 Dim fm As DatabaseRequete
                 ' Stays -1 when no query has this name; the editor then gets -1 instead of an
                 ' existing ID.
@@ -96,6 +97,8 @@ Namespace Formes.Database
                         End If
                     End If
                 End If
+
+                fm.Dispose()
 
                 ' The list is rebuilt even when the editor is cancelled.
                 InitListe()
