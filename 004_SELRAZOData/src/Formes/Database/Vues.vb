@@ -80,6 +80,7 @@ Partial Public Class Vues
                     End If
                 End If
             End If
+            Fo.Dispose()
             ' Rebuilt even when the editor is cancelled.
             InitListe()
 
