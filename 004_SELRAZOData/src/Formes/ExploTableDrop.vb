@@ -62,6 +62,7 @@ Public Class ExploTableDrop
     ''' True while RefreshCarte updates check marks.
     ''' </summary>
     Private LockEvent As Boolean = False
+    Private mMenuTreeview As ContextMenuStrip
     Public Event Infolog(ByVal Message As String)
     Public Event AffichePanel(ByVal Index As Int16, ByVal Message As String)
     Public Event IMG_DblClick(ByVal Path As String, ByVal Fichier As String)
@@ -462,9 +463,9 @@ Public Class ExploTableDrop
     ''' </summary>
     Friend Sub RefreshTable(ByVal DT As MyDatabaseTable) Implements IDatabaseExplo.RefreshTable
 
-        For Each BNode As MyTreeNode In TreeView1.Nodes(0).Nodes(0).Nodes
+        For Each BNode As MyTreeNode In TreeView1.Nodes(0).Nodes
             If BNode.ID = DT.DataBase.ID Then
-                For Each N As MyTreeNode In BNode.Nodes
+                For Each N As MyTreeNode In BNode.Nodes(0).Nodes
                     If N.ID = DT.ID Then
                         N.Nodes.Clear()
 
@@ -892,6 +893,7 @@ Public Class ExploTableDrop
     Public Sub RefreshLibrairies()
         TreeView1.Nodes(GetIndexBureau).Nodes(0).Nodes.Clear()
         For Each [lib] As KeyValuePair(Of String, String) In Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs
+            SousRepVerif([lib].Value)
             addnode([lib].Key, TreeView1.Nodes(GetIndexBureau).Nodes(0), [lib].Value)
         Next
     End Sub
@@ -1370,11 +1372,12 @@ Public Class ExploTableDrop
                                 ImageList1.Images.Add(New System.Drawing.Bitmap(IL16.Images(18)))
                                 i = i + 1
                                 Dim I_ As Icon = Nothing
+                                HashIco.Add(myfi.Extension, I_)
                             End Try
                         End If
                     End If
-                    ' An extension whose icon lookup failed has no HashIco entry, so its files get
-                    ' IconeIndex -1.
+                    ' An extension whose icon lookup failed has a Nothing HashIco entry, so its files
+                    ' get IconeIndex -1.
                     If HashIco(myfi.Extension) Is Nothing Then
                         myfi.IconeIndex = -1
                     Else
@@ -1468,6 +1471,9 @@ Public Class ExploTableDrop
 
         Return Config.Symboles.MySymbole.GetBitmap(nom, True, New RectangleF(0, 0, 16, 16))
     End Function
+    <DllImport("user32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
     Private Function GetIcon(ByVal Filename As String) As System.Drawing.Icon
         Dim Result As IntPtr
         Dim myFileInfo As New SHFILEINFO
@@ -1476,7 +1482,11 @@ Public Class ExploTableDrop
         Result = SHGetFileInfo(Filename, 0, myFileInfo, Marshal.SizeOf(myFileInfo), 257)
         ' When the shell finds nothing, hIcon is zero and Icon.FromHandle throws. The callers'
         ' Catch blocks turn that into the IL16 fallback image.
-        Return System.Drawing.Icon.FromHandle(myFileInfo.hIcon)
+        Try
+            Return CType(System.Drawing.Icon.FromHandle(myFileInfo.hIcon).Clone(), System.Drawing.Icon)
+        Finally
+            DestroyIcon(myFileInfo.hIcon)
+        End Try
 
     End Function
 
@@ -1605,7 +1615,9 @@ Public Class ExploTableDrop
     ''' </summary>
     Private Sub InitContextMenu(ByVal N As TreeNode)
         Dim ev As New EventHandler(AddressOf MenuTreeView_Click)
+        If mMenuTreeview IsNot Nothing Then mMenuTreeview.Dispose()
         Dim MenuTreeview As New ContextMenuStrip
+        mMenuTreeview = MenuTreeview
         MenuTreeview.Items.Add(New MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Explo.Context.2.1"), ev, Keys.None))
         MenuTreeview.Items.Add(New MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Explo.Context.2.2"), ev, Keys.None))
         MenuTreeview.Items.Add(New MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Explo.Context.2.3"), ev, Keys.None))
@@ -1742,6 +1754,8 @@ Public Class ExploTableDrop
                         ' name, while Add stores the text as typed.
                         If Not Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(temp.ToUpper) And temp <> "" Then
                             Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs.Add(temp, RepASSUP)
+                            Selrazo.Config.Configuration.MyCONFIG.Save()
+                            RefreshLibrairies()
                             TreeView1.Refresh()
                         End If
                     Case 3
@@ -1761,11 +1775,10 @@ Public Class ExploTableDrop
                                 ' Directory.Delete without the recursive flag only removes an
                                 ' empty folder. Otherwise it throws, and the message is shown.
                                 System.IO.Directory.Delete(RepASSUP)
-                            Catch ex As Exception
-                                LANGMESSAGES.GetAvertissement(ex.Message)
-                            Finally
                                 N.Remove()
                                 TreeView1.Refresh()
+                            Catch ex As Exception
+                                LANGMESSAGES.GetAvertissement(ex.Message)
 
                             End Try
                         End If
@@ -1805,6 +1818,9 @@ Public Class ExploTableDrop
                     If temp <> "" Then
                         N.Remove()
                         Selrazo.Config.Déclarations.CONFIG.GENERAL.Libs.Rename(RepASSUP, temp)
+                        Selrazo.Config.Configuration.MyCONFIG.Save()
+                        RaiseEvent RenameLibrairie(RepASSUP, temp.ToUpper)
+                        RefreshLibrairies()
                     End If
 
 
@@ -1866,7 +1882,12 @@ Public Class ExploTableDrop
             ' Assigning the WithEvents field detaches the handlers from the previous watcher, so
             ' only the folder selected last reports to this control. The "*.*" filter with
             ' LastWrite and FileName covers file creation, deletion, renaming and writes.
+            If FSW IsNot Nothing Then
+                FSW.EnableRaisingEvents = False
+                FSW.Dispose()
+            End If
             FSW = New System.IO.FileSystemWatcher(Path, "*.*")
+            FSW.SynchronizingObject = Me
             FSW.NotifyFilter = 0
             FSW.NotifyFilter = System.IO.NotifyFilters.LastWrite Or System.IO.NotifyFilters.FileName
             FSW.EnableRaisingEvents = True
