@@ -77,7 +77,12 @@ Namespace Formes
             Panel1.Visible = True
         End Sub
         Private Sub ChargeLigne()
+            Dim oldCtrls(Me.Panel1.Controls.Count - 1) As Control
+            Me.Panel1.Controls.CopyTo(oldCtrls, 0)
             Me.Panel1.Controls.Clear()
+            For Each oldCtrl As Control In oldCtrls
+                oldCtrl.Dispose()
+            Next
             If Me.mVars Is Nothing Then
                 Exit Sub
             End If
