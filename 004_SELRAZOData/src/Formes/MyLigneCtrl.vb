@@ -44,7 +44,7 @@ Public Class MyLigneCtrl
 		' The header is 20 wider than the name area: a widest name of 130 gives a header of 150.
 		If Sender IsNot Label1 Then Label1.Width = Width + 20
 
-		For i = 0 To mVars.Count - 1
+		For i = 0 To If(mVars Is Nothing, -1, mVars.Count - 1)
 			Dim mVar = mVars.Item(i)
 			Dim Ctrl As MyVariableValeurCtrl = GetControlByNameVar(mVar.Nom)
 			' The row that raised the change already has its width, so it is skipped. Rows are
@@ -90,7 +90,7 @@ Public Class MyLigneCtrl
 				CType(Ctrl, MyVariableValeurCtrl).Valide()
 				Dim Nom As String = CType(Ctrl, MyVariableValeurCtrl).mVar.Nom
 				Dim Valeur As String = CType(Ctrl, MyVariableValeurCtrl).VValue.Text
-				mVars.Item(GetIndiceVariable(Nom)).Valeur = Valeur
+				mVars.Item(mVars.Count - 1 - Panel1.Controls.IndexOf(Ctrl)).Valeur = Valeur
 			End If
 		Next
 
