@@ -95,6 +95,8 @@ Public Class MyLigneEditeurCtrl
     Private Sub Open(ByVal Ta As MyTable, ByVal Numligne As Integer, ByVal IsFond As Boolean, ByVal IndexID As Integer)
         If IsFond Then
             Button1.Visible = False
+        Else
+            Button1.Visible = True
         End If
         Me.IsFond = IsFond
         Me.IndexID = IndexID
@@ -141,6 +143,13 @@ Public Class MyLigneEditeurCtrl
         Panel3.Visible = True
     End Sub
     Private Sub ChargeLigne()
+        For i As Integer = Panel1.Controls.Count - 1 To 0 Step -1
+            Dim C As System.Windows.Forms.Control = Panel1.Controls(i)
+            If TypeOf C Is MyVariableValeurCtrl Then
+                RemoveHandler DirectCast(C, MyVariableValeurCtrl).WidthNomChange, AddressOf WidthNomChange
+                C.Dispose()
+            End If
+        Next
         Panel1.Controls.Clear()
         If (Not mVars Is Nothing) Then
             Me.SuspendLayout()
