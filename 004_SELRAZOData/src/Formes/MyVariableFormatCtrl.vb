@@ -63,6 +63,13 @@ Public Class MyVariableFormatCtrl
         VNom.Width = W
     End Sub
 
+    Private Sub MyVariableFormatCtrl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If mToolTip IsNot Nothing Then
+            mToolTip.Dispose()
+            mToolTip = Nothing
+        End If
+    End Sub
+
 #End Region
 
 #Region "Events"
