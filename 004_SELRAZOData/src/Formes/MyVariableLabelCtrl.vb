@@ -43,17 +43,17 @@ Public Class MyVariableLabelCtrl
     End Sub
 
     ''' <summary>
-    ''' V must not be Nothing, because IndexOf on it would throw. Each multi-line value doubles the
-    ''' current height again, with no reset first.
+    ''' V must not be Nothing, because IndexOf on it would throw. A multi-line value doubles the
+    ''' height only when the box is still single-line.
     ''' </summary>
     Public Sub SetValue(ByVal V As String)
         mValueOrigine = V
         Me.HasChange = False
         VLabel.ForeColor = Color.Black
         If mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1 Then
+            If VLabel.Multiline = False Then Me.Height = 2 * Me.Height
             VLabel.Multiline = True
             VLabel.ScrollBars = ScrollBars.Both
-            Me.Height = 2 * Me.Height
         End If
         VLabel.Text = mValueOrigine
     End Sub
@@ -85,6 +85,11 @@ Public Class MyVariableLabelCtrl
 
     Private Sub VLabel_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles VLabel.KeyDown
         If e.KeyCode = Keys.Escape Then
+            If VLabel.Multiline = False AndAlso mValueOrigine <> "" AndAlso (mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1) Then
+                VLabel.Multiline = True
+                VLabel.ScrollBars = ScrollBars.Both
+                Me.Height = 2 * Me.Height
+            End If
             VLabel.Text = mValueOrigine
         ElseIf e.KeyCode = Keys.Enter Then
             ' Enter makes room for more lines. The height doubles only once because an already
