@@ -48,6 +48,13 @@ Public Class MyVariableLongCtrl
 
     End Sub
 
+    Private Sub MyVariableLongCtrl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If mToolTip IsNot Nothing Then
+            mToolTip.Dispose()
+            mToolTip = Nothing
+        End If
+    End Sub
+
     Public Sub SetValue(ByVal V As String)
         ' A non-numeric V is ignored and the previous original stays, yet the flag is still
         ' cleared and the box reset to it. IsNumeric also accepts non-whole numbers.
