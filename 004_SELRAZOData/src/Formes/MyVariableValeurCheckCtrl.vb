@@ -78,7 +78,7 @@ Public Class MyVariableValeurCheckCtrl
       ' The colour goes back to black even when the button is still checked.
       VValue.ForeColor = Color.Black
 
-      If mValueOrigine.IndexOf(ChrW(10)) > -1 Or mValueOrigine.IndexOf(ChrW(13)) > -1 Then
+      If (mValueOrigine.IndexOf(ChrW(10)) > -1 Or mValueOrigine.IndexOf(ChrW(13)) > -1) AndAlso Not VValue.Multiline Then
          VValue.Multiline = True
          Me.Height = 2 * Me.Height
       End If
