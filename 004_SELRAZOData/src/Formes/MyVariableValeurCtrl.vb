@@ -48,7 +48,7 @@ Partial Public Class MyVariableValeurCtrl
       'DOCK
       VNom.Text = mVar.Nom
       If mValueOrigine = Nothing Then mValueOrigine = "" 'Sous mono.net il y a des valeurs nothing
-      If mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1 Then
+      If (mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1) AndAlso Not VValue.Multiline Then
         VValue.Multiline = True
         VValue.ScrollBars = ScrollBars.Both
         Me.Height = 2 * Me.Height
@@ -62,7 +62,7 @@ Partial Public Class MyVariableValeurCtrl
     If mValueOrigine = Nothing Then mValueOrigine = ""
     HasChange = False
     VValue.ForeColor = Color.Black
-    If mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1 Then
+    If (mValueOrigine.IndexOf(Chr(10)) > -1 Or mValueOrigine.IndexOf(Chr(13)) > -1) AndAlso Not VValue.Multiline Then
       VValue.Multiline = True
       VValue.ScrollBars = ScrollBars.Both
       Me.Height = 2 * Me.Height
@@ -71,6 +71,12 @@ Partial Public Class MyVariableValeurCtrl
   End Sub
   Public Sub SetWidthNom(ByVal W As Integer)
     VNom.Width = W
+  End Sub
+  Private Sub MyVariableValeurCtrl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    If mToolTip IsNot Nothing Then
+      mToolTip.Dispose()
+      mToolTip = Nothing
+    End If
   End Sub
   Private Sub VValue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VValue.TextChanged
     If mVar.mType = MyVariable.TypeDeVariable.C Then
@@ -120,7 +126,7 @@ Partial Public Class MyVariableValeurCtrl
     End If
   End Sub
   Private Sub VValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles VValue.KeyDown
-    If e.KeyCode = Keys.Escape Then VValue.Text = mValueOrigine
+    If e.KeyCode = Keys.Escape Then SetValue(mValueOrigine)
     If e.KeyCode = Keys.Enter Then
       If mVar.mType = MyVariable.TypeDeVariable.C AndAlso VValue.Multiline = False Then
         VValue.Multiline = True
