@@ -36,7 +36,12 @@ Public Class MyVariablesFormatCtrl
 
     Private Sub ChargeVariables()
         ' This clears the list, so assigning Variables again rebuilds it.
+        Dim oldCtrls(Panel1.Controls.Count - 1) As Control
+        Panel1.Controls.CopyTo(oldCtrls, 0)
         Panel1.Controls.Clear()
+        For Each oldCtrl As Control In oldCtrls
+            oldCtrl.Dispose()
+        Next
         If mVars IsNot Nothing Then
             ''' Retire l'ascenseur pendant le chargement
             Panel1.AutoScroll = False
