@@ -25,7 +25,16 @@ Public Class MyVariablesLabelCtrl
 
     Private Sub ChargeVariables()
         'Raz des variables
+        Dim anciens(Panel1.Controls.Count - 1) As Control
+        Panel1.Controls.CopyTo(anciens, 0)
         Panel1.Controls.Clear()
+        For Each oAncien As Control In anciens
+            If TypeOf oAncien Is MyVariableLabelCtrl Then
+                Dim oLigne As MyVariableLabelCtrl = CType(oAncien, MyVariableLabelCtrl)
+                RemoveHandler oLigne.WidthNomChange, AddressOf WidthNomChange
+            End If
+            oAncien.Dispose()
+        Next
 
         If Not mVars Is Nothing Then
             ' Auto-scroll stays off while rows are added and resized, so scrollbars are computed
