@@ -25,7 +25,15 @@ Public Class MyVariablesLongCtrl
 
    Private Sub ChargeVariables()
 
+      Dim OldCtrls(Panel1.Controls.Count - 1) As Control
+      Panel1.Controls.CopyTo(OldCtrls, 0)
       Panel1.Controls.Clear()
+      For Each OldCtrl As Control In OldCtrls
+         If TypeOf OldCtrl Is MyVariableLongCtrl Then
+            RemoveHandler CType(OldCtrl, MyVariableLongCtrl).WidthNomChange, AddressOf WidthNomChange
+         End If
+         OldCtrl.Dispose()
+      Next
       If mVars IsNot Nothing Then
          ' Scrolling is off while rows are added, so the scroll area is worked out once at the
          ' end.
@@ -124,9 +132,10 @@ Public Class MyVariablesLongCtrl
                Dim Var As Selrazo.Parseur.MyVariable
                ' Only the clone gets the new length; the row keeps its own variable.
                Var = CType(CType(Controle, MyVariableLongCtrl).mVar.Clone, Selrazo.Parseur.MyVariable)
-               ' Checked rows whose text is not numeric are left out of the result.
-               If IsNumeric(CType(Controle, MyVariableLongCtrl).VLabel.Text) Then
-                  Var.Longueur = Int32.Parse(CType(Controle, MyVariableLongCtrl).VLabel.Text)
+               ' Checked rows whose text is not a whole number are left out of the result.
+               Dim NewLongueur As Integer
+               If Int32.TryParse(CType(Controle, MyVariableLongCtrl).VLabel.Text, NewLongueur) Then
+                  Var.Longueur = NewLongueur
                   Vars.Add(Var)
                End If
 
