@@ -129,6 +129,12 @@ Public Class DonneesImportCSV
             ' nothing.
             If T.N > 0 Then
                 mFicSELRAZO = tmp.FichierSortie
+            Else
+                Try
+                    IO.File.Delete(tmp.FichierSortie)
+                Catch ex As Exception
+
+                End Try
             End If
         Else
             LANGMESSAGES.GetAvertissement("Data.31", "FICHIER", mFicCSV)
