@@ -160,9 +160,18 @@ Public Class DonneesImportDBF : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
         Find.Filter = "Fichier DBase (*.dbf)|*.dbf"
         If Find.ShowDialog = DialogResult.OK Then
+            Dim Ancien As String = mFicSELRAZO
+            CloseDExcel()
             mFicDBF = Find.FileName
             mFicSELRAZO = ""
+            InitClasseDBF()
             InitDonnees(True)
+            If File.Exists(Ancien) AndAlso Ancien <> mFicSELRAZO Then
+                Try
+                    File.Delete(Ancien)
+                Catch ex As Exception
+                End Try
+            End If
         End If
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
