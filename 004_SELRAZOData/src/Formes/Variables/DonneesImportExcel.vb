@@ -187,8 +187,18 @@ Public Class DonneesImportExcel
         fic.Filter = "Fichier Excel (*.xls)|*.xls"
         If fic.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             CloseDExcel()
+            If System.IO.File.Exists(mFicSELRAZO) Then
+                Try
+                    System.IO.File.Delete(mFicSELRAZO)
+                Catch ex As Exception
+                End Try
+            End If
             mFicExcel = fic.FileName
             mFicSELRAZO = ""
+            Dim Verrou As Boolean = IsLock
+            IsLock = True
+            Me.InitClasseExcel()
+            IsLock = Verrou
             InitDonnees(True)
         End If
     End Sub
@@ -303,6 +313,10 @@ Public Class DonneesImportExcel
             If Tab.N > 0 Then
                 InitDonnees(False)
             Else
+                Try
+                    System.IO.File.Delete(mFicSELRAZO)
+                Catch ex As Exception
+                End Try
                 mFicSELRAZO = ""
             End If
         End If
