@@ -48,7 +48,7 @@ Public Class MMTAjouter
             Dim Rep As String = ""
             If mAdd.Count > 0 Then
                 For i As Integer = 0 To mAdd.Count - 1
-                    If mSyntaxe.Contains(mAdd(i).Nom) AndAlso mSyntaxe(mAdd(i).Nom) <> "" Then
+                    If mSyntaxe.Contains(mAdd(i).Nom.ToUpper) AndAlso mSyntaxe(mAdd(i).Nom.ToUpper) <> "" Then
                         If mAdd(i).mType = MyVariable.TypeDeVariable.C Then
                             Rep &= "  Length " & mAdd(i).Nom & " = " & mAdd(i).Longueur.ToString & " ;" & vbCrLf
                             ' The label sits inside single quotes, so it is escaped first.
@@ -80,19 +80,19 @@ Public Class MMTAjouter
             If mAdd.Count > 0 Then
                 For i As Integer = 0 To mAdd.Count - 1
                     b = True
-                    If mSyntaxe.Contains(mAdd(i).Nom) AndAlso mSyntaxe(mAdd(i).Nom) <> "" Then
+                    If mSyntaxe.Contains(mAdd(i).Nom.ToUpper) AndAlso mSyntaxe(mAdd(i).Nom.ToUpper) <> "" Then
                         b = False
                     End If
                     If b Then
                         If mAdd(i).mType = MyVariable.TypeDeVariable.C Then
-                            Rep &= "  Ajouter Nom = '" & mAdd(i).Nom & "' Type = " & mAdd(i).mType.ToString & " Longueur = " & mAdd(i).Longueur.ToString & " Label = '" & MyCodeFonctions.SetEchappement(mAdd(i).Label) & "' ValeurDefaut = '" & mAdd(i).Valeur & "' ;" & vbCrLf
+                            Rep &= "  Ajouter Nom = '" & mAdd(i).Nom & "' Type = " & mAdd(i).mType.ToString & " Longueur = " & mAdd(i).Longueur.ToString & " Label = '" & MyCodeFonctions.SetEchappement(mAdd(i).Label) & "' ValeurDefaut = '" & MyCodeFonctions.SetEchappement(mAdd(i).Valeur) & "' ;" & vbCrLf
                         Else
                             ' An empty default on a non-character variable is set to 0 on the
                             ' stored variable itself, so later reads and lists show 0 too.
                             If mAdd(i).Valeur = "" Then
                                 mAdd(i).Valeur = 0
                             End If
-                            Rep &= "  Ajouter Nom = '" & mAdd(i).Nom & "' Type = " & mAdd(i).mType.ToString & " Format = '" & MyCodeFonctions.SetEchappement(mAdd(i).mFormat.ToString) & "' Label = '" & MyCodeFonctions.SetEchappement(mAdd(i).Label) & "' ValeurDefaut = '" & mAdd(i).Valeur & "' ;" & vbCrLf
+                            Rep &= "  Ajouter Nom = '" & mAdd(i).Nom & "' Type = " & mAdd(i).mType.ToString & " Format = '" & MyCodeFonctions.SetEchappement(mAdd(i).mFormat.ToString) & "' Label = '" & MyCodeFonctions.SetEchappement(mAdd(i).Label) & "' ValeurDefaut = '" & MyCodeFonctions.SetEchappement(mAdd(i).Valeur) & "' ;" & vbCrLf
                         End If
                     End If
                 Next
@@ -203,13 +203,13 @@ Public Class MMTAjouter
             If LAdd.Items(i).Selected Then
                 If mAdd.VariableExiste(LAdd.Items(i).Text) Then
                     Vars = mAdd.Variable(LAdd.Items(i).Text)
-                    Vars.mType = MyVariable.GetTypeVariable(ltmp.VType.Text)
+                    ltmp.VType.Text = Vars.mType.ToString
                     ltmp.Nom.Text = Vars.Nom
                     ltmp.F.Text = Vars.mFormat
                     ltmp.Label.Text = Vars.Label
                     ltmp.L.Text = Vars.Longueur.ToString
                     ltmp.Defaut.Text = Vars.Valeur
-                    ltmp.Synt.Text = CStr(mSyntaxe(Vars.Nom))
+                    ltmp.Synt.Text = CStr(mSyntaxe(Vars.Nom.ToUpper))
                 End If
             End If
         Next
@@ -246,7 +246,7 @@ Public Class MMTAjouter
                 ' Length is only kept for character variables.
                 If Vars.mType = MyVariable.TypeDeVariable.C Then Vars.Longueur = CInt(ltmp.L.Text)
                 Vars.Valeur = ltmp.Defaut.Text
-                mSyntaxe.Item(Vars.Nom) = ltmp.GetSyntaxe
+                mSyntaxe.Item(Vars.Nom.ToUpper) = ltmp.GetSyntaxe
             End If
             Me.Listes()
         End If
@@ -258,7 +258,7 @@ Public Class MMTAjouter
             If LAdd.Items(i).Selected Then
                 If mAdd.VariableExiste(LAdd.Items(i).Text) Then
                     mAdd.Remove(LAdd.Items(i).Text)
-                    mSyntaxe.Remove(LAdd.Items(i).Text)
+                    mSyntaxe.Remove(LAdd.Items(i).Text.ToUpper)
                 End If
             End If
         Next
