@@ -16,6 +16,7 @@ Partial Public Class MMTLongueurs
     ''' when Variables is replaced.
     ''' </summary>
     Dim mVarsModif As Parseur.MyVariables = New Parseur.MyVariables
+    Dim mLongueursOrigine As New System.Collections.Generic.Dictionary(Of String, Integer)
 
     Friend Event Modification()
 #Region " Variables "
@@ -60,7 +61,7 @@ Partial Public Class MMTLongueurs
 
         GetNewVariables = Vars
         For i = 0 To mVarsModif.Count - 1
-            GetNewVariables.Variable(mVarsModif(i).Nom).Label = mVarsModif(i).Label
+            GetNewVariables.Variable(mVarsModif(i).Nom).Longueur = mVarsModif(i).Longueur
         Next
     End Function
     Private Function ListeVariables()
@@ -114,6 +115,9 @@ Partial Public Class MMTLongueurs
 
     Private Sub AddModif_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddModif.Click
         If mVars.VariableExiste(Me.TOld.Text) Then
+            If Not mVarsModif.VariableExiste(Me.TOld.Text) Then
+                mLongueursOrigine(mVars.Variable(Me.TOld.Text).Nom) = mVars.Variable(Me.TOld.Text).Longueur
+            End If
             If IsNumeric(Me.TNew.Text) Then
                 ' The length in mVars is updated first, so the clone taken below already carries
                 ' the new value.
@@ -123,7 +127,7 @@ Partial Public Class MMTLongueurs
             If Not mVarsModif.VariableExiste(Me.TOld.Text) Then
                 mVarsModif.Add(CType(mVars.Variable(Me.TOld.Text).Clone, Selrazo.Parseur.MyVariable))
             Else
-                If (Me.TNew.Text = mVars.Variable(Me.TOld.Text).Longueur.ToString) Then
+                If (Me.TNew.Text = mLongueursOrigine(mVars.Variable(Me.TOld.Text).Nom).ToString) Then
                     mVarsModif.Remove(Me.TOld.Text)
                 ElseIf IsNumeric(Me.TNew.Text) Then
                     mVarsModif.Variable(Me.TOld.Text).Longueur = CInt(Me.TNew.Text)
