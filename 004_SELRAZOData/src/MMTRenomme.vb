@@ -64,7 +64,7 @@ Public Class MMTRenomme
                 Dim i As Integer
                 For i = 0 To ListeRenomme.Count - 1
                     Dim Renomme As MyRenomme = ListeRenomme.Item(i)
-                    If Renomme.Ancienne = OldVar.ToUpper Then Renomme = Value
+                    If Renomme.Ancienne = OldVar.ToUpper Then ListeRenomme.Item(i) = Value
                 Next
             End Set
         End Property
@@ -82,7 +82,7 @@ Public Class MMTRenomme
                 Dim i As Integer
                 For i = 0 To ListeRenomme.Count - 1
                     Dim Renomme As MyRenomme = ListeRenomme.Item(i)
-                    If Renomme.Nouvelle = NewVar.ToUpper Then Renomme = Value
+                    If Renomme.Nouvelle = NewVar.ToUpper Then ListeRenomme.Item(i) = Value
                 Next
             End Set
         End Property
@@ -140,6 +140,7 @@ Public Class MMTRenomme
         ''' </summary>
         Friend Function Remove(ByVal OldVar As String, ByVal NewVar As String) As Boolean
             Dim i As Integer
+            Dim Trouve As MyRenomme = Nothing
             ' Walking backwards keeps RemoveAt from shifting items not yet visited.
             For i = ListeRenomme.Count - 1 To 0 Step -1
                 Dim Renomme As MyRenomme = ListeRenomme.Item(i)
@@ -147,11 +148,14 @@ Public Class MMTRenomme
                     If Renomme.Nouvelle = NewVar.ToUpper Then
                         ListeRenomme.RemoveAt(i)
                         Throw New Exception("La variable " & OldVar.ToUpper & " a été supprimée de la liste des variables renommées.")
-                    Else
-                        Throw New Exception("Le nom de la nouvelle variable " & NewVar.ToUpper & " ne correspond pas à celui de la liste " & Renomme.Nouvelle & ".")
+                    ElseIf Trouve Is Nothing Then
+                        Trouve = Renomme
                     End If
                 End If
             Next
+            If Not Trouve Is Nothing Then
+                Throw New Exception("Le nom de la nouvelle variable " & NewVar.ToUpper & " ne correspond pas à celui de la liste " & Trouve.Nouvelle & ".")
+            End If
             Throw New Exception("Le nom de l'ancienne variable " & OldVar.ToUpper & " ne correspond à aucun élément de la liste des variables renommées")
 
         End Function
@@ -342,7 +346,7 @@ Public Class MMTRenomme
     Private Sub LOld_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LOld.Click
         Dim OldVar As String = LOld.FocusedItem.Text
         If mRenomme.IsRenomme(OldVar) Then
-            Dim Renomme As MyRenomme = mRenomme.Item(OldVar)
+            Dim Renomme As MyRenomme = mRenomme.ListeRenomme(LOld.FocusedItem.Index)
             TOld.Text = Renomme.Ancienne
             TNew.Text = Renomme.Nouvelle
         End If
