@@ -158,10 +158,14 @@ Public Class Modifs
 	Public Sub AddChangeLabel(ByVal NomCol As String, ByVal L As String)
 		Dim M As Modif, B As Boolean
 		B = False
-		' Unlike format and length, this reuses whatever entry is found first for the column,
-		' including a DeclareType, and turns it into a label change.
+		' As with format and length, a DeclareType entry is never turned into a label change.
+		' Any other entry found first for the column is reused.
 		If Me.ModifExiste(NomCol, -1) Then
 			M = GetModif(NomCol, -1)
+			If M.TypeDeModif = Modif.ModifTyp.DeclareType Then
+				M = New Modif
+				B = True
+			End If
 		Else
 			M = New Modif
 			B = True
