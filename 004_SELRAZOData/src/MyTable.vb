@@ -342,7 +342,7 @@ Public Class MyTable
     ''' Both row and column are 1-based.
     ''' </summary>
     Public Function Cell(ByVal NumLigne As Integer, ByVal NumCol As Integer) As String
-        If (NumCol - 1) > mVariables.Count Then
+        If (NumCol - 1) >= mVariables.Count Then
             RaiseEvent InfoLog("La table ne contient que " & mVariables.Count.ToString & " colonnes")
             Return "Erreur"
         End If
@@ -524,7 +524,8 @@ Public Class MyTable
     ''' <summary>
     ''' Builds a row holding only the KeepVars columns, in KeepVars order. Each column's bytes are
     ''' copied from its Position in this table's layout. Every KeepVars name must exist here. Each
-    ''' copy is the size plus one byte, with one byte more when the size exceeds 127.
+    ''' copy is the size plus one byte, with one byte more when the size exceeds 127, and a boolean
+    ''' copy is its size alone.
     ''' </summary>
     Private Function ExtraitTableauByte(ByVal St() As Byte, ByVal KeepVars As MyVariables) As Byte()
         Dim i, j As Integer
@@ -545,6 +546,9 @@ Public Class MyTable
                 Else
                     mDebIndex = OctetsPerCar * VInLigne.Longueur
                 End If
+            ElseIf VInLigne.mType = MyVariable.TypeDeVariable.Boolean Then
+                ' A boolean takes its size alone in the row, with no extra byte.
+                mDebIndex = VInLigne.Longueur - 1
             Else
                 'Si ce n'est pas une chaine alors on prend la longueur de la variable
                 If VInLigne.Longueur > 127 Then
@@ -1472,7 +1476,7 @@ Public Class MyTable
             Else
                 For i As Integer = 1 To Ta.N
                     Dim bo() As Byte = Ta.RecupLigne(i, V)
-                    V.SetValues(bo, EncodeOUT)
+                    V.SetValues(bo, Ta.EncodeIN)
                     RempliTab(V, False)
                 Next
             End If
@@ -1514,7 +1518,7 @@ Public Class MyTable
             Else
                 For i As Integer = 1 To Ta.N
                     Dim bo() As Byte = Ta.RecupLigne(i, V)
-                    V.SetValues(bo, EncodeOUT)
+                    V.SetValues(bo, Ta.EncodeIN)
                     RempliTab(V, False)
                 Next
             End If
@@ -1551,7 +1555,7 @@ Public Class MyTable
 
     ''' <summary>
     ''' Checks by copying the file to TEMP, deleting it and copying it back. Returns True if any
-    ''' step fails. The TEMP copy is deleted in every case.
+    ''' step fails. The TEMP copy is deleted unless the table file is missing.
     ''' </summary>
     Public Function IsLockFichier() As Boolean
 
@@ -1564,7 +1568,7 @@ Public Class MyTable
             IsLockFichier = False
         Catch ex As System.Exception
         Finally
-            If File.Exists(FBack) Then File.Delete(FBack)
+            If File.Exists(FBack) AndAlso File.Exists(Fichier) Then File.Delete(FBack)
         End Try
         Return IsLockFichier
     End Function
@@ -1593,11 +1597,14 @@ Public Class MyTable
 
         SetStream()
         SetStreamReader(EncodeIN)
-        GetVariablesFromHeader()
-        FRead.Close()
-        If Not IsStream Then
-            Fs.Close()
-        End If
+        Try
+            GetVariablesFromHeader()
+        Finally
+            FRead.Close()
+            If Not IsStream Then
+                Fs.Close()
+            End If
+        End Try
 
         SetStream()
         If Not IsStream Then
@@ -1846,6 +1853,7 @@ L0:
             Exit Function
         End If
 L1:
+        mPage = 0
         SetStream(FileAccess.Read, FileShare.ReadWrite)
         SetStreamReader(EncodeIN)
         FRead.ReadBytes(LongueurHeader)
@@ -1919,6 +1927,7 @@ L1:
     ''' </summary>
     Private Function PlaceLigneThreadSafe(ByVal i As Int32)
         'Place le curseur de l'enregistrement qui sera lu suivant
+        If FRead IsNot Nothing Then FRead.Close()
         mLMax = 0
         Dim F As Boolean = False
 L0:
