@@ -216,7 +216,7 @@ Public Class MyTable_old
             Celli = Ligne(Col)
             ' Cells equal to "," are skipped.
             If Celli <> "," Then
-                If i = 1 Then
+                If Min Is Nothing Then
                     Min = Celli
                 Else
                     If V.mType = MyVariable.TypeDeVariable.C Then
@@ -246,7 +246,7 @@ Public Class MyTable_old
             Ligne = RecupLigneTexte(i)
             Celli = Ligne(Col)
             If Celli <> "," Then
-                If i = 1 Then
+                If Max Is Nothing Then
                     Max = Format(Celli)
                 Else
                     If V.mType = MyVariable.TypeDeVariable.C Then
@@ -286,7 +286,7 @@ Public Class MyTable_old
         '*************************************************************************************
         '*                     Renvoi la cellule Ligne/Colonne
         '*************************************************************************************
-        If NumCol - 1 > mVariables.Count Then
+        If NumCol - 1 >= mVariables.Count Then
             RaiseEvent InfoLog("La table ne contient que " & mVariables.Count.ToString & " colonnes")
             Return "Erreur"
         End If
@@ -297,7 +297,7 @@ Public Class MyTable_old
         '*************************************************************************************
         '*                     Renvoi la cellule Ligne/Colonne
         '*************************************************************************************
-        If NumCol - 1 > mVariables.Count Then
+        If NumCol - 1 >= mVariables.Count Then
             RaiseEvent InfoLog("La table ne contient que " & mVariables.Count.ToString & " colonnes")
             Return "Erreur"
         End If
@@ -527,11 +527,12 @@ Public Class MyTable_old
         Next i
         MMTTemp.RempliFin()
         CloseTable()
-        ' Errors from replacing the file are swallowed.
+        ' Errors from replacing the file are reported through InfoLog.
         Try
             File.Copy(MMTTemp.Fichier, Fichier, True)
             File.Delete(MMTTemp.Fichier)
         Catch ex As Exception
+            onInfolog("ERREUR:" & vbTab & ex.Message)
         End Try
     End Sub
     '*************************************************************************************
@@ -930,7 +931,7 @@ Public Class MyTable_old
         IAlreadyRead = False
 L10:
         If i <= mPage Then
-            If i < mLMin Then
+            If i > 0 AndAlso Not IAlreadyRead Then
                 FRead.Close()
                 mLMin = 0
                 mLMax = 0
@@ -992,6 +993,7 @@ PLDEB:
                     ' The last page can be short. With N = 4500, row 4100 loads rows 4001..4500
                     ' and mLMax becomes 4500, not 6000.
                     mLMax = CInt(mLMin + (CDbl(mLignesLues.Length / LongueurLigne) - 1))
+                    If mLMax < mLMin Then Exit While
                 End If
             End While
             Exit Function
@@ -1022,6 +1024,7 @@ plfin:
         ' Zeroing mLMax makes the check below always open a fresh FileStream and read from the
         ' header, whatever page was loaded before.
         mLMax = 0
+        If FRead IsNot Nothing Then FRead.Close()
 PLDEB:
         If i > mLMax Then
             While i > mLMax
