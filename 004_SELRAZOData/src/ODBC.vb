@@ -76,7 +76,7 @@ Public Class ODBC
         ElseIf Provider = ProviderEnum.SAS Then
         End If
 
-        GetConnectionString()
+        mConnStr = GetConnectionString()
 
         ' Assigning a malformed connection string can throw before Open is reached. Both failures
         ' leave mIsConnected False and log the error.
@@ -208,18 +208,19 @@ Public Class ODBC
         MyVars = New MyVariables()
 
         'CONSTRUCTION DES VARIABLES
+        Dim HasRow As Boolean = mRS.Read()
         For i = 0 To mRS.FieldCount - 1
             V = New MyVariable
             ' Column names are uppercased with spaces removed. For example, "Order Date" becomes
             ' ORDERDATE.
             V.Nom = mRS.GetName(i).ToUpper().Replace(" ", "")
-            V.mType = GetTypeVar(mRS.GetValue(i))
+            V.mType = GetTypeVar(If(HasRow, mRS.GetValue(i), CObj(DBNull.Value)))
             MyVars.Add(V)
         Next
 
         'Lecture des enregistrements
         With mRS
-            Do While .Read
+            Do While HasRow
 
                 For j = 0 To MyVars.Count - 1
                     VObs = MyVars(j)
@@ -253,6 +254,7 @@ Public Class ODBC
                 ' carries over between queries.
                 MoveNext()
                 RaiseEvent AffichePanel(0, "Obs " & mPos.ToString)
+                HasRow = .Read
             Loop
         End With
         'FERMETURE DE LA TABLE
@@ -349,6 +351,8 @@ Public Class ODBC
         Try
             InitFicEXCELFromMMT(WaitingFilePath, Ta)
         Catch e As Exception
+            RaiseEvent InfoLog("ERREUR:" & vbTab & "Probleme de creation du fichier: " & WaitingFilePath)
+            RaiseEvent InfoLog("ERREUR:" & vbTab & e.Message)
             Exit Sub
         End Try
         ' Row 1 was already written through COM. Only rows 2 to N are inserted here, one statement
@@ -371,7 +375,7 @@ Public Class ODBC
 
                 colvar = ListeVarTableMMT(Ta)
 
-                For i As Int16 = 2 To Ta.N
+                For i As Integer = 2 To Ta.N
                     Try
                         Dim cmd As OdbcCommand = New OdbcCommand()
                         colval = AjouteValeursTableMMT(cmd, Ta, i)
@@ -423,7 +427,7 @@ Public Class ODBC
 
                 colvar = ListeVarTableMMT(Ta)
 
-                For i As Int16 = 2 To Ta.N
+                For i As Integer = 2 To Ta.N
                     Try
                         Dim cmd As OdbcCommand = New OdbcCommand()
                         colval = AjouteValeursTableMMT(cmd, Ta, i)
@@ -465,9 +469,9 @@ Public Class ODBC
         For i As Integer = 0 To line.Length - 1
             V = Ta.mVariables.Item(i)
             If V.IsTypeNumeric(V.mType) Then
-                ' Double.Parse follows the current culture and throws on an empty cell. That row
-                ' is then caught by the caller's Try.
-                Cmd.Parameters.Add("@p" & i.ToString(), OdbcType.Double).Value = Double.Parse(line(i))
+                ' Double.Parse follows the current culture. An empty cell or the "," of a missing
+                ' value is sent as DBNull.
+                Cmd.Parameters.Add("@p" & i.ToString(), OdbcType.Double).Value = If(String.IsNullOrEmpty(line(i)) OrElse line(i) = ",", CObj(DBNull.Value), CObj(Double.Parse(line(i))))
             Else
                 ' A Nothing text value is sent as DBNull.
                 Cmd.Parameters.Add("@p" & i.ToString(), OdbcType.VarChar).Value = If(line(i) Is Nothing, CObj(DBNull.Value), CObj(line(i)))
@@ -678,13 +682,16 @@ Public Class ODBC
             End Try
 
 
-            rq = GetSyntaxeCreateTable()
-            mCT.Execute(rq)
+            Try
+                rq = GetSyntaxeCreateTable()
+                mCT.Execute(rq)
 
-            RempliMySQL()
-            mCT.Close()
+                RempliMySQL()
+            Finally
+                If mCT.State = ADODB.ObjectStateEnum.adStateOpen Then mCT.Close()
 
-            Ta.CloseTable()
+                Ta.CloseTable()
+            End Try
         End Sub
 
         ''' <summary>
