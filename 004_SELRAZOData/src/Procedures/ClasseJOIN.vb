@@ -152,6 +152,9 @@ Public Class ClasseJOIN
     End If
     ' Without key variables the tables are placed side by side, row by row, and TypeJoint is not
     ' used.
+    Vars = New MyVariables
+    TableSortie = Nothing
+    Try
     If Not ListeVariablesCLASSE Is Nothing Then
       ' The order matters. CreeLVar builds the non-key lists, CreationDesClasses fills TIndCL and
       ' checks keys and sort order, and InitTableAvecBy needs both to lay out the output.
@@ -176,9 +179,13 @@ Public Class ClasseJOIN
     End If
 
     RempliFinOut()
-
-    Gcl(1).Ta.CloseTable()
-    Gcl(2).Ta.CloseTable()
+    Catch
+      If Not TableSortie Is Nothing Then TableSortie.CloseTable()
+      Throw
+    Finally
+      Gcl(1).Ta.CloseTable()
+      Gcl(2).Ta.CloseTable()
+    End Try
     TabCl.Clear()
     ' Keys and output name are reset after each run. A later Execute without setting VarsBy again
     ' places the tables side by side and writes to the temporary table.
@@ -1038,6 +1045,9 @@ Public Class ClasseJOIN
     Next i
 
     For i = 1 To 2
+      CleT = Nothing
+      Gcl(i).Fcl = New MyFSs
+      Gcl(i).MyCl = New MyClasses
       For Ligne = 1 To Gcl(i).Ta.N
         TempLigne = Gcl(i).Ta.RecupLigneTexte(Ligne)
 
