@@ -78,12 +78,13 @@ Public Class ClassePROCJointure
 
             If P.Item("TYPE").IsInit Then
                 Try
-                    ' The parse is case-sensitive. An unknown name falls back to FULLMERGE without
-                    ' a log line, and numeric text parses to that number even if no member has it.
-                    mType = CType([Enum].Parse(GetType(ClasseJOIN.TypeDeJointure), P.Item("TYPE").Texte), ClasseJOIN.TypeDeJointure)
+                    ' The parse ignores case. An unknown name falls back to FULLMERGE with a
+                    ' warning, and numeric text parses to that number even if no member has it.
+                    mType = CType([Enum].Parse(GetType(ClasseJOIN.TypeDeJointure), P.Item("TYPE").Texte, True), ClasseJOIN.TypeDeJointure)
 
                 Catch ex As Exception
                     mType = ClasseJOIN.TypeDeJointure.FULLMERGE
+                    onInfoLog("ATTENTION:" & vbTab & "Le type de jointure " & P.Item("TYPE").Texte & " est inconnu, c'est le FULLMERGE qui sera appliqué.")
 
                 End Try
 
