@@ -106,8 +106,13 @@ Namespace Procedures
                 ' A row that throws anywhere in this block is left out of the output, and the loop
                 ' goes on with the next row.
                 Try
-                    ' Only the iX and iY columns are passed, as text.
-                    Dim Coord As New GeoProjections.MyTriPoint(L(iX), L(iY))
+                    ' The iX and iY columns, and iZ for a Cartesian source, are passed as text.
+                    Dim Coord As GeoProjections.MyTriPoint
+                    If iZ >= 0 Then
+                        Coord = New GeoProjections.MyTriPoint(L(iX), L(iY), L(iZ))
+                    Else
+                        Coord = New GeoProjections.MyTriPoint(L(iX), L(iY))
+                    End If
                     Coord = Proj.Transform(Coord)
                     If Proj.mProjDestination.TypeCoord = 0 Then
                         L(iX1) = Coord.X.ToString
@@ -186,6 +191,9 @@ Namespace Procedures
                     ' The text is upper-cased before Enum.Parse, so case does not matter.
                     ' Enum.Parse also accepts numeric text.
                     SysCoordSource = [Enum].Parse(GetType(GeoProjections.IProjection.TypeCoordonnees), mP.Item("SOURCESYSTEMECOORDONNEES").Texte.ToUpper)
+                    If Not [Enum].IsDefined(GetType(GeoProjections.IProjection.TypeCoordonnees), SysCoordSource) Then
+                        Throw New ArgumentException(mP.Item("SOURCESYSTEMECOORDONNEES").Texte)
+                    End If
                 Catch ex As Exception
                     onInfoLog("ATTENTION:" & vbTab & mP.Item("SOURCESYSTEMECOORDONNEES").Texte.ToUpper & " n'est pas un argument correct pour l'option SOURCESYSTEMECOORDONNEES.")
                     onInfoLog("ATTENTION:" & vbTab & "LONGITUDES_LATITUDES sera utilisée par défaut.")
@@ -195,6 +203,9 @@ Namespace Procedures
             If mP.Item("DESTINATIONSYSTEMECOORDONNEES").IsInit Then
                 Try
                     SysCoordDestination = [Enum].Parse(GetType(GeoProjections.IProjection.TypeCoordonnees), mP.Item("DESTINATIONSYSTEMECOORDONNEES").Texte.ToUpper)
+                    If Not [Enum].IsDefined(GetType(GeoProjections.IProjection.TypeCoordonnees), SysCoordDestination) Then
+                        Throw New ArgumentException(mP.Item("DESTINATIONSYSTEMECOORDONNEES").Texte)
+                    End If
                 Catch ex As Exception
                     onInfoLog("ATTENTION:" & vbTab & mP.Item("DESTINATIONSYSTEMECOORDONNEES").Texte.ToUpper & " n'est pas un argument correct pour l'option DESTINATIONSYSTEMECOORDONNEES.")
                     onInfoLog("ATTENTION:" & vbTab & "PROJECTION_EST_NORD sera utilisée par défaut.")
