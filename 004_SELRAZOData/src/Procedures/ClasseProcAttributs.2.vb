@@ -60,6 +60,8 @@ Namespace Procedures
         Private HashRename As New Hashtable
         Private ArrayADD As New ArrayList
         Private ArraySUPPR As New ArrayList
+        Private NomsSource As New ArrayList
+        Private NomsActuels As New ArrayList
         Private IsRedessine As Boolean = True
 
         Public Sub SetProcOptions(ByVal P As MyProc)
@@ -79,6 +81,10 @@ Namespace Procedures
                 ' All options edit this copy. The output table is defined from it when InitTab is
                 ' called below.
                 Vars = CType(Tab1.VariablesAttributs.Clone, MyVariables)
+                For I As Integer = 0 To Vars.Count - 1
+                    NomsSource.Add(Vars.Item(I).Nom)
+                    NomsActuels.Add(Vars.Item(I).Nom.ToUpper)
+                Next
                 Tab1.CloseTable()
             Else
                 Throw New InvalidCastException("ERREUR:" & vbTab & "L'option table est requise pour la Proc ATTRIBUTS")
@@ -113,17 +119,10 @@ Namespace Procedures
                 Dim KeepVars As String = ""
                 Dim MyVars As MyVariables = Tab1.VariablesAttributs
                 For I As Integer = 0 To MyVars.Count - 1
-                    ' A variable is dropped if its source name was deleted, or if it was renamed
-                    ' and the new name was then deleted. For example, RENOMMER A to B followed by
-                    ' SUPPRIMER B leaves "B" in ArraySUPPR and maps A to B in HashRename, so A is
-                    ' left out. Names here are the source table's, because the copy reads the
-                    ' source file.
+                    ' A variable is dropped if it was deleted, under its source name or under a
+                    ' name given by RENOMMER. ArraySUPPR holds the source name of each deleted
+                    ' column, because the copy reads the source file.
                     If ArraySUPPR.Contains(MyVars.Item(I).Nom.ToUpper) Then
-                    ElseIf HashRename.Item(MyVars.Item(I).Nom) IsNot Nothing Then
-                        If ArraySUPPR.Contains(CStr(HashRename.Item(MyVars.Item(I).Nom)).ToUpper) Then
-                        Else
-                            KeepVars &= MyVars.Item(I).Nom & " "
-                        End If
                     Else
                         KeepVars &= MyVars.Item(I).Nom & " "
                     End If
@@ -140,6 +139,15 @@ Namespace Procedures
             Tab1.CloseTable()
             Dim Tabi As New MyTable
             Tabi.Fichier = Config.Fonctions.RenvoiFichier("TEMP._TempLabel")
+            ' The rows are copied byte for byte below, so a text column given a new LONGUEUR is
+            ' first rewritten through its values.
+            For I As Integer = 0 To Tabi.P - 1
+                If Tabi.mVariables.Item(I).Longueur <> Vars.Item(I).Longueur Then
+                    Dim VNew As MyVariable = CType(Tabi.mVariables.Item(I).Clone, MyVariable)
+                    VNew.Longueur = Vars.Item(I).Longueur
+                    Tabi.AlterVariable(Tabi.mVariables.Item(I), VNew, Nothing, False)
+                End If
+            Next
             onInfoLog("")
 
             Dim Tab2 As New MyTable
@@ -268,18 +276,27 @@ Namespace Procedures
 
             Vars.Add(V)
             ' ArrayADD keeps the name actually used, which GetByteToAdd looks up in Vars.
+            ' RENOMMER and SUPPRIMER keep it up to date.
             ArrayADD.Add(V.Nom)
         End Sub
 
         Private Sub GestionSUPPRIMER(ByVal Op As MyOption)
             If Op.Args("VARS").IsInit Then
                 ' Names are split on commas only. Names not found in Vars are skipped without a
-                ' warning, and they are stored upper-cased for the removal pass.
+                ' warning, and their source names are stored upper-cased for the removal pass.
                 Dim TabVars() As String = Op.Args("VARS").GetString("").Split(","c)
                 For i As Integer = 0 To TabVars.Length - 1
                     If Me.Vars.VariableExiste(TabVars(i)) Then
+                        Dim Nom As String = Me.Vars.Variable(TabVars(i)).Nom
+                        Dim Idx As Integer = NomsActuels.IndexOf(Nom.ToUpper)
                         Me.Vars.Remove(TabVars(i))
-                        ArraySUPPR.Add(TabVars(i).ToUpper)
+                        If Idx >= 0 Then
+                            ArraySUPPR.Add(CStr(NomsSource(Idx)).ToUpper)
+                            NomsActuels.RemoveAt(Idx)
+                            NomsSource.RemoveAt(Idx)
+                        Else
+                            ArrayADD.Remove(Nom)
+                        End If
                     End If
                 Next
             End If
@@ -340,7 +357,7 @@ Namespace Procedures
             End If
 
             If Op.Args("LONGUEUR").IsInit And V.mType = MyVariable.TypeDeVariable.C Then
-                V.mFormat = CStr(Op.Args("LONGUEUR").GetInteger(64))
+                V.Longueur = Op.Args("LONGUEUR").GetInteger(64)
             ElseIf MyVariable.IsTypeNumeric(V.mType) Then
                 onInfoLog("ATTENTION:" & vbTab & "la variable " & Op.Args("NOM").GetString("").ToUpper & " est numérique, il n'est pas necessaire d'y affecter de longueur.")
             End If
@@ -365,11 +382,12 @@ Namespace Procedures
                             onInfoLog("ATTENTION:" & vbTab & "le nom de variable " & Op.Args("NOUVEAUNOM").GetString("").ToUpper & " n'est pas valide pour l'option RENOMMER.")
                             Exit Sub
                         Else
-                            ' The old name must be recorded before V.Nom changes, since the
-                            ' removal pass looks renames up by the name read from the source
-                            ' table. Hashtable.Add throws on a name already recorded, which aborts
+                            ' The old name is recorded before V.Nom changes.
+                            ' Hashtable.Add throws on a name already recorded, which aborts
                             ' the whole proc through the generic catch.
                             HashRename.Add(V.Nom, NewName)
+                            Dim Idx As Integer = NomsActuels.IndexOf(V.Nom.ToUpper)
+                            If Idx >= 0 Then NomsActuels(Idx) = NewName Else ArrayADD(ArrayADD.IndexOf(V.Nom)) = NewName
                             V.Nom = NewName
                         End If
                     Else
