@@ -92,10 +92,14 @@ Public Class ClasseProcAttributs
             Try
                 Me.ExecuteOption(CurrentOp)
             Catch e As MyErreurException
+                TabTemp.CloseTable()
+                TabTemp.EffaceFichier()
                 Throw New InvalidCastException(e.Message)
             Catch e As MyAttentionException
                 onInfoLog(e.Message)
             Catch e As Exception
+                TabTemp.CloseTable()
+                TabTemp.EffaceFichier()
                 Throw New InvalidCastException(e.Message)
             End Try
         Next
@@ -432,6 +436,7 @@ Public Class ClasseProcAttributs
                         AVars2.Add(v2)
                     End If
                 Next
+                If Not AVars2.VariableExiste(v1.Nom) Then AVars2.Add(v1)
                 Me.IsReorder = True
                 Me.AVars = AVars2.Clone
             End If
