@@ -258,7 +258,7 @@ Public Class ClasseProcEXPORT
                     onInfoLog("ATTENTION:" & vbTab & "Utilisez l'option REPLACE pour copier " & files(a).Name)
                 End If
             Catch ex As Exception
-
+                onInfoLog("ERREUR:" & vbTab & "Impossible de copier le fichier " & files(a).Name & " : " & ex.Message)
             End Try
         Next a
 
