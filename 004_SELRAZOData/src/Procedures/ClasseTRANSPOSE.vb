@@ -235,6 +235,9 @@ Public Class ClasseTRANSPOSE
         End If
         ' IndiceVar(Temp, ...) treats an INomV of -1 as having no naming variable.
         INomV = Gcl.Ta.IndiceVar(NomV) - 1
+        If IsNothing(NomV) = False And INomV = -1 Then
+            Throw New System.InvalidCastException("ERREUR:" & vbTab & "La variable de nom " & NomV.ToUpper & " n'existe pas.")
+        End If
     End Sub
 
     Private Sub RempliTabNom(ByVal NewNom As String)
