@@ -99,6 +99,7 @@ Namespace Procedures
             Dim Cls(0 To mLVar.Length - 1) As String
             Dim L() As String
             Dim L1Values As System.Text.StringBuilder = New System.Text.StringBuilder
+            Gcl = New GereClasses
             ReDim mTIndVa(0 To mLVar.Length - 1)
             Dim i, j, k As Integer
             For i = 0 To UBound(mLVar)
@@ -131,7 +132,7 @@ Namespace Procedures
 
             ' Descending output comes from reading the classes backwards below, not from this
             ' sort.
-            If Not Gcl.IsTableTriee(OrdreDuTri) Then Gcl.Fcl.TriClasses()
+            If Not Gcl.IsTableTriee(TypeDeTri.Ascendant) Then Gcl.Fcl.TriClasses()
 
             ' Delete does nothing if the output file does not exist yet.
             IO.File.Delete(mFicOut)
