@@ -73,6 +73,7 @@ Public Class ProprietesVariable
         DialogResult = DialogResult.OK
     End Sub
     Private Sub Valide()
+        If mV Is Nothing Then Exit Sub
         'controle de la variable
         If Nom.Text <> mV.Nom Then
             If Not MyVariable.IsValidNomVariable(Nom.Text) Then
@@ -93,7 +94,7 @@ Public Class ProprietesVariable
         End If
         If Vtype.Text <> mV.mType.ToString Then
             'Change de type - Change les fonctions à utiliser
-            ChangeType = True
+            ChangeType = MyVariable.GetTypeVariable(Vtype.Text)
         End If
         If Vtype.Text = "C" Then
             If Vtype.Text <> mV.mType.ToString Then
