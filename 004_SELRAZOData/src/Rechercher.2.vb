@@ -75,7 +75,7 @@ Public Class Rechercher
                         IDC.VerticalScroll.Value = ArrayMulti(iDeb - 1)
                         If Bas.Checked Then
                             iDeb = iDeb + 1
-                            If iDeb > ArrayMulti.Count - 1 Then
+                            If iDeb > ArrayMulti.Count Then
                                 iDeb = 1
                                 Resultat = MsgBox("La recherche a atteint le début des enregistrements, voulez-vous repartir depuis le début ?", MsgBoxStyle.OkCancel, "Recherche")
                                 If Resultat = MsgBoxResult.Ok Then
@@ -102,7 +102,11 @@ Public Class Rechercher
                     oldSynt = Syntaxe.Text
                     If ArrayMulti.Count > 0 Then
                         IDC.VerticalScroll.Value = ArrayMulti(0)
-                        iDeb = 1
+                        If Bas.Checked Then
+                            iDeb = Math.Min(2, ArrayMulti.Count)
+                        Else
+                            iDeb = ArrayMulti.Count
+                        End If
                     End If
                 End If
             End If
@@ -163,6 +167,7 @@ Public Class Rechercher
             Syntaxe.Text = ConstructSynt.GetSyntaxe
         End If
         ConstructSynt.Close()
+        ConstructSynt.Dispose()
     End Sub
 
 End Class
