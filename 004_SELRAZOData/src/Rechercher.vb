@@ -75,7 +75,7 @@ Partial Class Rechercher
                     oldSynt = Syntaxe.Text
                     If ArrayMulti.Count > 0 Then
                         IDC.VerticalScroll.Value = CInt(ArrayMulti(0))
-                        iDeb = 1
+                        If Bas.Checked Then iDeb = Math.Min(2, ArrayMulti.Count) Else iDeb = ArrayMulti.Count
                     End If
                 End If
             End If
@@ -135,5 +135,6 @@ Partial Class Rechercher
             Syntaxe.Text = Assist.GetSyntaxe()
         End If
         Assist.Close()
+        Assist.Dispose()
     End Sub
 End Class
