@@ -116,7 +116,7 @@ Public Class MySerialiseur
 
     ' Non regardant le type des champs
     Public Shared Function GetValues(ByVal Parent As Object, ByRef Info As SerializationInfo)
-        ' Any failure is swallowed, leaving Info with whatever was added before it.
+        ' Any failure is passed on to the caller.
         Try
             Dim MyType As Type = Parent.GetType()
             Dim List As ArrayList = GetMembres(MyType)
@@ -124,7 +124,7 @@ Public Class MySerialiseur
                 Info.AddValue(Field.Name, Field.GetValue(Parent))
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -142,8 +142,8 @@ Public Class MySerialiseur
                 ' The same index pairs each key with its value.
                 i = 0
                 For Each de As DictionaryEntry In Parent
-                    ' Keys must be strings. Any other key throws here, and the swallowed error
-                    ' leaves the data partial.
+                    ' Keys must be strings. Any other key throws here, and the error
+                    ' is passed on to the caller.
                     Info.AddValue("DictionaryBase+key" + i.ToString, CType(de.Key, String), GetType(String))
                     Info.AddValue("DictionaryBase+value" + i.ToString, de.Value, ChildType)
                     i += 1
@@ -156,7 +156,7 @@ Public Class MySerialiseur
                 Info.AddValue(Field.Name, Field.GetValue(Parent))
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
