@@ -40,6 +40,7 @@ Public Class TabSQL
 
   Private Function Connexion() As Boolean
     mBDD = MyDataAccessFactory.GetIDataAccess(MyDataAccessFactory.ProviderFromString(Pilote.Text))
+    If TypeOf mBDD Is MyDataAccessExcel Or TypeOf mBDD Is MyDataAccessText Then CType(mBDD, MyDataAccessFactory).HeaderForExcel = HDR.Checked
 
     mBDD.User = ID.Text
     If mBDD.Provider = ProviderEnum.SAS Or _
@@ -111,7 +112,10 @@ Public Class TabSQL
     Select Case mBDD.Provider
       Case ProviderEnum.ORACLE, ProviderEnum.ACCESS, ProviderEnum.EXCEL, ProviderEnum.SQLSERVER, ProviderEnum.MYSQL, ProviderEnum.SELRAZO, ProviderEnum.DBASES
         mBDD.ListeDesTables()
-        If mBDD.LTables Is Nothing Then Exit Function
+        If mBDD.LTables Is Nothing Then
+          Liste.EndUpdate()
+          Exit Function
+        End If
         ' Titre
         Liste.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.FEUILLES"), 200, HorizontalAlignment.Left)
         ' Ajout
@@ -148,13 +152,20 @@ Public Class TabSQL
         Loop
         RS = Nothing
       Case ProviderEnum.SAS
-        ' Base.Text must contain a backslash. SAS tables are the .sas7bdat files in that folder,
+        ' Base.Text is either the SAS folder or a path inside it. SAS tables are the .sas7bdat files in that folder,
         ' listed without their extension.
-        Dim Pth As String = Base.Text.Substring(0, Base.Text.LastIndexOf("\"))
-        If Not System.IO.Directory.Exists(Pth) Then Exit Function
+        Dim Pth As String = Base.Text
+        If Not System.IO.Directory.Exists(Pth) AndAlso Pth.LastIndexOf("\") >= 0 Then Pth = Pth.Substring(0, Pth.LastIndexOf("\"))
+        If Not System.IO.Directory.Exists(Pth) Then
+          Liste.EndUpdate()
+          Exit Function
+        End If
         Dim DI As New System.IO.DirectoryInfo(Pth)
         Dim FIS As System.IO.FileInfo() = DI.GetFiles
-        If FIS.Length = 0 Then Exit Function
+        If FIS.Length = 0 Then
+          Liste.EndUpdate()
+          Exit Function
+        End If
         Liste.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.TABLE"), 200, HorizontalAlignment.Left)
         For Each FL As System.IO.FileInfo In FIS
           ' The extension test is case-insensitive.
@@ -255,9 +266,9 @@ Public Class TabSQL
       reqSQL = "select * from " & Table
     ElseIf mBDD.Provider = ProviderEnum.DBASES Then
       Dim mF As String = RenvoiFichier(Base.Text, ".selrazo", False)
-      If System.IO.File.Exists(mF) Then
+      If System.IO.File.Exists(mF) Or System.IO.Directory.Exists(mF) Then
         Dim FI As New System.IO.FileInfo(mF)
-        Dim DI As System.IO.DirectoryInfo = FI.Directory
+        Dim DI As System.IO.DirectoryInfo = If(System.IO.Directory.Exists(mF), New System.IO.DirectoryInfo(mF), FI.Directory)
         ' As for SELRAZO, Base.Text is switched to the chosen .dbf in the same folder before
         ' reconnecting.
         Base.Text = Get_Librairie_Dot_Nom_FromFile(System.IO.Path.Combine(DI.FullName, Table))
@@ -365,8 +376,12 @@ Public Class TabSQL
       End If
 
     Catch ex As Exception
+      Info.Text = ex.Message
     Finally
       ListVar.EndUpdate()
+      mBDD.Table.CloseTable()
+      mBDD.Table.EffaceFichier()
+      mBDD.Table = Nothing
     End Try
 
   End Sub
@@ -426,6 +441,7 @@ Public Class TabSQL
 
   Private Sub Liste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Liste.Click
     ' Récup de la table
+    If Liste.FocusedItem Is Nothing Then Exit Sub
     Dim Table As String = Liste.FocusedItem.Text
     If Table = "" Then Exit Sub
     If Not Connexion() Then Exit Sub
@@ -439,10 +455,10 @@ Public Class TabSQL
     If Pilote.Text = ProviderEnum.EXCEL.ToString Then
       ' The header setting goes to the current access object, and then the columns of the focused
       ' table are listed again.
-      CType(mBDD, MyDataAccessExcel).HeaderForExcel = HDR.Checked
+      If TypeOf mBDD Is MyDataAccessExcel Then CType(mBDD, MyDataAccessExcel).HeaderForExcel = HDR.Checked
       Liste_Click(Nothing, Nothing)
     ElseIf Pilote.Text = ProviderEnum.TEXT.ToString Then
-      CType(mBDD, MyDataAccessText).HeaderForExcel = HDR.Checked
+      If TypeOf mBDD Is MyDataAccessText Then CType(mBDD, MyDataAccessText).HeaderForExcel = HDR.Checked
       Liste_Click(Nothing, Nothing)
     End If
   End Sub
@@ -459,6 +475,8 @@ Public Class TabSQL
       ' Fermeture de la connexion
       mBDD.CloseConnexion()
 
+    Else
+      mBDD.CloseConnexion()
     End If
   End Sub
   Private Sub ListVar_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListVar.DoubleClick
@@ -619,11 +637,11 @@ Public Class TabSQL
     TexteCode = TexteCode.Replace("##HEADER##", Head)
     ' Each option is written only when its field is filled, so an empty field removes that
     ' placeholder entirely.
-    DossierMat = IIf(Base.Text <> "", "Nom = '" & Base.Text & "'", "")
-    Server = IIf(Serveur.Text <> "", "Serveur = '" & Serveur.Text & "'", "")
-    User = IIf(ID.Text <> "", "Utilisateur = '" & ID.Text & "'", "")
-    MotDePasse = IIf(PWD.Text <> "", "MotDePasse = '" & PWD.Text & "'", "")
-    ConnexionString = IIf(ConnStr.Text <> "", "ConnexionString = '" & ConnStr.Text & "'", "")
+    DossierMat = IIf(Base.Text <> "", "Nom = '" & Base.Text.Replace("'", "\'") & "'", "")
+    Server = IIf(Serveur.Text <> "", "Serveur = '" & Serveur.Text.Replace("'", "\'") & "'", "")
+    User = IIf(ID.Text <> "", "Utilisateur = '" & ID.Text.Replace("'", "\'") & "'", "")
+    MotDePasse = IIf(PWD.Text <> "", "MotDePasse = '" & PWD.Text.Replace("'", "\'") & "'", "")
+    ConnexionString = IIf(ConnStr.Text <> "", "ConnexionString = '" & ConnStr.Text.Replace("'", "\'") & "'", "")
     TexteCode = TexteCode.Replace("##BASE##", DossierMat)
     TexteCode = TexteCode.Replace("##SERVEUR##", Server)
     TexteCode = TexteCode.Replace("##USER##", User)
