@@ -21,6 +21,8 @@ Public Class Tableaux
     Private mColsNext As Colonnes
     Private mObsPrevious As Colonnes
     Private mColsPrevious As Colonnes
+    Private mThNext As Threading.Thread
+    Private mThPrevious As Threading.Thread
     Private mSelectedTab As Tableau
     Private mMin As Integer
     Private mMax As Integer
@@ -39,6 +41,7 @@ Public Class Tableaux
     End Sub
 
     Public Sub PlaceCurseurInNewThread()
+        SyncLock Me.InnerList.SyncRoot
         Dim Deb, Taille, Index As Integer
         Bornes(Deb, Taille, Index)
         If mTa.N > 0 Then
@@ -70,6 +73,7 @@ Public Class Tableaux
             DrawPreviousInNewThread()
             DrawNextInNewThread()
         End If
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Computes the loaded window. Index is mVSValue rounded down to a block start, e.g. 250 gives
@@ -79,8 +83,8 @@ Public Class Tableaux
     Private Sub Bornes(ByRef Deb As Integer, ByRef Taille As Integer, ByRef Index As Integer)
 
         Dim R As Integer
-        Math.DivRem(mVSValue, Pas - Inter, R)
-        Index = mVSValue - R + 1
+        Math.DivRem(mVSValue - 1, Pas - Inter, R)
+        Index = mVSValue - R
         Deb = FonctionsDivers.Max(1.0, (Index - ((NbFenetres / 2) * (Pas - Inter))))
         ' When the window would run past the last row, it is shifted back, keeping Deb - 1 a
         ' multiple of the step so that block starts still line up with Index. For example, with N
@@ -140,9 +144,10 @@ Public Class Tableaux
 
 
         Dim Th As New Threading.Thread(AddressOf DrawPreviousInNewThread)
+        mThPrevious = Th
         Th.Start()
-        Dim Th2 As New Threading.Thread(AddressOf DrawNextInNewThread)
-        Th2.Start()
+        mThNext = New Threading.Thread(AddressOf DrawNextInNewThread)
+        mThNext.Start()
 
 
     End Sub
@@ -209,8 +214,6 @@ Public Class Tableaux
         C.SetHauteurTitreOBS(Cobs.HeightHeader)
         Me.mObs = C
         Me.mCols = Cobs
-        C.Dispose()
-        Cobs.Dispose()
     End Sub
 
     ''' <summary>
@@ -430,6 +433,7 @@ Public Class Tableaux
     ''' jump draws the target block now and rebuilds the blocks in the background.
     ''' </summary>
     Public Sub SelectTableau(ByVal Value As Integer)
+        SyncLock Me.InnerList.SyncRoot
 
         mVSValue = Value
 
@@ -443,6 +447,7 @@ Public Class Tableaux
                 Exit Sub
             ElseIf mVSValue <= mMax - Pas Then
                 If mVSValue <= mSelectedTab.MaxL - Inter + Pas - Inter And mVSValue + Pas - Inter <= mTa.N Then
+                    If mThNext IsNot Nothing Then mThNext.Join()
                     mSelectedTab = GetTableau(mVSValue)
                     If Me.List.Count > 1 Then
                         mObsPrevious = New Colonnes
@@ -457,12 +462,14 @@ Public Class Tableaux
                         mCols = mColsNext
                         Dim Th As New Threading.Thread(AddressOf DrawNextInNewThread)
                         Th.Name = "DrawNextInNewThread"
+                        mThNext = Th
                         Th.Start()
                     End If
                 Else
                     ' Near the end of the table, no new next block is prepared after the swap.
                     If mVSValue + Pas - Inter > mTa.N Then
                         If Me.List.Count > 1 Then
+                            If mThNext IsNot Nothing Then mThNext.Join()
                             mSelectedTab = GetTableau(mVSValue)
                             mObsPrevious = New Colonnes
                             mColsPrevious = New Colonnes
@@ -490,6 +497,7 @@ Public Class Tableaux
             ElseIf mSelectedTab.MinL - (Pas - Inter) < mVSValue Then
                 ' Steps back by list position; the following lines mirror the forward swap in
                 ' reverse order.
+                If mThPrevious IsNot Nothing Then mThPrevious.Join()
                 mSelectedTab = Me.List.Item(Me.List.IndexOf(mSelectedTab) - 1)
                 mObsNext = New Colonnes
                 mColsNext = New Colonnes
@@ -501,6 +509,7 @@ Public Class Tableaux
                 mCols = mColsPrevious
                 Dim Th As New Threading.Thread(AddressOf DrawPreviousInNewThread)
                 Th.Name = "DrawPreviousInNewThread"
+                mThPrevious = Th
                 Th.Start()
             Else
                 mSelectedTab = GetTableau(mVSValue)
@@ -512,6 +521,7 @@ Public Class Tableaux
         End If
 
 
+        End SyncLock
     End Sub
 End Class
 Public Class Tableau
