@@ -25,7 +25,7 @@ Public Class ValeursDistinct
             ' the notice below.
             If i < 10000 Then Liste.Items.Add(mT(i))
         Next
-        If mT.Count >= 10000 Then MsgBox("La variable comporte " & mT.Count.ToString _
+        If mT.Count > 10000 Then MsgBox("La variable comporte " & mT.Count.ToString _
                                                    & " valeurs distinctes. Seules les 10000 premières sont affichées.", MsgBoxStyle.Information, "Valeurs distinctes")
         Liste.ResumeLayout(False)
     End Sub
