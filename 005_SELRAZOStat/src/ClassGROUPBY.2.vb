@@ -380,7 +380,7 @@ Public Class ClassGROUPBY
         End If
 
         If mFicOut = "" Then
-            mFicOut = RenvoiFichier("TEMP.ResStat")
+            mFicOut = RenvoiFichier("TEMP._ResStat")
         End If
         ' The output file is removed before the new table is created over it.
         File.Delete(mFicOut)
@@ -484,13 +484,13 @@ Public Class ClassGROUPBY
                                 SommeN(v) += val
                                 SommeNum(v) += Math.Pow(val, 2)
                             Case "MAX"
-                                If i = 0 Then
+                                If NbLignes(v) = 0 Then
                                     SommeN(v) = val
                                 Else
                                     If SommeN(v) < val Then SommeN(v) = val
                                 End If
                             Case "MIN"
-                                If i = 0 Then
+                                If NbLignes(v) = 0 Then
                                     SommeN(v) = val
                                 Else
                                     If SommeN(v) > val Then SommeN(v) = val
@@ -503,6 +503,8 @@ Public Class ClassGROUPBY
                                 'X au Carré
                                 SommeNum(v) += Math.Pow(val, 2)
                             Case "KURTOSIS"
+                                'Le cube de X
+                                Somme3(v) += Math.Pow(val, 3)
                                 'X normal
                                 SommeN(v) += val
                                 'X puissance 4'
@@ -530,13 +532,15 @@ Public Class ClassGROUPBY
                     Vars(IndiceVariableSTATOut(j)).Valeur = Moyenne(j).ToString
                 Case "VAR"
                     Moyenne(j) = SommeN(j) / NbLignes(j)
-                    ' When the sum of squares is 0 (no non-missing value, or all zeros), no value
-                    ' is assigned to this output column here.
+                    ' When the sum of squares is 0 (no non-missing value, or all zeros), the
+                    ' output column gets the mean, which is then 0 or undefined.
                     If SommeNum(j) > 0 Then
                         ' Population variance: mean of squares minus square of the mean, dividing
                         ' by n. For values 1, 2, 3 this is 14/3 - 4 = 0.667.
                         SommeNum(j) = ((1 / NbLignes(j)) * SommeNum(j)) - Math.Pow(Moyenne(j), 2)
                         Vars(IndiceVariableSTATOut(j)).Valeur = SommeNum(j).ToString
+                    Else
+                        Vars(IndiceVariableSTATOut(j)).Valeur = Moyenne(j).ToString
                     End If
                 Case "STD"
                     Moyenne(j) = SommeN(j) / NbLignes(j)
@@ -544,14 +548,18 @@ Public Class ClassGROUPBY
                         SommeNum(j) = ((1 / NbLignes(j)) * SommeNum(j)) - Math.Pow(Moyenne(j), 2)
                         STD(j) = Math.Sqrt(SommeNum(j))
                         Vars(IndiceVariableSTATOut(j)).Valeur = STD(j).ToString
+                    Else
+                        Vars(IndiceVariableSTATOut(j)).Valeur = Moyenne(j).ToString
                     End If
                 Case "SKEWNESS"
                     'Calcul de la moyenne'
                     Moyenne(j) = SommeN(j) / NbLignes(j)
                     'Calcul de skewness'
                     If SommeNum(j) > 0 Then
-                        Somme3(j) = (1 / NbLignes(j)) * (Somme3(j) - 3 * Moyenne(j) * SommeNum(j) + 3 * NbLignes(j) * Math.Pow(Moyenne(j), 2) - Math.Pow(Moyenne(j), 3))
+                        Somme3(j) = (1 / NbLignes(j)) * (Somme3(j) - 3 * Moyenne(j) * SommeNum(j) + 2 * NbLignes(j) * Math.Pow(Moyenne(j), 3))
                         Vars(IndiceVariableSTATOut(j)).Valeur = Somme3(j).ToString
+                    Else
+                        Vars(IndiceVariableSTATOut(j)).Valeur = Moyenne(j).ToString
                     End If
                 Case "KURTOSIS"
                     'Calcul de la moyenne'
@@ -560,6 +568,8 @@ Public Class ClassGROUPBY
                     If SommeNum(j) > 0 Then
                         Somme4(j) = ((1 / NbLignes(j)) * Somme4(j)) - ((4 / NbLignes(j)) * Moyenne(j) * Somme3(j)) + ((6 / NbLignes(j)) * Math.Pow(Moyenne(j), 2) * SommeNum(j)) - (3 * Math.Pow(Moyenne(j), 4))
                         Vars(IndiceVariableSTATOut(j)).Valeur = Somme4(j).ToString
+                    Else
+                        Vars(IndiceVariableSTATOut(j)).Valeur = Moyenne(j).ToString
                     End If
                 Case "COUNT"
                     Vars(IndiceVariableSTATOut(j)).Valeur = NbLignes(j).ToString
