@@ -111,12 +111,13 @@ Public Class ClasseAFC
             Call FermeAFC()
             ChDir(RepTemp) : NomVar = Dir("AFC_*.*")
             While NomVar <> Nothing
-                ' On Error Resume Next stays in force for the rest of this Sub, so any later
-                ' error, including one raised inside AFC, resumes at the next statement.
+                ' On Error Resume Next stays in force until the end of this loop, so a file that
+                ' cannot be deleted is skipped.
                 On Error Resume Next
                 Kill(IO.Path.Combine(RepTemp, NomVar))
                 NomVar = Dir()
             End While
+            On Error GoTo 0
             ' ******************* Gestion de la clause WHERE ********************
             Hdeb = Now
             RaiseEvent InfoLog("NOTE:" & vbTab & "Début de la Proc AFC" & ", " & Hdeb.ToLongDateString & " " & Hdeb.ToLongTimeString)
@@ -146,6 +147,7 @@ Public Class ClasseAFC
             RaiseEvent InfoLog("NOTE:" & vbTab & "Variables de l'analyse:" & vbTab & P.Item("VAR").Texte)
             RaiseEvent InfoLog("NOTE:" & vbTab & "Nb OBS :" & vbTab & "" & TC.N.ToString)
             RaiseEvent InfoLog("NOTE:" & vbTab & "Nb VARS :" & vbTab & "" & TC.P.ToString)
+            TC.CloseTable()
             Call AFC()
             ' Runs after AFC has closed its tables through FermeAFC.
             ChDir(RepTemp) : NomVar = Dir("AFC_*.*")
@@ -318,9 +320,12 @@ Public Class ClasseAFC
 
         '_____________________________Graph des Individus
         Call VBGraphDesIndividus("1-2")
-        Call VBGraphDesIndividus("1-3")
-        Call VBGraphDesIndividus("2-3")
+        If X.P > 3 Then
+            Call VBGraphDesIndividus("1-3")
+            Call VBGraphDesIndividus("2-3")
+        End If
 
+        Freq.CloseTable() : TTemp.CloseTable()
         Call FermeAFC()
         M1.EcraseMat() : M2.EcraseMat() : M3.EcraseMat()
     End Sub
