@@ -508,6 +508,8 @@ Partial Public Class ClasseKRO
         Dim MatCVS1 As New ClasseMatrice
         Dim MatCVS2 As New ClasseMatrice
         Dim MatSeries As New ClasseMatrice
+        Dim MatVar As New ClasseMatrice
+        Dim MatTous() As ClasseMatrice = Nothing
         ' Init points X and D back at TEMP.KRO_X and TEMP.KRO_Dates, so paths set through Fichier
         ' and Dates are replaced here. X11 does not call it.
         Init()
@@ -547,8 +549,8 @@ Partial Public Class ClasseKRO
             If TypePrev = TypeDePrevision.Arima Then
                 ' This path sets ARMA.D to 12 on every pass, whatever ARIMAD or ARMAdiff supplied.
                 ARMA.D = 12   'difference saison 12
-                Put_TableDansMat(X, MatX)
-                Differencie(MatX, MatCVS1, 1)  'différenciation d'ordre 1
+                Put_TableDansMat(X, MatVar)
+                Differencie(MatVar, MatCVS1, 1)  'différenciation d'ordre 1
                 Put_MatDansTable(MatCVS1, Xcvs1, "temp.KRO_CVS1", "", "CVS1", "N")
                 If S_Periode > 0 Then
                     Differencie(MatCVS1, MatCVS2, S_Periode)  'différenciation d'ordre 12
@@ -564,8 +566,8 @@ Partial Public Class ClasseKRO
                 '-- Calcul des innovations
                 Innovations()
                 '-- Périodogramme
-                Put_TableDansMat(Xcvs2, MatX)
-                Periodogramme(MatX)
+                Put_TableDansMat(Xcvs2, MatVar)
+                Periodogramme(MatVar)
                 If mIsGraph Then
                     Me.VBGraph(TypeGraphKro.SérieAutoCorr, tableTempX.NomVar(j))
                     Me.VBGraph(TypeGraphKro.SériePACF, tableTempX.NomVar(j))
@@ -576,19 +578,19 @@ Partial Public Class ClasseKRO
                 ' CS. The forecasts and graphs below read both.
                 CensusX11()
                 If TypePrev = TypeDePrevision.RegressionLineaire Then 'Prévision par régresiion linéaire sur série CVS
-                    Put_TableDansMat(Xcvs2, MatX)
+                    Put_TableDansMat(Xcvs2, MatVar)
                     ' Fitted on the adjusted series Xcvs2, from the first date not before
                     ' S_DebPrev.
-                    Prevision(Dat, MatX, MatCVS1, S_DebPrev, 1)
+                    Prevision(Dat, MatVar, MatCVS1, S_DebPrev, 1)
                     Put_MatDansTable(MatCVS1, Previ, "temp.KRO_Previ", "", "COL", "N")
                 ElseIf TypePrev = TypeDePrevision.RegressionParabolique Then  'Prévision par régression parabolique sur série CVS
-                    Put_TableDansMat(Xcvs2, MatX)
-                    Prevision(Dat, MatX, MatCVS1, S_DebPrev, 2)
+                    Put_TableDansMat(Xcvs2, MatVar)
+                    Prevision(Dat, MatVar, MatCVS1, S_DebPrev, 2)
                     Put_MatDansTable(MatCVS1, Previ, "temp.KRO_Previ", "", "COL", "N")
                 ElseIf TypePrev = TypeDePrevision.HoltWinters Then
                     'Prévision par Holt Winters sur série CVS
-                    Put_TableDansMat(Xcvs2, MatX)
-                    HoltWinters(MatX, MatCVS1)
+                    Put_TableDansMat(Xcvs2, MatVar)
+                    HoltWinters(MatVar, MatCVS1)
                     Put_MatDansTable(MatCVS1, Previ, "temp.KRO_Previ", "", "COL", "N")
                 End If
                 'Série Lissée
@@ -604,8 +606,25 @@ Partial Public Class ClasseKRO
                     Me.VBGraph(TypeGraphKro.SérieChrocoeff, tableTempX.NomVar(j))
                 End If
             End If
+            ' Column j of each output table takes the series left for variable j: the adjusted
+            ' series and, without ARIMA, the seasonal coefficients, the smoothed series and the
+            ' forecasts.
+            Dim Sorties() As MyTable = If(TypePrev = TypeDePrevision.Arima, {Xcvs2}, {Xcvs2, CS, Liss, Previ})
+            If j = 1 Then ReDim MatTous(Sorties.Length - 1)
+            For IndSortie As Integer = 0 To Sorties.Length - 1
+                Put_TableDansMat(Sorties(IndSortie), MatVar)
+                If j = 1 Then MatTous(IndSortie) = New ClasseMatrice : MatTous(IndSortie).N = MatVar.N : MatTous(IndSortie).P = tableTempX.P
+                For i = 1 To MatVar.N : MatTous(IndSortie).T(i, j) = MatVar.T(i, 1) : Next i
+            Next IndSortie
         Next j
-        MatX.EcraseMat() : MatCVS1.EcraseMat() : MatCVS2.EcraseMat()
+        Put_MatDansTable(MatTous(0), Xcvs2, "temp.KRO_CVS2", "", "COL", "N")
+        If TypePrev <> TypeDePrevision.Arima Then
+            Put_MatDansTable(MatTous(1), CS, "temp.KRO_CS2", "", "COL", "N")
+            Put_MatDansTable(MatTous(2), Liss, "temp.KRO_Liss", "", "COL", "N")
+            Put_MatDansTable(MatTous(3), Previ, "temp.KRO_Previ", "", "COL", "N")
+        End If
+        tableTempX.CloseTable()
+        MatX.EcraseMat() : MatCVS1.EcraseMat() : MatCVS2.EcraseMat() : MatVar.EcraseMat()
         FermeKRO()
 
     End Sub
