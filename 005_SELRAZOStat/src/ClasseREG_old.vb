@@ -148,6 +148,7 @@ Public Class ClasseREG_old
         ResEst.NouveauFichier = FicEst
         StepW.NouveauFichier = FicStep
         ' Moda is assigned above because the script builder reads its columns and cells.
+        Try
         Create_Tableau_X()
         ' The script raised by Create_Tableau_X writes temp.REG_X2, so X can only be opened after
         ' that script has run.
@@ -165,8 +166,10 @@ Public Class ClasseREG_old
         End If
         ' Tables are closed and every setting goes back to its default, so file names and flags
         ' must be set again before each REGRESS call.
-        FermeREG()
-        Init()
+        Finally
+            FermeREG()
+            Init()
+        End Try
     End Sub
     Private Sub Stepwise(ByVal X As Selrazo.Data.MyTable, ByVal Y As Selrazo.Data.MyTable, ByRef R2Tab() As Double, ByRef SigTab() As Double, ByRef IndSel() As Long)
         Dim X1 As New Selrazo.Matrice.ClasseMatrice
