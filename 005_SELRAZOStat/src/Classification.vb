@@ -157,6 +157,9 @@ Public Sub Cluster_Table(ByVal A As MyTable,
         If Methode = ClassifMethode.MinimumLinkage Or Methode = ClassifMethode.MaximumLinkage Or Methode = ClassifMethode.AverageLinkage Or Methode = ClassifMethode.MedianLinkage Then Dist(A.N + i) = i
 
         NbIndiClasse(ii) = NbIndiClasse(ii) + NbIndiClasse(jj)
+        For j As Integer = jj To A.N - i
+            NbIndiClasse(j) = NbIndiClasse(j + 1)
+        Next
 
         ' The next pass searches TabD, so the reduced matrix has to reach TabD before the loop
         ' repeats.
@@ -241,16 +244,18 @@ Private Function New_Dist_Classif(ByVal Methode As ClassifMethode, _
         Case ClassifMethode.Ward
             ' Ward coefficients are set only when k or L is Mini. Elsewhere they stay zero and
             ' are not used.
+            Dim oL As Integer = If(L >= minj, L + 1, L)
+            Dim oK As Integer = If(k >= minj, k + 1, k)
             If k = Mini And k <> L Then
-                alpha_i = (Nind(L) + Nind(Mini)) / ((Nind(L) + Nind(Mini)) + Nind(minj))
-                alpha_j = (Nind(L) + Nind(minj)) / ((Nind(L) + Nind(Mini)) + Nind(minj))
-                beta = (-Nind(L)) / ((Nind(L) + Nind(Mini)) + Nind(minj))
+                alpha_i = (Nind(oL) + Nind(Mini)) / ((Nind(oL) + Nind(Mini)) + Nind(minj))
+                alpha_j = (Nind(oL) + Nind(minj)) / ((Nind(oL) + Nind(Mini)) + Nind(minj))
+                beta = (-Nind(oL)) / ((Nind(oL) + Nind(Mini)) + Nind(minj))
                 gamma = 0
             End If
             If L = Mini And k <> L Then
-                alpha_i = (Nind(k) + Nind(Mini)) / ((Nind(k) + Nind(Mini)) + Nind(minj))
-                alpha_j = (Nind(k) + Nind(minj)) / ((Nind(k) + Nind(Mini)) + Nind(minj))
-                beta = (-Nind(k)) / ((Nind(k) + Nind(Mini)) + Nind(minj))
+                alpha_i = (Nind(oK) + Nind(Mini)) / ((Nind(oK) + Nind(Mini)) + Nind(minj))
+                alpha_j = (Nind(oK) + Nind(minj)) / ((Nind(oK) + Nind(Mini)) + Nind(minj))
+                beta = (-Nind(oK)) / ((Nind(oK) + Nind(Mini)) + Nind(minj))
                 gamma = 0
             End If
     End Select
