@@ -167,7 +167,9 @@ Public Class GRReg
             Next
             ' The ends map to (0, Height) and (Width, 0), so this line is the diagonal of the plot
             ' from bottom-left to top-right.
-            gg.DrawLine(New Pen(Color.LightYellow, 2), Me.CoordX(mMinX), Me.CoordY(mMinY), Me.CoordX(mMaxX), Me.CoordY(mMaxY))
+            Using LinePen As New Pen(Color.LightYellow, 2)
+                gg.DrawLine(LinePen, Me.CoordX(mMinX), Me.CoordY(mMinY), Me.CoordX(mMaxX), Me.CoordY(mMaxY))
+            End Using
             gg.Dispose()
         End Sub
 
@@ -326,8 +328,10 @@ Public Class GRReg
             End Get
             Set(ByVal NEWVALUE As PtsReg)
                 Dim P As PtsReg
-                For Each P In Me.List
-                    If P.mLibelle = Libelle Then P = NEWVALUE
+                Dim I As Integer
+                For I = 0 To List.Count - 1
+                    P = CType(List.Item(I), PtsReg)
+                    If P.mLibelle = Libelle Then List.Item(I) = NEWVALUE
                 Next
             End Set
         End Property
@@ -400,7 +404,8 @@ Public Class GRReg
             Stemp &= "X" & ControlChars.Tab & "=" & Me.mX.ToString & ControlChars.CrLf
             Stemp &= "Y" & ControlChars.Tab & "=" & Me.mY.ToString
 
-            S = g.MeasureString(Stemp, New Font("Arial", 8, FontStyle.Regular))
+            Dim Fnt As New Font("Arial", 8, FontStyle.Regular)
+            S = g.MeasureString(Stemp, Fnt)
             Dim Pt As New Point(CInt((x)), CInt((y)))
             ' The box is centred on x but kept inside 0..W. With text 80 wide, x=300 and W=328, it
             ' starts at 248.
@@ -426,7 +431,8 @@ Public Class GRReg
             SF.LineAlignment = StringAlignment.Center
             g.FillRectangle(Brushes.LightYellow, Rectangle.Round(R))
             g.DrawRectangle(Pens.Gray, Rectangle.Round(R))
-            g.DrawString(Stemp, New Font("Arial", 8, FontStyle.Regular), Brushes.Black, R, SF)
+            g.DrawString(Stemp, Fnt, Brushes.Black, R, SF)
+            Fnt.Dispose()
 #End Region
 
         End Sub
