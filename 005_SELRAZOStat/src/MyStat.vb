@@ -162,7 +162,7 @@ Public Class MyStat
         Dim PP As Double = Math.Round(N * Pct, 3)
         If P < PP Then P += 1
         If P > U.Length - 1 Then
-            Return U(U.Length - 1) + 1
+            Return U(U.Length - 1)
         End If
         GetQuartile = U(P - 1)
     End Function
@@ -181,6 +181,7 @@ Public Class MyStat
             End If
         Next
         i = i + 1
+        If i > N Then i = N
         If Value < U(0) Then i = 0
 
         Return i / N
