@@ -166,7 +166,9 @@ Public Class StatECH
             End If
         End If
         ' The bitmap is built at Pic1's current size and is drawn at 0,0 by Pic1_Paint.
+        Dim OldBmp As Bitmap = mBmp
         mBmp = ECH.GraphDensite(Pic1.Width, Pic1.Height, True)
+        If OldBmp IsNot Nothing AndAlso OldBmp IsNot mBmp Then OldBmp.Dispose()
 
         Pic1.Invalidate()
 
