@@ -80,14 +80,14 @@ Public Class StatFREQ
         If FreqC.Checked Then Classification.AddCode(GetSyntaxe, "  FC = FreqC(A) ;")
         If TOut.Text = "" Then
             Classification.AddCode(GetSyntaxe, "  MatInTab F,temp._FREQ ;")
-            Classification.AddCode(GetSyntaxe, "  MatInTab FL,temp._FREQL ;")
-            Classification.AddCode(GetSyntaxe, "  MatInTab FC,temp._FREQC ;")
+            If FreqL.Checked Then Classification.AddCode(GetSyntaxe, "  MatInTab FL,temp._FREQL ;")
+            If FreqC.Checked Then Classification.AddCode(GetSyntaxe, "  MatInTab FC,temp._FREQC ;")
         Else
             ' The frequency table takes the output name, and the row and column tables take that
             ' name plus L or C, e.g. RES, RESL, RESC.
             Classification.AddCode(GetSyntaxe, "  MatInTab F," & TOut.Text & " ;")
-            Classification.AddCode(GetSyntaxe, "  MatInTab FL," & TOut.Text & "L ;")
-            Classification.AddCode(GetSyntaxe, "  MatInTab FC," & TOut.Text & "C ;")
+            If FreqL.Checked Then Classification.AddCode(GetSyntaxe, "  MatInTab FL," & TOut.Text & "L ;")
+            If FreqC.Checked Then Classification.AddCode(GetSyntaxe, "  MatInTab FC," & TOut.Text & "C ;")
         End If
         Classification.AddCode(GetSyntaxe, "FinMatrix;")
         Classification.AddCode(GetSyntaxe, "")
