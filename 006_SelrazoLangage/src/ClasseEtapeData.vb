@@ -40,6 +40,10 @@ Public Class ClasseEtapeData
     ''' Rows stored so far; 0 means the output layout is not built yet.
     ''' </summary>
     Private Passage As Long
+    ''' <summary>
+    ''' True once AddLigne has built the output layout.
+    ''' </summary>
+    Private LayoutFait As Boolean
     Private WhereCond As Integer
     Private ForOK As Boolean
     Private WhereOK As Boolean
@@ -341,7 +345,7 @@ Public Class ClasseEtapeData
         'Cherche s'il y a une ligne LENGTH et une initialisation
         For i = 0 To SyntValue.Length - 1
             If IsLength(i) Then
-                Dim RepeatSplit() As String = SyntValue(i).Split(" ")
+                Dim RepeatSplit() As String = SyntValue(i).Replace("=", " = ").Split(" ")
                 If RepeatSplit(1).ToUpper = Nom.ToUpper Then
                     Dim RepeatSplit3() As String
                     Dim CompactSplit As String
@@ -381,7 +385,7 @@ Public Class ClasseEtapeData
                 ' both declares it (DECLARE or LENGTH) and assigns it. For example, a variable
                 ' of length 5 whose first value is 'ABCDEFG' gets width 7. The width never
                 ' shrinks, and later rows reuse ByteCount and AKeepIndices unchanged.
-                If Passage = 0 Then
+                If Passage = 0 Or Not LayoutFait Then
                     Dim i As Integer
                     Dim CurVar As Parseur.MyVariable
                     For i = 0 To Me.Variables.Count - 1
@@ -414,6 +418,7 @@ Public Class ClasseEtapeData
 
 
                     ByteCount = Parseur.MyVariables.GetBytesCount(Me.Variables, Me.AKeepIndices, Ta.EncodeOUT, True)
+                    LayoutFait = True
                 End If
                 ' _N_ is set to the number of the row about to be computed. While row k runs,
                 ' _N_ holds k: InitNewNom sets it to 1, and after the first store Passage is 1
@@ -633,8 +638,8 @@ Public Class ClasseEtapeData
                     If V <> Parseur.MyVariable.TypeDeVariable.NonDefini Then
                         For i2 = 1 To StTest.Length - 2
                             'Vérifie le type indiqué
-                            If Variables.VariableExiste(StTest(i2)) Then
-                                If Parseur.MyVariable.IsValidNomVariable(StTest(i2)) Then
+                            If Parseur.MyVariable.IsValidNomVariable(StTest(i2)) Then
+                                If Variables.VariableExiste(StTest(i2)) Then
                                     If Variables.Variable(StTest(i2)).mType = Parseur.MyVariable.TypeDeVariable.NonDefini Then
                                         Variables.Variable(StTest(i2)).mType = V
                                     End If
@@ -1083,36 +1088,42 @@ TraiteFormat:
                 ' With STOCK lines, rows are written only where STOCK appears. GestionDuSTOCK
                 ' reads the input rows itself, so this loop runs the script once per input
                 ' table rather than once per row.
-                If IsStockInSynt() Then
-                    For i = 1 To UBound(TabOld)
-                        If i = 1 Then
-                            Me.PremiereLigne(TabNew)
-                            ExecuteSynthaxe(i, WhereOK)
-                        Else
-                            ExecuteSynthaxe(i, WhereOK)
-                        End If
-                    Next i
-                    TabNew.RempliFin()
-                Else
-
-                    ' Without STOCK, each input row runs the whole script and is then handed
-                    ' to AddLigne, which writes it unless WHERE or DELETE stops it. Tables are
-                    ' read one after another, so all rows of table 1 precede those of table 2.
-                    For i = 1 To UBound(TabOld)
-                        For Index = 1 To TabOld(i).N
-                            Ligne(i) = TabOld(i).RecupLigne(Index)
-                            ExecuteSynthaxe(i, WhereOK)
-                            ' PremiereLigne is called after the first row has been computed
-                            ' but before it is stored, so AddLigne builds the layout from that
-                            ' row's values.
-                            If Index = 1 And i = 1 Then
+                Try
+                    If IsStockInSynt() Then
+                        For i = 1 To UBound(TabOld)
+                            If i = 1 Then
                                 Me.PremiereLigne(TabNew)
+                                ExecuteSynthaxe(i, WhereOK)
+                            Else
+                                ExecuteSynthaxe(i, WhereOK)
                             End If
-                            Me.AddLigne(TabNew)
-                        Next Index
-                    Next i
-                    TabNew.RempliFin()
-                End If
+                        Next i
+                        TabNew.RempliFin()
+                    Else
+
+                        ' Without STOCK, each input row runs the whole script and is then handed
+                        ' to AddLigne, which writes it unless WHERE or DELETE stops it. Tables are
+                        ' read one after another, so all rows of table 1 precede those of table 2.
+                        For i = 1 To UBound(TabOld)
+                            For Index = 1 To TabOld(i).N
+                                Ligne(i) = TabOld(i).RecupLigne(Index)
+                                ExecuteSynthaxe(i, WhereOK)
+                                ' PremiereLigne is called after the first row has been computed
+                                ' but before it is stored, so AddLigne builds the layout from that
+                                ' row's values.
+                                If Index = 1 And i = 1 Then
+                                    Me.PremiereLigne(TabNew)
+                                End If
+                                Me.AddLigne(TabNew)
+                            Next Index
+                        Next i
+                        TabNew.RempliFin()
+                    End If
+                Catch
+                    TabsClose()
+                    RemoveHandler TabNew.InfoLog, AddressOf onInfoLog
+                    Throw
+                End Try
                 TabsClose()
             Else
                 'Manage Encoding
@@ -1299,7 +1310,6 @@ Suivant:
         Dim SelectWith As String = SyntFormat(deb)
         Dim ValSelectWith As Boolean
         ValSelectWith = False
-        deb = deb + 1
         While True
             EndLoopSELECT(Synt, deb, NextWord, EndNextWord, PosENDSELECT)
             deb = EndNextWord
@@ -1391,7 +1401,7 @@ Suivant:
             End If
             AffecteValue(String1(1), ForX)
             ExecuteSynthaxe(Index, BoolForOk, deb + 1, RetEndLoopFor - 1)
-            ForX = CSng(GetValue(String1(1), TabNew.EncodeOUT))
+            ForX = CDbl(GetValue(String1(1), TabNew.EncodeOUT))
 
             If IsBreak Then
                 IsBreak = False
@@ -1447,7 +1457,7 @@ Suivant:
             Case "TAB"
                 CaracSep = vbTab
             Case "COMMA"
-                CaracSep = ";"
+                CaracSep = ","
         End Select
 
 
