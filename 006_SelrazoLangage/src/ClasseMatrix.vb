@@ -91,8 +91,8 @@ Public Class ClasseMatrix
     Public Sub Execute(Optional ByVal deb As Integer = 0, Optional ByVal fin As Integer = 0)
         'Dans l'appel à partir de l'intérieure de la classe cette méthode, Fin <> 0
         'Dans l'appel à partir des quatre classes utilisant cette classe, Fin = 0
-        If fin = 0 Then
-            ' fin = 0 marks the outer call. Names are placed before the parsers receive TM, and
+        If fin = 0 And deb = 0 Then
+            ' fin = 0 with deb = 0 marks the outer call. Names are placed before the parsers receive TM, and
             ' conditions and right-hand sides are prepared once for the whole run.
             InitNewNom()
             InitFormatCond()
@@ -133,7 +133,7 @@ Public Class ClasseMatrix
         ' Only a run that goes past the last line clears the variable table. Nested calls stop at
         ' fin + 1, which is at most the last line, and an empty line exits early, so both leave TM
         ' intact.
-        If ii > UBound(Synt) Then ReDim TM(0)
+        If ii > UBound(Synt) Then ReDim TM(50)
     End Sub
     '__________________________________________________________
     '///////////////////////////////////////////////////////
@@ -199,6 +199,11 @@ Public Class ClasseMatrix
             deb = pos
             If NextWord = "EndIf" Then
                 Return deb
+            ElseIf NextWord = "ElseIf" Then
+                CalcTemp.PasseVariables(TM)
+                CalcTemp.Phrase = SyntFormat(deb)
+                CalcTemp.Calcule()
+                Lancement = Not (CalcTemp.Resultat.T(1, 1) = 0)
             ElseIf NextWord = "Else" Then
                 ' After Else, the lines up to the matching EndIf are run.
                 EndLoopIf(Synt, deb, NextWord, pos)
@@ -440,7 +445,7 @@ Public Class ClasseMatrix
         Dim Chaine() As String = Split(Trim(Synt(deb)), " ")
 
         Do Until deb > UBound(Synt)
-            If UBound(Chaine) > 2 And (Chaine(0) = "If") And (Chaine(UBound(Chaine)) = "Then") Then
+            If UBound(Chaine) >= 2 And (Chaine(0) = "If") And (Chaine(UBound(Chaine)) = "Then") Then
                 LoopLevel += 1
             ElseIf Chaine(0) = "EndIf" Then
                 LoopLevel -= 1
@@ -454,8 +459,10 @@ Public Class ClasseMatrix
                 NextWord = "ElseIf" : pos = deb : Exit Sub
             End If
             deb += 1
-            Chaine = Split(Trim(Synt(deb)), " ")
+            If deb <= UBound(Synt) Then Chaine = Split(Trim(Synt(deb)), " ")
         Loop
+        ' Without a matching EndIf, the block ends with the script.
+        NextWord = "EndIf" : pos = deb
     End Sub
     'Recherche du dernier Loop
     Private Function EndLoopFor(Synt() As String, deb As Integer) As Integer
