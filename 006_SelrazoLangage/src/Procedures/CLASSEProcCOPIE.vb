@@ -238,6 +238,7 @@ lab_Exit:
                         Me.onInfoLog("ATTENTION:" & vbTab & "Utilisez l'option REPLACE pour copier " & Files(i).Name)
                     End If
                 Catch MyEx As Exception
+                    Me.onInfoLog("ERREUR:" & vbTab & "La copie de " & Files(i).FullName & " vers " & DestRep & "\" & Files(i).Name & " a échouée")
                 End Try
             Next
 
