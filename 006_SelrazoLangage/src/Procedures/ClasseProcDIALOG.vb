@@ -109,6 +109,7 @@ Namespace Procedures
                     Me.onCompile("%Let _DialogCancel = 1 ;", False, True)
                 End If
                 F.Close()
+                F.Dispose()
             End If
         End Sub
 
