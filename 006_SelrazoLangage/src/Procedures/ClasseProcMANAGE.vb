@@ -56,6 +56,9 @@ Namespace Procedures
         ''' </summary>
         Public Event InfoLog(ByVal Info As String)
 
+        ' Source paths copied by CopieRepertoire during the current run.
+        Private CopiedFiles As New System.Collections.Generic.List(Of String)
+
 #Region "PARTIE MANAGE"
 
         Sub SetProcOptions(ByVal P As MyProc)
@@ -70,6 +73,7 @@ Namespace Procedures
             ' L stays False only when none of FONDDECARTE, FICHIER or SOURCE is initialised, which
             ' triggers the syntax error at the end.
             L = False
+            CopiedFiles.Clear()
 
             If P.Item("FONDDECARTE").IsInit Then
                 L = True
@@ -247,6 +251,7 @@ Namespace Procedures
                         ' so two spaces in a row produce an empty name.
                         Dim ListeFicSelect() As String = Split(P.Item("SELECT").Args("FICHIERS").GetString, " ")
                         Dim FromFic, ToFic As String
+                        Dim Copie As Boolean
 
                         If Not CopyDirectory Then onInfoLog(vbTab + vbTab + "Fichiers du répertoire " + SourceDirectory)
 
@@ -256,6 +261,7 @@ Namespace Procedures
                             ' computed, never used, because CopyDirectory is False.
                             ToFic = RenvoiFichier(DestDirectory + "\" + ListeFicSelect(NVar), ".selrazo", False)
                             If System.IO.File.Exists(FromFic) Then
+                                Copie = Not CopyDirectory
                                 If CopyDirectory Then
                                     Try
                                         If System.IO.File.Exists(ToFic) And Not Replace Then
@@ -263,6 +269,7 @@ Namespace Procedures
                                             Exit Try
                                         End If
                                         System.IO.File.Copy(FromFic, ToFic, Replace)
+                                        Copie = True
                                         onInfoLog("NOTE:" + vbTab + "Copie de " + FromFic + " vers " + ToFic + " réussie")
                                     Catch ex As Exception
                                         onInfoLog("ERREUR:" + vbTab + "La copie de " + FromFic + " vers " + ToFic + " a échouée")
@@ -271,10 +278,10 @@ Namespace Procedures
                                 ElseIf Not DirectoryDelete Then
                                     onInfoLog("NOTE:" + vbTab + Space(40) + ListeFicSelect(NVar))
                                 End If
-                                ' The delete runs after the copy attempt, even when that copy
-                                ' failed or was skipped for lack of REPLACE. It has no Try, so an
+                                ' The delete runs after the copy attempt, only when that copy
+                                ' succeeded or no destination was given. It has no Try, so an
                                 ' I/O error propagates to the caller.
-                                If DirectoryDelete Then
+                                If DirectoryDelete And Copie Then
                                     System.IO.File.Delete(FromFic)
                                     onInfoLog("NOTE:" + vbTab + "Suppression du fichier " + ListeFicSelect(NVar) + " réussie")
                                 End If
@@ -298,8 +305,8 @@ Namespace Procedures
                             CopieRepertoire(DestDirectory, SourceDirectory, "", "*." + Extension, Replace, Recursive)
                         End If
 
-                        ' This pass lists files when there is no destination, or deletes them
-                        ' after the copy when DELETE is set. Only top-level files are deleted,
+                        ' This pass lists files when there is no destination, or deletes the
+                        ' copied ones after the copy when DELETE is set. Only top-level files are deleted,
                         ' even after a recursive copy.
                         If Not CopyDirectory Or DirectoryDelete Then
 
@@ -310,10 +317,10 @@ Namespace Procedures
                             Dim MyFiles() As System.IO.FileInfo = Rep.GetFiles("*." + Extension)
 
                             For i = 0 To MyFiles.Length - 1
-                                If DirectoryDelete Then
+                                If DirectoryDelete And (Not CopyDirectory Or CopiedFiles.Contains(MyFiles(i).FullName)) Then
                                     System.IO.File.Delete(MyFiles(i).FullName)
                                     onInfoLog("NOTE:" + vbTab + "Suppression du fichier " + MyFiles(i).Name + " réussie")
-                                Else
+                                ElseIf Not DirectoryDelete Then
                                     onInfoLog("NOTE:" + vbTab + Space(40) + MyFiles(i).Name)
                                 End If
                             Next
@@ -344,10 +351,10 @@ Namespace Procedures
                         Dim MyFiles() As System.IO.FileInfo = MyDir.GetFiles()
 
                         For i = 0 To MyFiles.Length - 1
-                            If DirectoryDelete Then
+                            If DirectoryDelete And (Not CopyDirectory Or CopiedFiles.Contains(MyFiles(i).FullName)) Then
                                 System.IO.File.Delete(MyFiles(i).FullName)
                                 onInfoLog("NOTE:" + vbTab + "Suppression du fichier " + MyFiles(i).Name + " réussie")
-                            Else
+                            ElseIf Not DirectoryDelete Then
                                 onInfoLog("NOTE:" + vbTab + Space(40) + MyFiles(i).Name)
                             End If
                         Next
@@ -395,14 +402,16 @@ Fin:        Span = Now.Subtract(DObj)
             For i As Integer = 0 To LstFic.Length - 1
                 Try
                     ' Overwrite is passed as True because the check already enforces REPLACE. The
-                    ' empty Catch skips a failing file silently and carries on with the rest.
+                    ' Catch logs a failing file and carries on with the rest.
                     If Not System.IO.File.Exists(DestDirectory + "\" + LstFic(i).Name) Or Replace Then
                         System.IO.File.Copy(LstFic(i).FullName, DestDirectory + "\" + LstFic(i).Name, True)
+                        CopiedFiles.Add(LstFic(i).FullName)
                         onInfoLog("        Copie du fichier : " + LstFic(i).Name)
                     Else
                         onInfoLog("ATTENTION:" + vbTab + "Utilisez l'option REPLACE pour copier " + LstFic(i).Name)
                     End If
                 Catch ex As Exception
+                    onInfoLog("ERREUR:" + vbTab + "La copie de " + LstFic(i).FullName + " vers " + DestDirectory + " a échouée")
                 Finally
                 End Try
             Next
