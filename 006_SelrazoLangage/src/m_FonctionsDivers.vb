@@ -40,7 +40,7 @@ Public Module m_FonctionsDivers
         pos = posdeb + 1
 
         NOuvr = 1
-        Do While NOuvr > 0
+        Do While NOuvr > 0 AndAlso pos <= Len(St)
             If Mid(St, pos, 1) = "(" Then
                 NOuvr = NOuvr + 1
             ElseIf Mid(St, pos, 1) = ")" Then
@@ -244,7 +244,7 @@ Public Module m_FonctionsDivers
         Heures = Math.Floor(TSpan.TotalHours)
         Minutes = Math.Floor(TSpan.TotalMinutes) - Heures * 60
         Secondes = Math.Floor(TSpan.TotalSeconds) - Heures * 3600 - Minutes * 60
-        SMiliSecondes = Math.Floor(TSpan.TotalMilliseconds) - Heures * 3600000 - Minutes * 60000 - Secondes * 1000
+        SMiliSecondes = Math.Floor(TSpan.TotalMilliseconds) - Heures * 3600000L - Minutes * 60000 - Secondes * 1000
 
         STRH = CType(Heures, String)
         STRMin = CType(Minutes, String)
