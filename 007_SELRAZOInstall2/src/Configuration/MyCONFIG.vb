@@ -65,6 +65,7 @@ Namespace Configuration
 
                     'Remplacement des informations
                     monFichier = monLecteur.ReadToEnd()
+                    monLecteur.Close()
                     ' PathData gets a trailing separator, so "C:\Data" becomes "C:\Data\" and the
                     ' template can append names straight after ##PATH##. Every occurrence of each
                     ' placeholder is replaced.
