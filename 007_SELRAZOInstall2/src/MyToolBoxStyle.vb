@@ -93,7 +93,7 @@ Partial Public Class MyToolBoxStyle
 
             LibraryPath = Path.Combine(LibraryPath, Me.GetType().FullName() + ".xml")
             If File.Exists(LibraryPath) Then
-                stream = New FileStream(LibraryPath, FileMode.Open)
+                stream = New FileStream(LibraryPath, FileMode.Open, FileAccess.Read)
             Else
                 ExportXMLControls(list)
             End If
@@ -101,7 +101,13 @@ Partial Public Class MyToolBoxStyle
 
         If Not stream Is Nothing Then
 
-            Dim XPathDoc As New XPathDocument(stream)
+            Dim XPathDoc As XPathDocument
+            Try
+                XPathDoc = New XPathDocument(stream)
+            Catch
+                stream.Close()
+                Throw
+            End Try
             Dim LangueMng As New MyLangueManager(MyLangueManager.TypeLang.Temp)
             LangueMng.SetXML(XPathDoc)
             ' XPathDocument has read the whole stream when built, so closing it here loses
@@ -182,8 +188,8 @@ Partial Public Class MyToolBoxStyle
         Dim xml As String = tabulation + "<Item id=" + Chr(34) + Me.GetType().FullName() + "." + c.Name() + Chr(34) + ">" + vbCrLf
 
         ' Both languages start with the same designer text, to be translated by editing the file.
-        xml += tabulation + tabulation + "<FR>" + c.Text() + "</FR>" + vbCrLf
-        xml += tabulation + tabulation + "<EN>" + c.Text() + "</EN>" + vbCrLf
+        xml += tabulation + tabulation + "<FR>" + System.Security.SecurityElement.Escape(c.Text()) + "</FR>" + vbCrLf
+        xml += tabulation + tabulation + "<EN>" + System.Security.SecurityElement.Escape(c.Text()) + "</EN>" + vbCrLf
 
         xml += tabulation + "</Item>" + vbCrLf
 
@@ -206,7 +212,7 @@ Partial Public Class MyToolBoxStyle
         End Set
     End Property
 
-    Private mIsHeader As Boolean = False
+    Private mIsHeader As Boolean = True
 
     Private Sub DrawLogo(ByVal g As Graphics)
 
@@ -226,7 +232,9 @@ Partial Public Class MyToolBoxStyle
         ' high and the form width. It stops at 2 points.
         Do Until size.Height <= 50 And size.Width <= Me.Width
             If FontText.Size - 2 <= 0 Then Exit Do
-            FontText = New Font(Me.Font.FontFamily, FontText.Size - 2, FontStyle.Bold)
+            Dim smallerFont As Drawing.Font = New Font(Me.Font.FontFamily, FontText.Size - 2, FontStyle.Bold)
+            FontText.Dispose()
+            FontText = smallerFont
             size = g.MeasureString(texte, FontText)
         Loop
         ' The text is drawn only when it fits at 4 points or more, so a title too long for that
