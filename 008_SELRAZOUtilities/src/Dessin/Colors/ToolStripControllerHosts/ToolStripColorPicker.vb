@@ -179,6 +179,9 @@ Namespace Dessin.Colors.ToolStripControllerHosts
 
       _dropDown = New ToolStripColorPickerDropDown(MaPalette)
       AddHandler _dropDown.ColorChanged, AddressOf DropDownColorChangedHandler
+      ' The base class keeps the drop-down it first made, so it is handed the new one (Mono
+      ' refuses a drop-down of Nothing).
+      DropDown = _dropDown
 
     End Sub
 
