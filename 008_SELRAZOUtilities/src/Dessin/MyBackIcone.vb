@@ -119,7 +119,7 @@ Namespace Dessin
             If f.ShowDialog() = DialogResult.OK Then
                 GetProprietesFromIcone(f.mIcone)
             End If
-            f.Close()
+            f.Dispose()
         End Sub
 
 
@@ -319,7 +319,7 @@ Namespace Dessin
                     DrawCarre(g, RR, Back)
                 Case TypeIcone.Plus
                     Dim s = g.Save
-                    g.TranslateTransform(CType(R.X + R.Width / 2, Single), CType(R.Y + R.Width / 2, Single))
+                    g.TranslateTransform(CType(R.X + R.Width / 2, Single), CType(R.Y + R.Height / 2, Single))
                     DrawPath(g, GetPlus(R), Back)
                     g.Restore(s)
                 Case TypeIcone.TriangleInverse
@@ -399,6 +399,7 @@ Namespace Dessin
             End If
             Toic.Dispose()
             fromic.Dispose()
+            fromStream.Dispose()
         End Sub
 
         Sub DrawBMP(ByVal g As Graphics, ByVal R As Rectangle, ByVal NomRessource As String, ByVal IsTransparent As Boolean, ByVal TransColor As Color)
@@ -406,15 +407,19 @@ Namespace Dessin
             Dim _myAssembly As Assembly = Assembly.GetExecutingAssembly()
             Dim fromStream As System.IO.Stream = _
                     _myAssembly.GetManifestResourceStream("" & NomRessource)
-            Dim fromBmp As New Bitmap(CType(fromStream, System.IO.Stream))
+            Dim fromBmp As Bitmap = Nothing
+            Dim ToBmp As Bitmap = Nothing
+            Dim ImageAttributes As ImageAttributes = Nothing
+            Try
+            fromBmp = New Bitmap(CType(fromStream, System.IO.Stream))
             If IsTransparent Then
                 ' Transparency is applied before scaling because interpolated pixels in the scaled
                 ' copy would no longer match the key colour exactly.
                 fromBmp.MakeTransparent(TransColor)
             End If
             ' A Width or Height of 0 makes this constructor throw.
-            Dim ToBmp As New Bitmap(fromBmp, R.Width, R.Height)
-            Dim ImageAttributes As New ImageAttributes
+            ToBmp = New Bitmap(fromBmp, R.Width, R.Height)
+            ImageAttributes = New ImageAttributes
             Dim CM As New ColorMatrix
             ' Only the alpha entry is scaled. Opacite 40 multiplies every pixel's alpha by 0.4 and
             ' leaves the colours unchanged.
@@ -433,9 +438,12 @@ Namespace Dessin
             If g.IsVisible(R) Then
                 g.DrawImage(ToBmp, R, 0, 0, ToBmp.Width, ToBmp.Height, System.Drawing.GraphicsUnit.Pixel, ImageAttributes)
             End If
-            ImageAttributes.Dispose()
-            ToBmp.Dispose()
-            fromBmp.Dispose()
+            Finally
+                If ImageAttributes IsNot Nothing Then ImageAttributes.Dispose()
+                If ToBmp IsNot Nothing Then ToBmp.Dispose()
+                If fromBmp IsNot Nothing Then fromBmp.Dispose()
+                If fromStream IsNot Nothing Then fromStream.Dispose()
+            End Try
         End Sub
         Sub DrawBMPFile(ByVal g As Graphics, ByVal R As Rectangle)
             ' A missing file, or an empty or Nothing Filename, draws nothing.
@@ -621,7 +629,7 @@ Namespace Dessin
             DrawCarre(g, R, mBack)
             Dim S As Drawing.Drawing2D.GraphicsState
             S = g.Save
-            g.TranslateTransform(CType(R.X + R.Width / 2, Single), CType(R.Y + R.Width / 2, Single))
+            g.TranslateTransform(CType(R.X + R.Width / 2, Single), CType(R.Y + R.Height / 2, Single))
             DrawForme(g, GetPlus(R), True, mBack)
             g.Restore(S)
         End Sub
@@ -668,6 +676,7 @@ Namespace Dessin
             P = New Pen(MyColor.OpacityColor(mBack.Bord.Color1, CType(mBack.Interieur.Opacite, Short)), 1)
             g.DrawLine(P, New System.Drawing.Point(CType(R.X + R.Width / 2, Integer), CType(R.Top + R.Height / 5, Integer)), New System.Drawing.Point(CType(R.X + 0.4 * R.Width, Integer), CType(R.Y, Integer)))
             g.DrawLine(P, New System.Drawing.Point(CType(R.X + R.Width / 2, Integer), CType(R.Top + R.Height / 5, Integer)), New System.Drawing.Point(CType(R.X + 0.6 * R.Width, Integer), CType(R.Y, Integer)))
+            P.Dispose()
         End Sub
 
 #End Region
