@@ -1031,8 +1031,8 @@ Namespace Dessin
             OpenPath = New MyBackPathInterieur(False)
             If File.Exists(Path) Then
                 Dim iStream As New FileStream(Path, FileMode.Open)
-                Dim xPathDoc As New XPathDocument(iStream)
                 Try
+                    Dim xPathDoc As New XPathDocument(iStream)
                     OpenPath.SetXML(xPathDoc, "", Nom)
                 Catch ex As Exception
                     iStream.Close()
