@@ -89,6 +89,7 @@ Public Class MyBackgrounds : Inherits MyInstanceFactory
                 ' One bitmap per entry, added in the order the entries are enumerated.
                 Images.Add(b)
             Next
+            gr.Dispose()
         End If
 
 
