@@ -685,13 +685,16 @@ Partial Public Class MyBordReseau
                 relativeEspaceDot = Me.EspaceDot / Epaisseur
                 relativeLongueurDot = Me.LongueurDot / Epaisseur
 
+                myPen.Dispose()
                 myPen = New Pen(MyColor.OpacityColor(Me.Color1, CType(Me.Opacite, Short)), Epaisseur)
 
                 SetDash(myPen, relativeLongueurDot, relativeEspaceDot)
                 Dim myFloat2 As Single() = {0, 0, 1 - relativeDWidth2, 1}
                 myPen.CompoundArray = myFloat2
+                Return myPen
         End Select
 
+        myPen.Dispose()
         Return Nothing
     End Function
 
@@ -1023,6 +1026,7 @@ Partial Public Class MyBordReseau
         Dim myIO As Stream = myAssembly.GetManifestResourceStream("SELRAZO.Utilities.Bords.Liste.xml")
 
         Dim myXPathDoc As XPathDocument = New XPathDocument(myIO)
+        myIO.Close()
         Dim Xpn As XPathNavigator = myXPathDoc.CreateNavigator
         Dim MyIt As XPathNodeIterator = Xpn.Select("Bords/Bord")
 
@@ -1482,7 +1486,7 @@ Partial Public Class MyBordReseau
 
     ''' <summary>
     ''' Returns Nothing for a missing file or when applying the values fails. A document that does
-    ''' not parse raises from the XPathDocument constructor, which is outside the Try.
+    ''' not parse still raises from the XPathDocument constructor, after the file is closed.
     ''' </summary>
     Public Shared Function OpenPath(ByVal Path As String, ByVal Nom As String) As MyBordReseau
         Dim B As New MyBordReseau(False)
@@ -1496,7 +1500,13 @@ Partial Public Class MyBordReseau
             ' DTDs are ignored and no resolver is set, so parsing fetches no external resources.
             Settings.DtdProcessing = DtdProcessing.Ignore
             Settings.XmlResolver = Nothing
-            Dim xPathDoc As XPathDocument = New XPathDocument(XmlReader.Create(fs, Settings))
+            Dim xPathDoc As XPathDocument
+            Try
+                xPathDoc = New XPathDocument(XmlReader.Create(fs, Settings))
+            Catch ex As Exception
+                fs.Close()
+                Throw
+            End Try
 
             Try
                 B.SetXML(xPathDoc, "", Nom)
@@ -1550,7 +1560,10 @@ Partial Public Class MyBordReseau
 
             Dim myAssembly As Assembly = Assembly.GetExecutingAssembly()
 
-            Dim myB As MyBordReseau = Open(myAssembly.GetManifestResourceStream("SELRAZO.Utilities.Bord." & Nom & ".xml"), Nom)
+            Dim myB As MyBordReseau
+            Using myIO As Stream = myAssembly.GetManifestResourceStream("SELRAZO.Utilities.Bord." & Nom & ".xml")
+                myB = Open(myIO, Nom)
+            End Using
             myB.Nom = Nom
             Return myB
 
