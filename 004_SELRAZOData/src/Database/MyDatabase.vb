@@ -722,10 +722,11 @@ Namespace Database
             oT.Fichier = FichierTables
             Dim Tableau As String()
             Dim oTableV As MyDatabaseTable
-            ' Any exception stops reading the remaining rows without a message. The file is still
-            ' closed after the Try block.
+            ' A row that raises an exception is reported and skipped, and reading goes on. The file
+            ' is still closed after the Try block.
             Try
                 For I = 1 To oT.N
+                    Try
                     Tableau = oT.RecupLigneTexte(I)
                     ID = Tableau(0)
                     nom = Tableau(1)
@@ -758,6 +759,9 @@ Namespace Database
                     Else
                         onMessageErreur("Problème dans la table système TABLES: Ligne "& i.ToString & ", ID = "& ID)
                     End If
+                    Catch exLigne As Exception
+                        onMessageErreur("Problème dans la table système TABLES: Ligne " & I.ToString & ", " & exLigne.Message)
+                    End Try
                 Next
             Catch ex As Exception
             End Try
@@ -793,6 +797,7 @@ Namespace Database
 				oT.RempliFin
 				oT.CloseTable
                 System.IO.File.Delete(oT.Fichier)
+                onMessageErreur("Problème lors de l'enregistrement de la table système TABLES: " & ex.Message)
 			End Try
 		End sub
 		'GetStructureSYSTEM(xx)
