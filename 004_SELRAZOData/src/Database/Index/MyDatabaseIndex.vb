@@ -1360,7 +1360,7 @@ Public Class MyDatabaseIndex
     ''' </summary>
     Public Function IsSameKeyValues(ByVal OldRow() As String, ByVal NewRow() As String) As Boolean
         For i = 0 To Me.mColumnIDs.Count - 1
-            If OldRow(mColumnIDs.Item(i)) <> NewRow(mColumnIDs.Item(i)) Then
+            If OldRow(mColumnIDs.Item(i) - 1) <> NewRow(mColumnIDs.Item(i) - 1) Then
                 Return False
             End If
         Next
