@@ -214,7 +214,7 @@ Public Module Fonctions
         iH = Math.Floor(TSpan.TotalHours)
         iM = Math.Floor(TSpan.TotalMinutes) - 60 * iH
         [iS] = Math.Floor(TSpan.TotalSeconds) - 3600 * iH - 60 * iM
-        iMS = Math.Floor(TSpan.TotalMilliseconds) - 3600000 * iH - 60000 * iM - 1000 * [iS]
+        iMS = Math.Floor(TSpan.TotalMilliseconds) - 3600000L * iH - 60000 * iM - 1000 * [iS]
         sH = iH.ToString
         sM = iM.ToString
         sS = [iS].ToString
