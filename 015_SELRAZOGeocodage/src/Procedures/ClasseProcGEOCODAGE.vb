@@ -526,7 +526,7 @@ Public Class ClasseProcGEOCODAGE
         Dim H As Int16 = CShort(Math.Floor(TSpan.TotalHours))
         Dim Mi As Int16 = CShort(Math.Floor(TSpan.TotalMinutes) - (60 * H))
         Dim S As Int16 = CShort(Math.Floor(TSpan.TotalSeconds) - (3600 * H) - (60 * Mi))
-        Dim mS As Int16 = CShort(Math.Floor(TSpan.TotalMilliseconds) - (3600000 * H) - (60000 * Mi) - (1000 * S))
+        Dim mS As Int16 = CShort(Math.Floor(TSpan.TotalMilliseconds) - (3600000L * H) - (60000 * Mi) - (1000 * S))
 
         Dim HS, MiS, SS, mSS As String
         HS = H.ToString
