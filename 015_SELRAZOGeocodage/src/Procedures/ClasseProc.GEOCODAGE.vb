@@ -433,7 +433,7 @@ Public Class ClasseProcGEOCODAGE
         H = CShort(Math.Floor(TSpan.TotalHours))
         Min = CShort(Math.Floor(TSpan.TotalMinutes) - (60 * H))
         s = CShort(Math.Floor(TSpan.TotalSeconds) - (3600 * H) - (60 * Min))
-        Cent = CShort(Math.Floor(TSpan.TotalMilliseconds) - (3600 * 1000 * H) - (60000 * Min) - (1000 * s))
+        Cent = CShort(Math.Floor(TSpan.TotalMilliseconds) - (3600L * 1000 * H) - (60000 * Min) - (1000 * s))
         Dim sH, sMin, ss, sCent As String
         sH = H.ToString
         sMin = Min.ToString
