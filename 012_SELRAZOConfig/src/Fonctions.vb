@@ -785,7 +785,7 @@ Public Module Fonctions
         TEMP_HH = Math.Floor(TSpan.TotalHours)
         TEMP_MN = Math.Floor(TSpan.TotalMinutes) - 60 * TEMP_HH
         TEMP_SS = Math.Floor(TSpan.TotalSeconds) - 3600 * TEMP_HH - 60 * TEMP_MN
-        TEMP_MS = Math.Floor(TSpan.TotalMilliseconds) - 3600000 * TEMP_HH - 60000 * TEMP_MN - 1000 * TEMP_SS
+        TEMP_MS = Math.Floor(TSpan.TotalMilliseconds) - 3600000L * TEMP_HH - 60000 * TEMP_MN - 1000 * TEMP_SS
 
         Dim ST_HH As String = TEMP_HH.ToString
         Dim ST_MN As String = TEMP_MN.ToString
