@@ -449,7 +449,7 @@ x:
         H = Math.Floor(TSpan.TotalHours)
         M = Math.Floor(TSpan.TotalMinutes) - 60 * H
         S = Math.Floor(TSpan.TotalSeconds) - 3600 * H - 60 * M
-        MS = Math.Floor(TSpan.TotalMilliseconds) - 3600000 * H - 60000 * M - 1000 * S
+        MS = Math.Floor(TSpan.TotalMilliseconds) - 3600000L * H - 60000 * M - 1000 * S
         Ht = H.ToString
         Mt = M.ToString
         St = S.ToString
