@@ -64,7 +64,7 @@ Public Module FonctionsStat
         hr = Math.Floor(TSpan.TotalHours)
         mn = Math.Floor(TSpan.TotalMinutes) - 60 * hr
         sc = Math.Floor(TSpan.TotalSeconds) - (3600 * hr) - (60 * mn)
-        ms = Math.Floor(TSpan.TotalMilliseconds) - (3600000 * hr) - (60000 * mn) - (1000 * sc)
+        ms = Math.Floor(TSpan.TotalMilliseconds) - (3600000L * hr) - (60000 * mn) - (1000 * sc)
         shr = hr.ToString
         smn = mn.ToString
         ssc = sc.ToString
