@@ -246,7 +246,7 @@ Public Module m_Declarations
         Dim h As Int16 = Math.Floor(TSpan.TotalHours)
         Dim m As Int16 = Math.Floor(TSpan.TotalMinutes) - (60 * h)
         Dim s As Int16 = Math.Floor(TSpan.TotalSeconds) - (3600 * h) - (60 * m)
-        Dim ms As Int16 = Math.Floor(TSpan.TotalMilliseconds) - (3600000 * h) - (60000 * m) - (1000 * s)
+        Dim ms As Int16 = Math.Floor(TSpan.TotalMilliseconds) - (3600000L * h) - (60000 * m) - (1000 * s)
 
         Dim StH As String = h.ToString
         Dim StM As String = m.ToString
