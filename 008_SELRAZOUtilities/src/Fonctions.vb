@@ -19,7 +19,7 @@ Public Module Fonctions
         H = CShort(Math.Floor(TSpan.TotalHours))
         m = CShort(Math.Floor(TSpan.TotalMinutes) - 60 * H)
         s = CShort(Math.Floor(TSpan.TotalSeconds) - 3600 * H - 60 * m)
-        mS = CShort(Math.Floor(TSpan.TotalMilliseconds) - 3600000 * H - 60000 * m - 1000 * s)
+        mS = CShort(Math.Floor(TSpan.TotalMilliseconds) - 3600000L * H - 60000 * m - 1000 * s)
         StrH = H.ToString
         StrM = m.ToString
         StrS = s.ToString
