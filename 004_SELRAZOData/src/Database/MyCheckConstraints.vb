@@ -188,6 +188,7 @@ Namespace Database
                 ' Rows are numbered from 1. Fields are read in the order set by GetStructure: ID,
                 ' KEY_NAME, TABLE_ID, CHECK_CONSTRAINT.
                 For i As Integer = 1 To oDBCheck.N
+                    Try
                     Str = oDBCheck.RecupLigneTexte(i)
                     KeyFieldCHECK_ID = Str(0)
                     KeyFieldKeyName = Str(1)
@@ -211,13 +212,15 @@ Namespace Database
                     Else
                         onMessageErreur("Problème dans la table système CHECK: Ligne " + i.ToString + ", ID = " + KeyFieldCHECK_ID)
                     End If
+                    Catch exLigne As Exception
+                        onMessageErreur("Problème dans la table système CHECK: Ligne " + i.ToString + ", " + exLigne.Message)
+                    End Try
                 Next
             Catch ex As Exception
             End Try
             oDBCheck.CloseTable()
             ' Rewriting right after loading keeps only the rows accepted above, so rejected rows
-            ' vanish from the file. An exception in the loop also ends loading silently, and only
-            ' the rows read so far are kept.
+            ' vanish from the file. A row that raises an exception is reported and skipped.
             SaveSystemFile()
         End Sub
 
