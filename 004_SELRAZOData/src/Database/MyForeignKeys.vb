@@ -175,6 +175,7 @@ Public Class MyForeignKeys
             ' On lit la table systeme FOREIGN
             '
             For ixD As Integer = 1 To TableF.N
+                Try
                 Dim TR As String() = TableF.RecupLigneTexte(ixD)
 
                 KEY_ID = TR(0)
@@ -221,6 +222,9 @@ Public Class MyForeignKeys
                 Else
                     Me.onMessageErreur("Problème dans la table système FOREIGN: Ligne " & ixD.ToString & ", ID = " & TABLE_ID)
                 End If
+                Catch exLigne As Exception
+                    Me.onMessageErreur("Problème dans la table système FOREIGN: Ligne " & ixD.ToString & ", " & exLigne.Message)
+                End Try
 
             Next
             If Columns.Count > 0 Then
