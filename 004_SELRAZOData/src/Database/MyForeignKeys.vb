@@ -324,6 +324,7 @@ Public Class MyForeignKeys
             TemTable.RempliFin()
             TemTable.CloseTable()
             System.IO.File.Delete(TemTable.Fichier)
+            Me.onMessageErreur("Problème lors de l'enregistrement de la table système FOREIGN: " & ex.Message)
         End Try
     End Sub
 
