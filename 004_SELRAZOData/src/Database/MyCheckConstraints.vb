@@ -281,6 +281,7 @@ Namespace Database
                 oSysCheck.RempliFin()
                 oSysCheck.CloseTable()
                 System.IO.File.Delete(oSysCheck.Fichier)
+                onMessageErreur("Problème lors de l'enregistrement de la table système CHECK: " + ex.Message)
             End Try
         End Sub
 
