@@ -315,6 +315,7 @@ Public Class MyDatabaseIndexs
             Table.RempliFin()
             Table.CloseTable()
             System.IO.File.Delete(Table.Fichier)
+            Me.onMessageErreur("Problème lors de l'enregistrement de la table système INDEX: " & ex.Message)
         End Try
 
     End Sub
