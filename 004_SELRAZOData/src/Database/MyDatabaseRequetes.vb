@@ -193,6 +193,7 @@ Namespace Database
                 TF.RempliFin()
                 TF.CloseTable()
                 File.Delete(TF.Fichier)
+                onMessageErreur("Problème lors de l'enregistrement de la table système REQUETES: " & ex.Message)
             End Try
         End Sub
 
