@@ -455,9 +455,9 @@ Public Class Explo
     ''' together.
     ''' </summary>
     Friend Sub RefreshTable(ByVal DT As MyDatabaseTable) Implements Selrazo.Data.Database.IDatabaseExplo.RefreshTable
-        For Each N As Selrazo.Data.Formes.Database.MyTreeNode In TreeView1.Nodes.Item(0).Nodes.Item(0).Nodes
+        For Each N As Selrazo.Data.Formes.Database.MyTreeNode In TreeView1.Nodes.Item(0).Nodes
             If N.ID = DT.DataBase.ID Then
-                For Each N1 As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes
+                For Each N1 As Selrazo.Data.Formes.Database.MyTreeNode In N.Nodes.Item(0).Nodes
                     If N1.ID = DT.ID Then
                         N1.Nodes.Clear()
                         Dim N2 As New MyTreeNode("Colonnes", -1, MyTreeNode.DatabaseType.RacineColonnes, Nothing, Me, N1)
@@ -1387,6 +1387,7 @@ Public Class Explo
                                 ImageList1.Images.Add(New Bitmap(Me.IL16.Images(18)))
                                 Numicone += 1
                                 IC = Nothing
+                                HashIco.Add(curMyFI.Extension, IC)
                             End Try
                         End If
                     End If
@@ -1813,6 +1814,7 @@ Public Class Explo
                         ' repaints and adds no node under Librairies.
                         If CONFIG.GENERAL.Libs.NomExist(reponse.ToUpper) = False And reponse <> "" Then
                             CONFIG.GENERAL.Libs.Add(reponse, Chemin)
+                            Selrazo.Config.Configuration.MyCONFIG.Save()
                             TreeView1.Refresh()
                         End If
 
@@ -1837,11 +1839,10 @@ Public Class Explo
                                 ' Directory.Delete without recursion removes only an empty folder;
                                 ' otherwise the error message is shown.
                                 Directory.Delete(Chemin)
-                            Catch ex As Exception
-                                LANGMESSAGES.GetAvertissement(ex.Message)
-                            Finally
                                 MyTreeNode.Remove()
                                 TreeView1.Refresh()
+                            Catch ex As Exception
+                                LANGMESSAGES.GetAvertissement(ex.Message)
                             End Try
                         End If
 
@@ -1891,9 +1892,9 @@ Public Class Explo
 
                     If reponse <> "" Then
                         MyTreeNode.Remove()
-                        ' This rename neither saves the configuration nor raises RenameLibrairie,
-                        ' both of which the in-place label edit does.
                         CONFIG.GENERAL.Libs.Rename(Chemin, reponse)
+                        Selrazo.Config.Configuration.MyCONFIG.Save()
+                        RaiseEvent RenameLibrairie(Chemin, reponse.ToUpper)
                     End If
             End Select
 
