@@ -105,7 +105,7 @@ Public Class MySerialiseur
         End While
     End Sub
     Public Shared Sub GetValues(ByVal Parent As Object, ByRef Info As SerializationInfo)
-        ' Every exception is swallowed, so Info may hold only the fields copied before a failure.
+        ' Any failure is passed on to the caller.
         Try
             Dim T As Type = Parent.GetType
             Dim MembresList As ArrayList = GetMembres(T)
@@ -113,6 +113,7 @@ Public Class MySerialiseur
                 Info.AddValue(RField.Name, RField.GetValue(Parent))
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Public Shared Sub GetValues(ByVal Parent As Object, ByRef Info As SerializationInfo, ByVal ChildType As Type, ByVal IsCollection As Boolean, ByVal IsDictionary As Boolean)
@@ -143,6 +144,7 @@ Public Class MySerialiseur
                 Info.AddValue(RField.Name, RField.GetValue(Parent))
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
