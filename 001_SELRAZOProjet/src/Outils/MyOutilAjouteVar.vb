@@ -191,14 +191,14 @@ Public Class MyOutilAjouteVar
           CodeAdd = "Proc ATTRIBUTS2 ;" & vbCrLf
           CodeAdd &= "  Table '" & Libr & "." & fi & "' ;" & vbCrLf
           If Me.Vadd.mType = MyVariable.TypeDeVariable.Numeric Then
-            CodeAdd &= "  Ajouter Nom = '" & Me.Vadd.Nom & "' Type = " & Me.Vadd.mType.ToString & " Longueur = " & Me.Vadd.Longueur.ToString & " Label = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Label) & "' ValeurDefaut = '" & Me.Vadd.Valeur & "' ;" & vbCrLf
+            CodeAdd &= "  Ajouter Nom = '" & Me.Vadd.Nom & "' Type = " & Me.Vadd.mType.ToString & " Longueur = " & Me.Vadd.Longueur.ToString & " Label = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Label) & "' ValeurDefaut = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Valeur) & "' ;" & vbCrLf
           Else
             ' A non-numeric variable with no default gets "0". This is written into Vadd itself,
             ' so later generations and serialization keep it.
             If Me.Vadd.Valeur = "" Then
               Me.Vadd.Valeur = 0
             End If
-            CodeAdd &= "  Ajouter Nom = '" & Me.Vadd.Nom & "' Type = " & Me.Vadd.mType.ToString & " Format = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.mFormat) & "' Label = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Label) & "' ValeurDefaut = '" & Me.Vadd.Valeur & "' ;" & vbCrLf
+            CodeAdd &= "  Ajouter Nom = '" & Me.Vadd.Nom & "' Type = " & Me.Vadd.mType.ToString & " Format = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.mFormat) & "' Label = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Label) & "' ValeurDefaut = '" & Config.MyCodeFonctions.SetEchappement(Me.Vadd.Valeur) & "' ;" & vbCrLf
           End If
           CodeAdd &= "Finproc ;" & vbCrLf
         End If
