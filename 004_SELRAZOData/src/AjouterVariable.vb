@@ -169,6 +169,8 @@ Public Class AjouterVariable
 
     Private Sub AjouterVariable_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        ' The type given before the dialog is shown ("Numeric" by default) is kept.
+        Dim TypeDonne As String = VType.Text
         VType.Items.Clear()
         For Each S As String In System.Enum.GetNames(GetType(MyVariable.TypeDeVariable))
             ' The type whose enum value is 2 is never offered in the list.
@@ -177,7 +179,7 @@ Public Class AjouterVariable
             End If
         Next
 
-        VType.Text = "Numeric"
+        VType.Text = TypeDonne
 
     End Sub
 
