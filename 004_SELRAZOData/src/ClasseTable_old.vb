@@ -332,7 +332,7 @@ Public Class ClasseTable_old
 
         Dim Ligne() As String
 
-        If NumCol - 1 > mVariables.Count Then
+        If NumCol - 1 >= mVariables.Count Then
             RaiseEvent InfoLog("La table ne contient que " & mVariables.Count.ToString & " colonnes")
             Return "Erreur"
         End If
@@ -366,7 +366,7 @@ Public Class ClasseTable_old
 
         Dim Ligne() As String
 
-        If NumCol - 1 > mVariables.Count Then
+        If NumCol - 1 >= mVariables.Count Then
             RaiseEvent InfoLog("La table ne contient que " & mVariables.Count.ToString & " colonnes")
             Return "Erreur"
         End If
