@@ -352,15 +352,15 @@ public Class ClassGROUPBY
 								TabSum(Var) += l_Val
 								TabCarre(Var) += l_Val ^ 2
 							Case "MAX"
-								' The first row of the group seeds the extreme, so the result
-								' never depends on a starting constant.
-								If ILigneDansClasse = 0 Then
+								' The first non-missing value of the group seeds the extreme, so
+								' the result never depends on a starting constant.
+								If TabNumObs(Var) = 0 Then
 									TabSum(Var) = l_Val
 								Else
 									If TabSum(Var) < l_Val Then TabSum(Var) = l_Val
 								End If
 							Case "MIN"
-								If ILigneDansClasse = 0 Then
+								If TabNumObs(Var) = 0 Then
 									TabSum(Var) = l_Val
 								Else
 									If tabSum(Var) > l_Val Then TabSum(Var) = l_Val
@@ -398,6 +398,8 @@ public Class ClassGROUPBY
 						' squared mean. For 1, 2 and 3: 14/3 - 2^2 = 0.667.
 						TabCarre(L_i) = (1 / TabNumObs(L_i)) * TabCarre(L_i) - (TabMean(L_i) ^ 2)
 						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabCarre(L_i).ToString
+					Else
+						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabMean(L_i).ToString
 					End If
 				Case "STD"
 					TabMean(L_i) = TabSum(L_i) / TabNumObs(L_i)
@@ -405,18 +407,24 @@ public Class ClassGROUPBY
 						TabCarre(L_i) = (1 / TabNumObs(L_i)) * TabCarre(L_i) - (TabMean(L_i) ^ 2)
 						TabSTD(L_i) = System.Math.Sqrt(TabCarre(L_i))
 						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabSTD(L_i).ToString
+					Else
+						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabMean(L_i).ToString
 					End If
 				Case "SKEWNESS"
 					TabMean(L_i) = TabSum(L_i) / TabNumObs(L_i)
 					If TabCarre(L_i) > 0 Then
 						TabSomInter3(L_i) = (1 / TabNumObs(L_i)) * (TabSomInter3(L_i) - (3 * TabMean(L_i)) * TabCarre(L_i) + (2 * TabNumObs(L_i)) * (TabMean(L_i) ^ 3))
 						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabSomInter3(L_i).ToString
+					Else
+						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabMean(L_i).ToString
 					End If
 				Case "KURTOSIS"
 					TabMean(L_i) = TabSum(L_i) / TabNumObs(L_i)
 					If TabCarre(L_i) > 0 Then
 						TabSomInter(L_i) = (1 / TabNumObs(L_i)) * TabSomInter(L_i) - (4 / TabNumObs(L_i)) * TabMean(L_i) * TabSomInter3(L_i) + (6 / TabNumObs(L_i)) * (TabMean(L_i) ^ 2) * TabCarre(L_i) - (3 * TabMean(L_i) ^ 4)
 						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabSomInter(L_i).ToString
+					Else
+						Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabMean(L_i).ToString
 					End If
 				Case "COUNT"
 					Vars.Item(IndiceVariableSTATOut(L_i)).Valeur = TabNumObs(L_i).ToString
