@@ -236,13 +236,15 @@ Public Class ClasseREG
             RaiseEvent InfoLog("      Résolution de l'équation :")
             RaiseEvent InfoLog("      " & UCase(P.Item("Y").GetString() & " = " & P.Item("X").GetString() & " " & P.Item("MOD").GetString()))
 
-            Me.REGRESS() 'Regression sur données
+            Try
+                Me.REGRESS() 'Regression sur données
 
-            If P.Item("SORTIES").IsInit Then GestionSORTIES(P.Item("SORTIES"))
-
-            ' Resets the file names and flags to their defaults so a later run on this instance
-            ' does not inherit this run's options.
-            FermeREG() : Me.Init()
+                If P.Item("SORTIES").IsInit Then GestionSORTIES(P.Item("SORTIES"))
+            Finally
+                ' Resets the file names and flags to their defaults so a later run on this instance
+                ' does not inherit this run's options, also when the regression fails.
+                FermeREG() : Me.Init()
+            End Try
             DeltaTemp = Now.Subtract(D)
 
             RaiseEvent InfoLog("")
