@@ -838,7 +838,7 @@ Lb:         'CONSTRUCTION DES ELEMENTS
                         DrawCarre(g, RB)
                     Case MyPuce.TypeDePuce.Plus
                         Dim GS As Drawing2D.GraphicsState = g.Save
-                        g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Width / 2)
+                        g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Height / 2)
                         DrawPath(g, GetPlus(R))
                         g.Restore(GS)
                     Case MyPuce.TypeDePuce.TriangleInverse : DrawForme(g, GetTriangleInverse(R))
@@ -1032,7 +1032,7 @@ Lb:         'CONSTRUCTION DES ELEMENTS
             ' The square is drawn first, then the plus, forced to filled, on top.
             DrawCarre(g, R)
             Dim GS As Drawing2D.GraphicsState = g.Save
-            g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Width / 2)
+            g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Height / 2)
             DrawForme(g, GetPlus(R), True)
             g.Restore(GS)
         End Sub

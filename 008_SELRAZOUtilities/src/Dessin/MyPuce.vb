@@ -663,7 +663,7 @@ End Enum
      DrawCarre(g, o)
     Case TypeDePuce.Plus
      Dim C As System.Drawing.Drawing2D.GraphicsState = g.Save
-     g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Width / 2)
+     g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Height / 2)
      DrawPath(g, GetPlus(R))
      g.Restore(C)
     Case TypeDePuce.PlusSimple
@@ -712,15 +712,18 @@ End Enum
  ''' </summary>
  Public Sub DrawIcon(ByVal g As Graphics, ByVal R As RectangleF, ByVal NomRessource As String)
   Dim A1 As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
-  Dim I As New Icon(A1.GetManifestResourceStream("Selrazo.Utilities." & NomRessource & ".ico"))
+  Dim S As IO.Stream = A1.GetManifestResourceStream("Selrazo.Utilities." & NomRessource & ".ico")
+  Dim I As New Icon(S)
   Dim I1 As New Icon(I, CInt(R.Width), CInt(R.Height))
   If g.IsVisible(R) Then g.DrawIcon(I1, Rectangle.Round(R))
   I1.Dispose()
   I.Dispose()
+  S.Dispose()
  End Sub
  Public Sub DrawBMP(ByVal g As Graphics, ByVal R As RectangleF, ByVal NomRessource As String, ByVal IsTransparent As Boolean, ByVal TransColor As Color)
   Dim A1 As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
-  Dim B As New Bitmap(A1.GetManifestResourceStream("Selrazo.Utilities." & NomRessource))
+  Dim S As IO.Stream = A1.GetManifestResourceStream("Selrazo.Utilities." & NomRessource)
+  Dim B As New Bitmap(S)
   If IsTransparent Then
    B.MakeTransparent(TransColor)
   End If
@@ -766,6 +769,7 @@ End Enum
   iAtt.Dispose()
   B1.Dispose()
   B.Dispose()
+  S.Dispose()
  End Sub
  Private Sub DrawCarre(ByVal g As Drawing.Graphics, ByVal R As Rectangle)
   Dim gp As New Drawing2D.GraphicsPath
@@ -862,7 +866,7 @@ End Enum
  Private Sub DrawHopital(ByVal g As Drawing.Graphics, ByVal R As RectangleF)
   DrawCarre(g, R)
   Dim C As System.Drawing.Drawing2D.GraphicsState = g.Save
-  g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Width / 2)
+  g.TranslateTransform(R.X + R.Width / 2, R.Y + R.Height / 2)
   DrawForme(g, GetPlus(R), True)
   g.Restore(C)
  End Sub
