@@ -42,9 +42,9 @@ Public Class ChoixRepertoire
         Dim foldert As New FolderBrowserDialog
         foldert.ShowNewFolderButton = True
         If foldert.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dossier.Text = foldert.SelectedPath
+            Me.Invoke(New MethodInvoker(Sub() Dossier.Text = foldert.SelectedPath))
         End If
-        Me.BringToFront()
+        Me.Invoke(New MethodInvoker(AddressOf Me.BringToFront))
 
     End Sub
 
@@ -104,13 +104,15 @@ Public Class ChoixRepertoire
         Path = IO.Path.Combine(Path, Me.GetType.FullName & ".xml")
 
         If IO.File.Exists(Path) Then
-            Dim fs As New IO.FileStream(Path, IO.FileMode.Open)
-            Dim xpath As New XPathDocument(fs)
+            Dim fs As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
             Dim lang As New MyLangueManager(MyLangueManager.TypeLang.Temp)
-            lang.SetXML(xpath)
-            ' XPathDocument has read the whole file already, so the stream can close before the
-            ' lookups.
-            fs.Close()
+            Try
+                lang.SetXML(New XPathDocument(fs))
+            Finally
+                ' XPathDocument has read the whole file already, so the stream can close before the
+                ' lookups, and it is closed too when the file does not parse.
+                fs.Close()
+            End Try
 
             For Each c As Control In list
                 ' The key must match the id written by GetXMLControl, for example
