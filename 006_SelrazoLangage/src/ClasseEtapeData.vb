@@ -1057,9 +1057,10 @@ TraiteFormat:
         ' These setup steps run in a fixed order. InitNewNom creates the variables that Keep,
         ' Drop, NouveauFormat, Label, Longueur and DeclareType look up. InitFormatCond fills
         ' SyntFormat before Where reads it. DeclareType rewrites DECLARE lines of SyntValue
-        ' before InitFormatPhrase parses them. InitFormatTypeSyntaxe must finish before any
-        ' ExecuteSynthaxe call, because the dispatch and every block-end scan read
-        ' SyntTypeSyntaxe.
+        ' before InitFormatPhrase parses them. InitFormatTypeSyntaxe must finish before
+        ' InitFormatPhrase, which finds the SELECT of each CASE line through SyntTypeSyntaxe,
+        ' and before any ExecuteSynthaxe call, because the dispatch and every block-end scan
+        ' read it.
         InitNewNom(UBound(Synt))
         InitFormatCond()
         Keep()
@@ -1074,8 +1075,8 @@ TraiteFormat:
         DeclareType()
         SetPrimaryKey()
         SetForeignKey()
-        InitFormatPhrase()
         InitFormatTypeSyntaxe()
+        InitFormatPhrase()
         If Message <> "" Then Exit Sub
         IsLogicSynt()
 
