@@ -112,12 +112,12 @@ Public Class ClasseAFD
             ChDir(RepTemp)
             FicTrav = Dir("AFD_*.*")
             Do While FicTrav <> vbNullString
-                ' From this point on, run-time errors in this procedure no longer raise. A file
-                ' that cannot be deleted is skipped.
+                ' Until the end of this loop, a file that cannot be deleted is skipped.
                 On Error Resume Next
                 Kill(IO.Path.Combine(RepTemp, FicTrav))
                 FicTrav = Dir()
             Loop
+            On Error GoTo 0
 
             'A2 - Début de la proc AFD
             DateDebut = Now()
@@ -159,6 +159,7 @@ Public Class ClasseAFD
             RaiseEvent InfoLog("NOTE:" & vbTab & "Variables de l'analyse:" & vbTab & P.Item("VAR").Texte)
             RaiseEvent InfoLog("NOTE:" & vbTab & "Nb OBS :" & vbTab & ficX.N.ToString)
             RaiseEvent InfoLog("NOTE:" & vbTab & "Nb VARS :" & vbTab & ficX.P.ToString)
+            ficX.CloseTable()
             '-------------------
             'Appel de la Procedure AFD
             '-------------------
