@@ -206,17 +206,17 @@ Partial Public Class DonneeControl
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub Close()
-        ' Returns early, without closing mta, when no grid was built. Errors while releasing are
+        ' With no grid built, only the grid's release is skipped. Errors while releasing are
         ' ignored.
         Try
-            If mTabs Is Nothing Then Return
-            If mTabs.mObs Is Nothing Then Return
-            mTabs.mObs.Dispose()
-            mTabs.mObs.Clear()
+            If mTabs IsNot Nothing AndAlso mTabs.mObs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mObs.Clear()
 
 
-            mTabs.mCols.Dispose()
-            mTabs.mCols.Clear()
+                mTabs.mCols.Dispose()
+                mTabs.mCols.Clear()
+            End If
             mTabs = Nothing
             If Not mBMP Is Nothing Then
                 mBMP.Dispose()
@@ -271,8 +271,10 @@ Partial Public Class DonneeControl
         Dim T, Entete, C(), Champs() As String
         Dim i As Short
         Dim Sep() As Char = New Char() {" ", vbTab, vbLf}
-        ' The clipboard must hold text.
-        T = Clipboard.GetDataObject.GetData("System.String", True).ToString
+        ' The clipboard must hold text; anything else pastes nothing.
+        Dim Donnee As Object = Clipboard.GetDataObject.GetData("System.String", True)
+        If Donnee Is Nothing Then Exit Sub
+        T = Donnee.ToString
         ' Statements in the script end with ";", so a ";" inside the data becomes a space.
         T = T.Replace("%", "µ").Replace(";", " ")
         C = T.Split(vbLf)
@@ -293,10 +295,10 @@ Partial Public Class DonneeControl
         Dim j, k, l As Integer
 
         If C.Length > 1 Then
-            ' First pass: every column is typed over all rows before any row is written.
+            ' First pass: every column is typed over all non-empty rows before any row is written.
             For j = 1 To C.Length - 1
                 Dim T1() As String = C(j).Replace(vbLf, "").Split(vbTab)
-                GetTypeFromTab(T1, Types)
+                If C(j).Replace(vbLf, "").Replace(vbCr, "") <> "" Then GetTypeFromTab(T1, Types)
             Next
 
 
@@ -316,9 +318,11 @@ Partial Public Class DonneeControl
 
         Entete += "  FinTableau ;" + vbNewLine
         Entete += "  ListeTypes "
-        For i = 0 To CType(Types.Length - 1, Short)
-            Entete += Types(i) + " "
-        Next
+        If Types IsNot Nothing Then
+            For i = 0 To CType(Types.Length - 1, Short)
+                Entete += Types(i) + " "
+            Next
+        End If
         Entete += ";" + vbNewLine + "FinProc ;" + vbNewLine
 
         Try
@@ -804,6 +808,7 @@ Partial Public Class DonneeControl
             Exit Sub
         End If
         IsOperationEnCours = True
+        Try
         Dim Item As ToolStripMenuItem = sender
 
         Select Case Item.GetCurrentParent.Items.IndexOf(Item)
@@ -836,7 +841,9 @@ Partial Public Class DonneeControl
             Case 11
                 DefinirIdentifiantDEST()
         End Select
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
     End Sub
     Public Sub MenuDonnees_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If IsOperationEnCours Then
@@ -844,6 +851,7 @@ Partial Public Class DonneeControl
             Exit Sub
         End If
         IsOperationEnCours = True
+        Try
         Dim Item As ToolStripMenuItem = sender
         Dim i As Integer = Item.GetCurrentParent.Items.IndexOf(Item)
         Select Case i
@@ -873,7 +881,9 @@ Partial Public Class DonneeControl
                 If Not IsFond Then SupprimeLigne()
 
         End Select
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
     End Sub
 
 
@@ -1120,6 +1130,8 @@ Partial Public Class DonneeControl
                 RaiseEvent CopieFicSansDecomp(S, Path, "")
                 System.IO.File.Delete(S)
             End If
+            Tab.CloseTable()
+            System.IO.File.Delete(TEMP)
         Else
             Dim BloctestDeclaration As String = "Tab TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
             BloctestDeclaration += "  Ouvre TEMP." + IO.Path.GetFileNameWithoutExtension(F.Name) + " ;"
@@ -1323,7 +1335,9 @@ Partial Public Class DonneeControl
     ''' <remarks></remarks>
     Public Sub ChangeProprieteVar()
         If mTabs Is Nothing Then Return
-        ' The structure dialog edits a copy. The table file is replaced only on OK.
+        ' The structure dialog edits a copy, made once pending changes are saved. The table file is
+        ' replaced only on OK; the copy is deleted in every case.
+        Enregistrer()
         Dim TEMP As String = GetFreeFile("TEMP", "ChangeProprietes", ".selrazo")
         System.IO.File.Copy(Fichier, TEMP, True)
         Dim TM As New MyTable
@@ -1338,6 +1352,9 @@ Partial Public Class DonneeControl
             RaiseEvent Modified()
             RaiseEvent Saved()
 
+        Else
+            TM.CloseTable()
+            System.IO.File.Delete(TEMP)
         End If
 
     End Sub
@@ -1400,10 +1417,9 @@ Partial Public Class DonneeControl
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function RechercheUnElement(ByVal Variable As String, ByVal Valeur As String, ByVal iDeb As Integer, ByVal VersLeBas As Boolean, ByVal CaseSensitive As Boolean, ByVal Partielle As Boolean) As Integer Implements IDonneesControl.RechercheUnElement
-        ' Returns the 1-based row of the match and scrolls to it. A row-by-row scan that finds
-        ' nothing returns -1. An unknown variable, or a database lookup with no match in the
-        ' chosen direction, returns 0. Row iDeb itself is tested, so searching again from a found
-        ' row returns the same row unless the caller moves iDeb.
+        ' Returns the 1-based row of the match and scrolls to it, or -1 when nothing matches in the
+        ' chosen direction or the variable is unknown. Row iDeb itself is tested, so searching
+        ' again from a found row returns the same row unless the caller moves iDeb.
         Dim Vars As MyVariables
         Dim i, IndVarID As Integer
         Dim j As Integer
@@ -1577,7 +1593,7 @@ Partial Public Class DonneeControl
 
             End If
         End If
-        Return 0
+        Return -1
     End Function
     Public Function RechercheMultiCriteres(ByVal Phrase As String) As Selrazo.Config.Index.MyRowIDArray Implements IDonneesControl.RechercheMultiCriteres
         Dim Vars As MyVariables
