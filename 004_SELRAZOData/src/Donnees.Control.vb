@@ -143,14 +143,16 @@ Partial Public Class DonneeControlLight
 
     Public Sub Close()
         Try
-            ' Everything runs in one Try. The first step that throws, for example with no table
-            ' open, ends the method and the later steps are skipped.
-            mTabs.mObs.Dispose()
-            mTabs.mObs.Clear()
-            mTabs.mCols.Dispose()
-            mTabs.mCols.Clear()
+            ' Everything runs in one Try. With no table open or nothing drawn, only that release
+            ' is skipped.
+            If mTabs IsNot Nothing Then
+                mTabs.mObs.Dispose()
+                mTabs.mObs.Clear()
+                mTabs.mCols.Dispose()
+                mTabs.mCols.Clear()
+            End If
             mTabs = Nothing
-            mBMP.Dispose()
+            If mBMP IsNot Nothing Then mBMP.Dispose()
             If mta IsNot Nothing Then mta.CloseTable()
             mFile = "" : mLib = ""
             Pold.Invalidate()
@@ -340,6 +342,7 @@ Partial Public Class DonneeControlLight
             Exit Sub
         End If
         IsOperationEnCours = True
+        Try
 
         Dim item As ToolStripMenuItem = sender
         ' The index is taken within the variable submenu, so 0 and 1 are its two entries in the
@@ -349,7 +352,9 @@ Partial Public Class DonneeControlLight
             Case 1 : SupprimeVar()
         End Select
 
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
     End Sub
 
     Public Sub MenuDonnees_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -359,6 +364,7 @@ Partial Public Class DonneeControlLight
             Exit Sub
         End If
         IsOperationEnCours = True
+        Try
         Dim item As ToolStripMenuItem = sender, Index As Integer
         Index = item.GetCurrentParent.Items.IndexOf(item)
         ' These indexes follow the item order built in ContexteMenu: 3 and 8 are separators and 7
@@ -374,7 +380,9 @@ Partial Public Class DonneeControlLight
             Case 10 : SupprimeLigne()
         End Select
 
-        IsOperationEnCours = False
+        Finally
+            IsOperationEnCours = False
+        End Try
 
     End Sub
 
@@ -579,6 +587,8 @@ Partial Public Class DonneeControlLight
 
         '**** Copie du fichier selrazo dans le fichier Temp
 
+        ' Pending cell edits are saved first, so the copy holds them.
+        Enregistrer()
         Dim tmp As String = GetFreeFile("TEMP", "ChangeProprietes", ".selrazo")
 
         IO.File.Copy(Fichier, tmp, True)
@@ -588,11 +598,13 @@ Partial Public Class DonneeControlLight
         If Dial.ShowDialog = DialogResult.OK Then
             IO.File.Copy(m.Fichier, Fichier, True)
             IO.File.Delete(m.Fichier)
-            ' Reopening clears mModif, so cell edits not yet applied are dropped here.
             OuvreDonnees(Fichier)
 
             RaiseEvent Modified()
             RaiseEvent Saved()
+        Else
+            m.CloseTable()
+            IO.File.Delete(tmp)
         End If
 
     End Sub
