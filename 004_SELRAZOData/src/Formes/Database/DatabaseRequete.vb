@@ -71,17 +71,17 @@ Public Class DatabaseRequete
             MsgBox("Vous devez définir un texte de requête", MsgBoxStyle.OKOnly + MsgBoxStyle.Information, "Requête")
             Return False
         End If
-        ' A new query object is built only at apply time, and only once, so a second Apply reuses
-        ' it.
-        If RQ Is Nothing Then RQ = New MyDatabaseRequete(mDBTable.DataBase, mDB.Requetes.GetFreeID, NomCle.Text, mDBTable.ID_OBJECT, RT.Text1.Text)
-        ' The uniqueness check runs only when the typed name differs from the query's current
-        ' name, so an unchanged name is not reported as a duplicate of itself.
-        If RQ.KeyName <> NomCle.Text Then
+        ' The uniqueness check runs for a new query, or when the typed name differs from the
+        ' query's current name, so an unchanged name is not reported as a duplicate of itself.
+        If RQ Is Nothing OrElse RQ.KeyName <> NomCle.Text Then
             If mDBTable.DataBase.Requetes.KeyNameExiste(NomCle.Text) Then
                 MsgBox("La requête " & NomCle.Text & " existe déjà dans la base", MsgBoxStyle.OKOnly + MsgBoxStyle.Information, "Requêtes")
                 Return False
             End If
         End If
+        ' A new query object is built only at apply time, once the name is checked, and only
+        ' once, so a second Apply reuses it.
+        If RQ Is Nothing Then RQ = New MyDatabaseRequete(mDBTable.DataBase, mDB.Requetes.GetFreeID, NomCle.Text, mDBTable.ID_OBJECT, RT.Text1.Text)
         Return True
     End Function
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
