@@ -93,8 +93,8 @@ Namespace Dessin
             End If
         End Sub
         ''' <summary>
-        ''' HasInit loads the "DEFAUT" entry from MyBornes. GetProprietesFromOpen does not copy the
-        ''' mode, so it stays PCT.
+        ''' HasInit loads the "DEFAUT" entry from MyBornes. GetProprietesFromOpen also copies the
+        ''' mode.
         ''' </summary>
         Public Sub New(ByVal HasInit As Boolean)
             MyBase.New()
@@ -123,11 +123,12 @@ Namespace Dessin
             End If
         End Sub
         ''' <summary>
-        ''' Replaces the list with clones of S's values. Nom and TypeIntervalle are not taken from
-        ''' S.
+        ''' Replaces the list with clones of S's values and takes S's TypeIntervalle. Nom is not
+        ''' taken from S.
         ''' </summary>
         Public Sub GetProprietesFromOpen(ByVal S As MyBorne)
             Me.Clear()
+            mTypeIntervalle = S.TypeIntervalle
             For j As Integer = 0 To S.Liste.Count - 1
                 Me.Add(S(j).Clone())
             Next
@@ -311,7 +312,7 @@ Namespace Dessin
             Dim sb As New Text.StringBuilder
             Dim TabLevel As String = "" : For i As Integer = 1 To niveau : TabLevel &= vbTab : Next
             Dim TabLevel1 As String = TabLevel & vbTab
-            sb.Append(TabLevel & "<Borne Nom=""" & Me.Nom & """>" & vbCrLf)
+            sb.Append(TabLevel & "<Borne Nom=""" & System.Security.SecurityElement.Escape(Me.Nom) & """>" & vbCrLf)
             ' TypeIntervalle is written before the values, and each value writes the field chosen
             ' by that mode.
             MyXML.SetBalise(sb, niveau + 1, "TypeIntervalle", mTypeIntervalle.ToString)
