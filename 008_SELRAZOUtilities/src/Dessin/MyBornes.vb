@@ -100,6 +100,7 @@ Namespace Dessin
                 Next
 
                 sf.Dispose()
+                f.Dispose()
 
             End If
 
