@@ -133,6 +133,11 @@ Namespace Dessin
         Public Shared Function GetListe(ByVal Reinit As Boolean) As List(Of String)
             If Reinit Or Liste Is Nothing Then
                 Liste = New List(Of String)
+                If ImageListeImages IsNot Nothing Then
+                    For Each OldImg As Bitmap In ImageListeImages
+                        OldImg.Dispose()
+                    Next
+                End If
                 ImageListeImages = New List(Of Bitmap)
                 For Each item As Object In TypeDescriptor.GetConverter(GetType(Color)).GetStandardValues()
                     Dim ColorSup As Color = CType(item, Color)
