@@ -16,6 +16,11 @@ Namespace Dessin
             Dim i As Integer
             If Reinit = True Or Liste Is Nothing Then
                 Liste = New List(Of String)
+                If ImageListeImages IsNot Nothing Then
+                    For Each old As Bitmap In ImageListeImages
+                        old.Dispose()
+                    Next
+                End If
                 ImageListeImages = New List(Of Bitmap)
                 For i = 0 To FontFamily.Families.Length - 1
                     Dim s As String
@@ -52,6 +57,7 @@ Namespace Dessin
                     stringbrush.Dispose()
                     sf.Dispose()
                     g.Dispose()
+                    Fe.Dispose()
                 Next
             End If
             GetListe = New List(Of String)
