@@ -21,7 +21,9 @@ Namespace Dessin
 
                 b = New Bitmap(256, 16)
                 g = Graphics.FromImage(b)
-                g.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 256, 16))
+                Using p As New Pen(Color.Gray)
+                    g.DrawRectangle(p, New Rectangle(0, 0, 255, 15))
+                End Using
                 Dim Symbole As MySymbole
                 If Selrazo.Parseur.MyVariable.IsTypeNumeric(Var.mType) Then
                     Symbole = MySymbole.Open("Numerique", True)
@@ -44,6 +46,7 @@ Namespace Dessin
                     str = Var.Label & ", " & Var.ToTypeDatabaseString
                 End If
                 g.DrawString(str, Fe, Brushes.Black, New RectangleF(16, 0, 256 - 16, 16), sf)
+                Fe.Dispose()
                 g.Dispose()
 
                 GetListeImages.Add(b)
