@@ -327,8 +327,10 @@ Public Class MyPathBackground
 
     If IsNamed() Then
       St &= " Nom " & Me.Nom & " ;" & vbCrLf
+    Else
+      St &= " Nom " & Nom & " ;" & vbCrLf
     End If
-    St &= "  ArrierPlan " & Back.GetSyntaxeCOUCHEMSH & " ;" & vbCrLf
+    St &= "  ArrierePlan " & Back.GetSyntaxeCOUCHEMSH & " ;" & vbCrLf
     St &= "  Bordure " & Bord.GetSyntaxeCOUCHEMSH("") & " ;" & vbCrLf
     ' Replace is always emitted, so running the script again overwrites the stored style.
     St &= "  Replace ;" & vbCrLf
@@ -558,11 +560,11 @@ Public Class MyPathBackground
   Public Shared Function OpenPath(ByVal Path As String, ByVal Nom As String) As MyPathBackground
     Dim Background As New MyPathBackground(False)
     If IO.File.Exists(Path) Then
-      ' The document is parsed before the Try, so only errors raised by SetXML become Nothing. The
-      ' stream is closed on both paths.
-      Dim S As New IO.FileStream(Path, IO.FileMode.Open)
-      Dim XPDoc As New XPathDocument(S)
+      ' The document is parsed inside the Try, so parse errors and errors raised by SetXML become
+      ' Nothing. The stream is closed on both paths.
+      Dim S As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
       Try
+        Dim XPDoc As New XPathDocument(S)
         Background.SetXML(XPDoc, "", Nom)
       Catch ex As Exception
         S.Close()
