@@ -133,6 +133,7 @@ Namespace Dessin
                 p.Dispose()
                 Return True
             End If
+            p.Dispose()
 
         End Function
 
@@ -257,7 +258,10 @@ Namespace Dessin
 
             ' Geometry decides the result unless both shapes are excluded, in which case the test
             ' is always False.
-            Return (Not Me.IsExclude Or Not Pt.IsExclude) AndAlso Divers.MyIntersection.IsInclus(rgn, p)
+            Dim result As Boolean = (Not Me.IsExclude Or Not Pt.IsExclude) AndAlso Divers.MyIntersection.IsInclus(rgn, p)
+            rgn.Dispose()
+            p.Dispose()
+            Return result
 
         End Function
 
@@ -457,7 +461,7 @@ Namespace Dessin
                     ' are added in the catalogue's enumeration order.
                     bmp = New Bitmap(48, 48)
                     g = Graphics.FromImage(bmp)
-                    g.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 48, 48))
+                    g.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 48, 48))
                     kvp.Value.Draw(g, 24, 24)
                     g.Dispose()
                     Images.Add(bmp)
