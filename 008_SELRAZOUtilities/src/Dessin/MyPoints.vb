@@ -34,7 +34,7 @@ Namespace Dessin
         Get
             Dim Element As MyPoint
             For Each Element In List
-                If Element.mZone = Zone Then Return Element
+                If Element.mZone = Zone OrElse Element.mZone = Zone.ToUpper Then Return Element
             Next
             Dim nZ As New MyPoint
             nZ.mZone = Zone.ToUpper
@@ -43,8 +43,9 @@ Namespace Dessin
         End Get
         Set(ByVal Value As MyPoint)
             Dim Element As MyPoint
-            For Each Element In List
-                If Element.mZone = Zone Then Element = Value
+            For t As Integer = 0 To List.Count - 1
+                Element = CType(List.Item(t), MyPoint)
+                If Element.mZone = Zone Then List.Item(t) = Value
             Next
         End Set
     End Property
@@ -79,6 +80,11 @@ Namespace Dessin
         Return False
     End Function
     Public Function OpenPath()
+        If mPath IsNot Nothing Then
+            For t As Integer = 0 To mPath.Length - 1
+                If mPath(t) IsNot Nothing Then mPath(t).Dispose()
+            Next
+        End If
         mPath = GetPaths()
     End Function
     Public Function GetPaths() As Drawing2D.GraphicsPath()
@@ -119,7 +125,7 @@ Namespace Dessin
             If Sm.GetBounds.Width > 1 And Sm.GetBounds.Height > 1 Then
                 Dim p As Drawing2D.GraphicsPath = Sm.GetPath
                 If Sm.mOp.Length > 2 Then
-                    If Sm.IsExclude = True Then R.Exclude(Sm.GetPath) Else R.Union(Sm.GetPath)
+                    If Sm.IsExclude = True Then R.Exclude(p) Else R.Union(p)
                 End If
                 p.Dispose()
             End If
