@@ -309,8 +309,6 @@ Namespace Dessin
 
             F = Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
-            F = Déclarations.CONFIG.CARTE.GetFontExport(F)
-
             ' mRect is the area IsOnTexte hit-tests. It comes from mSize, centered on (x,y).
             mRect = GetBounds(x, y)
             ' Saving and restoring the graphics state keeps the translation out of the caller's
@@ -551,12 +549,12 @@ Namespace Dessin
                         sf2.Alignment = StringAlignment.Center
                         sf2.LineAlignment = StringAlignment.Center
 
-                        Dim fontPosition As Font = CType(F.Clone(), Font)
+                        Dim fontPosition As Font = F
 
                         If drawBold Then
                             fontPosition = bold
                         End If
-                        Dim str As String = cleanString.Substring(j + i, 1)
+                        Dim str As String = cleanString.Substring(i, 1)
                         If BackTexte.Bord.IsBord Then
                             ' The outline is a halo. For each k from 1 to DWidth1 the character is
                             ' stamped in the outline color at eight offsets: (-k,-k), (-k,0),
@@ -583,12 +581,14 @@ Namespace Dessin
                                 bords.Offset(-k, 0)
                                 g.DrawString(str, fontPosition, brushBord, bords, sf2)
                             Next
+                            brushBord.Dispose()
                         End If
                         g.DrawString(str,
                                      fontPosition,
                                      brush,
                                      bounds,
                                      sf2)
+                        sf2.Dispose()
                         ' End of draw
                     Next
 
@@ -735,7 +735,7 @@ Namespace Dessin
             Dim m As String = St
             Dim pos As Integer
             pos = 0
-            Dim t() As String = m.Split(ControlChars.Cr)
+            Dim t() As String = m.Split(New String() {vbCrLf}, StringSplitOptions.None)
             Dim K As Integer
 
             For K = 0 To t.Length - 1
@@ -1391,8 +1391,8 @@ Namespace Dessin
                 Dim Settings As New XmlReaderSettings
                 Settings.DtdProcessing = DtdProcessing.Ignore
                 Settings.XmlResolver = Nothing
-                Dim xPathDoc As New XPathDocument(XmlReader.Create(ifs2, Settings))
                 Try
+                    Dim xPathDoc As New XPathDocument(XmlReader.Create(ifs2, Settings))
                     T.SetXML(xPathDoc, "", Nom)
                 Catch ex As Exception
                     ifs2.Close()
@@ -1670,14 +1670,24 @@ Namespace Dessin
                     Dim GraphicImage As Graphics
 
                     GraphicImage = Graphics.FromImage(Image)
-                    GraphicImage.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 200, 32))
+                    Dim PenCadre As New Pen(Color.Gray)
+                    GraphicImage.DrawRectangle(PenCadre, New Rectangle(0, 0, 200, 32))
+                    PenCadre.Dispose()
 
                     If ListeAssembly(I) Then
                         T = ListeObjetAssembly(ListeAssemblystring.IndexOf(Liste(I)))
                     Else
                         ' This overload skips the ListeObjet lookup, which is only partly filled
                         ' at this point.
-                        T = Open(Liste(I), ListeAssembly(I))
+                        Try
+                            T = Open(Liste(I), ListeAssembly(I))
+                        Catch ex As Exception
+                            T = Nothing
+                        End Try
+                        If T Is Nothing Then
+                            T = New MyTexteSimple(False)
+                            T.Nom = Liste(I)
+                        End If
                     End If
 
 
