@@ -45,13 +45,13 @@ Namespace Dessin.TypeConverters
       ' bounds the tip follows an ellipse.
       Dim cX As Integer = (e.Bounds.Width / 2)
       Dim cY As Integer = (e.Bounds.Height / 2)
-      e.Graphics.FillRectangle(New SolidBrush(Color.DarkBlue), e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
-      e.Graphics.FillEllipse(New SolidBrush(Color.White), e.Bounds.X + 1, e.Bounds.Y + 1, e.Bounds.Width - 3, e.Bounds.Height - 3)
-      e.Graphics.FillEllipse(New SolidBrush(Color.SlateGray), (cX + e.Bounds.X) - 1, (cY + e.Bounds.Y) - 1, 3, 3)
+      e.Graphics.FillRectangle(Brushes.DarkBlue, e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
+      e.Graphics.FillEllipse(Brushes.White, e.Bounds.X + 1, e.Bounds.Y + 1, e.Bounds.Width - 3, e.Bounds.Height - 3)
+      e.Graphics.FillEllipse(Brushes.SlateGray, (cX + e.Bounds.X) - 1, (cY + e.Bounds.Y) - 1, 3, 3)
       ' Degrees to radians: 90 gives π/2. Screen Y grows downwards, so 90 points straight down and
       ' angles turn clockwise.
       Dim radians As Double = Convert.ToDouble(e.Value) * Math.PI / (180)
-      e.Graphics.DrawLine(New Pen(New SolidBrush(Color.Red), 1), cX + e.Bounds.X, cY + e.Bounds.Y, e.Bounds.X + (cX + CInt((CDbl(cX) * Math.Cos(radians)))), e.Bounds.Y + (cY + CInt((CDbl(cY) * Math.Sin(radians)))))
+      e.Graphics.DrawLine(Pens.Red, cX + e.Bounds.X, cY + e.Bounds.Y, e.Bounds.X + (cX + CInt((CDbl(cX) * Math.Cos(radians)))), e.Bounds.Y + (cY + CInt((CDbl(cY) * Math.Sin(radians)))))
 
     End Sub
 
