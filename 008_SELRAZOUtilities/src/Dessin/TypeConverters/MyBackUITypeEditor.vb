@@ -19,7 +19,7 @@ Namespace Dessin.TypeConverters
 
         Overloads Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
             ' Exact type match: a subclass of MyInterieur is returned unchanged, not edited.
-            If value.GetType IsNot GetType(MyInterieur) Then Return value
+            If value Is Nothing OrElse value.GetType IsNot GetType(MyInterieur) Then Return value
 
             Dim frontTypeEditor As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 
@@ -27,11 +27,12 @@ Namespace Dessin.TypeConverters
 
                 ' The dialog edits a background built from this fill. Only its Interieur goes back
                 ' to the grid, and that happens whatever the dialog result.
-                Dim bCont As New BackZones(CType(value, MyInterieur))
+                Using bCont As New BackZones(CType(value, MyInterieur))
 
-                frontTypeEditor.ShowDialog(bCont)
+                    frontTypeEditor.ShowDialog(bCont)
 
-                Return bCont.mBack.Interieur
+                    Return bCont.mBack.Interieur
+                End Using
 
             End If
             ' Without an editor service, as outside a designer, the value is returned untouched.
