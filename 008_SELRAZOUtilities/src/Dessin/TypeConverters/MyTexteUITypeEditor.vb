@@ -26,9 +26,9 @@ Namespace Dessin.TypeConverters
 
         Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
 
-            ' Needs a non-null value. Anything whose exact type is not MyTexte is returned
+            ' A null value, or anything whose exact type is not MyTexte, is returned
             ' unchanged.
-            If value.GetType IsNot GetType(MyTexte) Then
+            If value Is Nothing OrElse value.GetType IsNot GetType(MyTexte) Then
                 Return value
             End If
 
@@ -40,10 +40,11 @@ Namespace Dessin.TypeConverters
 
             If Not edSvc Is Nothing Then
 
-                Dim dca As New TexteSimple(CType(value, MyTexte), True, False)
-                ' mTexte is returned whatever the dialog result is.
-                edSvc.ShowDialog(dca)
-                Return dca.mTexte
+                Using dca As New TexteSimple(CType(value, MyTexte), True, False)
+                    ' mTexte is returned whatever the dialog result is.
+                    edSvc.ShowDialog(dca)
+                    Return dca.mTexte
+                End Using
 
             End If
 
