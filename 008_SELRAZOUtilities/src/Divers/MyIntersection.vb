@@ -10,7 +10,9 @@ Namespace Divers
             Dim PathPoly As Drawing2D.GraphicsPath
 
             PathPoly = GetPath(P)
-            Return IsIntersect(R, PathPoly)
+            Using PathPoly
+                Return IsIntersect(R, PathPoly)
+            End Using
         End Function
         ''' <summary>
         ''' Only the path's points are tested. The result is True when the bounding box touches the
@@ -35,7 +37,9 @@ Namespace Divers
         Public Shared Function IsInclus(ByVal R As Region, ByVal P As Drawing2D.GraphicsPath()) As Boolean
             Dim PathPoly As Drawing2D.GraphicsPath
             PathPoly = GetPath(P)
-            Return IsInclus(R, PathPoly)
+            Using PathPoly
+                Return IsInclus(R, PathPoly)
+            End Using
         End Function
         ''' <summary>
         ''' True only when the bounding box touches the region and every path point lies inside it.
