@@ -65,6 +65,11 @@ Public Class FontCONFIGConverter
             Dim F As FontCONFIG = CType(value, FontCONFIG)
             Return F.Couleur.Name & ";" & CInt(F.Style).ToString()
         End If
+        If destinationType Is GetType(InstanceDescriptor) And TypeOf value Is FontCONFIG Then
+            Dim FI As FontCONFIG = CType(value, FontCONFIG)
+            Dim Ctor As System.Reflection.ConstructorInfo = GetType(FontCONFIG).GetConstructor(New Type() {GetType(Color), GetType(FontStyle)})
+            Return New InstanceDescriptor(Ctor, New Object() {FI.Couleur, FI.Style})
+        End If
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
 
@@ -82,7 +87,12 @@ Public Class FontCONFIGConverter
             Dim Texte As String = CStr(value)
             Dim Parties() As String
             Parties = Texte.Split(";"c)
-            Return New FontCONFIG(Color.FromName(Parties(0)), CType(CInt(Parties(1)), FontStyle))
+            Dim Coul As Color = Color.FromName(Parties(0))
+            Dim Argb As Integer
+            If Not Coul.IsKnownColor AndAlso Integer.TryParse(Parties(0), NumberStyles.HexNumber, CultureInfo.InvariantCulture, Argb) Then
+                Coul = Color.FromArgb(Argb)
+            End If
+            Return New FontCONFIG(Coul, CType(CInt(Parties(1)), FontStyle))
         End If
         Return Nothing
     End Function
