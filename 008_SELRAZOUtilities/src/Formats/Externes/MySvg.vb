@@ -74,7 +74,7 @@ Namespace Formats.Externes
         St &= ";text-decoration:underline"
       End If
       If F.Strikeout Then
-        St &= ";text-decoration:line-through"
+        St &= If(F.Underline, " line-through", ";text-decoration:line-through")
       End If
 
       'C'est dégueu, mais c'est provisoire
@@ -89,7 +89,7 @@ Namespace Formats.Externes
         ' The top 80% of the height is shared evenly between the lines. For example, Height 100
         ' with 4 lines gives dy = 20, so the baselines fall at Y+20, Y+40, Y+60 and Y+80.
         M &= "<tspan x=""" & (R.X + (R.Width * 0.05)).ToString.Replace(",", ".") & """ dy=""" & ((1 / Sl.Length * (R.Height - (R.Height * 0.2)))).ToString.Replace(",", ".") & """ >"
-        M &= Sl(q)
+        M &= Sl(q).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
         M &= "</tspan>" & vbNewLine
       Next q
       M &= "</text>" & vbNewLine
@@ -123,7 +123,7 @@ Namespace Formats.Externes
         St &= ";text-decoration:underline"
       End If
       If F.Strikeout Then
-        St &= ";text-decoration:line-through"
+        St &= If(F.Underline, " line-through", ";text-decoration:line-through")
       End If
 
       'C'est dégueu, mais c'est provisoire
@@ -136,7 +136,7 @@ Namespace Formats.Externes
       M &= "<text x=""" & (R.X + 3).ToString.Replace(",", ".") & """ y=""" & R.Y.ToString.Replace(",", ".") & """>" & vbNewLine
       For q = 0 To Sl.Length - 1
         M &= "<tspan x=""" & (R.X + (R.Width * 0.05)).ToString.Replace(",", ".") & """ dy=""" & ((1 / Sl.Length * (R.Height - (R.Height * 0.2)))).ToString.Replace(",", ".") & """ >"
-        M &= Sl(q)
+        M &= Sl(q).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
         M &= "</tspan>" & vbNewLine
       Next q
       M &= "</text>" & vbNewLine
