@@ -61,7 +61,7 @@ Partial Public Class MyMIS
         End If
     End Function
     Public Function GetByteArray(ByVal Path As String) As Byte()
-        Dim Str As New IO.FileStream(Path, IO.FileMode.Open)
+        Dim Str As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
         Str.Seek(0, System.IO.SeekOrigin.Begin)
         Dim BR As New IO.BinaryReader(Str)
         BR.BaseStream.Seek(0, System.IO.SeekOrigin.Begin)
@@ -725,7 +725,7 @@ Partial Public Class MyMIS
     Private Function GetBytesFromBitmap(ByVal bmp As System.Drawing.Bitmap) As Byte()
         Dim Str As New System.IO.MemoryStream
         bmp.Save(Str, Imaging.ImageFormat.Bmp)
-        Dim BF() As Byte = Str.GetBuffer
+        Dim BF() As Byte = Str.ToArray
         bmp.Dispose()
         Str.Close()
         Return BF
@@ -741,20 +741,23 @@ Partial Public Class MyMIS
     Public Sub SaveSymbol(ByVal Fichier As String, ByVal S As MySymbole)
         FSMIS = New System.IO.FileStream(Fichier, IO.FileMode.Create, IO.FileAccess.Write)
         FWMIS = New IO.BinaryWriter(FSMIS)
-        SetHEADERMIS(S)
-        Dim i As Integer
-        For i = 0 To S.Count - 1
-            Dim It As ISymboleItem = S.ItemByPosition(i)
-            If It.TypeItem = ShapesEnum.Texte Then
-                If CType(It, MySymboleItemTexte).Texte IsNot Nothing Then SetHEADERSItemTexte(CType(It, MySymboleItemTexte))
-            ElseIf It.TypeItem = ShapesEnum.Image Then
-                If IO.File.Exists(CType(It, MySymboleItemImage).FullPath) Then SetHEADERSItemImage(CType(It, MySymboleItemImage))
-            Else
-                SetHEADERSItem(It)
-            End If
-        Next
-        FSMIS.Close()
-        FWMIS.Close()
+        Try
+            SetHEADERMIS(S)
+            Dim i As Integer
+            For i = 0 To S.Count - 1
+                Dim It As ISymboleItem = S.ItemByPosition(i)
+                If It.TypeItem = ShapesEnum.Texte Then
+                    If CType(It, MySymboleItemTexte).Texte IsNot Nothing Then SetHEADERSItemTexte(CType(It, MySymboleItemTexte))
+                ElseIf It.TypeItem = ShapesEnum.Image Then
+                    If IO.File.Exists(CType(It, MySymboleItemImage).FullPath) OrElse CType(It, MySymboleItemImage).mBytes IsNot Nothing Then SetHEADERSItemImage(CType(It, MySymboleItemImage))
+                Else
+                    SetHEADERSItem(It)
+                End If
+            Next
+        Finally
+            FSMIS.Close()
+            FWMIS.Close()
+        End Try
     End Sub
     Private Sub SetHEADERMIS(ByVal S As MySymbole)
         Dim t(7) As Byte
@@ -906,7 +909,7 @@ Partial Public Class MyMIS
         tbl(0) = S.Texte.Is3D
         tbl(1) = S.Texte.IsArc
         t(26) = MyConvert.BoolToByte(tbl)
-        If S.Texte.Is3D Then
+        If S.Texte.Is3D AndAlso S.Texte.Arc IsNot Nothing Then
             tB = BitConverter.GetBytes(S.Texte.Arc.Signe)
             For i = 0 To tB.Length - 1
                 t(27 + i) = tB(i)
