@@ -43,7 +43,7 @@ Partial Public Class BackZones
         With CType(sender, Selrazo.Windows.Forms.Button)
 
 
-            Dim ColorPicker As New Cyotek.Windows.Forms.ColorPickerDialog()
+            Using ColorPicker As New Cyotek.Windows.Forms.ColorPickerDialog()
             ' Seeds the picker's alpha from the opacity percentage, e.g. 50 % gives Int(127.5) =
             ' 127.
             ColorPicker.Color = System.Drawing.Color.FromArgb(Int(.Back.Background.Opacite / 100 * 255), .Back.Background.Col1)
@@ -54,6 +54,7 @@ Partial Public Class BackZones
                 Opac.Value = Int(ColorPicker.Color.A / 255 * 100)
                 ReInitProprietes()
             End If
+            End Using
         End With
     End Sub
 
