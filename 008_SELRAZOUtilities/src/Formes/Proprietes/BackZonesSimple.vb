@@ -109,7 +109,7 @@ Namespace Formes.Proprietes
 
             BackTmp = MyBackground.Clone
 
-            MyBackground.Bord.Opacite = mBack.Bord.Opacite
+            BackTmp.Bord.Opacite = mBack.Bord.Opacite
 
             BackTmp.Bord.IsBord = mBack.Bord.IsBord
             Button3.Bord = BackTmp.Bord
