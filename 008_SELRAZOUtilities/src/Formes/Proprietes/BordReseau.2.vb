@@ -170,8 +170,10 @@ Partial Public Class BordReseau
         ' required.
         MyImageList.ImageSize = CType(Images.Item(0), Bitmap).Size
         MyImageList.ColorDepth = ColorDepth.Depth32Bit
+        Dim OldImageList As ImageList = SchCoul.ImageList
         SchCoul.ImageList = MyImageList
         SchCoul.Items.Clear()
+        If OldImageList IsNot Nothing Then OldImageList.Dispose()
         For i = 0 To Col.Count - 1
             MyImageList.Images.Add(Images.Item(i))
             ' Item index i is also the image index, so the name list and the image list must stay
