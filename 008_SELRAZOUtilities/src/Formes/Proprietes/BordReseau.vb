@@ -148,10 +148,12 @@ Public Class BordReseau
 
         Dim B As New MyBord(False)
         B.Color1 = Color.FromArgb(Opacite.Value / 100 * 255, mBord.Color1)
+        B.Opacite = mBord.Opacite
         B.IsBord = mBord.IsBord
         P.Bord = B
         Dim B2 As New MyBord(False)
         B2.Color1 = Color.FromArgb(Opacite.Value / 100 * 255, mBord.Color2)
+        B2.Opacite = mBord.Opacite
         B2.IsBord = mBord.IsBord
         P2.Bord = B2
         ' Enum.Parse throws on empty or unknown text. mBord then keeps its previous type, and if
