@@ -113,13 +113,14 @@ Partial Public Class BordReseauSimple
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
-        Dim Palette As New Cyotek.Windows.Forms.ColorPickerDialog
+        Using Palette As New Cyotek.Windows.Forms.ColorPickerDialog
         Palette.Color = mBord.Color1
         If Palette.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ' The colour changes only when the picker closes with OK.
             mBord.Color1 = Palette.Color
             InitProprietes()
         End If
+        End Using
 
     End Sub
 
