@@ -20,6 +20,8 @@ Public Class DataSource
         If Not Data Is Nothing Then
             ' Edits land on this clone, so the object passed in is left untouched.
             Me.mDataSource = Data.Clone
+        Else
+            Me.mDataSource = New MyDataSource
         End If
     End Sub
 
