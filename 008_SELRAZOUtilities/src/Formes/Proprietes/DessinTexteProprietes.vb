@@ -232,7 +232,9 @@ Partial Class DessinTexteProprietes
 
         ILC.ImageSize = BMS.Size
         ILC.ColorDepth = ColorDepth.Depth32Bit
+        Dim OldILC As ImageList = SchCoul.ImageList
         SchCoul.ImageList = ILC
+        If OldILC IsNot Nothing AndAlso OldILC IsNot ILC Then OldILC.Dispose()
         SchCoul.Items.Clear()
         For i = 0 To List.Count - 1
             ILC.Images.Add(ImageList.Item(i))
