@@ -227,7 +227,9 @@ Namespace Formes.Proprietes
             ' one image, and at least as many as there are names in Liste.
             Lst.ImageSize = DirectCast(ListeImage(0), Bitmap).Size
             Lst.ColorDepth = ColorDepth.Depth32Bit
+            Dim Ancienne As ImageList = SchCoul.ImageList
             SchCoul.ImageList = Lst
+            If Ancienne IsNot Nothing Then Ancienne.Dispose()
             SchCoul.Items.Clear()
 
             For Pt As Integer = 0 To Liste.Count - 1
