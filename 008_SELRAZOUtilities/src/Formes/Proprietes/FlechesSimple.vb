@@ -88,11 +88,12 @@ Public Class FlechesSimple
     End Sub
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
 
-        Dim BF As New BackZones(mFleche.Interieur)
-        If BF.ShowDialog = DialogResult.OK Then
-            mFleche.Interieur.GetProprietesFromBackground(BF.mBack.Interieur)
-            Call InitProprietes()
-        End If
+        Using BF As New BackZones(mFleche.Interieur)
+            If BF.ShowDialog = DialogResult.OK Then
+                mFleche.Interieur.GetProprietesFromBackground(BF.mBack.Interieur)
+                Call InitProprietes()
+            End If
+        End Using
 
     End Sub
 
