@@ -330,8 +330,8 @@ Partial Public Class SchemaCouleurs
 
     Private Function GetHexaValue(ByVal V As String) As Short
         Dim v1, v2 As String
-        v1 = V.Substring(0, 1)
-        v2 = V.Substring(1, 1)
+        v1 = V.Substring(0, 1).ToUpperInvariant()
+        v2 = V.Substring(1, 1).ToUpperInvariant()
         Dim i1, i2 As Integer
         ' Characters below "A" are read as decimal digits and letters from "A" map to 10 and up.
         ' For example, "AB" gives 16 * 10 + 11 = 171.
