@@ -50,6 +50,8 @@ Public Class SymboleImageProprietes
                 Dim Src As Bitmap = Bitmap.FromStream(stream)
                 ' The rectangle uses the decoded bitmap's own pixel size, not the size of P.
                 mImage.Draw(e.Graphics, New Rectangle(0, 0, Src.Width, Src.Height))
+                Src.Dispose()
+                stream.Dispose()
             End If
         End If
     End Sub
@@ -101,7 +103,7 @@ Public Class SymboleImageProprietes
         If mImage Is Nothing OrElse System.IO.File.Exists(mImage.FullPath) = False OrElse Me.IsTransparent.Checked = False Then Exit Sub
         Dim Src As Bitmap = New Bitmap(mImage.FullPath)
         Dim X As New ChoixCouleurTransparent(Src, PTrans.BackColor)
-        If X.ShowDialog() Then
+        If X.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             PTrans.BackColor = X.P.BackColor
         End If
         Src.Dispose()
