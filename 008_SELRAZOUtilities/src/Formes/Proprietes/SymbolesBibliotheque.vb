@@ -63,7 +63,7 @@ Public Class SymbolesBibliotheque
         Dim abrir As New Librairies.OpenFile
         dir = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mLibs.Item(Path.Text)
         If Directory.Exists(dir) Then
-            abrir.InitialDirectory = Path.Text
+            abrir.InitialDirectory = dir
         End If
         If abrir.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Path.Text = abrir.InitialLibrairie
