@@ -142,6 +142,8 @@ Partial Public Class TexteSimple
         TextBrush = New TextureBrush(TextImage, WrapMode.Tile)
         ' Only the clip rectangle is refilled with the tiled background.
         e.Graphics.FillRectangle(TextBrush, R)
+        TextBrush.Dispose()
+        TextImage.Dispose()
 
         If mTexte.MacroTexte <> "" Then
             Dim Texte As MyTexte = mTexte.Clone
