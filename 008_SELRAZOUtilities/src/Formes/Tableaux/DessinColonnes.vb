@@ -96,7 +96,11 @@ Public Class DessinColonnes
     End Sub
     Private Sub ReinitColonne()
         If mCol IsNot Nothing And Not Lock Then
-            mCol.Nom = Me.Nom.Text
+            If Me.Nom.Text.ToUpper = mCol.Nom.ToUpper OrElse Not Me.mTableau.NomExist(Me.Nom.Text) Then
+                mCol.Nom = Me.Nom.Text
+            Else
+                MsgBox("La colonne " & Me.Nom.Text & " existe déjà.", MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "Colonnes")
+            End If
             mCol.Label = Me.Libelle.Text
             mCol.Forma = Me.Format.Text
             ' LTyp.Text must be one of the enum names, otherwise Enum.Parse throws.
