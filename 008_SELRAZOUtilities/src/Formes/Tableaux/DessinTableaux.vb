@@ -334,7 +334,7 @@ Public Class DessinTableaux
             If mTableau.DataSource Is Nothing Then
                 Dim num As Integer
                 ' Row count is read from the first column, as in InitProprietesTableau.
-                num = mTableau(0).Count
+                If mTableau.Count > 0 Then num = mTableau(0).Count Else num = 0
                 If Lignes.Value > num Then
                     mTableau.SetLignes(Lignes.Value)
                     ReinitTableau()
@@ -342,6 +342,10 @@ Public Class DessinTableaux
                     If MsgBox("Voulez-vous supprimer " & (num - Lignes.Value).ToString & " lignes du tableau ?", MsgBoxStyle.OkCancel, "Tableau") = MsgBoxResult.Ok Then
                         mTableau.SetLignes(Lignes.Value)
                         ReinitTableau()
+                    Else
+                        Lock = True
+                        Lignes.Value = num
+                        Lock = False
                     End If
                 End If
             Else
@@ -468,6 +472,7 @@ Public Class DessinTableaux
                 f.Filter = Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Filtre.8")
                 If f.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     mTableau.mDataSourceFile = f.FileName
+                    Table.Text = Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(f.FileName)
                 End If
             End If
 
