@@ -68,10 +68,10 @@ Public Class MyStatDesc
       Return mFile
     End Get
     Set(ByVal Value As String)
-      mFile = Value
       ' An empty path keeps the previous table. A path to a missing file is stored but loads
       ' nothing.
-      If mFile = vbNullString Then Exit Property
+      If Value = vbNullString Then Exit Property
+      mFile = Value
 
       If System.IO.File.Exists(mFile) Then
         Ta = New MyTable()
@@ -196,8 +196,8 @@ Public Class MyStatDesc
     AddCode(msg, "  Tab " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
     AddCode(msg, "    Ouvre " & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(FileOut) & " ;")
     St = ""
-    ' The emptiness test uses the raw text, but the new names use the trimmed prefix.
-    If Prefix.Text <> "" Then
+    ' The emptiness test and the new names both use the trimmed prefix.
+    If Prefix.Text.Trim <> "" Then
       For i = 0 To VarsAdd.Count - 1
         Vr = VarsAdd(i)
         AddCode(msg, Prefix.Text.Trim & Vr.Nom & " = " & Vr.Nom & " ;")
@@ -219,6 +219,7 @@ Public Class MyStatDesc
     V = Variables(Index)
     If V IsNot Nothing Then
       TID.Text = V.Nom
+      If VClass IsNot Nothing AndAlso Not Vars.VariableExiste(VClass.Nom) Then Vars.Add(VClass)
       VClass = V
       ' The grouping variable is taken out of Vars so it no longer appears in ListVar.
       Vars.Remove(VClass.Nom)
@@ -265,6 +266,7 @@ Public Class MyStatDesc
     Dim i As Integer
     Dim L As ListViewItem
     Dim V As MyVariable
+    Dim Ajout As Boolean = False
     For i = 0 To ListVar.Items.Count - 1
       L = ListVar.Items(i)
       If L.Selected Then
@@ -273,7 +275,7 @@ Public Class MyStatDesc
           If VClass IsNot Nothing Then
             If VClass.Nom = V.Nom Then
               MsgBox("Vous ne pouvez pas calculer de statistiques sur la variable de regroupement", MsgBoxStyle.Information, "Aggrégation")
-              Exit Sub
+              Exit For
             End If
           End If
           If Not VarsAdd.VariableExiste(V.Nom) Then
@@ -284,12 +286,13 @@ Public Class MyStatDesc
                      "la seule fonction possible pour les statistiques descriptives est N", MsgBoxStyle.Information, "Statistiques descriptives")
               N.Checked = True
             End If
-            ' ListVar is rebuilt here, which clears its selection for the rest of this loop.
-            ListeVariables()
+            ' ListVar is rebuilt once after the loop, since a rebuild clears its selection.
+            Ajout = True
           End If
         End If
       End If
     Next i
+    If Ajout Then ListeVariables()
   End Sub
 
   Private Sub RemoveValeur_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
