@@ -73,6 +73,7 @@ Partial Public Class MySchemaBordControl
         ' refresh
 
         InitListeSchemasCouleurs(sch.SchCoul.Text)
+        sch.Dispose()
 
     End Sub
 
