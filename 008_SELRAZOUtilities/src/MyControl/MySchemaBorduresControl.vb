@@ -58,7 +58,9 @@ Public Class MySchemaBorduresControl
 
         schLIST.ImageSize = B.Size
         schLIST.ColorDepth = ColorDepth.Depth32Bit
+        Dim oldLIST As ImageList = SchCoul.ImageList
         SchCoul.ImageList = schLIST
+        If oldLIST IsNot Nothing AndAlso oldLIST IsNot schLIST Then oldLIST.Dispose()
         SchCoul.ItemHeight = B.Height
 
         SchCoul.Items.Clear()
@@ -89,6 +91,7 @@ Public Class MySchemaBorduresControl
         Dim SB As New SchemaBordures
         SB.ShowDialog()
         Me.InitListeSchemasCouleurs(SB.SchCoul.Text)
+        SB.Dispose()
     End Sub
 
 
