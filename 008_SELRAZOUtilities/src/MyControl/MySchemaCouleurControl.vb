@@ -67,10 +67,11 @@ Public Class MySchemaCouleurControl
     End Property
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim frm As New Selrazo.Utilities.Formes.Proprietes.SchemaCouleurs
+        Using frm As New Selrazo.Utilities.Formes.Proprietes.SchemaCouleurs
         frm.ShowDialog()
         ' Reloads with the scheme chosen in the editor and resets the type to BackEtBord.
         InitListeSchemasCouleurs(frm.SchCoul.Text, SchemaCouleurType.BackEtBord)
+        End Using
     End Sub
 
 
