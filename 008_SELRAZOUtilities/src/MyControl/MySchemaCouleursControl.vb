@@ -51,7 +51,9 @@ Partial Public Class MySchemaCouleursControl
       ' ImageListeImages must hold at least one image, and at least as many as there are titles.
       IL.ImageSize = DirectCast(Images.Item(0), Bitmap).Size
       IL.ColorDepth = ColorDepth.Depth32Bit
+      Dim OldIL As ImageList = SchCoul.ImageList
       SchCoul.ImageList = IL
+      If OldIL IsNot Nothing AndAlso OldIL IsNot IL Then OldIL.Dispose()
       SchCoul.ItemHeight = DirectCast(Images.Item(0), Bitmap).Height
       SchCoul.Items.Clear()
       Dim i As Integer
@@ -82,6 +84,7 @@ Partial Public Class MySchemaCouleursControl
       Dim Categorie As New SELRAZO.Utilities.Formes.Proprietes.SchemaCouleurs
       Categorie.ShowDialog()
       InitListeSchemasCouleurs(Categorie.SchCoul.Text, SchemaCouleurType.BackEtBord)
+      Categorie.Dispose()
    End Sub
 
    Protected Sub Panel1_MouseUp(ByVal Sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
