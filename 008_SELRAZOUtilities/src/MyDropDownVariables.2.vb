@@ -33,8 +33,12 @@ Public Class MyDropDownVariables
             imgListe.ImageSize = B.Size
         End If
         imgListe.ColorDepth = ColorDepth.Depth32Bit
+        Dim AncienneListe As ImageList = SchCoul.ImageList
         SchCoul.ImageList = imgListe
         SchCoul.Items.Clear()
+        If AncienneListe IsNot Nothing AndAlso AncienneListe IsNot imgListe Then
+            AncienneListe.Dispose()
+        End If
         Me.SchCoul.ShowText = False
 
         For J = 0 To Liste.Count - 1
