@@ -97,6 +97,7 @@ Public MustInherit Class MyInstanceFactory
                 ' "Selrazo.Utilities.SchemaBords.Liste.xml".
                 Dim file As Stream = myAssembly.GetManifestResourceStream(EspaceNom & Me.Fichier & ".Liste.xml")
                 Dim docNav As New XPathDocument(file)
+                file.Close()
                 Dim nav As XPathNavigator = docNav.CreateNavigator()
 
                 Dim iter As XPathNodeIterator = nav.Select(Navigation)
@@ -124,7 +125,7 @@ Public MustInherit Class MyInstanceFactory
         End If
         If Directory.Exists(Path.Combine(AppRacine, "Config")) Then
             Dim p As String = Path.Combine(AppRacine, "Config")
-            Dim fsFichier As FileStream = New FileStream(Path.Combine(p, Me.Fichier & ".xml"), FileMode.Open)
+            Using fsFichier As FileStream = New FileStream(Path.Combine(p, Me.Fichier & ".xml"), FileMode.Open)
 
             Dim docNav As New XPathDocument(fsFichier)
             Dim nav As XPathNavigator = docNav.CreateNavigator()
@@ -142,7 +143,7 @@ Public MustInherit Class MyInstanceFactory
 
                 End Try
             End While
-            fsFichier.Close()
+            End Using
         End If
     End Sub
     ''' <summary>
