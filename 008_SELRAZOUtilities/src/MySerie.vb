@@ -176,13 +176,15 @@ Public Class MySerie
     ''' </summary>
     Public Function GetListeValues() As String
         Dim l As String = ""
+        Dim Premier As Boolean = True
         For i As Integer = 0 To Count() - 1
             Dim M As MyValue = Item(i)
             If Not M.mIsMissing Then
-                l += CType(M.Valeur, String)
-                If i < Count() - 1 Then
+                If Not Premier Then
                     l += ","
                 End If
+                l += CType(M.Valeur, String)
+                Premier = False
             End If
         Next
         Return l
@@ -248,6 +250,10 @@ Public Class MySerie
                         Return Strings.Format(da, mFormat)
                     End If
                 Else
+                    Dim d As Double
+                    If Double.TryParse(Va.mValeur.ToString, d) Then
+                        Return Strings.Format(Date.FromOADate(d), "dd/MM/yyyy")
+                    End If
                     Return Strings.Format(CDate(Va.mValeur), "dd/MM/yyyy")
                 End If
             ElseIf IsNumeric() Then
@@ -506,7 +512,7 @@ Public Class MySerie
         ' There are three forms: a full element with values, a self-closing element with
         ' attributes when there are no values, and a bare element when there is no name.
         If Count() > 0 And Nom <> "" Then
-            Str.Append(Tb & ("<" & Balise & " Nom=""" & Nom & """ Format=""" & mFormat & """ Type=""") + mT.ToString + """ Label=""" & Label & """>" & vbNewLine)
+            Str.Append(Tb & ("<" & Balise & " Nom=""" & System.Security.SecurityElement.Escape(Nom) & """ Format=""" & System.Security.SecurityElement.Escape(mFormat) & """ Type=""") + mT.ToString + """ Label=""" & System.Security.SecurityElement.Escape(Label) & """>" & vbNewLine)
             For i As Integer = 0 To Count() - 1
                 Dim M As MyValue = Item(i)
                 If M.mIsMissing Then
@@ -517,7 +523,7 @@ Public Class MySerie
             Next
             Config.MyXML.SetBaliseFerme(Str, niveau, Balise)
         ElseIf Nom <> "" Then
-            Str.Append(Tb & ("<" & Balise & " Nom=""" & Nom & """ Format=""" & mFormat & """ Type=""") + mT.ToString + """ Label=""" & Label & """ />" & vbNewLine)
+            Str.Append(Tb & ("<" & Balise & " Nom=""" & System.Security.SecurityElement.Escape(Nom) & """ Format=""" & System.Security.SecurityElement.Escape(mFormat) & """ Type=""") + mT.ToString + """ Label=""" & System.Security.SecurityElement.Escape(Label) & """ />" & vbNewLine)
         Else
             Str.Append(Tb & "<" & Balise & " />" & vbNewLine)
         End If
