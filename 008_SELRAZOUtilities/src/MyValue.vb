@@ -90,8 +90,8 @@ Public Class MyValue
             End If
         ElseIf Parseur.MyVariable.IsTypeNumeric(T) Then
             'V est une valeur numérique
-            If IsNumeric(V.Replace(".", ",")) Then
-                mValeur = CDbl(V.Replace(".", ","))
+            If IsNumeric(V.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
+                mValeur = CDbl(V.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                 mIsMissing = False
             Else
                 mIsMissing = True
