@@ -44,7 +44,7 @@ Partial Public Class MySchemaBordures
                 SaveXML("Defaut")
             End If
         Else
-            If Not IsAssembly("Defaut") Then
+            If Not IsAssembly("Defaut") AndAlso Not IO.File.Exists(RenvoiFichier("COULEURS.Schemas.Bordures.Defaut", "") & ".xml") Then
                 SaveXML("Defaut")
             End If
         End If
@@ -116,6 +116,8 @@ Partial Public Class MySchemaBordures
                     End If
                 End If
             End If
+        Else
+            Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un schéma prédéfini")
         End If
         ' Options run in execution order, counted from 1.
         For i As Integer = 1 To P.GetNbLignesMultipleExecution()
@@ -300,8 +302,8 @@ Partial Public Class MySchemaBordures
         Dim MP As New MySchemaBordures(False)
         If IO.File.Exists(Path) Then
             Dim mStream As New IO.FileStream(Path, IO.FileMode.Open)
-            Dim xPathDoc As New XPathDocument(mStream)
             Try
+                Dim xPathDoc As New XPathDocument(mStream)
                 MP.SetXML(xPathDoc, "", Nom)
             Catch ex As Exception
                 mStream.Close()
@@ -318,7 +320,10 @@ Partial Public Class MySchemaBordures
         ' NomExist.
         If IsAssembly(Nom) Then
             Dim Assembly As Assembly = Assembly.GetExecutingAssembly
-            Dim ms As MySchemaBordures = Open(Assembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim ms As MySchemaBordures
+            Using rs As IO.Stream = Assembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                ms = Open(rs, Nom)
+            End Using
             ms.Nom = Nom
             Return ms
         Else
