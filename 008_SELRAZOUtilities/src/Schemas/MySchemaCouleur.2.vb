@@ -38,7 +38,7 @@ Namespace Schemas
       Public Sub Draw(ByVal g As Graphics, ByVal P() As Drawing2D.GraphicsPath)
          For i As Integer = 0 To P.Length - 1
             ' Paths with no points are skipped, so no background or icon is drawn for them.
-            If P(i).PathPoints.Length > 0 Then
+            If P(i).PointCount > 0 Then
                Draw(g, P(i))
             End If
          Next
