@@ -66,8 +66,8 @@ Namespace Schemas
                 End If
             Else
                 ' Even without HasInit, a missing built-in "Defaut" causes an empty "Defaut" file
-                ' to be written.
-                If MySchemaCouleurs.IsAssembly("Defaut") = False Then
+                ' to be written when no user "Defaut" file exists yet.
+                If MySchemaCouleurs.IsAssembly("Defaut") = False AndAlso File.Exists(RenvoiFichier("COULEURS.Schemas.Couleurs" & "." & "Defaut", "") & ".xml") = False Then
                     SaveXML("Defaut")
                 End If
             End If
@@ -163,6 +163,8 @@ Namespace Schemas
                         End If
                     End If
                 End If
+            Else
+                Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un texte prédéfini")
             End If
 
             'On exécute les options restantes dans l'ordre donné en ligne d'exécution
@@ -490,8 +492,8 @@ Namespace Schemas
                 ' resources.
                 Reglages.DtdProcessing = DtdProcessing.Ignore
                 Reglages.XmlResolver = Nothing
-                Dim xPathDoc As New XPath.XPathDocument(XmlReader.Create(maFile, Reglages))
                 Try
+                    Dim xPathDoc As New XPath.XPathDocument(XmlReader.Create(maFile, Reglages))
                     Me_.SetXML(xPathDoc, "", Nom)
                 Catch ex As Exception
                     ' An error while reading the schema content closes the file and returns
@@ -693,7 +695,7 @@ Namespace Schemas
                     If Nomelement.ToUpper.StartsWith("SELRAZO.UTILITIES" & "." & Espace.ToUpper & ".") And Nomelement.ToUpper.EndsWith(".XML") Then
                         Dim str As String = Nomelement.Remove(Nomelement.Length - 4, 4)
                         'Enleve le prefixe supperflus
-                        str = str.Remove(0, 14 + Espace.Length + 1)
+                        str = str.Remove(0, 18 + Espace.Length + 1)
                         Liste.Add(str)
 
                     End If
@@ -730,6 +732,11 @@ Namespace Schemas
                 Dim PathB As New Drawing2D.GraphicsPath
 
 
+                If ImageListeImages Is Nothing = False Then
+                    For Each Ancienne As Bitmap In ImageListeImages
+                        Ancienne.Dispose()
+                    Next
+                End If
                 ImageListeImages = New ArrayList
                 ImageListeImages.Clear()
 
@@ -749,7 +756,7 @@ Namespace Schemas
                         ' Ceiling makes the strips cover the full width. For example, 3 colours
                         ' give 27 px strips at x = 0, 27 and 54, and the last strip is cut at 80
                         ' by the bitmap edge.
-                        Dim ixt As Integer = CType(Math.Ceiling(80 / Lc.Count), Integer)
+                        Dim ixt As Integer = CType(Math.Ceiling(80 / Math.Max(Lc.Count, 1)), Integer)
                         For j As Integer = 0 To Lc.Count - 1
                             Lc(j).mBack.Back.DrawRectangle(G, New Rectangle(ix, 0, ixt, 24))
                             ix += ixt
@@ -797,9 +804,9 @@ Namespace Schemas
                     ' T = "" means that none of R, G or B is missing.
                     If T = "" Then
 
-                        Dim str As String = Nomelement.Remove(Nomelement.Length - 4, 4)
+                        Dim str As String = Nomelement.Remove(Nomelement.Length - 8, 8)
                         'Enleve le prefixe supperflus
-                        str = str.Remove(0, 14 + EspaceNom.Length + 1)
+                        str = str.Remove(0, 18 + EspaceNom.Length + 1)
                         Liste.Add(str)
                     End If
                     TSelrazo.CloseTable()
@@ -868,8 +875,8 @@ Namespace Schemas
             'Teste la présence d'un fichier Cynorel en ressource
             For Each Nomelement As String In ToutelesRessources
                 'Enleve l'extension de la fin
-                Dim str As String = Nomelement.Remove(Nomelement.Length - 4, 4)
-                If str.ToUpper = "SELRAZO.UTILITIES." & EspaceNom.ToUpper & "." & Nom.ToUpper Then
+                Dim str As String = Nomelement.Remove(Nomelement.Length - 8, 8)
+                If str.ToUpper = "SELRAZO.UTILITIES." & EspaceNom.ToUpper & "." & Nom.ToUpper And Nomelement.ToUpper.EndsWith(".SELRAZO") Then
                     Dim TSelrazo As New MyTable
                     TSelrazo.FichierAssembly(System.Reflection.Assembly.GetExecutingAssembly) = Nomelement
                     TSelrazo.IsVarInTab("R G B", T)
