@@ -73,7 +73,7 @@ Namespace Schemas
                         ' clips whatever runs past its 80 px edge. Above 78 colours a strip would
                         ' be under one pixel wide, so only the first colour fills the frame.
                         If ow.Count <= 78 Then
-                            Dim larg As Integer = CInt(Math.Ceiling(78 / ow.Count))
+                            Dim larg As Integer = CInt(Math.Ceiling(78 / Math.Max(ow.Count, 1)))
                             For i As Integer = 0 To ow.Count - 1
                                 ow.Item(i).Interieur.DrawRectangle(g, New Rectangle(po, 1, larg, 22))
                                 po += larg
@@ -91,6 +91,7 @@ Namespace Schemas
 
                     Next
                     sf.Dispose()
+                    font.Dispose()
                 End If
 
                 Return ToStrings()
