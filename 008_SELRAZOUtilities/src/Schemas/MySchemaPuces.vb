@@ -78,8 +78,8 @@ Namespace Schemas
 
 #Region "Constructeurs"
       ''' <summary>
-      ''' True loads the built-in Defaut set into this one. With either value, when no built-in
-      ''' Defaut exists, this still-empty set is saved as Defaut.
+      ''' True loads the built-in Defaut set into this one. With either value, when neither a
+      ''' built-in nor a user Defaut exists, this still-empty set is saved as Defaut.
       ''' </summary>
       Public Sub New(ByVal HasInit As Boolean)
          If HasInit Then
@@ -89,11 +89,11 @@ Namespace Schemas
                   Me.Nom = S.Nom
                   GetProprietesFromOpen(S)
                End If
-            Else
+            ElseIf Not DefautFichierExiste() Then
                Me.SaveXML("Defaut")
             End If
          Else
-            If Not IsAssembly("Defaut") Then
+            If Not IsAssembly("Defaut") AndAlso Not DefautFichierExiste() Then
                Me.SaveXML("Defaut")
             End If
          End If
@@ -113,6 +113,9 @@ Namespace Schemas
             End If
          End If
       End Sub
+      Private Shared Function DefautFichierExiste() As Boolean
+         Return File.Exists(Config.Fonctions.RenvoiFichier("COULEURS.Schemas.Puces.Defaut", "") & ".xml")
+      End Function
 #End Region
 
 #Region "MyEvent"
@@ -174,6 +177,8 @@ Namespace Schemas
                   End If
                End If
             End If
+         Else
+            Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un texte prédéfini")
          End If
 
          ' Options run in their execution order, so puces are appended in that order.
@@ -364,8 +369,8 @@ Namespace Schemas
          Dim Sh As New MySchemaPuces(False)
          If System.IO.File.Exists(Path) Then
             Dim str As New FileStream(Path, FileMode.Open)
-            Dim xPathDoc As New XPathDocument(str)
             Try
+               Dim xPathDoc As New XPathDocument(str)
                Sh.SetXML(xPathDoc, "", Nom)
             Catch ex As Exception
                str.Close()
@@ -546,7 +551,9 @@ Namespace Schemas
                ' drawn. For example, 4 puces give slots 30 px wide at 0, 30, 60 and 90; 10 puces
                ' give 12 px slots and only 72 px are used. With 48 or more, only the first puce is
                ' drawn, over the full width.
-               If (M.Count < 48) Then
+               If M Is Nothing OrElse M.Count = 0 Then
+                  ' Nothing to draw: the preview stays blank.
+               ElseIf (M.Count < 48) Then
                   Dim inc As Integer = CInt(Math.Ceiling(120 / M.Count))
                   For i As Integer = 0 To Math.Min(M.Count - 1, 5)
                      Dim Op As MyPuce = M.Items(i)
