@@ -162,6 +162,8 @@ Partial Public Class MySchemaFleche
                     End If
                 End If
             End If
+        Else
+            Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un schéma prédéfini")
         End If
 
         '*******************************************************************************************************
@@ -514,6 +516,11 @@ Partial Public Class MySchemaPuces
 
     Public Overrides Function GetListe(Reinit As Boolean) As List(Of String)
         If Reinit Then
+            If Images IsNot Nothing Then
+                For Each b As Bitmap In Images
+                    b.Dispose()
+                Next
+            End If
             Images = New List(Of Bitmap)
             'Image de la liste ImageList2
             Dim l As New StringFormat
@@ -528,7 +535,7 @@ Partial Public Class MySchemaPuces
                 ' Below 118 items, each cell gets an equal share of the 118-pixel width, rounded
                 ' up. For example, 4 items give Ceiling(29.5) = 30, with cells at x = 1, 31, 61,
                 ' 91.
-                If OuF.Count < 118 Then
+                If OuF.Count > 0 AndAlso OuF.Count < 118 Then
                     Dim nbmax As Integer = Math.Ceiling(118 / OuF.Count())
                     ' At most six items are drawn (indexes 0 to 5), whatever the count.
                     For i As Integer = 0 To Math.Min(OuF.Count - 1, 5)
@@ -536,7 +543,7 @@ Partial Public Class MySchemaPuces
                         MyPuceI.DrawPuce(G, New Rectangle(x, 1, nbmax, 22))
                         x += nbmax
                     Next
-                Else
+                ElseIf OuF.Count >= 118 Then
                     ' At 118 items or more, only the first item is drawn, over the whole area.
                     Dim MyPuceI As MyPuce = OuF(0)
                     MyPuceI.DrawPuce(G, New Rectangle(0, 0, 118, 22))
@@ -550,6 +557,7 @@ Partial Public Class MySchemaPuces
                 Images.Add(bm)
             Next
             l.Dispose()
+            Ft.Dispose()
         End If
         Return ToStrings()
     End Function
