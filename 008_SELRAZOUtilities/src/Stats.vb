@@ -121,9 +121,10 @@ Module Stats
         Dim i = CInt(N * Pct)
         Dim Temp As Double = Math.Round(N * Pct, 3)
         If i < Temp Then i = i + 1
-        ' Once the index reaches N, the result is the largest value plus one, e.g. N = 10 with Pct
-        ' = 1.
-        If i > U.Length - 1 Then Return U(U.Length - 1) + 1
+        If i < 1 Then i = 1
+        ' Once the index passes N, the result is the largest value plus one, e.g. N = 10 with Pct
+        ' = 1.1.
+        If i > U.Length Then Return U(U.Length - 1) + 1
 
         Return U(i - 1)
     End Function
@@ -141,10 +142,10 @@ Module Stats
                 Exit For
             End If
         Next
-        Q = i + 1
+        Q = Math.Min(i + 1, N)
 
         ' With U = {10,20,30,40}, Value 20 gives 0.5, 25 gives 0.75, anything below 10 gives 0,
-        ' and above 40 the loop runs out and gives 1.25.
+        ' and above 40 gives 1.
         If Value < U(0) Then
             Q = 0
         End If
