@@ -211,7 +211,7 @@ Namespace Symboles
         End Sub
 
         Public Sub SaveBMP(ByVal Fichier As String, ByVal Width As Integer, ByVal Height As Integer)
-            If Width <= 1 And Height <= 1 Then Exit Sub
+            If Width <= 1 Or Height <= 1 Then Exit Sub
             Dim b As New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
             Dim g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.Transparent)
@@ -223,6 +223,8 @@ Namespace Symboles
             b.Dispose()
         End Sub
 
+        Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
         ''' <summary>
         ''' Any exception is caught here and not reported to the caller.
         ''' </summary>
@@ -231,20 +233,28 @@ Namespace Symboles
                 ' This pixel format has no alpha channel, so transparency is restored below
                 ' through MakeTransparent.
                 Dim b As New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format16bppRgb555)
-                Dim g As Graphics = Graphics.FromImage(b)
+                Try
+                    Dim g As Graphics = Graphics.FromImage(b)
 
-                g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                    g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
 
-                g.Clear(Color.Transparent)
-                Me.Draw(g, New RectangleF(0, 0, Width - 1, Height - 1), SmoothingMode.HighQuality)
-                g.Dispose()
-                ' Every pixel with the same color as the top-left pixel becomes transparent,
-                ' including pixels drawn by the symbol.
-                b.MakeTransparent(b.GetPixel(0, 0))
-                Dim w As IO.StreamWriter = System.IO.File.CreateText(Fichier)
-                Icon.FromHandle(b.GetHicon).Save(w.BaseStream)
-                w.Close()
-                b.Dispose()
+                    g.Clear(Color.Transparent)
+                    Me.Draw(g, New RectangleF(0, 0, Width - 1, Height - 1), SmoothingMode.HighQuality)
+                    g.Dispose()
+                    ' Every pixel with the same color as the top-left pixel becomes transparent,
+                    ' including pixels drawn by the symbol.
+                    b.MakeTransparent(b.GetPixel(0, 0))
+                    Using w As IO.StreamWriter = System.IO.File.CreateText(Fichier)
+                        Dim hIcon As IntPtr = b.GetHicon
+                        Try
+                            Icon.FromHandle(hIcon).Save(w.BaseStream)
+                        Finally
+                            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+                        End Try
+                    End Using
+                Finally
+                    b.Dispose()
+                End Try
             Catch ex As Exception
 
             End Try
@@ -840,7 +850,8 @@ Namespace Symboles
             For i As Integer = 0 To Me.Count - 1
                 Dim sit As ISymboleItem = ItemByPosition(i)
                 Try
-                    ' A failure in one item is ignored so the remaining items still draw.
+                    ' A failure in one item is ignored so the remaining items still draw. Items
+                    ' draw with the symbol's own quality, Smooth, which its .mis file keeps, not S.
                     sit.Draw(g, Rect, OutBound, Me.Smooth)
                 Catch ex As Exception
 
@@ -851,7 +862,11 @@ Namespace Symboles
                      sit.TypeItem = Formats.MIS.MyMIS.ShapesEnum.MasquePolygon Then
                     Masque = True
                 Else
-                    If Masque Then g.Restore(gsto)
+                    If Masque Then
+                        g.Restore(gsto)
+                        gsto = g.Save()
+                        Masque = False
+                    End If
 
                 End If
             Next
@@ -927,7 +942,7 @@ Namespace Symboles
         ''' </summary>
         Public Overloads Sub Dispose() Implements IDisposable.Dispose
             For i As Integer = 0 To Me.Count - 1
-                Me.Item(i).Points.Dispose()
+                If Me.Item(i).Points IsNot Nothing Then Me.Item(i).Points.Dispose()
             Next
         End Sub
 
