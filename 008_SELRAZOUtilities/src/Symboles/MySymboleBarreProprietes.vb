@@ -131,6 +131,7 @@ Public Class MySymboleBarreProprietes
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim mv As New MySymboleButtonViewer(mBarre)
         mv.ShowDialog()
+        mv.Dispose()
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
