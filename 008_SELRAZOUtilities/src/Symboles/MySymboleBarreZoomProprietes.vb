@@ -126,7 +126,7 @@ Public Class MySymboleBarreZoomProprietes
     Private Sub Button8_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button8.Click
         ' Text that is not numeric is silently ignored.
         If IsNumeric(TVal.Text) Then
-            Dim v As Double = Double.Parse(TVal.Text)
+            Dim v As Double = CDbl(TVal.Text)
             Dim Symbole As MySymboleButton = mBarre(0)
             ' Skipping a value already present keeps the list free of duplicates, and sorting
             ' after each add keeps it ascending.
