@@ -505,6 +505,7 @@ Partial Public Class MySymboleButtonBand
                 Dim RInt As New RectangleF(Me.Location.X + Me.Size.Height, Me.Location.Y + Me.Size.Height, Me.Size.Width - 2 * Me.Size.Height, Me.Size.Width - 2 * Me.Size.Height)
                 g.DrawEllipse(Pen, RExt)
                 g.DrawEllipse(Pen, RInt)
+                Brush.Dispose()
             End If
 
         Else
@@ -516,6 +517,7 @@ Partial Public Class MySymboleButtonBand
                 Dim RInt As New RectangleF(Me.Location.X + Me.Size.Height, Me.Location.Y + Me.Size.Height, Me.Size.Width - 2 * Me.Size.Height, Me.Size.Width - 2 * Me.Size.Height)
                 g.DrawEllipse(Pen, RExt)
                 g.DrawEllipse(Pen, RInt)
+                Brush.Dispose()
             Else
                 Dim R As New Rectangle(Me.Location.X, Me.Location.Y, Me.Size.Width, Me.Size.Height)
                 g.DrawRectangle(Pen, R)
@@ -595,6 +597,7 @@ Partial Public Class MySymboleButtonBand
             FigInt.Dispose()
 
             g.FillEllipse(Brush, RExt)
+            Brush.Dispose()
             g.Restore(State)
 
         Else
@@ -760,6 +763,8 @@ Partial Public Class MySymboleButtonBand
             Reg.Exclude(FigInt)
             Dim b As Boolean = Reg.IsVisible(x, y)
             Reg.Dispose()
+            FigExt.Dispose()
+            FigInt.Dispose()
             Return b
 
         End If
