@@ -263,7 +263,7 @@ Public Class MySymboleButtonBandArray
         For j = 0 To Count - 1
             Dim MSB As MySymboleButtonBand = CType(Me(j), MySymboleButtonBand)
             If MSB.mType <> MySymboleButtonBand.TypeBarres.Sample Then
-                L = LT & "<Barre Titre=" & Chr(34) & MSB.Text & Chr(34) & " Type=" & Chr(34) & MSB.mType.ToString & Chr(34) & ">" & vbCrLf
+                L = LT & "<Barre Titre=" & Chr(34) & System.Security.SecurityElement.Escape(MSB.Text) & Chr(34) & " Type=" & Chr(34) & MSB.mType.ToString & Chr(34) & ">" & vbCrLf
                 GetXML &= L
                 GetXML &= MSB.GetXML(4)
                 GetXML &= LT & "</Barre>" & vbCrLf
@@ -300,10 +300,11 @@ Public Class MySymboleButtonBandArray
             racineP &= "\BarreOutils.xml"
             If File.Exists(racineP) Then
 
-                Dim FS As New System.IO.FileStream(racineP, IO.FileMode.Open)
+                Using FS As New System.IO.FileStream(racineP, IO.FileMode.Open)
                 Dim xpathDoc As New Xml.XPath.XPathDocument(FS)
                 SetXML(xpathDoc)
                 FS.Close()
+                End Using
                 ' After loading there is always one Deplacement band and one Zoom band. If the
                 ' file has none, a hidden one is added.
                 If GetDeplacementBand() Is Nothing Then
@@ -327,10 +328,11 @@ Public Class MySymboleButtonBandArray
         Path = RenvoiFichier(Path, ".xml", False)
         If File.Exists(Path) Then
             Try
-                Dim FS As New System.IO.FileStream(Path, IO.FileMode.Open)
+                Using FS As New System.IO.FileStream(Path, IO.FileMode.Open)
                 Dim xpathDoc As New Xml.XPath.XPathDocument(FS)
                 SetXML(xpathDoc)
                 FS.Close()
+                End Using
 
                 If GetDeplacementBand() Is Nothing Then
                     Dim mSB As New MySymboleButtonBand(MySymboleButtonBand.TypeBarres.Deplacement, mParent)
