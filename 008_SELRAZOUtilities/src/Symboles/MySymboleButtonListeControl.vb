@@ -70,14 +70,14 @@ Public Class MySymboleButtonListeControl
             Dim T = e.Graphics.MeasureString(B.ToolTipText, F)
             ' Mettre en évidence....
             If onS Is B Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.LightBlue), rectR)
-                e.Graphics.DrawRectangle(New Pen(SystemColors.ControlDarkDark), rectR)
+                e.Graphics.FillRectangle(Brushes.LightBlue, rectR)
+                e.Graphics.DrawRectangle(SystemPens.ControlDarkDark, rectR)
             End If
             ' The selection is painted after the hover, so a row that is both shows the selection
             ' colour.
             If mSelButton Is B Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.LightGoldenrodYellow), rectR)
-                e.Graphics.DrawRectangle(New Pen(SystemColors.ControlDarkDark), rectR)
+                e.Graphics.FillRectangle(Brushes.LightGoldenrodYellow, rectR)
+                e.Graphics.DrawRectangle(SystemPens.ControlDarkDark, rectR)
             End If
             ' Each button is drawn as if hovered, then the flag is reset so its real state is
             ' kept.
@@ -93,10 +93,12 @@ Public Class MySymboleButtonListeControl
             sf.Dispose()
 
             brushText.Dispose()
+            brushTextOff.Dispose()
             ' Moves the origin down one row. This only affects the Graphics of this paint event.
             e.Graphics.TranslateTransform(0, ItemHeight)
         Next
         mSBB.mIsOnBarre = False
+        F.Dispose()
 
     End Sub
 #End Region
@@ -143,7 +145,7 @@ Public Class MySymboleButtonListeControl
 
             ' Rows start at y 0 and step by ItemHeight, as in painting, with a 10 pixel margin on
             ' each side.
-            Dim R As New Rectangle(10, ty, Me.Width - 20, ItemHeight)
+            Dim R As New Rectangle(10, ty, P.Width - 20, ItemHeight)
             If R.Contains(x, y) Then
                 Return True
             End If
@@ -161,7 +163,7 @@ Public Class MySymboleButtonListeControl
         Dim ty As Integer = 0 ' la position y
         For j = 0 To mSBB.Count - 1
             Dim B As MySymboleButton = CType(mSBB.Item(j), MySymboleButton)
-            Dim R As New Rectangle(10, ty, Me.Width - 20, ItemHeight)
+            Dim R As New Rectangle(10, ty, P.Width - 20, ItemHeight)
             If R.Contains(x, y) Then
                 Return mSBB.Item(j)
             End If
