@@ -131,6 +131,7 @@ Namespace Symboles
                 ' The whole source image is scaled into Dest.
                 g.DrawImage(B2, Dest, 0, 0, B2.Width, B2.Height, GraphicsUnit.Pixel, imgAttr)
                 B2.Dispose()
+                bmp.Dispose()
             End If
 
         End Sub
@@ -164,7 +165,7 @@ Namespace Symboles
         ''' </summary>
         Public Function OpenImage(ByVal Path As String, ByVal TailleReelle As Boolean)
             Dim mStr As System.IO.Stream
-            mStr = New IO.FileStream(Path, IO.FileMode.Open)
+            mStr = New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
             ReDim Me.mBytes(mStr.Length - 1)
             mStr.Read(Me.mBytes, 0, mStr.Length)
             mStr.Close()
@@ -183,6 +184,7 @@ Namespace Symboles
                 End If
 
                 Me.FullPath = Path
+                bmp.Dispose()
             End If
         End Function
 
