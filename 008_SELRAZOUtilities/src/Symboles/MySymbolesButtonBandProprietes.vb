@@ -37,6 +37,8 @@ Public Class MySymbolesButtonBandProprietes
         If ListeBarres.Items.Count > 0 Then
             If mSelBand Is Nothing Then
                 ListeBarres.Text = CStr(ListeBarres.Items(0))
+                ' The first title may equal the one Initliste set, so the band is loaded directly.
+                ListeBarres_TextChanged(ListeBarres, EventArgs.Empty)
             Else
                 ListeBarres.Text = mSelBand.Text
                 ' Initliste already put the last title in the box, so setting the same title again
