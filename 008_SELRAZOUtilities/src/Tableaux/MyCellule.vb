@@ -39,7 +39,7 @@ Partial Public Class MyCellule
             If mTexteCellule.MacroTexte <> "," Then
                 ' The default format is written back to the column, so it applies to every cell of
                 ' that column.
-                If mCol.forma = "" Or mCol.forma = "''" Then mCol.forma = "dd-MMM-yyyy hh:mm:ss"
+                If mCol.forma = "" Or mCol.forma = "''" Then mCol.forma = "dd-MMM-yyyy HH:mm:ss"
                 If IsNumeric(mTexteCellule.MacroTexte) And mCol.forma <> "" Then
                     ' Numeric text is read as an OLE Automation date, a count of days.
                     mTextF = Format(Date.FromOADate(mTexteCellule.MacroTexte), mCol.forma).ToString
@@ -59,11 +59,11 @@ Partial Public Class MyCellule
                 ' date.
                 If mCol.forma.Substring(0, 1).ToUpper = "M" Or mCol.forma.Substring(0, 1).ToUpper = "Y" Or mCol.forma.Substring(0, 1).ToUpper = "D" Or mCol.forma.Substring(0, 1).ToUpper = "S" Or mCol.forma.Substring(0, 1).ToUpper = "H" Then
                     If mTexteCellule.MacroTexte <> "," And IsNumeric(mTexteCellule.MacroTexte) Then
-                        ' If formatting throws, mTextF keeps its previous value.
+                        ' If formatting throws, mTextF shows the raw text.
                         Try
                             mTextF = Format(Date.FromOADate(mTexteCellule.MacroTexte), mCol.forma).ToString
                         Catch ex As Exception
-
+                            mTextF = mTexteCellule.MacroTexte
                         End Try
                     Else
                         mTextF = ","
