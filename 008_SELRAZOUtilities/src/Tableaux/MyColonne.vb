@@ -42,8 +42,8 @@ Namespace Tableaux
         For K As Integer = 1 To n
             C = New MyCellule
             C.mCol = Me
-            ' Cells take the cell style the column holds at this point, before the Cellules
-            ' section below is read; only Cellule nodes further down change single cells.
+            ' Cells take the cell style the column holds at this point; it is applied again once
+            ' the Cellules section below is read, and Cellule nodes further down change single cells.
             C.mTexteCellule.GetProprietesFromOpen(Me.mTexteCellule)
             C.mBackCellule.GetProprietesFromBackground(mBackCellule)
             C.mMargeCellule = Me.mMargeCellule
@@ -101,6 +101,12 @@ Namespace Tableaux
             XP = It2.Current.Select("Marge")
             If XP.MoveNext Then Me.mMargeCellule = MyXML.GetSizeFromXML(XP.Current.Value)
 
+            For Each C In List
+                C.mTexteCellule.GetProprietesFromOpen(Me.mTexteCellule)
+                C.mBackCellule.GetProprietesFromBackground(mBackCellule)
+                C.mMargeCellule = Me.mMargeCellule
+            Next
+
             Dim I As Integer
             XP = It2.Current.Select("Cellule")
             While XP.MoveNext
@@ -154,7 +160,7 @@ Namespace Tableaux
 
         If Not mTexteColonne.Egale(Tableau.mTexteColonne) Then TexteCession &= mTexteColonne.GetXML(False, niveau + 1, False)
         If Not mBackColonne.Egale(Tableau.mBackColonne) Then TexteCession &= mBackColonne.GetXML(False, niveau + 1)
-        If Not mTexteColonne.Equals(Tableau.mTexteColonne) Then TexteCession &= Tabulation & vbTab & "<Marge>" & MyXML.GetXMLSize(mMargeColonne) & "</Marge>" & vbCrLf
+        If Not mMargeColonne.Equals(Tableau.mMargeColonne) Then TexteCession &= Tabulation & vbTab & "<Marge>" & MyXML.GetXMLSize(mMargeColonne) & "</Marge>" & vbCrLf
 
 
         TexteDebutVar = ""
@@ -284,8 +290,8 @@ Namespace Tableaux
 
         For Each C In Me
             Size = C.CalculeSize(g)
-            ' The test uses the bare cell width, while the stored width adds that cell's margin.
-            If WidthCells < Size.Width Then WidthCells = CType((Size.Width + C.mMargeCellule.Width), Short)
+            ' The test and the stored width both add that cell's margin.
+            If WidthCells < Size.Width + C.mMargeCellule.Width Then WidthCells = CType((Size.Width + C.mMargeCellule.Width), Short)
         Next
         For Each C In Me
             C.Width = WidthCells
@@ -443,8 +449,8 @@ Namespace Tableaux
         C.mMargeCellule = Me.mMargeCellule
 
         C.MaxWidth = Me.MaxWidth
-        For K As Integer = 1 To Count
-            C.Add(CType(Me(K).Clone(), MyCellule))
+        For Each Cel As MyCellule In List
+            C.Add(CType(Cel.Clone(), MyCellule))
         Next
         Return C
 
