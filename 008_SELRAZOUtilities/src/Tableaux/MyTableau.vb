@@ -341,7 +341,8 @@ Namespace Tableaux
             Else
                 HeightHeader = 0
             End If
-            ' The first column fixes the number of row heights. Later columns can only raise them.
+            ' The first column gives the row heights. Later columns raise them, and add the rows
+            ' past its end.
             If HeightLignes.Count = 0 Then
                 For J = 0 To Col.Count - 1
                     HeightLignes.Add(Col.Item(J + 1).Height)
@@ -349,7 +350,11 @@ Namespace Tableaux
             Else
                 For J = 0 To Col.Count - 1
                     Hcell = Col.Item(J + 1)
-                    If HeightLignes.Item(J) < Hcell.Height Then HeightLignes.Item(J) = Hcell.Height
+                    If J >= HeightLignes.Count Then
+                        HeightLignes.Add(Hcell.Height)
+                    ElseIf HeightLignes.Item(J) < Hcell.Height Then
+                        HeightLignes.Item(J) = Hcell.Height
+                    End If
                 Next
             End If
         Next
@@ -467,7 +472,7 @@ Namespace Tableaux
                 If Col.Count < N Then
                     For j = 1 To N - Col.Count
                         Col.Add(New MyCellule(Col, "Cell(" & (Col.Count + 1).ToString & "," & _
-                                                         (j + 1).ToString & ")", _
+                                                         (i + 1).ToString & ")", _
                                 Col.Count + 1))
                     Next
                 Else
@@ -756,10 +761,10 @@ Namespace Tableaux
         T.IsEntete = Me.IsEntete
         T.MaxWidth = Me.MaxWidth
         Dim I As Integer
-        ' Add gives the copied columns new Nom and Colindex values and points them at the copy.
+        ' AddColonne keeps the copied column names, gives new Colindex values and points them at the copy.
         ' The open table is not copied; the copy reloads it through DataSource.
         For I = 0 To Me.Count - 1
-            T.Add(Me.Item(I).Clone)
+            T.AddColonne(Me.Item(I).Clone)
         Next
         Return T
     End Function
