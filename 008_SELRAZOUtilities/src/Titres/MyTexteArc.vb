@@ -92,6 +92,7 @@ Namespace Titres
         tmppth.AddLines(TblP)
 
         MyRG = tmppth.GetBounds
+        tmppth.Dispose()
         ' Refreshed on every call, so these values always describe the path last drawn.
         mLongueurPath = Distance(TblP)
         NbPoints = TblP.Length
@@ -150,6 +151,7 @@ Namespace Titres
         tmppth.AddLines(TblP)
 
         MyRG = tmppth.GetBounds
+        tmppth.Dispose()
 
         mLongueurPath = Distance(TblP)
         NbPoints = TblP.Length
@@ -207,6 +209,7 @@ Namespace Titres
         tmppth.AddLines(TblP)
 
         MyRG = tmppth.GetBounds
+        tmppth.Dispose()
 
         mLongueurPath = Distance(TblP)
         NbPoints = TblP.Length
