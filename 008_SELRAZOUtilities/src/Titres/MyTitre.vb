@@ -77,7 +77,7 @@ Namespace Titres
 
         Public Function SetProprietes() As Boolean
             'Récupérer les propriétés du titre
-            Dim fPTit = New Formes.Proprietes.DessinTitreProprietes(Me)
+            Using fPTit As New Formes.Proprietes.DessinTitreProprietes(Me)
             Dim p1 As Point = Me.Position
             Dim p2 As Point = Me.PosTemp
 
@@ -90,6 +90,7 @@ Namespace Titres
             Else
                 Return False
             End If
+            End Using
         End Function
 
         ''' <summary>
@@ -215,11 +216,14 @@ Namespace Titres
 
                         g.DrawString(Texte, F, b, R, drawFormat)
                     Next
+                    b.Dispose()
                 End If
 
 
                 ' The main text is drawn after the outline so that it lies on top of it.
-                g.DrawString(Texte, F, New SolidBrush(MyColor.OpacityColor(ForeColor, Opacite)), RText, drawFormat)
+                Using bTexte As New SolidBrush(MyColor.OpacityColor(ForeColor, Opacite))
+                    g.DrawString(Texte, F, bTexte, RText, drawFormat)
+                End Using
                 F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontDessin(F)
 
                 drawFormat.Dispose()
