@@ -34,7 +34,7 @@ Namespace TypeConverters
 
             ' Only exact MySerie or MySeries values open the dialog. Anything else is returned as
             ' it is.
-            If value.GetType IsNot GetType(MySerie) And value.GetType IsNot GetType(MySeries) Then
+            If value Is Nothing OrElse (value.GetType IsNot GetType(MySerie) And value.GetType IsNot GetType(MySeries)) Then
                 Return value
             End If
 
