@@ -29,6 +29,11 @@ Public Class FontCONFIGConverter
             ' Bold Or Italic gives "Red;3".
             Return cf.Couleur().Name + ";" + CInt(cf.Style()).ToString()
 
+        ElseIf destinationType Is GetType(InstanceDescriptor) And TypeOf value Is FontCONFIG Then
+            cf = CType(value, FontCONFIG)
+            Dim ci As ConstructorInfo = GetType(FontCONFIG).GetConstructor(New Type() {GetType(Color), GetType(FontStyle)})
+            Return New InstanceDescriptor(ci, New Object() {cf.Couleur(), cf.Style()})
+
         Else
 
             Return MyBase.ConvertTo(context, culture, value, destinationType)
@@ -54,7 +59,13 @@ Public Class FontCONFIGConverter
             ' non-numeric second part fails the cast.
             Dim values As String() = s.Split(New [Char]() {";"})
 
-            Return New FontCONFIG(Color.FromName(values(0)), CType(values(1), FontStyle))
+            Dim col As Color = Color.FromName(values(0))
+            Dim argb As Integer
+            If Not col.IsKnownColor AndAlso Integer.TryParse(values(0), NumberStyles.HexNumber, CultureInfo.InvariantCulture, argb) Then
+                col = Color.FromArgb(argb)
+            End If
+
+            Return New FontCONFIG(col, CType(values(1), FontStyle))
         End If
         ' Any non-string value yields Nothing instead of going to the base converter.
         Return Nothing
