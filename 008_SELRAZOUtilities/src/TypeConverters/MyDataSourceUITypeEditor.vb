@@ -16,11 +16,11 @@ Namespace TypeConverters
         End Function
 
         Overloads Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
-            If value.GetType IsNot GetType(MyDataSource) Then Return value
+            If value Is Nothing OrElse value.GetType IsNot GetType(MyDataSource) Then Return value
             Dim frontTypeEditor As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 
             If frontTypeEditor IsNot Nothing AndAlso TypeOf value Is MyDataSource Then
-                Dim cont As New DataSource(CType(value, MyDataSource))
+                Using cont As New DataSource(CType(value, MyDataSource))
                 ' Only OK takes the dialog's mDataSource. Cancel or any other result keeps the
                 ' original value.
                 If frontTypeEditor.ShowDialog(cont) = DialogResult.OK Then
@@ -28,6 +28,7 @@ Namespace TypeConverters
                 Else
                     Return CType(value, MyDataSource)
                 End If
+                End Using
 
             End If
             Return value
