@@ -53,6 +53,11 @@ Public Class ClasseDatabaseEDITEUR
     Private mUndo As New CollectionUndoRedoRTF
     Private mRedo As New CollectionUndoRedoRTF
     Private mSelectedRTF As String
+    ''' <summary>
+    ''' True while the drag started in mText_MouseDown runs: DatabaseEditeurControl takes its drop as a
+    ''' move within the text, any other drop as coming from outside.
+    ''' </summary>
+    Friend DragInterne As Boolean
 
 #End Region
 
@@ -408,7 +413,7 @@ Public Class ClasseDatabaseEDITEUR
                 t = t & c
             Next
         End If
-        Return ""
+        Return t
     End Function
 #End Region
 
@@ -669,7 +674,12 @@ Public Class ClasseDatabaseEDITEUR
                 Html = Html & mText.SelectedText & vbCrLf
                 Html = Html & "  </BODY>" & vbCrLf & "</HTML>"
                 dtao.SetData(DataFormats.Html, Html)
-                mText.DoDragDrop(dtao, DragDropEffects.Move)
+                DragInterne = True
+                Try
+                    mText.DoDragDrop(dtao, DragDropEffects.Move)
+                Finally
+                    DragInterne = False
+                End Try
             End If
         End If
     End Sub
@@ -795,8 +805,20 @@ Public Class ClasseDatabaseEDITEUR
         Dim TT As ToolTip
         Dim Abbr As Configuration.MyAbbreviations
         Dim StelS As Integer
-        ' Any key released with Ctrl down skips all the analysis below.
-        If e.Control Then Exit Sub
+        ' Any key released with Ctrl down skips all the analysis below; an arrow first resumes the
+        ' painting that mText_KeyDown suspended.
+        If e.Control Then
+            Select Case e.KeyCode
+                Case Keys.Left, Keys.Up, Keys.Right, Keys.Down
+                    If mToolLV.Visible = True Then
+                        mText.ResumeLayout()
+                        mText.Refresh()
+                        mNum.ResumeLayout()
+                        mNum.Refresh()
+                    End If
+            End Select
+            Exit Sub
+        End If
         If e.KeyCode = Keys.ControlKey Then Exit Sub
 
         Select Case e.KeyCode
@@ -884,10 +906,10 @@ Public Class ClasseDatabaseEDITEUR
             Case Keys.Enter, Keys.Separator
                 If mText.SelectionStart > 2 Then
                     'Contiuer à effacer
-                    Do While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & vbCrLf
+                    Do While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & vbLf
                         mText.SelectionStart = mText.SelectionStart - 2
                         mText.SelectionLength = 2
-                        mText.SelectedText = vbCrLf
+                        mText.SelectedText = vbLf
                         If mText.SelectionStart < 2 Then Exit Do
                     Loop
                 End If
@@ -957,7 +979,7 @@ Public Class ClasseDatabaseEDITEUR
         IsMacroFonc = False
 
         If intSelStart <> 0 Then
-            If Mid(Texte, intSelStart, 1) = ";" Then GoTo Fin
+            If Mid(mText.Text, intSelStart, 1) = ";" Then GoTo Fin
             'Maintenant la boite liste:
             If Mid(LastWordMacro, 1, 1) = "%" Then
                 Dim j As Integer
@@ -978,7 +1000,7 @@ Public Class ClasseDatabaseEDITEUR
                     mToolLV.BeginUpdate()
                     mToolLV.SetBounds(RefPoint.X, RefPoint.Y, 150, 200)
                     mToolLV.Items.Clear()
-                    mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
+                    If mToolLV.Columns.Count = 0 Then mToolLV.Columns.Add(LANGMESSAGES.GetStringByNumber("Colonne.Nom"), 150, HorizontalAlignment.Left)
                     mToolLV.SelectionStart = mText.SelectionStart
                     Dim MyF2 As KeyValuePair(Of String, Configuration.MySubRoutine)
                     For Each MyF2 In Global.SELRAZO.Config.Déclarations.CONFIG.EDITEUR.FoncMacros
@@ -1196,9 +1218,13 @@ Suite:
             If i <= mText.Lines.Length Then
                 ' The caret's 1-based line number is drawn bold in mNumSel.
                 If i = mText.GetLineFromCharIndex(mText.SelectionStart) + 1 Then
-                    g.DrawString(i.ToString, New Font(fnt, FontStyle.Bold), New SolidBrush(mNumSel), 5, ChF * Ind)
+                    Using fntGras As New Font(fnt, FontStyle.Bold), brSel As New SolidBrush(mNumSel)
+                        g.DrawString(i.ToString, fntGras, brSel, 5, ChF * Ind)
+                    End Using
                 Else
-                    g.DrawString(i.ToString, fnt, New SolidBrush(mNumNormal), 5, ChF * Ind)
+                    Using brNormal As New SolidBrush(mNumNormal)
+                        g.DrawString(i.ToString, fnt, brNormal, 5, ChF * Ind)
+                    End Using
                 End If
                 Ind = Ind + 1
             End If
