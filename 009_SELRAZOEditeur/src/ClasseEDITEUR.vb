@@ -128,6 +128,11 @@ Public Class ClasseEDITEUR
     Private mRedo As New CollectionUndoRedoRTF
 
     Private mSelectedRTF As String
+    ''' <summary>
+    ''' True while the drag started in mText_MouseDown runs: EditeurControl_old takes its drop as a move
+    ''' within the text, any other drop as coming from outside.
+    ''' </summary>
+    Friend DragInterne As Boolean
 
     ''' <summary>
     ''' Word delimiters for the word helpers: LF, CR, ';', + - * / ^ =, both parentheses and space.
@@ -212,7 +217,7 @@ Public Class ClasseEDITEUR
                 ' Both the typed prefix and the rest of the word after the caret are replaced by
                 ' the chosen item.
                 mText.SelectionStart -= Len(DebutMot)
-                DebMot = mText.SelectionStart - Len(DebutMot)
+                DebMot = mText.SelectionStart
                 mText.SelectionLength = Len(DebutMot) + Len(FinMot)
                 Dim NewText As String = ItemText & ";" & vbCrLf & "  " & vbCrLf & "Finproc;" & vbCrLf
                 mText.SelectedText = NewText
@@ -1281,7 +1286,7 @@ Public Class ClasseEDITEUR
             wsel = wsel & wc
         Next
 
-        Return ""
+        Return wsel
     End Function
 
     ''' <summary>
@@ -1299,7 +1304,7 @@ Public Class ClasseEDITEUR
             wsel = wsel & wc
         Next
 
-        Return ""
+        Return wsel
     End Function
 
     ''' <summary>
@@ -1424,7 +1429,7 @@ Public Class ClasseEDITEUR
 
     Public Sub Copy()
         If mText.SelectionLength > 0 Then
-            mUndo.Add(mText.Text)
+            mUndo.Add(mText.Rtf)
             mText.Copy()
         End If
     End Sub
@@ -1653,7 +1658,12 @@ Public Class ClasseEDITEUR
             html &= "  </BODY>" & vbCrLf
             html &= "</HTML>"
             DATA.SetData(DataFormats.Html, html)
-            mText.DoDragDrop(DATA, DragDropEffects.Move)
+            DragInterne = True
+            Try
+                mText.DoDragDrop(DATA, DragDropEffects.Move)
+            Finally
+                DragInterne = False
+            End Try
         End If
     End Sub
 
@@ -1885,7 +1895,18 @@ Public Class ClasseEDITEUR
         Dim LTTip As Integer
 
         If Not IsActive Then Exit Sub
-        If e.Control Then Exit Sub
+        If e.Control Then
+            Select Case e.KeyCode
+                Case Keys.Left, Keys.Right, Keys.Up, Keys.Down
+                    If mToolLV.Visible Then
+                        mText.ResumeLayout()
+                        mText.Refresh()
+                        mNum.ResumeLayout()
+                        mNum.Refresh()
+                    End If
+            End Select
+            Exit Sub
+        End If
         If e.KeyCode = Keys.ControlKey Then Exit Sub
 
         'Fermeture Automatique mToolLV
@@ -1975,10 +1996,10 @@ Public Class ClasseEDITEUR
                 End If
             Case Keys.Enter, Keys.Separator
                 If mText.SelectionStart > 2 Then
-                    While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & ControlChars.NewLine
+                    While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & ControlChars.Lf
                         mText.SelectionStart = mText.SelectionStart - 2
                         mText.SelectionLength = 2
-                        mText.SelectedText = ControlChars.NewLine
+                        mText.SelectedText = ControlChars.Lf
                         If mText.SelectionStart < 2 Then Exit While
                     End While
                 End If
@@ -2039,11 +2060,13 @@ Public Class ClasseEDITEUR
 
         ' Index 0 of the image list is the default icon; the macro list below uses it for every
         ' item.
-        mToolLV.SmallImageList.Images.Clear()
-        'En 16X16
-        mToolLV.SmallImageList.ImageSize = New Size(16, 16)
-        mToolLV.SmallImageList.ColorDepth = ColorDepth.Depth32Bit
-        mToolLV.SmallImageList.Images.Add(MySymbole.GetBitmap("Add", True, New RectangleF(0, 0, 16, 16)))
+        If Not mToolLV.Visible Then
+            mToolLV.SmallImageList.Images.Clear()
+            'En 16X16
+            mToolLV.SmallImageList.ImageSize = New Size(16, 16)
+            mToolLV.SmallImageList.ColorDepth = ColorDepth.Depth32Bit
+            mToolLV.SmallImageList.Images.Add(MySymbole.GetBitmap("Add", True, New RectangleF(0, 0, 16, 16)))
+        End If
 
         IP.X = mText.GetPositionFromCharIndex(mText.SelectionStart).X
         IP.Y = mText.GetPositionFromCharIndex(mText.SelectionStart).Y
@@ -2066,6 +2089,7 @@ Public Class ClasseEDITEUR
         IsProcedureOption = False
         IsTabFunction = False
         IsMacroFonc = False
+        IsOptionArgument = False
         ' Refreshes WhereAreWe, ProcEnCours, OptionEnCours and ArgumentEnCours, which the branches
         ' below read.
         LookForProc(mText.SelectionStart)
@@ -2284,7 +2308,7 @@ Public Class ClasseEDITEUR
                 ' Argument entries may end in ' ='; stripping it gives the name used to look up
                 ' the symbol.
                 Str = oFonc1(X).Replace("=", "").Replace(" ", "")
-                oDefFonc1(X) = Opt.Args(Str).Symbole
+                oDefFonc1(X) = Opt.Args(If(ArgumentEnCours <> Nothing, ArgumentEnCours, Str)).Symbole
                 If oFonc1(X).ToUpper.StartsWith(LastWordSel.ToUpper) Then N = X
             Next X
 
@@ -2552,9 +2576,13 @@ CacheListe:
 
             If i <= mText.Lines.Length Then
                 If i = mText.GetLineFromCharIndex(mText.SelectionStart) + 1 Then
-                    g.DrawString(i.ToString, New Font(fnt, FontStyle.Bold), New SolidBrush(mNumSel), 5, hV * inc)
+                    Using fntB As New Font(fnt, FontStyle.Bold), brS As New SolidBrush(mNumSel)
+                        g.DrawString(i.ToString, fntB, brS, 5, hV * inc)
+                    End Using
                 Else
-                    g.DrawString(i.ToString, fnt, New SolidBrush(mNumNormal), 5, hV * inc)
+                    Using brN As New SolidBrush(mNumNormal)
+                        g.DrawString(i.ToString, fnt, brN, 5, hV * inc)
+                    End Using
                 End If
                 inc += 1
             End If
