@@ -262,11 +262,12 @@ Public Class DatabaseEditeurControl
 
                 '   Define font 
                 Dim mFont As Font = mClasseEditeur.GetFontChar(iCurrCharPosition)
-                Dim mBrush As Brush = New SolidBrush(mClasseEditeur.GetColorChar(iCurrCharPosition))
+                Using mBrush As Brush = New SolidBrush(mClasseEditeur.GetColorChar(iCurrCharPosition))
 
-                '   Draw character 
-                Dim mPos As Point = mClasseEditeur.GetPointChar(iCurrCharPosition)
-                e.Graphics.DrawString(RT.Text.Substring(iCurrCharPosition, 1), mFont, mBrush, mPos.X + e.MarginBounds.X - mPoint.X, mPos.Y + e.MarginBounds.Y - mPoint.Y)
+                    '   Draw character 
+                    Dim mPos As Point = mClasseEditeur.GetPointChar(iCurrCharPosition)
+                    e.Graphics.DrawString(RT.Text.Substring(iCurrCharPosition, 1), mFont, mBrush, mPos.X + e.MarginBounds.X - mPoint.X, mPos.Y + e.MarginBounds.Y - mPoint.Y)
+                End Using
 
             Catch ex As Exception
 
@@ -295,7 +296,7 @@ Public Class DatabaseEditeurControl
 
     Private Sub RT_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles RT.DragEnter
 
-        If sender IsNot RT Then
+        If Not mClasseEditeur.DragInterne Then
             If e.Data.GetDataPresent(DataFormats.Text) Then
                 e.Effect = DragDropEffects.Copy
             Else
@@ -325,7 +326,7 @@ Public Class DatabaseEditeurControl
         Dim mString As String = e.Data.GetData("System.String", True).ToString
 
 
-        If sender IsNot RT Then
+        If Not mClasseEditeur.DragInterne Then
 
             If mString.ToUpper.EndsWith(".MAT") Then
                 Me.OuvrePGMSQL(mString)
