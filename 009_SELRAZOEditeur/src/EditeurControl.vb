@@ -101,7 +101,7 @@ Partial Public Class EditeurControl
                     ' so no row is drawn bold until both bounds are set.
                     If i >= mLigneDebSelected And i <= mLigneFinSelected Then
                         'Dessine le N°
-                        F = New Font(EConf.Font.FontFamily, EConf.Font.Size, FontStyle.Bold)
+                        If F Is Nothing Then F = New Font(EConf.Font.FontFamily, EConf.Font.Size, FontStyle.Bold)
                         G.DrawString(Format(i, "# ##0"), F, ForeColorS, Rect, SF)
                     Else
                         G.DrawString(Format(i, "# ##0"), EConf.mFont, ForeColorN, Rect, SF)
@@ -148,7 +148,8 @@ Partial Public Class EditeurControl
         RT2.BackColor = EConf.mBackColor
         RT2.Text = StrALL
         RT2.SelectAll()
-        RT2.Font = New Font(EConf.Font, EConf.NORMALE.Style)
+        Dim FontRT2 As New Font(EConf.Font, EConf.NORMALE.Style)
+        RT2.Font = FontRT2
         RT2.ForeColor = EConf.NORMALE.Couleur
         RT2.SelectionStart = 0
         RT2.SelectionLength = 0
@@ -192,6 +193,8 @@ Partial Public Class EditeurControl
         ' All colouring is done in the off-screen RT2, and RT receives the result in one Rtf
         ' assignment.
         RT.Rtf = RT2.Rtf
+        RT2.Dispose()
+        FontRT2.Dispose()
     End Sub
     Public Sub RecolorieTout()
 
@@ -281,7 +284,7 @@ Partial Public Class EditeurControl
             mTick = 0
             T1.Start()
             Dim P As Point = VS.PointToClient(MousePosition)
-            Label1.Font = New System.Drawing.Font("Arial", 9, FontStyle.Bold)
+            If Label1.Font.Name <> "Arial" OrElse Label1.Font.Size <> 9 OrElse Not Label1.Font.Bold Then Label1.Font = New System.Drawing.Font("Arial", 9, FontStyle.Bold)
             Label1.Left = VS.Left - 80
             Label1.Top = P.Y
             Label1.Width = 60
@@ -464,15 +467,16 @@ Partial Public Class EditeurControl
         'GESTION DU DROP INTRA CONTROL
         Dim StrPath As String = e.Data.GetData("System.String", True).ToString
         'GESTION DU DROP INTRA ET EXTRA CONTROL
-        If sender IsNot RT Then
+        If StrPath.ToUpper.EndsWith(".MAT") AndAlso IO.File.Exists(StrPath) Then
             ' The extension test is case-insensitive because the path is upper-cased first.
             If StrPath.ToUpper.EndsWith(".MAT") Then
                 OuvrePGM(StrPath)
             End If
-        ElseIf sender Is RT Then
+        Else
             If e.Data.GetDataPresent(DataFormats.Text) Then
                 Dim posX As Integer = Nothing
-                Dim StrText As String = e.Data.GetData(DataFormats.Rtf).ToString
+                Dim StrText As String = Nothing
+                If e.Data.GetDataPresent(DataFormats.Rtf) Then StrText = e.Data.GetData(DataFormats.Rtf).ToString
                 Dim Spc As String = e.Data.GetData(DataFormats.Text).ToString
                 If Spc.EndsWith(vbNewLine) Then Spc = Spc.Remove(Spc.Length - 2, 2)
 
@@ -490,7 +494,7 @@ Partial Public Class EditeurControl
                     posX = posX - TempLength
                     RT.SelectionStart = posX
                     RT.SelectionLength = 0
-                    RT.SelectedRtf = StrText
+                    If StrText IsNot Nothing Then RT.SelectedRtf = StrText Else RT.SelectedText = Spc
 
                 ElseIf posX < TempStart Then
                     'PAS DE PROBLEME INFERIEUR à la SelectionStart
@@ -499,7 +503,7 @@ Partial Public Class EditeurControl
                     RT.SelectedText = ""
                     RT.SelectionStart = posX
                     RT.SelectionLength = 0
-                    RT.SelectedRtf = StrText
+                    If StrText IsNot Nothing Then RT.SelectedRtf = StrText Else RT.SelectedText = Spc
                 End If
 
                 RT.Refresh()
