@@ -235,10 +235,10 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
         l.Y = e.MarginBounds.Y
         l.Width = e.MarginBounds.Width
         l.Height = e.MarginBounds.Height
-        ' Integer conversion rounds to the nearest whole line, and the height is then cut to whole
+        ' Any partial line is dropped, and the height is then cut to whole
         ' lines so MeasureString never counts a partly clipped line. Example: 900 / 14 gives 64
         ' lines and a height of 896.
-        Dim LignesParPage As Integer = l.Height / fHeight
+        Dim LignesParPage As Integer = CInt(Math.Floor(l.Height / fHeight))
         l.Height = LignesParPage * fHeight
         Dim CharactersOnPage, LinesOnPage As Integer
         Dim strfmt As New StringFormat
@@ -253,9 +253,10 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
             Try
                 Dim K As Integer = (_iCurrChar + i)
                 Dim F As Font = mClasseEditeur.GetFontChar(K)
-                Dim C As New SolidBrush(mClasseEditeur.GetColorChar(K))
-                Dim P As Point = mClasseEditeur.GetPointChar(K)
-                e.Graphics.DrawString(RT.Text.Substring(K, 1), F, C, (P.X + e.MarginBounds.X - P0.X), (P.Y + e.MarginBounds.Y - P0.Y))
+                Using C As New SolidBrush(mClasseEditeur.GetColorChar(K))
+                    Dim P As Point = mClasseEditeur.GetPointChar(K)
+                    e.Graphics.DrawString(RT.Text.Substring(K, 1), F, C, (P.X + e.MarginBounds.X - P0.X), (P.Y + e.MarginBounds.Y - P0.Y))
+                End Using
             Catch ex As Exception
             End Try
         Next
@@ -276,7 +277,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
     End Sub
 
     Private Sub RT_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles RT.DragEnter
-        If sender IsNot RT Then
+        If Not mClasseEditeur.DragInterne Then
             If e.Data.GetDataPresent(DataFormats.Text) Then
                 e.Effect = DragDropEffects.Copy
             Else
@@ -304,7 +305,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
 
     Private Sub RT_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles RT.DragDrop
         Dim T As String = e.Data.GetData("System.String", True).ToString
-        If sender IsNot RT Then
+        If Not mClasseEditeur.DragInterne Then
             ' Text dropped from outside is taken as a file path and opened only when it ends in
             ' .MAT, in any letter case.
             If T.ToUpper.EndsWith(".MAT") Then
@@ -313,7 +314,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
         Else
             If sender Is RT Then
                 If e.Data.GetDataPresent(DataFormats.Text) Then
-                    Dim DataR As String = e.Data.GetData(DataFormats.Rtf).ToString
+                    Dim DataR As String = If(e.Data.GetDataPresent(DataFormats.Rtf), e.Data.GetData(DataFormats.Rtf).ToString, Nothing)
                     Dim DataT As String = e.Data.GetData(DataFormats.Text).ToString
                     If DataT.EndsWith(ControlChars.CrLf) Then DataT = DataT.Remove(DataT.Length - 2, 2)
                     Dim Actual As Integer = RT.SelectionStart
@@ -323,6 +324,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
                     If Actual > TempStart + TempLength Then
                         RT.SelectionStart = TempStart
                         RT.SelectionLength = TempLength
+                        If DataR Is Nothing Then DataR = RT.SelectedRtf
                         RT.SelectedText = ""
                         Actual -= TempLength
                         RT.SelectionStart = Actual
@@ -331,6 +333,7 @@ Public WithEvents mClasseEditeur As ClasseEDITEUR
                     ElseIf Actual < TempStart Then
                         RT.SelectionStart = TempStart
                         RT.SelectionLength = TempLength
+                        If DataR Is Nothing Then DataR = RT.SelectedRtf
                         RT.SelectedText = ""
                         RT.SelectionStart = Actual
                         RT.SelectionLength = 0
