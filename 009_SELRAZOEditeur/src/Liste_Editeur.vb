@@ -47,7 +47,7 @@ Public Class Liste_Editeur
             ' Mid is 1-based, so start SelectionStart - 4 with length 5 reads the five characters
             ' just before the caret. After "PROC " the item is inserted at the caret without
             ' replacing anything.
-            If UCase(Mid(mText.Text, mText.SelectionStart - 4, 5)) = "PROC " Then
+            If mText.SelectionStart >= 5 AndAlso UCase(Mid(mText.Text, mText.SelectionStart - 4, 5)) = "PROC " Then
                 mText.SelectionLength = 0
                 mText.SelectedText = GetSelectedItemText()
             Else
@@ -119,7 +119,7 @@ Public Class Liste_Editeur
             If IsProcedure Then
                 LastWorld = mEditeur.LastWordSel()
                 SuiteWord = mEditeur.SuiteWordSel()
-                If UCase(Mid(mText.Text, mText.SelectionStart - 4, 5)) = "PROC " Then
+                If mText.SelectionStart >= 5 AndAlso UCase(Mid(mText.Text, mText.SelectionStart - 4, 5)) = "PROC " Then
                     mText.SelectionLength = 0
                     mText.SelectedText = GetSelectedItemText()
                 Else
@@ -198,8 +198,8 @@ Public Class Liste_Editeur
 
     Public Function GetSelectedItemText() As String
         Dim Retour As String
-        ' Uses the focused item, not the selected one, so an item must have focus.
-        Retour = LV.FocusedItem.Text
+        ' Uses the selected item, or the focused item when none is selected.
+        If LV.SelectedItems.Count > 0 Then Retour = LV.SelectedItems(0).Text Else Retour = LV.FocusedItem.Text
         Return Retour
     End Function
 
