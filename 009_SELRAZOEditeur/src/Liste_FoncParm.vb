@@ -45,8 +45,15 @@ Public Class Liste_FoncParm
     End Property
 
     Private Sub Liste_FoncParm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        mFont = New Font("Times New Roman", 10, FontStyle.Regular)
+        If mFont Is Nothing Then mFont = New Font("Times New Roman", 10, FontStyle.Regular)
         RT.Cursor = Nothing
+    End Sub
+
+    Private Sub Liste_FoncParm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If mFont IsNot Nothing Then
+            mFont.Dispose()
+            mFont = Nothing
+        End If
     End Sub
 
     Private Sub RT_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles RT.KeyPress
@@ -87,11 +94,11 @@ Public Class Liste_FoncParm
     ''' </summary>
     Public Sub ItemAdd(ByVal Fonc As String, ByVal Parm() As String, ByVal TypFonc As String, ByVal ActiveParm As Integer, ByVal DefFonc As String)
         Dim UNO As Short, SelStart As Short
-        mFont = New Font("Times New Roman", 10, FontStyle.Regular)
+        If mFont Is Nothing Then mFont = New Font("Times New Roman", 10, FontStyle.Regular)
         RT.Text = Nothing
         RT.SelectionStart = 0
         RT.SelectedText = Fonc & "("
-        RT.SelectionFont = New Font(mFont, FontStyle.Regular)
+        RT.SelectionFont = mFont
         For UNO = 0 To UBound(Parm)
             RT.SelectionStart = RT.Text.Length
             SelStart = RT.Text.Length()
@@ -101,7 +108,7 @@ Public Class Liste_FoncParm
             If ActiveParm - 1 = UNO Then
                 RT.SelectionFont = New Font(mFont, FontStyle.Bold)
             Else
-                RT.SelectionFont = New Font(mFont, FontStyle.Regular)
+                RT.SelectionFont = mFont
             End If
             RT.SelectionStart = RT.Text.Length
             If UNO < UBound(Parm) Then
@@ -113,10 +120,10 @@ Public Class Liste_FoncParm
         RT.SelectedText = ") as "
         ' 5 is the length of ") as ".
         RT.Select(SelStart, 5)
-        RT.SelectionFont = New Font(mFont, FontStyle.Regular)
+        RT.SelectionFont = mFont
         RT.SelectionStart = RT.Text.Length
         RT.SelectedText = TypFonc
-        RT.SelectionFont = New Font(mFont, FontStyle.Regular)
+        RT.SelectionFont = mFont
         RT.SelectionStart = RT.Text.Length
         RT.SelectionFont = New Font(mFont, FontStyle.Italic)
         RT.SelectedText = vbCrLf & DefFonc
