@@ -31,6 +31,7 @@ Partial Public Class LogControl
     Private mBMP As Bitmap
     Private IsVSLocked As Boolean = False
     Private LockGestionVS As Boolean = False
+    Private mLabelFont As Font
 
     Private Sub LogControl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' mTimer drives drag selection, reading the last pointer position every 100 ms. It
@@ -219,6 +220,7 @@ Partial Public Class LogControl
                     If IndL >= mLigneDeb And IndL <= mLigneFin Then
                         ff = New Font(JConf.Font.FontFamily, JConf.Font.Size, FontStyle.Bold)
                         g.DrawString(Format(IndL, "# ##0"), ff, BP, Rect, sf)
+                        ff.Dispose()
                     Else
                         g.DrawString(Format(IndL, "# ##0"), JConf.mFont, BS, Rect, sf)
                     End If
@@ -231,6 +233,7 @@ Partial Public Class LogControl
                     ToFormat = New SolidBrush(SystemColors.HighlightText)
                     Dim Rect As New Rectangle(i, nPosY, Me.Width - i, 15)
                     g.FillRectangle(BH, Rect)
+                    BH.Dispose()
                 Else
                     ' The prefix tests are case-sensitive and the first match wins. A line
                     ' matching none uses the NORMALE style.
@@ -249,6 +252,8 @@ Partial Public Class LogControl
                     End If
                 End If
                 g.DrawString(Executer, ff, ToFormat, i, nPosY)
+                ff.Dispose()
+                ToFormat.Dispose()
                 nPosY += 15
             Next
             If sf IsNot Nothing Then
@@ -347,7 +352,7 @@ Partial Public Class LogControl
     End Sub
 
     Public Sub Copier()
-        If mLigneDeb > -1 And mLigneFin > -1 AndAlso mLigneFin > mLigneDeb Then
+        If mLigneDeb > -1 And mLigneFin > -1 AndAlso mLigneFin >= mLigneDeb Then
             Dim S As String = ""
             Dim i As Integer
             ' Lines are joined with CRLF, with no line break after the last one.
@@ -493,7 +498,10 @@ Partial Public Class LogControl
             mTick = 0
             T1.Start()
             Dim p As Point = VS.PointToClient(MousePosition)
-            Label1.Font = New Font("Arial", 9, FontStyle.Bold)
+            If mLabelFont Is Nothing Then
+                mLabelFont = New Font("Arial", 9, FontStyle.Bold)
+            End If
+            Label1.Font = mLabelFont
             Label1.Left = VS.Left - 80
             Label1.Top = p.Y
             Label1.Width = 60
