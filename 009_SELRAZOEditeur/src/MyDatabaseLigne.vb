@@ -339,9 +339,9 @@ Friend Class MyDatabaseLigne
 
   Private Sub GestionCOMMENTAIRE(ByVal Ligne As String)
     If Ligne.Trim.StartsWith("$") Then
-      RT.SelectionStart = 1
+      RT.SelectionStart = 0
       RT.SelectionLength = Ligne.Length
-      Change(ColorType.MacroFonc)
+      Change(ColorType.Commentaires)
     End If
   End Sub
 
@@ -372,7 +372,7 @@ Friend Class MyDatabaseLigne
         If Not InQ(PosD) Then
           Me.RT.SelectionStart = PosD - 1
           Me.RT.SelectionLength = Me.MacroFonc(i).Length
-          Change(ColorType.BackColor)
+          Change(ColorType.MacroFonc)
         End If
         PosD = InStr(PosD + 1, Ligne, MacroFonc(i) & "(")
         j = PosD
@@ -563,7 +563,7 @@ Friend Class MyDatabaseLigne
       HighligthExpression(Ligne, "Else", InQ, ColorType.Code, 0, 0, False)
     ElseIf Temp(0) = "EndIf" And Me.NiveauIf > 0 Then
       HighligthExpression(Ligne, "EndIf", InQ, ColorType.Code, 0, 0, False)
-    ElseIf Temp(0) = "Case" And Me.NiveauSelect > 0 Then
+    ElseIf Temp(0) = "Case" And UBound(Temp) <= 1 And Me.NiveauSelect > 0 Then
       HighligthExpression(Ligne, "Case", InQ, ColorType.Code, 0, 0, False)
     ElseIf Temp(0) = "EndSelect" And Me.NiveauSelect > 0 Then
       HighligthExpression(Ligne, "EndSelect", InQ, ColorType.Code, 0, 0, False)
