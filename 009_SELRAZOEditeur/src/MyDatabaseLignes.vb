@@ -200,6 +200,7 @@ Friend Class MyDatabaseLignes
             P2 = Me.Item(Me.NumLigneEnCours + 1)
             P2.TexteLigne = Li(Me.NumLigneEnCours + 1)
             P2.RT.Text = P2.TexteLigne
+            Me.NumLigneEnCours += 1
             Me.FormatEtColorieLigne(SelStart, P2, True)
         End If
         RTOri.ResumeLayout()
@@ -341,6 +342,7 @@ Friend Class MyDatabaseLignes
         P.NiveauFor = 0
         P.NiveauIf = 0
         P.NiveauWhile = 0
+        P.NiveauSelect = 0
         If Me.Dictionary.Count > 0 Then
             For i As Integer = Index To 0 Step -1
                 Dim P1 As MyDatabaseLigne = Me.Item(i)
