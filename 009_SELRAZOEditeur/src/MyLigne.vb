@@ -299,7 +299,7 @@ Friend Class MyLigne
 
         ' A line whose first non-blank character is '$' is a comment and gets colour index 10.
         If Ligne.Trim.StartsWith("$") Then
-            RT.SelectionStart = 1
+            RT.SelectionStart = 0
             RT.SelectionLength = Ligne.Length
             Change(10)
         End If
@@ -557,14 +557,14 @@ Friend Class MyLigne
 
     ''' <summary>
     ''' Colours tab functions written as calls (a name followed by '(') outside quotes, in the part
-    ''' of the line after the keyword. CChar keeps only the first character of ToSplit, so the line
-    ''' is split on that single character, which is a space for " = ". That character must occur in
-    ''' Ligne, or Temp(1) is out of range. Temp(1) only decides whether the loop is entered; the
+    ''' of the line after the keyword. The line is split on the whole ToSplit string; a line without it
+    ''' ("x =" with nothing after) colours nothing. Temp(1) only decides whether the loop is entered; the
     ''' loop then scans Ligne from Temp(0).Length + k. For "x = F(y)" with " = " and k = 3, the scan
     ''' starts at position 4.
     ''' </summary>
     Private Sub GestionFONCTIONSTAB(ByVal Ligne As String, ByVal ToSplit As String, ByVal k As Integer, ByVal InQ() As Boolean)
-        Dim Temp As String() = Ligne.Split(CChar(ToSplit))
+        Dim Temp As String() = Ligne.Split(New String() {ToSplit}, StringSplitOptions.None)
+        If Temp.Length < 2 Then Exit Sub
         Dim Pos, Pos2 As Integer
         For Each de As DictionaryEntry In TabFonctions
             Dim tf As MyTabFonc = CType(de.Value, MyTabFonc)
@@ -714,7 +714,7 @@ Friend Class MyLigne
             HighligthExpression(Ligne, "Else", InQ, 4)
         ElseIf Temp(0) = "EndIf" And NiveauIf > 0 Then
             HighligthExpression(Ligne, "EndIf", InQ, 4)
-        ElseIf Temp(0) = "Case" And NiveauSelect > 0 Then
+        ElseIf Temp(0) = "Case" And UBound(Temp) <= 1 And NiveauSelect > 0 Then
             HighligthExpression(Ligne, "Case", InQ, 4)
         ElseIf Temp(0) = "EndSelect" And NiveauSelect > 0 Then
             HighligthExpression(Ligne, "EndSelect", InQ, 4)
@@ -781,7 +781,7 @@ Friend Class MyLigne
         ElseIf Temp(0) = "FinDatabase" Then '11
             HighligthExpression(Ligne, "FinDatabase", InQ, 1, 0, 0, True)
         ElseIf Temp(0) = "Lib" Then
-            HighligthExpression(Ligne, "Libname", InQ, 1, 0, 0, True)
+            HighligthExpression(Ligne, "Lib", InQ, 1, 0, 0, True)
         ElseIf Temp(0) = "Journal" Then '14
             HighligthExpression(Ligne, "Journal", InQ, 1, 0, 0, True)
         End If
