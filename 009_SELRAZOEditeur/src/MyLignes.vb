@@ -241,6 +241,7 @@ Friend Class MyLignes
 
         For i As Integer = Deb To Fin
             P = Item(i)
+            Li = RTOri.Text.Split(";")
             selstart = GetSelStartDebutLigne(Li, i)
             NumLigneEnCours = i
             FormatEtColorieLigne(selstart, P, True)
@@ -300,7 +301,7 @@ Friend Class MyLignes
     End Sub
     Friend Sub LookWhereAreWe(ByVal SelStart As Integer, ByVal Index As Integer, ByRef P As MyLigne)
         Dim P1 As MyProc, St As String, FirstMot As String
-        P.NiveauFor = 0 : P.NiveauIf = 0 : P.NiveauWhile = 0
+        P.NiveauFor = 0 : P.NiveauIf = 0 : P.NiveauWhile = 0 : P.NiveauSelect = 0
         If Dictionary.Count > 0 Then
             ' Walks upward from the current line, and the first block keyword found decides
             ' the block. WHILE, FOR, IF and SELECT above add one and their closers take one
@@ -405,6 +406,7 @@ Friend Class MyLignes
 
     Public Function GetTexte() As String
         Dim P As MyLigne
+        If Dictionary.Count = 0 Then Return ""
         For i As Integer = 0 To Dictionary.Count - 1
             P = Item(i)
             ' Every line gets " ;" and only the final ";" is trimmed, so lines "a" and "b"
