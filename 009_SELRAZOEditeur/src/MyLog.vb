@@ -182,6 +182,7 @@ Public Class MyLog
         ' once, page by page.
         For iu As Integer = 1 To Me.N
             myl.RempliBrut(Me.RecupLigne(iu))
+            myl.FWrite.WriteLine()
         Next
         Return myl
     End Function
@@ -195,6 +196,7 @@ Public Class MyLog
         ' only copied into N by RempliFin. "a", LF, "b" counts 2.
         Dim l As String() = St.Split(vbLf)
         mNbRempli = mNbRempli + l.Length
+        If FWrite Is Nothing Then OpenWriterToAppend()
         FWrite.Write(St)
     End Sub
     ''' <summary>
@@ -291,7 +293,7 @@ lig:
                         If FRead.Peek <= -1 Then Exit For
                         mLignesLues.Add(FRead.ReadLine)
                     Next j
-                    mLMax = mLMin + mLignesLues.Count
+                    mLMax = mLMin + mLignesLues.Count - 1
                     If mLignesLues.Count = 0 Then
                         'Fin du fichier
                         FRead.Close()
@@ -327,6 +329,7 @@ fin:
 
 
     Private Sub PlaceLigneThreadSafe(ByVal i As Integer)
+        If Not FRead Is Nothing Then FRead.Close()
         mLMax = 0
         Dim Recommence As Boolean = False
 lig:
@@ -350,7 +353,7 @@ lig:
                         If FRead.Peek <= -1 Then Exit For
                         mLignesLues.Add(FRead.ReadLine)
                     Next j
-                    mLMax = mLMin + mLignesLues.Count
+                    mLMax = mLMin + mLignesLues.Count - 1
                     If mLignesLues.Count = 0 Then
                         'Fin du fichier
                         FRead.Close()
