@@ -55,8 +55,12 @@ Public Class MyMat
         MyBase.New()
         mLignes = New MyMatLignes
         ED = Parent
-        AddHandler ED.RT.TextChanged, AddressOf mText_TextChanged
+        If Not ED Is Nothing Then
+            AddHandler ED.RT.TextChanged, AddressOf mText_TextChanged
+        End If
         mFicSource = Fichier
+        mFicTemp = GetFreeFile("TEMP", "_TempPGM", "mat")
+        System.IO.File.Copy(mFicSource, mFicTemp, True)
         mNbRecup = 0
         mNbObsPage = 500
         CalculN()
@@ -428,7 +432,7 @@ lig:
                         If FRead.Peek <= -1 Then Exit For
                         mLignesLues.Add(FRead.ReadLine)
                     Next j
-                    mLMax = mLMin + mLignesLues.Count
+                    mLMax = mLMin + mLignesLues.Count - 1
                     If mLignesLues.Count = 0 Then
                         'Fin du fichier
                         FRead.Close()
@@ -464,6 +468,7 @@ fin:
 
 
     Private Sub PlaceLigneThreadSafe(ByVal i As Integer)
+        If Not FRead Is Nothing Then FRead.Close()
         mLMax = 0
         Dim Recommence As Boolean = False
 lig:
@@ -488,7 +493,7 @@ lig:
                         If FRead.Peek <= -1 Then Exit For
                         mLignesLues.Add(FRead.ReadLine)
                     Next j
-                    mLMax = mLMin + mLignesLues.Count
+                    mLMax = mLMin + mLignesLues.Count - 1
                     If mLignesLues.Count = 0 Then
                         'Fin du fichier
                         FRead.Close()
