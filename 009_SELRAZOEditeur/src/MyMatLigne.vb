@@ -705,10 +705,10 @@ Friend Class MyMatLigne
         Dim Fin As Int32
         Dim Deb As Int32
 
-        ' CChar keeps only the first character of ToSplit. The line is cut at the first
-        ' occurrence of that one character, not of the whole string. Precondition: that
-        ' character occurs in Ligne, otherwise LChaine(1) does not exist.
-        LChaine = Li.Split(CChar(ToSplit))
+        ' The line is cut once, at the first occurrence of the whole ToSplit string. A line
+        ' without it ("x =" with nothing after) colours nothing.
+        LChaine = Li.Split(New String() {ToSplit}, 2, StringSplitOptions.None)
+        If LChaine.Length < 2 Then Exit Sub
 
         'Gestion  DES FONCTIONS 
         Dim ITab As IDictionaryEnumerator = TabFonctions.GetEnumerator
@@ -723,7 +723,7 @@ Friend Class MyMatLigne
             ' LChaine(1) only decides whether the loop starts at all. The painted positions
             ' come from searching the whole line.
             Fin = InStr(1, LChaine(1), Tab.NomDeLaFonction & "(")
-            ' Example: for "If a = f(b)" split on "I", LChaine(0) is "" and k = 3, so the
+            ' Example: for "If a = f(b)" split on "If ", LChaine(0) is "" and k = 3, so the
             ' search starts at p = 3, after "If ".
             Deb = LChaine(0).Length + k     ' + 3
 
@@ -939,7 +939,7 @@ Friend Class MyMatLigne
             Call HighligthExpression(RT, Ligne, "Else", InQ, 4)
         ElseIf Temp(0) = "EndIf" And NiveauIf > 0 Then
             Call HighligthExpression(RT, Ligne, "EndIf", InQ, 4)
-        ElseIf Temp(0) = "Case" And NiveauSelect > 0 Then
+        ElseIf Temp(0) = "Case" And UBound(Temp) <= 1 And NiveauSelect > 0 Then
             Call HighligthExpression(RT, Ligne, "Case", InQ, 4)
         ElseIf Temp(0) = "EndSelect" And NiveauSelect > 0 Then
             Call HighligthExpression(RT, Ligne, "EndSelect", InQ, 4)
@@ -1010,7 +1010,7 @@ Friend Class MyMatLigne
         ElseIf Temp(0) = "FinDatabase" Then
             Call HighligthExpression(RT, Ligne, "FinDatabase", InQ, 1, 0, 0, True)
         ElseIf Temp(0) = "Lib" Then
-            Call HighligthExpression(RT, Ligne, "Libname", InQ, 1, 0, 0, True)
+            Call HighligthExpression(RT, Ligne, "Lib", InQ, 1, 0, 0, True)
         ElseIf Temp(0) = "Journal" Then
             Call HighligthExpression(RT, Ligne, "Journal", InQ, 1, 0, 0, True)
         End If
@@ -1660,7 +1660,7 @@ Friend Class MyMatLigne
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "numeric", "Numeric")
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "simple", "Simple")
 
-            Me.TexteLigne = ReplaceCase(Me.TexteLigne, "datetime", "Datetime")
+            Me.TexteLigne = ReplaceCase(Me.TexteLigne, "datetime", "DateTime")
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "smalldatetime", "SmallDatetime")
             Me.TexteLigne = ReplaceCase(Me.TexteLigne, "time", "Time")
 
