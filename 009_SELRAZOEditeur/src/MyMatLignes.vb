@@ -139,7 +139,7 @@ Friend Class MyMatLignes
         Dim SLLen As Integer
         Dim dif As Integer
         For i As Integer = 0 To Li.Length - 1
-            Deb = Deb + oldSL
+            If i > 0 Then Deb = Deb + oldSL + 1
             Lig = New MyMatLigne
             Lig.SelDeb = Deb
             Lig.TexteLigne = Li(i)
@@ -323,7 +323,8 @@ Friend Class MyMatLignes
         Dim Option1 As String
         Dim ProcDef As MyProc
         li = CType(Me.Item(Index), MyMatLigne)
-        ' NiveauSelect is not reset here, unlike the other counters.
+        ' NiveauSelect is reset here, like the other counters.
+        li.NiveauSelect = 0
         li.NiveauFor = 0
         li.NiveauIf = 0
         li.NiveauWhile = 0
