@@ -68,7 +68,9 @@ Public Class MiseAJour
         stringSize = e.Graphics.MeasureString(strTitre, monfont)
         While stringSize.Height > 50 Or stringSize.Width > Me.Width
             If monfont.Size - 2 <= 0 Then Exit While
-            monfont = New Font(Me.Font.FontFamily, monfont.Size - 2, FontStyle.Bold)
+            Dim ancienFont As Font = monfont
+            monfont = New Font(Me.Font.FontFamily, ancienFont.Size - 2, FontStyle.Bold)
+            ancienFont.Dispose()
             stringSize = e.Graphics.MeasureString(strTitre, monfont)
         End While
         If monfont.Size - 2 > 0 Then
