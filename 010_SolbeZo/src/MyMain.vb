@@ -160,6 +160,7 @@ Public Class MyMain
             Catch ex As Exception
 
                 MsgBox("Un problème de connexion est survenu, vérifiez vos paramètres internet.", MsgBoxStyle.Information, "Mises à jour")
+                IsOK = False
                 Exit Sub
 
             End Try
@@ -206,6 +207,7 @@ Public Class MyMain
 
             ' ------- ' 
             MsgBox("Un problème de connexion est survenu, vérifiez votre connexion Internet.", MsgBoxStyle.Information, "Mises à jour")
+            IsOK = False
 
         End If
 
