@@ -20,6 +20,7 @@ Public Class MyTelechargement
 
         Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
         Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+        response.Close()
     End Sub
 
     Public Shared Event ProgressionDownload(ByVal Value As Integer)
@@ -36,6 +37,7 @@ Public Class MyTelechargement
         Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
         Dim myBuffer(8092) As [Byte]
         Dim strResponse As Stream = response.GetResponseStream()
+        Try
         Dim taille_fichier As Integer = CType(response.ContentLength, Integer)
 
         Dim nbr_var As Integer = 0
@@ -69,11 +71,14 @@ Public Class MyTelechargement
             actTimer = CInt((Environment.TickCount - tic) / 1000)
             poids_secondes = CSng(poids_total / taille_fichier)
             Dim restantTimer As Integer
-            restantTimer = CInt(actTimer / poids_secondes)
+            If poids_secondes > 0 Then restantTimer = CInt(actTimer / poids_secondes)
 
             RaiseEvent ProgressionDownload(nbr_var)
         Loop
-        strResponse.Close()
+        Finally
+            strResponse.Close()
+            response.Close()
+        End Try
 
     End Sub
 
