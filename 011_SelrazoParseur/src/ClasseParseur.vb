@@ -445,7 +445,6 @@ AfficheErreur:
                     End If
                     i = Me.sntA.P
                 Case 304
-                    Me.sntA.P = i + 1
                     If al.Count = 1 Then
                         Nmbre = Math.Log(CDbl(al(0)))
                     End If
@@ -626,7 +625,6 @@ AfficheErreur:
                     End If
                     i = Me.sntA.P
                 Case 505 'RanBeta1
-                    Me.sntA.P = i + 1
                     Dim temp(1) As Object
 
                     If al.Count = 2 Then
