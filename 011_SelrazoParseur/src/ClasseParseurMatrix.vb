@@ -303,6 +303,7 @@ Public Class ClasseParseurMatrix
                         Exit For
                     End If
                 Next M
+                If M > UBound(mTM, 1) Then GoTo L_Erreur
 
             End If
 
@@ -319,6 +320,7 @@ Next_I:
 
         Exit Function
 L_Erreur:
+        IsConvert = False
         mErreur = "Un problème est survenu lors de la conversion"
         RaiseEvent Erreur(mErreur)
     End Function
@@ -445,12 +447,12 @@ L_Erreur:
             N = Mat1.T(1, 1)
             Mat.N = 1
             Mat.P = 1
-            Mat.T(1, 1) = Me.mTM(sntA.T(I) - 1999).Mat.T(E, N)
+            Mat.T(1, 1) = Me.mTM(mIndiceVar(sntA.T(I) - 1999)).Mat.T(E, N)
             I = sntA.P
         End If
         If sntA.T(I) >= 1000 Then
             sntA.P = I + 1
-            permute(Me.mTM(sntA.T(I) - 999).Mat, Mat)
+            permute(Me.mTM(mIndiceVar(sntA.T(I) - 999)).Mat, Mat)
             I = sntA.P
         End If
         ' Digits accumulate into a Single, so literals keep about seven significant digits.
@@ -647,7 +649,7 @@ L_Erreur:
                 Case 908 'Pas logique
                     sntA.P = I + 1
                     Valeur(sntA.P, Mat)
-                    Mat.T(1, 1) = -(Not CLng(Mat.T(1, 1)))
+                    Mat.T(1, 1) = -(Mat.T(1, 1) = 0)
                     I = sntA.P
 
                 ' Left for ValLogicMat, which combines "or" and "and".
@@ -656,7 +658,7 @@ L_Erreur:
                 Case 0
                     Exit Sub
                 Case Else
-                    If I = max Then Exit Sub
+                    Exit Sub
             End Select
 
         Loop
@@ -690,7 +692,7 @@ L_Erreur:
 
             ElseIf sntA.T(j) = 907 Then 'And logique
                 j = j + 1
-                ValLogicMat(Mat1, j, Search41(j))
+                ValLogicMat(Mat1, j, SearchOperande(j))
                 ' Bitwise And of two 0/1 values, giving 0 or 1.
                 Mat.T(1, 1) = CLng(Mat.T(1, 1)) And CLng(Mat1.T(1, 1))
                 Mat.T(1, 1) = Math.Abs(Mat.T(1, 1))
@@ -814,12 +816,30 @@ L_Erreur:
         Return n
     End Function
 
+    Private Function SearchOperande(ByVal i As Integer) As Integer
+        Dim n As Integer = i
+        Dim d As Integer = 0
+        Dim k As Integer = Search41(i)
+        While n < k
+            If sntA.T(n) = 40 Then
+                d = d + 1
+            ElseIf sntA.T(n) = 41 Then
+                d = d - 1
+            ElseIf d = 0 And (sntA.T(n) = 903 Or sntA.T(n) = 907) Then
+                Exit While
+            End If
+            n = n + 1
+        End While
+        Return n
+    End Function
+
 
     ''' <summary>
     ''' Comparisons do not set IsLogic.
     ''' </summary>
     Sub IsLogicSynt()
         Dim I As Integer
+        IsLogic = False
         For I = 1 To UBound(sntA.T, 1)
             If sntA.T(I) = 903 Or sntA.T(I) = 907 Or sntA.T(I) = 908 Then
                 IsLogic = True
