@@ -83,9 +83,9 @@ Public Module FonctionsDivers
         Dim i As Integer
         Max = Ta(1)
         Try
-            ' Compares Ta(1), then even indices only. A failed comparison ends the scan and keeps
+            ' Compares Ta(1), then every later index. A failed comparison ends the scan and keeps
             ' the largest value found so far.
-            For i = 2 To UBound(Ta, 1) Step 2
+            For i = 2 To UBound(Ta, 1)
                 If Ta(i) > Max Then Max = Ta(i)
             Next i
         Catch ex As Exception
@@ -273,7 +273,7 @@ Public Module FonctionsDivers
                     Sn = 0
                     A = 1
                     For i = 1 To (N - 1) / 2
-                        If i > 1 Then A = A * (2 * i - 3) / (2 * i - 2)
+                        If i > 1 Then A = A * (2 * i - 2) / (2 * i - 1)
                         Sn += ((Math.Cos(Fi)) ^ (2 * i - 1)) * A
                     Next i
                     ProbT = (2 / Math.PI) * (Fi + ((Math.Sin(Fi)) * Sn)) / 2 + 0.5
@@ -372,18 +372,18 @@ Public Module FonctionsDivers
             Case "GAMMA" : If xi >= 0 Then FonctionsDensité = (Math.Exp(-xi) * (xi ^ (P1 - 1))) / Gamma(P1)
             Case "ARCSINUS" : If xi >= 0 And xi <= 1 Then FonctionsDensité = 1 / (Math.PI * Math.Sqrt(xi * (1 - xi)))
             Case "GUMBEL" : FonctionsDensité = Math.Exp(-xi - (Math.Exp(-xi)))
-            Case "LOGNORMALE" : FonctionsDensité = (1 / Math.Sqrt(2 * Math.PI * xi * P2)) * Math.Exp(-((((Math.Log(xi) - P1) / Math.Sqrt(P2)) ^ 2) / 2))
+            Case "LOGNORMALE" : FonctionsDensité = (1 / (xi * Math.Sqrt(2 * Math.PI * P2))) * Math.Exp(-((((Math.Log(xi) - P1) / Math.Sqrt(P2)) ^ 2) / 2))
             Case "WEIBULL" : If xi > 0 Then FonctionsDensité = (P1 * (xi ^ (P1 - 1))) * Math.Exp(-(xi ^ P1))
         End Select
     End Function
 
     Public Function FonctionsDeRépart(ByVal xi As Object, ByVal Loi As NomLoiProba, ByVal P1 As Object, ByVal P2 As Object) As Double
         Select Case Loi.ToString()
-            Case "UNIF" : If xi >= 0 And xi <= 1 Then Return xi
+            Case "UNIF" : If xi >= 0 And xi <= 1 Then Return xi Else If xi > 1 Then Return 1
             Case "NORMALE" : Return 0
             Case "CAUCHY" : Return (1 / Math.PI) * Math.Atan(xi) + 1 / 2
-            Case "F" : Return ((((P1 / P2) ^ (P1 / 2)) * (xi ^ ((P1 / 2) - 1))) / (Beta(P1 / 2, P2 / 2) * ((1 + ((xi * P1) / P2)) ^ ((P1 + P2) / 2))))
-            Case "T" : Return 1 / ((Math.Sqrt(P1) * Beta(1 / 2, P1 / 2)) * ((1 + ((xi ^ 2) / P1)) ^ ((P1 + 1) / 2)))
+            Case "F" : Return ProbF(xi, P1, P2)
+            Case "T" : Return ProbT(xi, P1)
             Case "KHI2" : Return 0
             Case "BETA1" : Return 0
             Case "BETA2" : Return 0
