@@ -63,9 +63,10 @@ Public Class MyListeVariableCheckCtrl
             Return ""
         End Get
         Set(ByVal Value As String)
-            ' Value must name a loaded variable. Selecting it unselects all the others and raises
+            ' A name that is not loaded does nothing. Selecting it unselects all the others and raises
             ' Selected.
             Dim ctrl As MyVariableCheckCtrl = GetControlByNameVar(Value)
+            If ctrl Is Nothing Then Return
             ctrl.SelectItem()
             Me.SelectItem(ctrl)
         End Set
@@ -101,6 +102,9 @@ Public Class MyListeVariableCheckCtrl
     Private Sub ChargeCtrl()
         Dim v As MyVariable
         Dim ctrl As MyVariableCheckCtrl
+        For i As Integer = Panel1.Controls.Count - 1 To 0 Step -1
+            Panel1.Controls(i).Dispose()
+        Next
         Panel1.Controls.Clear()
 
         If Not mVars Is Nothing Then
