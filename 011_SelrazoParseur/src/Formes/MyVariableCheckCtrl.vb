@@ -74,6 +74,7 @@ Public Class MyVariableCheckCtrl
         ' CheckChanged is raised before Selected, so Selected handlers already see the new
         ' IsSupplementaire value.
         RaiseEvent CheckChanged(Me)
+        SelectItem()
         RaiseEvent Selected(Me)
         Me.PanelCheck.Invalidate()
     End Sub
