@@ -34,6 +34,9 @@ Public Class StructureVars : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     End Sub
 
     Private Sub Initialise()
+        For i As Integer = Panel1.Controls.Count - 1 To 0 Step -1
+            Panel1.Controls.Item(i).Dispose()
+        Next
         Panel1.Controls.Clear()
         If Not Vars Is Nothing Then
             Me.SuspendLayout()
@@ -43,6 +46,7 @@ Public Class StructureVars : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
             For i As Integer = 0 To Vars.Count - 1
                 Dim V As MyVariable = Vars.Item(i)
                 Dim nCtrl As New MyVariableCtrl(V, Vars)
+                nCtrl.Tag = V
                 AddHandler nCtrl.Suppression, AddressOf SuppressionVariable
                 AddHandler nCtrl.Up, AddressOf UpVariable
                 AddHandler nCtrl.Down, AddressOf DownVariable
@@ -79,7 +83,8 @@ Public Class StructureVars : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         Dim nCtrl As New MyVariableCtrl(V, Vars)
         ' Count is read before the add, so it is the new row's index: with 3 rows the new one goes
         ' at 3 * Height.
-        nCtrl.Location = New System.Drawing.Point(0, Panel1.Controls.Count * nCtrl.Height)
+        nCtrl.Tag = V
+        nCtrl.Location = New System.Drawing.Point(0, Panel1.Controls.Count * nCtrl.Height + Panel1.AutoScrollPosition.Y)
         AddHandler nCtrl.Suppression, AddressOf SuppressionVariable
         AddHandler nCtrl.Up, AddressOf UpVariable
         AddHandler nCtrl.Down, AddressOf DownVariable
@@ -94,13 +99,13 @@ Public Class StructureVars : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         For i As Integer = 0 To Panel1.Controls.Count - 1
             Dim nCtrl2 As MyVariableCtrl = CType(Panel1.Controls.Item(i), MyVariableCtrl)
             If nCtrl2 Is nCtrl Then
-                ' Removes by position: the row's index in Panel1 is taken as the variable's index
-                ' in Vars.
-                Vars.Remove(Vars.Item(i).Nom)
+                ' Removes the variable attached to the row, whatever its position in Vars.
+                Vars.Remove(CType(nCtrl.Tag, MyVariable).Nom)
                 Exit For
             End If
         Next
         Panel1.Controls.Remove(nCtrl)
+        nCtrl.Dispose()
         Me.SuspendLayout()
         Panel1.AutoScroll = False
         For i As Integer = 0 To Panel1.Controls.Count - 1
@@ -155,6 +160,8 @@ Public Class StructureVars : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
                 ' A file that fails to open leaves an empty structure rather than a partly loaded
                 ' one.
                 Vars = New MyVariables
+                mFic = ""
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
 
             Initialise()
