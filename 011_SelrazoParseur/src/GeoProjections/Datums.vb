@@ -319,10 +319,9 @@ Public Class MyDatums
                 Remarque = T(11)
                 D = New MyDatum(Nom, Libelle, EllipsoideID, dx, dy, dz, rx, ry, rz, scale, shiftGreenwitch, Remarque)
                 Me.Add(D)
-                ' Item returns the first datum carrying this name, and that is the entry flagged
-                ' as custom.
-                If Me.CleExiste(T(0)) Then
-                    D3 = Item(T(0))
+                ' The datum just added is the entry flagged as custom.
+                If Me.CleExiste(D.Nom) Then
+                    D3 = D
                     D3.IsCustom = True
                 End If
             End If
