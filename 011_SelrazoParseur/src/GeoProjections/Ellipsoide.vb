@@ -144,10 +144,9 @@ Public Class MyEllipsoides
                 Nom = T(0) : Libelle = T(1) : a = CDbl(T(2)) : b = CDbl(T(3)) : Remarque = T(5)
                 E = New MyEllipsoide(Nom, Libelle, a, b, Remarque)
                 Add(E)
-                ' Flags the first ellipsoid carrying this name, which may be an earlier entry than
-                ' the one just added.
-                If Me.CleExiste(T(0)) Then
-                    E2 = Item(T(0))
+                ' Flags the ellipsoid just added, even when an earlier entry carries the same name.
+                If Me.CleExiste(E.Nom) Then
+                    E2 = E
                     E2.IsCustom = True
                 End If
             End If
@@ -176,6 +175,7 @@ Public Class MyEllipsoides
             Dim D As MyEllipsoide = Item(I)
             If D.Nom = Cle Then
                 RemoveAt(I)
+                Remove = True
                 Exit For
             End If
         Next
