@@ -329,7 +329,7 @@ Public Class MyALGO
 
         For i As Integer = 1 To 4
 
-            beta = beta + Cr(i) * Math.Sin(2 * (i + 1) * Phi)
+            beta = beta + Cr(i) * Math.Sin(2 * i * Phi)
 
         Next i
 
