@@ -50,8 +50,8 @@ Public Class MyANGLE
             sgn = 1
         End If
         deg = Int(Math.Abs(x))
-        min = Int((Math.Abs(x) - deg) * 100.0#)
-        sec = (Math.Abs(x) - deg - min / 100) * 10000.0#
+        min = Int((CDec(Math.Abs(x)) - deg) * 100D)
+        sec = CDbl((CDec(Math.Abs(x)) - deg - min / 100D) * 10000D)
         Return sgn * (deg + min / 60.0# + sec / 3600.0#)
     End Function
 
@@ -106,14 +106,23 @@ Public Class MyANGLE
         deg = Int(Math.Abs(x))
         min = Int((Math.Abs(x) - deg) * 60.0#)
         sec = Math.Abs(x) * 3600.0# - (deg * 3600 + min * 60)
+        sec = Math.Round(sec, 2, MidpointRounding.AwayFromZero)
+        If sec >= 60.0# Then
+            sec -= 60.0#
+            min += 1
+        End If
+        If min >= 60 Then
+            min -= 60
+            deg += 1
+        End If
         ' Seconds are written with two decimals, and the sign goes on the degree part only.
-        Return sgn * deg & "° " & min & "' " & Format(sec, "00.00") & """"
+        Return If(sgn < 0, "-", "") & deg & "° " & min & "' " & Format(sec, "00.00") & """"
 
     End Function
 
     ''' <summary>
     ''' Expects the layout GetStringDMSFromDegres writes, with one space after ° and after '.
-    ''' Minutes and seconds are always added to deg.
+    ''' Minutes and seconds take the sign of the string.
     ''' </summary>
     Public Shared Function GetDegresFromDMSString(ByVal Degree_Deg As String) As Double
         Dim deg As Double
@@ -124,6 +133,7 @@ Public Class MyANGLE
         min = Val(Mid(Degree_Deg, InStr(1, Degree_Deg, "°") + 2, InStr(1, Degree_Deg, "'") - InStr(1, Degree_Deg, "°") - 2)) / 60.0#
         sec = Val(Mid(Degree_Deg, InStr(1, Degree_Deg, "'") + 2, Len(Degree_Deg) - InStr(1, Degree_Deg, "'") - 2)) / 3600.0#
 
+        If Degree_Deg.TrimStart().StartsWith("-") Then Return deg - min - sec
         Return deg + min + sec
     End Function
 
