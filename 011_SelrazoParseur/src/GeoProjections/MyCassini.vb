@@ -120,23 +120,23 @@ Namespace GeoProjections
         ' This must stay last because LongLattoXY reads M0, c0–c3 and One_MINUS_es2, which are all
         ' set above. The easting range depends on the sign of Lambda0.
         If (Lambda0 > 0.0) Then
-            Dim pprov = LongLattoXY(New MyTriPoint(THIRTY_ONE, Lambda0 - Math.PI))
+            Dim pprov = LongLattoXY(New MyTriPoint(Lambda0 - Math.PI, THIRTY_ONE))
             Cass_Max_Northing = pprov.Y
-            pprov = LongLattoXY(New MyTriPoint(-THIRTY_ONE, Lambda0 - Math.PI))
+            pprov = LongLattoXY(New MyTriPoint(Lambda0 - Math.PI, -THIRTY_ONE))
             Cass_Min_Northing = pprov.Y
             Cass_Max_Easting = 19926188.9
             Cass_Min_Easting = -20037508.4
         ElseIf Lambda0 < 0.0 Then
-            Dim pprov = LongLattoXY(New MyTriPoint(THIRTY_ONE, Lambda0 + Math.PI))
+            Dim pprov = LongLattoXY(New MyTriPoint(Lambda0 + Math.PI, THIRTY_ONE))
             Cass_Max_Northing = pprov.Y
-            pprov = LongLattoXY(New MyTriPoint(-THIRTY_ONE, Lambda0 + Math.PI))
+            pprov = LongLattoXY(New MyTriPoint(Lambda0 + Math.PI, -THIRTY_ONE))
             Cass_Min_Northing = pprov.Y
             Cass_Max_Easting = 20037508.4
             Cass_Min_Easting = -19926188.9
         Else
-            Dim pprov = LongLattoXY(New MyTriPoint(THIRTY_ONE, Math.PI))
+            Dim pprov = LongLattoXY(New MyTriPoint(Math.PI, THIRTY_ONE))
             Cass_Max_Northing = pprov.Y
-            pprov = LongLattoXY(New MyTriPoint(-THIRTY_ONE, Math.PI))
+            pprov = LongLattoXY(New MyTriPoint(Math.PI, -THIRTY_ONE))
             Cass_Min_Northing = pprov.Y
             Cass_Max_Easting = 20037508.4
             Cass_Min_Easting = -20037508.4
