@@ -137,21 +137,21 @@ Namespace GeoProjections
             ' are set.
             Dim Pt As MyTriPoint
             If (Me.Lambda0 > 0.0) Then
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Me.Lambda0 - Math.PI - one))
+                Pt = Me.LongLattoXY(New MyTriPoint(Me.Lambda0 - Math.PI - one, Math.PI / 2.0))
                 Me.Cyeq_Max_Easting = Pt.X
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Me.Lambda0 - Math.PI))
+                Pt = Me.LongLattoXY(New MyTriPoint(Me.Lambda0 - Math.PI, Math.PI / 2.0))
                 Me.Cyeq_Min_Easting = Pt.X
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Math.PI))
+                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI, Math.PI / 2.0))
                 Me.Cyeq_Delta_Northing = Pt.Y
             ElseIf (Me.Lambda0 < 0.0) Then
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Me.Lambda0 + Math.PI))
+                Pt = Me.LongLattoXY(New MyTriPoint(Me.Lambda0 + Math.PI, Math.PI / 2.0))
                 Me.Cyeq_Max_Easting = Pt.X
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Me.Lambda0 + Math.PI + one))
+                Pt = Me.LongLattoXY(New MyTriPoint(Me.Lambda0 + Math.PI + one, Math.PI / 2.0))
                 Me.Cyeq_Min_Easting = Pt.X
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Math.PI))
+                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI, Math.PI / 2.0))
                 Me.Cyeq_Delta_Northing = Pt.Y
             Else
-                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI / 2.0, Math.PI))
+                Pt = Me.LongLattoXY(New MyTriPoint(Math.PI, Math.PI / 2.0))
                 Me.Cyeq_Max_Easting = Pt.X
                 Me.Cyeq_Delta_Northing = Pt.Y
                 Me.Cyeq_Min_Easting = -Me.Cyeq_Max_Easting
