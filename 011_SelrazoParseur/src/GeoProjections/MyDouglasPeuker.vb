@@ -39,6 +39,8 @@ Public Class MyDouglasPeuker
             Obj.Clear()
         Next
         mArrayOpOut.Clear()
+        Voisins.Clear()
+        IsVoisinsInit = False
     End Sub
 
     Private Sub CreateQuadIndex()
@@ -193,7 +195,7 @@ Public Class MyDouglasPeuker
                                     Next
                                 End If
                             Else
-                                oIndiceMin = A.GetIndexTriPoint(ListPoints(0))
+                                oIndiceMin = B.GetIndexTriPoint(ListPoints(0))
                                 If oIndiceMin > -1 Then
                                     Indice = oIndiceMin
                                     For k As Integer = 1 To oCount
