@@ -175,6 +175,10 @@ Namespace GeoProjections
             ' NUM.
             th = phi / 2
             dth = 1
+            If (Math.Abs(phi) >= Math.PI / 2) Then
+                th = Math.Sign(phi) * Math.PI / 2
+                dth = 0
+            End If
             c = 0.000000000485
             ' No iteration limit: the loop ends only once a step is at most c radians.
             While ((Math.Abs(dth)) > c)
