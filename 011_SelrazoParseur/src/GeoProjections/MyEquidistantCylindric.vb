@@ -45,7 +45,7 @@ Namespace GeoProjections
 
     Sub New(ByVal ProjID As Short, ByVal PaysID As Short, ByVal Nom As String, ByVal TypeDeProjection As MyTypeDeProjection, ByVal Datum As IDatum)
         MyBase.New(ProjID, PaysID, Nom, TypeDeProjection, Datum)
-        Libelle = "Equidistant Cylindri"
+        Libelle = "Equidistant Cylindric"
         Eqcy_Delta_Northing = 10007555
         Eqcy_Max_Easting = 2.001511e+07
         Eqcy_Min_Easting = -2.001511e+07
@@ -99,19 +99,19 @@ Namespace GeoProjections
         ' after both are set.
         Dim Pt As MyTriPoint
         If Lambda0 > 0 Then
-            Pt = Me.LongLattoXY(New MyTriPoint(MathPI_Sur_2, Lambda0 - MathPI - one))
+            Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 - MathPI - one, MathPI_Sur_2))
             Me.Eqcy_Max_Easting = Pt.X
-            Pt = Me.LongLattoXY(New MyTriPoint(MathPI_Sur_2, Lambda0 - MathPI))
+            Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 - MathPI, MathPI_Sur_2))
             Me.Eqcy_Min_Easting = Pt.X
         ElseIf Lambda0 < 0 Then
-            Pt = Me.LongLattoXY(New MyTriPoint(MathPI_Sur_2, Lambda0 + MathPI))
+            Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 + MathPI, MathPI_Sur_2))
             Me.Eqcy_Max_Easting = Pt.X
-            Pt = Me.LongLattoXY(New MyTriPoint(MathPI_Sur_2, Lambda0 + MathPI + one))
+            Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 + MathPI + one, MathPI_Sur_2))
             Me.Eqcy_Min_Easting = Pt.X
         Else
-            Pt = Me.LongLattoXY(New MyTriPoint(MathPI_Sur_2, MathPI))
+            Pt = Me.LongLattoXY(New MyTriPoint(MathPI, MathPI_Sur_2))
             Me.Eqcy_Max_Easting = Pt.X
-            Me.Eqcy_Min_Easting = -Pt.X
+            Me.Eqcy_Min_Easting = 2 * FalseEasting - Pt.X
         End If
 
     End Sub
