@@ -209,7 +209,7 @@ Namespace GeoProjections
                 y = -1 * h1 + FalseNorthing
             Else
                 x = -1 * x1 + FalseEasting
-                y = h1 + FalseNorthing
+                y = -1 * h1 + FalseNorthing
             End If
         ElseIf (Abs_Gnom_Origin_Lat <= EPSLN) Then
             x = Ra * Math.Tan(delta_lambda) + FalseEasting
