@@ -28,8 +28,10 @@ Public Class MyIntersection
 
     ''' <summary>
     ''' Treats consecutive points of Pts as edges and collects every crossing with segment CD, in
-    ''' edge order. Fewer than two points give an empty array. A crossing exactly at a vertex can be
-    ''' found by both edges that share it and so be added twice.
+    ''' edge order. Fewer than two points give an empty array. A crossing exactly at a vertex is
+    ''' found by both edges that share it (the first and last edges share the closing vertex). It
+    ''' is kept once where the outline crosses CD there, and twice where it only touches CD, so
+    ''' that the crossings still pair up.
     ''' </summary>
     Public Shared Function GetIntersections(ByVal Pts As MyTriPointArray, ByVal PtC As MyTriPoint, ByVal PtD As MyTriPoint) As MyTriPointArray
         Dim _Res As New MyTriPointArray
@@ -38,10 +40,25 @@ Public Class MyIntersection
             Dim PB As MyTriPoint = Pts(i)
             Dim _Pt = GetIntersection(PA.X, PA.Y, PB.X, PB.Y, PtC.X, PtC.Y, PtD.X, PtD.Y)
             If _Pt IsNot Nothing Then
-                _Res.AddSansBounds(_Pt)
+                ' _Av and _Ap are the neighbours of a vertex that the other edge has already found.
+                Dim _Av As MyTriPoint = Nothing, _Ap As MyTriPoint = PB
+                If i > 1 AndAlso _Res.Count > 0 AndAlso _Pt.Equals(PA) AndAlso _Pt.Equals(_Res(_Res.Count - 1)) Then
+                    _Av = Pts(i - 2)
+                ElseIf i = Pts.Count - 1 AndAlso _Res.Count > 0 AndAlso _Pt.Equals(PB) AndAlso PB.Equals(Pts(0)) AndAlso _Pt.Equals(_Res(0)) Then
+                    _Av = PA : _Ap = Pts(1)
+                End If
+                If _Av Is Nothing OrElse Cote(_Av, PtC, PtD) * Cote(_Ap, PtC, PtD) > 0 Then
+                    _Res.AddSansBounds(_Pt)
+                End If
             End If
         Next
         Return _Res
+    End Function
+    ''' <summary>
+    ''' Side of the line CD on which Pt lies: 1 or -1, and 0 on the line.
+    ''' </summary>
+    Private Shared Function Cote(ByVal Pt As MyTriPoint, ByVal PtC As MyTriPoint, ByVal PtD As MyTriPoint) As Integer
+        Return Math.Sign((PtD.X - PtC.X) * (Pt.Y - PtC.Y) - (PtD.Y - PtC.Y) * (Pt.X - PtC.X))
     End Function
     Public Shared Function GetIntersection(ByVal PtA As MyTriPoint, ByVal PtB As MyTriPoint, ByVal PtC As MyTriPoint, ByVal PtD As MyTriPoint) As MyTriPoint
         Return GetIntersection(PtA.X, PtA.Y, PtB.X, PtB.Y, PtC.X, PtC.Y, PtD.X, PtD.Y)
