@@ -86,10 +86,10 @@ Namespace GeoProjections
             ' are set above.
             Dim Pt As MyTriPoint
             If Lambda0 > 0 Then
-                Pt = Me.LongLattoXY(New MyTriPoint(-Lambda0, Lambda0 - MathPI - one))
+                Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 - MathPI - one, -Phi0))
                 Me.Azeq_Delta_Easting = Pt.X
             Else
-                Pt = Me.LongLattoXY(New MyTriPoint(-Lambda0, Lambda0 + MathPI - one))
+                Pt = Me.LongLattoXY(New MyTriPoint(Lambda0 + MathPI - one, -Phi0))
                 Me.Azeq_Delta_Easting = Pt.X
             End If
             Azeq_Delta_Northing = 1.9903915E+07
@@ -186,11 +186,11 @@ Namespace GeoProjections
             Phi = -MathPI_sur_2
         End If
 
-        ' Longitude is clamped, not wrapped: a result of π + 0.1 comes back as π.
+        ' Longitude is wrapped: a result of π + 0.1 comes back as 0.1 - π.
         If (Lambda > MathPI) Then
-            Lambda = MathPI
+            Lambda -= MathPI * 2
         ElseIf (Lambda < -MathPI) Then
-            Lambda = -MathPI
+            Lambda += MathPI * 2
         End If
 
 
