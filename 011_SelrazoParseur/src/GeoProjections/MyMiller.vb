@@ -161,6 +161,8 @@ Public Class MyMiller
         ' This inverts the forward formula: latitude = atan(sinh(0.8·y/Ra))/0.8.
         Phi = Math.Atan(Math.Sinh(tmp * delta_Northing / Ra)) / tmp
         Lambda = Lambda0 + delta_Easting / Ra
+        If Lambda > Math.PI Then Lambda -= 2.0 * Math.PI
+        If Lambda < -Math.PI Then Lambda += 2.0 * Math.PI
 
         dX = Lambda
         dY = Phi
@@ -177,6 +179,8 @@ Public Class MyMiller
         Dim dX, dY, sinphi As Double
         Dim tmp As Single = 0.8
         dLambda = LongLat.X - Lambda0
+        If dLambda > Math.PI Then dLambda -= 2.0 * Math.PI
+        If dLambda < -Math.PI Then dLambda += 2.0 * Math.PI
 
         sinphi = Math.Sin(LongLat.Y * tmp)
         dX = Ra * dLambda + FalseEasting
