@@ -167,7 +167,7 @@ Public Class MyMollweid
         ' pole.
         If Math.Abs(Temp) > 1 Then
             Phi = MAX_LAT
-            If Pt.Y < 0 Then
+            If delta_Northing < 0 Then
                 Phi *= -1
             End If
         Else
@@ -209,10 +209,15 @@ Public Class MyMollweid
 
         delta_Lambda = LongLat.X - Lambda0
         theta = LongLat.Y
-        ' The starting value only has to exceed ThetaR so that the loop runs at least once.
-        ' Iteration stops when a step is below 4.85E-10.
+        ' The starting value only has to exceed ThetaR so that the loop runs at least once, except
+        ' at a pole, where the derivative vanishes and 2θ is ±π at once. Iteration stops when a
+        ' step is below 4.85E-10.
         Precision = 0.1745329
         ThetaR = 4.85E-10
+        If Math.Abs(LongLat.Y) >= MAX_LAT Then
+            theta = Math.Sign(LongLat.Y) * Math.PI
+            Precision = 0
+        End If
         While Math.Abs(Precision) > ThetaR
             Precision = -(theta + Math.Sin(theta) - delta_Phi) / (1.0 + Math.Cos(theta))
             theta += Precision
