@@ -292,6 +292,8 @@ Public Class MyObliqueMercator
             End While
             con = tphi
             flag = Lambda0 - Math.Atan2((s * Cos_gamma - sce * Sin_gamma), Math.Cos(ce)) / OMERC_B
+            If flag > Math.PI Then flag -= 2.0 * Math.PI
+            If flag < -Math.PI Then flag += 2.0 * Math.PI
         End If
         Return New MyTripoint(flag, con, Pt.Z)
     End Function
@@ -309,6 +311,8 @@ Public Class MyObliqueMercator
         Dim slat As Double
         Dim cu As Double
         dlon = LongLat.X - Lambda0
+        If dlon > Math.PI Then dlon -= 2.0 * Math.PI
+        If dlon < -Math.PI Then dlon += 2.0 * Math.PI
         ' Points within 1e-6 rad of a pole use the closed form, since OMERC_t reaches 0 or
         ' infinity there.
         If (Math.Abs(Math.Abs(LongLat.Y) - Math.PI / 2.0) > 0.000001) Then
