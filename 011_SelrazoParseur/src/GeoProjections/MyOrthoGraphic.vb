@@ -115,9 +115,8 @@ Public Class MyOrthoGraphic
 
         dx = Pt.X - FalseEasting
         dy = Pt.Y - FalseNorthing
-        ' Only the polar branches use Az. With dy = 0 the division gives ±Infinity, and Atan then
-        ' returns ±π/2.
-        Az = Math.Atan(dx / dy)
+        ' Only the south polar branch uses Az. Atan2 keeps the quadrant, including when dy = 0.
+        Az = Math.Atan2(dx, dy)
         Rh = Math.Sqrt(dx * dx + dy * dy)
 
         Dim Lon As Double
@@ -145,11 +144,11 @@ Public Class MyOrthoGraphic
             ' Exact equality with π/2, so only a Phi0 of exactly that value takes the polar
             ' branches.
             If Phi0 = MAX_LAT Then
-                Lon = Lambda0 - Az
+                Lon = Lambda0 + Math.Atan2(dx, -dy)
             ElseIf Phi0 = -MAX_LAT Then
                 Lon = Lambda0 + Az
             Else
-                Lon = Lambda0 + Math.Atan(dx * sinz / (Rh * Cos_Orth_Origin_Lat * cosz - dy * Sin_Orth_Origin_Lat * sinz))
+                Lon = Lambda0 + Math.Atan2(dx * sinz, Rh * Cos_Orth_Origin_Lat * cosz - dy * Sin_Orth_Origin_Lat * sinz)
             End If
 
 
