@@ -458,7 +458,7 @@ Public Class MyBonne
             If Sin_Bonn_Origin_Lat = 0.0R Then
                 Bonn_am1sin = 0.0R
             Else
-                Bonn_am1sin = ((Datum.Ellipsoide.a * M1) / Sin_Bonn_Origin_Lat)
+                Bonn_am1sin = ((Datum.Ellipsoide.a * m1min) / Sin_Bonn_Origin_Lat)
             End If
             Sinu_Max_Easting = 20027474.0R
             Sinu_Min_Easting = -20027474.0R
@@ -486,8 +486,8 @@ Public Class MyBonne
 
     Public Overrides Function GetFormattedValueParam(ByVal Index As Integer) As String
         Select Case Index
-            Case 0 : Return (MyANGLE.GetStringDMSFromDegres(MyANGLE.RadiansToDegres(Lambda0)))
-            Case 1 : Return (MyANGLE.GetStringDMSFromDegres(MyANGLE.RadiansToDegres(Phi0)))
+            Case 0 : Return (MyANGLE.GetStringDMSFromDegres(MyANGLE.RadiansToDegres(Phi0)))
+            Case 1 : Return (MyANGLE.GetStringDMSFromDegres(MyANGLE.RadiansToDegres(Lambda0)))
             Case 2 : Return (Format(FalseEasting, "# ### ##0"))
             Case 3 : Return (Format(FalseNorthing, "# ### ##0"))
         End Select
@@ -496,8 +496,8 @@ Public Class MyBonne
 
     Public Overrides Function GetTexteParam(ByVal Index As Integer) As String
         Select Case Index
-            Case 0 : Return "Longitude d'origine"
-            Case 1 : Return "Latitude d'origine"
+            Case 0 : Return "Latitude d'origine"
+            Case 1 : Return "Longitude d'origine"
             Case 2 : Return "Faux Est"
             Case 3 : Return "Faux Nord"
         End Select
@@ -626,7 +626,7 @@ Public Class MyBonne
             ' A zero radius would divide by zero. The angle then stays 0, giving x = FalseEasting
             ' and y = Bonn_am1sin + FalseNorthing.
             If temp_rh <> 0.0R Then
-                temp_lambda_mult_rh_over_a_temp = (Datum.Ellipsoide.a * temp_M1 * Lambda) / temp_rh
+                temp_lambda_mult_rh_over_a_temp = (Datum.Ellipsoide.a * temp_coslat_over_sqrt_es_sinlat * Lambda) / temp_rh
             End If
 
             x = temp_rh * Math.Sin(temp_lambda_mult_rh_over_a_temp) + FalseEasting
