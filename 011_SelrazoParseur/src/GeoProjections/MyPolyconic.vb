@@ -123,25 +123,25 @@ Namespace GeoProjections
             ' Northing limits are sampled at the longitude opposite the origin, kept inside ±π.
             ' With Lambda0 = 3° (0.0524 rad), the sample is 0.0524 − π ≈ −3.0892 rad.
             If Lambda0 > 0 Then
-                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(FOURTY_ONE, Lambda0 - 3.1415926535897931))
+                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(Lambda0 - 3.1415926535897931, FOURTY_ONE))
                 Poly_Max_Northing = pt1.Y
-                pt1 = LongLattoXY(New MyTriPoint(-0.715584993317675, Lambda0 - 3.1415926535897931))
+                pt1 = LongLattoXY(New MyTriPoint(Lambda0 - 3.1415926535897931, -0.715584993317675))
                 Poly_Min_Northing = pt1.Y
 
                 Poly_Max_Easting = 19926189
                 Poly_Min_Easting = -20037509
             ElseIf Lambda0 < 0 Then
-                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(FOURTY_ONE, Lambda0 + 3.1415926535897931))
+                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(Lambda0 + 3.1415926535897931, FOURTY_ONE))
                 Poly_Max_Northing = pt1.Y
-                pt1 = LongLattoXY(New MyTriPoint(-0.715584993317675, Lambda0 + 3.1415926535897931))
+                pt1 = LongLattoXY(New MyTriPoint(Lambda0 + 3.1415926535897931, -0.715584993317675))
                 Poly_Min_Northing = pt1.Y
 
                 Poly_Max_Easting = 20037509
                 Poly_Min_Easting = -19926189
             Else
-                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(FOURTY_ONE, 3.1415926535897931))
+                Dim pt1 As MyTriPoint = LongLattoXY(New MyTriPoint(3.1415926535897931, FOURTY_ONE))
                 Poly_Max_Northing = pt1.Y
-                pt1 = LongLattoXY(New MyTriPoint(-0.715584993317675, 3.1415926535897931))
+                pt1 = LongLattoXY(New MyTriPoint(3.1415926535897931, -0.715584993317675))
                 Poly_Min_Northing = pt1.Y
                 Poly_Max_Easting = 20037509
                 Poly_Min_Easting = -20037509
@@ -243,6 +243,8 @@ Namespace GeoProjections
                     lon = ((Math.Asin((rc * lat)) / Math.Sin(m)) + Lambda0)
                 End If
             End If
+            If lon > Math.PI Then lon -= 2.0 * Math.PI
+            If lon < -Math.PI Then lon += 2.0 * Math.PI
             Return New MyTriPoint(lon, m, Pt.Z)
         End Function
 
@@ -257,6 +259,8 @@ Namespace GeoProjections
             sin_phi = Math.Sin(LongLat.Y)
 
             delta_lon = LongLat.X - Lambda0
+            If delta_lon > Math.PI Then delta_lon -= 2.0 * Math.PI
+            If delta_lon < -Math.PI Then delta_lon += 2.0 * Math.PI
 
             If (LongLat.Y = 0) Then
                 x1 = (Datum.Ellipsoide.a * delta_lon) + FalseEasting
