@@ -91,10 +91,10 @@ Namespace GeoProjections
                             ' Field 5 is never read; parameters start at field 6.
                             For BoucleJ = 6 To Parms.Length - 1
                                 Try
-                                    ' Points become commas before CDbl, the reverse of ToString,
+                                    ' Values are read with the invariant culture, matching ToString,
                                     ' which writes commas as points. A field that does not convert
                                     ' is skipped, so every later value moves down one index in P.
-                                    Dim Vald As Double = CDbl(Parms(BoucleJ).Trim.Replace(".", ","))
+                                    Dim Vald As Double = Double.Parse(Parms(BoucleJ).Trim, System.Globalization.CultureInfo.InvariantCulture)
                                     P.Add(Vald)
                                 Catch ex As Exception
                                 End Try
@@ -130,18 +130,17 @@ Namespace GeoProjections
                                 Dim BoucleJ As Integer
                                 For BoucleJ = 6 To Parms.Length - 1
                                     Try
-                                        Dim Vald As Double = CDbl(Parms(BoucleJ).Trim.Replace(".", ","))
+                                        Dim Vald As Double = Double.Parse(Parms(BoucleJ).Trim, System.Globalization.CultureInfo.InvariantCulture)
                                         P.Add(Vald)
                                     Catch ex As Exception
                                     End Try
                                 Next
-                                Add(PID, PAID, NomP, TypeProj, DID, P)
-                                ' Item returns the first projection with this name. The flag lands
-                                ' on the entry just added only if no earlier entry has the same
-                                ' name. When GetProjection failed, nothing was added.
-                                Dim PRR As IProjection = Item(NomP)
+                                ' The flag is set on the entry built here, whatever its name.
+                                ' When GetProjection fails, nothing is added.
+                                Dim PRR As IProjection = GetProjection(PID, PAID, NomP, TypeProj, DID, P)
                                 If PRR IsNot Nothing Then
                                     PRR.IsCustom = True
+                                    Add(PRR)
                                 End If
                             End If
                         Catch ex As Exception
@@ -319,7 +318,7 @@ Namespace GeoProjections
                 SupV = Item(loopI)
                 If SupV.Nom = Cle Then
                     RemoveAt(loopI)
-                    Exit For
+                    Return True
                 End If
             Next
         End Function
@@ -403,6 +402,7 @@ Namespace GeoProjections
                     Dim pt As Byte = CByte([Enum].Parse(GetType(IProjection.TypeCoordonnees), SP(3), True))
                     Dim PR As IProjection = Projections.ProjByID(PRID)
                     If PR IsNot Nothing Then
+                        PR = CType(PR.Clone, IProjection)
                         PR.AngleUnite = CType(pau, IProjection.UniteAngle)
                         PR.Unite = CType(pu, IProjection.UniteLongueur)
                         PR.TypeCoord = CType(pt, IProjection.TypeCoordonnees)
