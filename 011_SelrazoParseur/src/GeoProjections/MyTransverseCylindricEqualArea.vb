@@ -186,7 +186,7 @@ Namespace GeoProjections
         ' It must be set before the LongLattoXY call below, which subtracts it.
         M0 = TCEA_M(lat, sin2lat, sin4lat, sin6lat)
 
-        pjtcea = LongLattoXY(New MyTriPoint(Math.PI / 2, Math.PI))
+        pjtcea = LongLattoXY(New MyTriPoint(Math.PI, Math.PI / 2))
         y90 = pjtcea.Y
         ' When y90 is not zero, the bounds are placed 20003931.458986 apart with y90 at one end.
         ' When y90 is exactly zero, the constructor values are kept.
