@@ -156,7 +156,7 @@ Namespace GeoProjections
                 Dim T4 As Double = (35 / 24) * n3 * Math.Sin(3 * (Phif - Phi0)) * Math.Cos(3 * (Phif + Phi0))
                 sum = Me.Datum.Ellipsoide.b * Me.Scale * (T1 - T2 + T3 - T4)
                 Nit += 1
-            Loop While (Coordonnees.Y - Me.FalseNorthing - sum >= 0.00001 And Nit < 20)
+            Loop While (Math.Abs(Coordonnees.Y - Me.FalseNorthing - sum) >= 0.00001 And Nit < 20)
 
             cosphit = Math.Cos(Phif)
             sinphit = Math.Sin(Phif)
