@@ -675,14 +675,16 @@ Public Class MyTriPointArray
 		Return True
 	End Function
 	''' <summary>
-	''' Each hit rectangle is tested along its TopLeft to BottomRight diagonal.
+	''' Each hit rectangle stands for the edge (Row, Row + 1), and the point is tested against that
+	''' edge.
 	''' </summary>
 	Public Function IsOnBorder(ByVal Pt As MyTriPoint, ByVal pctTol As Double, ByVal ScaleFactor As Single) As Boolean
 		Dim mQuadIndex As MyQuadTripointIndex(Of MyRectangleF) = Me.GetQuadIndex(ScaleFactor)
 		Dim mRes As List(Of MyRectangleF) = mQuadIndex.Query(Pt)
 		For k As Integer = 0 To mRes.Count - 1
 			Dim r As MyRectangleF = mRes(k)
-			If Me.IsOnLine(Pt, r.TopLeft, r.BottomRight, pctTol) Then
+			Dim i As Integer = CType(r, IQuadObject).Row
+			If Me.IsOnLine(Pt, Me.Item(i), Me.Item(i + 1), pctTol) Then
 				Return True
 			End If
 		Next
