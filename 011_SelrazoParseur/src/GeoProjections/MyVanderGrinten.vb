@@ -181,7 +181,7 @@ Namespace GeoProjections
 
         ' Despite its name, HalfPi holds 2·y², not π/2.
         HalfPi = 2 * temp 'Use this variable because of MSVC++ compiler bug
-        If (Pt.Y = 0) Then
+        If (y = 0) Then
             phi = 0
         Else
             ' The cubic is solved on |y|, which gives the northern hemisphere; the sign is
@@ -204,7 +204,7 @@ Namespace GeoProjections
                 phi = Math.PI * (-M * Math.Cos(dummy + PI_OVER_3) - Cd)
             End If
         End If
-        If (Pt.Y < 0) Then
+        If (y < 0) Then
             phi = -phi
         End If
 
@@ -236,10 +236,10 @@ Namespace GeoProjections
 
         Dlam = lam - Lambda0
 
-        ' On the equator, x grows linearly with the longitude offset and y is 0.
+        ' On the equator, x grows linearly with the longitude offset and y is the false northing.
         If (phi = 0) Then
             x = RA * Dlam + FalseEasting
-            y = 0
+            y = FalseNorthing
         Else
             Dim PFx As Double
             Dim Th As Double
@@ -256,11 +256,12 @@ Namespace GeoProjections
                     PFx = -1
                 End If
                 Th = Math.Asin(PFx)
-                x = 0
-                y = PI_RA * Math.Tan(Th / 2) + FalseNorthing
+                x = FalseEasting
+                y = PI_RA * Math.Tan(Th / 2)
                 If (phi < 0) Then
                     y = -y
                 End If
+                y = y + FalseNorthing
             Else
                 ' For example, Dlam = π/2 gives Al = 0.5·|2 − 0.5| = 0.75.
                 Al = 0.5 * Math.Abs(Math.PI / Dlam - Dlam / Math.PI)
@@ -283,16 +284,18 @@ Namespace GeoProjections
                 Big_P = G - Big_G
                 Three_Al2 = Big_G + Al2
                 Big_PA2 = Al2 + G
-                x = PI_RA * (Al * Big_P + Math.Sqrt(Al2 * Big_P * Big_P - Three_Al2 * (G * G - Big_G))) / Three_Al2 + FalseEasting
+                x = PI_RA * (Al * Big_P + Math.Sqrt(Al2 * Big_P * Big_P - Three_Al2 * (G * G - Big_G))) / Three_Al2
 
                 If (Dlam < 0) Then
                     x = -x
                 End If
-                y = PI_RA * (P2 * Big_PA2 - Al * Math.Sqrt((Al2 + 1) * Three_Al2 - Big_PA2 * Big_PA2)) / Three_Al2 + FalseNorthing
+                x = x + FalseEasting
+                y = PI_RA * (P2 * Big_PA2 - Al * Math.Sqrt((Al2 + 1) * Three_Al2 - Big_PA2 * Big_PA2)) / Three_Al2
 
                 If (phi < 0) Then
                     y = -y
                 End If
+                y = y + FalseNorthing
             End If
         End If
 
