@@ -354,8 +354,9 @@ Public Class MyVariablesBytesArray
             ' B must hold at least Position plus the field size bytes.
             Buffer.BlockCopy(B, V.Position, TBytes, 0, TBytes.Length)
             ' When blanking, C bytes from index 2 become spaces. Byte 1 is also blanked only
-            ' when the header is one byte, because with two it belongs to the header. Other
-            ' types get flag byte 0 set to 1, which GetValue reads back as ",".
+            ' when the header is one byte, because with two it belongs to the header. Boolean
+            ' fields are set to 0. Other types get flag byte 0 set to 1, which GetValue reads
+            ' back as ",".
             If IsVide Then
                 If V.mType = MyVariable.TypeDeVariable.C Then
                     'Le premier caractere est un byte representant le sense du string, 0
@@ -367,6 +368,8 @@ Public Class MyVariablesBytesArray
                     If NbOctet * V.Longueur <= 127 Then
                         TBytes(1) = CByte(Asc(" "))
                     End If
+                ElseIf V.mType = MyVariable.TypeDeVariable.Boolean Then
+                    TBytes(0) = CByte(0)
                 Else
                     TBytes(0) = CByte(1)
                 End If
@@ -406,6 +409,8 @@ Public Class MyVariablesBytesArray
                 If NbOctet * V.Longueur <= 127 Then
                     T(1) = CByte(Asc(" "))
                 End If
+            ElseIf V.mType = MyVariable.TypeDeVariable.Boolean Then
+                T(0) = CByte(0)
             Else
                 T(0) = CByte(1)
             End If
