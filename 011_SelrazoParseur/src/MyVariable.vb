@@ -572,6 +572,7 @@ Public Class MyVariable
         ' Boolean has no flag byte. A non-numeric value, including the "," marker, is stored as 0.
         Dim ZeroByte(0) As Byte
         If IsNumeric(Value) Then
+            If Value = "-1" Then Value = "1"
             Dim B As Byte = CByte(Value)
             ZeroByte(0) = B
         Else
@@ -810,10 +811,11 @@ Public Class MyVariable
                 If Valeur = Nothing Then
                     Return ","
                 Else
-                    ' Converts a decimal point to a comma before the culture-aware IsNumeric and
-                    ' CDbl checks below, so "3.5" is tested as "3,5". This also rewrites Valeur
+                    ' Converts a decimal point to the current culture's decimal separator before
+                    ' the culture-aware IsNumeric and CDbl checks below, so "3.5" is tested as "3,5"
+                    ' under a comma culture. This also rewrites Valeur
                     ' itself, and every Write* method calls this function first.
-                    Valeur = Valeur.Replace(".", ",")
+                    Valeur = Valeur.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                     If Valeur = "," Then
                         If Me.mType = TypeDeVariable.Boolean Then
                             Return "0"
@@ -1127,12 +1129,12 @@ Public Class MyVariable
         For i As Integer = 1 To Niveau
             Indent += vbTab
         Next
-        Retour += Indent + "<Nom>" + Nom + "</Nom>" + vbCrLf
-        Retour += Indent + "<Label>" + Label + "</Label>" + vbCrLf
+        Retour += Indent + "<Nom>" + System.Security.SecurityElement.Escape(Nom) + "</Nom>" + vbCrLf
+        Retour += Indent + "<Label>" + System.Security.SecurityElement.Escape(Label) + "</Label>" + vbCrLf
         Retour += Indent + "<Type>" + Me.mType.ToString + "</Type>" + vbCrLf
         Retour += Indent + "<Longueur>" + Longueur.ToString + "</Longueur>" + vbCrLf
-        Retour += Indent + "<Format>" + mFormat + "</Format>" + vbCrLf
-        Retour += Indent + "<Defaut>" + Valeur + "</Defaut>" + vbCrLf
+        Retour += Indent + "<Format>" + System.Security.SecurityElement.Escape(mFormat) + "</Format>" + vbCrLf
+        Retour += Indent + "<Defaut>" + System.Security.SecurityElement.Escape(Valeur) + "</Defaut>" + vbCrLf
         Return Retour
     End Function
     'METHODES PROTEGEES
