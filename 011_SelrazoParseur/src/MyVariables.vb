@@ -569,6 +569,7 @@ Public Class MyVariables
         SF.Filter = "Structure Cynorel (*.miv)|*.miv"
         If SF.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             SaveAsStructure(SF.FileName)
+            If Fs Is Nothing Then Return ""
             mFic = SF.FileName
             Return mFic
         End If
@@ -581,6 +582,7 @@ Public Class MyVariables
             ' Any open failure returns without writing anything.
             Fs = New FileStream(mFic, FileMode.CreateNew, FileAccess.Write, FileShare.None)
         Catch ex As Exception
+            Fs = Nothing
             Exit Sub
         End Try
         FWrite = New BinaryWriter(Fs, EncodeIN)
@@ -592,6 +594,7 @@ Public Class MyVariables
     Public Sub OpenStructure(ByVal Path As String)
         mFic = Path
         ' Read
+        Try
         SetStream()
         ' The first bytes are read in Latin-1 only to detect the marker. The stream is then
         ' reopened, because a BinaryReader keeps the encoding it was built with, and the header is
@@ -612,6 +615,10 @@ Public Class MyVariables
         SetVariablesFromHeader()
         FRead.Close()
         Fs.Close()
+        Finally
+            If FRead IsNot Nothing Then FRead.Close()
+            If Fs IsNot Nothing Then Fs.Close()
+        End Try
     End Sub
     Public Sub EditStructure()
         Dim SVf As New Formes.Variables.StructureVars(Me)
@@ -1020,6 +1027,7 @@ Public Class MyVariables
                 Fs.Close()
                 Return VS
             Catch ex As Exception
+                Fs.Close()
                 Return Nothing
             End Try
         Else
