@@ -131,10 +131,11 @@ Public Class MyVariables_old
     Public Function IndiceVariable(ByVal Nom As String) As Integer
         Dim i As Integer
         For i = 0 To Count - 1
-            If CStr(Item(i).Nom) = Nom.ToUpper Then
+            If CStr(Item(i).Nom).ToUpper = Nom.ToUpper Then
                 Return i
             End If
         Next
+        Return -1
     End Function
 
     ''' <summary>
