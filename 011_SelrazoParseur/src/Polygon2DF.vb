@@ -66,6 +66,7 @@ Public Structure Polygon2DF
         Dim polygon As Polygon2DF
 
         startPoint = New PointF()
+        Dim hasStartPoint As Boolean = False
         Dim nbPointInter As Integer = 0
 
         ' Room for every vertex of both shapes plus the crossings; the array is trimmed to the
@@ -83,9 +84,9 @@ Public Structure Polygon2DF
                 nbPointInter += 1
             End If
 
-            ' startPoint begins as the empty PointF, so the first vertex opens no edge; a
-            ' vertex at (0,0) is handled the same way.
-            If Not startPoint.IsEmpty Then
+            ' hasStartPoint stays False until the first vertex is seen, so the first vertex
+            ' opens no edge.
+            If hasStartPoint Then
                 With lineA(currentLine)
                     .StartPoint = startPoint
                     .EndPoint = currentPoint
@@ -93,6 +94,7 @@ Public Structure Polygon2DF
                 currentLine += 1
             End If
             startPoint = currentPoint
+            hasStartPoint = True
         Next
         ' The array is resized to the edges built, then the ring is closed with an edge from
         ' the last vertex back to the first edge's start.
@@ -104,13 +106,14 @@ Public Structure Polygon2DF
 
         currentLine = 0
         startPoint = New PointF()
+        hasStartPoint = False
         For Each currentPoint In polygonGraphicsPathB.PathPoints
             If polygonGraphicsPathA.IsVisible(currentPoint) Then
                 polygonSurface(nbPointInter) = currentPoint
                 nbPointInter += 1
             End If
 
-            If Not startPoint.IsEmpty Then
+            If hasStartPoint Then
                 With lineB(currentLine)
                     .StartPoint = startPoint
                     .EndPoint = currentPoint
@@ -118,6 +121,7 @@ Public Structure Polygon2DF
                 currentLine += 1
             End If
             startPoint = currentPoint
+            hasStartPoint = True
         Next
 
         ReDim Preserve lineB(currentLine)
@@ -142,6 +146,9 @@ Public Structure Polygon2DF
                 End If
             Next
         Next
+        pen.Dispose()
+        polygonGraphicsPathA.Dispose()
+        polygonGraphicsPathB.Dispose()
 
         ' With no shared point the result is Nothing, a polygon with no array, which IsEmpty
         ' reports as empty.
@@ -155,6 +162,7 @@ Public Structure Polygon2DF
         polygonGraphicsPathINTER = New Drawing2D.GraphicsPath
         polygonGraphicsPathINTER.AddPolygon(polygonSurface)
         rectPoly = polygonGraphicsPathINTER.GetBounds
+        polygonGraphicsPathINTER.Dispose()
 
         ' This is the centre of the bounding box, not the mean of the points: bounds X=0 and
         ' Width=10 give X=5.
@@ -203,8 +211,8 @@ Public Structure Polygon2DF
 #Region "IntersectionPolygonArea"
 
     ''' <summary>
-    ''' Signed shoelace sum over consecutive pairs. (0,0),(2,0),(2,2) gives -2, and fewer than
-    ''' two points give 0.
+    ''' Signed shoelace sum over consecutive pairs, including the pair from the last point back
+    ''' to the first. (0,0),(2,0),(2,2) gives -2, and fewer than two points give 0.
     ''' </summary>
     Public Shared Function Area(ByVal points As PointF()) As Double
         Dim total As Double
@@ -213,6 +221,10 @@ Public Structure Polygon2DF
             total -= points(Index).X * points(Index + 1).Y _
              - points(Index + 1).X * points(Index).Y
         Next Index
+        If points.Length > 1 Then
+            total -= points(points.GetUpperBound(0)).X * points(points.GetLowerBound(0)).Y _
+             - points(points.GetLowerBound(0)).X * points(points.GetUpperBound(0)).Y
+        End If
 
         Return total / 2.0
     End Function
