@@ -32,7 +32,7 @@ Public Class MySerialiseur
         If Not T.BaseType Is Nothing Then
             Dim TT As Type = T.BaseType
             For Each MarqueRC In T.BaseType.GetFields(mBindingFlags)
-                MembresList.Add(MarqueRC)
+                If MarqueRC.IsPrivate Then MembresList.Add(MarqueRC)
             Next
         End If
         Return MembresList
@@ -46,7 +46,7 @@ Public Class MySerialiseur
         If Not T.BaseType Is Nothing Then
             Dim TT As Type = T.BaseType
             For Each MarqueRC In T.BaseType.GetFields(mBindingFlags)
-                MembresList.Add(MarqueRC.Name, MarqueRC)
+                If MarqueRC.IsPrivate Then MembresList.Add(MarqueRC.Name, MarqueRC)
             Next
         End If
         Return MembresList
