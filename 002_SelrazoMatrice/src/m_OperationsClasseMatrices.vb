@@ -527,7 +527,7 @@ Public Module m_OperationsClasseMatrices
         Min_Vec = 1000000
 
         For i = 1 + Tronq To Vect.N - Tronq
-            If Vect.T(i, 1) < Min_Vec Then Min_Vec = Vect.T(i, 1)
+            If i = 1 + Tronq OrElse Vect.T(i, 1) < Min_Vec Then Min_Vec = Vect.T(i, 1)
         Next i
     End Function
 
@@ -538,7 +538,7 @@ Public Module m_OperationsClasseMatrices
         Max_Vec = 0
 
         For i = 1 + Tronq To Vect.N - Tronq
-            If Vect.T(i, 1) > Max_Vec Then Max_Vec = Vect.T(i, 1)
+            If i = 1 + Tronq OrElse Vect.T(i, 1) > Max_Vec Then Max_Vec = Vect.T(i, 1)
         Next i
     End Function
 End Module
