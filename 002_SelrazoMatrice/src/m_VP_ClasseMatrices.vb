@@ -103,9 +103,10 @@ Public Module m_VP_ClasseMatrices
             ' After the loop j is N + 1, so this gives the last entry the previous tolerance.
             Eps.T(j - 1, 1) = Eps.T(j - 2, 1)
             ' Each shift sits just below its eigenvalue, e.g. 5 - 0.002 = 4.998, so that
-            ' eigenvalue is the nearest one to the shift.
+            ' eigenvalue is the nearest one to the shift. A repeated eigenvalue has no gap: its
+            ' shift is kept a billionth of its size below it, or the shifted matrix is singular.
             For j = 1 To N
-                Tab(j) = VP.T(j, 1) - Eps.T(j, 1)
+                Tab(j) = VP.T(j, 1) - Math.Max(Eps.T(j, 1), 0.000000001 * Math.Max(Math.Abs(VP.T(j, 1)), 1))
             Next j
             '*********boucle principale
             For l = 1 To N
@@ -166,11 +167,12 @@ Public Module m_VP_ClasseMatrices
         Next j
         '*********Def tab Eps
         EpsX = 0
-        For j = 2 To N
+        For j = 2 To N - 1
             Eps.T(j - 1, 1) = Math.Abs((VP.T(j, 1) - VP.T(j - 1, 1))) / 1000
         Next j
+        Eps.T(j - 1, 1) = Eps.T(j - 2, 1)
         For j = 1 To N - 1
-            Tab(j) = VP.T(j, 1) - Eps.T(j, 1)
+            Tab(j) = VP.T(j, 1) - Math.Max(Eps.T(j, 1), 0.000000001 * Math.Max(Math.Abs(VP.T(j, 1)), 1))
         Next j
         '*********boucle principale
         For l = 1 To N - 1
