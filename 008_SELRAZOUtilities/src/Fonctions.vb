@@ -58,6 +58,8 @@ Public Module Fonctions
             End Try
             If d > 0 Then
                 St = T.Substring(0, d)
+            Else
+                St = ""
             End If
             St += FormatValeur(TParam)
             ' As a 0-based index, f - 1 is the first character after the closing parenthesis; with
@@ -83,9 +85,11 @@ Public Module Fonctions
             Dim d As Int32 = T.ToUpper.IndexOf("%F(")
             f = FermePar(T, d + 3)
             ' début de la macro d+3 : on enlève % f ( et )
-            str = T.Substring(d + 3, f - d - 5)
+            str = T.Substring(d + 3, Math.Max(0, f - d - 5))
             If d > 0 Then
                 St = T.Substring(0, d)
+            Else
+                St = ""
             End If
             St += GestionF(str)
             If f <= T.Length Then
