@@ -265,7 +265,6 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                     If vps.Count = 1 Then rVal = Math.Atan(vps(0)) 'ArcTangente
                     i = sntA.P
                 Case 304
-                    sntA.P = i + 1
                     If vps.Count = 1 Then rVal = Math.Log(vps(0)) 'Logarithme
                     i = sntA.P
                 Case 305
@@ -380,7 +379,6 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                     If vps.Count = 2 Then rVal = ProbT(vps(0), vps(1))
                     i = sntA.P
                 Case 505
-                    sntA.P = i + 1
                     ReDim tmp(1)
                     If vps.Count = 2 Then rVal = RanBeta1(vps(0), vps(1))
                     i = sntA.P
