@@ -85,12 +85,13 @@ Partial Public Class MyVariableCheckCtrl
 
 
     ''' <summary>
-    ''' Toggles the tick whatever the selection state. It raises Selected even if the row is already
-    ''' selected, but does not highlight it. Unlike Checked, it reads mVar without a Nothing check.
+    ''' Toggles the tick whatever the selection state, then selects the row and raises Selected, even
+    ''' if the row is already selected. Unlike Checked, it reads mVar without a Nothing check.
     ''' </summary>
     Private Sub PanelCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PanelCheck.Click
         mVar.IsVariableSupplementaire = Not mVar.IsVariableSupplementaire
         RaiseEvent CheckChanged(Me)
+        SelectItem()
         RaiseEvent Selected(Me)
         PanelCheck.Invalidate()
     End Sub
