@@ -227,7 +227,7 @@ Partial Public Class CreateStructure
         Vars.Add(NouvelleVariable)
 
         Dim Ctl As New DatabaseVariableCtrl(NouvelleVariable, Vars, False, False)
-        Ctl.Location = New System.Drawing.Point(0, Me.Panel1.Controls.Count * Ctl.Height)
+        Ctl.Location = New System.Drawing.Point(0, Me.Panel1.Controls.Count * Ctl.Height + Me.Panel1.AutoScrollPosition.Y)
         AddHandler Ctl.Suppression, AddressOf SuppressionVariable
         AddHandler Ctl.Up, AddressOf UpVariable
         AddHandler Ctl.Down, AddressOf DownVariable
