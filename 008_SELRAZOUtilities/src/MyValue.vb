@@ -81,9 +81,9 @@ Public Class MyValue
                 ' TryParse writes the parsed Date into mValeur.
                 CDate(mValeur).TryParse(V, mValeur)
                 mIsMissing = False
-            ElseIf IsNumeric(V.Replace(".", ",")) Then
+            ElseIf IsNumeric(V.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
                 'Date OADATE
-                mValeur = Date.FromOADate(CDbl(V.Replace(".", ",")))
+                mValeur = Date.FromOADate(CDbl(V.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)))
                 mIsMissing = False
             Else
                 mIsMissing = True
