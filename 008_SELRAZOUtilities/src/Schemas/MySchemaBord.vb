@@ -154,6 +154,8 @@ Namespace Schemas
                     End If
                 End If
 
+            Else
+                Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un schéma prédéfini")
             End If
 
             ' Options run in execution order, from 1 to the count, not in the order they were

@@ -202,6 +202,8 @@ Public Class MySchemaCouleur
                 End If
 
             End If
+        Else
+            Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un texte prédéfini")
         End If
 
         ' Options run in execution order, and each BACKGROUND option appends, so that order

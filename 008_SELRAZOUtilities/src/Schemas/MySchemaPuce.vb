@@ -135,6 +135,8 @@ Namespace Schemas
             End If
           End If
         End If
+      Else
+        Throw New MyErreurException("Vous devez utiliser l'option NOM pour créer un schéma de puces")
       End If
 
       ' Options run in the proc's execution order, so bullets are appended in that order. A
