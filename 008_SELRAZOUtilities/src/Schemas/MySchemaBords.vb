@@ -70,6 +70,7 @@ Public Class MySchemaBords
                 Images.Add(ph)
             Next
             sf.Dispose()
+            font.Dispose()
         End If
         Return ToStrings()
     End Function

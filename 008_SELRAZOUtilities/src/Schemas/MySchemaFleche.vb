@@ -110,6 +110,7 @@ Public Class MySchemaFleches
                 Images.Add(ph)
             Next
             sf.Dispose()
+            font.Dispose()
         End If
         Return ToStrings()
     End Function
