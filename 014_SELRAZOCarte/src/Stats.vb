@@ -221,8 +221,10 @@ Module Stats
         ' 4.
         St = Math.Round(Valeur * Pct, 3)
         If Valeur2 < St Then Valeur2 = Valeur2 + 1
-        ' A rank of N or more returns the maximum plus one, which is not an element of U.
-        If Valeur2 > U.Length - 1 Then Return U(U.Length - 1) + 1
+        If Valeur2 < 1 Then Valeur2 = 1
+        ' A rank above N, e.g. Pct = 1.1, returns the maximum plus one, which is not an element
+        ' of U.
+        If Valeur2 > U.Length Then Return U(U.Length - 1) + 1
         Return U(Valeur2 - 1)
     End Function
 
@@ -240,8 +242,8 @@ Module Stats
                 Exit For
             End If
         Next
-        ' When no element matches, the loop leaves i at N, so the result is (N+1)/N, above 1.
-        i = i + 1
+        ' When no element matches, the loop leaves i at N, and the result is 1.
+        i = Math.Min(i + 1, N)
         'Si on est plus bas que le minimum des valeurs, on met Nouvelle Valeur = 0
         If Value < U(0) Then
             i = 0
