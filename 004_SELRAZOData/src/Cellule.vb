@@ -52,9 +52,9 @@ Partial Public Class Cellule
         If Parseur.MyVariable.IsTypeDate(mTyp) Then
             mAlign = StringAlignment.Near
             If mText <> "," Then
-                ' An empty or "''" format gets this default, in which hh is the 12-hour clock.
+                ' An empty or "''" format gets this default, with the 24-hour clock.
                 If mFormat = "" Or mFormat = "''" Then
-                    mFormat = "dd-MMM-yyyy hh:mm:ss"
+                    mFormat = "dd-MMM-yyyy HH:mm:ss"
                 End If
                 ' Numeric text is read as an OLE Automation date, so 1.5 shows as 31-Dec-1899
                 ' 12:00:00. If FromOADate rejects the value, the number itself is formatted.
