@@ -197,11 +197,11 @@ Namespace Tableaux
 
         'Écriture de la Cession
         If TexteCession <> "" Then
-            S = S & Tabulation & "<Colonne Nom='" & MyXML.GetXMLString(Me.Nom) & "' N='" & Count.ToString & "'>" & vbCrLf
+            S = S & Tabulation & "<Colonne Nom='" & System.Security.SecurityElement.Escape(Me.Nom) & "' N='" & Count.ToString & "'>" & vbCrLf
             S = S & TexteCession
             S = S & Tabulation & "</Colonne>" & vbCrLf
         Else
-            S = S & Tabulation & "<Colonne Nom='" & MyXML.GetXMLString(Me.Nom) & "' N='" & Count.ToString & "' />" & vbCrLf
+            S = S & Tabulation & "<Colonne Nom='" & System.Security.SecurityElement.Escape(Me.Nom) & "' N='" & Count.ToString & "' />" & vbCrLf
         End If
 
 
