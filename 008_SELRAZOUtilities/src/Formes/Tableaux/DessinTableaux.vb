@@ -369,6 +369,10 @@ Public Class DessinTableaux
                     If MsgBox("Voulez-vous supprimer " & (num - Colonnes.Value).ToString & " colonnes du tableau ?", MsgBoxStyle.OkCancel, "Tableau") = MsgBoxResult.Ok Then
                         mTableau.SetColonnes(Colonnes.Value)
                         ReinitTableau()
+                    Else
+                        Lock = True
+                        Colonnes.Value = num
+                        Lock = False
                     End If
                 End If
             Else
