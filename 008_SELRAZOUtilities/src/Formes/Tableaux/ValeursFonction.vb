@@ -80,8 +80,8 @@ Public Class ValeursFonction
                 ' Cloned so the prefix renames only the returned copies, not the variables held by
                 ' MyStatDesc1.
                 var = CType(MyStatDesc1.VariablesValeur.Item(i).Clone, Selrazo.Parseur.MyVariable)
-                If Me.MyStatDesc1.Prefix.Text <> "" Then
-                    var.Nom = Me.MyStatDesc1.Prefix.Text & var.Nom
+                If Me.MyStatDesc1.Prefix.Text.Trim <> "" Then
+                    var.Nom = Me.MyStatDesc1.Prefix.Text.Trim & var.Nom
                 End If
                 res.Add(var)
             Next
