@@ -132,6 +132,7 @@ Namespace Formes.Proprietes
                 InitProprietes()
 
             End If
+            Dlg.Dispose()
         End Sub
 
         Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
@@ -152,6 +153,7 @@ Namespace Formes.Proprietes
                 InitProprietes()
 
             End If
+            Dlg.Dispose()
         End Sub
 
         ''' <summary>

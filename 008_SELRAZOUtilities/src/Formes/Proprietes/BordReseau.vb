@@ -113,6 +113,7 @@ Public Class BordReseau
             ReInitProprietes()
             BP.Invalidate()
         End If
+        frmColors.Dispose()
     End Sub
 
     Private Sub Ep_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ep1.ValueChanged, Ep2.ValueChanged, Esp1.ValueChanged, Esp2.ValueChanged, LongT.ValueChanged, EspT.ValueChanged, Tension.ValueChanged, Opacite.ValueChanged

@@ -40,6 +40,7 @@ Public Class FlechesSimple
             IB.BackColor = CD.Color
             ReInitProprietes()
         End If
+        CD.Dispose()
 
     End Sub
 

@@ -31,6 +31,7 @@ Public Class Puces
             mPuce.Back.Bord.Color1 = P1.BackColor
             ReInitProprietes()
         End If
+        Dlg.Dispose()
     End Sub
 
     Private Sub Ep_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _

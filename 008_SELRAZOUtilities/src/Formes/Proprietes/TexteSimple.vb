@@ -221,6 +221,7 @@ Partial Public Class TexteSimple
 
             P.Invalidate()
         End If
+        NewColor.Dispose()
     End Sub
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
