@@ -302,6 +302,8 @@ Public Module Fonctions
             End Try
             If Deb > 0 Then
                 res = T.Substring(0, Deb)
+            Else
+                res = ""
             End If
             res &= FormatValeur(TParm)
             ' If the ")" is missing or is the last character, Fin is past the end and nothing
