@@ -325,8 +325,10 @@ Namespace Dessin
         mReturn = "Proc BACKGROUND ;" & vbCrLf
         If Me.IsNamed Then
             mReturn = mReturn & " Nom " & Me.Nom & " ;" & vbCrLf
+        Else
+            mReturn = mReturn & " Nom " & Nom & " ;" & vbCrLf
         End If
-        mReturn &= "  ArrierPlan " & Me.Interieur.GetSyntaxeCOUCHEMSH & " ;" & vbCrLf
+        mReturn &= "  ArrierePlan " & Me.Interieur.GetSyntaxeCOUCHEMSH & " ;" & vbCrLf
         mReturn &= "  Bordure " & Me.Bord.GetSyntaxeCOUCHEMSH("") & " ;" & vbCrLf
         ' Replace is always written, so running the generated procedure again overwrites a
         ' background with the same name.
