@@ -54,6 +54,10 @@ Public Class FontCONFIGConverter
             Dim AFont As FontCONFIG = CType(value, FontCONFIG)
             Return AFont.Couleur.Name & ";" & CInt(AFont.Style).ToString
         End If
+        If destinationType Is GetType(System.ComponentModel.Design.Serialization.InstanceDescriptor) And TypeOf value Is FontCONFIG Then
+            Dim AFont As FontCONFIG = CType(value, FontCONFIG)
+            Return New System.ComponentModel.Design.Serialization.InstanceDescriptor(GetType(FontCONFIG).GetConstructor(New Type() {GetType(Color), GetType(FontStyle)}), New Object() {AFont.Couleur, AFont.Style})
+        End If
 
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
@@ -71,7 +75,11 @@ Public Class FontCONFIGConverter
         If TypeOf value Is String Then
 
             Dim ParsedString() As String = CStr(value).Split(";")
-            Return New FontCONFIG(Color.FromName(ParsedString(0)), CType(ParsedString(1), System.Drawing.FontStyle))
+            Dim Col As Color = Color.FromName(ParsedString(0))
+            Dim Argb As Integer
+            ' A colour that has no name is written as its hexadecimal ARGB value.
+            If Not Col.IsKnownColor AndAlso Integer.TryParse(ParsedString(0), System.Globalization.NumberStyles.HexNumber, System.Globalization.CultureInfo.InvariantCulture, Argb) Then Col = Color.FromArgb(Argb)
+            Return New FontCONFIG(Col, CType(ParsedString(1), System.Drawing.FontStyle))
 
         End If
         Return Nothing
