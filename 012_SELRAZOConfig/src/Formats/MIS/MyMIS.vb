@@ -67,7 +67,7 @@ Namespace Formats.MIS
         End Function
 
         Friend Function GetByteArray(ByVal Path As String) As Byte()
-            Dim FS As New IO.FileStream(Path, IO.FileMode.Open)
+            Dim FS As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
             FS.Seek(0, IO.SeekOrigin.Begin)
             Dim W As New IO.BinaryReader(FS)
             W.BaseStream.Seek(0, IO.SeekOrigin.Begin)
