@@ -606,13 +606,13 @@ Namespace Symboles
             Dim IntCentreY As Int32 = e.Bounds.Height / 2
 
             'dessin du rond
-            e.Graphics.FillRectangle(New SolidBrush(Color.DarkBlue), e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
-            e.Graphics.FillEllipse(New SolidBrush(Color.White), e.Bounds.X + 1, e.Bounds.Y + 1, e.Bounds.Width - 3, e.Bounds.Height - 3)
-            e.Graphics.FillEllipse(New SolidBrush(Color.SlateGray), IntCentreX + e.Bounds.X - 1, IntCentreY + e.Bounds.Y - 1, 3, 3)
+            e.Graphics.FillRectangle(Brushes.DarkBlue, e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
+            e.Graphics.FillEllipse(Brushes.White, e.Bounds.X + 1, e.Bounds.Y + 1, e.Bounds.Width - 3, e.Bounds.Height - 3)
+            e.Graphics.FillEllipse(Brushes.SlateGray, IntCentreX + e.Bounds.X - 1, IntCentreY + e.Bounds.Y - 1, 3, 3)
 
             'tracé de la droite
             Dim dbleAngle As Double = Convert.ToDouble(e.Value) * Math.PI / 180
-            e.Graphics.DrawLine(New Pen(New SolidBrush(Color.Red), 1.0F), _
+            e.Graphics.DrawLine(Pens.Red, _
                                 CInt(IntCentreX + e.Bounds.X), _
                                 CInt(IntCentreY + e.Bounds.Y), _
                                 e.Bounds.X + (IntCentreX + Convert.ToInt32(Convert.ToDouble(IntCentreX) * Math.Cos(dbleAngle))), _
