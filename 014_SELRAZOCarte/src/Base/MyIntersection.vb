@@ -24,8 +24,9 @@ Namespace Base
         ''' Merging the paths lets one bounds test and one vertex scan cover all of them.
         ''' </summary>
         Public Shared Function IsIntersect(ByVal R As Region, ByVal P() As GraphicsPath) As Boolean
-            Dim gp As GraphicsPath = GetPath(P)
-            Return IsIntersect(R, gp)
+            Using gp As GraphicsPath = GetPath(P)
+                Return IsIntersect(R, gp)
+            End Using
         End Function
 
         ''' <summary>
@@ -49,8 +50,9 @@ Namespace Base
 
 
         Public Shared Function IsInclus(ByVal R As Region, ByVal P() As GraphicsPath) As Boolean
-            Dim gp As GraphicsPath = GetPath(P)
-            Return IsInclus(R, gp)
+            Using gp As GraphicsPath = GetPath(P)
+                Return IsInclus(R, gp)
+            End Using
         End Function
 
         ''' <summary>

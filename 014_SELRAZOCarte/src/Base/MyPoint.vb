@@ -140,6 +140,7 @@ Public Class MyPoint
             g.Dispose()
             Return True
         End If
+        g.Dispose()
         ' Nothing converts to False for a Boolean.
         Return Nothing
     End Function
@@ -288,7 +289,9 @@ Public Class MyPoint
         g.Dispose()
         g2 = Pt.GetPath()
 
-        Return ((Not IsExclude) Or (Not Pt.IsExclude)) AndAlso MyIntersection.IsInclus(r, g2)
+        IsInclude = ((Not IsExclude) Or (Not Pt.IsExclude)) AndAlso MyIntersection.IsInclus(r, g2)
+        r.Dispose()
+        g2.Dispose()
 
     End Function
 
