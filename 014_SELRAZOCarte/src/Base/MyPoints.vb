@@ -35,7 +35,7 @@ Namespace Base
         Get
             Dim o As MyPoint
             For Each o In List
-                If o.mZone = Zone Then
+                If o.mZone = Zone OrElse o.mZone = Zone.ToUpper Then
                     Return o
                 End If
             Next
