@@ -33,7 +33,7 @@ Namespace Formats.Externes
       ' VB compares a Nothing string as if it were empty, so both Nothing and "" leave out the
       ' desc element.
       If Titre <> Nothing Then
-        ChaineSVG &= "<desc>" & Titre & "</desc>" & vbNewLine & vbNewLine
+        ChaineSVG &= "<desc>" & Titre.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;") & "</desc>" & vbNewLine & vbNewLine
       End If
 
       Return ChaineSVG
