@@ -96,7 +96,7 @@ Namespace TypeConverters
 
             ' Only an exact MyGraphSerie is edited. A value of any other type, including a derived
             ' one, is returned as it is.
-            If value.GetType IsNot GetType(MyGraphSerie) Then
+            If value Is Nothing OrElse value.GetType IsNot GetType(MyGraphSerie) Then
                 Return value
             End If
 

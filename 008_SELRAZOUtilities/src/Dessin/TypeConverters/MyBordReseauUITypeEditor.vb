@@ -20,7 +20,7 @@ Namespace Dessin.TypeConverters
 
         Overloads Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
             ' Exact type match: subclasses of MyBord are returned unchanged.
-            If value.GetType IsNot GetType(MyBord) Then Return value
+            If value Is Nothing OrElse value.GetType IsNot GetType(MyBord) Then Return value
 
             Dim frontTypeEditor As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 
