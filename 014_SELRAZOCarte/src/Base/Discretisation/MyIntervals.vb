@@ -200,7 +200,7 @@ Public Class MyIntervals
         MyXML.SetBalise(xml, Niveau + 1, "SchemaCouleur", Me.mSchemaCouleur.ToString)
         MyXML.SetBalise(xml, Niveau + 1, "IsInverse", Me.IsInverse.ToString)
         MyXML.SetBalise(xml, Niveau + 1, "IsSymbole", Me.IsSymbole.ToString)
-        MyXML.SetBalise(xml, Niveau + 1, "Bornes", Me.mBornes.ToString)
+        MyXML.SetBalise(xml, Niveau + 1, "Bornes", System.Security.SecurityElement.Escape(Me.mBornes.ToString))
 
         MyXML.SetBaliseOuvre(xml, Niveau + 1, "Missing")
         MyXML.SetBalise(xml, Niveau + 2, "Texte", Me.TEXTManquant)
