@@ -115,7 +115,7 @@ Public Class EditeurSqlEtJournalTests
         Assert.Equal(Déclarations.CONFIG.EDITEUR.TabProc.Couleur, Couleur(RT, "Select"))
         Assert.Equal(Déclarations.CONFIG.EDITEUR.TabProc.Couleur, Couleur(RT, "From"))
         Assert.Equal(Déclarations.CONFIG.EDITEUR.NORMALE.Couleur, Couleur(RT, "communes"))
-        Assert.Equal(Déclarations.CONFIG.EDITEUR.MacroFonc.Couleur, Couleur(RT, "fin"))
+        Assert.Equal(Déclarations.CONFIG.EDITEUR.Commentaires.Couleur, Couleur(RT, "fin"))
     End Sub
 
     <Fact>
