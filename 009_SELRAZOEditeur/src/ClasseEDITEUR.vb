@@ -2101,11 +2101,11 @@ Public Class ClasseEDITEUR
 
         FirstMots = FirstMot(DebMot)
 
-        If Mid(Texte, CleTab, 1) = ";" Then GoTo CacheListe
+        If Mid(mText.Text, CleTab, 1) = ";" Then GoTo CacheListe
 
         ' DebMot differing from FirstMots means something follows PROC in the statement.
-        If FirstMots = "PROC" And Mid(Texte, CleTab, 1) <> ";" And DebMot <> FirstMots Then
-            If Mid(Texte, CleTab - 1, 2) = ListeNewLine Then
+        If FirstMots = "PROC" And Mid(mText.Text, CleTab, 1) <> ";" And DebMot <> FirstMots Then
+            If Mid(mText.Text, CleTab - 1, 2) = ListeNewLine Then
                 GoTo CacheListe
             Else
                 StAide = Trim(Replace(DebMot, "PROC", ""))
