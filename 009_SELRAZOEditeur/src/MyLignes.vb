@@ -168,6 +168,7 @@ Friend Class MyLignes
             Dim P1 As MyLigne = Item(NumLigneEnCours + 1)
             P1.TexteLigne = Li(NumLigneEnCours + 1)
             P1.RT.Text = P1.TexteLigne
+            NumLigneEnCours += 1
             If IsActive Then
                 FormatEtColorieLigne(SelStart, P1, True)
             End If
