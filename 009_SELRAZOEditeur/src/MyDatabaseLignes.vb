@@ -284,6 +284,7 @@ Friend Class MyDatabaseLignes
         Li = RTOri.Text.Split(";"c)
         For i = Deb To Fin
             P = Me.Item(i)
+            Li = RTOri.Text.Split(";"c)
             selstart = GetSelStartDebutLigne(Li, i)
             Me.NumLigneEnCours = i
             Me.FormatEtColorieLigne(selstart, P, True)
