@@ -1264,7 +1264,7 @@ Friend Class MyLigne
             St = ReplaceCase(St, "float", "Float")
             St = ReplaceCase(St, "numeric", "Numeric")
             St = ReplaceCase(St, "simple", "Simple")
-            St = ReplaceCase(St, "datetime", "Datetime")
+            St = ReplaceCase(St, "datetime", "DateTime")
             St = ReplaceCase(St, "smalldatetime", "SmallDatetime")
             St = ReplaceCase(St, "time", "Time")
 
