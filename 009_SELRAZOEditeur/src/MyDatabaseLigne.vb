@@ -472,12 +472,13 @@ Friend Class MyDatabaseLigne
   End Sub
 
   ''' <summary>
-  ''' strTemp(1) is read unconditionally, so ToSplit must split Ligne into at least two parts.
+  ''' Ligne is split on the whole ToSplit string (" = ", not its first space); a line without it colours nothing.
   ''' Only names followed by "(" and outside quotes are coloured, and the "(" itself is not.
   ''' </summary>
   Private Sub GestionFONCTIONSTAB(ByVal Ligne As String, ByVal ToSplit As String, ByVal k As Integer, ByVal InQ() As Boolean)
     Dim strtempo As String = Ligne
-    Dim strTemp() As String = strtempo.Split(ToSplit)
+    Dim strTemp() As String = strtempo.Split(New String() {ToSplit}, StringSplitOptions.None)
+    If strTemp.Length < 2 Then Exit Sub
     Dim ent_fonc As DictionaryEntry
     Dim TempFonction As Selrazo.Config.MyTabFonc
     Dim PosD As Integer
