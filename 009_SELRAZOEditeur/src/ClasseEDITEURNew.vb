@@ -1293,7 +1293,7 @@ Bloup:
             If InStr(1, ListeCharSpe, Betty) > 0 Then Return MotString
             MotString = MotString & Betty
         Next
-        Return ""
+        Return MotString
 
     End Function
 
@@ -1307,7 +1307,7 @@ Bloup:
             If InStr(1, ListeCharSpe, Betty) > 0 Then Return MotString
             MotString = MotString & Betty
         Next
-        Return ""
+        Return MotString
 
     End Function
 #End Region
@@ -1777,8 +1777,14 @@ Bloup:
     Private Sub mText_KeyUp(ByVal sender As Object,
                             ByVal e As System.Windows.Forms.KeyEventArgs) _
                             Handles mText.KeyUp
-        ' Key combinations with Ctrl are left alone.
-        If e.Control Then Return
+        ' Key combinations with Ctrl are left alone, once an arrow has resumed the painting KeyDown froze.
+        If e.Control Then
+            If mToolLV.Visible AndAlso (e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Or e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down) Then
+                mText.ResumeLayout()
+                mText.Refresh()
+            End If
+            Return
+        End If
         If e.KeyCode = Keys.ControlKey Then
             Return
         End If
@@ -1869,12 +1875,12 @@ Bloup:
             Case Keys.Enter, Keys.Separator
 
                 If mText.SelectionStart > 2 Then
-                    ' While the two characters before the caret are a space and vbCrLf, the space
+                    ' While the two characters before the caret are a space and a line feed, the space
                     ' is removed. The loop stops within two characters of the start.
-                    While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & vbCrLf
+                    While Mid(mText.Text, mText.SelectionStart - 1, 2) = " " & vbLf
                         mText.SelectionStart = mText.SelectionStart - 2
                         mText.SelectionLength = 2
-                        mText.SelectedText = vbCrLf
+                        mText.SelectedText = vbLf
                         If mText.SelectionStart < 2 Then Exit While
                     End While
                 End If
@@ -1942,6 +1948,7 @@ Bloup:
         IsProcedureOption = False
         IsTabFunction = False
         IsMacroFonc = False
+        IsOptionArgument = False
         ' Détermination du contexte (proc, tab, matrix...)
         LookForProc(mText.SelectionStart)
 
