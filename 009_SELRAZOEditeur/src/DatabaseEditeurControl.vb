@@ -337,8 +337,9 @@ Public Class DatabaseEditeurControl
 
             If e.Data.GetDataPresent(DataFormats.Text) Then
 
-                ' The RTF form is inserted so the moved text keeps its fonts and colours.
-                Dim MyrRtfText As String = e.Data.GetData(DataFormats.Rtf).ToString
+                ' The RTF form is inserted so the moved text keeps its fonts and colours. Data without it (a
+                ' plain string) takes the RTF of the selection just before the selection is deleted.
+                Dim MyrRtfText As String = If(e.Data.GetDataPresent(DataFormats.Rtf), e.Data.GetData(DataFormats.Rtf).ToString, Nothing)
                 Dim MyText As String = e.Data.GetData(DataFormats.Text).ToString
                 If MyText.EndsWith(vbCrLf) Then MyText = MyText.Remove(MyText.Length - 2, 2)
 
@@ -357,6 +358,7 @@ Public Class DatabaseEditeurControl
                 If TempPosition > TempStart + TempLength Then
                     RT.SelectionStart = TempStart
                     RT.SelectionLength = TempLength
+                    If MyrRtfText Is Nothing Then MyrRtfText = RT.SelectedRtf
                     RT.SelectedText = ""
                     TempPosition = TempPosition - TempLength
                     RT.SelectionStart = TempPosition
@@ -365,6 +367,7 @@ Public Class DatabaseEditeurControl
                 ElseIf TempPosition < TempStart Then
                     RT.SelectionStart = TempStart
                     RT.SelectionLength = TempLength
+                    If MyrRtfText Is Nothing Then MyrRtfText = RT.SelectedRtf
                     RT.SelectedText = ""
                     RT.SelectionStart = TempPosition
                     RT.SelectionLength = 0
