@@ -102,11 +102,15 @@ Partial Public Class Button
                     If IsAssemblyBMP(mImageString) Then
                         Try
                             Dim ass As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                            ' The existence check compares against the assembly name without
-                            ' regard to case. The load uses this fixed prefix and the exact case
-                            ' of Value. If no stream matches, the empty Catch keeps the previous
-                            ' Image.
-                            Image = New Bitmap(ass.GetManifestResourceStream("Selrazo.Config." & Value & ".bmp"))
+                            ' The load uses the resource name that matches the existence check,
+                            ' compared against the assembly name without regard to case. If the
+                            ' load fails, the empty Catch keeps the previous Image.
+                            For Each resName As String In ass.GetManifestResourceNames()
+                                If resName.ToUpper = ass.GetName.Name.ToUpper & "." & Value.ToUpper & ".BMP" Then
+                                    Image = New Bitmap(ass.GetManifestResourceStream(resName))
+                                    Exit For
+                                End If
+                            Next
                         Catch ex As Exception
                         End Try
                     End If
@@ -224,6 +228,7 @@ Partial Public Class Button
         mBack.Draw(gr, path, True)
 
         gr.Dispose()
+        path.Dispose()
 
         Image = bmp
 
@@ -243,6 +248,7 @@ Partial Public Class Button
         mBord.Draw(gr, path, True)
 
         gr.Dispose()
+        path.Dispose()
 
         Image = bmp
 
@@ -264,6 +270,7 @@ Partial Public Class Button
         mTexte.Draw(gr, 8, 8)
 
         gr.Dispose()
+        path.Dispose()
 
         Image = bmp
 
@@ -276,15 +283,18 @@ Partial Public Class Button
     '- Retour sur OnMouseEnter event, inpecte le fond car le bouton n'est plus actif
     Private mIsOnMe As Boolean = False
     ''' <summary>
-    ''' Entering and leaving only toggle the hover flag. The repaint picks it up.
+    ''' Entering and leaving toggle the hover flag and raise the base events. The repaint
+    ''' picks it up.
     ''' </summary>
     Protected Overrides Sub OnMouseEnter(ByVal eventargs As System.EventArgs)
         mIsOnMe = True
+        MyBase.OnMouseEnter(eventargs)
         Invalidate()
     End Sub
     '- Retour sur OnMouseLeave event, inpecte le fond car le bouton actif
     Protected Overrides Sub OnMouseLeave(ByVal eventargs As System.EventArgs)
         mIsOnMe = False
+        MyBase.OnMouseLeave(eventargs)
         Invalidate()
     End Sub
     Private mIsDown As Boolean = False
@@ -314,7 +324,7 @@ Partial Public Class Button
 
     '- Retour sur OnPaint event, inpecte le fond car le bouton actif
     Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
-        Dim recT As New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
+        Dim recT As New RectangleF(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
         ' The face is cleared first, so nothing from the base button shows through the fills
         ' below.
@@ -326,31 +336,31 @@ Partial Public Class Button
 
         ' The hover state picks the colours: pressed, hovered, or idle.
         If mIsOnMe = True Then
-            Dim rect2 As New RectangleF(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
+            Dim rect2 As New RectangleF(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
             If mIsDown = True Then
                 Using b As New SolidBrush(SystemColors.GradientActiveCaption)
-                    pevent.Graphics.FillRectangle(b, pevent.ClipRectangle)
+                    pevent.Graphics.FillRectangle(b, Me.ClientRectangle)
                 End Using
             Else
                 Using b As New SolidBrush(SystemColors.GradientInactiveCaption)
-                    pevent.Graphics.FillRectangle(b, pevent.ClipRectangle)
+                    pevent.Graphics.FillRectangle(b, Me.ClientRectangle)
                 End Using
             End If
             ' DrawRectangle with a 1-pixel pen covers Width + 1 pixels, so Width - 2 keeps the
             ' outline inside the control. For a width of 100 it covers x = 0 to 98.
-            Dim rectB As New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width - 2, pevent.ClipRectangle.Height - 2)
+            Dim rectB As New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width - 2, Me.ClientRectangle.Height - 2)
             Using p As New Pen(Color.SteelBlue, 1.0F)
                 pevent.Graphics.DrawRectangle(p, rectB)
             End Using
 
         Else
-            Dim rect2 As New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width, pevent.ClipRectangle.Height)
+            Dim rect2 As New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
 
             Using b As New SolidBrush(SystemColors.ButtonFace)
-                pevent.Graphics.FillRectangle(b, pevent.ClipRectangle)
+                pevent.Graphics.FillRectangle(b, Me.ClientRectangle)
             End Using
-            Dim rectB As New Rectangle(pevent.ClipRectangle.X, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width - 2, pevent.ClipRectangle.Height - 2)
+            Dim rectB As New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width - 2, Me.ClientRectangle.Height - 2)
             Using p As New Pen(SystemColors.InactiveCaption)
                 pevent.Graphics.DrawRectangle(p, rectB)
             End Using
@@ -358,19 +368,23 @@ Partial Public Class Button
         End If
 
         If Image IsNot Nothing Then
-            ' The image is scaled to 16x16 and drawn at x = 4, centred vertically in the clip
+            ' The image is scaled to 16x16 and drawn at x = 4, centred vertically in the client
             ' rectangle. For a height of 24 it lands at y = 4. The text area then starts 24 pixels
             ' in, which leaves 4 pixels after the image.
-            pevent.Graphics.DrawImage(New Bitmap(Image, 16, 16), 4, CInt((pevent.ClipRectangle.Height - 16) / 2))
-            recT = New RectangleF(pevent.ClipRectangle.X + 24, pevent.ClipRectangle.Y, pevent.ClipRectangle.Width - 24, pevent.ClipRectangle.Height)
+            Using bmpImg As New Bitmap(Image, 16, 16)
+                pevent.Graphics.DrawImage(bmpImg, 4, CInt((Me.ClientRectangle.Height - 16) / 2))
+            End Using
+            recT = New RectangleF(Me.ClientRectangle.X + 24, Me.ClientRectangle.Y, Me.ClientRectangle.Width - 24, Me.ClientRectangle.Height)
         End If
 
         Dim sf As StringFormat = New StringFormat()
         sf.Alignment = StringAlignment.Center
         sf.LineAlignment = StringAlignment.Center
 
-        ' Without an image the text is centred in the full clip rectangle.
-        pevent.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), recT, sf)
+        ' Without an image the text is centred in the full client rectangle.
+        Using br As New SolidBrush(ForeColor)
+            pevent.Graphics.DrawString(Text, Font, br, recT, sf)
+        End Using
 
         sf.Dispose()
 
