@@ -882,7 +882,7 @@ Partial Public Class ClasseCONFIG
                 SLen = GetLocaleInfo(nLCID, LOCALE_SDECIMAL, vbNullString, 0) - 1
                 sBuff = Space(SLen)
 
-                GetLocaleInfo(nLCID, LOCALE_SDECIMAL, sBuff, SLen)
+                GetLocaleInfo(nLCID, LOCALE_SDECIMAL, sBuff, SLen + 1)
                 Return sBuff
             End Get
             Set(ByVal Value As String)
@@ -1068,12 +1068,12 @@ Partial Public Class ClasseCONFIG
             ''' <param name="Path">Chemin de la librairie. Ne peut être null</param>
             ''' <remarks></remarks>
             Public Sub Add(ByVal Name As String, ByVal Path As String)
-                ' When the name already exists, Remove raises RemoveLib and this line raises
-                ' it again. Handlers therefore see RemoveLib twice and then AddLib for a
-                ' replaced library.
+                ' When the name already exists, the entry is taken out of the dictionary and
+                ' this line raises RemoveLib once. Handlers therefore see RemoveLib and then
+                ' AddLib for a replaced library.
                 If NomExist(Name.ToUpper) Then
                     ' Supprime la librairie si elle existait
-                    Remove(Name.ToUpper)
+                    Dictionary.Remove(Name.ToUpper)
                     RaiseEvent RemoveLib(Name.ToUpper)
                 End If
                 ' Ajout de la librairie
@@ -1465,13 +1465,14 @@ Partial Public Class ClasseCONFIG
                              .IsJournalVisible = pts.Element(fTcx + "IsJournalVisible").Value, _
                              .IsPGMVisible = pts.Element(fTcx + "IsPGMVisible").Value, _
                              .JournalHeight = pts.Element(fTcx + "JournalHeight").Value, _
+                             .LastDirectoryVisited = pts.Element(fTcx + "LastDirectoryVisited").Value, _
                              .Culture = pts.Element(fTcx + "Culture").Value, _
                              .IsMessageMAJ = pts.Element(fTcx + "IsMessageMAJ").Value, _
                              .AutoExeFile = pts.Element(fTcx + "AutoExeFile").Value, _
                              .IsAfficheLicence = pts.Element(fTcx + "IsAfficheLicence").Value, _
                              .SQLParms = (From xsql In pts.Descendants(fTcx + "SQL") _
                                           Select New SQLParm With { _
-                                               .Base = xsql.Element(fTcx + "Base").Value, _
+                                               .Base = xsql.Element(fTcx + "Adresse").Value, _
                                                .ConnexionString = xsql.Element(fTcx + "ConnexionString").Value, _
                                                .Provider = xsql.Element(fTcx + "Provider").Value, _
                                                .Pwd = xsql.Element(fTcx + "Pwd").Value, _
@@ -1498,6 +1499,9 @@ Partial Public Class ClasseCONFIG
                     mInternet.User = prox.User
                     mInternet.PassWord = prox.PassWord
                     mInternet.ProxyAddress = prox.ProxyAddress
+                End If
+                If p.SQLParms.Count > 0 Then
+                    mSQLParms = p.SQLParms(0)
                 End If
                 ' Each TryParse writes False or 0 when the text does not parse. A blank
                 ' element therefore resets the setting instead of keeping its constructor
@@ -2174,7 +2178,7 @@ Partial Public Class ClasseCONFIG
                     Try
                         Dim i As Short
                         For i = 0 To List.Count - 1
-                            If CType(List.Item(i), ClasseSubRoutine).NomDeLaSubroutine = Macro.ToUpper Then Return List(i)
+                            If CType(List.Item(i), ClasseSubRoutine).NomDeLaSubroutine.ToUpper = Macro.ToUpper Then Return List(i)
                         Next
                     Catch ex As Exception
                     End Try
@@ -2703,14 +2707,14 @@ Partial Public Class ClasseCONFIG
                     ' The LL group reuses the bounds helper with shifted meanings: X holds
                     ' Longitude1, Y Longitude2, Width Latitude1 and Height Latitude2.
                     Dim ll As MyCarteBoundsXMLHelper = p.LL(0)
-                    ' Dots are replaced by commas before parsing with the current culture,
-                    ' e.g. "2.35" becomes "2,35". That text reads as the value 2.35 only under
-                    ' a culture whose decimal separator is a comma. GetXElement writes these
-                    ' four values with ToString under the current culture.
-                    Single.TryParse(ll.X.Replace(".", ","), Déclarations.CONFIG.CARTE.Lon1)
-                    Single.TryParse(ll.Y.Replace(".", ","), Déclarations.CONFIG.CARTE.Lon2)
-                    Single.TryParse(ll.Width.Replace(".", ","), Déclarations.CONFIG.CARTE.Lat1)
-                    Single.TryParse(ll.Height.Replace(".", ","), Déclarations.CONFIG.CARTE.Lat2)
+                    ' Commas are replaced by dots before parsing with the invariant culture,
+                    ' e.g. "2,35" becomes "2.35", so values written with either separator read
+                    ' back as 2.35. GetXElement writes these four values with ToString under
+                    ' the current culture.
+                    Single.TryParse(ll.X.Replace(",", "."), NumberStyles.Float, CultureInfo.InvariantCulture, Déclarations.CONFIG.CARTE.Lon1)
+                    Single.TryParse(ll.Y.Replace(",", "."), NumberStyles.Float, CultureInfo.InvariantCulture, Déclarations.CONFIG.CARTE.Lon2)
+                    Single.TryParse(ll.Width.Replace(",", "."), NumberStyles.Float, CultureInfo.InvariantCulture, Déclarations.CONFIG.CARTE.Lat1)
+                    Single.TryParse(ll.Height.Replace(",", "."), NumberStyles.Float, CultureInfo.InvariantCulture, Déclarations.CONFIG.CARTE.Lat2)
                 End If
                 If p.Size.Count > 0 Then
                     Dim sz As MyCarteSizeXMLHelper = p.Size(0)
