@@ -301,6 +301,7 @@ Public Class Carte
                            New XElement(ns + "Schemas",
                                         New XElement(ns + "SchemaCouleurDefaut", Me.SchemaCouleurDefaut),
                                          New XElement(ns + "SchemaPuceDefaut", Me.SchemaPuceDefaut),
+                                         New XElement(ns + "SchemaBordureDefaut", Me.SchemaBordureDefaut),
                                          New XElement(ns + "SchemaCouleurDefautFlux", Me.SchemaCouleurDefautFlux),
                                          New XElement(ns + "SchemaCouleurDefautReseaux", Me.SchemaCouleurDefautReseaux)),
                            New XElement(ns + "Bounds",
@@ -377,7 +378,8 @@ Public Class Carte
 
     ''' <summary>
     ''' Reads back the "Carte" element that GetXElement writes. As in the other sections, every
-    ''' element read must be present; with no Carte element, the fields keep their values.
+    ''' element read must be present, save SchemaBordureDefaut, which older files lack; with no Carte
+    ''' element, the fields keep their values.
     ''' </summary>
     Public Sub Load(gpxDoc As XDocument, fTcx As XNamespace)
         Dim lstCarte = From c In gpxDoc.Descendants(fTcx + "Configuration").Elements(fTcx + "Carte")
@@ -410,6 +412,7 @@ Public Class Carte
                            .Schemas = (From s In c.Elements(fTcx + "Schemas") Select New MyCarteSchemaXMLHelper With {
                                 .SchemaCouleur = s.Element(fTcx + "SchemaCouleurDefaut").Value,
                                 .SchemaPuce = s.Element(fTcx + "SchemaPuceDefaut").Value,
+                                .SchemaBordure = CStr(s.Element(fTcx + "SchemaBordureDefaut")),
                                 .SchemaFlux = s.Element(fTcx + "SchemaCouleurDefautFlux").Value,
                                 .SchemaReseau = s.Element(fTcx + "SchemaCouleurDefautReseaux").Value}),
                            .Bounds = (From b In c.Elements(fTcx + "Bounds") Select New MyCarteBoundsXMLHelper With {
@@ -454,6 +457,7 @@ Public Class Carte
             Next
             For Each s In h.Schemas
                 SchemaCouleurDefaut = s.SchemaCouleur : SchemaPuceDefaut = s.SchemaPuce
+                If s.SchemaBordure IsNot Nothing Then SchemaBordureDefaut = s.SchemaBordure
                 SchemaCouleurDefautFlux = s.SchemaFlux : SchemaCouleurDefautReseaux = s.SchemaReseau
             Next
             For Each b In h.Bounds

@@ -43,6 +43,7 @@ End Class
 Friend Class MyCarteSchemaXMLHelper
     Public SchemaCouleur As String
     Public SchemaPuce As String
+    Public SchemaBordure As String
     Public SchemaReseau As String
     Public SchemaFlux As String
 End Class
