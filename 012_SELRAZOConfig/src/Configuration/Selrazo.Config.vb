@@ -438,11 +438,13 @@ Namespace Configuration
                     Else
                         Dim Myassembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
                         Dim Mystream As IO.Stream = Myassembly.GetManifestResourceStream("Selrazo.Config.Subroutines.xml")
-                        Dim InfoReader As New IO.StreamReader(Mystream)
-                        Dim MyText As String = InfoReader.ReadToEnd
-                        Dim SW As System.IO.StreamWriter = IO.File.CreateText(IO.Path.Combine(folderpath, "Subroutines.xml"))
-                        SW.Write(MyText)
-                        SW.Close()
+                        Dim MyText As String
+                        Using InfoReader As New IO.StreamReader(Mystream)
+                            MyText = InfoReader.ReadToEnd
+                        End Using
+                        Using SW As System.IO.StreamWriter = IO.File.CreateText(IO.Path.Combine(folderpath, "Subroutines.xml"))
+                            SW.Write(MyText)
+                        End Using
                         If IO.File.Exists(IOF.Combine(folderpath, "Subroutines.xml")) Then
                             OpenSubroutines()
                         End If
