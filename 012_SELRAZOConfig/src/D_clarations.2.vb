@@ -43,6 +43,8 @@ Public Module Déclarations
 
             ' Assigner l'opacité du graphique
             If Opacity < 1 Then
+                Dim src As Bitmap = mBitmap
+                mBitmap = New Bitmap(src.Width, src.Height)
                 gr = Graphics.FromImage(mBitmap)
                 cm = New Imaging.ColorMatrix()
                 re = New Imaging.ImageAttributes()
@@ -50,8 +52,9 @@ Public Module Déclarations
                 ' form's own 0.5 opacity halves again to about 0.125.
                 cm.Matrix33 = Opacity / 2
                 re.SetColorMatrix(cm, Imaging.ColorMatrixFlag.[Default], Imaging.ColorAdjustType.Bitmap)
-                gr.DrawImage(mBitmap, New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), 0, 0, mBitmap.Width, mBitmap.Height, GraphicsUnit.Pixel, re)
+                gr.DrawImage(src, New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), 0, 0, mBitmap.Width, mBitmap.Height, GraphicsUnit.Pixel, re)
                 gr.Dispose()
+                src.Dispose()
                 gr = Nothing
                 re.Dispose()
                 re = Nothing
