@@ -124,7 +124,7 @@ Public Module Déclarations
     "*.msx;*.mic;*.rapp;*.xls;*.xlsx;" & _
     "*.bmp;*.jpg;*.gif;*.tif;*.tiff;*.png;" & _
     "*.mdb;*.txt;*.dat;*.csv;*.shp;*.dbf;*.shx;" & _
-    "*.mid;*.mif;.mgp;.gpx;.tcx"
+    "*.mid;*.mif;*.mgp;*.gpx;*.tcx"
 
 #Region "Fenetre Mère et Editeur"
     Public MotherIntPtr As IntPtr
