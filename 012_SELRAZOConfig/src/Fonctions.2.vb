@@ -12,7 +12,7 @@ Public Module Fonctions
         If FileName = "" Then Return False
         FileName = FileName.ToUpper
         If FileName.EndsWith(".MSH") Or FileName.EndsWith(".SELRAZO") Then
-            FileName = FileName.Remove(FileName.Length - 4, 4)
+            FileName = FileName.Remove(FileName.LastIndexOf("."))
         End If
         Return IsValidNomFichier(FileName)
     End Function
@@ -245,8 +245,11 @@ x:
                 [Lib] = Fich.Substring(0, Fich.IndexOf("."))
                 If CONFIG.GENERAL.Libs.NomExist([Lib]) Then
                     [Lib] = CONFIG.GENERAL.Libs([Lib]) & "\"
+                    FileName = Fich.Substring(Fich.IndexOf(".") + 1)
+                Else
+                    [Lib] = Fich.Substring(0, Fich.LastIndexOf("\") + 1)
+                    FileName = Fich.Substring(Fich.LastIndexOf("\") + 1)
                 End If
-                FileName = Fich.Substring(Fich.IndexOf(".") + 1)
             Else
                 [Lib] = Fich.Substring(0, Fich.LastIndexOf("\") + 1)
                 FileName = Fich.Substring(Fich.LastIndexOf("\") + 1)
