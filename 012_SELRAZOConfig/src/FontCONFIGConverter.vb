@@ -57,6 +57,13 @@ Public Class FontCONFIGConverter
     ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As _
     Object, ByVal destinationType As Type) As Object
 
+        If destinationType Is GetType(InstanceDescriptor) And TypeOf value Is FontCONFIG Then
+            'Convert a FontCONFIG into an InstanceDescriptor.
+            Dim inst As FontCONFIG = CType(value, FontCONFIG)
+            Dim ctor As System.Reflection.ConstructorInfo = GetType(FontCONFIG).GetConstructor(New Type() {GetType(System.Drawing.Color), GetType(System.Drawing.FontStyle)})
+            Return New InstanceDescriptor(ctor, New Object() {inst.Couleur, inst.Style})
+        End If
+
         If destinationType Is GetType(String) And TypeOf value Is FontCONFIG Then
             'Convert a FontCONFIG into a string.
             Dim font1 As FontCONFIG = CType(value, FontCONFIG)
@@ -86,7 +93,12 @@ Public Class FontCONFIGConverter
             Dim [string] As String = CStr(value)
             'Convert a string into a FontCONFIG.
             Dim splits As String() = [string].Split(";"c)
-            Return New FontCONFIG(System.Drawing.Color.FromName(splits(0)), CType(splits(1), System.Drawing.FontStyle))
+            Dim c As System.Drawing.Color = System.Drawing.Color.FromName(splits(0))
+            Dim argb As Integer
+            If Not c.IsKnownColor AndAlso Integer.TryParse(splits(0), NumberStyles.HexNumber, CultureInfo.InvariantCulture, argb) Then
+                c = System.Drawing.Color.FromArgb(argb)
+            End If
+            Return New FontCONFIG(c, CType(splits(1), System.Drawing.FontStyle))
         End If
         Return Nothing
 
