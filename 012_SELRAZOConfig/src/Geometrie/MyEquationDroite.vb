@@ -32,8 +32,13 @@ Public Class MyEquationDroite
 
     Function GetOrthoEqDroite(ByVal ptInter As PointF) As MyEquationDroite
         Dim eq As New MyEquationDroite
+        If Vertical Then
+            eq.a = 0
+            eq.b = ptInter.Y
+            eq.Vertical = False
+            eq.CstX = 0
         ' A slope of 0 gives a vertical perpendicular through ptInter.
-        If a = 0 Then
+        ElseIf a = 0 Then
             eq.a = 0
             eq.b = 0
             eq.Vertical = True
