@@ -146,7 +146,9 @@ Public Class MyBPlusTree
         AddValeur(Valeur, Sorted)
     End Sub
     Friend Function Delete(ByVal Valeur As IIndexValue) As Boolean
+        Dim existait As Boolean = SearchEgal(Valeur).Count > 0
         DeleteValeur(Valeur)
+        Return existait
     End Function
 End Class
 End Namespace
