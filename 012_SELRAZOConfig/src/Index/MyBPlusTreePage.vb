@@ -670,6 +670,9 @@ Public Class MyBPlusTreePage
                     Else
                         Exit While
                     End If
+                Else
+                    i += 1
+                    page = GetFils(i)
                 End If
             End While
             Return rowcol
@@ -707,7 +710,7 @@ Public Class MyBPlusTreePage
                     If Not TreeParent.Parent.IsUnique Then
                         page = GetFils(i)
                     Else
-                        page = GetFils(i + 1)
+                        page = GetFils(i)
                     End If
                 ElseIf res = -1 Then
                     page = GetFils(i)
@@ -837,6 +840,9 @@ Public Class MyBPlusTreePage
                 If page.keys.Count > 0 Then
                     i += 1
                     page = GetFils(i)
+                Else
+                    i += 1
+                    page = GetFils(i)
                 End If
             End While
             Return rowcol
@@ -877,7 +883,7 @@ Public Class MyBPlusTreePage
                 If Not TreeParent.Parent.IsUnique Then
                     page = GetFils(i)
                 Else
-                    page = GetFils(i + 1)
+                    page = GetFils(i)
                 End If
             ElseIf res = -1 Then
                 page = GetFils(i)
@@ -1126,15 +1132,15 @@ Public Class MyBPlusTreePage
                     CurrentNoeud.RemoveValeur(i, Valeur)
                     ' When the first key of a page is removed, every ancestor copy of it is
                     ' replaced by the new first key.
-                    If i = 0 AndAlso CurrentNoeud.Parent IsNot Nothing Then
+                    If i = 0 AndAlso CurrentNoeud.Parent IsNot Nothing AndAlso CurrentNoeud.keys.Count > 0 Then
                         CurrentNoeud.Parent.SwitchValeur(Valeur, CurrentNoeud.keys(0))
                     End If
 
 
                     'suppression du fils si il y a
-                    If Not CurrentNoeud.IsLeaf Then
-                        ' In an interior page the child to the right of the removed separator goes
-                        ' with it.
+                    If Not CurrentNoeud.IsLeaf AndAlso CurrentNoeud.Parent IsNot Nothing Then
+                        ' In an interior page below the root the child to the right of the removed
+                        ' separator goes with it; the root drops that child further down.
                         Dim noeud As MyBPlusTreePage = CurrentNoeud.GetFils(i + 1)
                         If noeud IsNot Nothing Then
                             CurrentNoeud.removeNoeud(noeud)
@@ -1256,8 +1262,8 @@ Public Class MyBPlusTreePage
             ' 2, two keys move, giving 4 and 4. With 5 and 2, one key moves, giving 4 and 3.
             Dim nombreElt As Integer = CInt(Math.Floor((left.keys.Count - right.keys.Count) / 2))
             If Not (left.IsLeaf Or right.IsLeaf) Then
-                If LeftIndex + 1 < parent.keys.Count Then
-                    right.keys.Insert(0, parent.keys(LeftIndex + 1))
+                If LeftIndex < parent.keys.Count Then
+                    right.keys.Insert(0, parent.keys(LeftIndex))
                     right.InsertNoeud(0, left.GetFils(left.fils.Count - 1))
                     right.fils(0).Parent = (right)
                     left.fils.RemoveAt(left.fils.Count - 1)
@@ -1280,6 +1286,8 @@ Public Class MyBPlusTreePage
                 parent.SwitchValeur(parent.keys(LeftIndex), right.keys(0))
             End If
         ElseIf left.keys.Count < right.keys.Count Then 'heuristique droitier (à gauche)
+            left.ChargeAllFils()
+            right.ChargeAllFils()
             ' Keys are taken from the front of right and appended to left, so both pages stay
             ' sorted.
             Dim nombreElt As Integer = CInt(Math.Floor((right.keys.Count - left.keys.Count) / 2))
