@@ -571,8 +571,7 @@ Public Class MyIndex
     End Function
     Public Function RecupPage() As Byte()
         Try
-            mNbRecup += 1
-            Return RecupPage(mNbRecup)
+            Return RecupPage(mNbRecup + 1)
         Catch ex As Exception
         End Try
         Return Nothing
@@ -639,6 +638,12 @@ Public Class MyIndex
             File.Copy(FichTemp, FichierINDEX, True)
             OuvreFichier()
         Catch ex As Exception
+        Finally
+            CloseFSOUT()
+            Try
+                File.Delete(FichTemp)
+            Catch ex As Exception
+            End Try
         End Try
 
 
@@ -810,10 +815,10 @@ Public Class MyIndex
     End Sub
     Public Sub CloseFSOUT()
         On Error Resume Next
-        FRead.Close()
+        FWrite.Close()
         mNbRecup = 0
-        If Not (Fs Is Nothing) Then
-            Fs.Close()
+        If Not (FsOUT Is Nothing) Then
+            FsOUT.Close()
         End If
     End Sub
 
