@@ -89,17 +89,17 @@ Public Class MyRowIDArray
         Dim R As New MyRowIDArray
         R1.Sort()
         If R1.Item(0) > deb Then
-            For i As Integer = deb To R1.Item(0) - 1
+            For i As Integer = deb To Math.Min(R1.Item(0) - 1, fin)
                 R.Add(i)
             Next
         End If
         For i As Integer = 0 To R1.Count - 2
-            For j As Integer = R1.Item(i) + 1 To R1.Item(i + 1) - 1
+            For j As Integer = Math.Max(R1.Item(i) + 1, deb) To Math.Min(R1.Item(i + 1) - 1, fin)
                 R.Add(j)
             Next
         Next
         If R1.Item(R1.Count - 1) < fin Then
-            For i As Integer = R1.Item(R1.Count - 1) + 1 To fin
+            For i As Integer = Math.Max(R1.Item(R1.Count - 1) + 1, deb) To fin
                 R.Add(i)
             Next
         End If
