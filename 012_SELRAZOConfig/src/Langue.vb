@@ -120,7 +120,11 @@ End Class
             fs.Read(B, 0, 4)
             If B(0) = &HEF And B(1) = &HBB And B(2) = &HBF Then
                 Enc = System.Text.Encoding.UTF8
-            ElseIf (B(0) = &HFF And B(1) = &HFE) Or (B(0) = 0 And B(1) = 0 And B(2) = &HFE And B(3) = &HFF) Then
+            ElseIf B(0) = &HFF And B(1) = &HFE And B(2) = 0 And B(3) = 0 Then
+                Enc = System.Text.Encoding.UTF32
+            ElseIf B(0) = 0 And B(1) = 0 And B(2) = &HFE And B(3) = &HFF Then
+                Enc = New System.Text.UTF32Encoding(True, True)
+            ElseIf B(0) = &HFF And B(1) = &HFE Then
                 Enc = System.Text.Encoding.Unicode
             ElseIf B(0) = &HFE And B(1) = &HFF Then
                 Enc = System.Text.Encoding.BigEndianUnicode
@@ -264,7 +268,9 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.OkOnly)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOkCancel(ByVal num As String, ByVal nameToReplace As String, ByVal value As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num, nameToReplace, value)
@@ -272,7 +278,9 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.OkCancel)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOkCancel(ByVal num As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num)
@@ -280,7 +288,9 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.OkCancel)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOuiNon(ByVal num As String, ByVal nameToReplace As String, ByVal value As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num, nameToReplace, value)
@@ -288,14 +298,18 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.YesNo)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOuiNon(ByVal num As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num)
         Dim Av As New MyAvertissement
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.YesNo)
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOuiNonAnnuler(ByVal num As String, ByVal nameToReplace As String, ByVal value As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num, nameToReplace, value)
@@ -303,7 +317,9 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.YesNoCancel)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetOuiNonAnnuler(ByVal num As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num)
@@ -311,7 +327,9 @@ Public Class MyLangueManager
         Av.Text = GetStringByNumber("Question")
         Av.setType(Mess, MsgBoxStyle.YesNoCancel)
 
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     ''' <summary>
     ''' Warning dialogs take their caption from the "Avertissement" entry instead.
@@ -321,13 +339,17 @@ Public Class MyLangueManager
         Dim Av As New MyAvertissement
         Av.Text = GetStringByNumber("Avertissement")
         Av.setType(Mess, MsgBoxStyle.Exclamation)
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
     Public Function GetAvertissement(ByVal num As String, ByVal nameToReplace As String, ByVal value As String) As DialogResult
         Dim Mess As String = GetStringByNumber(num, nameToReplace, value)
         Dim Av As New MyAvertissement
         Av.Text = GetStringByNumber("Avertissement")
         Av.setType(Mess, MsgBoxStyle.Exclamation)
-        Return Av.ShowDialog()
+        Using Av
+            Return Av.ShowDialog()
+        End Using
     End Function
 End Class
