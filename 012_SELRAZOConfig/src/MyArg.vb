@@ -118,7 +118,9 @@ Public Class MyArg
                 If Texte.StartsWith("#") Then
                     c = System.Drawing.ColorTranslator.FromHtml(Texte.ToUpper)
                 Else
-                    c = Drawing.Color.FromName(Texte)
+                    Dim cn As Color = Drawing.Color.FromName(Texte)
+                    If Not cn.IsKnownColor Then Throw New ArgumentException(Texte)
+                    c = cn
                 End If
             End If
         Catch ex As Exception
@@ -133,10 +135,10 @@ Public Class MyArg
         Dim v As Integer = Defaut
         Try
             If IsInit Then
-                ' A "." becomes "," before the culture-dependent CInt. With a comma-decimal
+                ' A "." becomes the culture's decimal separator before the culture-dependent CInt. With a comma-decimal
                 ' culture, "2.5" becomes "2,5", which is read as 2.5 and rounded to even, giving
                 ' 2.
-                v = CInt(Texte.Replace(".", ","))
+                v = CInt(Texte.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             End If
         Catch ex As Exception
             Message = "ATTENTION:" & vbTab & "Mauvaise valeur pour l'argument " & Nom & " de l'option " & NomOption & "ATTENTION:" & vbTab & "La valeur " & v.ToString & " a été utilisée"
@@ -149,7 +151,7 @@ Public Class MyArg
         Try
             If IsInit Then
                 ' With a comma-decimal culture, "1.5" becomes "1,5" and gives 1.5.
-                v = CDbl(Texte.Replace(".", ","))
+                v = CDbl(Texte.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             End If
         Catch ex As Exception
             Message = "ATTENTION:" & vbTab & "Mauvaise valeur pour l'argument " & Nom & " de l'option " & NomOption & "ATTENTION:" & vbTab & "La valeur " & v.ToString & " a été utilisée"
