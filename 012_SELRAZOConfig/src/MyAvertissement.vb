@@ -58,8 +58,8 @@ Public Class MyAvertissement
         ElseIf dlg = MsgBoxStyle.OkOnly Then
             btnOK.Visible = True
             PanelOK.Visible = True
-            ' This adds a fixed 20 instead of PanelFin and PanelDebut: 100 + 20 + 20 = 140.
-            w = btnOK.Width + PanelOK.Width + 20
+            ' Buttons and spacers all dock right, so the row width is their sum: 100 + 20 + 20 + 20 = 160.
+            w = btnOK.Width + PanelOK.Width + PanelFin.Width + PanelDebut.Width
         ElseIf dlg = MsgBoxStyle.Question Then
             btnOui.Visible = True
             btnNon.Visible = True
@@ -116,7 +116,9 @@ Public Class MyAvertissement
             If fo.Size - 2 <= 0 Then
                 Exit While
             End If
-            fo = New Font(Me.Font.FontFamily, fo.Size - 2, FontStyle.Bold)
+            Dim newSize As Single = fo.Size - 2
+            fo.Dispose()
+            fo = New Font(Me.Font.FontFamily, newSize, FontStyle.Bold)
             sizef = g.MeasureString(Me.Text, fo)
         End While
 
@@ -135,7 +137,7 @@ Public Class MyAvertissement
     End Sub
 
     Private Sub MyAvertissement_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        If BarreTitre.Visible Then If mBitmap IsNot Nothing Then mBitmap.Dispose()
+        If mBitmap IsNot Nothing Then mBitmap.Dispose()
     End Sub
 
     Private Sub Bouton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFermer.Click
