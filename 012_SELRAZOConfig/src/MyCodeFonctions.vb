@@ -181,6 +181,7 @@ Public Class MyCodeFonctions
         Dim DebPar As Integer
         Dim FinPar As Integer = -1
         DebPar = St.IndexOf("(", Index)
+        If DebPar = -1 Then Return ""
         For i As Integer = DebPar To St.Length - 1
             If Not InQuoteArray(i) And LevelArray(i) = 1 Then
                 If St.Substring(i, 1) = "(" Then
@@ -218,7 +219,7 @@ Public Class MyCodeFonctions
         ' Ecart 1.
         StartValueWord1 = GetFirstIndexFirstLevel(St, " " & Word1.Trim.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
         StartValueWord2 = GetFirstIndexFirstLevel(St, Word1.Trim.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
-        If StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1 Then
+        If StartValueWord2 > -1 AndAlso (StartValueWord2 = 0 OrElse Not Char.IsLetterOrDigit(St(StartValueWord2 - 1))) AndAlso (StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1) Then
             StartValueWord1 = StartValueWord2
             Ecart = 1
         End If
@@ -327,6 +328,9 @@ Public Class MyCodeFonctions
             For i As Integer = 0 To Words.Count - 1
                 If CStr(Words(i)).ToUpper <> Word1.ToUpper Then
                     StartValueWord2 = St.ToUpper.IndexOf(" " & CStr(Words(i)).ToUpper & " ", StartValueWord1 + Word1.Length + Ecart)
+                    Do While StartValueWord2 > -1 AndAlso (InLevelParenthesisArray(StartValueWord2) <> 1 Or InQuoteArray(StartValueWord2))
+                        StartValueWord2 = St.ToUpper.IndexOf(" " & CStr(Words(i)).ToUpper & " ", StartValueWord2 + 1)
+                    Loop
                     If StartValueWord2 > StartValueWord1 And (StartValueWord2 < StartValueMIN Or StartValueMIN = -1) Then
                         If InLevelParenthesisArray(StartValueWord2) = 1 And Not InQuoteArray(StartValueWord2) Then
                             StartValueMIN = StartValueWord2
@@ -361,7 +365,7 @@ Public Class MyCodeFonctions
     Public Shared Function GetFirstIndexFirstLevel(ByVal St As String, ByVal Word1 As String, ByVal InQuote As MyBooleanArray, ByVal InLevelParentheses As MyIntegerArray) As Integer
         Dim Pos As Integer
         For i As Integer = 0 To St.Length - 1
-            If InLevelParentheses(i) = 1 Then
+            If InLevelParentheses(i) = 1 And Not InQuote(i) Then
                 If St.ToUpper.IndexOf(Word1.ToUpper, i) = i Then
                     Return i
                 Else
