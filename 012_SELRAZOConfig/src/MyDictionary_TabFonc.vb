@@ -211,7 +211,7 @@ Public Class MyTabFonc
     End Property
     Public ReadOnly Property LongueurDeLaFonction() As Integer
         Get
-            Return mLongueur
+            Return Len(mNameNormal)
         End Get
     End Property
     Public ReadOnly Property HasParamsComments() As Boolean
@@ -233,13 +233,14 @@ Public Class MyTabFonc
     Private Function GetParams() As String
         Dim ChaineRES As String = ""
         Dim tmp As MyTabFoncParam
+        If mParams2.Count = 0 AndAlso mParams.Count > 0 Then Return String.Join(",", DirectCast(mParams.ToArray(GetType(String)), String()))
         For i As Integer = 0 To mParams2.Count - 1
             tmp = mParams2(i)
             If tmp.IsOptionel Then
-                ChaineRES &= "[" & tmp.GetShortDescription & "], "
+                ChaineRES &= tmp.GetShortDescription & ", "
             Else
                 If tmp.IsMultiple Then
-                    ChaineRES &= tmp.GetShortDescription & ", " & tmp.GetShortDescription & ", ....."
+                    ChaineRES &= tmp.GetShortDescription & ", "
                 Else
                     ChaineRES &= tmp.GetShortDescription & ", "
                 End If
