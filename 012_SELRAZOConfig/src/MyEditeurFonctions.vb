@@ -53,12 +53,12 @@ Public Class MyEditeurFonctions
                 i = StBD.ToString.IndexOf(CharIn, i + CharOut.Length)
             Else
                 ' Stepping by one walks through quoted or commented text. Once i is outside both,
-                ' the search jumps ahead past the rejected match.
+                ' the search resumes from there.
                 i += 1
                 If i < InQuoteBool.Count And i < InCommBool.Count AndAlso _
                     (Not InQuoteBool.Item(i) And Not InCommBool.Item(i)) AndAlso _
                     i + CharIn.Length < StBD.Length Then
-                    i = StBD.ToString.IndexOf(CharIn, i + CharIn.Length)
+                    i = StBD.ToString.IndexOf(CharIn, i)
                 End If
             End If
         End While
@@ -336,8 +336,8 @@ Public Class MyEditeurFonctions
         '------------------------------------------------------------------ Remplacement des caractères dans le cas d'expressions
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " AND(", " And (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "WHILE(", "While (")
-        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "IF(", "If (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "ELSEIF(", "ElseIf (")
+        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "IF(", "If (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, "SELECT(", "Select (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, " CASE(", " Case (")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, vbCrLf & "CASE(", vbCrLf & "Case (")
@@ -358,8 +358,8 @@ Public Class MyEditeurFonctions
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")WHERE", ") Where")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")ON", ") On")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")THEN", ") Then")
-        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")NOT", ") Not")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")NOTIN", ") NotIn")
+        StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")NOT", ") Not")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")FROM", ") From")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")VALUES", ") Values")
         StBDNetSyntaxe = ReplaceChaineCase(StBDNetSyntaxe, ")JOIN", ") Join")
@@ -385,7 +385,7 @@ Public Class MyEditeurFonctions
             ' skipped so those operators stay intact.
             i = 1
             While i < StBDNetSyntaxe.Length
-                If (Not InQuoteBool.Item(i) And Not InCommentBool.Item(i - 1)) AndAlso _
+                If (Not InQuoteBool.Item(i) And Not InCommentBool.Item(i)) AndAlso _
                     (StBDNetSyntaxe.ToString.Substring(i, 1) = "=" And _
                     Not StBDNetSyntaxe.ToString.Substring(i - 1, 1) = "<" And _
                     Not StBDNetSyntaxe.ToString.Substring(i - 1, 1) = ">") Then
