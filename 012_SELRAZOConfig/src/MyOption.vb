@@ -206,6 +206,7 @@ Public Class MyOption
         NewOption.NomProc = Me.NomProc
         NewOption.Nom = Me.Nom
         NewOption.Symbole = Me.Symbole
+        NewOption.Description = Me.Description
         NewOption.NomAvecCasse = Me.NomAvecCasse
         NewOption.Texte = Me.Texte
         NewOption.IsAvecTexte = Me.IsAvecTexte
