@@ -393,7 +393,7 @@ Public Class MyProc : Inherits DictionaryBase
 
         ' Ecriture des commentaires
         For Each s2 In Split(Description, ControlChars.CrLf)
-            desc &= buf & "<Description>" & s2 & "</Description>" & ControlChars.CrLf
+            desc &= buf & "<Description>" & System.Security.SecurityElement.Escape(s2) & "</Description>" & ControlChars.CrLf
         Next
 
         s2 = buf & ControlChars.Tab & ControlChars.Tab
@@ -403,7 +403,7 @@ Public Class MyProc : Inherits DictionaryBase
             prop = CType(ent.Value, MyOption)
             ' The key is written as nom, so reloaded option keys come back upper-case whatever
             ' the source casing was.
-            desc &= buf & "<Option nom='" & ent.Key & "' symbole='" & prop.Symbole & "'>" & ControlChars.CrLf
+            desc &= buf & "<Option nom='" & ent.Key & "' symbole='" & System.Security.SecurityElement.Escape(prop.Symbole) & "'>" & ControlChars.CrLf
             Param = CType(ent.Value, MyOption)
             desc &= Param.GetXML(Niveau + 2)
             desc &= buf & "</Option>" & ControlChars.CrLf
@@ -472,9 +472,9 @@ Public Class MyProc : Inherits DictionaryBase
         MyNewProc.Description = Description
         MyNewProc.IsMultipleOptions = IsMultipleOptions
         Dim i As Integer
-        For i = 0 To Dictionary.Count - 1
+        For Each ent As DictionaryEntry In Dictionary
             ' Ajouter les options et les arguments
-            MyNewProc.AddOption(Item(i).Nom, CType(Item(i).Clone, MyOption))
+            MyNewProc.AddOption(CStr(ent.Key), CType(CType(ent.Value, MyOption).Clone, MyOption))
         Next
         Return MyNewProc
     End Function
@@ -591,8 +591,8 @@ Public Class MyProcs
         GetXML = "<?xml version='1.0' encoding='UTF-8'?>" & ControlChars.CrLf & ControlChars.CrLf
         GetXML &= "<Procedures>" & ControlChars.CrLf
         For Each ent In Dictionary
-            GetXML = GetXML & buf & "<Procedure nom='" & ent.Key & "'>" & ControlChars.CrLf
             prop = CType(ent.Value, MyProc)
+            GetXML = GetXML & buf & "<Procedure nom='" & ent.Key & "' IsMultipleOptions='" & prop.IsMultipleOptions.ToString & "' symbole='" & System.Security.SecurityElement.Escape(prop.Symbole) & "'>" & ControlChars.CrLf
             ' Procedure elements are indented by two tabs and their options by four.
             GetXML &= prop.GetXML(4)
             GetXML = GetXML & buf & "</Procedure>" & ControlChars.CrLf
