@@ -174,6 +174,7 @@ Public Class MyTelechargement
 
 
         Dim response As HttpWebResponse = CType(request.GetResponse, HttpWebResponse)
+        Try
         Dim bytesRead(8092) As Byte
 
         Dim remoteStream As Stream = response.GetResponseStream()
@@ -213,6 +214,9 @@ Public Class MyTelechargement
             RaiseEvent ProgressionDownload(pos1, CInt(TotalByteLues / 1024), CInt(bytesfich / 1024), pos2, pos3)
         Loop
         remoteStream.Close()
+        Finally
+            response.Close()
+        End Try
     End Sub
     Public Shared Function CheckVersion(ByVal Adresse As String, ByVal Fic As String, ByVal CurrentVersion As String) As Boolean
         Try
@@ -226,7 +230,7 @@ Public Class MyTelechargement
                 Dim SPLITS As String() = NewVers.Split("."c)
                 Dim SplitC As String() = CurrVers.Split("."c)
                 If SPLITS(0) = SplitC(0) And SPLITS(1) = SplitC(1) Then
-                    If NewVers > CurrVers Then
+                    If New Version(NewVers) > New Version(CurrVers) Then
                         Return True
                     Else
                         Return False
@@ -250,7 +254,7 @@ Public Class MyTelechargement
                 Dim CurrVers As String = CurrentVersion
                 Dim SPLITS As String() = NewVers.Split("."c)
                 Dim SplitC As String() = CurrVers.Split("."c)
-                If (SPLITS(0) > SplitC(0)) Or (SPLITS(0) = SplitC(0) And SPLITS(1) > SplitC(1)) Then
+                If (CInt(SPLITS(0)) > CInt(SplitC(0))) Or (CInt(SPLITS(0)) = CInt(SplitC(0)) And CInt(SPLITS(1)) > CInt(SplitC(1))) Then
                     Return True
                 End If
                 Return False
