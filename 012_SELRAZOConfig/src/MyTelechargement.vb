@@ -48,14 +48,16 @@ Public Class MyTelechargement
             myHTTPRequest.Proxy = _NewProxy
         End If
 
+        Dim myHTTPResponse As System.Net.HttpWebResponse = Nothing
+        Dim myHTTPStreamReader As System.IO.StreamReader = Nothing
+        Dim myBinaryWriter As System.IO.StreamWriter = Nothing
         Try
-            Dim myHTTPResponse As System.Net.HttpWebResponse
             myHTTPResponse = myHTTPRequest.GetResponse()
             Dim myHTTPStream As System.IO.Stream = myHTTPResponse.GetResponseStream()
-            Dim myHTTPStreamReader As New System.IO.StreamReader(myHTTPStream)
+            myHTTPStreamReader = New System.IO.StreamReader(myHTTPStream)
             ' Read the contents.
             Dim TempFileName As String = Fonctions.GetFreeFile("TEMP", "test", ".txt")
-            Dim myBinaryWriter As System.IO.StreamWriter = New System.IO.StreamWriter(TempFileName)
+            myBinaryWriter = New System.IO.StreamWriter(TempFileName)
             myBinaryWriter.Write(myHTTPStreamReader.ReadToEnd())
             myHTTPStream.Close()
             myHTTPStreamReader.Close()
@@ -73,6 +75,15 @@ Public Class MyTelechargement
                 LANGMESSAGES.GetAvertissement("Config.16")
             End If
             Return False
+        Catch ex As System.Net.WebException
+            If msg Then
+                LANGMESSAGES.GetAvertissement("Config.16")
+            End If
+            Return False
+        Finally
+            If myBinaryWriter IsNot Nothing Then myBinaryWriter.Close()
+            If myHTTPStreamReader IsNot Nothing Then myHTTPStreamReader.Close()
+            If myHTTPResponse IsNot Nothing Then myHTTPResponse.Close()
         End Try
     End Function
 
@@ -176,7 +187,7 @@ Public Class MyTelechargement
         End If
 
         Dim _webrequest As System.Net.HttpWebRequest
-        Dim _webresponse As System.Net.HttpWebResponse
+        Dim _webresponse As System.Net.HttpWebResponse = Nothing
         Dim _buff() As Byte
         Dim _ContentLength As Integer
         _webrequest = Net.WebRequest.Create(url)
@@ -196,7 +207,8 @@ Public Class MyTelechargement
             _NewProxy.Credentials = New Net.NetworkCredential(CONFIG.GENERAL.mInternet.User, CONFIG.GENERAL.mInternet.PassWord)
             _webrequest.Proxy = _NewProxy
         End If
-        Dim _recup As System.IO.Stream
+        Dim _recup As System.IO.Stream = Nothing
+        Try
         _webresponse = _webrequest.GetResponse()
         ReDim _buff(8092)
         _recup = _webresponse.GetResponseStream()
@@ -232,6 +244,10 @@ Public Class MyTelechargement
         Loop
 
         _recup.Close()
+        Finally
+            If _recup IsNot Nothing Then _recup.Close()
+            If _webresponse IsNot Nothing Then _webresponse.Close()
+        End Try
     End Sub
 
     Public Shared Function CheckVersion(ByVal Adresse As String, ByVal Fic As String, ByVal CurrentVersion As String) As Boolean
