@@ -241,20 +241,18 @@ Public Class MyXML
         End Try
     End Function
     ''' <summary>
-    ''' The style is always the last comma field, and everything before it is the color, which may
-    ''' itself contain commas. "A=255,R=10,G=20,B=30,Bold" splits into that ARGB color and Bold;
-    ''' "Red,Bold" splits into Red and Bold.
+    ''' The color is one name or the four ARGB fields, and the style is the rest, which holds a
+    ''' comma when it combines flags. "A=255,R=10,G=20,B=30,Bold" splits into that ARGB color and
+    ''' Bold; "Red,Bold, Italic" splits into Red and Bold, Italic.
     ''' </summary>
     Public Shared Function GetFontConfigFromXML(ByVal St As String) As FontCONFIG
         Try
             Dim T() As String = St.Split(",")
-            Dim Col As String = T(0)
-            For i As Integer = 1 To T.Length - 2
-                Col &= "," & T(i)
-            Next
+            Dim n As Integer = If(T(0).Contains("="), 4, 1)
+            Dim Col As String = String.Join(",", T, 0, n)
             Dim f As New FontCONFIG()
             f.mColor = GetColorFromXML3(Col)
-            Dim t2 As String = T(T.Length - 1)
+            Dim t2 As String = String.Join(",", T, n, T.Length - n)
             ' An unparsable style does not throw.
             [Enum].TryParse(t2, f.Style)
             Return f
@@ -271,20 +269,20 @@ Public Class MyXML
     End Function
     ''' <summary>
     ''' The size is written with '.' so that a decimal comma cannot add a field, e.g.
-    ''' "Arial,8.25,Bold". GetFontFromXML swaps it back before converting.
+    ''' "Arial,8.25,Bold". GetFontFromXML reads it with the invariant culture.
     ''' </summary>
     Public Shared Function GetXMLFont(ByVal F As Font) As String
         Return F.Name.ToString & "," & F.Size.ToString.Replace(",", ".") & "," & F.Style.ToString
     End Function
     ''' <summary>
-    ''' Input that is not exactly three fields with a numeric size yields Arial 8 regular. An
+    ''' Input with fewer than three fields or no numeric size yields Arial 8 regular. An
     ''' unknown style name alone falls back to Regular and keeps the name and size.
     ''' </summary>
     Public Shared Function GetFontFromXML(ByVal St As String) As Font
-        Dim T() As String = St.Split(",")
+        Dim T() As String = St.Split(New Char() {","c}, 3)
         If T.Length = 3 Then
-            If IsNumeric(T(1).Replace(".", ",")) Then
-                Dim S As Single = CType(T(1).Replace(".", ","), Single)
+            Dim S As Single
+            If Single.TryParse(T(1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, S) Then
                 Dim Fs As FontStyle
                 Try
                     Fs = CInt([Enum].Parse(GetType(FontStyle), T(2)))
