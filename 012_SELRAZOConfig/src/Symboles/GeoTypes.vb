@@ -788,7 +788,12 @@ Namespace Symboles
         ''' <returns>MyRectangleF</returns>
         ''' <remarks></remarks>
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim Retour As New MyRectangleF(Me.X, Me.Y, Me.Width, Me.Height)
+            Dim Retour As New MyRectangleF
+            Retour.mX = mX
+            Retour.mY = mY
+            Retour.mWidth = mWidth
+            Retour.mHeight = mHeight
+            Retour.IsInit = IsInit
             Return Retour
         End Function
 
@@ -1421,7 +1426,7 @@ Namespace Symboles
             Next
             Retour.Bounds = CType(Bounds.Clone, MyRectangleF)
             Retour.Centroid = CType(Centroid.Clone, MyTriPoint)
-            Retour.Area = Area
+            Retour.Area = mArea
             Retour.Convexe = Convexe
             Retour.ClockWise = ClockWise
             Return Retour
