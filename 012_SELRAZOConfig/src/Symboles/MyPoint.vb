@@ -45,6 +45,7 @@ Public Class MyPoint
             P.Dispose()
             Return True
         End If
+        P.Dispose()
     End Function
     ''' <summary>
     ''' Scales the current coordinates, Z included, so (3,4,0) becomes (6,8,0). Two calls with 2
@@ -186,7 +187,7 @@ Public Class MyPoint
     ''' Afterwards mOp is Nothing, so GetBounds returns an empty rectangle.
     ''' </summary>
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        Me.mOp.Clear()
+        If Me.mOp IsNot Nothing Then Me.mOp.Clear()
         Me.mOp = Nothing
     End Sub
 End Class
