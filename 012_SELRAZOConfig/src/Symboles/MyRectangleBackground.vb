@@ -13,7 +13,9 @@ Public Class MyRectangleBackground
         ' With rounded corners the fill uses the rounded path of radius Rayon, so it does not show
         ' past the corners. The border is drawn last so it stays on top.
         If Me.Bord.IsArrondi Then
-            Me.Back.Draw(g, Me.Bord.GetRoundedRectPath(R, Me.Bord.Rayon))
+            Using P As GraphicsPath = Me.Bord.GetRoundedRectPath(R, Me.Bord.Rayon)
+                Me.Back.Draw(g, P)
+            End Using
         Else
             Me.Back.Draw(g, R)
         End If
