@@ -155,10 +155,10 @@ Public Class MySymbole
     End Sub
 
     Public Sub SaveBMP(ByVal Fichier As String, ByVal Width As Integer, ByVal Height As Integer)
-        ' Exits only when both sizes are 1 or less. The drawing rectangle is one pixel smaller on
-        ' each axis so the right and bottom edges land inside the bitmap: 100 by 50 gives
-        ' 0,0,99,49.
-        If Width <= 1 And Height <= 1 Then
+        ' Exits when both sizes are 1 or less, or when either size is 0 or less. The drawing
+        ' rectangle is one pixel smaller on each axis so the right and bottom edges land inside
+        ' the bitmap: 100 by 50 gives 0,0,99,49.
+        If (Width <= 1 And Height <= 1) Or Width <= 0 Or Height <= 0 Then
             Exit Sub
         End If
         Dim MyBmpSymbole As New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
@@ -271,7 +271,7 @@ Public Class MySymbole
             If MyString.ToUpper.StartsWith(MyAssembly.GetName.Name.ToUpper & ".") And MyString.ToUpper.EndsWith(".MIS") Then
                 ' Drops the .mis ending; the list is returned sorted.
                 Dim MyItem As String = MyString.Remove(MyString.Length - 4, 4)
-                MyItem = MyItem.Remove(0, 11)
+                MyItem = MyItem.Remove(0, MyAssembly.GetName.Name.Length + 1)
                 MyArrayList.Add(MyItem)
             End If
         Next
@@ -532,6 +532,7 @@ Public Class MySymbole
             Dim G As Graphics = Graphics.FromImage(MyBMP)
             Symbole.Smooth = System.Drawing.Drawing2D.SmoothingMode.HighQuality
             Symbole.Draw(G, RF)
+            G.Dispose()
             Symbole.Dispose()
         End If
         Return MyBMP
