@@ -140,9 +140,15 @@ Namespace Symboles
             Set(value As MyTriPoint)
                 If Me.Bounds Is Nothing = False Then
                     Dim OldPos As MyTriPoint = Me.Bounds.Centre
-                    Dim NewPos As MyTriPoint
-                    NewPos = New MyTriPoint(value.X - OldPos.X, value.Y - OldPos.Y)
-                    Me.Translate(NewPos.X, NewPos.Y)
+                    Dim dX As Double = value.X - OldPos.X
+                    Dim dY As Double = value.Y - OldPos.Y
+                    Dim i As Integer
+                    For i = 0 To Me.Points.mOp.Count - 1
+                        Me.Points.mOp(i) = New MyTriPoint(Me.Points.mOp(i).X + dX, _
+                                                          Me.Points.mOp(i).Y + dY)
+                    Next
+                    Me.Points.mOp.CalculBounds()
+                    Me.Points.mOp.CalculCentroidArea()
                 End If
             End Set
         End Property
