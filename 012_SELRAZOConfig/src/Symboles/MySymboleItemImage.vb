@@ -137,6 +137,7 @@ Public Class MySymboleItemImage
             ' consulted here.
             g.DrawImage(BB, recdest, 0, 0, BB.Width, BB.Height, GraphicsUnit.Pixel, CA)
             BB.Dispose()
+            Bmp.Dispose()
 
         End If
     End Sub
@@ -151,7 +152,7 @@ Public Class MySymboleItemImage
         Dim arrPic() As Byte
         Dim strmPic As MemoryStream = New MemoryStream
         bmp.Save(strmPic, ImageFormat.Bmp)
-        arrPic = strmPic.GetBuffer()
+        arrPic = strmPic.ToArray()
         bmp.Dispose()
         strmPic.Close()
         Return arrPic
@@ -192,6 +193,7 @@ Public Class MySymboleItemImage
                 Me.Points.AddPoint(B.Width, B.Width / hw, True)
             End If
             Me.FullPath = Path
+            B.Dispose()
         End If
     End Sub
     ''' <summary>
