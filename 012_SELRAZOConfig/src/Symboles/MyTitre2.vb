@@ -40,7 +40,7 @@ Partial Public Class MyTexteArc
         Dim Pt3 As New PointF((_Size.Width + MaxLg) / 2, 0) ' droite
 
         Dim Pt2 As PointF
-        Pt2 = GetPointMilieu(Pt1, Pt2)
+        Pt2 = GetPointMilieu(Pt1, Pt3)
         Dim Arc As New MyArc(Pt1, Pt2, Pt3) ' les 2 points de depart, le point de tension et le dernier point
         ' The arc is sampled at 100 points, and the polyline's length stands in for the arc
         ' length.
@@ -262,10 +262,13 @@ Partial Public Class MyTitre2
                 RText2.Offset(-i, 0)
                 g.DrawString(Texte, F, B, RText2, StAli)
             Next
+            B.Dispose()
         End If
 
         ' Drawn after the outline so the face covers its centre.
-        g.DrawString(Me.Texte, Me.F, New SolidBrush(MyColor.OpacityColor(Me.ForeColor, Me.Opacite)), Me.RText, StAli)
+        Dim BFace As New SolidBrush(MyColor.OpacityColor(Me.ForeColor, Me.Opacite))
+        g.DrawString(Me.Texte, Me.F, BFace, Me.RText, StAli)
+        BFace.Dispose()
         Me.F = Déclarations.CONFIG.CARTE.GetFontDessin(Me.F)
         StAli.Dispose()
         g.Restore(SdtState)
