@@ -104,8 +104,8 @@ Partial Public Class Waiting
     Private Sub asyncPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles asyncPanel.Paint
         ' DrawRectangle covers width + 1 pixels, so the size is reduced by one to keep the right
         ' edge inside the panel.
-        Dim rect As Rectangle = New Rectangle(0, 1, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 2)
-        Dim rect1 As Rectangle = New Rectangle(0, 2, e.ClipRectangle.Width - 2, e.ClipRectangle.Height - 3)
+        Dim rect As Rectangle = New Rectangle(0, 1, asyncPanel.ClientRectangle.Width - 1, asyncPanel.ClientRectangle.Height - 2)
+        Dim rect1 As Rectangle = New Rectangle(0, 2, asyncPanel.ClientRectangle.Width - 2, asyncPanel.ClientRectangle.Height - 3)
         e.Graphics.DrawRectangle(Pens.RoyalBlue, rect)
         e.Graphics.FillRectangle(Brushes.White, rect1)
 
@@ -114,8 +114,8 @@ Partial Public Class Waiting
     Private Sub Waiting_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Any exception, such as a missing embedded image, is swallowed and ends this paint early.
         Try
-            Dim rect As Rectangle = New Rectangle(1, 1, e.ClipRectangle.Width, e.ClipRectangle.Height - 2)
-            Dim rect1 As Rectangle = New Rectangle(2, 2, e.ClipRectangle.Width, e.ClipRectangle.Height - 3)
+            Dim rect As Rectangle = New Rectangle(1, 1, Me.ClientRectangle.Width, Me.ClientRectangle.Height - 2)
+            Dim rect1 As Rectangle = New Rectangle(2, 2, Me.ClientRectangle.Width, Me.ClientRectangle.Height - 3)
 
             e.Graphics.Clear(Color.White)
             e.Graphics.DrawRectangle(Pens.RoyalBlue, rect)
