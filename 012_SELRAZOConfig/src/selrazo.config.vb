@@ -38,14 +38,14 @@ Public Class MyLangueItem
         Loop
         ' Each EN child adds its value plus CRLF, so the last two characters are the trailing
         ' separator. Two children "A" and "B" give length 6, trimmed to 4.
-        If mEN.Length > 2 Then mEN = mEN.Remove(mEN.Length - 2, 2)
+        If mEN.Length >= 2 Then mEN = mEN.Remove(mEN.Length - 2, 2)
 
         it = Node.Select("FR")
         mFR = ""
         Do While it.MoveNext
             mFR += it.Current.Value + vbCrLf
         Loop
-        If mFR.Length > 2 Then mFR = mFR.Remove(mFR.Length - 2, 2)
+        If mFR.Length >= 2 Then mFR = mFR.Remove(mFR.Length - 2, 2)
 
         ' Only the first mis child is read. Without one, mMis stays Nothing.
         it = Node.Select("mis")
@@ -69,14 +69,14 @@ Public Class MyLangueItem
             Do While it2.MoveNext
                 mToolEN += it2.Current.Value + vbCrLf
             Loop
-            If mToolEN.Length > 2 Then mToolEN = mToolEN.Remove(mToolEN.Length - 2, 2)
+            If mToolEN.Length >= 2 Then mToolEN = mToolEN.Remove(mToolEN.Length - 2, 2)
 
             it2 = it.Current.Select("FR")
             mToolFR = ""
             Do While it2.MoveNext
                 mToolFR += it2.Current.Value + vbCrLf
             Loop
-            If mToolFR.Length > 2 Then mToolFR = mToolFR.Remove(mToolFR.Length - 2, 2)
+            If mToolFR.Length >= 2 Then mToolFR = mToolFR.Remove(mToolFR.Length - 2, 2)
         Loop
 
 
@@ -89,14 +89,14 @@ Public Class MyLangueItem
             Do While it2.MoveNext
                 mTextEN += it2.Current.Value + vbCrLf
             Loop
-            If mTextEN.Length > 2 Then mTextEN = mTextEN.Remove(mTextEN.Length - 2, 2)
+            If mTextEN.Length >= 2 Then mTextEN = mTextEN.Remove(mTextEN.Length - 2, 2)
 
             it2 = it.Current.Select("FR")
             mTextFR = ""
             Do While it2.MoveNext
                 mTextFR += it2.Current.Value + vbCrLf
             Loop
-            If mTextFR.Length > 2 Then mTextFR = mTextFR.Remove(mTextFR.Length - 2, 2)
+            If mTextFR.Length >= 2 Then mTextFR = mTextFR.Remove(mTextFR.Length - 2, 2)
         Loop
     End Sub
 
