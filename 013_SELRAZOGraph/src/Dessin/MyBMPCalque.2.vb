@@ -87,7 +87,10 @@ Namespace Dessin
                     For Each ts In MyBase.Dictionary
                         Dim B As DictionaryEntry = CType(ts, DictionaryEntry)
                         Dim t As MyBMPCalque = Me.Item(CStr(B.Key))
-                        If t.oB Is ParentObject Then t = Value
+                        If t.oB Is ParentObject Then
+                            Dictionary.Item(B.Key) = Value
+                            Exit For
+                        End If
                     Next
 
                 ElseIf TypeOf ParentObject Is Integer Then
@@ -341,14 +344,15 @@ Namespace Dessin
         ''' event is raised. On OK, PropertyChanged(True) always asks for a redraw.
         ''' </summary>
         Public Function SetProprietes() As Boolean
-            Dim mPropForm As New Formes.Proprietes.DessinCalqueProprietes(Me)
-            If mPropForm.ShowDialog() = DialogResult.OK Then
-                mBack.GetProprietesFromBackground(mPropForm.mBack)
-                Me.Label = mPropForm.LabelCalque.Text
-                mPropForm.Close()
-                RaiseEvent PropertyChanged(True)
-                Return True
-            End If
+            Using mPropForm As New Formes.Proprietes.DessinCalqueProprietes(Me)
+                If mPropForm.ShowDialog() = DialogResult.OK Then
+                    mBack.GetProprietesFromBackground(mPropForm.mBack)
+                    Me.Label = mPropForm.LabelCalque.Text
+                    mPropForm.Close()
+                    RaiseEvent PropertyChanged(True)
+                    Return True
+                End If
+            End Using
             Return False
         End Function
 
