@@ -120,7 +120,8 @@ Namespace Dessin
                     For Each dicE In Dictionary
                         dst = Item(CStr(dicE.Key))
                         If dst.oB Is ParentObject Then
-                            dst = value
+                            Dictionary(dicE.Key) = value
+                            Exit For
                         End If
                     Next
                 Else
@@ -341,6 +342,10 @@ Namespace Dessin
             RaiseEvent RemoveCalque()
         End Sub
 
+        Protected Overrides Sub OnClearComplete()
+            OrderDraw = New MyStringArray
+        End Sub
+
 #End Region
 
     End Class
@@ -453,12 +458,14 @@ Namespace Dessin
                 Me.mBack.GetProprietesFromBackground(f.mBack)
                 Me.Label = f.LabelCalque.Text
                 f.Close()
+                f.Dispose()
 
                 RaiseEvent PropertyChanged(True)
 
                 Return True
             End If
 
+            f.Dispose()
             Return False
         End Function
 
