@@ -162,10 +162,15 @@ Public Class DiagFonc
             mSpline = mGraph.mItems.GetGraphItems(IGraphItem.TypeItem.Spline)
 
             ' Adds splines until there is at least one per function line, since GraphExemple
-            ' reads mSpline(i) for each line. Extra splines are not removed here.
+            ' reads mSpline(i) for each line. Extra splines are then dropped.
             For i = mSpline.Count To Fonc.Lines.Length - 1
                 mSpline.Add(New MySpline)
             Next
+            Dim lItems As New MyGraphItems
+            For i = 0 To Fonc.Lines.Length - 1
+                lItems.Add(mSpline(i))
+            Next
+            mSpline = lItems
 
             GraphExemple()
         Else
@@ -242,8 +247,7 @@ Public Class DiagFonc
 
         Dim Code As String = ""
 
-        ' Writes one Splines line per item in mSpline, which can exceed the current number of
-        ' function lines.
+        ' Writes one Splines line per item in mSpline, one per current function line.
         For i = 0 To mSpline.Count - 1
             lSpline = mSpline(i)
             Code &= "  Splines " & lSpline.mBack.GetSyntaxeCOUCHEMSH("BORD")
