@@ -147,7 +147,7 @@ Public Class DiagNuage
 
 
     Public Sub SetVarOrdo(ByVal V() As String)
-        mPoint = DirectCast(mGraph.mItems.GetGraphItem(IGraphItem.TypeItem.Point).Clone, MyGraphItems)
+        mPoint = DirectCast(mGraph.mItems.GetGraphItems(IGraphItem.TypeItem.Point).Clone, MyGraphItems)
 
 
         Dim I As Short
