@@ -274,7 +274,7 @@ Public Class DiagSerie
         Dim Syntaxe As String = ""
         ' Limits are written only when MinMax1 reports them valid.
         If MinMax1.IsValid Then
-            Syntaxe = Syntaxe & "  MinMax xmin=" & MinMax1.XMin.ToString & " xmax=" & MinMax1.XMax.ToString & " ymin=" & MinMax1.YMin.ToString & " ymax=" & MinMax1.YMax.ToString & " ;" & vbCrLf
+            Syntaxe = Syntaxe & "  MinMax xmin=" & MinMax1.XMin.ToString.Replace(",", ".") & " xmax=" & MinMax1.XMax.ToString.Replace(",", ".") & " ymin=" & MinMax1.YMin.ToString.Replace(",", ".") & " ymax=" & MinMax1.YMax.ToString.Replace(",", ".") & " ;" & vbCrLf
         End If
         Return (Syntaxe)
     End Function
