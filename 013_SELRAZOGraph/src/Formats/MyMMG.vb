@@ -42,7 +42,7 @@ Namespace Formats
             Ouvre(Str)
         End Sub
         Friend Function GetByteArray(ByVal Path As String) As Byte()
-            Dim S As New IO.FileStream(Path, IO.FileMode.Open)
+            Dim S As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
             S.Seek(0, IO.SeekOrigin.Begin)
             Dim BR As New IO.BinaryReader(S)
             BR.BaseStream.Seek(0, IO.SeekOrigin.Begin)
