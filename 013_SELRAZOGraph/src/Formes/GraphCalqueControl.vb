@@ -69,6 +69,9 @@ Partial Public Class GraphCalqueControl
 
         Me.SuspendLayout()
 
+        For k As Integer = Me.Controls.Count - 1 To 0 Step -1
+            Me.Controls(k).Dispose()
+        Next
         Me.Controls.Clear()
 
         For i As Integer = 0 To mGR.Graph.ListeBMP.Count - 1
@@ -198,6 +201,7 @@ Partial Public Class GraphCalqueControl
                 ' through ReInitialisationPartielle.
                 If mGR.Graph.ListeBMP.Count <> Me.Controls.Count Then
                     Initialisation()
+                    Return True
 
                 End If
             End If
@@ -310,7 +314,7 @@ Partial Public Class GraphCalqueControl
                 If c.Top < i.Top Then
 
                     mGR.Graph.ListeBMP.InsertAfter(mGR.Graph.ListeBMP.GetIndiceOrder(i.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
-                ElseIf c.Top > i.Top + i.Height Then
+                ElseIf c.Top >= i.Top + i.Height Then
                     mGR.Graph.ListeBMP.InsertBefore(mGR.Graph.ListeBMP.GetIndiceOrder(i.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
                 End If
                 ClearTempCalque()
