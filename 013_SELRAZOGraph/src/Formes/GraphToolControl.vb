@@ -224,13 +224,13 @@ Partial Public Class GraphToolControl
 #Region "Clone"
 
         ''' <summary>
-        ''' Child nodes are the same objects, not copies. IsOpen is not carried over.
+        ''' Child nodes are cloned too, not shared. IsOpen is not carried over.
         ''' </summary>
         Public Function Clone() As Object
             Dim OU As New MyGraphTreenode, NO2 As MyGraphTreenode
 
             For Each NO2 In Me.Nodes
-                OU.Nodes.Add(NO2)
+                OU.Nodes.Add(DirectCast(NO2.Clone(), MyGraphTreenode))
             Next
 
             OU.Text = Me.Text
@@ -520,7 +520,11 @@ Partial Public Class GraphToolControl
                     If BMP Is Nothing Then
                         Exit Sub
                     End If
-                    BMP.Save(tmp.FileName)
+                    Try
+                        BMP.Save(tmp.FileName)
+                    Finally
+                        BMP.Dispose()
+                    End Try
                 End If
             Case 5
                 Me.mGR.ConfigImprimerGRAPH()
