@@ -81,12 +81,13 @@ Public Class MyAbscisseProprietes
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim mP As New MyDataSourceProprietes(mAbscisse)
+        Using mP As New MyDataSourceProprietes(mAbscisse)
         If mP.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' Only the data source and series are taken back, and only on OK.
             mAbscisse.mDataSource = mP.mS.mDataSource.Clone
             mAbscisse.mSeries = mP.mS.mSeries.Clone
         End If
+        End Using
     End Sub
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
