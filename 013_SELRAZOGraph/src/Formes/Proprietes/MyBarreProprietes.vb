@@ -163,12 +163,13 @@ Public Class MyBarreProprietes
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim D As New MyDataSourceProprietes(mBarre)
+        Using D As New MyDataSourceProprietes(mBarre)
         ' Data source and series are taken over only when the data dialog returns OK.
         If D.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             mBarre.mDataSource = D.mS.mDataSource.Clone
             mBarre.mSeries = D.mS.mSeries.Clone
         End If
+        End Using
     End Sub
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
