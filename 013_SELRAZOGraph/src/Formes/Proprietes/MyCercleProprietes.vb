@@ -85,8 +85,8 @@ Namespace Formes.Proprietes
             If Me.Lock Then Exit Sub
             Me.Lock = True
             Dim S As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
-            ' A dot is turned into a comma, so "2.5" becomes "2,5" before the numeric check.
-            Dim T As String = S.Text.Replace(".", ",")
+            ' A dot is turned into the current decimal separator before the numeric check.
+            Dim T As String = S.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
             S.Text = T
             ' The lock is released before ReInitProprietes, which would otherwise exit at once.
             Me.Lock = False
@@ -112,13 +112,14 @@ Namespace Formes.Proprietes
         End Sub
         '*********************Button Donnees********************
         Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
-            Dim DialogText As MyDataSourceProprietes = New MyDataSourceProprietes(Me.mCercle)
+            Using DialogText As MyDataSourceProprietes = New MyDataSourceProprietes(Me.mCercle)
             If DialogText.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 ' The data source and series are taken from the sub-dialog only when it returns
                 ' OK.
                 Me.mCercle.mDataSource = CType(DialogText.mS.mDataSource.Clone, MyDataSource)
                 Me.mCercle.mSeries = CType(DialogText.mS.mSeries.Clone, MyGraphSerie)
             End If
+            End Using
         End Sub
         '***********************SALVARE******************************
         Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
