@@ -68,6 +68,7 @@ Partial Public Class MyLabelAbscisseProprietes
             ReInitProprietes()
         Else
             TB.Text = "0"
+            ReInitProprietes()
         End If
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
@@ -97,11 +98,12 @@ Partial Public Class MyLabelAbscisseProprietes
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim DS As New MyDataSourceProprietes(mAbscisse)
-        If DS.ShowDialog = DialogResult.OK Then
-            mAbscisse.mDataSource = DS.mS.mDataSource.Clone
-            mAbscisse.mSeries = DS.mS.mSeries.Clone
-        End If
+        Using DS As New MyDataSourceProprietes(mAbscisse)
+            If DS.ShowDialog = DialogResult.OK Then
+                mAbscisse.mDataSource = DS.mS.mDataSource.Clone
+                mAbscisse.mSeries = DS.mS.mSeries.Clone
+            End If
+        End Using
     End Sub
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
