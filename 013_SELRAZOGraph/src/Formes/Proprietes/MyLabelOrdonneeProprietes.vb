@@ -43,15 +43,16 @@ Public Class MyLabelOrdonneeProprietes
     If Lock Then Exit Sub
     Lock = True
     Dim V As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
-    ' Dots become commas, so a value typed with a dot is checked and parsed with a comma as the
-    ' decimal separator.
-    Dim Text As String = V.Text.Replace(".", ",")
+    ' Dots become the current culture's decimal separator, so a value typed with a dot is checked
+    ' and parsed as a decimal value.
+    Dim Text As String = V.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
     V.Text = Text
     Lock = False
     If IsNumeric(Text) Then
       ReInitProprietes()
     Else
       V.Text = "0"
+      ReInitProprietes()
     End If
   End Sub
 
