@@ -67,12 +67,13 @@ Partial Public Class MyLabelProprietes
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim U As New MyDataSourceProprietes(mLabel)
+        Using U As New MyDataSourceProprietes(mLabel)
         If U.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' Clones are taken only on OK; on Cancel mLabel keeps its data source and series.
             mLabel.mDataSource = CType(U.mS.mDataSource.Clone, MyDataSource)
             mLabel.mSeries = CType(U.mS.mSeries.Clone, MyGraphSerie)
         End If
+        End Using
     End Sub
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
