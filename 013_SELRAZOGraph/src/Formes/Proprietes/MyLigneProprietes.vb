@@ -148,12 +148,13 @@ fin:
     End Sub
 
     Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim td As New MyDataSourceProprietes(mLigne)
+        Using td As New MyDataSourceProprietes(mLigne)
         If td.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ' Clones are taken so mLigne shares no objects with the data source dialog.
             mLigne.mDataSource = CType(td.mS.mDataSource.Clone(), MyDataSource)
             mLigne.mSeries = CType(td.mS.mSeries.Clone(), MyGraphSerie)
         End If
+        End Using
     End Sub
 
     Private Sub Button11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button11.Click
