@@ -88,13 +88,14 @@ Namespace Formes.Proprietes
         End Sub
 
         Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-            Dim FSF As New MyDataSourceProprietes(mOrdonnee)
+            Using FSF As New MyDataSourceProprietes(mOrdonnee)
             If FSF.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 ' The data source and series are copied from the sub-dialog only on OK. Cancelling
                 ' it leaves them as they were.
                 mOrdonnee.mDataSource = DirectCast(FSF.mS.mDataSource.Clone, Selrazo.Utilities.MyDataSource)
                 mOrdonnee.mSeries = DirectCast(FSF.mS.mSeries.Clone, MyGraphSerie)
             End If
+            End Using
         End Sub
 
         Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
