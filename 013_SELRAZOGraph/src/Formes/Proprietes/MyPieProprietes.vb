@@ -186,13 +186,14 @@ Public Class MyPieProprietes
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim diag As New MyDataSourceProprietes(Me.mPie)
+        Using diag As New MyDataSourceProprietes(Me.mPie)
         If diag.ShowDialog() = DialogResult.OK Then
             ' The dialog's data source and series are copied only on OK. Cancel leaves mPie
             ' unchanged.
             mPie.mDataSource = CType(diag.mS.mDataSource.Clone, Utilities.MyDataSource)
             mPie.mSeries = CType(diag.mS.mSeries.Clone, MyGraphSerie)
         End If
+        End Using
     End Sub
 
 #End Region
