@@ -125,13 +125,14 @@ Partial Public Class MyPointProprietes
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ' This local P hides the preview PictureBox P inside this method.
-        Dim P As New MyDataSourceProprietes(mPoint)
+        Using P As New MyDataSourceProprietes(mPoint)
         If (P.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
             ' Only the data source and the series are taken back, and only when the data dialog
             ' returns OK.
             mPoint.mDataSource = CType(P.mS.mDataSource.Clone(), MyDataSource)
             mPoint.mSeries = CType(P.mS.mSeries.Clone(), MyGraphSerie)
         End If
+        End Using
     End Sub
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
