@@ -198,11 +198,12 @@ Public Class MyRadarProprietes
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' The data source dialog works on its own copy. Its source and series are cloned back only
         ' on OK.
-        Dim GP As New MyDataSourceProprietes(mRadar)
+        Using GP As New MyDataSourceProprietes(mRadar)
         If GP.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             mRadar.mDataSource = CType(GP.mS.mDataSource.Clone, MyDataSource)
             mRadar.mSeries = CType(GP.mS.mSeries.Clone, MyGraphSerie)
         End If
+        End Using
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
