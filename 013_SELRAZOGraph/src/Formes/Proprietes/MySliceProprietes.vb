@@ -111,9 +111,9 @@ Public Class MySliceProprietes : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 
         Lock = True
         Dim V As TextBox = DirectCast(sender, TextBox)
-        ' A dot is accepted as the decimal separator and rewritten as a comma, e.g. "12.5" becomes
-        ' "12,5", before IsNumeric and CDbl read it.
-        Dim TT As String = V.Text.Replace(".", ",")
+        ' A dot is accepted as the decimal separator and rewritten as the current culture's decimal
+        ' separator, e.g. "12.5" becomes "12,5" under a comma culture, before IsNumeric and CDbl read it.
+        Dim TT As String = V.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         V.Text = TT
         Lock = False
         If IsNumeric(TT) Then
@@ -153,11 +153,12 @@ Public Class MySliceProprietes : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
 
         ' Only on OK are the data source and series copied back from the dialog's slice.
-        Dim DSP As MyDataSourceProprietes = New MyDataSourceProprietes(mSlice)
-        If DSP.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            mSlice.mDataSource = DSP.mS.mDataSource.Clone
-            mSlice.mSeries = DSP.mS.mSeries.Clone
-        End If
+        Using DSP As MyDataSourceProprietes = New MyDataSourceProprietes(mSlice)
+            If DSP.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                mSlice.mDataSource = DSP.mS.mDataSource.Clone
+                mSlice.mSeries = DSP.mS.mSeries.Clone
+            End If
+        End Using
     End Sub
 
 #Region "Radar predefinis"
