@@ -197,12 +197,13 @@ Partial Public Class MySplineProprietes
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim Pr As New MyDataSourceProprietes(mSpline)
+        Using Pr As New MyDataSourceProprietes(mSpline)
         If CType(Pr, System.Windows.Forms.Form).ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ' Data source and series are copied from the dialog's clones only when it returns OK.
             mSpline.mDataSource = CType(Pr.mS.mDataSource.Clone(), MyDataSource)
             mSpline.mSeries = CType(Pr.mS.mSeries.Clone(), MyGraphSerie)
         End If
+        End Using
     End Sub
     Private Sub Button11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button11.Click
         ' The name is read before saving so the rebuilt list can reselect the new preset.
