@@ -103,7 +103,9 @@ Public Class GraphControl
 
         ' The strip is attached on every right press, so the menu that opens belongs to this
         ' click.
+        Dim AncienMnu As ContextMenuStrip = P.ContextMenuStrip
         P.ContextMenuStrip = contexteMnu
+        If AncienMnu IsNot Nothing AndAlso AncienMnu IsNot contexteMnu Then AncienMnu.Dispose()
     End Sub
 
     Private Sub MenuObjet_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -125,7 +127,7 @@ Public Class GraphControl
                 If BMP Is Nothing Then
                     Exit Sub
                 End If
-                Clipboard.SetDataObject(BMP)
+                Clipboard.SetDataObject(BMP, True)
                 BMP.Dispose()
             Case 5
                 Undo()
@@ -167,7 +169,6 @@ Public Class GraphControl
             Case 1
                 Obj = New MyAbscisse
                 Obj.Groupe = Me.Graph.mItems.CountGroupe(IGraphItem.TypeItem.Abscisse) + 1
-                Graph.AddItem(Obj)
                 Me.Graph.mSelectedObj = Obj
                 If Obj.SetProprietes() Then
                     Graph.AddItem(Obj)
@@ -718,7 +719,7 @@ Public Class GraphControl
             Else
                 TSouris.Y.Text = P.Y
             End If
-            If mGraph.BMPFinal.mBMP IsNot Nothing Then TSouris.Pipette.BackColor = mGraph.BMPFinal.mBMP.GetPixel(e.X, e.Y)
+            If mGraph.BMPFinal.mBMP IsNot Nothing AndAlso e.X >= 0 AndAlso e.Y >= 0 AndAlso e.X < mGraph.BMPFinal.mBMP.Width AndAlso e.Y < mGraph.BMPFinal.mBMP.Height Then TSouris.Pipette.BackColor = mGraph.BMPFinal.mBMP.GetPixel(e.X, e.Y)
         End If
         If m_Declarations.mMode = m_Declarations.ModificationMode.DeplacementObjet And e.Button = MouseButtons.Left Then
             DefinitionDeplacementObjetEnCours(e.X, e.Y)
