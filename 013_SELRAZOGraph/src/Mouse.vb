@@ -10,7 +10,7 @@ Public Class Mouse
         ' Cet appel est requis par le Concepteur Windows Form.
         InitializeComponent()
 
-        mCTL = CTL
+        Me.CTL = CTL
 
         Me.TopMost = True
     End Sub
