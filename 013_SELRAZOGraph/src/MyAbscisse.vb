@@ -245,8 +245,8 @@ Public Class MyAbscisse
         If File.Exists(Path) Then
             Dim FichXML As FileStream
             FichXML = New FileStream(Path, FileMode.Open)
-            Dim xPathDoc As XPathDocument = New XPathDocument(FichXML)
             Try
+                Dim xPathDoc As XPathDocument = New XPathDocument(FichXML)
                 MyCls.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 FichXML.Close()
@@ -279,7 +279,10 @@ Public Class MyAbscisse
         If IsAssembly(Nom) Then
             'on verifie que c'est bien un fichier qui existe
             Dim Thisexe As [Assembly] = [Assembly].GetExecutingAssembly()
-            Dim MyCc As MyAbscisse = Open(Thisexe.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim MyCc As MyAbscisse
+            Using ResStream As Stream = Thisexe.GetManifestResourceStream(GetAssemblyName(Nom))
+                MyCc = Open(ResStream, Nom)
+            End Using
             MyCc.Nom = Nom
             Return MyCc
         Else
@@ -695,7 +698,7 @@ Public Class MyAbscisse
     End Function
 
     Public Overrides Function GetFirstPoint() As PointF
-        If mSerieBounds.Count = 4 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
+        If mSerieBounds.Count = 4 AndAlso mSelectedIndex >= 0 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
             Dim X1 As Integer = CType(mSerieBounds("X")(mSelectedIndex).Valeur, Integer)
             Dim Y1 As Integer = CType(mSerieBounds("Y")(mSelectedIndex).Valeur, Integer)
             Dim LgRect As Integer = CType(mSerieBounds("WIDTH")(mSelectedIndex).Valeur, Integer)
@@ -734,7 +737,7 @@ Public Class MyAbscisse
         Nom = MyABS.Nom
         mBack = CType(MyABS.mBack.Clone(), MyBackground)
         mSeries = CType(MyABS.mSeries.Clone, MyGraphSerie)
-        mDataSource = CType(mDataSource.Clone(), MyDataSource)
+        mDataSource = CType(MyABS.mDataSource.Clone(), MyDataSource)
         mSchema = CType(MyABS.mSchema.Clone, MySchemaCouleur)
         mIsSchema = MyABS.mIsSchema
         PoliceAbscisses = CType(MyABS.PoliceAbscisses.Clone(), MyTexte)
