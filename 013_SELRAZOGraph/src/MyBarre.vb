@@ -255,11 +255,11 @@ Partial Public Class MyBarre
         If WithData Then
             ' The named form stores only the name, plus data when asked. Reading it back relies on
             ' the style still existing under that name.
-            strB.Append(strTab & "<Barre Nom=""" & Me.nom & """>" & vbCrLf)
+            strB.Append(strTab & "<Barre Nom=""" & System.Security.SecurityElement.Escape(Me.nom) & """>" & vbCrLf)
             strB.Append(GetXMLData(niveau + 1))
             MyXML.SetBaliseFerme(strB, niveau, "Barre")
         Else
-            strB.Append(strTab & "<Barre Nom=""" & Me.nom & """/>" & vbCrLf)
+            strB.Append(strTab & "<Barre Nom=""" & System.Security.SecurityElement.Escape(Me.nom) & """/>" & vbCrLf)
         End If
         Return strB.ToString
     End Function
@@ -293,10 +293,10 @@ Partial Public Class MyBarre
             ' while loading.
             Settings.DtdProcessing = System.Xml.DtdProcessing.Ignore
             Settings.XmlResolver = Nothing
-            Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(fs, Settings))
-            ' Only SetXML errors are caught here. Malformed XML fails while the XPathDocument is
-            ' built, above, and reaches the caller.
+            ' Malformed XML and SetXML errors both give Nothing, so IsUserFile reports such a file
+            ' as absent.
             Try
+                Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(fs, Settings))
                 S.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 fs.Close()
@@ -329,7 +329,10 @@ Partial Public Class MyBarre
             CurrentAssembly = System.Reflection.Assembly.GetExecutingAssembly()
             ' Only resources embedded in this executing assembly are found, not those of the
             ' calling application.
-            Dim S As MyBarre = MyBarre.Open(CurrentAssembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim S As MyBarre
+            Using RS As IO.Stream = CurrentAssembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                S = MyBarre.Open(RS, Nom)
+            End Using
             ' The requested name is forced onto the result, whatever the file held.
             S.nom = Nom
             Return S
@@ -351,7 +354,10 @@ Partial Public Class MyBarre
         Dim Settings As New System.Xml.XmlReaderSettings
         Settings.DtdProcessing = System.Xml.DtdProcessing.Ignore
         Settings.XmlResolver = Nothing
-        Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(IOStream, Settings))
+        Dim xPathDoc As System.Xml.XPath.XPathDocument
+        Using XR As System.Xml.XmlReader = System.Xml.XmlReader.Create(IOStream, Settings)
+            xPathDoc = New System.Xml.XPath.XPathDocument(XR)
+        End Using
 
         Dim S As New MyBarre(False)
         Try
@@ -1041,7 +1047,9 @@ Partial Public Class MyBarre
                     ' Side by side: the slot is split into equal parts, one per series, and series
                     ' k takes [X + k·w/n, X + (k+1)·w/n]. With width 0.9, 3 series and a centre of
                     ' 2, X becomes 1.55 and series 1 spans 1.85 to 2.15.
-                    Return New PointF(Me.CoordX(CSng(X + Me.Largeur * NumBarre / T.Length)), Me.CoordY(Coord1.Y + 0))
+                    Dim W As Double = Me.Largeur
+                    If HasBounds Then W = Me.mSeries.mBounds(i).Valeur
+                    Return New PointF(Me.CoordX(CSng(X + W * NumBarre / T.Length)), Me.CoordY(Coord1.Y + 0))
                 End If
             Else
                 Return New PointF(Me.CoordX(CSng(X)), Me.CoordY(Coord1.Y))
@@ -1128,6 +1136,7 @@ Partial Public Class MyBarre
         Me.mIsSchema = C.mIsSchema
 
         Me.mIsEmpile = C.mIsEmpile
+        Me.mRapport3D = C.mRapport3D
         Me.mWidth = C.mWidth
 
 
@@ -1182,6 +1191,7 @@ Partial Public Class MyBarre
         C.mDataSource = Me.mDataSource.Clone
         C.mIsSchema = Me.mIsSchema
         C.mIsEmpile = Me.mIsEmpile
+        C.mRapport3D = Me.mRapport3D
         C.mWidth = Me.mWidth
 
 
