@@ -350,10 +350,10 @@ Public Class MyCadre
         Dim O As New MyCadre(G, False)
         If IO.File.Exists(Path) Then
             Dim stream As New System.IO.FileStream(Path, IO.FileMode.Open)
-            ' DTDs are refused and no resolver is set, so the file cannot pull in external
-            ' content.
-            Dim XPathDoc As New XPath.XPathDocument(XmlReader.Create(stream, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
             Try
+                ' DTDs are refused and no resolver is set, so the file cannot pull in external
+                ' content.
+                Dim XPathDoc As New XPath.XPathDocument(XmlReader.Create(stream, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
                 ' Errors raised by SetXML produce Nothing rather than an exception.
                 O.SetXML(XPathDoc, "", Nom, False)
             Catch ex As Exception
@@ -396,7 +396,9 @@ Public Class MyCadre
             ' Embedded presets take priority over a user file with the same name.
             Dim O As MyCadre
             Dim Assem As Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            O = Open(G, Assem.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Using RS As IO.Stream = Assem.GetManifestResourceStream(GetAssemblyName(Nom))
+                O = Open(G, RS, Nom)
+            End Using
             ' Nom is set again because a file holding a name reference replaces Nom with the
             ' referenced name while it is read.
             O.Nom = Nom
@@ -591,7 +593,7 @@ Public Class MyCadre
             Dim GrAPH As New MyGraph
             Dim Cadre As MyCadre = CType(GrAPH.mItems.GetGraphItem(IGraphItem.TypeItem.Cadre), MyCadre)
             Dim K As MyCadre = Open(GrAPH, CStr(Liste(i)))
-            Cadre.GetProprietesFromOpen(K)
+            If K IsNot Nothing Then Cadre.GetProprietesFromOpen(K)
             GrAPH.ReDraw(100, 100)
             GrAPH.Draw(G)
             GrAPH.Clear()
