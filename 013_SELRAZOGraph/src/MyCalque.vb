@@ -243,11 +243,13 @@ Partial Public Class MyCalque
         myFormat.LineAlignment = StringAlignment.Center
         myFormat.Alignment = StringAlignment.Near
         ' A non-empty Label takes precedence over Nom.
+        Dim textBrush As New SolidBrush(couleur)
         If mBMPCalque.Label <> "" Then
-            g.DrawString(mBMPCalque.Label, Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(couleur), RText, myFormat)
+            g.DrawString(mBMPCalque.Label, Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, textBrush, RText, myFormat)
         Else
-            g.DrawString(mBMPCalque.Nom, Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(couleur), RText, myFormat)
+            g.DrawString(mBMPCalque.Nom, Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, textBrush, RText, myFormat)
         End If
+        textBrush.Dispose()
         myFormat.Dispose()
     End Sub
     '
@@ -262,7 +264,9 @@ Partial Public Class MyCalque
             couleur = SystemColors.GrayText
         End If
         ' The number is drawn only when it is positive, so the default 0 shows nothing.
-        If mNum > 0 Then g.DrawString(mNum.ToString(), Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(couleur), RNum, myFormat)
+        Dim numBrush As New SolidBrush(couleur)
+        If mNum > 0 Then g.DrawString(mNum.ToString(), Selrazo.Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, numBrush, RNum, myFormat)
+        numBrush.Dispose()
         myFormat.Dispose()
     End Sub
     '
@@ -378,7 +382,9 @@ Partial Public Class MyCalque
             ContextMenuStrip.Items.Add(New Selrazo.Windows.Forms.MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.Context.Calque.4"), e2, Keys.None))
             ContextMenuStrip.Items.Add(New Selrazo.Windows.Forms.MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.Context.Calque.5"), e2, Keys.None))
         End If
+        Dim oldMenu As System.Windows.Forms.ContextMenuStrip = Me.ContextMenuStrip
         Me.ContextMenuStrip = ContextMenuStrip
+        If oldMenu IsNot Nothing Then oldMenu.Dispose()
     End Sub
     '
     Private Sub MenuCalque_Click(ByVal sender As Object, ByVal e As System.EventArgs)
