@@ -89,6 +89,7 @@ Partial Public Class MyCercle
     Public Sub GetProprietesFromOpen(ByVal C As MyCercle)
         mBack = CType(C.mBack.Clone, Utilities.Dessin.MyBackground)
         mSchema = CType(C.mSchema.Clone, Schemas.MySchemaCouleur)
+        mSchemaBordure = CType(C.mSchemaBordure.Clone, Schemas.MySchemaBord)
         mIsSchema = C.mIsSchema
         mLegend = CType(C.mLegend.Clone, MyLegend)
         mR = C.mR
@@ -210,11 +211,11 @@ Partial Public Class MyCercle
             t &= vbTab
         Next
         If WithData Then
-            SB.Append(t & "<Cercle Nom=""" & Nom & """>" & ControlChars.NewLine)
+            SB.Append(t & "<Cercle Nom=""" & System.Security.SecurityElement.Escape(Nom) & """>" & ControlChars.NewLine)
             SB.Append(GetXMLData(niveau + 1))
             MyXML.SetBaliseFerme(SB, niveau, "Cercle")
         Else
-            SB.Append(t & "<Cercle Nom=""" & Nom & """/>" & ControlChars.NewLine)
+            SB.Append(t & "<Cercle Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & ControlChars.NewLine)
         End If
 
         Return SB.ToString
@@ -245,9 +246,9 @@ Partial Public Class MyCercle
         ' stream is closed on both paths.
         If System.IO.File.Exists(Path) Then
             Dim MyStream As New System.IO.FileStream(Path, IO.FileMode.Open)
-            Dim MyLecteur As New Xml.XPath.XPathDocument(MyStream)
 
             Try
+                Dim MyLecteur As New Xml.XPath.XPathDocument(MyStream)
                 Defaut.SetXML(MyLecteur, "", Nom, False)
             Catch ex As Exception
                 MyStream.Close()
@@ -279,8 +280,10 @@ Partial Public Class MyCercle
             Dim MyAssembly As System.Reflection.Assembly
             MyAssembly = System.Reflection.Assembly.GetExecutingAssembly
             Dim S As MyCercle
-            S = Open(MyAssembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
-            S.Nom = Nom
+            Using RS As System.IO.Stream = MyAssembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                S = Open(RS, Nom)
+            End Using
+            If S IsNot Nothing Then S.Nom = Nom
             Return S
         Else
             Dim S As MyCercle
@@ -812,6 +815,10 @@ Partial Public Class MyCercle
         C.mSchemaBordure = CType(mSchemaBordure.Clone, Schemas.MySchemaBord)
         C.mIsSchema = mIsSchema
         C.mLegend = CType(mLegend.Clone, MyLegend)
+        C.PoliceAbscisses = CType(PoliceAbscisses.Clone, Utilities.Dessin.MyTexte)
+        C.mPoliceValeurs = CType(mPoliceValeurs.Clone, Utilities.Dessin.MyTexte)
+        C.mIsAbscisseLabel = mIsAbscisseLabel
+        C.mIsValuesLabel = mIsValuesLabel
         C.RectCentre = RectCentre
         C.RectBas = RectBas
         C.RectGauche = RectGauche
