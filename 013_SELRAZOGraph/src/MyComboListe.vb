@@ -210,6 +210,7 @@ Public Class MyComboListe
         ' With an empty list the combo's existing items are kept and only a message is shown.
         If liste.Count > 0 Then
             Me.Liste.Items.Clear()
+            RemoveHandler Me.Liste.SelectedIndexChanged, AddressOf Liste_SelectedIndexChanged
             AddHandler Me.Liste.SelectedIndexChanged, AddressOf Liste_SelectedIndexChanged
             '
             ' On charge les couleurs
@@ -331,6 +332,8 @@ Public Class MyComboListe
                             Selrazo.Config.Déclarations.CONFIG.Graph.Ligne = val.Text
                         Case "POINT"
                             Selrazo.Config.Déclarations.CONFIG.Graph.Point = val.Text
+                        Case "BACKARRIEREPLAN"
+                            Selrazo.Config.Déclarations.CONFIG.Graph.BackArrierePlan = val.Text
                         Case "AXE"
                             Selrazo.Config.Déclarations.CONFIG.Graph.Axe = val.Text
                         Case "COURBE"
