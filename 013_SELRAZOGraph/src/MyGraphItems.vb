@@ -192,15 +192,15 @@ Imports System.Drawing
     End Function
 
     ''' <summary>
-    ''' The result holds the same instances, not copies. Adding them subscribes the new
-    ''' collection to their events as well.
+    ''' The result holds the same instances, not copies. They are placed in the new
+    ''' collection without subscribing it to their events.
     ''' </summary>
     Public Function GetGraphItems(ByVal T As IGraphItem.TypeItem, ByVal Groupe As Integer) As MyGraphItems
         Dim G As New Graph.MyGraphItems
         Dim It As MyGraphItemFactory
         For Each It In MyBase.List
             If It.Type = T AndAlso It.Groupe = Groupe Then
-                G.Add(It)
+                G.List.Add(It)
             End If
         Next
         Return G
@@ -211,7 +211,7 @@ Imports System.Drawing
         Dim It As MyGraphItemFactory
         For Each It In MyBase.List
             If It.Type = T Then
-                G.Add(It)
+                G.List.Add(It)
             End If
         Next
         Return G
