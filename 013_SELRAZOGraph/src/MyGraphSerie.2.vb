@@ -237,13 +237,13 @@ Public Class MyGraphSerie
                 Dim M As New MySerie
                 M.Nom = "Serie1"
                 M.mT = MyVariable.TypeDeVariable.Numerique
-                M.AddListe("0,4,8,-5,5,1,-4")
+                M.AddListe("0,4,8,-5,5,1")
                 mSeries.Add(M)
 
                 M = New MySerie
                 M.Nom = "Serie2"
                 M.mT = MyVariable.TypeDeVariable.Numerique
-                M.AddListe("8,4,-8,0,-5,7,2")
+                M.AddListe("8,4,-8,0,-5,7")
                 mSeries.Add(M)
 
                 mBounds.Nom = "RAYONS"
