@@ -65,6 +65,18 @@ Public Class MyGraphs
         Else
             Try
                 List.RemoveAt(Index)
+                If Index < mIndex Then
+                    mIndex -= 1S
+                ElseIf Index = mIndex Then
+                    If mIndex > Count - 1 AndAlso mIndex > 0 Then
+                        mIndex = CShort(Count - 1)
+                    End If
+                    If Count > 0 Then
+                        mGraph = CType(List.Item(mIndex), MyGraph)
+                    Else
+                        mGraph = Nothing
+                    End If
+                End If
             Catch ex As Exception
                 MsgBox("Element déjà supprimé")
             End Try
