@@ -225,8 +225,8 @@ Partial Public Class MyLabel
             Settings.DtdProcessing = System.Xml.DtdProcessing.Ignore
             Settings.XmlResolver = Nothing
             Dim xPathDoc As System.Xml.XPath.XPathDocument
-            xPathDoc = New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(f, Settings))
             Try
+                xPathDoc = New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(f, Settings))
                 I.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception : f.Close() : Return Nothing : End Try
             f.Close()
@@ -359,7 +359,7 @@ Partial Public Class MyLabel
                 If S.ToUpper.StartsWith("SELRAZO.GRAPH." + GetNameSpace.ToUpper) And S.ToUpper.EndsWith(".XML") Then
                     j = S.Remove(S.Length - 4, 4)
 
-                    j = j.Remove(0, 10 + GetNameSpace.Length)
+                    j = j.Remove(0, 14 + GetNameSpace.Length)
 
                     Liste.Add(j)
                 End If
@@ -662,6 +662,7 @@ Partial Public Class MyLabel
                             Dim Rt2 As Region = Rg.Clone
                             Rt2.Intersect(Rt)
                             Dim RectII As RectangleF = Rt2.GetBounds(g)
+                            Rt2.Dispose()
                             ' A label is drawn only if its intersection with the labels
                             ' already drawn has zero width or zero height. Labels that only
                             ' touch along an edge therefore both stay.
@@ -679,6 +680,7 @@ Partial Public Class MyLabel
 
                                 Rg.Union(Rt)
                             End If
+                            Rt.Dispose()
 
                         End If
                     End If
@@ -695,6 +697,7 @@ NextIteration:
         Me.mSerieBounds.Add(New SELRAZO.Utilities.MySerie("HEIGHT", SELRAZO.Parseur.MyVariable.TypeDeVariable.Reel, "0", "", lhs))
 
         Mat.Dispose()
+        Rg.Dispose()
         g.Restore(S)
 
     End Sub
