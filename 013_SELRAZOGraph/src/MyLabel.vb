@@ -255,8 +255,8 @@ Partial Public Class MyLabel
             ' entities or documents.
             Reglages.DtdProcessing = DtdProcessing.Prohibit
             Reglages.XmlResolver = Nothing
-            Dim xPathDoc As New XPathDocument(XmlReader.Create(FileStr, Reglages))
             Try
+                Dim xPathDoc As New XPathDocument(XmlReader.Create(FileStr, Reglages))
                 L.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 FileStr.Close()
@@ -280,7 +280,10 @@ Partial Public Class MyLabel
         ' Built-in resources take precedence over a user file with the same name.
         If IsAssembly(Nom) Then
             Dim Reflexion As [Assembly] = Reflection.Assembly.GetExecutingAssembly()
-            Dim L As MyLabel = MyLabel.Open(Reflexion.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim L As MyLabel
+            Using Flux As Stream = Reflexion.GetManifestResourceStream(GetAssemblyName(Nom))
+                L = MyLabel.Open(Flux, Nom)
+            End Using
             L.Nom = Nom
             Return L
         Else
@@ -299,7 +302,10 @@ Partial Public Class MyLabel
         Dim Reglages As New XmlReaderSettings()
         Reglages.DtdProcessing = DtdProcessing.Prohibit
         Reglages.XmlResolver = Nothing
-        Dim xPathDoc As New XPathDocument(XmlReader.Create(IOStream, Reglages))
+        Dim xPathDoc As XPathDocument
+        Using Lecteur As XmlReader = XmlReader.Create(IOStream, Reglages)
+            xPathDoc = New XPathDocument(Lecteur)
+        End Using
         Dim L As New MyLabel(False)
         Try
             L.SetXML(xPathDoc, "", Nom, False)
@@ -610,6 +616,7 @@ Partial Public Class MyLabel
                                 RegionCommune = RegionTotale.Clone()
                                 RegionCommune.Intersect(RegionLabel)
                                 Intersection = RegionCommune.GetBounds(g)
+                                RegionCommune.Dispose()
                                 ' Only overlap with positive area blocks a label. Two boxes that
                                 ' share just an edge give a zero-width intersection, so both are
                                 ' drawn.
@@ -622,6 +629,7 @@ Partial Public Class MyLabel
                                     PoliceValeurs.Draw(g, PosX, PosY)
                                     RegionTotale.Union(RegionLabel)
                                 End If
+                                RegionLabel.Dispose()
                             End If
                         End If
                     End If
@@ -635,6 +643,7 @@ Partial Public Class MyLabel
         mSerieBounds.Add(New MySerie("WIDTH", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeWidth))
         mSerieBounds.Add(New MySerie("HEIGHT", Selrazo.Parseur.MyVariable.TypeDeVariable.[Double], "0", "", ListeHeight))
         Mat.Dispose()
+        RegionTotale.Dispose()
         g.Restore(Etat)
     End Sub
     ''' <summary>
@@ -671,7 +680,7 @@ Partial Public Class MyLabel
     ''' bounds the result is an empty PointF.
     ''' </summary>
     Public Overrides Function GetFirstPoint() As PointF
-        If mSerieBounds.Count = 4 AndAlso mSerieBounds("X").Count() > mSelectedIndex Then
+        If mSerieBounds.Count = 4 AndAlso mSelectedIndex >= 0 AndAlso mSerieBounds("X").Count() > mSelectedIndex Then
             Dim P As PointF
             Dim H, W As Integer
             Dim BX As Integer = CInt(mSerieBounds("X")(mSelectedIndex).Valeur)
