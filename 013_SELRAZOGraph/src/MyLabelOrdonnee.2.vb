@@ -239,8 +239,8 @@ Partial Public Class MyLabelOrdonnee
             ' DTDs are ignored and no resolver is set, so no external entity or DTD is fetched
             ' while reading.
             Dim Settings As New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Ignore, .XmlResolver = Nothing}
-            Dim xpdoc As XPathDocument = New XPathDocument(XmlReader.Create(fs, Settings))
             Try
+                Dim xpdoc As XPathDocument = New XPathDocument(XmlReader.Create(fs, Settings))
                 [MyClass].SetXML(xpdoc, "", Nom, False)
             Catch ex As Exception
                 fs.Close()
@@ -368,7 +368,7 @@ Partial Public Class MyLabelOrdonnee
             For Each X As String In NS
                 If X.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace.ToUpper) And X.ToUpper.EndsWith(".XML") = True Then
                     Dim Nom As String = X.Remove(X.Length - 4, 4)
-                    Nom = Nom.Remove(0, 10 + GetNameSpace.Length)
+                    Nom = Nom.Remove(0, 14 + GetNameSpace.Length)
                     Liste.Add(Nom)
                 End If
             Next
@@ -639,6 +639,7 @@ Partial Public Class MyLabelOrdonnee
                             Dim RegionClone As Region = Region.Clone
                             RegionClone.Intersect(TextRegion)
                             Dim RectClone As RectangleF = RegionClone.GetBounds(g)
+                            RegionClone.Dispose()
                             If Not (RectClone.Width > 0 And RectClone.Height > 0) Then
                                 Dim RectText As RectangleF = TextRegion.GetBounds(g)
                                 mySerieX.Add(RectText.X)
@@ -648,6 +649,7 @@ Partial Public Class MyLabelOrdonnee
                                 PoliceValeurs.Draw(g, mX, mmY)
                                 Region.Union(TextRegion)
                             End If
+                            TextRegion.Dispose()
                         End If
                     End If
                 End If
@@ -658,6 +660,7 @@ Partial Public Class MyLabelOrdonnee
         mSerieBounds.Add(New MySerie("WIDTH", MyVariable.TypeDeVariable.INTEGER, "0", "", mySerieWidth))
         mSerieBounds.Add(New MySerie("HEIGHT", MyVariable.TypeDeVariable.INTEGER, "0", "", mySerieHeight))
         M.Dispose()
+        Region.Dispose()
         g.Restore(CloneState)
     End Sub
 
