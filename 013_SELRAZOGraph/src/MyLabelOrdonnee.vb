@@ -288,10 +288,10 @@ Partial Public Class MyLabelOrdonnee
             'On le sérialise
             Dim fs As FileStream
             fs = New FileStream(Path, FileMode.Open)
-            Dim xPathDoc As New XPathDocument(fs)
             ' Both the failure path and the success path close the stream. A style that fails
             ' to load yields Nothing rather than an exception.
             Try
+                Dim xPathDoc As New XPathDocument(fs)
                 Schema.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 fs.Close()
@@ -321,9 +321,11 @@ Partial Public Class MyLabelOrdonnee
     Public Shared Function Open(ByVal Nom As String) As MyLabelOrdonnee
         If IsAssembly(Nom) Then
             Dim thisExe As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Dim Schema As MyLabelOrdonnee = Open(thisExe.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
-            Schema.Nom = Nom
-            Return Schema
+            Using rs As Stream = thisExe.GetManifestResourceStream(GetAssemblyName(Nom))
+                Dim Schema As MyLabelOrdonnee = Open(rs, Nom)
+                Schema.Nom = Nom
+                Return Schema
+            End Using
         End If
 
         Dim Axe As MyLabelOrdonnee
@@ -799,6 +801,7 @@ Partial Public Class MyLabelOrdonnee
                             rTemp.Intersect(rTexte)
 
                             Dim rectTemp As RectangleF = rTemp.GetBounds(g)
+                            rTemp.Dispose()
 
                             'Condition pour l'effacement des labels
                             If rectTemp.Width > 0 And rectTemp.Height > 0 Then
@@ -819,6 +822,7 @@ Partial Public Class MyLabelOrdonnee
 
                                 ZoneDL.Union(rTexte)
                             End If
+                            rTexte.Dispose()
                         End If
                     End If
                 End If
@@ -836,6 +840,7 @@ Partial Public Class MyLabelOrdonnee
 
         'On se met dans le cas normal
         LayOut.Dispose()
+        ZoneDL.Dispose()
 
         'On remet l'état du graphique
         g.Restore(InitialState)
@@ -878,7 +883,7 @@ Partial Public Class MyLabelOrdonnee
     ''' </summary>
     Public Overrides Function GetFirstPoint() As System.Drawing.PointF
         If mSerieBounds.Count = 4 Then
-            If mSerieBounds.Item("X").Count > mSelectedIndex Then
+            If mSelectedIndex >= 0 AndAlso mSerieBounds.Item("X").Count > mSelectedIndex Then
                 Dim x, y, w, h As Integer
                 x = mSerieBounds.Item("X").Item(mSelectedIndex).Valeur
                 y = mSerieBounds.Item("Y").Item(mSelectedIndex).Valeur
@@ -929,7 +934,7 @@ Partial Public Class MyLabelOrdonnee
 
         mSeries = CType(Label.mSeries.Clone, MyGraphSerie)
 
-        mDataSource = CType(mDataSource.Clone, MyDataSource)
+        mDataSource = CType(Label.mDataSource.Clone, MyDataSource)
 
         mRefValue = Label.mRefValue
 
