@@ -170,7 +170,9 @@ Partial Public Class MyLabelTitre : Inherits MyGraphItemFactory
         Dim N As New MyLabelTitre(False)
         If IO.File.Exists(Path) Then
             Dim F As FileStream = New FileStream(Path, FileMode.Open)
-            Dim d As XPathDocument = New XPathDocument(F)
+            Dim d As XPathDocument = Nothing
+            Try : d = New XPathDocument(F)
+            Catch ex As Exception : F.Close() : Throw : End Try
             ' Only failures inside SetXML become Nothing; an exception raised while building
             ' the XPathDocument leaves this method.
             Try : N.SetXML(d, "", Nom, False)
@@ -284,7 +286,7 @@ Partial Public Class MyLabelTitre : Inherits MyGraphItemFactory
             For Each name As String In names
                 If name.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace().ToUpper) And name.ToUpper.EndsWith(".XML") Then
                     Dim fi As String = name.Remove(name.Length - 4, 4)
-                    fi = fi.Remove(0, 10 + GetNameSpace().Length)
+                    fi = fi.Remove(0, 14 + GetNameSpace().Length)
                     Liste.Add(fi)
                 End If
             Next
