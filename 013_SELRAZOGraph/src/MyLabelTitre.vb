@@ -251,9 +251,9 @@ Imports System.ComponentModel
 
 			'Déclaration des variables
 			Dim MyFileStream As FileStream = New FileStream(Path, FileMode.Open)
-			' XmlResolver = Nothing stops external resources named in the file from being fetched.
-			Dim xPathDoc As XPathDocument = New XPathDocument(XmlReader.Create(MyFileStream, New XmlReaderSettings With {.XmlResolver = Nothing}))
 			Try
+				' XmlResolver = Nothing stops external resources named in the file from being fetched.
+				Dim xPathDoc As XPathDocument = New XPathDocument(XmlReader.Create(MyFileStream, New XmlReaderSettings With {.XmlResolver = Nothing}))
 				l.SetXML(xPathDoc, "", Nom, False)
 			Catch ex As Exception
 				MyFileStream.Close()
@@ -292,7 +292,10 @@ Imports System.ComponentModel
 		' Built-in resources take priority over a user file with the same name.
 		If IsAssembly(Nom) Then
 			Dim Q As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
-			Dim t As MyLabelTitre = Open(Q.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+			Dim t As MyLabelTitre
+			Using rs As Stream = Q.GetManifestResourceStream(GetAssemblyName(Nom))
+				t = Open(rs, Nom)
+			End Using
 			t.Nom = Nom
 			Return t
 		End If
