@@ -442,8 +442,8 @@ Imports System.Text
         Dim R As MyLegend = New MyLegend(False)
         If File.Exists(Path) Then
             Dim Fs As FileStream = New FileStream(Path, FileMode.Open)
-            Dim xPathDoc As XPathDocument = New XPathDocument(Fs)
             Try
+                Dim xPathDoc As XPathDocument = New XPathDocument(Fs)
                 R.SetXML(xPathDoc, "", Nom)
             Catch ex As Exception
                 Fs.Close()
@@ -473,7 +473,10 @@ Imports System.Text
             Dim _assembly As System.Reflection.Assembly
             _assembly = System.Reflection.Assembly.GetExecutingAssembly()
 
-            Dim L As MyLegend = Open(_assembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim L As MyLegend
+            Using S As Stream = _assembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                L = Open(S, Nom)
+            End Using
             L.Nom = Nom
             Return L
         End If
@@ -620,7 +623,7 @@ Imports System.Text
                 img = New Bitmap(150, 32)
                 Dim g As Graphics = Graphics.FromImage(img)
                 'cadre
-                g.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 150, 32))
+                g.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 149, 31))
                 Dim L As MyLegend = Open(CStr(Liste(i)))
                 L.mT.MacroTexte = CType(Liste(i), String)
                 'remplissage
