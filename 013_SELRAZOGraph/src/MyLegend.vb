@@ -383,7 +383,7 @@ Imports System.IO
     Public Function GetSyntaxeCOUCHEMSH(ByVal Prefix As String) As String
         Dim s As String = ""
         If Me.IsNamed Then
-            s &= Prefix & "Nom = '" & Me.Nom & "' "
+            s &= Prefix & "Nom = '" & Config.MyCodeFonctions.SetEchappement(Me.Nom) & "' "
         Else
             If Me.mT.IsNamed(False) Then
                 s &= Prefix & "TexteNom = '" & Config.MyCodeFonctions.SetEchappement(Me.mT.Nom) & "' "
@@ -698,8 +698,8 @@ Imports System.IO
         MyLegend.GetListe(True)
     End Sub
     ''' <summary>
-    ''' Returns Nothing when the file is missing or SetXML fails. The Try covers only SetXML, not
-    ''' the parsing of the document.
+    ''' Returns Nothing when the file is missing, cannot be parsed or SetXML fails. The Try covers
+    ''' both the parsing of the document and SetXML.
     ''' </summary>
     Public Shared Function OpenPath(ByVal Path As String, ByVal Nom As String) As MyLegend
         Dim T As New MyLegend(False)
@@ -709,8 +709,8 @@ Imports System.IO
             ' DTDs are ignored and no resolver is set, so no external entity is fetched.
             settings.DtdProcessing = Xml.DtdProcessing.Ignore
             settings.XmlResolver = Nothing
-            Dim r As New Xml.XPath.XPathDocument(Xml.XmlReader.Create(fs, settings))
             Try
+                Dim r As New Xml.XPath.XPathDocument(Xml.XmlReader.Create(fs, settings))
                 T.SetXML(r, "", Nom)
             Catch ex As Exception
                 fs.Close()
@@ -855,20 +855,22 @@ Imports System.IO
             For i As Integer = 0 To Liste.Count - 1
                 Dim ImageSource As New Bitmap(150, 32)
                 Dim gr As Graphics = Graphics.FromImage(ImageSource)
-                gr.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 150, 32))
+                gr.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 150, 32))
                 Dim t As MyLegend
                 If ListeAssembly(i) = True Then
                     t = ListeO.Item(ListeStr.IndexOf(Liste.Item(i)))
                 Else
                     t = Open(Liste.Item(i))
                 End If
-                ' The cached clone is taken before MacroTexte is overwritten with the style name,
-                ' so cached styles keep their own text.
-                ListeObjet.Add(Liste.Item(i).ToUpper, DirectCast(t.Clone(), MyLegend))
-                t.mT.MacroTexte = Liste.Item(i)
-                t.Back.Interieur.DrawRectangle(gr, New Rectangle(10, 4, 130, 24))
-                t.mT.Draw(gr, 75, 16)
-                t.Back.Bord.DrawRectangle(gr, New Rectangle(10, 4, 130, 24))
+                If t IsNot Nothing Then
+                    ' The cached clone is taken before MacroTexte is overwritten with the style name,
+                    ' so cached styles keep their own text.
+                    ListeObjet.Add(Liste.Item(i).ToUpper, DirectCast(t.Clone(), MyLegend))
+                    t.mT.MacroTexte = Liste.Item(i)
+                    t.Back.Interieur.DrawRectangle(gr, New Rectangle(10, 4, 130, 24))
+                    t.mT.Draw(gr, 75, 16)
+                    t.Back.Bord.DrawRectangle(gr, New Rectangle(10, 4, 130, 24))
+                End If
                 gr.Dispose()
                 ImageListeImages.Add(ImageSource)
 
