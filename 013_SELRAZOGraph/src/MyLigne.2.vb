@@ -216,9 +216,15 @@ Imports SELRAZO.Utilities.Dessin.TypeConverters
         Dim T As New MyLigne(False)
         If System.IO.File.Exists(Path) Then
             Dim S As New FileStream(Path, FileMode.Open)
-            Dim xpDoc As New Xml.XPath.XPathDocument(S)
-            ' Only errors raised while applying the XML are caught here and return Nothing. The
-            ' XPathDocument constructor above is outside the Try.
+            Dim xpDoc As Xml.XPath.XPathDocument
+            Try
+                xpDoc = New Xml.XPath.XPathDocument(S)
+            Catch ex As Exception
+                S.Close()
+                Throw
+            End Try
+            ' Only errors raised while applying the XML are caught here and return Nothing. Errors
+            ' from the XPathDocument constructor above still propagate.
             Try
                 T.SetXML(xpDoc, "", Nom, False)
             Catch ex As Exception
@@ -245,7 +251,10 @@ Imports SELRAZO.Utilities.Dessin.TypeConverters
     Public Shared Function Open(ByVal Nom As String) As MyLigne
         If IsAssembly(Nom) Then
             Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-            Dim M As MyLigne = Open(asm.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim M As MyLigne
+            Using RS As System.IO.Stream = asm.GetManifestResourceStream(GetAssemblyName(Nom))
+                M = Open(RS, Nom)
+            End Using
             M.Nom = Nom
             Return M
         Else
@@ -347,7 +356,7 @@ Imports SELRAZO.Utilities.Dessin.TypeConverters
                 If r.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace.ToUpper) _
                     And r.ToUpper.EndsWith(".XML") Then
                     Dim S As String = r.Remove(r.Length - 4, 4)
-                    S = S.Remove(0, 10 + GetNameSpace.Length)
+                    S = S.Remove(0, 14 + GetNameSpace.Length)
                     Liste.Add(S)
                 End If
             Next
@@ -716,7 +725,7 @@ Imports SELRAZO.Utilities.Dessin.TypeConverters
                     Dim V As MyValue = S(j)
                     If V.mIsMissing = False Then
                         If mSeries.mX.IsString OrElse mSeries.mX.Count = 0 Then
-                            T.AddSansBounds(New GeoProjections.MyTriPoint(CoordX(j), CoordY(CSng(V.Valeur))))
+                            T.AddSansBounds(New GeoProjections.MyTriPoint(CoordX(j + 1), CoordY(CSng(V.Valeur))))
                         Else
                             If VX Is Nothing OrElse VX.mIsMissing Then Continue For
                             T.AddSansBounds(New GeoProjections.MyTriPoint(CoordX(CSng(VX.Valeur)), CoordY(CSng(V.Valeur))))
