@@ -284,8 +284,8 @@ Partial Public Class MyLigne
       If System.IO.File.Exists(Path) Then
 
          Dim reader As New System.IO.FileStream(Path, System.IO.FileMode.Open)
-         Dim Doc As New System.Xml.XPath.XPathDocument(reader)
          Try
+            Dim Doc As New System.Xml.XPath.XPathDocument(reader)
             Schema.SetXML(Doc, "", Nom, False)
 
          Catch ex As Exception
@@ -318,9 +318,11 @@ Partial Public Class MyLigne
       ' A built-in resource takes precedence over a user file with the same name.
       If MyLigne.IsAssembly(Nom) Then
          truc = System.Reflection.Assembly.GetExecutingAssembly()
-         Dim tmp As MyLigne = Open(truc.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
-         tmp.Nom = Nom
-         Return tmp
+         Using res As System.IO.Stream = truc.GetManifestResourceStream(GetAssemblyName(Nom))
+            Dim tmp As MyLigne = Open(res, Nom)
+            tmp.Nom = Nom
+            Return tmp
+         End Using
       Else
 
          Dim SFichier As String = Selrazo.Config.Fonctions.RenvoiFichier("COULEURS." + MyLigne.GetNameSpace + Nom, "", False)
@@ -677,9 +679,9 @@ Public Property BoundsLabels() As MySeries
                Dim bord As MyBord = GetBord(j)
                bord.DrawLine(g, x1, y1, x2, y2)
 
-               ' Each segment records only its end point, so a point's hit box appears once
-               ' even though it ends one segment and starts the next.
-               If k = 0 Then
+               ' Each segment after the first records only its end point, so a point's hit box
+               ' appears once even though it ends one segment and starts the next.
+               If k = 1 Then
                   tbX.Add(x1 - 2)
                   tbY.Add(y1 - 2)
                   tbW.Add(4)
@@ -923,7 +925,7 @@ Public Property BoundsLabels() As MySeries
                If Point.mIsMissing Then Continue For
 
                If mSeries.mX.IsString Or mSeries.mX.Count = 0 Then
-                  tpa.AddSansBounds(New Parseur.GeoProjections.MyTriPoint(CoordX(k), CoordY(CSng(Point.Valeur))))
+                  tpa.AddSansBounds(New Parseur.GeoProjections.MyTriPoint(CoordX(k + 1), CoordY(CSng(Point.Valeur))))
 
                Else
                   If X Is Nothing OrElse X.mIsMissing Then Continue For
@@ -1021,6 +1023,10 @@ Public Property BoundsLabels() As MySeries
       Copie.mIsSchema = mIsSchema
 
       Copie.mLegend = CType(mLegend.Clone, MyLegend)
+      Copie.PoliceAbscisses = PoliceAbscisses.Clone()
+      Copie.mPoliceValeurs = mPoliceValeurs.Clone()
+      Copie.mIsAbscisseLabel = mIsAbscisseLabel
+      Copie.mIsValuesLabel = mIsValuesLabel
 
       Copie.RectCentre = Me.RectCentre
       Copie.RectBas = Me.RectBas
