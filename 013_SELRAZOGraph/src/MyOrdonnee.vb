@@ -220,8 +220,8 @@ Partial Public Class MyOrdonnee
         Dim TempF As New MyOrdonnee(False)
         If System.IO.File.Exists(Path) Then
             Dim FileStream As New System.IO.FileStream(Path, IO.FileMode.Open)
-            Dim xPathDoc As System.Xml.XPath.XPathDocument = New System.Xml.XPath.XPathDocument(FileStream)
             Try
+                Dim xPathDoc As System.Xml.XPath.XPathDocument = New System.Xml.XPath.XPathDocument(FileStream)
                 TempF.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 FileStream.Close()
@@ -645,7 +645,7 @@ Partial Public Class MyOrdonnee
     End Function
 
     Public Overrides Function GetFirstPoint() As System.Drawing.PointF
-        If mSerieBounds.Count = 4 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
+        If mSerieBounds.Count = 4 AndAlso mSelectedIndex >= 0 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
             Dim Right As Integer = CInt(mSerieBounds("X")(mSelectedIndex).Valeur)
             Dim Top As Integer = CInt(mSerieBounds("Y")(mSelectedIndex).Valeur)
             Dim Width As Integer = CInt(mSerieBounds("WIDTH")(mSelectedIndex).Valeur)
