@@ -267,8 +267,8 @@ Imports System.Xml.XPath
         Dim C As New MyPoint(False)
         If File.Exists(Path) Then
             Dim F As New FileStream(Path, FileMode.Open)
-            Dim TxpPath As New XPathDocument(F)
             Try
+                Dim TxpPath As New XPathDocument(F)
                 C.SetXML(TxpPath, "", Nom, False)
             Catch ex As Exception
                 F.Close()
@@ -416,7 +416,7 @@ Imports System.Xml.XPath
             For Each s In nomsource
                 If (s.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace.ToUpper) And s.ToUpper.EndsWith(".XML")) Then
                     s2 = s.Remove((s.Length - 4), 4)
-                    s2 = s2.Remove(0, 10 + GetNameSpace.Length)
+                    s2 = s2.Remove(0, "SELRAZO.GRAPH.".Length + GetNameSpace.Length)
                     Liste.Add(s2)
                 End If
             Next
@@ -586,7 +586,7 @@ Imports System.Xml.XPath
         g.Restore(s)
         ' Drawn after Restore, in untransformed coordinates. Labels appear only when their count
         ' equals the length of the first series.
-        If Me.mIsValuesLabel And Me.mSeries.mLabel.Count = Series(0).Count Then
+        If Me.mIsValuesLabel AndAlso Series.Length > 0 AndAlso Me.mSeries.mLabel.Count = Series(0).Count Then
             Me.DrawValuesLabels(g)
         End If
         Me.mPuce.mBack = bk.Clone
@@ -700,7 +700,7 @@ Imports System.Xml.XPath
         Me.Nom = C.Nom
         mBack = DirectCast(C.mBack.Clone, SELRAZO.Utilities.Dessin.MyPathBackground)
         mSeries = DirectCast(C.mSeries.Clone, MyGraphSerie)
-        mDataSource = DirectCast(Me.mDataSource.Clone, SELRAZO.Utilities.MyDataSource)
+        mDataSource = DirectCast(C.mDataSource.Clone, SELRAZO.Utilities.MyDataSource)
         mSchema = DirectCast(C.mSchema.Clone, SELRAZO.Utilities.Schemas.MySchemaCouleurs)
         mIsSchema = C.mIsSchema
         mLegend = DirectCast(C.mLegend.Clone, MyLegend)
