@@ -291,11 +291,11 @@ Imports Selrazo.Config.Déclarations
             zSTemp0 += vbTab
         Next
         If WithData = True Then
-            zSTemp = zSTemp + zSTemp0 + "<Point Nom=" + Chr(34) + Me.Nom + Chr(34) + ">" + vbCrLf
+            zSTemp = zSTemp + zSTemp0 + "<Point Nom=" + Chr(34) + System.Security.SecurityElement.Escape(Me.Nom) + Chr(34) + ">" + vbCrLf
             zSTemp += GetXMLData(niveau + 1)
             zSTemp += zSTemp0 + "</Point>" + vbCrLf
         Else
-            zSTemp = zSTemp + zSTemp0 + "<Point Nom=" + Chr(34) + Me.Nom + Chr(34) + "/>" + vbCrLf
+            zSTemp = zSTemp + zSTemp0 + "<Point Nom=" + Chr(34) + System.Security.SecurityElement.Escape(Me.Nom) + Chr(34) + "/>" + vbCrLf
         End If
         Return zSTemp
     End Function
@@ -329,9 +329,9 @@ Imports Selrazo.Config.Déclarations
         If File.Exists(Path) = True Then
             Dim fs As New FileStream(Path, FileMode.Open)
             Dim xPathDoc As System.Xml.XPath.XPathDocument
-            xPathDoc = New System.Xml.XPath.XPathDocument(fs)
 
             Try
+                xPathDoc = New System.Xml.XPath.XPathDocument(fs)
                 ' Failures while applying the document give Nothing instead of a half-filled
                 ' point.
                 point.SetXML(xPathDoc, "", Nom, False)
@@ -368,7 +368,9 @@ Imports Selrazo.Config.Déclarations
         If IsAssembly(Nom) = True Then
             Dim ass As Assembly
             ass = Assembly.GetExecutingAssembly()
-            Pt = MyPoint.Open(ass.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Using rs As Stream = ass.GetManifestResourceStream(GetAssemblyName(Nom))
+                Pt = MyPoint.Open(rs, Nom)
+            End Using
             ' The returned Nom is the requested name, whatever the stored file contains.
             Pt.Nom = Nom
             Return Pt
@@ -780,7 +782,7 @@ Imports Selrazo.Config.Déclarations
 
         ' Labels are drawn only when the label count equals the point count of the first
         ' series.
-        If Me.mIsValuesLabel And (Me.mSeries.mLabel.Count() = Series(0).Count()) Then Me.DrawValuesLabels(g)
+        If Me.mIsValuesLabel AndAlso Series.Length > 0 AndAlso (Me.mSeries.mLabel.Count() = Series(0).Count()) Then Me.DrawValuesLabels(g)
 
         Puce.Back = Back.Clone()
         Puce.Bounds = Bounds
@@ -931,7 +933,7 @@ Imports Selrazo.Config.Déclarations
 
         mBack = o.mBack.Clone()
         mSeries = o.mSeries.Clone()
-        mDataSource = mDataSource.Clone()
+        mDataSource = o.mDataSource.Clone()
         mSchema = o.mSchema.Clone()
         mIsSchema = o.mIsSchema
         mLegend = o.mLegend.Clone
