@@ -331,8 +331,8 @@ Public Class MyRadar
         Dim S As New MyRadar(False)
         If File.Exists(Path) Then
             Dim Fichier As New FileStream(Path, FileMode.Open)
-            Dim docnav As New System.Xml.XPath.XPathDocument(Fichier)
             Try
+                Dim docnav As New System.Xml.XPath.XPathDocument(Fichier)
                 S.SetXML(docnav, "", Nom, False)
             Catch Ex As Exception
                 Fichier.Close()
@@ -365,7 +365,10 @@ Public Class MyRadar
         If IsAssembly(Nom) Then
             Dim Assembly As System.Reflection.Assembly
             Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Dim W As MyRadar = Open(Assembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim W As MyRadar
+            Using St As IO.Stream = Assembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                W = Open(St, Nom)
+            End Using
             ' The requested name is set again, because the Nom attribute inside the file may
             ' have replaced it during SetXML.
             W.Nom = Nom
@@ -493,7 +496,7 @@ Public Class MyRadar
                 If T.ToUpper.StartsWith("SELRAZO.GRAPH." & GetNameSpace.ToUpper) And T.ToUpper.EndsWith(".XML") Then
                     T1 = T.Remove(T.Length - 4, 4)
                     'Traitement pour avoir l'objet pur
-                    T1 = T1.Remove(0, 10 + GetNameSpace.Length)
+                    T1 = T1.Remove(0, 14 + GetNameSpace.Length)
                     Liste.Add(T1)
                 End If
             Next
@@ -722,7 +725,11 @@ Public Class MyRadar
         g.MultiplyTransform(Matrix)
         'Dessin
         Dim RT As New Rectangle(CInt(RectVrai.X), CInt(RectVrai.Y), CInt(RectVrai.Width), CInt(RectVrai.Height))
-        If RT.Width < 1 Or RT.Height < 1 Then Exit Sub
+        If RT.Width < 1 Or RT.Height < 1 Then
+            Matrix.Dispose()
+            g.Restore(Ancien)
+            Exit Sub
+        End If
 
         DrawInterieurEtoile(g)
 
@@ -920,6 +927,7 @@ Public Class MyRadar
                             Dim Region2 As Region = LastRegion.Clone
                             Region2.Intersect(Region)
                             Dim RT As RectangleF = Region2.GetBounds(g)
+                            Region2.Dispose()
                             ' An empty intersection means no overlap, so the label is drawn
                             ' and its region added to the occupied area.
                             If Not (RT.Width > 0 And RT.Height > 0) Then
@@ -927,6 +935,7 @@ Public Class MyRadar
 
                                 LastRegion.Union(Region)
                             End If
+                            Region.Dispose()
                         End If
                     End If
                 Next
@@ -934,6 +943,7 @@ Public Class MyRadar
         Next
         Matrix.Dispose()
         g.Restore(Ancien)
+        LastRegion.Dispose()
     End Sub
 
     ''' <summary>
@@ -1102,7 +1112,7 @@ Public Class MyRadar
         Nom = Tmp.Nom
         mBack = DirectCast(Tmp.mBack.Clone, MyPathBackground)
         mSeries = CType(Tmp.mSeries.Clone, MyGraphSerie)
-        mDataSource = CType(mDataSource.Clone, MyDataSource)
+        mDataSource = CType(Tmp.mDataSource.Clone, MyDataSource)
         mSchema = DirectCast(Tmp.mSchema.Clone, MySchemaCouleurs)
         mSchemaBordure = DirectCast(Tmp.mSchemaBordure.Clone, MySchemaBordures)
         mIsSchema = Tmp.mIsSchema
