@@ -283,8 +283,8 @@ Partial Public Class MyRadar
         If System.IO.File.Exists(Path) Then
 
             Dim stream As New System.IO.FileStream(Path, IO.FileMode.Open)
-            Dim xPathDoc As New System.Xml.XPath.XPathDocument(stream)
             Try
+                Dim xPathDoc As New System.Xml.XPath.XPathDocument(stream)
                 Radar.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 stream.Close()
@@ -309,7 +309,9 @@ Partial Public Class MyRadar
         ' Embedded resources take precedence over a user file with the same name.
         If IsAssembly(Nom) Then
             Dim MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Radar = Open(MyAssembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Using ResStream As System.IO.Stream = MyAssembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                Radar = Open(ResStream, Nom)
+            End Using
             Radar.Nom = Nom
             Return Radar
         Else
@@ -657,9 +659,8 @@ Editor(GetType(MySerieUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)
             Dim LaSerie As MySerie = MyS(j)
             Dim mB As MyBackground = GetBack(j)
             If LaSerie.IsNumeric Then
-                ' PointList has LaSerie.Count slots but is filled for every X entry, so each
-                ' series needs at least as many values as there are X entries.
-                Dim PointList(LaSerie.Count - 1) As PointF
+                ' PointList has one slot for every X entry and is filled for each of them.
+                Dim PointList(Me.mSeries.mX.Count - 1) As PointF
                 ' A series with two values or fewer gets no filled shape, and for the first series
                 ' this also skips the spokes drawn below.
                 If LaSerie.Count > 2 Then 'traçage des branches non couvert par Path.. (erreur de GDI+)
@@ -988,10 +989,10 @@ Editor(GetType(MySerieUITypeEditor), GetType(System.Drawing.Design.UITypeEditor)
     End Function
     Private Function GetValue(ByVal Ligne As Integer, ByVal S As MySerie) As PointF
         If Me.mSeries.mX.Count > 0 Then
-            ' Missing values are placed at the centre. A negative value is plotted on the opposite
-            ' side of the centre.
+            ' Missing values, and X entries past the end of the series, are placed at the centre. A
+            ' negative value is plotted on the opposite side of the centre.
             Dim A As MyValue = S.Item(Ligne)
-            If Not A.mIsMissing Then
+            If A IsNot Nothing AndAlso Not A.mIsMissing Then
                 Return GetCoord2(Ligne, A.Valeur)
             End If
         End If
