@@ -128,7 +128,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
         If Me.Nom <> "" Then
             If NomExist(Me.Nom) Then
                 Dim M As MySlice = Open(Me.Nom)
-                If M.Egale(Me) Then
+                If M.Egale(Me) AndAlso M.mIs3D = Me.mIs3D AndAlso M.mEpaisseur3D = Me.mEpaisseur3D AndAlso M.mInclinaison3D = Me.mInclinaison3D AndAlso M.mExtrusion = Me.mExtrusion AndAlso M.mIsLabelIN = Me.mIsLabelIN AndAlso M.mIsLabelPCT = Me.mIsLabelPCT Then
                     Resultat = True
                 End If
             End If
@@ -295,15 +295,15 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing if the file is missing or SetXML throws. DTDs are refused and no external
+    ''' Returns Nothing if the file is missing, cannot be parsed or SetXML throws. DTDs are refused and no external
     ''' resolver is used.
     ''' </summary>
     Public Shared Shadows Function OpenPath(ByVal Path As String, ByVal Nom As String) As MySlice
         Dim BoardC As New MySlice(False)
         If IO.File.Exists(Path) Then
             Dim FIO As New System.IO.FileStream(Path, IO.FileMode.Open)
-            Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(FIO, New System.Xml.XmlReaderSettings With {.DtdProcessing = System.Xml.DtdProcessing.Prohibit, .XmlResolver = Nothing}))
             Try
+                Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(FIO, New System.Xml.XmlReaderSettings With {.DtdProcessing = System.Xml.DtdProcessing.Prohibit, .XmlResolver = Nothing}))
                 BoardC.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 FIO.Close()
@@ -331,7 +331,10 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     Public Overloads Shared Function Open(ByVal Nom As String) As MySlice
         If IsAssembly(Nom) Then
             Dim Courante As Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Dim M As MySlice = Open(Courante.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim M As MySlice
+            Using S As IO.Stream = Courante.GetManifestResourceStream(GetAssemblyName(Nom))
+                M = Open(S, Nom)
+            End Using
             M.Nom = Nom
             Return M
         Else
@@ -348,7 +351,10 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
     End Function
 
     Public Overloads Shared Function Open(ByVal IOStream As IO.Stream, ByVal Nom As String) As MySlice
-        Dim xPathDoc As New System.Xml.XPath.XPathDocument(System.Xml.XmlReader.Create(IOStream, New System.Xml.XmlReaderSettings With {.DtdProcessing = System.Xml.DtdProcessing.Prohibit, .XmlResolver = Nothing}))
+        Dim xPathDoc As System.Xml.XPath.XPathDocument
+        Using Reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(IOStream, New System.Xml.XmlReaderSettings With {.DtdProcessing = System.Xml.DtdProcessing.Prohibit, .XmlResolver = Nothing})
+            xPathDoc = New System.Xml.XPath.XPathDocument(Reader)
+        End Using
         Dim Schema As New MySlice(False)
         Try
             Schema.SetXML(xPathDoc, "", Nom, False)
@@ -602,7 +608,11 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
         Matrix.Translate(Me.RectCentre.Left, Me.RectCentre.Top)
         g.MultiplyTransform(Matrix)
         Dim RectImpression As Rectangle = New Rectangle(CInt(RectVrai.X), CInt(RectVrai.Y), CInt(RectVrai.Width), CInt(RectVrai.Height))
-        If RectImpression.Width < 1 Or RectImpression.Height < 1 Then Exit Sub
+        If RectImpression.Width < 1 Or RectImpression.Height < 1 Then
+            Matrix.Dispose()
+            g.Restore(GrS)
+            Exit Sub
+        End If
         Dim Valeurs(Me.mSeries.mSeries.Count - 1) As MySerie
         Dim NumSerie As Integer = 0
         For Each E As DictionaryEntry In Me.mSeries.mSeries
@@ -737,8 +747,8 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                                 Dim Region2 As New System.Drawing.Region(GR)
                                 g.ExcludeClip(Region2)
                                 Region2.Dispose()
-                                GR.Dispose()
                             End If
+                            GR.Dispose()
                             GR = New Drawing2D.GraphicsPath
                             GR.AddLine(PB2, PB1)
                             GR.AddLine(PB1, PcA)
@@ -751,6 +761,7 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                             Me.mBack.Bord.DrawLine(g, CSng(PA1.X), CSng(PA1.Y), CSng(PA2.X), CSng(PA2.Y))
                             Me.mBack.Bord.DrawLine(g, CSng(PB2.X), CSng(PB2.Y), CSng(PB1.X), CSng(PB1.Y))
                             Me.mBack.Bord.DrawLine(g, CSng(PcA.X), CSng(PcA.Y), CSng(PcB.X), CSng(PcB.Y))
+                            GR.Dispose()
                         End If
                     Next
                 End If
@@ -883,6 +894,8 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
                             PoliceValeurs.Draw(g, D, H)
                             Rects.Union(Region)
                         End If
+                        RR.Dispose()
+                        Region.Dispose()
                     End If
                 Next
             End If
