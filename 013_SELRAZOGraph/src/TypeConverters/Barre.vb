@@ -63,7 +63,7 @@ Namespace TypeConverters
             Dim height As Integer = CInt(e.Bounds.Height / 2)
 
             Dim Symb As Bitmap = MySymbole.GetBitmap("Barres3D", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(Symb, 0, 0)
+            e.Graphics.DrawImage(Symb, e.Bounds)
 
         End Sub
 
@@ -109,7 +109,7 @@ Namespace TypeConverters
             If Not (svc Is Nothing) Then
                 'Use a Windows Forms modal dialog box for the UI.
                 If TypeOf value Is MyGraphSerie Then
-                    Dim editForm As New Selrazo.Utilities.Formes.Proprietes.DataSerie(CType(value, MyGraphSerie).Series)
+                    Using editForm As New Selrazo.Utilities.Formes.Proprietes.DataSerie(CType(value, MyGraphSerie).Series)
 
                     ' Only OK copies the edited series back. Any other result leaves Series as it
                     ' was.
@@ -120,6 +120,7 @@ Namespace TypeConverters
                     End If
 
                     Return CType(value, MyGraphSerie)
+                    End Using
 
                 End If
 
