@@ -38,7 +38,9 @@ Namespace TypeConverters
                 ' the choice is made; whatever it holds then becomes the new MyLabel.
                 editorService.DropDownControl(monControl)
                 'If it is not cancelled ; return the new texte.
-                Return New MyLabel(monControl.Texte)
+                Dim leResultat As New MyLabel(monControl.Texte)
+                monControl.Dispose()
+                Return leResultat
             End If
             ' If cancelled, return the old value.
             Return value
@@ -49,10 +51,9 @@ Namespace TypeConverters
             ' 11.5 and x is 12.
             Dim x As Integer = CInt(e.Bounds.Width / 2)
             Dim y As Integer = CInt(e.Bounds.Height / 2)
-            ' The symbol is requested at 16 by 16 and drawn at the origin of e.Graphics, not at
-            ' e.Bounds.Location.
+            ' The symbol is requested at 16 by 16 and drawn scaled into e.Bounds.
             Dim monbmp As Bitmap = MySymbole.GetBitmap("Etiquettes", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(monbmp, 0, 0)
+            e.Graphics.DrawImage(monbmp, e.Bounds)
         End Sub
         ' Tell the PG that we are drawing the icon preview, specifically.
         Public Overrides Function GetPaintValueSupported(ByVal context As ITypeDescriptorContext) As Boolean
