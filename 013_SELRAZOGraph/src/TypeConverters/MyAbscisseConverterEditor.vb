@@ -56,7 +56,9 @@ Namespace TypeConverters
                 service.DropDownControl(valueSelector)
 
                 ' After the dropdown editor closes, create a structure corresponding to the value in dropdown and return it. 
-                Return New MyAbscisse(valueSelector.Texte)
+                Dim Resultat As New MyAbscisse(valueSelector.Texte)
+                valueSelector.Dispose()
+                Return Resultat
             End If
 
             Return value
@@ -69,7 +71,7 @@ Namespace TypeConverters
 
             Dim Symb As Bitmap = MySymbole.GetBitmap("Grille", True, New RectangleF(0, 0, 16, 16))
             ' The symbol is drawn at the top-left corner of the paint area.
-            e.Graphics.DrawImage(Symb, 0, 0)
+            e.Graphics.DrawImage(Symb, e.Bounds.X, e.Bounds.Y)
 
         End Sub
 
