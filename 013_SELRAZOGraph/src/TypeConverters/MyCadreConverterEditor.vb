@@ -65,7 +65,7 @@ Namespace TypeConverters
             Dim height As Integer = CInt(e.Bounds.Height / 2)
 
             Dim Symb As Bitmap = MySymbole.GetBitmap("Bitmap", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(Symb, 0, 0)
+            e.Graphics.DrawImage(Symb, e.Bounds)
 
         End Sub
 
