@@ -58,9 +58,9 @@ Namespace TypeConverters
             Dim width As Integer = CInt(e.Bounds.Width / 2)
             Dim height As Integer = CInt(e.Bounds.Height / 2)
 
-            ' The symbol is always drawn at the top-left corner, at 16x16.
+            ' The symbol is drawn at 16x16, then scaled into the value box.
             Dim Symb As Bitmap = MySymbole.GetBitmap("LabelsAxe", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(Symb, 0, 0)
+            e.Graphics.DrawImage(Symb, e.Bounds)
 
         End Sub
 
