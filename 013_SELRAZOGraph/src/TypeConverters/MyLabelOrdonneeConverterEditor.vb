@@ -43,7 +43,7 @@ Public Class MyLabelOrdonneeConverterEditor
         Dim avecIcone As Boolean = True
         Dim rect As New RectangleF(0, 0, 16, 16)
         image = Symboles.MySymbole.GetBitmap(nomgf, avecIcone, rect)
-        e.Graphics.DrawImage(image, 0, 0)
+        e.Graphics.DrawImage(image, e.Bounds)
     End Sub
 
     ''' <summary>
