@@ -46,7 +46,7 @@ Public Class MyLigneConverterEditor
             Dim rect As New RectangleF(0, 0, 16, 16)
             ' The icon is always requested at 16 by 16 pixels.
             image = Symboles.MySymbole.GetBitmap(nomgf, avecIcone, rect)
-            e.Graphics.DrawImage(image, 0, 0)
+            e.Graphics.DrawImage(image, e.Bounds)
     End Sub
 
     Public Overloads Overrides Function GetPaintValueSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
