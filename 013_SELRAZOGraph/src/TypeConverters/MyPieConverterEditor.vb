@@ -44,7 +44,7 @@ Public Class MyPieConverterEditor
             Dim rect As New RectangleF(0, 0, 16, 16)
             ' The icon is requested at a fixed 16 by 16 pixels, whatever the cell size.
             image = Symboles.MySymbole.GetBitmap(nomgf, avecIcone, rect)
-            e.Graphics.DrawImage(image, 0, 0)
+            e.Graphics.DrawImage(image, e.Bounds)
     End Sub
 
     Public Overloads Overrides Function GetPaintValueSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
