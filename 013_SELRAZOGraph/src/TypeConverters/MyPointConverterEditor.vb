@@ -44,7 +44,7 @@ Public Class MyPointConverterEditor
             Dim rect As New RectangleF(0, 0, 16, 16)
             ' The icon is always rendered at 16 by 16 pixels.
             image = Symboles.MySymbole.GetBitmap(nomgf, avecIcone, rect)
-            e.Graphics.DrawImage(image, 0, 0)
+            e.Graphics.DrawImage(image, e.Bounds.X, e.Bounds.Y)
 
     End Sub
 
