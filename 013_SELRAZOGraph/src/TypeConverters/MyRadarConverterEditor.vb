@@ -42,9 +42,9 @@ Public Class MyRadarConverterEditor
         Dim avecIcone As Boolean = True
 
             Dim rect As New RectangleF(0, 0, 16, 16)
-            ' The icon size is fixed at 16 by 16 pixels and ignores e.Bounds.
+            ' The icon is requested at 16 by 16 pixels and drawn scaled into e.Bounds.
             image = Symboles.MySymbole.GetBitmap(nomgf, avecIcone, rect)
-            e.Graphics.DrawImage(image, 0, 0)
+            e.Graphics.DrawImage(image, e.Bounds)
     End Sub
 
     Public Overloads Overrides Function GetPaintValueSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
