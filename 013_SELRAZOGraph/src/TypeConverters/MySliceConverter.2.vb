@@ -143,7 +143,7 @@ Namespace TypeConverters
             Dim l As Integer = e.Bounds.Width / 2
             Dim t As Integer = e.Bounds.Height / 2
             Dim B As Bitmap = SELRAZO.Config.Symboles.MySymbole.GetBitmap("Spline", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(B, 0, 0)
+            e.Graphics.DrawImage(B, e.Bounds)
         End Sub
 
         Public Overloads Overrides Function GetPaintValueSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
