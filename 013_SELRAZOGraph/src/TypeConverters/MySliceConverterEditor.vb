@@ -63,9 +63,9 @@ Namespace TypeConverters
             dw = CInt(e.Bounds.Width / 2)
             dh = CInt(e.Bounds.Height / 2)
             Dim bmp As Bitmap
-            ' A 16x16 symbol is drawn at the origin of e.Graphics.
+            ' A 16x16 symbol is drawn inside e.Bounds.
             bmp = MySymbole.GetBitmap("Extrusion", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(bmp, 0, 0)
+            e.Graphics.DrawImage(bmp, e.Bounds)
         End Sub
         Overrides Function GetPaintValueSupported(ByVal context As ComponentModel.ITypeDescriptorContext) As Boolean
             ' True makes the property grid call PaintValue for the small preview.
