@@ -46,12 +46,16 @@ Namespace TypeConverters
 
                 lco = New ListeGraphControl(ssl.Nom, lcli, lbmp, editorService)
 
-                ' This blocks until the drop-down closes.
-                editorService.DropDownControl(lco)
+                Try
+                    ' This blocks until the drop-down closes.
+                    editorService.DropDownControl(lco)
 
-                ' A new MySpline is built from the chosen text, even when the selection is
-                ' unchanged.
-                Return New MySpline(lco.Texte)
+                    ' A new MySpline is built from the chosen text, even when the selection is
+                    ' unchanged.
+                    Return New MySpline(lco.Texte)
+                Finally
+                    lco.Dispose()
+                End Try
             End If
 
             ' Without the editor service the value is returned as it was.
@@ -64,9 +68,9 @@ Namespace TypeConverters
             dw = CInt(e.Bounds.Width / 2)
             dh = CInt(e.Bounds.Height / 2)
             Dim bmp As Bitmap
-            ' A 16x16 symbol is drawn at the origin of e.Graphics.
+            ' A 16x16 symbol is drawn into the bounds given in e.
             bmp = MySymbole.GetBitmap("Spline", True, New RectangleF(0, 0, 16, 16))
-            e.Graphics.DrawImage(bmp, 0, 0)
+            e.Graphics.DrawImage(bmp, e.Bounds)
         End Sub
         Overrides Function GetPaintValueSupported(ByVal context As ComponentModel.ITypeDescriptorContext) As Boolean
             ' True makes the property grid call PaintValue for the small preview.
