@@ -85,10 +85,10 @@ Public Class MyCarroyage
         Dim NBimg As Integer
         NBimg = Divers.MyBMPCalques.GetNbImages(Oc.mWidth, Oc.mHeight)
 
-        Image = GetBitmapInterieur(0)
+        Image = GetBitmapInterieur(1)
         Dim CurrentBounds As Rectangle 'Bounds de l'image
-        CurrentBounds = Divers.MyBMPCalques.GetBoundsImage(0, Oc.mWidth, Oc.mHeight)
-        CurrentImage = 0
+        CurrentBounds = Divers.MyBMPCalques.GetBoundsImage(1, Oc.mWidth, Oc.mHeight)
+        CurrentImage = 1
 
         Dim X, Y As Integer
         For X = Oc.mCadreDessin.X To Oc.mCadreDessin.Right Step Me.TailleCellules
@@ -110,6 +110,7 @@ Public Class MyCarroyage
                             If CurrentNumImage <> CurrentImage Then
                                 CurrentImage = CurrentNumImage
 
+                                If Not Image Is Nothing Then Image.Dispose()
                                 Image = GetBitmapInterieur(CurrentImage)
                                 CurrentBounds = MyBMPCalques.GetBoundsImage(CurrentImage, Oc.mWidth, Oc.mHeight)
                             End If
