@@ -143,6 +143,7 @@ Namespace Base.Discretisation
         Public Sub SetBornesPCT(ByVal Index As Integer, ByVal Q As Double)
             If Index < Count Then
                 Me.Item(Index).Q = Q
+                Me.Item(Index).IsQuartile = True
                 'On génère un nouvel intervalle
                 RaiseEvent QuartileChanged(GetBornesPCT())
             End If
