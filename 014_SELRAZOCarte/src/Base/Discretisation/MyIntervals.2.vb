@@ -348,6 +348,7 @@ Namespace Base.Discretisation
                     Return i
                 End If
             Next
+            Return -1
         End Function
 #End Region
 
@@ -506,7 +507,7 @@ Namespace Base.Discretisation
                 ' Classes beyond the scheme's length get a clone of mBackDefaut.
                 For i As Integer = C.Count To Me.Count - 1
                     If Me.IsInverse Then
-                        mLegends(Me.Count - i - 1).mLeg.mBack = CType(Me.mBackDefaut.Clone, MyPathBackground)
+                        mLegends(i).mLeg.mBack = CType(Me.mBackDefaut.Clone, MyPathBackground)
                     Else
                         mLegends(i).mLeg.mBack = CType(Me.mBackDefaut.Clone, MyPathBackground)
                     End If
@@ -633,10 +634,13 @@ Namespace Base.Discretisation
             BornesPCT(0) = 0.0
             Dim N As Integer = 1
             For i As Integer = 0 To Me.Tableau.Length - 1
-                If Tableau(i) >= Me.BornesVAL(N) Then
+                While N < UBound(BornesPCT) AndAlso Tableau(i) >= Me.BornesVAL(N)
                     BornesPCT(N) = CDbl(i / (Tableau.Length - 1))
                     N += 1
-                End If
+                End While
+            Next
+            For k As Integer = N To UBound(BornesPCT)
+                BornesPCT(k) = 1.01
             Next
         End Sub
 #End Region
@@ -679,20 +683,23 @@ Namespace Base.Discretisation
         ''' <summary>Permet de dupliquer le style d'une collection d'intervalles dans une autre</summary>
         ''' <param name="Cl">Collection à partir de laquelle on récupère le style</param>
         Public Sub SetStyle(ByVal Cl As MyIntervals)
-            Me.mLegends.SetStyle(Cl.mLegends)
             Me.Profil = Cl.Profil
             Me.mType = Cl.mType
-            ' This call resets Profil to Personalisé and rebuilds legends from Cl.BornesPCT, which
-            ' is passed without copying. With Tableau Nothing or empty it does nothing.
-            SetIntervalle(Me.Tableau, Cl.BornesPCT, Cl.mType)
+            Me.IsSymbole = Cl.IsSymbole
+            Me.mSchemaCouleur = Cl.mSchemaCouleur
+            Me.IsInverse = Cl.IsInverse
+            ' This call resets Profil to Personalisé and rebuilds legends from a copy of Cl's
+            ' bounds. With Tableau Nothing or empty it does nothing.
+            Dim BCopie() As Double = Cl.BornesPCT
+            If Cl.mType = TypeIntervalle.Valeur Then BCopie = Cl.BornesVAL
+            If BCopie IsNot Nothing Then BCopie = CType(BCopie.Clone, Double())
+            SetIntervalle(Me.Tableau, BCopie, Cl.mType)
+            Me.mLegends.SetStyle(Cl.mLegends)
             Me.mIsGraphDrawable = Cl.mIsGraphDrawable
             Me.mGraphLegend = CType(Cl.mGraphLegend.Clone, MyGraphLegend)
             Me.BackManquant = CType(Cl.BackManquant.Clone, MyPathBackground)
             Me.SymboleSchemaManquant = CType(Cl.SymboleSchemaManquant.Clone, MyPuce)
-            Me.IsSymbole = Cl.IsSymbole
             Me.TEXTManquant = Cl.TEXTManquant
-            Me.mSchemaCouleur = Cl.mSchemaCouleur
-            Me.IsInverse = Cl.IsInverse
         End Sub
         ''' <summary>Permet de cloner une collection d'intervalles</summary>
         ''' <returns>Retourne la copy de la collection depuis les méthodes .clone</returns>
