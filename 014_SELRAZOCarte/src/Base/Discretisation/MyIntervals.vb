@@ -262,9 +262,8 @@ Public Class MyIntervals
     End Function
 
     Public Overloads Sub AddCategorie(ByVal Lig As MyInterval)
-        ' VB compares Nothing as equal to "", so a category that is Nothing or empty fails this
-        ' test and is not added.
-        If Lig.Categorie <> Nothing Then
+        ' A category that is Nothing fails this test and is not added.
+        If Not Lig.Categorie Is Nothing Then
             ' Duplicate categories are ignored, keeping one class per distinct value.
             If Not Me.CategorieExiste(Lig.Categorie) Then
                 Dim L As New Legendes.MyLegend
@@ -302,6 +301,7 @@ Public Class MyIntervals
             ' Matches by reference, not by Categorie.
             If DirectCast(List.Item(K), MyInterval) Is P Then Return K
         Next
+        Return -1
     End Function
 
 
@@ -407,7 +407,7 @@ Public Class MyIntervals
                 For K As Integer = MyS.Count To Me.Count - 1
 
                     If IsInverse Then
-                        mLegends.Item(Me.Count - K - 1).mLeg.Back = DirectCast(mBackDefaut.Clone, MyBackground)
+                        mLegends.Item(K).mLeg.Back = DirectCast(mBackDefaut.Clone, MyBackground)
                     Else
                         mLegends.Item(K).mLeg.Back = DirectCast(mBackDefaut.Clone, MyBackground)
                     End If
@@ -466,6 +466,7 @@ Public Class MyIntervals
             Me.FlecheManquant = F.mInter.FlecheManquant
 
         End If
+        F.Dispose()
     End Sub
 
 #Region "Graph"
@@ -483,8 +484,10 @@ Public Class MyIntervals
     Public Sub SetStyle(ByVal Cl As MyIntervals)
         mLegends.SetStyle(Cl.mLegends)
         mBornes = Cl.mBornes
+        mSchemaCouleur = Cl.mSchemaCouleur
+        IsInverse = Cl.IsInverse
         ' Rebuilds classes from this collection's own Tableau using the copied bounds. At this
-        ' point the colour scheme is still the old one.
+        ' point the colour scheme is already the copied one.
         SetIntervalle(Me.Tableau, mBornes)
 
 
@@ -496,9 +499,6 @@ Public Class MyIntervals
         SymboleSchemaManquant = DirectCast(Cl.SymboleSchemaManquant.clone, Utilities.Dessin.MyPuce)
         IsSymbole = Cl.IsSymbole
         TEXTManquant = Cl.TEXTManquant
-
-        mSchemaCouleur = Cl.mSchemaCouleur
-        IsInverse = Cl.IsInverse
 
     End Sub
 
