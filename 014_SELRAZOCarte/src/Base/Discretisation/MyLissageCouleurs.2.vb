@@ -31,6 +31,7 @@ Namespace Base.Discretisation
         ''' Discret mode reads item 0 of the palette, so it needs at least one interval legend.
         ''' </summary>
         Public Sub LissageCouleurs()
+            CL.Clear()
             If mCarte.mInterval.Count > 0 Then
                 CreeTableauCouleursDiscretes()
                 'Mise à jour de la liste
@@ -59,6 +60,12 @@ Namespace Base.Discretisation
                 End If
                 CalculeCouleurs()
                 SetCouleurs()
+                If mType = TypeDeLissage.FluideTwoPass Then
+                    CL.Clear()
+                    SetCouleurListe()
+                    CalculeCouleurs()
+                    SetCouleurs()
+                End If
             End If
         End Sub
 
@@ -187,8 +194,8 @@ Namespace Base.Discretisation
         End Sub
 
         ''' <summary>
-        ''' Boxes that only touch along an edge give zero width or height and are rejected before
-        ''' any vertex is compared. Adjacency then needs one exactly equal vertex. In Rayon mode the
+        ''' Boxes that only touch along an edge give zero width or height and still go on to the
+        ''' vertex comparison. Adjacency then needs one exactly equal vertex. In Rayon mode the
         ''' distance must be strictly below Rayon: centres at (0,0) and (30,40) are 50 apart, so
         ''' with the default Rayon of 50 they are not neighbours.
         ''' </summary>
@@ -198,8 +205,8 @@ Namespace Base.Discretisation
 
             Select Case mTypeRayon
                 Case RayonLissage.VoisinsImmediats
-                    Dim RectanglePathRef As MyRectangleF = MyRectangleF.Intersect(C1.mBoundsMajeur, C2.mBoundsMajeur)
-                    If RectanglePathRef.Width > 0 And RectanglePathRef.Height > 0 Then
+                    Dim R1 As MyRectangleF = C1.mBoundsMajeur, R2 As MyRectangleF = C2.mBoundsMajeur
+                    If R1.X <= R2.Right And R2.X <= R1.Right And R1.Y <= R2.Bottom And R2.Y <= R1.Bottom Then
                         Dim Points1 As MyTriPointArray = C1.mPointsMajeur
                         Dim Points2 As MyTriPointArray = C2.mPointsMajeur
 
