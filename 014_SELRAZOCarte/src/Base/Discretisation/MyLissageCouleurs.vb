@@ -25,6 +25,7 @@ Partial Public Class MyLissageCouleurs
         Me.Rayon = Rayon
     End Sub
     Public Sub LissageCouleurs()
+        CL.Clear()
         If mCarte.Intervals.Count > 0 Then
             'Dans ce cas il y a un discrétisation, on doit donc à la fin de l'opération attribuer une couleur discrète
             CreeTableauCouleursDiscretes()
@@ -58,6 +59,12 @@ Partial Public Class MyLissageCouleurs
             End If
             CalculeCouleurs()
             SetCouleurs()
+            If mType = TypeDeLissage.FluideTwoPass Then
+                CL.Clear()
+                SetCouleurListe()
+                CalculeCouleurs()
+                SetCouleurs()
+            End If
         End If
     End Sub
     Private Sub CreeTableauCouleursDiscretes()
@@ -71,8 +78,7 @@ Partial Public Class MyLissageCouleurs
         'Applique les couleurs calculées
         Dim Dico As DictionaryEntry
         Dim CarteLimit As CarteLimitrove
-        ' Only zones with an entry in CL are recoloured. In CreeListe the last zone gets an entry
-        ' only if some other zone is its neighbour.
+        ' Only zones with an entry in CL are recoloured. In CreeListe every zone gets an entry.
         For Each Dico In CL
             CarteLimit = Dico.Value
             mCarte.Item(CStr(Dico.Key)).Back.Interieur.Col1 = CarteLimit.NouvelleCouleur
@@ -116,6 +122,7 @@ Partial Public Class MyLissageCouleurs
             C.DernierRayon = Rayon
             C.DernierRayonLissage = mTypeRayon
             C.DernierTypeLissage = mType
+            InitCarte(C)
         Next
         ' Each unordered pair is visited once (j > i). Both sides receive each other, so the
         ' relation stays symmetric.
@@ -184,11 +191,11 @@ Partial Public Class MyLissageCouleurs
 
         Select Case mTypeRayon
             Case RayonLissage.VoisinsImmediats
-                Dim r As Geoprojections.MyRectangleF = Geoprojections.MyRectangleF.Intersect(C1.mBoundsMajeur, C2.mBoundsMajeur)
+                Dim r1 As Geoprojections.MyRectangleF = C1.mBoundsMajeur, r2 As Geoprojections.MyRectangleF = C2.mBoundsMajeur
                 ' Overlapping boxes only pre-filter the pairs. Zones count as touching only when
                 ' one point of the first equals a point of the second. Boxes that meet only along
-                ' a line have zero width or height and fail.
-                If r.Width > 0 And r.Height > 0 Then
+                ' a line still pass.
+                If r1.X <= r2.Right And r2.X <= r1.Right And r1.Y <= r2.Bottom And r2.Y <= r1.Bottom Then
                     'Si l'intersection de la maxibox des deux cartes n'est pas vide,alors, alors c'est qu'il y a un croisement entre les points majeurs des deux cartes
                     'Tester chacun des points de C
                     'Si un point est commun avec un point de Cc, alors les cartes sont limitrophes
