@@ -174,9 +174,11 @@ Namespace Base.Divers
             Me.Label = f.LabelCalque.Text
             Me.Opacite = f.Opacite.Value
             f.Close()
+            f.Dispose()
             RaiseEvent PropertyChanged(True)
             Return True
         End If
+        f.Dispose()
         Return False
     End Function
 #End Region
