@@ -249,9 +249,11 @@ Namespace Base.Divers
                 Me.Opacite = F.Opacite.Value
 
                 F.Close()
+                F.Dispose()
                 RaiseEvent PropertyChanged(True)
                 Return True
             End If
+            F.Dispose()
             Return False
         End Function
         ''' <summary>
