@@ -58,11 +58,11 @@ Namespace Base.Divers
                 ' Gives -1 if the key is not in OrderDraw.
                 indice = GetIndiceOrder(CType(item.Key, String))
 
-                st &= profsup & "<Calque Nom='" & BMP.Nom & "'>" & vbCrLf
+                st &= profsup & "<Calque Nom='" & System.Security.SecurityElement.Escape(BMP.Nom) & "'>" & vbCrLf
                 st &= profsup & vbTab & "<Visible>" & BMP.IsVisible.ToString & "</Visible>" & vbCrLf
                 st &= profsup & vbTab & "<Indice>" & indice.ToString & "</Indice>" & vbCrLf
-                ' Only Label goes through GetXMLString; Nom and the other values are written as
-                ' they are.
+                ' Label goes through GetXMLString and Nom is escaped for the attribute; the other
+                ' values are written as they are.
                 st &= profsup & vbTab & "<Label>" & SELRAZO.Config.MyXML.GetXMLString(BMP.Label) & "</Label>" & vbCrLf
                 st &= profsup & "</Calque>" & vbCrLf
             End While
@@ -86,9 +86,9 @@ Namespace Base.Divers
 
             While (It.MoveNext())
 
-                Dim NomCalque As String = It.Current.GetAttribute("Nom", "")
+                Dim NomCalque As String = It.Current.GetAttribute("Nom", "").ToUpper
                 ' Dictionary keys are stored upper-cased, and this check uses the saved name
-                ' exactly as written.
+                ' upper-cased in the same way.
                 If Me.Contains(NomCalque) Then
                     Dim oB As MyBMPCalque = CType(Me.Item(NomCalque), MyBMPCalque)
 
@@ -241,7 +241,8 @@ Namespace Base.Divers
                         item = CType(e.Current, DictionaryEntry)
                         BMP = CType(Me.Item(CType(item.Key, String)), MyBMPCalque)
                         If BMP.oB Is ParentObject Then
-                            BMP = CType(Value, MyBMPCalque)
+                            Me.Dictionary.Item(item.Key) = Value
+                            Exit While
                         End If
                     End While
                 Else
@@ -275,7 +276,7 @@ Namespace Base.Divers
 
             ' A name already present is ignored and no event is raised. B must be a MyBMPCalque,
             ' or the cast below throws.
-            If Not Me.Contains(NomCalque) Then
+            If Not Me.Contains(NomCalque.ToUpper) Then
                 OrderDraw.Add(NomCalque.ToUpper)
                 B.Nom = NomCalque
                 ' Gives the layer this set's current owner, which is Nothing until SetParent has
@@ -292,12 +293,12 @@ Namespace Base.Divers
 
             ' Removes the entry from both the draw order and the dictionary before raising the
             ' event. GetIndiceOrder gives -1 when the name is not in the order.
-            If Me.Contains(NomCalque) Then
-                Dim Index As Integer = GetIndiceOrder(NomCalque)
+            If Me.Contains(NomCalque.ToUpper) Then
+                Dim Index As Integer = GetIndiceOrder(NomCalque.ToUpper)
                 If Index > -1 Then
                     OrderDraw.RemoveAt(Index)
                 End If
-                Me.Dictionary.Remove(NomCalque)
+                Me.Dictionary.Remove(NomCalque.ToUpper)
                 onRemoveCalque()
             End If
 
@@ -525,14 +526,14 @@ Namespace Base.Divers
         End Function
 
         ''' <summary>
-        ''' Tiles are tested from k = 0 upward. The value returned is the k given to GetBoundsImage,
+        ''' Tiles are tested from k = 1 upward. The value returned is the k given to GetBoundsImage,
         ''' or -1 if no tested tile contains the point.
         ''' </summary>
         Public Shared Function GetIndexBounds(ByVal x As Integer, ByVal y As Integer, ByVal Width As Integer, ByVal Height As Integer) As Integer
 
             Dim NBCadres As Integer = GetNbImages(Width, Height)
             Dim bnds As Rectangle
-            For i As Integer = 0 To NBCadres - 1
+            For i As Integer = 1 To NBCadres
                 bnds = GetBoundsImage(i, Width, Height)
                 If bnds.Contains(x, y) Then
                     Return i
