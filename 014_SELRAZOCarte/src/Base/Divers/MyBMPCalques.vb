@@ -224,13 +224,16 @@ Namespace Base.Divers
 
 
                 Dim f As Selrazo.Carte.Base.Divers.MyBMPCalque
+                Dim Cle As Object = Nothing
                 If TypeOf ParentObject Is Selrazo.Carte.Couches.MyCoucheFactory Then
                     For Each o As DictionaryEntry In Dictionary
                         f = Me(CStr(o.Key))
                         If f.oB Is ParentObject Then
-                            f = Value
+                            Cle = o.Key
+                            Exit For
                         End If
                     Next
+                    If Cle IsNot Nothing Then Dictionary(Cle) = Value
                 ElseIf TypeOf ParentObject Is Integer Then
                     Me(CInt(ParentObject)) = Value
                 ElseIf TypeOf ParentObject Is String Then
@@ -254,7 +257,7 @@ Namespace Base.Divers
         ''' already present is ignored and raises no event.
         ''' </summary>
         Public Sub Add(ByVal NomCalque As String, ByVal B As Selrazo.Utilities.Tableaux.IBmpCalque) Implements Selrazo.Utilities.Tableaux.IBmpListe.Add
-            If Not Contains(NomCalque) Then
+            If Not Contains(NomCalque.ToUpper) Then
                 OrderDraw.Add(NomCalque.ToUpper)
                 B.Nom = NomCalque
                 CType(B, MyBMPCalque).oC = oC
