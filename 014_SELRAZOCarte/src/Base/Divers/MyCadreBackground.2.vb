@@ -135,9 +135,11 @@ Namespace Base.Divers
         If f.ShowDialog = Windows.Forms.DialogResult.OK Then
             GetProprietesFromBackground(f.mBack)
             f.Close()
+            f.Dispose()
             Return True
         End If
         f.Close()
+        f.Dispose()
         Return False
     End Function
 
@@ -175,7 +177,9 @@ Namespace Base.Divers
 
         ' Shadow pixels are limited to the frame and kept off the shapes themselves. g keeps this
         ' clip after the method returns.
-        g.SetClip(Me.GetRoundedRectPath)
+        Using pth As GraphicsPath = Me.GetRoundedRectPath
+            g.SetClip(pth)
+        End Using
         g.ExcludeClip(R)
 
         Dim ImgA As New System.Drawing.Imaging.ImageAttributes()
