@@ -219,10 +219,10 @@ Namespace Base.Divers
                 'Application du Background de la feuille'
 
                 GetProprietesFromBackground(F.mBack)
-                F.Close()
+                F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Dispose()
                 Return False
 
             End If
@@ -286,7 +286,10 @@ Namespace Base.Divers
             ' 2. Redimentionnement/Transparence
 
 
-            g.SetClip(Me.GetRoundedRectPath)
+            Dim EtatClip As System.Drawing.Drawing2D.GraphicsState = g.Save
+            Using Chemin As Drawing2D.GraphicsPath = Me.GetRoundedRectPath
+                g.SetClip(Chemin)
+            End Using
 
             g.ExcludeClip(rgn)
 
@@ -310,6 +313,7 @@ Namespace Base.Divers
                 Dim cadre As New Rectangle(i, i, b.Width, b.Height)
                 g.DrawImage(b, cadre, 0, 0, b.Width, b.Height, GraphicsUnit.Pixel, Attrib)
             Next
+            g.Restore(EtatClip)
             rgn.Dispose()
             Attrib.Dispose()
             b.Dispose()
@@ -394,9 +398,9 @@ Namespace Base.Divers
         ''' </summary>
         Public Function CalqueOptionName(Index As Integer) As String Implements ICalque.CalqueOptionName
             Select Case Index
-                Case 0 : Return "Arrière plan"
+                Case 0 : Return "Cadre"
                 Case 1 : Return "Bordure"
-                Case 2 : Return "Cadre"
+                Case 2 : Return "Arrière plan"
             End Select
         End Function
 
