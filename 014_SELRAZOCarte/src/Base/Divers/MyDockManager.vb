@@ -126,7 +126,7 @@ Namespace Base.Divers
             Dim D As IDockable
             For i = 0 To Me.Count - 1
                 D = MyBase.Item(i)
-                Str.Append(tab2 & "<Item Nom='" & D.Calque & "'>" & vbCrLf)
+                Str.Append(tab2 & "<Item Nom='" & System.Security.SecurityElement.Escape(D.Calque) & "'>" & vbCrLf)
                 Str.Append(tab2 & vbTab & "<Indice>" & mOrderDraw.Item(i).ToString & "</Indice>" & vbCrLf)
                 Str.Append(tab2 & "</Item>" & vbCrLf)
             Next
@@ -171,7 +171,7 @@ Namespace Base.Divers
                         v = Integer.Parse(NodeXpath.Current.Value)
                         ' Values not below the current count are dropped, so a file saved with
                         ' more items cannot push a rank past the end.
-                        If v < mOrderDraw.Count Then
+                        If v < mOrderDraw.Count AndAlso i < mOrderDraw.Count Then
                             mOrderDraw.Item(i) = v
                         End If
                     End If
