@@ -82,6 +82,7 @@ Namespace Base.Divers
             ' This is cleared even when the dialog was cancelled.
             _iMultiple = False
             f.Close()
+            f.Dispose()
         End Sub
 
         Public Sub ConfigImprimerCARTE(ByVal Cs As ICarte)
@@ -93,6 +94,7 @@ Namespace Base.Divers
                 ' OK alone saves the settings; printing also needs IsImprime.
                 If f.IsImprime Then Imprimer()
             End If
+            _iMultiple = False
             f.Close()
         End Sub
 #End Region
@@ -107,16 +109,19 @@ Namespace Base.Divers
 
             ' Each copy is a separate job, with paging restarted. A failed copy shows a message,
             ' and the loop goes on to the next copy.
-            For j As Integer = 1 To PDoc.PrinterSettings.Copies
+            Dim iNbCopies As Short = PDoc.PrinterSettings.Copies
+            PDoc.PrinterSettings.Copies = 1
+            For j As Integer = 1 To iNbCopies
                 _iCurrPage = 1
                 Try
                     PDoc.Print()
                 Catch ex As Exception
                     MsgBox("Problème d'impression", MsgBoxStyle.Information, "Impression")
                 End Try
-                ' PrintPage reads this before rebuilding on page 1.
+                ' This marks that a copy has already been sent.
                 _iMultiple = True
             Next
+            PDoc.PrinterSettings.Copies = iNbCopies
         End Sub
 
         Private Sub SetCarteToPrint(e As PrintPageEventArgs)
@@ -207,7 +212,7 @@ Namespace Base.Divers
         Private Sub PDoc_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PDoc.EndPrint
             ' This runs at the end of every job, including preview, and resets the state for the
             ' next job.
-            _CarteTemp.Dispose()
+            If _CarteTemp IsNot Nothing Then _CarteTemp.Dispose()
             _iDone = False
             _iCurrPage = 1
         End Sub
@@ -235,7 +240,7 @@ Namespace Base.Divers
                 r.Width = e.PageBounds.Width - 50
                 r.Height = e.PageBounds.Height - 30
 
-                If _iCurrPage = 1 And Not _iMultiple And Not _iDone Then SetCarteToPrint(e)
+                If _iCurrPage = 1 And Not _iDone Then SetCarteToPrint(e)
                 Dim b As Bitmap = _CarteTemp.GetBitmap(_iCurrPage, r.Width, r.Height)
                 Dim g As Graphics = e.Graphics
                 g.DrawImage(b, 0, 0)
