@@ -158,7 +158,9 @@ Public Class MyPrint
         IsModePrint = True
         ' Each copy is a separate Print() job, which is why the page counter is reset for every
         ' copy. A failed copy shows a message and the loop moves on to the next copy.
-        For i As Integer = 1 To PDoc.PrinterSettings.Copies
+        Dim nbCopies As Short = PDoc.PrinterSettings.Copies
+        PDoc.PrinterSettings.Copies = 1
+        For i As Integer = 1 To nbCopies
             _iCurrPage = 1
             Try
                 PDoc.Print()
@@ -168,6 +170,9 @@ Public Class MyPrint
             ' From the second copy on, PrintPage skips rebuilding on page 1.
             _iMultiple = True
         Next
+        PDoc.PrinterSettings.Copies = nbCopies
+        _iMultiple = False
+        If Not _CarteTemp Is Nothing Then _CarteTemp.Dispose()
         IsModePrint = False
     End Sub
     ''' <summary>
@@ -181,7 +186,7 @@ Public Class MyPrint
             Dim x As Integer = MyBMPCalques.TailleDalleX
             Dim y As Integer = MyBMPCalques.TailleDalleY
             MyBMPCalques.TailleDalleX = Orect.Width - 2 * Orect.X
-            MyBMPCalques.TailleDalleY = Orect.Height - 2 * Orect.X
+            MyBMPCalques.TailleDalleY = Orect.Height - 2 * Orect.Y
             If Not _CarteTemp Is Nothing Then _CarteTemp.Dispose()
             _CarteTemp = mCarte.GetTransformedParent2(Orect.Width - 2 * Orect.X, Orect.Height - 2 * Orect.Y)
             _CarteTemp.IsUndoRedoPossible = False
@@ -190,7 +195,7 @@ Public Class MyPrint
 
             _CarteTemp.BmpListe.Dispose()
             _CarteTemp.BmpListe.SetParent(_CarteTemp)
-            _CarteTemp.ReDrawSansBMPFinal(Orect.Width - 2 * Orect.X, Orect.Height - 2 * Orect.X)
+            _CarteTemp.ReDrawSansBMPFinal(Orect.Width - 2 * Orect.X, Orect.Height - 2 * Orect.Y)
             _CarteTemp.BmpListe.OrderDraw.Clear()
             Dim nom As String
             ' Only layers present in both maps are kept, in mCarte's draw order and with mCarte's
@@ -255,7 +260,7 @@ Public Class MyPrint
     ''' starts again from page 1 and rebuilds the copy.
     ''' </summary>
     Private Sub PDoc_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PDoc.EndPrint
-        If Not _CarteTemp Is Nothing Then _CarteTemp.Dispose()
+        If Not IsModePrint AndAlso Not _CarteTemp Is Nothing Then _CarteTemp.Dispose()
         _iDone = False
         _iCurrPage = 1
     End Sub
@@ -354,7 +359,11 @@ Public Class MyPrint
                 End If
                 e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
             Else
-                Image = _CarteTemp.GetBitmap(_iCurrPage, OrecImage.Width, OrecImage.Height, PDoc.DefaultPageSettings.PrinterResolution)
+                If _iDone Then
+                    Image = _CarteTemp.GetBitmap(_iCurrPage, OrecImage.Width, OrecImage.Height, PDoc.DefaultPageSettings.PrinterResolution)
+                Else
+                    Image = mCarte.GetBitmap(False)
+                End If
             End If
             ' When the last tile is narrower or shorter than the page, the destination is shrunk
             ' so the tile is not stretched. Dividing by the dpi ratio converts back to page units.
