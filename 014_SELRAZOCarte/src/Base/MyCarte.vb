@@ -254,6 +254,7 @@ Partial Public Class MyCarte
         If PuceSchema IsNot Nothing Then
             ' mBoundsMajeur is only set by GetPath, so it is built here on first use.
             If mBoundsMajeur Is Nothing Then GetPath()
+            If mBoundsMajeur Is Nothing Then Exit Sub
             Dim Pt = mBoundsMajeur.Centre
             PuceSchema.Draw(g, Pt.X, Pt.Y)
         End If
@@ -342,10 +343,13 @@ Partial Public Class MyCarte
                     Dim p = ExcludeP(i)
                     Dim ExcReg As New Region(ExcludeP(i))
                     g.ExcludeClip(ExcReg)
+                    ExcReg.Dispose()
+                    p.Dispose()
                 Next
 
                 For i As Integer = 0 To Paths.Length - 1
                     B.Interieur.Draw(g, Paths(i))
+                    Paths(i).Dispose()
                 Next
 
                 g.Restore(State)
