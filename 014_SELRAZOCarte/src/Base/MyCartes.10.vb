@@ -534,6 +534,7 @@ Namespace Base
                             PC.DrawIcone(G)
                         Next
                         G.Dispose()
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         SaveCalque(BMP, ID, i - 1)
 
                         BMP.Dispose()
@@ -760,6 +761,7 @@ Namespace Base
                         ' part that falls in this tile.
                         Objets.Draw(G)
                         G.Dispose()
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         SaveCalque(BMP, ID2, i - 1)
                         BMP.Dispose()
 
