@@ -247,6 +247,7 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
 		NewMyCartes.mGlobe = CType(Me.mGlobe.Clone(), Couches.Geo.MyGlobe)
 		NewMyCartes.mCarte3D = CType(Me.mCarte3D.Clone(), Couches.Carte3D.MyCarte3D)
 		NewMyCartes.mTableaux = CType(Me.mTableaux.Clone(), SELRAZO.Utilities.Tableaux.MyTableaux)
+		NewMyCartes.mGraphiques = CType(Me.mGraphiques.Clone(), Couches.Graphiques.MyGraphiques)
 		' Index cards are cloned one by one, so the copy owns its own cards and can dispose them
 		' on its own.
 		For i As Integer = 0 To Me.mFiches.Count - 1
@@ -306,6 +307,7 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
 			NewMyCartes.PathTaSELRAZO = Me.TaSELRAZO.Fichier
 			NewMyCartes.SetLibrairieEtNom()
 		End If
+		NewMyCartes.FichierSourceMSH = Me.FichierSourceMSH
 		NewMyCartes.Vars = CType(Me.Vars.Clone(), Variables.MyVariables)
 		NewMyCartes.mBack = CType(Me.mBack.Clone(), SELRAZO.Utilities.Dessin.MyPathBackground)
 		NewMyCartes.mEtiquettes = CType(Me.mEtiquettes.Clone(), MyEtiquettes)
@@ -359,8 +361,8 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
 		If Not Me.TaSELRAZO Is Nothing Then
 			NewMyCartes.TaSELRAZO = New SELRAZO.Data.MyTable()
 			NewMyCartes.TaSELRAZO.Fichier = Me.TaSELRAZO.Fichier
-			Me.PathTaSELRAZO = Me.TaSELRAZO.Fichier
-			Me.SetLibrairieEtNom()
+			NewMyCartes.PathTaSELRAZO = Me.TaSELRAZO.Fichier
+			NewMyCartes.SetLibrairieEtNom()
 		End If
 		NewMyCartes.Vars = CType(Me.Vars.Clone(), Variables.MyVariables)
 		NewMyCartes.mBack = CType(Me.mBack.Clone(), SELRAZO.Utilities.Dessin.MyPathBackground)
@@ -386,32 +388,51 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
 	''' </summary>
 	Public Sub GetProprietesFrom(ByVal Cl As MyCartes)
 		Me.mEncart = CType(Cl.mEncart.Clone(), Couches.Duplication.MyEncarts)
+		Me.mEncart.SetParentCarte(Me)
 		Me.mIsochrone = CType(Cl.mIsochrone.Clone(), Couches.Isochrones.MyIsochrones)
 		Me.mInterval = CType(Cl.mInterval.Clone(), MyIntervals)
 		Me.mTitre2 = CType(Cl.mTitre2.Clone(), Couches.Titres.MyTitre2s)
 		Me.mImages = CType(Cl.mImages.Clone(), Couches.Images.MyImages)
 		Me.mReseaux = CType(Cl.mReseaux.Clone(), Couches.Reseaux.MyGroupesReseaux)
+		Me.mReseaux.SetParentCarte(Me)
 		Me.mGraphs = CType(Cl.mGraphs.Clone(), MyGraphs)
 		Me.mFlux = CType(Cl.mFlux.Clone(), Couches.Flux.MyGroupesFlux)
+		Me.mFlux.SetParentCarte(Me)
 		Me.mObjets = CType(Cl.mObjets.Clone(), Couches.Objets.MyGroupesObjets)
 		Me.mVilles = CType(Cl.mVilles.Clone(), Couches.Points.MyGroupesVilles)
+		Me.mVilles.SetParentCarte(Me)
 		Me.mDockManager = CType(Cl.mDockManager.Clone(), Divers.MyDockManager)
+		Me.mDockManager.oC = Me
 		Me.mPolygones = CType(Cl.mPolygones.Clone(), Couches.Polygones.MyGroupesPolygones)
+		Me.mPolygones.SetParentCarte(Me)
 		Me.mCercles = CType(Cl.mCercles.Clone(), Couches.Cercles.MyGroupesCercles)
+		Me.mCercles.SetParentCarte(Me)
 		Me.mEchelle = CType(Cl.mEchelle.Clone(), Couches.Echelle.MyEchelle)
+		Me.mEchelle.oC = Me
 		Me.mRasters = CType(Cl.mRasters.Clone(), Couches.Rasters.MyGroupesRasters)
+		Me.mRasters.SetParentCarte(Me)
 		Me.mOpenRaster = CType(Cl.mOpenRaster.Clone(), Couches.Rasters.MyOpenRaster)
+		Me.mOpenRaster.SetParentCarte(Me)
 		Me.mIcones = CType(Cl.mIcones.Clone(), Couches.Icones.MyIcones)
 		Me.mRapportStat = CType(Cl.mRapportStat.Clone(), Couches.Rapports.MyRapportStatistiques)
 		Me.mMeridiens = CType(Cl.mMeridiens.Clone(), Couches.Geo.MyMeridiens)
 		Me.mParalleles = CType(Cl.mParalleles.Clone(), Couches.Geo.MyParalleles)
 		Me.mGlobe = CType(Cl.mGlobe.Clone(), Couches.Geo.MyGlobe)
 		Me.mFlecheNord = CType(Cl.mFlecheNord.Clone(), Couches.Geo.MyFlecheNord)
+		Me.mFlecheNord.oC = Me
 		Me.mCarte3D = CType(Cl.mCarte3D.Clone(), Couches.Carte3D.MyCarte3D)
 		Me.mTableaux = CType(Cl.mTableaux.Clone(), SELRAZO.Utilities.Tableaux.MyTableaux)
 		Me.mGraphiques = CType(Cl.mGraphiques.Clone(), Couches.Graphiques.MyGraphiques)
 		If Not Cl.ListeBMP Is Nothing Then
+			If Not Me.ListeBMP Is Nothing Then
+				RemoveHandler Me.ListeBMP.AddCalque, AddressOf Me.ChangeCalque
+				RemoveHandler Me.ListeBMP.RemoveCalque, AddressOf Me.ChangeCalque
+				Me.ListeBMP.Dispose()
+			End If
 			Me.ListeBMP = CType(Cl.ListeBMP.Clone(), Divers.MyBMPCalques)
+			Me.ListeBMP.SetParent(Me)
+			AddHandler Me.ListeBMP.AddCalque, AddressOf Me.ChangeCalque
+			AddHandler Me.ListeBMP.RemoveCalque, AddressOf Me.ChangeCalque
 		End If
 		' The cards held here are owned by this map. They are disposed before the list is cleared
 		' and refilled with clones from Cl.
@@ -474,7 +495,7 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
 		' The index is rebuilt only after the items and OrigineBounds have been replaced.
 		' Rebuilding earlier would index the old content.
 		Me.ReBuildSpatialIndex(CType(Me, ICarte), Me.OrigineBounds)
-		Me.Stat = CType(Me.Stat.Clone(), Variables.MyStat)
+		Me.Stat = CType(Cl.Stat.Clone(), Variables.MyStat)
 	End Sub
 
 	'Procédure qui nettoie l'objet MyCartes 
@@ -653,6 +674,7 @@ Implements ICalque, IDiscretisable, IAttributable, ILegendable, IEtiquettable, I
                 End If
                 ' The dialog is closed whatever result it returned.
                 DiagrammeVSUP.Close()
+                DiagrammeVSUP.Dispose()
             Case 4 ' ici discrétisation
                 ' Discretisation triggers no redraw here.
                 Dim I As IDiscretisable = Me
