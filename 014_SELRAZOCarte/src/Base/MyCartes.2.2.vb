@@ -662,7 +662,12 @@ Namespace Base
         Return Nothing
       End Get
       Set(ByVal Value As IItemDiscretisable)
-        Me.Item(Index) = Value
+        For i = 0 To Me.Count - 1
+          If Me.Item(i).IndexPostionDansFichier = Index Then
+            List.Item(i) = Value
+            Exit For
+          End If
+        Next
       End Set
     End Property
     Public Property ObjetByPositionDansFichier(ByVal Index As Integer) As MyCarte
@@ -790,7 +795,10 @@ Namespace Base
       End Get
 
       Set(ByVal Value As MyCarte)
-        List.Item(ID) = Value
+        Dim oCarte As MyCarte = Me.Item(ID)
+        If oCarte IsNot Nothing Then
+          List.Item(List.IndexOf(oCarte)) = Value
+        End If
       End Set
     End Property
 
