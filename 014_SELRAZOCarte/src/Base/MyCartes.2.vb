@@ -317,11 +317,15 @@ Namespace Base
 
         Private Function GetBandeauSVG() As String
             Dim Code As String = ""
-            Dim G As Graphics = Graphics.FromImage(New Bitmap(500, 500))
+            Dim Bmp As New Bitmap(500, 500)
+            Dim G As Graphics = Graphics.FromImage(Bmp)
             ' The size is measured with a fixed Arial 8 bold, not PoliceBandeauIGN, and only that
             ' measured size drives the centring below.
-            Dim S As SizeF = G.MeasureString(TexteBandeauIGN, New Font("Arial", 8, FontStyle.Bold))
+            Dim Fnt As New Font("Arial", 8, FontStyle.Bold)
+            Dim S As SizeF = G.MeasureString(TexteBandeauIGN, Fnt)
             G.Dispose()
+            Fnt.Dispose()
+            Bmp.Dispose()
             Dim R As New RectangleF(0, 0, S.Width, S.Height)
             If OrientationBandeau = Fonctions.Orientation.Vertical Then
                 ' Vertical band: anchored 30 px from the right edge and centred on the text
@@ -579,7 +583,7 @@ Namespace Base
                     Exit Sub
                 End If
             Next
-            For i As Integer = 0 To iAccel
+            For i As Integer = 0 To Math.Min(iAccel, Count - 1)
                 Dim W As String = Item(i).Identifiant
                 If W = Id Then
                     iAccel = i - 1
@@ -695,7 +699,7 @@ Namespace Base
             If St Is Nothing Then Return St
             Dim i As Integer = 0
             Dim Texte As String = St
-            While Texte.IndexOf("&", i) > 0
+            While Texte.IndexOf("&", i) >= 0
                 i = Texte.IndexOf("&", i)
                 Dim Code As Integer = 0
                 ' A trailing "&" with nothing after it ends the scan.
@@ -855,6 +859,9 @@ Namespace Base
             ' Resets to an empty layer. Intervals, Graphs and Variables must not be Nothing. The
             ' index fields go back to -1, meaning no index.
             FichierSourceMSH = ""
+            For Each C As MyCarte In Me
+                C.Dispose()
+            Next
             Clear()
             Intervals.Clear()
             Graphs.Clear()
