@@ -42,6 +42,23 @@ Partial Public Class MyCartes
 
     'Indexeur par défaut de  la collection
     Default Public Overloads Property Item(ByVal ID As String) As MyCarte
+        Get 'Renvoie un objet en fonction de son ID
+            Dim SSIg As MyStringIndexValue
+            Dim iig As MyRowIDArray
+            If mIDIndexIndex IsNot Nothing Then
+                SSIg = New MyStringIndexValue(ID)
+                iig = mIDIndexIndex.SearchEgal(SSIg)
+                If iig.Count > 0 Then Return CType(Me.Item(iig(0)), MyCarte)
+            End If
+            Dim ig As Integer
+            For ig = 0 To List.Count - 1
+                If CType(List.Item(ig), MyCarte).ID = ID Then
+                    iAccel = ig
+                    Return CType(List.Item(ig), MyCarte)
+                End If
+            Next
+            Return Nothing
+        End Get
         Set(ByVal Value As MyCarte) 'Defini un objet en fonction de son ID
             Dim SSI As MyStringIndexValue
             Dim ii As MyRowIDArray
@@ -72,7 +89,7 @@ Partial Public Class MyCartes
             Next
 
             'Recuperation à partir du début
-            For i = 0 To iAccel
+            For i = 0 To Math.Min(iAccel, List.Count - 1)
                 c = CType(List.Item(i), MyCarte).ID
                 If c = ID Then
                     iAccel = i
@@ -634,11 +651,15 @@ Partial Public Class MyCartes
         Dim iTaille As SizeF
         Dim iRect As RectangleF
         Dim s As String = ""
-        iGraphics = Graphics.FromImage(New Bitmap(500, 500))
+        Dim iBmp As New Bitmap(500, 500)
+        Dim iFont As New Font("Arial", 8, FontStyle.Bold)
+        iGraphics = Graphics.FromImage(iBmp)
         ' Size is measured with Arial 8 bold on a scratch 500×500 bitmap, independent of
         ' PoliceBandeauIGN.
-        iTaille = iGraphics.MeasureString(TexteBandeauIGN, New Font("Arial", 8, FontStyle.Bold))
+        iTaille = iGraphics.MeasureString(TexteBandeauIGN, iFont)
         iGraphics.Dispose()
+        iFont.Dispose()
+        iBmp.Dispose()
         iRect = New RectangleF(0, 0, iTaille.Width, iTaille.Height)
         ' Vertical banner sits 30 px from the right edge and is rotated 90°, so its text width is
         ' centred on the height. Example: mHeight 600 and width 200 give y = 200.
@@ -756,6 +777,7 @@ Partial Public Class MyCartes
                 Return i
             End If
         Next
+        Return -1
     End Function
 
 #Region "Changement de propriétés"
@@ -808,7 +830,7 @@ Partial Public Class MyCartes
             If EtiParent.ParentObjet Is Me Then
                 For Each iCouche In List
                     iCouche.mEtiquettes(ID).GetProprietesFromSansTexte( _
-                      iCouche.mEtiquettes(ID))
+                      EtiParent)
 
                 Next
 
