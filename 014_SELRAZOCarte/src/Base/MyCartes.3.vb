@@ -114,7 +114,14 @@ Partial Public Class MyCartes
         Dim CartesIncluses As List(Of IQuadObject)
         Dim Rctngl As System.Drawing.RectangleF = New RectangleF(0, 0, CarteControl.P.Width, CarteControl.P.Height)
         Dim RReel As MyRectangleF = GetReelBoundsFromPTPBox(Rctngl)
-        CartesIncluses = Me.TreeQuadIndex.Query(Of IQuadObject)(RReel)
+        If Me.TreeQuadIndex IsNot Nothing Then
+            CartesIncluses = Me.TreeQuadIndex.Query(Of IQuadObject)(RReel)
+        Else
+            CartesIncluses = New List(Of IQuadObject)
+            For k As Integer = 0 To Me.Count - 1
+                CartesIncluses.Add(Me.Item(k))
+            Next
+        End If
         Dim RgCarteIncluse As System.Drawing.Region = New Region()
         RgCarteIncluse.MakeEmpty()
         For i = 0 To CartesIncluses.Count - 1
@@ -191,6 +198,7 @@ Partial Public Class MyCartes
     Public Overrides Sub LoadAsyncSpatialIndex()
 
         Dim ta As New System.Threading.Thread(AddressOf Me.ReBuildSpatialIndexAsync)
+        Me.IsTreeQuadLoading = True
         ta.Start()
     End Sub
 
@@ -228,17 +236,26 @@ Partial Public Class MyCartes
                 ' Setting mLockTreeQuadAsync to True from another thread stops the build before
                 ' the next insert.
                 If mLockTreeQuadAsync Then
+                    If Not b Then CItem.ClosePTS()
+                    If Not a Then Me.ClosePTS()
                     Me.IsTreeQuadLoading = False
                     Exit Sub
                 End If
                 SPtI.Insert(CItem)
+                If Not b Then
+                    CItem.ClosePTS()
+                End If
 
             Catch ex As Exception
+                If Not a Then Me.ClosePTS()
                 Me.IsTreeQuadLoading = False
                 Exit Sub
             End Try
 
         Next
+        If Not a Then
+            Me.ClosePTS()
+        End If
         Me.IsTreeQuadLoading = False
         Me.TreeQuadIndex = SPtI
     End Sub
