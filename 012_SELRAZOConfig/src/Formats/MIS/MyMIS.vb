@@ -798,7 +798,7 @@ Namespace Formats.MIS
             Dim BytesBmp As Byte()
             Dim msBmp As New IO.MemoryStream
             bmp.Save(msBmp, System.Drawing.Imaging.ImageFormat.Bmp)
-            BytesBmp = CType(msBmp.GetBuffer, Byte())
+            BytesBmp = CType(msBmp.ToArray, Byte())
             bmp.Dispose()
             msBmp.Close()
             Return BytesBmp
@@ -812,25 +812,27 @@ Namespace Formats.MIS
         Sub SaveSymbol(ByVal Fichier As String, ByVal S As MySymbole)
             FSMIS = New IO.FileStream(Fichier, IO.FileMode.Create, IO.FileAccess.Write)
             FWMIS = New IO.BinaryWriter(FSMIS)
+            Try
+                SetHEADERMIS(S)
 
-            SetHEADERMIS(S)
-
-            For i As Integer = 0 To S.Count - 1
-                Dim Sy As ISymboleItem = S.ItemByPosition(i)
-                If Sy.TypeItem = MyMIS.ShapesEnum.Texte Then
-                    If CType(Sy, MySymboleItemTexte).Texte IsNot Nothing Then
-                        SetHEADERSItemTexte(CType(Sy, MySymboleItemTexte))
+                For i As Integer = 0 To S.Count - 1
+                    Dim Sy As ISymboleItem = S.ItemByPosition(i)
+                    If Sy.TypeItem = MyMIS.ShapesEnum.Texte Then
+                        If CType(Sy, MySymboleItemTexte).Texte IsNot Nothing Then
+                            SetHEADERSItemTexte(CType(Sy, MySymboleItemTexte))
+                        End If
+                    ElseIf Sy.TypeItem = MyMIS.ShapesEnum.Image Then
+                        If IO.File.Exists(CType(Sy, MySymboleItemImage).FullPath) OrElse CType(Sy, MySymboleItemImage).mBytes IsNot Nothing Then
+                            SetHEADERSItemImage(CType(Sy, MySymboleItemImage))
+                        End If
+                    Else
+                        SetHEADERSItem(Sy)
                     End If
-                ElseIf Sy.TypeItem = MyMIS.ShapesEnum.Image Then
-                    If IO.File.Exists(CType(Sy, MySymboleItemImage).FullPath) Then
-                        SetHEADERSItemImage(CType(Sy, MySymboleItemImage))
-                    End If
-                Else
-                    SetHEADERSItem(Sy)
-                End If
-            Next
-            FSMIS.Close()
-            FWMIS.Close()
+                Next
+            Finally
+                FSMIS.Close()
+                FWMIS.Close()
+            End Try
         End Sub
         Private Sub SetHEADERMIS(ByVal S As MySymbole)
             Dim X(7) As Byte
@@ -1012,7 +1014,7 @@ Namespace Formats.MIS
             B1(1) = S.Texte.IsArc
             X(26) = MSH.MyConvert.BoolToByte(B1)
 
-            If S.Texte.Is3D Then
+            If S.Texte.Is3D AndAlso S.Texte.Arc IsNot Nothing Then
                 B = BitConverter.GetBytes(CType(S.Texte.Arc.Signe, Int16))
                 For i As Integer = 0 To B.Length - 1
                     X(27 + i) = B(i)
