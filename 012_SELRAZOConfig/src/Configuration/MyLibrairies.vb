@@ -50,12 +50,11 @@ Namespace Configuration
         End Function
         Public Event AddLib(ByVal Name As String, ByVal Path As String)
         ''' <summary>
-        ''' Replacing an existing name raises RemoveLib twice, once inside Remove and once here,
-        ''' before AddLib.
+        ''' Replacing an existing name raises RemoveLib once, before AddLib.
         ''' </summary>
         Public Overloads Sub Add(ByVal Name As String, ByVal Path As String)
             If Me.ContainsKey(Name) Then
-                Me.Remove(Name)
+                MyBase.Remove(Name.ToUpper)
                 RaiseEvent RemoveLib(Name.ToUpper)
             End If
             MyBase.Add(Name.ToUpper, Path)
