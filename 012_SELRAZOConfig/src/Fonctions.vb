@@ -420,13 +420,15 @@ Public Module Fonctions
 
                 Path = Fich.Substring(0, Fich.IndexOf("."))
 
-                ' An unknown prefix is kept as written, with no separator added, and Path.Combine
-                ' then treats it as a relative folder name.
+                ' An unknown prefix is no library: the dot belongs to a folder name, and the path
+                ' is split at its last separator as a plain path is.
                 If CONFIG.GENERAL.Libs.NomExist(Path) Then
                     Path = CONFIG.GENERAL.Libs.Item(Path) & System.IO.Path.DirectorySeparatorChar
+                    NomFich = Fich.Substring(Fich.IndexOf(".") + 1)
+                Else
+                    Path = System.IO.Path.GetDirectoryName(Fich) & System.IO.Path.DirectorySeparatorChar
+                    NomFich = System.IO.Path.GetFileName(Fich)
                 End If
-
-                NomFich = Fich.Substring(Fich.IndexOf(".") + 1)
 
             Else
 
