@@ -38,8 +38,13 @@ Namespace Geometrie
             Dim OrtosEqDr As New MyEquationDroite
             Dim a1, b1 As Double
 
+            If Vertical Then
+                OrtosEqDr.a = 0
+                OrtosEqDr.b = ptInter.Y
+                OrtosEqDr.Vertical = False
+                OrtosEqDr.CstX = 0
             ' A horizontal line's perpendicular is vertical and cannot be written as y = ax + b.
-            If (a = 0) Then
+            ElseIf (a = 0) Then
                 OrtosEqDr.a = 0
                 OrtosEqDr.b = 0
                 OrtosEqDr.Vertical = True
