@@ -458,7 +458,7 @@ Public Class MyBPlusTreePage
                 If Not TreeParent.Parent.IsUnique Then
                     page = GetFils(i)
                 Else
-                    page = GetFils(i + 1)
+                    page = GetFils(i)
                 End If
             ElseIf res = -1 Then
                 page = GetFils(i)
@@ -477,6 +477,9 @@ Public Class MyBPlusTreePage
                     Else
                         Exit While
                     End If
+                Else
+                    i += 1
+                    page = GetFils(i)
                 End If
             End While
             Return rowcol
@@ -525,7 +528,7 @@ Public Class MyBPlusTreePage
                 If Not TreeParent.Parent.IsUnique Then
                     page = GetFils(i)
                 Else
-                    page = GetFils(i + 1)
+                    page = GetFils(i)
                 End If
             ElseIf res = -1 Then
                 page = GetFils(i)
@@ -542,6 +545,9 @@ Public Class MyBPlusTreePage
                     Else
                         Exit While
                     End If
+                Else
+                    i += 1
+                    page = GetFils(i)
                 End If
             End While
             Return rowcol
@@ -589,7 +595,7 @@ Public Class MyBPlusTreePage
                 If Not TreeParent.Parent.IsUnique Then
                     page = GetFils(i)
                 Else
-                    page = GetFils(i + 1)
+                    page = GetFils(i)
                 End If
             ElseIf res = -1 Then
                 page = GetFils(i)
@@ -606,6 +612,9 @@ Public Class MyBPlusTreePage
                     Else
                         Exit While
                     End If
+                Else
+                    i += 1
+                    page = GetFils(i)
                 End If
             End While
             Return rowcol
@@ -653,7 +662,7 @@ Public Class MyBPlusTreePage
                 If Not TreeParent.Parent.IsUnique Then
                     page = GetFils(i)
                 Else
-                    page = GetFils(i + 1)
+                    page = GetFils(i)
                 End If
             ElseIf res = -1 Then
                 page = GetFils(i)
@@ -726,6 +735,9 @@ Public Class MyBPlusTreePage
                         Else
                             Exit While
                         End If
+                    Else
+                        i += 1
+                        page = GetFils(i)
                     End If
                 End While
                 Return rowcol
@@ -766,7 +778,7 @@ Public Class MyBPlusTreePage
                     If Not TreeParent.Parent.IsUnique Then
                         page = GetFils(i)
                     Else
-                        page = GetFils(i + 1)
+                        page = GetFils(i)
                     End If
                 ElseIf res = -1 Then
                     page = GetFils(i)
@@ -782,6 +794,9 @@ Public Class MyBPlusTreePage
                         Else
                             Exit While
                         End If
+                    Else
+                        i += 1
+                        page = GetFils(i)
                     End If
                 End While
                 Return rowcol
@@ -893,6 +908,9 @@ Public Class MyBPlusTreePage
                 Dim tmprowcol As MyRowIDArray = page.SearchSuperieurStrict(ValeurMin)
                 rowcol.Add(tmprowcol)
                 If page.keys.Count > 0 Then
+                    i += 1
+                    page = GetFils(i)
+                Else
                     i += 1
                     page = GetFils(i)
                 End If
