@@ -409,7 +409,7 @@ Public Class MyBPlusTreePage
 			If Me.TreeParent.Parent.IsUnique = False Then
 				fistTemp = GetFils(i)
 			Else
-				fistTemp = GetFils(i + 1)
+				fistTemp = GetFils(i)
 			End If
 		ElseIf comp = -1 Then
 			fistTemp = GetFils(i)
@@ -467,7 +467,7 @@ Public Class MyBPlusTreePage
 			If Me.TreeParent.Parent.IsUnique = False Then
 				fistTemp = GetFils(i)
 			Else
-				fistTemp = GetFils(i + 1)
+				fistTemp = GetFils(i)
 			End If
 		ElseIf comp = -1 Then
 			fistTemp = GetFils(i)
@@ -525,7 +525,7 @@ Public Class MyBPlusTreePage
 			If Me.TreeParent.Parent.IsUnique = False Then
 				fistTemp = GetFils(i)
 			Else
-				fistTemp = GetFils(i + 1)
+				fistTemp = GetFils(i)
 			End If
 		ElseIf comp = -1 Then
 			fistTemp = GetFils(i)
@@ -583,7 +583,7 @@ Public Class MyBPlusTreePage
 			If Me.TreeParent.Parent.IsUnique = False Then
 				fistTemp = GetFils(i)
 			Else
-				fistTemp = GetFils(i + 1)
+				fistTemp = GetFils(i)
 			End If
 		ElseIf comp = -1 Then
 			fistTemp = GetFils(i)
@@ -607,9 +607,8 @@ Public Class MyBPlusTreePage
 		Return res2
 	End Function
 	''' <summary>
-	''' Only keys(0) is compared, so an inner page starts at child 0, or child 1 in a unique index
-	''' when keys(0) equals ValeurMax. A leaf is scanned from its start. An empty page yields an
-	''' empty result.
+	''' Only keys(0) is compared, so an inner page starts at child 0, whose keys all lie below
+	''' keys(0). A leaf is scanned from its start. An empty page yields an empty result.
 	''' </summary>
 	Friend Function SearchInferieurOuEgal(ByVal ValeurMax As MyIndexValue) As MyRowIDArray
 		Dim i As Integer = 0
@@ -635,7 +634,7 @@ Public Class MyBPlusTreePage
 				If Me.TreeParent.Parent.IsUnique = False Then
 					fistTemp = GetFils(i)
 				Else
-					fistTemp = GetFils(i + 1)
+					fistTemp = GetFils(i)
 				End If
 			ElseIf comp = -1 Then
 				fistTemp = GetFils(i)
@@ -689,7 +688,7 @@ Public Class MyBPlusTreePage
 				If Me.TreeParent.Parent.IsUnique = False Then
 					fistTemp = GetFils(i)
 				Else
-					fistTemp = GetFils(i + 1)
+					fistTemp = GetFils(i)
 				End If
 			ElseIf comp = -1 Then
 				fistTemp = GetFils(i)
@@ -795,7 +794,7 @@ Public Class MyBPlusTreePage
 			If Me.TreeParent.Parent.IsUnique = False Then
 				fistTemp = GetFils(i)
 			Else
-				fistTemp = GetFils(i + 1)
+				fistTemp = GetFils(i)
 			End If
 		ElseIf comp = -1 Then
 			fistTemp = GetFils(i)
