@@ -282,6 +282,7 @@ Namespace Symboles
                     Pen.CompoundArray = New Single() {0.0F, w1, 1, 1}
                     Return Pen
             End Select
+            Pen.Dispose()
 
         End Function
 
@@ -353,6 +354,7 @@ Namespace Symboles
                     Pen.CompoundArray = New Single() {0.0F, 0.0F, 1 - w2, 1}
                     Return Pen
             End Select
+            Pen.Dispose()
 
         End Function
 
