@@ -424,11 +424,16 @@ Namespace GeoProjections
 #Region "Methodes Interface"
 
     ''' <summary>
-    ''' Row is not copied, so the clone's Row is -1. A zero size also leaves the clone
-    ''' uninitialised.
+    ''' Row is not copied, so the clone's Row is -1.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Clone = New MyRectangleF(X, Y, Width, Height)
+        Dim Retour As New MyRectangleF
+        Retour.mX = mX
+        Retour.mY = mY
+        Retour.mWidth = mWidth
+        Retour.mHeight = mHeight
+        Retour.IsInit = IsInit
+        Return Retour
     End Function
 
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
