@@ -80,8 +80,7 @@ Namespace Titres
         'Point de dessin du texte en ligne droit
         PtDep = New PointF(-(MaSize.Width + longueur) / 2, 0)
         PtFin = New PointF((MaSize.Width + longueur) / 2, 0)
-        ' PtMilieu is still (0,0) here, so the bend point is computed from PtDep and the origin.
-        PtMilieu = Me.GetPointMilieu(PtDep, PtMilieu)
+        PtMilieu = Me.GetPointMilieu(PtDep, PtFin)
 
 
         ArOld = New MyArc(PtDep, PtMilieu, PtFin)
@@ -140,7 +139,7 @@ Namespace Titres
         'Point de dessin du texte en ligne droit
         PtDep = New PointF(-(MaSize.Width + longueur) / 2, 0)
         PtFin = New PointF((MaSize.Width + longueur) / 2, 0)
-        PtMilieu = GetPointMilieu(PtDep, PtMilieu)
+        PtMilieu = GetPointMilieu(PtDep, PtFin)
 
 
         ArOld = New MyArc(PtDep, PtMilieu, PtFin)
@@ -198,7 +197,7 @@ Namespace Titres
         'Point de dessin du texte en ligne droit
         PtDep = New PointF(-(MaSize.Width + longueur) / 2, 0)
         PtFin = New PointF((MaSize.Width + longueur) / 2, 0)
-        PtMilieu = GetPointMilieu(PtDep, PtMilieu)
+        PtMilieu = GetPointMilieu(PtDep, PtFin)
 
 
         ArOld = New MyArc(PtDep, PtMilieu, PtFin)
