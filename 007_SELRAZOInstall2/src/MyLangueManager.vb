@@ -138,9 +138,7 @@ Public Class MyLangueItem
         While s.MoveNext
             mEN = mEN & s.Current.Value & vbCrLf
         End While
-        ' A single empty element leaves a bare CRLF, since the trim needs more than two
-        ' characters.
-        If mEN.Length > 2 Then
+        If mEN.Length >= 2 Then
             mEN = mEN.Remove(mEN.Length - 2, 2)
         End If
         s = Node.Select("FR")
@@ -148,7 +146,7 @@ Public Class MyLangueItem
         While s.MoveNext
             mFR = mFR & s.Current.Value & vbCrLf
         End While
-        If mFR.Length > 2 Then
+        If mFR.Length >= 2 Then
             mFR = mFR.Remove(mFR.Length - 2, 2)
         End If
         s = Node.Select("mis")
