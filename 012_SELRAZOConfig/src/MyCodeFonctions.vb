@@ -243,7 +243,7 @@ Public Class MyCodeFonctions
 
         StartValueWord1 = GetFirstIndexFirstLevel(St, " " & Word1.Trim.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
         StartValueWord2 = GetFirstIndexFirstLevel(St, Word1.Trim.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
-        If StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1 Then
+        If StartValueWord2 > -1 AndAlso (StartValueWord2 = 0 OrElse Not Char.IsLetterOrDigit(St(StartValueWord2 - 1))) AndAlso (StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1) Then
             StartValueWord1 = StartValueWord2
             Ecart = 1
         End If
@@ -307,7 +307,7 @@ Public Class MyCodeFonctions
 
         StartValueWord1 = GetFirstIndexFirstLevel(St, " " & Word1.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
         StartValueWord2 = GetFirstIndexFirstLevel(St, Word1.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
-        If StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1 Then
+        If StartValueWord2 > -1 AndAlso (StartValueWord2 = 0 OrElse Not Char.IsLetterOrDigit(St(StartValueWord2 - 1))) AndAlso (StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1) Then
             StartValueWord1 = StartValueWord2
             Ecart = 1
         End If
@@ -412,7 +412,7 @@ Public Class MyCodeFonctions
 
         StartValueWord1 = GetFirstIndexFirstLevel(St, " " & Word1.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
         StartValueWord2 = GetFirstIndexFirstLevel(St, Word1.ToUpper & " ", InQuoteArray, InLevelParenthesisArray)
-        If StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1 Then
+        If StartValueWord2 > -1 AndAlso (StartValueWord2 = 0 OrElse Not Char.IsLetterOrDigit(St(StartValueWord2 - 1))) AndAlso (StartValueWord2 < StartValueWord1 Or StartValueWord1 = -1) Then
             StartValueWord1 = StartValueWord2
             Ecart = 1
         End If
