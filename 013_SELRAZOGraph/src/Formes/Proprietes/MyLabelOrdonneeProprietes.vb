@@ -80,12 +80,13 @@ Public Class MyLabelOrdonneeProprietes
   End Sub
 
   Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-    Dim frm As New MyDataSourceProprietes(Me.mOrdonnee)
+    Using frm As New MyDataSourceProprietes(Me.mOrdonnee)
     If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
       ' Clones are stored so that nothing is shared with the data source dialog.
       Me.mOrdonnee.mDataSource = CType(frm.mS.mDataSource.Clone, Selrazo.Utilities.MyDataSource)
       Me.mOrdonnee.mSeries = CType(frm.mS.mSeries.Clone, MyGraphSerie)
     End If
+    End Using
   End Sub
 
   Private Sub Button11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button11.Click
