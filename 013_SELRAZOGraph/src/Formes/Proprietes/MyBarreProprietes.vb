@@ -124,8 +124,9 @@ Public Class MyBarreProprietes
         If Lock Then Exit Sub
         ' Lock is held while the text is rewritten, so handlers guarded by Lock ignore the change.
         Lock = True
-        ' Dots become commas, so "2.5" is held as "2,5" before IsNumeric and CDbl read it.
-        Dim S As String = CType(sender, System.Windows.Forms.TextBox).Text.Replace(".", ",")
+        ' Dots become the current decimal separator, so "2.5" is held as "2,5" under a comma
+        ' culture before IsNumeric and CDbl read it.
+        Dim S As String = CType(sender, System.Windows.Forms.TextBox).Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         CType(sender, System.Windows.Forms.TextBox).Text = S
         Lock = False
         If IsNumeric(S) Then

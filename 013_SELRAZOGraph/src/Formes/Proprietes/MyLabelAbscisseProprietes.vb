@@ -59,9 +59,9 @@ Partial Public Class MyLabelAbscisseProprietes
         If Lock = True Then Exit Sub
         Lock = True
         Dim TB As System.Windows.Forms.TextBox = sender
-        ' Typed "." becomes ",", so "1.5" is checked and parsed as "1,5". This expects a culture
-        ' that uses a comma as the decimal separator.
-        Dim Valeur As String = TB.Text.Replace(".", ",")
+        ' Typed "." becomes the current decimal separator, so "1.5" is checked and parsed as 1.5
+        ' whatever the culture.
+        Dim Valeur As String = TB.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         TB.Text = Valeur
         Lock = False
         If IsNumeric(Valeur) Then

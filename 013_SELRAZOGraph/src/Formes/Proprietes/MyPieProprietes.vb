@@ -134,9 +134,9 @@ Public Class MyPieProprietes
 
         Lock = True
         Dim T As TextBox = CType(sender, TextBox)
-        ' A typed point is turned into a comma before the IsNumeric test and the CDbl reads. Lock
-        ' is held while the text is rewritten.
-        Dim v As String = T.Text.Replace(".", ",")
+        ' A typed point is turned into the current decimal separator before the IsNumeric test and
+        ' the CDbl reads. Lock is held while the text is rewritten.
+        Dim v As String = T.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         T.Text = v
         Lock = False
 

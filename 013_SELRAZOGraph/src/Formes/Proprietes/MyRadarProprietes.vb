@@ -160,9 +160,9 @@ Public Class MyRadarProprietes
         If Lock Then Exit Sub
         Lock = True
         Dim T As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
-        ' A dot becomes a comma, so "12.5" is written back as "12,5" before IsNumeric and CSng
-        ' parse it.
-        Dim txt As String = T.Text.Replace(".", ",")
+        ' A dot becomes the current decimal separator, so "12.5" is written back as "12,5" under a
+        ' comma culture before IsNumeric and CSng parse it.
+        Dim txt As String = T.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         T.Text = txt
         Lock = False
         If IsNumeric(txt) Then
