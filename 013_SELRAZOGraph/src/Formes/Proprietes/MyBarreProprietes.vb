@@ -132,9 +132,9 @@ Public Class MyBarreProprietes
         If IsNumeric(S) Then
             ReInitProprietes()
         Else
-            ' Non-numeric text is reset to "0" without updating mBarre; the width is written on
-            ' the next ReInitProprietes.
+            ' Non-numeric text is reset to "0", and mBarre takes that width too.
             CType(sender, System.Windows.Forms.TextBox).Text = "0"
+            ReInitProprietes()
         End If
     End Sub
     Private Sub Epaisseur3D_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Epaisseur3D.ValueChanged

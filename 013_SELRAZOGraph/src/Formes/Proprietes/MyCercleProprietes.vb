@@ -90,9 +90,9 @@ Namespace Formes.Proprietes
             S.Text = T
             ' The lock is released before ReInitProprietes, which would otherwise exit at once.
             Me.Lock = False
-            ' Text that is not numeric is reset to "0" without updating the circle, so Rayon keeps
-            ' its previous value until the next refresh.
-            If IsNumeric(T) Then Me.ReInitProprietes() Else S.Text = "0"
+            ' Text that is not numeric is reset to "0", and the circle takes that radius too.
+            If Not IsNumeric(T) Then S.Text = "0"
+            Me.ReInitProprietes()
         End Sub
         Private Sub IsValeur_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IsValeur.CheckedChanged, IsSchema.CheckedChanged
             Me.ReInitProprietes()

@@ -141,9 +141,9 @@ Public Class MyPieProprietes
         Lock = False
 
 
-        ' Non-numeric text is reset to "0" without updating mPie. The model keeps its previous
-        ' value until the next change.
-        If IsNumeric(v) Then ReInitProprietes() Else T.Text = "0"
+        ' Non-numeric text is reset to "0", and mPie takes that value too.
+        If Not IsNumeric(v) Then T.Text = "0"
+        ReInitProprietes()
 
     End Sub
 

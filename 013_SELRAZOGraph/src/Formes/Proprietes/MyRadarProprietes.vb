@@ -168,9 +168,9 @@ Public Class MyRadarProprietes
         If IsNumeric(txt) Then
             ReInitProprietes()
         Else
-            ' Non-numeric text is replaced by "0" without calling ReInitProprietes. mRadar keeps
-            ' its previous value until another change writes the controls back.
+            ' Non-numeric text is replaced by "0", and mRadar takes that value too.
             T.Text = "0"
+            ReInitProprietes()
         End If
     End Sub
 

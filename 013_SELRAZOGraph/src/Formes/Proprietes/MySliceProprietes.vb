@@ -119,8 +119,9 @@ Public Class MySliceProprietes : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         If IsNumeric(TT) Then
             ReInitProprietes()
         Else
-            ' mSlice is not updated here; this "0" is read on the next call to ReInitProprietes.
+            ' Non-numeric text is reset to "0", and mSlice takes that value too.
             V.Text = "0"
+            ReInitProprietes()
         End If
     End Sub
 
