@@ -122,6 +122,9 @@ Namespace Formes.Calques
                     RemoveHandler CC.MouseMove, AddressOf Me.C_MouseMove
                 End If
             Next
+            For K As Integer = Me.Controls.Count - 1 To 0 Step -1
+                Me.Controls(K).Dispose()
+            Next
             Me.Controls.Clear()
         End Sub
         Public Sub Initialisation()
@@ -321,6 +324,7 @@ Namespace Formes.Calques
                     ' locked.
                     If Not (mGR.Carte.BmpListe.Count = Me.Controls.Count) And TempCalque Is Nothing Then
                         Me.Initialisation()
+                        Return True
                     End If
                 End If
             End If
@@ -415,7 +419,7 @@ Namespace Formes.Calques
                         If C.Top < C2.Top Then
                             mGR.Carte.BmpListe.InsertAfter(mGR.Carte.BmpListe.GetIndiceOrder(C2.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
 
-                        ElseIf C.Top > C2.Top + C2.Height Then
+                        ElseIf C.Top >= C2.Top + C2.Height Then
                             mGR.Carte.BmpListe.InsertBefore(mGR.Carte.BmpListe.GetIndiceOrder(C2.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
                         End If
                         ClearTempCalque()
