@@ -1793,7 +1793,7 @@ Partial Public Class MyGraph
     End Function
     Public Shared Function OpenXML(ByVal Path As String, ByVal Width As Integer, ByVal Height As Integer, ByVal IsRedraw As Boolean) As MyGraph
         If File.Exists(Path) Then
-            Dim Strm As New FileStream(Path, FileMode.Open)
+            Dim Strm As New FileStream(Path, FileMode.Open, FileAccess.Read)
             Dim tmpGraph As New MyGraph
             Try
                 ' DTDs are ignored and no resolver is set, so no external DTD or entity is fetched
