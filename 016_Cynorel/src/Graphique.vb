@@ -471,7 +471,7 @@ Public Class Graphique
                 'Sauve dans le clipboard l'image des objets sélectionnés.
                 Dim bm As Bitmap = GR.GraphCollec(GR.GraphCollec.ActiveIndex).GetBitmap(GR.P.Width, GR.P.Height)
                 If bm IsNot Nothing Then
-                    Clipboard.SetDataObject(bm)
+                    Clipboard.SetDataObject(bm, True)
                     bm.Dispose()
                 End If
             Case 5
