@@ -275,10 +275,10 @@ Public Class DiagBatons
         Code = ""
         ' The MinMax line is written only when MinMax1 reports valid bounds.
         If MinMax1.IsValid Then
-            Code = Code & "  MinMax xmin=" & MinMax1.XMin.ToString
-            Code = Code & " xmax=" & MinMax1.XMax.ToString
-            Code = Code & " ymin=" & MinMax1.YMin.ToString
-            Code = Code & " ymax=" & MinMax1.YMax.ToString & " ;" & vbCrLf
+            Code = Code & "  MinMax xmin=" & MinMax1.XMin.ToString.Replace(",", ".")
+            Code = Code & " xmax=" & MinMax1.XMax.ToString.Replace(",", ".")
+            Code = Code & " ymin=" & MinMax1.YMin.ToString.Replace(",", ".")
+            Code = Code & " ymax=" & MinMax1.YMax.ToString.Replace(",", ".") & " ;" & vbCrLf
         End If
         Return Code
     End Function

@@ -140,7 +140,7 @@ Public Class DiagFonc
             txt = ""
             AddCode(txt, "Tab TEMP.Fonction;")
 
-            AddCode(txt, "  For X = " & MinMax1.XMin.ToString & " To " & MinMax1.XMax.ToString & " Step " & Pas.Text & " ;")
+            AddCode(txt, "  For X = " & MinMax1.XMin.ToString.Replace(",", ".") & " To " & MinMax1.XMax.ToString.Replace(",", ".") & " Step " & Pas.Text & " ;")
 
             For i = 0 To Fonc.Lines.Length - 1
                 AddCode(txt, "    " & Fonc.Lines(i) & ";")
@@ -272,8 +272,8 @@ Public Class DiagFonc
 
         Dim Code As String = ""
         If MinMax1.IsValid Then
-            Code &= "  MinMax xmin=" & MinMax1.XMin.ToString & " xmax=" & MinMax1.XMax.ToString _
-            & " ymin=" & MinMax1.YMin.ToString & " ymax=" & MinMax1.YMax.ToString & " ;" & vbCrLf
+            Code &= "  MinMax xmin=" & MinMax1.XMin.ToString.Replace(",", ".") & " xmax=" & MinMax1.XMax.ToString.Replace(",", ".") _
+            & " ymin=" & MinMax1.YMin.ToString.Replace(",", ".") & " ymax=" & MinMax1.YMax.ToString.Replace(",", ".") & " ;" & vbCrLf
         End If
 
         Return Code

@@ -271,9 +271,8 @@ Public Class DiagNuage
     Private Function GetMinMaxSyntaxe() As String
         Dim Suite As String = ""
         If MinMax1.IsValid Then
-            ' Single.ToString uses the current culture, so the decimal separator follows the
-            ' user's settings.
-            Suite &= "  MinMax xmin=" & MinMax1.XMin.ToString & " xmax=" & MinMax1.XMax.ToString & " ymin=" & MinMax1.YMin.ToString & " ymax=" & MinMax1.YMax.ToString & " ;" & vbCrLf
+            ' Decimal commas from the current culture are written as points, as the script reads them.
+            Suite &= "  MinMax xmin=" & MinMax1.XMin.ToString.Replace(",", ".") & " xmax=" & MinMax1.XMax.ToString.Replace(",", ".") & " ymin=" & MinMax1.YMin.ToString.Replace(",", ".") & " ymax=" & MinMax1.YMax.ToString.Replace(",", ".") & " ;" & vbCrLf
         End If
         Return Suite
     End Function
