@@ -53,7 +53,7 @@ Namespace Base.Divers
                 Dim Calque As String = OrderDraw(IndiceCalque)
                 Dim Objet As MyBMPCalque = DirectCast(Me(Calque), MyBMPCalque)
                 If Not Objet Is Nothing Then
-                    Result &= NiveauSRceChaine & "<Calque Nom='" & Objet.Nom & "'>" & vbCrLf
+                    Result &= NiveauSRceChaine & "<Calque Nom='" & System.Security.SecurityElement.Escape(Objet.Nom) & "'>" & vbCrLf
                     Result &= NiveauSRceChaine & vbTab & "<Visible>" & Objet.IsVisible.ToString & "</Visible>" & vbCrLf
                     Result &= NiveauSRceChaine & vbTab & "<Indice>" & IndiceCalque.ToString & "</Indice>" & vbCrLf
                     Result &= NiveauSRceChaine & vbTab & "<Label>" & Selrazo.Config.MyXML.GetXMLString(Objet.Label) & "</Label>" & vbCrLf
@@ -65,8 +65,8 @@ Namespace Base.Divers
         End Function
         ''' <summary>
         ''' Restores labels, visibility and draw order from the Calque elements that GetXML writes.
-        ''' Only names that match a stored key exactly, which means upper case, are loaded; other
-        ''' names are read and then ignored. OrderDraw must already hold at least as many entries as
+        ''' Names are upper-cased to match the stored keys; names with no stored layer are read and
+        ''' then ignored. OrderDraw must already hold at least as many entries as
         ''' layers loaded, because slots are overwritten, not added.
         ''' </summary>
         Public Sub SetXML(ByVal It As XPathNodeIterator)
@@ -81,7 +81,7 @@ Namespace Base.Divers
             Dim ValeurIndiceNew As Integer
             Dim ValeurIndiceDecalage As Integer
             While (It.MoveNext())
-                NomCalque = It.Current.GetAttribute("Nom", "")
+                NomCalque = It.Current.GetAttribute("Nom", "").ToUpper
                 If Me.Contains(NomCalque) Then
                     Calque = Me(NomCalque)
 
@@ -267,12 +267,11 @@ Namespace Base.Divers
         End Sub
         Public Sub Remove(ByVal NomCalque As String) Implements Selrazo.Utilities.Tableaux.IBmpListe.Remove
 
-            ' Contains, GetIndiceOrder and Dictionary.Remove compare exactly, so the name must be
-            ' given in upper case to be found.
-            If Contains(NomCalque) Then
-                Dim Index As Integer = GetIndiceOrder(NomCalque)
+            ' The name is upper-cased to match the keys and OrderDraw entries Add stores.
+            If Contains(NomCalque.ToUpper) Then
+                Dim Index As Integer = GetIndiceOrder(NomCalque.ToUpper)
                 If Index > -1 Then OrderDraw.RemoveAt(Index)
-                Dictionary.Remove(NomCalque)
+                Dictionary.Remove(NomCalque.ToUpper)
                 onRemoveCalque()
 
             End If
