@@ -94,7 +94,7 @@ Namespace Couches.Traces
                 k = OrderDraw(ic)
                 c = CType(Me(k), MyBMPCalque)
                 If Not c Is Nothing Then
-                    s &= sss & "<Calque Nom='" & c.Nom & "'>" & vbNewLine
+                    s &= sss & "<Calque Nom='" & System.Security.SecurityElement.Escape(c.Nom) & "'>" & vbNewLine
                     s &= sss & vbTab & "<Visible>" & c.IsVisible.ToString & "</Visible>" & vbNewLine
                     s &= sss & vbTab & "<Indice>" & ic.ToString & "</Indice>" & vbNewLine
                     s &= sss & vbTab & "<Label>" & MyXML.GetXMLString(c.Label) & "</Label>" & vbNewLine
@@ -117,8 +117,7 @@ Namespace Couches.Traces
             Dim c As MyBMPCalque
             Dim It1 As Xml.XPath.XPathNodeIterator
             While It.MoveNext
-                NomCalque = It.Current.GetAttribute("Nom", "")
-                ' Contains compares exactly, so the Nom attribute must match the upper-cased key.
+                NomCalque = It.Current.GetAttribute("Nom", "").ToUpper
                 ' Unmatched names are skipped.
                 If Me.Contains(NomCalque) Then
                     c = CType(Me(NomCalque), MyBMPCalque)
@@ -231,10 +230,9 @@ Namespace Couches.Traces
         '     Add
         ' -----------------------------------------------------------------
         Public Sub Add(ByVal NomCalque As String, ByVal B As IBmpCalque) Implements IBmpListe.Add
-            ' The duplicate check uses the name as given. The key and the OrderDraw entry are
-            ' upper-cased, while B.Nom keeps the caller's casing. An existing name is ignored
-            ' without raising AddCalque.
-            If Not Me.Contains(NomCalque) Then
+            ' The key and the OrderDraw entry are upper-cased, while B.Nom keeps the caller's
+            ' casing. An existing name is ignored without raising AddCalque.
+            If Not Me.Contains(NomCalque.ToUpper) Then
                 Me.OrderDraw.Add(NomCalque.ToUpper)
                 B.Nom = NomCalque
                 ' B must be a MyBMPCalque, or this cast throws InvalidCastException.
@@ -250,13 +248,12 @@ Namespace Couches.Traces
         '     Remove
         ' -----------------------------------------------------------------
         Public Sub Remove(ByVal NomCalque As String) Implements IBmpListe.Remove
-            If Me.Contains(NomCalque) Then
-                Dim I As Integer = Me.GetIndiceOrder(NomCalque)
+            If Me.Contains(NomCalque.ToUpper) Then
+                Dim I As Integer = Me.GetIndiceOrder(NomCalque.ToUpper)
                 If I > -1 Then
                     Me.OrderDraw.RemoveAt(I)
                 End If
-                ' ne fait rien, car tient compte de la casse
-                Me.Dictionary.Remove(NomCalque)
+                Me.Dictionary.Remove(NomCalque.ToUpper)
                 ' Raised whenever Contains matched.
                 onRemoveCalque()
             End If
