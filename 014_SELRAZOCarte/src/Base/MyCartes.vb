@@ -1054,7 +1054,7 @@ Partial Public Class MyCartes
                     End If
                 Next
 
-                For i = 0 To iAccel
+                For i = 0 To Math.Min(iAccel, Me.Count - 1)
                     valeur = Me.Item(i).Identifiant
                     If valeur = ID Then
                         iAccel = i
@@ -1086,7 +1086,7 @@ Partial Public Class MyCartes
                 End If
             Next
 
-            For i = 0 To iAccel
+            For i = 0 To Math.Min(iAccel, Me.Count - 1)
                 Dim valeur As String = Me.Item(i).Identifiant
                 If valeur = ID Then
                     iAccel = i
