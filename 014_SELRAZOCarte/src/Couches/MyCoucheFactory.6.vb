@@ -933,7 +933,7 @@ Partial Public MustInherit Class MyCoucheFactory
             X.Append(vbCrLf)
         End If
 
-        X.Append(Tab & "<Couche Nom='" & Me.NomCouche & "' Type='" & Me.TypeParent.ToString & "'>" & vbCrLf)
+        X.Append(Tab & "<Couche Nom='" & System.Security.SecurityElement.Escape(Me.NomCouche) & "' Type='" & Me.TypeParent.ToString & "'>" & vbCrLf)
 
 
         X.Append(Me.GetXMLBase(niveau + 1))

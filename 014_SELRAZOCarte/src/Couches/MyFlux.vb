@@ -404,7 +404,7 @@ Namespace Couches
                 Str.Append(vbCrLf)
                 Str.Append(vbCrLf)
             End If
-            Str.Append(ST & "<Couche Nom='" & NomCouche & "' Type='" & TypeParent.ToString & "'>" & vbCrLf)
+            Str.Append(ST & "<Couche Nom='" & System.Security.SecurityElement.Escape(NomCouche) & "' Type='" & TypeParent.ToString & "'>" & vbCrLf)
 
             'Flu
             Dim Var As MyVariable
