@@ -984,7 +984,7 @@ Public Property BoundsLabels() As MySeries
 
 
    Public Overrides Function GetFirstPoint() As System.Drawing.PointF
-      If mSerieBounds.Count() = 4 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
+      If mSerieBounds.Count() = 4 AndAlso mSelectedIndex >= 0 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
          Dim X1 As Integer = CInt(mSerieBounds("X")(mSelectedIndex).Valeur)
          Dim Y1 As Integer = CInt(mSerieBounds("Y")(mSelectedIndex).Valeur)
          Dim W1 As Integer = CInt(mSerieBounds("WIDTH")(mSelectedIndex).Valeur)
