@@ -884,7 +884,7 @@ Partial Public Class MySpline
         ' result is the box centre. For example a box at X 98, Y 48, 4x4 gives (100, 50) plus
         ' RectCentre, before it is mapped by GetCoordFromPetitGraph.
         If mSerieBounds.Count <> 4 Then Exit Function
-        If mSerieBounds("X").Count > mSelectedIndex Then
+        If mSelectedIndex >= 0 AndAlso mSerieBounds("X").Count > mSelectedIndex Then
             Dim mX As Integer = mSerieBounds("X").Item(mSelectedIndex).Valeur
             Dim mY As Integer = mSerieBounds("Y").Item(mSelectedIndex).Valeur
 
