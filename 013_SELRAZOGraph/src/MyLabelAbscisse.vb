@@ -659,7 +659,7 @@ Public Class MyLabelAbscisse
     End Function
     Public Overrides Function GetFirstPoint() As System.Drawing.PointF
         If mSerieBounds.Count = 4 Then
-            If mSerieBounds.Item("X").Count > mSelectedIndex Then
+            If mSelectedIndex >= 0 AndAlso mSerieBounds.Item("X").Count > mSelectedIndex Then
 
                 Dim posx, posy, width, height As Integer
                 posx = mSerieBounds.Item("X").Item(mSelectedIndex).Valeur
