@@ -232,13 +232,13 @@ Partial Public Class MyLigne
       ' This is the reference form. It stores only the name and optionally the data, so reading
       ' it back resolves only where a style with that name exists.
       If WithData Then
-         S.Append(tab + "<Ligne Nom=""" + Nom + """>" + vbCrLf)
+         S.Append(tab + "<Ligne Nom=""" + System.Security.SecurityElement.Escape(Nom) + """>" + vbCrLf)
 
          S.Append(GetXMLData(niveau + 1))
 
          Selrazo.Config.MyXML.SetBaliseFerme(S, niveau, "Ligne")
       Else
-         S.Append(tab + "<Ligne Nom=""" + Nom + """/>" + vbCrLf)
+         S.Append(tab + "<Ligne Nom=""" + System.Security.SecurityElement.Escape(Nom) + """/>" + vbCrLf)
       End If
       Return S.ToString
    End Function
