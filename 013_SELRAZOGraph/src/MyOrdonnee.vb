@@ -184,13 +184,13 @@ Partial Public Class MyOrdonnee
             Start &= vbTab
         Next
         If WithData Then
-            XML.Append(Start & "<Axe Nom=""" & Nom & """>" & vbCrLf)
+            XML.Append(Start & "<Axe Nom=""" & System.Security.SecurityElement.Escape(Nom) & """>" & vbCrLf)
             XML.Append(mSeries.GetXML(niveau + 1))
             SetBaliseFerme(XML, niveau, "Axe")
         Else
             ' Without data only the reference is written, which SetXML resolves back through
             ' Open.
-            XML.Append(Start & "<Axe Nom=""" & Nom & """/>" & vbCrLf)
+            XML.Append(Start & "<Axe Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & vbCrLf)
         End If
         Return XML.ToString
     End Function
