@@ -238,13 +238,13 @@ Partial Public Class MyRadar
         If WithData Then
             ' With data, only the style name, the data and the centre are written. The style
             ' itself must stay loadable under that name when reading back.
-            SB.Append(IndentStyle & "<Radar Nom=" & """" & Nom & """" & ">" & vbCrLf)
+            SB.Append(IndentStyle & "<Radar Nom=" & """" & System.Security.SecurityElement.Escape(Nom) & """" & ">" & vbCrLf)
             'données (qui sont dans le serverxml)
             SB.Append(GetXMLData(niveau + 1))
             MyXML.SetBalise(SB, niveau + 1, "Centre", MyXML.GetXMLPointF(New Point(Me.Coord1.X, Me.Coord1.Y)))
             MyXML.SetBaliseFerme(SB, niveau, "Radar")
         Else
-            SB.Append(IndentStyle & "<Radar Nom=" & """" & Nom & """" & "/>" & vbCrLf)
+            SB.Append(IndentStyle & "<Radar Nom=" & """" & System.Security.SecurityElement.Escape(Nom) & """" & "/>" & vbCrLf)
         End If
 
         Return SB.ToString
