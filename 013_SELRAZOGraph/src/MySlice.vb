@@ -267,12 +267,12 @@ Partial Public Class MySlice : Inherits MyGraphItemSerie : Implements ILegende
             S &= vbTab
         Next
         If WithData Then
-            St.Append(S + "<Slice Nom=""" + Nom + """>" & vbNewLine)
+            St.Append(S + "<Slice Nom=""" + System.Security.SecurityElement.Escape(Nom) + """>" & vbNewLine)
             St.Append(GetXMLData(niveau + 1))
             MyXML.SetBalise(St, niveau + 1, "Centre", MyXML.GetXMLPointF(New Point(CInt(Me.Coord1.X), CInt(Me.Coord1.Y))))
             MyXML.SetBaliseFerme(St, niveau, "Slice")
         Else
-            St.Append(S + "<Slice Nom=""" + Nom + """/>" & vbNewLine)
+            St.Append(S + "<Slice Nom=""" + System.Security.SecurityElement.Escape(Nom) + """/>" & vbNewLine)
         End If
         Return St.ToString
     End Function
