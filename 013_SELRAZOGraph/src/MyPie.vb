@@ -263,13 +263,13 @@ Partial Public Class MyPie
         If WithData Then
             ' The named form stores only the name. On load, SetXML rebuilds the style from
             ' Open(Nom).
-            sXML.Append(Tab & "<Slice Nom=""" & Nom & """>" & ControlChars.NewLine)
+            sXML.Append(Tab & "<Slice Nom=""" & System.Security.SecurityElement.Escape(Nom) & """>" & ControlChars.NewLine)
             sXML.Append(GetXMLData(niveau + 1))
             MyXML.SetBalise(sXML, niveau + 1, "Centre", MyXML.GetXMLPointF(New Point(Coord1.X, Coord1.Y)))
             MyXML.SetBalise(sXML, niveau + 1, "Rayon", mR.ToString)
             MyXML.SetBaliseFerme(sXML, niveau, "Slice")
         Else
-            sXML.Append(Tab & "<Slice Nom=""" & Nom & """/>" & ControlChars.NewLine)
+            sXML.Append(Tab & "<Slice Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & ControlChars.NewLine)
         End If
 
         Return sXML.ToString
