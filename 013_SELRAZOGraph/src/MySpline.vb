@@ -272,11 +272,11 @@ Partial Public Class MySpline
         Next
 
         If WithData Then
-            mTmp.Append(t & "<Spline Nom=" & Chr(34) & Nom & Chr(34) & ">" & vbCrLf)
+            mTmp.Append(t & "<Spline Nom=" & Chr(34) & System.Security.SecurityElement.Escape(Nom) & Chr(34) & ">" & vbCrLf)
             mTmp.Append(GetXMLData(niveau + 1))
             MyXML.SetBaliseFerme(mTmp, niveau, "Spline")
         Else
-            mTmp.Append(t & "<Spline Nom=" & Chr(34) & Nom & Chr(34) & "/>" & vbCrLf)
+            mTmp.Append(t & "<Spline Nom=" & Chr(34) & System.Security.SecurityElement.Escape(Nom) & Chr(34) & "/>" & vbCrLf)
         End If
         Return mTmp.ToString
     End Function
