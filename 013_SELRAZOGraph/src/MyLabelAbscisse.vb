@@ -158,11 +158,11 @@ Public Class MyLabelAbscisse
             _Message &= vbTab
         Next
         If WithData Then
-            _Texte.Append(_Message & "<LabelAxe Nom=""" & Nom & """>" & vbCrLf)
+            _Texte.Append(_Message & "<LabelAxe Nom=""" & System.Security.SecurityElement.Escape(Nom) & """>" & vbCrLf)
             _Texte.Append(GetXMLData(niveau + 1))
             MyXML.SetBaliseFerme(_Texte, niveau, "LabelAxe")
         Else
-            _Texte.Append(_Message & "<LabelAxe Nom=""" & Nom & """/>" & vbCrLf)
+            _Texte.Append(_Message & "<LabelAxe Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & vbCrLf)
         End If
         Return _Texte.ToString
     End Function
