@@ -186,8 +186,8 @@ Public Class MyLabelAbscisse
         If Not File.Exists(Path) Then Return Nothing
         Dim FileIO As New System.IO.FileStream(Path, IO.FileMode.Open)
         Dim XMLR As XPath.XPathDocument
-        XMLR = New XPath.XPathDocument(FileIO)
         Try
+            XMLR = New XPath.XPathDocument(FileIO)
             C.SetXML(XMLR, "", Nom, False)
         Catch e As Exception
             FileIO.Close()
