@@ -301,8 +301,8 @@ Partial Public Class MyPie
         Dim G As New MyPie(False)
         If File.Exists(Path) Then
             Dim FileStrm As New FileStream(Path, FileMode.Open)
-            Dim xPathDoc As New System.Xml.XPath.XPathDocument(FileStrm)
             Try
+                Dim xPathDoc As New System.Xml.XPath.XPathDocument(FileStrm)
                 G.SetXML(xPathDoc, "", Nom, False)
             Catch ex As Exception
                 FileStrm.Close()
