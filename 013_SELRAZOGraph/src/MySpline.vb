@@ -307,9 +307,9 @@ Partial Public Class MySpline
         Dim _New As MySpline
         If IO.File.Exists(Path) Then
             Dim FileStream As New System.IO.FileStream(Path, System.IO.FileMode.Open)
-            _XMLDoc = New XPathDocument(FileStream)
             _New = New MySpline(False)
             Try
+                _XMLDoc = New XPathDocument(FileStream)
                 _New.SetXML(_XMLDoc, "", Nom, False)
             Catch ex As Exception
                 FileStream.Close()
