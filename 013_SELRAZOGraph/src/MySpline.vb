@@ -786,7 +786,7 @@ Partial Public Class MySpline
         Nom = C.Nom
         mBack = C.mBack.Clone
         mSeries = CType(C.mSeries.Clone, MyGraphSerie)
-        mDataSource = CType(mDataSource.Clone, MyDataSource)
+        mDataSource = CType(C.mDataSource.Clone, MyDataSource)
 
         mSchema = CType(C.mSchema.Clone, Utilities.Schemas.MySchemaCouleur)
         mIsSchema = C.mIsSchema
