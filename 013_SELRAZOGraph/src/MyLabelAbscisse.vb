@@ -694,7 +694,7 @@ Public Class MyLabelAbscisse
         Nom = A.Nom
         mBack = DirectCast(A.mBack.Clone, MyBackground)
         mSeries = DirectCast(A.mSeries.Clone, MyGraphSerie)
-        mDataSource = DirectCast(mDataSource.Clone, MyDataSource)
+        mDataSource = DirectCast(A.mDataSource.Clone, MyDataSource)
         mSchema = DirectCast(A.mSchema.Clone, MySchemaCouleur)
         mIsSchema = A.mIsSchema
         mRefValue = A.mRefValue
