@@ -942,6 +942,10 @@ Partial Public Class MySpline
         mNew.mSchemaBordure = CType(mSchemaBordure.Clone, Utilities.Schemas.MySchemaBord)
         mNew.mIsSchema = mIsSchema
         mNew.mLegend = CType(mLegend.Clone, MyLegend)
+        mNew.PoliceAbscisses = PoliceAbscisses.Clone
+        mNew.mPoliceValeurs = mPoliceValeurs.Clone
+        mNew.mIsAbscisseLabel = mIsAbscisseLabel
+        mNew.mIsValuesLabel = mIsValuesLabel
 
         ' Layout rectangles and scaling are copied so the clone draws at the same place and size.
         mNew.RectCentre = RectCentre
