@@ -918,7 +918,7 @@ Partial Public Class MyBarre
 
     Public Overrides Function GetFirstPoint() As System.Drawing.PointF
         If mSerieBounds.Count = 4 Then
-            If mSerieBounds.Item("X").Count > mSelectedIndex Then
+            If mSelectedIndex >= 0 AndAlso mSerieBounds.Item("X").Count > mSelectedIndex Then
                 Dim MyRes As PointF
                 ' Returns the centre of the selected bar, converted by GetCoordFromPetitGraph. If
                 ' the index test fails, the function ends without Return and yields PointF (0,0).
@@ -1131,7 +1131,7 @@ Partial Public Class MyBarre
         Me.mBack = C.mBack.Clone
         Me.TypeBarre = C.TypeBarre
         Me.mSeries = C.mSeries.Clone()
-        Me.mDataSource = Me.mDataSource.Clone
+        Me.mDataSource = C.mDataSource.Clone
         Me.mSchema = C.mSchema.Clone()
         Me.mIsSchema = C.mIsSchema
 
