@@ -336,7 +336,10 @@ Partial Public Class MySpline
         'Initialisation
         If IsAssembly(Nom) Then
             Dim _Assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-            Dim mTmp As MySpline = Open(_Assembly.GetManifestResourceStream(MySpline.GetAssemblyName(Nom)), Nom)
+            Dim mTmp As MySpline
+            Using RS As IO.Stream = _Assembly.GetManifestResourceStream(MySpline.GetAssemblyName(Nom))
+                mTmp = Open(RS, Nom)
+            End Using
             mTmp.Nom = Nom
             Return mTmp
         Else
