@@ -210,7 +210,10 @@ Public Class MyLabelAbscisse
         If IsAssembly(Nom) Then
             Dim myAssembly As System.Reflection.Assembly
             myAssembly = System.Reflection.Assembly.GetExecutingAssembly
-            Dim C As MyLabelAbscisse = Open(myAssembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim C As MyLabelAbscisse
+            Using RS As Stream = myAssembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                C = Open(RS, Nom)
+            End Using
             C.Nom = Nom
             Return C
         Else
@@ -605,7 +608,9 @@ Public Class MyLabelAbscisse
                             Reg1 = PoliceValeurs.GetRegion(g, VX, VY)
                             Dim Reg2 As Region = oldReg.Clone
                             Reg2.Intersect(Reg1)
-                            If Not (Reg2.GetBounds(g).Width > 0 And Reg2.GetBounds(g).Height > 0) Then
+                            Dim RI As RectangleF = Reg2.GetBounds(g)
+                            Reg2.Dispose()
+                            If Not (RI.Width > 0 And RI.Height > 0) Then
                                 Dim RO As RectangleF = Reg1.GetBounds(g)
 
                                 Xarr.Add(RO.X)
@@ -615,6 +620,7 @@ Public Class MyLabelAbscisse
                                 PoliceValeurs.Draw(g, VX, VY)
                                 oldReg.Union(Reg1)
                             End If
+                            Reg1.Dispose()
 
                         End If
                     End If
@@ -628,6 +634,7 @@ Public Class MyLabelAbscisse
         mSerieBounds.Add(New MySerie("HEIGHT", Parseur.MyVariable.TypeDeVariable.[Double], "0", "", Harr))
 
         transform.Dispose()
+        oldReg.Dispose()
         g.Restore(S)
 
     End Sub
