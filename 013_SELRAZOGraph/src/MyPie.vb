@@ -330,7 +330,10 @@ Partial Public Class MyPie
         If IsAssembly(Nom) Then
             Dim assem As System.Reflection.Assembly
             assem = System.Reflection.Assembly.GetExecutingAssembly
-            Dim G As MyPie = Open(assem.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
+            Dim G As MyPie
+            Using RS As Stream = assem.GetManifestResourceStream(GetAssemblyName(Nom))
+                G = Open(RS, Nom)
+            End Using
             G.Nom = Nom
             Return G
         Else
@@ -870,17 +873,20 @@ Partial Public Class MyPie
                         Dim ResRegion As System.Drawing.Region = P.Clone
                         ResRegion.Intersect(r)
                         Dim VisibleClip As RectangleF = ResRegion.GetBounds(g)
+                        ResRegion.Dispose()
                         ' Empty intersection bounds mean the label does not overlap any label
                         ' already drawn.
                         If Not ((VisibleClip.Width > 0 And VisibleClip.Height > 0)) Then
                             PoliceValeurs.Draw(g, DeltaX, DeltaY)
                             P.Union(r)
                         End If
+                        r.Dispose()
                     End If
                 Next
             End If
         Next
         myMatrix.Dispose()
+        P.Dispose()
         g.Restore(gs)
     End Sub
 
