@@ -620,6 +620,8 @@ Partial Public Class MyPie
         Dim RectVraiRel As New Rectangle(RectVrai.X, RectVrai.Y, RectVrai.Width, RectVrai.Height)
 
         If RectVraiRel.Width < 1 Or RectVraiRel.Height < 1 Then
+            myMatrix.Dispose()
+            g.Restore(gs)
             Exit Sub
         End If
         ' Series are copied out of the dictionary in its enumeration order, which is also the
@@ -822,6 +824,9 @@ Partial Public Class MyPie
 
         Dim RectVraiRel As New Rectangle(RectVrai.X, RectVrai.Y, RectVrai.Width, RectVrai.Height)
         If RectVraiRel.Width < 1 Or RectVraiRel.Height < 1 Then
+            myMatrix.Dispose()
+            P.Dispose()
+            g.Restore(gs)
             Exit Sub
         End If
         For Each Serie As MySerie In Liste
