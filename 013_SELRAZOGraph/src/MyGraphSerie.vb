@@ -211,12 +211,12 @@ Public Class MyGraphSerie
                 Dim MyS As New Utilities.MySerie
                 MyS.Nom = "Serie1"
                 MyS.mT = Parseur.MyVariable.TypeDeVariable.Decimal
-                MyS.AddListe("0,4,8,-5,5,1,-4")
+                MyS.AddListe("0,4,8,-5,5,1")
                 Me.mSeries.Add(MyS)
                 MyS = New Utilities.MySerie
                 MyS.Nom = "Serie2"
                 MyS.mT = Parseur.MyVariable.TypeDeVariable.Decimal
-                MyS.AddListe("8,4,-8,0,-5,7,2")
+                MyS.AddListe("8,4,-8,0,-5,7")
                 Me.mSeries.Add(MyS)
                 Me.mBounds.Nom = "RAYONS"
                 Me.mBounds.mT = Parseur.MyVariable.TypeDeVariable.Decimal
