@@ -207,11 +207,11 @@ Public Class MyAbscisse
         ' Writes only a reference by name, which SetXML reads back through the Nom attribute.
         ' The series follow only when WithData is set.
         If WithData Then
-            sb.Append(NIndent & "<Axe " & "Nom=" & """" & Nom & """" & ">" & vbCrLf)
+            sb.Append(NIndent & "<Axe " & "Nom=" & """" & System.Security.SecurityElement.Escape(Nom) & """" & ">" & vbCrLf)
             sb.Append(mSeries.GetXML(niveau + 1))
             Config.MyXML.SetBaliseFerme(sb, niveau, "Axe")
         Else
-            sb.Append(NIndent & "<Axe " & "Nom=" & """" & Nom & """" & "/>" & vbCrLf)
+            sb.Append(NIndent & "<Axe " & "Nom=" & """" & System.Security.SecurityElement.Escape(Nom) & """" & "/>" & vbCrLf)
         End If
 
         Return sb.ToString
