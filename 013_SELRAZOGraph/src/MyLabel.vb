@@ -515,11 +515,11 @@ Partial Public Class MyLabel
             i += 1
         Loop
         If WithData Then
-            b.Append(t & "<Label Nom=""" & Me.Nom & """>" & vbCrLf)
+            b.Append(t & "<Label Nom=""" & System.Security.SecurityElement.Escape(Me.Nom) & """>" & vbCrLf)
             b.Append(GetXMLData(niveau + 1))
             SetBaliseFerme(b, niveau, "Label")
         Else
-            b.Append(t & "<Label Nom=""" & Me.Nom & """/>" & vbCrLf)
+            b.Append(t & "<Label Nom=""" & System.Security.SecurityElement.Escape(Me.Nom) & """/>" & vbCrLf)
         End If
         Return b.ToString()
     End Function
