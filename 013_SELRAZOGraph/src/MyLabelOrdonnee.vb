@@ -246,11 +246,11 @@ Partial Public Class MyLabelOrdonnee
             tabs = tabs & vbTab
         Next
         If WithData = True Then
-            sb.Append(tabs & "<LabelAxe Nom=" & Chr(34) & Nom & Chr(34) & ">" & vbCrLf)
+            sb.Append(tabs & "<LabelAxe Nom=" & Chr(34) & System.Security.SecurityElement.Escape(Nom) & Chr(34) & ">" & vbCrLf)
             sb.Append(GetXMLData(niveau + 1))
             MyXML.SetBaliseFerme(sb, niveau, "LabelAxe")
         Else
-            sb.Append(tabs & "<LabelAxe Nom=" & Chr(34) & Nom & Chr(34) & "/>" & vbCrLf)
+            sb.Append(tabs & "<LabelAxe Nom=" & Chr(34) & System.Security.SecurityElement.Escape(Nom) & Chr(34) & "/>" & vbCrLf)
         End If
         Return sb.ToString
     End Function
