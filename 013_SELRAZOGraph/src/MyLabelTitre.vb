@@ -206,7 +206,7 @@ Imports System.ComponentModel
 		If Not WithData Then
 			' Writes only the reference form; SetXML rebuilds the full style from the saved file
 			' with this name.
-			s += tab & "<Titre Nom=" & Chr(34) & Me.Nom & Chr(34) & "/>" & ControlChars.NewLine
+			s += tab & "<Titre Nom=" & Chr(34) & System.Security.SecurityElement.Escape(Me.Nom) & Chr(34) & "/>" & ControlChars.NewLine
 		Else
 			s += GetXML(False, niveau, WithData)
 		End If
