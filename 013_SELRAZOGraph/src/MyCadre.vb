@@ -317,7 +317,7 @@ Public Class MyCadre
         Next
         ' Only a name reference is written, so reading it back requires the preset to exist.
         ' Example: niveau 2 gives two tabs followed by <Cadre Nom="X"/>.
-        s &= tbl & "<Cadre Nom=""" & Nom & """/>" & vbCrLf
+        s &= tbl & "<Cadre Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & vbCrLf
         Return s
     End Function
     ''' <summary>
@@ -589,7 +589,7 @@ Public Class MyCadre
             ' preset's properties.
             Dim Bmp As New Bitmap(100, 100)
             Dim G As Graphics = Graphics.FromImage(Bmp)
-            G.DrawRectangle(New Pen(Color.Gray), New Rectangle(0, 0, 100, 100))
+            G.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 99, 99))
             Dim GrAPH As New MyGraph
             Dim Cadre As MyCadre = CType(GrAPH.mItems.GetGraphItem(IGraphItem.TypeItem.Cadre), MyCadre)
             Dim K As MyCadre = Open(GrAPH, CStr(Liste(i)))
