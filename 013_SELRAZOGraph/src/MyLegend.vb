@@ -448,8 +448,10 @@ Imports System.IO
    ''' </summary>
    Public Shared Function GetXMLAssembly() As List(Of MyLegend)
         Dim a As Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-        Dim flux As Stream = a.GetManifestResourceStream("Selrazo.Graph.Legendes.Liste.xml")
-        Dim xpathDoc As New Xml.XPath.XPathDocument(flux)
+        Dim xpathDoc As Xml.XPath.XPathDocument
+        Using flux As Stream = a.GetManifestResourceStream("Selrazo.Graph.Legendes.Liste.xml")
+            xpathDoc = New Xml.XPath.XPathDocument(flux)
+        End Using
         Dim xPathNav As Xml.XPath.XPathNavigator = xpathDoc.CreateNavigator
         Dim It As Xml.XPath.XPathNodeIterator = xPathNav.Select("Legendes/Legende")
 
@@ -646,7 +648,7 @@ Imports System.IO
             SP &= vbTab
         Next
 
-        r &= SP & "<Legende Nom=" & """" & Me.Nom & """" & ">" & vbCrLf
+        r &= SP & "<Legende Nom=" & """" & System.Security.SecurityElement.Escape(Me.Nom) & """" & ">" & vbCrLf
         r &= SP & vbTab & "<Position>" & Config.MyXML.GetXMLPoint(Me.mPosition) & "</Position>" & vbCrLf
         r &= SP & "</Legende>" & vbCrLf
         Return r
@@ -855,7 +857,7 @@ Imports System.IO
             For i As Integer = 0 To Liste.Count - 1
                 Dim ImageSource As New Bitmap(150, 32)
                 Dim gr As Graphics = Graphics.FromImage(ImageSource)
-                gr.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 150, 32))
+                gr.DrawRectangle(Pens.Gray, New Rectangle(0, 0, 149, 31))
                 Dim t As MyLegend
                 If ListeAssembly(i) = True Then
                     t = ListeO.Item(ListeStr.IndexOf(Liste.Item(i)))
