@@ -328,11 +328,13 @@ Public Class MyCalque
         format.LineAlignment = StringAlignment.Center
         format.Alignment = StringAlignment.Near
         ' A non-empty Label takes precedence over Nom for display.
+        Dim Pinceau As New SolidBrush(TextColor)
         If Me.mBMPCalque.Label <> "" Then
-            g.DrawString(Me.mBMPCalque.Label, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(TextColor), RText, format)
+            g.DrawString(Me.mBMPCalque.Label, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, Pinceau, RText, format)
         Else
-            g.DrawString(Me.mBMPCalque.Nom, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(TextColor), RText, format)
+            g.DrawString(Me.mBMPCalque.Nom, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, Pinceau, RText, format)
         End If
+        Pinceau.Dispose()
         format.Dispose()
     End Sub
     Private Sub DrawNumber(ByVal g As Graphics)
@@ -347,7 +349,9 @@ Public Class MyCalque
         End If
         ' A number of zero or less is not drawn.
         If Me.mNum > 0 Then
-            g.DrawString(Me.mNum.ToString, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(sColor), RNum, format)
+            Dim Pinceau As New SolidBrush(sColor)
+            g.DrawString(Me.mNum.ToString, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, Pinceau, RNum, format)
+            Pinceau.Dispose()
         End If
         format.Dispose()
     End Sub
@@ -494,7 +498,9 @@ Public Class MyCalque
             mContextMenu.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Carte.Context.Calque.4"), AddHandlerMenu, Keys.None))
             mContextMenu.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Carte.Context.Calque.5"), AddHandlerMenu, Keys.None))
         End If
+        Dim AncienMenu As ContextMenuStrip = Me.ContextMenuStrip
         Me.ContextMenuStrip = mContextMenu
+        If AncienMenu IsNot Nothing Then AncienMenu.Dispose()
     End Sub
     Private Sub MenuCALQUE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If IsIAttributable() Then
