@@ -107,6 +107,7 @@ Partial Public Class MyBarre
         Me.mWidth = C.mWidth
         Me.mBack = C.mBack.Clone
         Me.mSchema = C.mSchema.Clone
+        Me.mSchemaBordure = C.mSchemaBordure.Clone
         Me.mIsSchema = C.mIsSchema
 
         Me.mLegend = C.mLegend.Clone
