@@ -153,7 +153,7 @@ Partial Public Class MyCartes
                 Exit Sub
             End If
         Next
-        For i As Integer = 0 To iAccel
+        For i As Integer = 0 To System.Math.Min(iAccel, Me.List.Count - 1)
             Dim C_ID As String = _
                     CType(List.Item(i), MyCarte).ID
             If C_ID = Id Then
@@ -256,7 +256,7 @@ Partial Public Class MyCartes
         ' Each "&" followed by decimal digits becomes the character with that code. Example:
         ' "A&65B" reads 65, replaces "&65" with "A" and gives "AAB".
         Do Until n = -1
-            If S1.IndexOf("&", n) > 0 Then
+            If S1.IndexOf("&", n) >= 0 Then
                 n = S1.IndexOf("&", n)
                 Dim i As Integer = 0
                 If n + 1 < S1.Length Then
