@@ -336,6 +336,8 @@ Namespace Base
                 ' On any exception a warning is shown and False is returned. Objects projected
                 ' before the failure stay projected.
                 LANGMESSAGES.GetAvertissement("Carte.176", "MESSAGE", ex.Message)
+                mLockTreeQuadAsync = False
+                LoadAsyncSpatialIndex()
                 Return False
             End Try
         End Function
@@ -561,7 +563,7 @@ Namespace Base
             Do While m_CurrentSnapshot < m_UndoStack.Count - 1
                 ' This trims the states after the cursor before a new state is added, so a new
                 ' edit drops the redo branch.
-                m_UndoStack.RemoveAt(m_CurrentSnapshot)
+                m_UndoStack.RemoveAt(m_UndoStack.Count - 1)
             Loop
             Dim S As UndoFile
             Try
@@ -607,7 +609,7 @@ Namespace Base
         Public Sub Redo()
             ' Si nous sommes situés après le dernier état, 
             ' ilest impossible d'avancer
-            If m_CurrentSnapshot >= m_UndoStack.Count Then
+            If m_CurrentSnapshot >= m_UndoStack.Count - 1 Then
                 Return
             End If
 
