@@ -442,9 +442,11 @@ Namespace Base
         End Sub
         Public Sub TranslateSansRedraw(ByVal Indices As SELRAZO.Config.Index.MyRowIDArray, ByVal x As Double, ByVal y As Double)
             Dim Pt As MyTriPoint = Me.GetReelCoordonneesFromPTPBox(CDbl(x), CDbl(y))
+            Dim Pt0 As MyTriPoint = Me.GetReelCoordonneesFromPTPBox(CDbl(0), CDbl(0))
             For i As Integer = 0 To Indices.Count - 1
                 Dim C As MyCarte = Me(Indices(i))
-                C.mPts.Translate(Pt.X, Pt.Y)
+                C.mPts.Translate(Pt.X - Pt0.X, Pt.Y - Pt0.Y)
+                C.SetReelBounds()
             Next
             Me.SetOrigineBounds()
             Dim R As RectangleF = Me.GetBoundsPBoxFromReelCoordonnees(Me.mOrigineBounds)
@@ -486,9 +488,8 @@ Namespace Base
                 IsReflected = -IsReflected
             End If
 
-            Dim o1 As MyRectangleF = Me.GetReelBounds
             For Each carte As MyCarte In List
-                carte.mPts.Rotate(R, o1.X, o1.Y, o1.Width, o1.Height)
+                carte.mPts.Rotate(R, X, Y, W, H)
                 carte.SetReelBounds()
             Next carte
 
