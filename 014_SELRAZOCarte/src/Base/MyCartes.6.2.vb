@@ -438,8 +438,9 @@ Partial Public Class MyCartes
             onFinProgress()
             Invalidate()
             NbC.Close()
+            NbC.Dispose()
             Return True
-        Else : NbC.Close() : Return False
+        Else : NbC.Close() : NbC.Dispose() : Return False
         End If
     End Function
 
