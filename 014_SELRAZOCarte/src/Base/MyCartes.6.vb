@@ -378,6 +378,7 @@ Namespace Base
 
                     g.Clear(Drawing.Color.Transparent)
                     Me.mBackGround.Draw(g)
+                    Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     g.Dispose()
 
                     Me.SaveCalque(bmp, nomCalque, i - 1)
@@ -430,6 +431,7 @@ Namespace Base
 
                     g.Clear(Drawing.Color.Transparent)
                     Me.mBackGround.DrawCadre(g)
+                    Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     g.Dispose()
 
                     Me.SaveCalque(bmp, nomCalque, i - 1)
@@ -551,6 +553,7 @@ Namespace Base
                         g.TranslateTransform(-rectImage.X, -rectImage.Y)
                         g.Clear(Drawing.Color.Transparent)
                         Me.mBackGround.DrawEffet3D(g)
+                        Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         g.Dispose()
 
                         Me.SaveCalque(bmp, nomCalque, i - 1)
