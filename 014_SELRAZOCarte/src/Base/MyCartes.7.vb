@@ -97,7 +97,7 @@ Namespace Base
                         ListQuadObjet = Me.TreeQuadIndex.Query(ReelRectangleMove)
                         Dim ListQuadObjetComplet As List(Of IQuadObject) = Me.TreeQuadIndex.Query(ReelRectangleComplet)
                         For Idx As Integer = 0 To ListQuadObjetComplet.Count - 1
-                            ListQuadObjet.Add(ListQuadObjetComplet(Idx))
+                            If Not ListQuadObjet.Contains(ListQuadObjetComplet(Idx)) Then ListQuadObjet.Add(ListQuadObjetComplet(Idx))
                         Next
                     End If
                     ' mRectangles, mPaths, mExcludedPaths and mRows are filled in the same order
@@ -227,6 +227,7 @@ Namespace Base
                                             Dim PathGraph As Drawing2D.GraphicsPath = Region(Index3)
                                             Dim Reg As New System.Drawing.Region(Region(Index3))
                                             G.ExcludeClip(Reg)
+                                            Reg.Dispose()
                                         Next
                                         mCarte.DrawInterieur(G, mPaths(IndexNum))
                                         G.Restore(tmp4)
@@ -245,6 +246,7 @@ Namespace Base
                                         Dim PathGraph As Drawing2D.GraphicsPath = Region(Index3)
                                         Dim Reg As New System.Drawing.Region(Region(Index3))
                                         G.ExcludeClip(Reg)
+                                        Reg.Dispose()
                                     Next
                                     Dim mCarte As MyCarte = CType(ListQuadObjet(Index2), MyCarte)
                                     If Not CType(mCarte.Back.Interieur, MyXMLObjectFactory).Nom = "Vierge" AndAlso ReelBounds.IntersectWith(mRectangles.Item(Index2)) Then
