@@ -520,7 +520,7 @@ Partial Public Class MyCartes
     End Sub
 
     Friend Function GetFlecheNordObject() As Object
-        Return mEchelle
+        Return mFlecheNord
     End Function
 
 
@@ -805,6 +805,7 @@ Partial Public Class MyCartes
                 gg.Clear(Color.Transparent)
                 mBackGround.Draw(gg)
                 gg.Dispose()
+                CONFIG.CARTE.ModeExport = False
                 SaveCalque(bmp, mCalque, k - 1)
                 bmp.Dispose()
             End If
