@@ -714,6 +714,14 @@ Partial Public Class MyCartes
 
                      BMP.Dispose()
 
+                  Else
+
+                     G.Dispose()
+
+                     SaveCalque(Nothing, CleCalq, j - 1)
+
+                     BMP.Dispose()
+
                   End If ' If file.exists
                End If ' If NoDraw = False Then
             Next j
