@@ -175,7 +175,7 @@ Namespace Base
             Dim Raster As MyRasters
             Dim c As DictionaryEntry
 
-            Dim mask As Region
+            Dim mask As Region = Nothing
             If mRasters.IsDrawOnlyIntersect Then mask = GetRegion()
 
             For Each c In mRasters
@@ -190,6 +190,7 @@ Namespace Base
                     Me.ListeBMP.Remove(scalque)
                 End If
             Next
+            If Not mask Is Nothing Then mask.Dispose()
 
         End Sub
         Private Sub ICarte_RedrawRasters() Implements ICarte.RedrawRasters
@@ -396,7 +397,9 @@ Namespace Base
                                     Dim path As GraphicsPath = ppaths
                                     reg.Union(path)
                                     cc += 1
-                                    Dim ppath() As GraphicsPath = listPath.Item(ii)
+                                    For jj = 0 To ll.Count - 1
+                                    Dim ppath() As GraphicsPath = listPath.Item(jj)
+                                    If ppath Is Nothing Then Continue For
                                     For iii = 0 To ppath.Length - 1
                                         Dim pppath As GraphicsPath = ppath(iii)
                                         Dim bbb1 As RectangleF = pppath.GetBounds
@@ -417,6 +420,7 @@ Namespace Base
                                             End If
                                         End If
                                     Next
+                                    Next
                                 Next
 
                             End If
@@ -427,6 +431,7 @@ Namespace Base
                             g.ExcludeClip(reg)
                         Catch ex As Exception
                         End Try
+                        reg.Dispose()
 
                         ' The legend label is set before drawing, in case the zones read it while
                         ' drawing.
