@@ -51,6 +51,7 @@ Namespace Base
             g.DrawString(TexteBandeauIGN, PoliceBandeauIGN, B, R, SF)
             B.Dispose()
             SF.Dispose()
+            myMatrix.Dispose()
             g.Restore(Oldgrs)
         End Sub
 
