@@ -289,6 +289,7 @@ ONMAJ:
             Dim TA As New SELRAZO.Data.MyTable
             TA.Fichier = Path
             TA.IsVarInTab("ID X Y IDZONE", GetVar)
+            TA.CloseTable()
             If GetVar <> "" Then Return False
             Return True
         End Function
@@ -297,6 +298,7 @@ ONMAJ:
             Dim TA As New SELRAZO.Data.MyTable
             TA.Fichier = Path
             TA.IsVarInTab("ID X Y", GetVar)
+            TA.CloseTable()
             If GetVar <> "" Then Return False
             Return True
         End Function
@@ -305,6 +307,7 @@ ONMAJ:
             Dim TA As New SELRAZO.Data.MyTable
             TA.Fichier = Path
             TA.IsVarInTab("ID VALEUR", GetVar)
+            TA.CloseTable()
             If GetVar <> "" Then Return False
             Return True
         End Function
@@ -729,6 +732,7 @@ NextV:
                 If MyVariables.VariableExiste(NomClasses(i)) = False Then Throw New InvalidCastException("La variable " & NomClasses(i) & " n'est pas dans la table " & Fic1 & ".")
 
             Next
+            TA.CloseTable()
 
             Dim myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
             ' This name must match the embedded resource, or there is no stream to read.
