@@ -701,7 +701,7 @@ Public Class MyFichier
             onCompile(S, True, Forced)
 
             File.Delete(RenvoiFichier("TEMP._TEMPCOPIEVALEURS", ".selrazo", False))
-            File.Delete(RenvoiFichier("TEMP._TEMPVALEUR", ".selrazo", False))
+            File.Delete(RenvoiFichier("TEMP._TEMPVALEURS", ".selrazo", False))
             File.Delete(RenvoiFichier("TEMP._TEMPID", ".selrazo", False))
 
         End If
