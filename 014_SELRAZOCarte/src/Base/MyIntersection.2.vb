@@ -100,6 +100,7 @@ Public Class MyIntersection
             ' The region is built from the major part of C1, and the major part of C2 is tested
             ' against it.
             Dim R As New Region(gp1)
+            gp1.Dispose()
             gp2 = C2.GetMajeurPath(C2.GetPath)
 
             If IsInclus(R, gp2) Then
@@ -126,6 +127,7 @@ Public Class MyIntersection
             Dim gp2 As Drawing.Drawing2D.GraphicsPath
             gp1 = C1.GetMajeurPoints.GetPath
             Dim R As New Region(gp1)
+            gp1.Dispose()
             gp2 = C2.GetMajeurPoints.GetPath
 
 
