@@ -127,9 +127,9 @@ Public Class MyRegroupe
             For II As Integer = 0 To NewPSToRegroupes.Count - 1
                 Dim P As SELRAZO.Carte.Couches.Polygones.MyPolygone = NewPSToRegroupes(II)
                 If NewPS.ItemExiste(P.ID) Then NewPS.Remove(P.ID)
-                NewPSToRegroupes.Clear()
                 NewPS.Add(P)
             Next
+            NewPSToRegroupes.Clear()
             Return NewPS
         End If
     End Function
@@ -271,12 +271,12 @@ Public Class MyRegroupe
                 If Poly.mPts.Count = 1 Then Exit For
                 If I <= IDNames.Count - 1 Then
                     If Not Comp.IsAlreadyCompared(IDNames(I), IDlist(J)) Then
-                        ' Labels are "ID<n>" or, after merges, chains such as "ID3ID5". K is the
+                        ' Labels are "ID<n>" or, after merges, chains such as "ID3ID5". S is the
                         ' first number in the label: "ID3ID5" becomes "3ID5", is cut at "ID", and
-                        ' gives K = 3.
+                        ' gives S = "3". K is the label's current position in IDNames.
                         Dim S As String = CType(IDlist(J), String).Substring(2)
                         If S.IndexOf("ID") > 0 Then S = S.Substring(0, S.IndexOf("ID"))
-                        Dim K As Integer = CType(S, Integer)
+                        Dim K As Integer = IDNames.IndexOf(IDlist(J))
                         Try
                             ' The ring's own box always intersects itself, so it comes back in
                             ' IDlist and has to be excluded here.
@@ -316,7 +316,7 @@ Public Class MyRegroupe
                                                     Poly.mPts.Remove(K)
                                                     ' The merged box is stored under the joined label,
                                                     ' for example "ID2" + "ID7" = "ID2ID7". Later
-                                                    ' parsing of K then reads 2, the kept index.
+                                                    ' lookups of K then find it at the kept index.
                                                     AB.Add(IDNames(I) + IDNames(K), GeoProjections.MyRectangleF.Union(AB(IDNames(I)), AB(IDNames(K))))
                                                     AB.Remove(IDNames(I))
                                                     AB.Remove(IDNames(K))
@@ -367,6 +367,10 @@ Public Class MyRegroupe
                                                         Poly.mPts(K).IsExclude = False
                                                     End If
                                                 End If
+                                                For IT = 0 To 1
+                                                    TZT(IT).Dispose()
+                                                    TZ(IT).Dispose()
+                                                Next
                                                 B = False
                                             End If
                                         End If
@@ -692,7 +696,7 @@ Public Class MyRegroupe
         NewCS.Remove(s, True)
         Try
             Regroupe_Zones_Connexes()
-            NewCS.Add(OldCSToRegroupe.Item(0), False)
+            NewCS.Add(OldCSToRegroupe.Item(0), True)
             ' The emptied selection is released. GetArrayBounds and GetOrdreLongueurAscendant then
             ' fall through to their polygon branch.
             OldCSToRegroupe = Nothing
@@ -782,7 +786,7 @@ Public Class MyRegroupe
                 Do
                     MSHFile = MyFichier.SaveDialog_Prefixe("Fichier de formes Cynorel (*.msh)|*.msh")
                     If Not Config.IsValidePathMSHorSELRAZO(MSHFile) Then Exit Function
-                    If MSHFile.ToUpper & ".SELRAZO" = OldCS.TaSELRAZO.Fichier.ToUpper Then
+                    If MSHFile.ToUpper & ".SELRAZO" = CType(IA, MyCartes).TaSELRAZO.Fichier.ToUpper Then
                         MSHFile = ""
                         MsgBox("Vous devez choisir un nom de fond de carte différent de celui affiché.", MsgBoxStyle.Information, "Avertissement")
                     Else
@@ -798,7 +802,7 @@ Public Class MyRegroupe
                 Do
                     MSHFile = MyFichier.SaveDialog_Prefixe("Fichier de formes Cynorel (*.msh)|*.msh")
                     If Not Config.IsValidePathMSHorSELRAZO(MSHFile) Then Exit Function
-                    If MSHFile.ToUpper & ".SELRAZO" = OldPS.TaSELRAZO.Fichier.ToUpper Then
+                    If MSHFile.ToUpper & ".SELRAZO" = CType(IA, SELRAZO.Carte.Couches.Polygones.MyPolygones).TaSELRAZO.Fichier.ToUpper Then
                         MSHFile = ""
                         MsgBox("Vous devez choisir un nom de fond de carte différent de celui affiché.", MsgBoxStyle.Information, "Avertissement")
                     Else
@@ -816,7 +820,11 @@ Public Class MyRegroupe
         Me.NewCS = Cs
         ' The shape file is written before the table. The table step renumbers
         ' IndexPostionDansFichier, and ConstruitIDIndex then runs on the new numbers.
-        SauvegardeTableMSH()
+        Try
+            SauvegardeTableMSH()
+        Catch ex As Exception
+            Return False
+        End Try
         SauvegardeTableSELRAZO()
         NewCS.ConstruitIDIndex()
         Return True
@@ -825,7 +833,11 @@ Public Class MyRegroupe
     Public Function SaveAs(ByVal Ps As SELRAZO.Carte.Couches.Polygones.MyPolygones) As Boolean
         Me.OldPS = Ps
         Me.NewPS = Ps
-        SauvegardeTableMSH()
+        Try
+            SauvegardeTableMSH()
+        Catch ex As Exception
+            Return False
+        End Try
         SauvegardeTableSELRAZO()
         Return True
     End Function
@@ -842,6 +854,7 @@ Public Class MyRegroupe
                 MIGtoMSH.Save(Me.Prefixe, NewPS, NewPS.oC.mProjection, NewPS.oC.OrigineBounds, False, True)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
