@@ -219,8 +219,11 @@ Public Class MySegments
                 Tab = New MyTab
                 Tab.Tab = Pts
                 T.Add(Tab)
-                k += Zones(i)
             End If
+            k += Zones(i)
+            ' A zone that did not come back to its start was closed by Chainage with one more
+            ' segment, which Zones does not count.
+            If Not Me(k - 2).Y.Equals(Me(k - 1 - Zones(i)).X) Then k += 1
         Next
         Return T
     End Function
@@ -315,7 +318,7 @@ nexts:
                 Index2 = rowid + 1
                 ' The next list neighbour is tried first, then the previous one, before searching
                 ' the index.
-                If Index2 < List.Count Then
+                If Index2 < List.Count AndAlso Not Row.Contains(Index2) Then
                     'On cherche si l'un des points est egal au point de la seg2 puis on ajout
                     If (Comparer.Compare(Me(Index2).X, Seg2.Y) = 0 Or Comparer.Compare(Me(Index2).Y, Seg2.Y) = 0) Then
                         ' Either end may match, since AddAndJoin reverses a segment stored
@@ -333,7 +336,7 @@ nexts:
                 '/ Cas particulier si le segment est à l'envers..
                 If Not a Then
                     Index2 = rowid - 1
-                    If Index2 >= 0 Then
+                    If Index2 >= 0 AndAlso Not Row.Contains(Index2) Then
                         'On cherche si l'un des points est egal au point de la seg2 puis on ajout
                         If (Comparer.Compare(Me(Index2).X, Seg2.Y) = 0 Or Comparer.Compare(Me(Index2).Y, Seg2.Y) = 0) Then
                             If T.AddAndJoin(Me(Index2)) Then
