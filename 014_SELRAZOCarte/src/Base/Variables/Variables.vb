@@ -227,7 +227,19 @@ Namespace Base.Variables
                 V.Index = Index
                 Dictionary.Add(Index, V)
                 If Tri Then
-                    TriVariablesLongueur()
+                    Dim TriTmp() As Integer
+                    Dim TempArray(Count - 1) As String
+                    Dim Originaux(Count - 1) As MyVariable
+                    For I As Integer = 0 To Count - 1
+                        TempArray(I) = Me(I).Nom
+                        Originaux(I) = Me(I)
+                    Next
+                    Parseur.Cryptage.TriLongueurDecroissante(TempArray, TriTmp)
+                    Dictionary.Clear()
+                    For I As Integer = 0 To Originaux.Length - 1
+                        Originaux(TriTmp(I)).Index = I
+                        Dictionary.Add(I, Originaux(TriTmp(I)))
+                    Next
                 End If
             End If
         End Function
@@ -399,7 +411,7 @@ Namespace Base.Variables
         End Function
 
         Public Function SetOrder() As Boolean
-            Dim Ord As New Formes.Variables.SetOrder(Me)
+            Using Ord As New Formes.Variables.SetOrder(Me)
             If Ord.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 For Each de As DictionaryEntry In Me
                     Dim V As MyVariable = CType(de.Value, MyVariable)
@@ -409,6 +421,7 @@ Namespace Base.Variables
                 Next
                 Return True
             End If
+            End Using
             Return False
         End Function
 
@@ -482,7 +495,7 @@ Namespace Base.Variables
                 H.Append(vbNewLine)
                 H.Append(vbNewLine)
             End If
-            H.Append(offsetGlobal & "<Graph Nom='" & Nom & "'>" & vbNewLine)
+            H.Append(offsetGlobal & "<Graph Nom='" & System.Security.SecurityElement.Escape(Nom) & "'>" & vbNewLine)
             SetBalise(H, niveau + 1, "IsVariableSupplementaire", IsVariableSupplementaire.ToString)
             SetBalise(H, niveau + 1, "Type", mDiag.mTypeDiagramme.ToString)
             SetBalise(H, niveau + 1, "Largeur", LargeurMax.ToString)
@@ -498,7 +511,7 @@ Namespace Base.Variables
 
         ''' <summary>
         ''' Every element except Background must be present. Largeur, Hauteur and HauteurMin are
-        ''' read with Integer.Parse, so their saved text must be a whole number.
+        ''' read as Single, with either a comma or a dot as decimal separator.
         ''' </summary>
         Public Sub SetXML(ByVal It As XPath.XPathNodeIterator)
             Dim Inodes As XPath.XPathNodeIterator = It.Current.Select("IsVariableSupplementaire")
@@ -509,13 +522,13 @@ Namespace Base.Variables
             mDiag.mTypeDiagramme = CType([Enum].Parse(GetType(MyDiagramme.TypeDiagramme), Inodes.Current.Value), MyDiagramme.TypeDiagramme)
             Inodes = It.Current.Select("Largeur")
             Inodes.MoveNext()
-            LargeurMax = Integer.Parse(Inodes.Current.Value)
+            LargeurMax = Single.Parse(Inodes.Current.Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             Inodes = It.Current.Select("Hauteur")
             Inodes.MoveNext()
-            HauteurMax = Integer.Parse(Inodes.Current.Value)
+            HauteurMax = Single.Parse(Inodes.Current.Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             Inodes = It.Current.Select("HauteurMin")
             Inodes.MoveNext()
-            HauteurMin = Integer.Parse(Inodes.Current.Value)
+            HauteurMin = Single.Parse(Inodes.Current.Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             Inodes = It.Current.Select("IsPositionLibre")
             Inodes.MoveNext()
             IsPositionLibre = Boolean.Parse(Inodes.Current.Value)
