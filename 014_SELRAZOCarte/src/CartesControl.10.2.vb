@@ -325,8 +325,10 @@ Partial Public Class CartesControl
         ' Nothing and no layer is added.
         If IX < 0 Or IY < 0 Then
             MsgBox("Le table doit contenir des variables X,LNG,LONG,LONGITUDE et Y,LAT,LATITUDE.", MsgBoxStyle.Information, "Importer des points")
+            Tab.CloseTable()
         ElseIf Not IsTypeNumeric(Tab.mVariables(IX).mType) Or Not IsTypeNumeric(Tab.mVariables(IY).mType) Then
             MsgBox("Le type des variables " & Tab.mVariables(IX).Nom & " et " & Tab.mVariables(IY).Nom & " doit être numérique.", MsgBoxStyle.Information, "Importer des points")
+            Tab.CloseTable()
         Else
             ' When the ID column is not valid, an ID column is built in the temporary copy. The
             ' table is then reopened on that copy, so IID and all row reads below refer to the
