@@ -88,8 +88,8 @@ Partial Public Class CartesControl
                     g.TranslateTransform(mTranslateItems.X, mTranslateItems.Y)
                     mOpenRaster.Draw(g, 0, 0)
                     DrawAdresses(g)
-                    DrawSelectedCheminFromLonLat(e.Graphics)
-                    DrawSelectedIsoline(e.Graphics)
+                    DrawSelectedCheminFromLonLat(g)
+                    DrawSelectedIsoline(g)
                     ' The offset is undone before the button bar is drawn, so the bar stays fixed
                     ' while the map moves.
                     g.TranslateTransform(-mTranslateItems.X, -mTranslateItems.Y)
@@ -103,8 +103,8 @@ Partial Public Class CartesControl
                     mCarte.Draw(g)
                     DrawSelectedCartes(g)
                     DrawAdresses(g)
-                    DrawSelectedCheminFromLonLat(e.Graphics)
-                    DrawSelectedIsoline(e.Graphics)
+                    DrawSelectedCheminFromLonLat(g)
+                    DrawSelectedIsoline(g)
 
                     If mTranslateItems.X <> 0 Or mTranslateItems.Y <> 0 Then
                         g.TranslateTransform(-mTranslateItems.X, -mTranslateItems.Y)
@@ -384,6 +384,7 @@ Partial Public Class CartesControl
         ' pattern.
         Dim br As Brush = New TextureBrush(b, System.Drawing.Drawing2D.WrapMode.Tile)
         e.Graphics.FillRectangle(br, r)
+        br.Dispose()
 
     End Sub
 
@@ -471,7 +472,9 @@ Partial Public Class CartesControl
 
         ' Width - 1 and Height - 1 keep the one-pixel frame inside the control. A rectangle of
         ' full size would put its right and bottom lines just outside.
-        g.DrawRectangle(New Pen(Color.Black), New Rectangle(0, 0, P.Width - 1, P.Height - 1))
+        Dim pCadre As Pen = New Pen(Color.Black)
+        g.DrawRectangle(pCadre, New Rectangle(0, 0, P.Width - 1, P.Height - 1))
+        pCadre.Dispose()
 
     End Sub
 
@@ -703,7 +706,7 @@ Partial Public Class CartesControl
 
         End If
 
-        If Not fut Then mCarte.ClosePTS()
+        If Not fut Then c.ClosePTS()
         Back.Bord.Inflate(1 / mZClip)
 
         ' Restores the transform that was in place before the map matrix was applied.
