@@ -275,6 +275,7 @@ Partial Public Class CartesControl
         End If
 
         Dim myIRapportable As Base.Divers.IRapportable = GetIRapportableSelected()
+        If myIRapportable Is Nothing Then Exit Function
 
         If Not myIRapportable.TableSELRAZO Is Nothing Then
             Dim osR As Couches.Rapports.MyRapportStatistique = Serialisation.MyOuverture.LoadRAPPORT(Path)
@@ -343,6 +344,7 @@ Partial Public Class CartesControl
 
 
     Public Sub DessinTableaux()
+        If mCarte Is Nothing Then Exit Sub
         Dim DT As New Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux)
         DT.ShowDialog()
     End Sub
@@ -466,7 +468,7 @@ Partial Public Class CartesControl
                     ' After a successful EnregistrerMSHSous, TaSELRAZO is never Nothing, so this
                     ' block also runs for maps that started without a table. If the save threw,
                     ' TaSELRAZO is unchanged.
-                    If Not mCarte.TaSELRAZO Is Nothing Then
+                    If mEnregistrementMSHReussi AndAlso Not mCarte.TaSELRAZO Is Nothing Then
                         ' The order matters. Rows are deleted using the positions from before the
                         ' shift. Then the remaining positions are shifted, and only then is the ID
                         ' index rebuilt from them.
@@ -546,10 +548,13 @@ Partial Public Class CartesControl
         End If
     End Function
 
+    Private mEnregistrementMSHReussi As Boolean
+
     ''' <summary>
     ''' Pref has no extension. Both the .msh and the .selrazo names are built from it.
     ''' </summary>
     Friend Sub EnregistrerMSHSous(ByVal Pref As String)
+        mEnregistrementMSHReussi = False
         Dim oSELRAZO As New Formats.MSH.MyMIGtoMSH
         AddHandler oSELRAZO.Infolog, AddressOf onInfoLog
         Try
@@ -565,6 +570,7 @@ Partial Public Class CartesControl
             Me.mCarte.FichierSourceMSH = Pref & ".msh"
             If Me.mCarte.TaSELRAZO Is Nothing Then Me.mCarte.TaSELRAZO = New Data.MyTable
             Me.mCarte.TaSELRAZO.Fichier = Pref & ".selrazo"
+            mEnregistrementMSHReussi = True
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "Avertissement")
