@@ -46,7 +46,6 @@ Partial Public Class CartesControl
         Dim c As MyCarte
         Dim i As Integer
         Dim MyScaleF As Single
-        Dim MyTranslate As Parseur.GeoProjections.MyTriPoint
         ' Parent types without a case draw nothing.
         Select Case IA.TypeParent
             Case Fonctions.TypeDeParent.Carte
@@ -61,10 +60,9 @@ Partial Public Class CartesControl
                     gt = g.Save
                     g.Transform = mCarte.GetTransformMatrix
                     If mMode = Fonctions.ModificationMode.DeplacementSelection Then
-                        ' The move offset is kept in screen pixels and converted to real
-                        ' coordinates here.
-                        MyTranslate = mCarte.GetReelCoordonneesFromPTPBox(mTranslateItems.X, mTranslateItems.Y)
-                        g.Transform.Translate(CSng(-MyTranslate.X), CSng(-MyTranslate.Y), MatrixOrder.Append)
+                        ' The move offset is kept in screen pixels, so it is appended after
+                        ' the map transform.
+                        g.TranslateTransform(mTranslateItems.X, mTranslateItems.Y, MatrixOrder.Append)
                     End If
                     If c IsNot Nothing Then
                         ' Each item's points are opened and closed the same way, leaving
@@ -111,6 +109,7 @@ Partial Public Class CartesControl
                     For Each _p As Drawing2D.GraphicsPath In l1
                         Dim reg As Region = New Region(_p)
                         g.ExcludeClip(reg)
+                        reg.Dispose()
                     Next
                     b2.Interieur.Draw(g, p.GetPath)
                     g.Restore(gt2)
@@ -328,7 +327,9 @@ Partial Public Class CartesControl
                 tp = mSelPointsChemin(i)
                 If i > 0 Then
                     tp2 = mSelPointsChemin(i - 1)
-                    g.DrawLine(New Pen(Color.Orange, 2), CSng(tp2.X), CSng(tp2.Y), CSng(tp.X), CSng(tp.Y))
+                    Using pn As New Pen(Color.Orange, 2)
+                        g.DrawLine(pn, CSng(tp2.X), CSng(tp2.Y), CSng(tp.X), CSng(tp.Y))
+                    End Using
                 End If
                 rinter = New Rectangle(CInt(tp.X - 2), CInt(tp.Y - 2), 4, 4)
                 pi.Back.Interieur.DrawDisque(g, rinter)
@@ -387,6 +388,7 @@ Partial Public Class CartesControl
             ' AddPolygon closes the shape, so the last point joins back to the first.
             p.AddPolygon(pts)
             g.FillPath(br, p)
+            p.Dispose()
             br.Dispose()
         End If
         If mDecoupePath2 IsNot Nothing Then
@@ -401,6 +403,7 @@ Partial Public Class CartesControl
             Dim p As New Drawing2D.GraphicsPath()
             p.AddPolygon(pts)
             g.FillPath(br, p)
+            p.Dispose()
             br.Dispose()
         End If
     End Sub
