@@ -87,6 +87,7 @@ Partial Public Class CartesControl
         Dim vs As MyVariables = oTa.VariablesAttributs
 
         Dim ia As Base.Divers.IAttributable = GetIAttributableSelected()
+        If ia Is Nothing Then Exit Sub
         ' Without a table, a new one is bound to the source file before the join.
         If ia.TableSELRAZO Is Nothing Then
             MsgBox(Lang.GetString("CarteControl.Message63") & vbCrLf & Lang.GetString("CarteControl.Message64"), MsgBoxStyle.Exclamation, Lang.GetString("CarteControl.Message34"))
