@@ -720,13 +720,13 @@ Partial Public Class CartesControl
         'Rectlangle du centre pour test de proximité
         Dim largeurCentre As Integer = 40
         Dim DG1, DG2, DG3, DG4 As RectangleF
-        ' Each target is a 40x40 square whose top-left corner is offset by 40 from the centre.
+        ' Each target is a 40x40 square whose nearest edges are 40 from the centre on each axis.
         ' Example: with the centre at (300,200), DG1 is (340,240,40,40) and DG2 is
-        ' (260,240,40,40), which spans x 260 to 300.
+        ' (220,240,40,40), which spans x 220 to 260.
         DG1 = New RectangleF(Centre.X + LargeurDecal, Centre.Y + LargeurDecal, largeurCentre, largeurCentre)
-        DG2 = New RectangleF(Centre.X - LargeurDecal, Centre.Y + LargeurDecal, largeurCentre, largeurCentre)
-        DG3 = New RectangleF(Centre.X - LargeurDecal, Centre.Y - LargeurDecal, largeurCentre, largeurCentre)
-        DG4 = New RectangleF(Centre.X + LargeurDecal, Centre.Y - LargeurDecal, largeurCentre, largeurCentre)
+        DG2 = New RectangleF(Centre.X - LargeurDecal - largeurCentre, Centre.Y + LargeurDecal, largeurCentre, largeurCentre)
+        DG3 = New RectangleF(Centre.X - LargeurDecal - largeurCentre, Centre.Y - LargeurDecal - largeurCentre, largeurCentre, largeurCentre)
+        DG4 = New RectangleF(Centre.X + LargeurDecal, Centre.Y - LargeurDecal - largeurCentre, largeurCentre, largeurCentre)
 
         'Les rectangles de dessin
         Dim RBasDroite, RBasGauche, RHautGauche, RHautDroite As RectangleF
