@@ -159,6 +159,7 @@ Partial Public Class CartesControl
     Function OptionsParDefaut()
         Dim frmOptions As New ConfigOPTIONS
         frmOptions.ShowDialog()
+        frmOptions.Dispose()
     End Function
 
     ''' <summary>
@@ -197,6 +198,7 @@ Partial Public Class CartesControl
                 ' DrawLight, so the bitmap can be drawn at (0,0).
                 Dim bmp As Bitmap = New Bitmap(mClipRectangle.Width + mClipRectangle.X, mClipRectangle.Height + mClipRectangle.Y)
                 Dim GrBmp As Graphics = Graphics.FromImage(bmp)
+                Try
 
                 ' This clip is never reset, so the map and the button band are both cut to the
                 ' rounded background outline.
@@ -223,8 +225,10 @@ Partial Public Class CartesControl
                 DrawButtonBand(GrBmp)
 
                 e.Graphics.DrawImage(bmp, 0, 0)
+                Finally
                 GrBmp.Dispose()
                 bmp.Dispose()
+                End Try
                 ' In Main mode the paint ends here, so the selection overlays, distance lines,
                 ' frame, temporary selection rectangle and smoothing square below are not
                 ' painted on this pass.
@@ -457,7 +461,7 @@ Partial Public Class CartesControl
     Private Sub DrawCadre(g As Graphics)
         ' The 1-pixel pen covers width+1 pixels, so the -1 keeps the frame on the control's
         ' last visible column and row.
-        g.DrawRectangle(New Pen(Color.Black), New Rectangle(0, 0, Me.P.Width - 1, Me.P.Height - 1))
+        g.DrawRectangle(Pens.Black, New Rectangle(0, 0, Me.P.Width - 1, Me.P.Height - 1))
     End Sub
     Private Sub DrawLegendeGraphVilles(g As Graphics)
         If Not onGraph Is Nothing Then
