@@ -313,7 +313,9 @@ Partial Public Class CartesControl
 
 
         ' A new strip is built on every call and replaces the one P had.
+        Dim ancienMenu As ContextMenuStrip = P.ContextMenuStrip
         P.ContextMenuStrip = menu
+        If ancienMenu IsNot Nothing Then ancienMenu.Dispose()
 
     End Sub
 
