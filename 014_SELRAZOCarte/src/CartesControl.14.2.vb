@@ -52,9 +52,13 @@ Partial Public Class CartesControl
 
         If IsDrawOnSurvol = True Then
 
-            ' Case is ignored. A text that names no TypeDeParent is not caught here, so the
-            ' exception leaves this method.
-            Dim type As TypeDeParent = System.Enum.Parse(GetType(TypeDeParent), mPanelDC.ListeGroupe.Text, True)
+            ' Case is ignored. A text that names no TypeDeParent draws nothing.
+            Dim type As TypeDeParent
+            Try
+                type = System.Enum.Parse(GetType(TypeDeParent), mPanelDC.ListeGroupe.Text, True)
+            Catch ex As ArgumentException
+                Exit Sub
+            End Try
 
             ' An mSelectedIndice of -1 means no item is under the mouse.
             If mSelectedIndice <> -1 And type = TypeDeParent.Carte Then
@@ -218,15 +222,12 @@ Partial Public Class CartesControl
 
             Try
                 type = System.Enum.Parse(GetType(TypeDeParent), mPanelDC.ListeGroupe.Text)
-                ' Any exception from this drawing call is also caught below, so the Carte drawing
-                ' can run after a partly finished one.
-                DrawSelectedCartes(g, type)
             Catch ex As Exception
                 ' A list text that names no TypeDeParent (case-sensitive here) falls back to
                 ' Carte.
                 type = TypeDeParent.Carte
-                DrawSelectedCartes(g, type)
             End Try
+            DrawSelectedCartes(g, type)
 
         End If
 
@@ -262,7 +263,7 @@ Partial Public Class CartesControl
                             Dim pt As MyTriPoint = mCarte.GetReelCoordonneesFromPTPBox(mTranslateItems.X, mTranslateItems.Y)
                             ' Only in DeplacementSelection mode; mTranslateItems is turned into
                             ' real coordinates before being applied as an offset.
-                            g.Transform.Translate(-pt.X, -pt.Y, MatrixOrder.Append)
+                            g.TranslateTransform(-pt.X, -pt.Y, MatrixOrder.Append)
                         End If
 
                         If Not (Cart Is Nothing) Then
@@ -636,7 +637,9 @@ Partial Public Class CartesControl
                 Dim p As MyTriPoint = mSelPointsChemin(c)
                 If c > 0 Then
                     Dim p2 As MyTriPoint = mSelPointsChemin(c - 1)
-                    g.DrawLine(New Pen(Color.Orange, 2), p2.X, p2.Y, p.X, p.Y)
+                    Using penChemin As New Pen(Color.Orange, 2)
+                        g.DrawLine(penChemin, p2.X, p2.Y, p.X, p.Y)
+                    End Using
                 End If
                 ' The rectangle is 4 by 4 and centred on the point; CInt rounds the corner.
                 Dim Bounds As New System.Drawing.Rectangle(CInt(p.X - 2), CInt(p.Y - 2), 4, 4)
@@ -703,6 +706,7 @@ Partial Public Class CartesControl
             p.AddPolygon(poi)
             g.FillPath(b, p)
             b.Dispose()
+            p.Dispose()
 
         End If
 
@@ -720,6 +724,7 @@ Partial Public Class CartesControl
 
             g.FillPath(b, p)
             b.Dispose()
+            p.Dispose()
 
         End If
     End Sub
