@@ -189,14 +189,14 @@ Partial Public Class CartesControl
 
                 ' IL16 must hold images at indexes 65, 66, 67 and 73, or the lookup throws.
                 ' Each icon is a new Bitmap built from the list image.
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu57"), New Bitmap(IL16.Images.Item(73)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu57"), CopieImageIL16(73), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu58"), New Bitmap(IL16.Images.Item(67)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu58"), CopieImageIL16(67), mEvent))
                 ' The active group's name from NomGroupe sits between two resource strings to
                 ' form the caption.
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu59") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu60"), mEvent)) 'Ajouter un point dans :
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu61") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), New Bitmap(IL16.Images.Item(65)), mEvent)) 'Editer Les Points
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu61") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), CopieImageIL16(65), mEvent)) 'Editer Les Points
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu63"), mEvent)) 'Supprimer tous les points
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu116"), mEvent)) 'Invertir
@@ -209,12 +209,12 @@ Partial Public Class CartesControl
 
                 ' Same layout as the points submenu with its own handler, but without the
                 ' Menu116 entry.
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu119"), New Bitmap(IL16.Images.Item(73)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu119"), CopieImageIL16(73), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu58"), New Bitmap(IL16.Images.Item(67)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu58"), CopieImageIL16(67), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu59") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu60"), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu61") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), New Bitmap(IL16.Images.Item(65)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu61") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), CopieImageIL16(65), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu63"), mEvent)) 'Supprimer
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu121"), mEvent)) 'Figer(fixer) la couche
@@ -225,12 +225,12 @@ Partial Public Class CartesControl
                 Dim mEvent As EventHandler = AddressOf MenuPOLYS_Click
 
                 ' Same layout again, with the creation entry using Menu65 in place of Menu58.
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu64"), New Bitmap(IL16.Images.Item(73)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu64"), CopieImageIL16(73), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu65"), New Bitmap(IL16.Images.Item(65)), mEvent)) 'Créer un Polygône
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu65"), CopieImageIL16(65), mEvent)) 'Créer un Polygône
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu59") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu60"), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur)) 'barre de séparation
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu66") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), New Bitmap(IL16.Images.Item(65)), mEvent)) 'modifier un polygone
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu66") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), CopieImageIL16(65), mEvent)) 'modifier un polygone
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu63"), mEvent)) 'Supprimer
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu121"), mEvent)) 'Figer(fixer) la couche
@@ -241,12 +241,12 @@ Partial Public Class CartesControl
                 Dim mEvent As EventHandler = AddressOf MenuRESEAUX_Click
 
                 ' Uses image 66 for the creation entry where the polygon submenu uses 65.
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu67"), New Bitmap(IL16.Images.Item(73)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu67"), CopieImageIL16(73), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu68"), New Bitmap(IL16.Images.Item(66)), mEvent)) 'Créer un réseau
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu68"), CopieImageIL16(66), mEvent)) 'Créer un réseau
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu59") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu60"), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu69") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), New Bitmap(IL16.Images.Item(65)), mEvent)) 'modifier un réseau
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu69") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), CopieImageIL16(65), mEvent)) 'modifier un réseau
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu63"), mEvent)) 'Supprimer
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu121"), mEvent)) 'Figer(fixer) la couche
@@ -256,21 +256,29 @@ Partial Public Class CartesControl
 
                 Dim mEvent As EventHandler = AddressOf MenuFLUX_Click
 
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu70"), New Bitmap(IL16.Images.Item(73)), mEvent))
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu70"), CopieImageIL16(73), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu71"), New Bitmap(IL16.Images.Item(66)), mEvent)) 'Créer un Flux
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu71"), CopieImageIL16(66), mEvent)) 'Créer un Flux
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu59") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu60"), mEvent))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
-                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu72") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), New Bitmap(IL16.Images.Item(65)), mEvent)) 'modifier un Flux
+                mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(Lang.GetString("CarteControl.Menu72") & mPanelDC.NomGroupe.Text & Lang.GetString("CarteControl.Menu62"), CopieImageIL16(65), mEvent)) 'modifier un Flux
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Separateur))
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu63"), mEvent)) 'Supprimer
                 mm.MenuItems.Add(New SELRAZO.Windows.Forms.MyMenuItem(SELRAZO.Windows.Forms.MyMenuItem.StyleItem.Titre1, Lang.GetString("CarteControl.Menu121"), mEvent)) 'Figer(fixer) la couche
         End Select
 
         ' Assigning replaces whatever context menu P held before.
+        Dim ancienMenu As ContextMenu = P.ContextMenu
         P.ContextMenu = mn
+        If ancienMenu IsNot Nothing Then ancienMenu.Dispose()
 
     End Sub
+
+    Private Function CopieImageIL16(ByVal index As Integer) As Bitmap
+        Using img As Image = IL16.Images.Item(index)
+            Return New Bitmap(img)
+        End Using
+    End Function
 
 #End Region
 
