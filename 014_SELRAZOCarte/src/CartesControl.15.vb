@@ -149,7 +149,7 @@ Partial Public Class CartesControl
             Case 6 'Titre legende
                 Dim cdm As MyCoucheFactory = GetCoucheFactorySelected()
                 ' Runs only when the layer has at least one legend entry.
-                If cdm.Intervals.mLegends.Count > 0 Then
+                If cdm.Intervals Is Nothing = False AndAlso cdm.Intervals.mLegends.Count > 0 Then
                     mCarte.FilesID.Clear()
                     mCarte.AddFilesID(cdm.Intervals.mLegends.mLeg.GetBounds)
                     If cdm.Intervals.mLegends.SetTextePerso = True Then
@@ -336,12 +336,13 @@ Partial Public Class CartesControl
                     Dim mc As MyCellule = DirectCast(tableau.GetCellule(mPoint.X, mPoint.Y).Clone, MyCellule)
                     ' True edits the cell alone; the column, row and table cases pass False.
                     If mc.SetProprietes(True) Then
+                        mCarte.FilesID.Clear()
+                        mCarte.AddFilesID(tableau.GetBounds)
                         tableau.GetCellule(mPoint.X, mPoint.Y).GetProprietesFrom(mc, True)
                         mCarte.RedrawTableaux(tableau.ID)
-                        ' Here the dirty area is set by replacing mFileIDs from the table's
-                        ' bounds after the table is redrawn, instead of the Clear/AddFilesID
-                        ' pair. Only the current bounds are repainted.
-                        mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, tableau.GetBounds)
+                        ' Here the dirty area is set with the Clear/AddFilesID pair. Both the
+                        ' bounds before the change and the current bounds are repainted.
+                        mCarte.AddFilesID(tableau.GetBounds)
                         mCarte.RedrawBMPFinalPartiel()
                         P.Invalidate()
                     End If
@@ -351,9 +352,11 @@ Partial Public Class CartesControl
                 If tableau.IsOnCellule(mPoint.X, mPoint.Y) Then
                     Dim mc As MyCellule = DirectCast(tableau.GetCellule(mPoint.X, mPoint.Y).Clone, MyCellule)
                     If mc.SetProprietes(False) Then
+                        mCarte.FilesID.Clear()
+                        mCarte.AddFilesID(tableau.GetBounds)
                         tableau.GetCellule(mPoint.X, mPoint.Y).SetProprietesToColonne(mc)
                         mCarte.RedrawTableaux(tableau.ID)
-                        mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, tableau.GetBounds)
+                        mCarte.AddFilesID(tableau.GetBounds)
                         mCarte.RedrawBMPFinalPartiel()
                         P.Invalidate()
                     End If
@@ -363,9 +366,11 @@ Partial Public Class CartesControl
                 If tableau.IsOnCellule(mPoint.X, mPoint.Y) Then
                     Dim mc As MyCellule = DirectCast(tableau.GetCellule(mPoint.X, mPoint.Y).Clone, MyCellule)
                     If mc.SetProprietes(False) Then
+                        mCarte.FilesID.Clear()
+                        mCarte.AddFilesID(tableau.GetBounds)
                         tableau.GetCellule(mPoint.X, mPoint.Y).SetProprietesToLigne(mc)
                         mCarte.RedrawTableaux(tableau.ID)
-                        mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, tableau.GetBounds)
+                        mCarte.AddFilesID(tableau.GetBounds)
                         mCarte.RedrawBMPFinalPartiel()
                         P.Invalidate()
                     End If
@@ -374,9 +379,11 @@ Partial Public Class CartesControl
                 If tableau.IsOnCellule(mPoint.X, mPoint.Y) Then
                     Dim mc As MyCellule = DirectCast(tableau.GetCellule(mPoint.X, mPoint.Y).Clone, MyCellule)
                     If mc.SetProprietes(False) Then
+                        mCarte.FilesID.Clear()
+                        mCarte.AddFilesID(tableau.GetBounds)
                         tableau.GetCellule(mPoint.X, mPoint.Y).SetProprietesToTableau(mc)
                         mCarte.RedrawTableaux(tableau.ID)
-                        mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, tableau.GetBounds)
+                        mCarte.AddFilesID(tableau.GetBounds)
                         mCarte.RedrawBMPFinalPartiel()
                         P.Invalidate()
                     End If
