@@ -139,7 +139,9 @@ Partial Public Class CartesControl
     Public Function ContexteMenuSELECTION() As Object
         Dim CMS As New ContextMenuStrip
         SetItemsMenuSELECTION(CMS.Items, True)
+        Dim OldCMS As ContextMenuStrip = Me.P.ContextMenuStrip
         Me.P.ContextMenuStrip = CMS
+        If OldCMS IsNot Nothing AndAlso OldCMS IsNot CMS Then OldCMS.Dispose()
     End Function
     ''' <summary>
     ''' Fills M with the selection actions, followed by items that depend on the layer type. M may
@@ -205,7 +207,13 @@ Partial Public Class CartesControl
         M.Add(MNQ)
         ' The layer type comes from the group list text, and the same text chooses the factory.
         ' The items added below depend on that type.
-        Select Case CType([Enum].Parse(GetType(Fonctions.TypeDeParent), mPanelDC.ListeGroupe.Text), Fonctions.TypeDeParent)
+        Dim TPG As Fonctions.TypeDeParent
+        Try
+            TPG = CType([Enum].Parse(GetType(Fonctions.TypeDeParent), mPanelDC.ListeGroupe.Text, True), Fonctions.TypeDeParent)
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        Select Case TPG
             Case Fonctions.TypeDeParent.Carte
                 Dim MNS2 As EventHandler = AddressOf MenuSELECTIONZONE_Click
 
