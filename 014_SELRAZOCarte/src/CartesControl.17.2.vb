@@ -35,7 +35,7 @@ Partial Public Class CartesControl
         If IA IsNot Nothing Then
             Dim IR As IRequetable
             Try
-                ' Any exception raised in this block is caught below and ends the handler without
+                ' Any exception raised in this block is caught below and ends the handler with
                 ' a message. This includes a failed conversion of IA to IRequetable and a failure
                 ' while running the query.
                 IR = IA
@@ -70,6 +70,7 @@ Partial Public Class CartesControl
                         End If
                 End Select
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -804,7 +805,7 @@ Partial Public Class CartesControl
                 'Requalifier les textes des légendes
                 Dim IA As IAttributable = GetIAttributableSelected()
                 ' mLeg is read only when the interval legend has entries.
-                If IA.Intervals.mLegends.Count > 0 Then
+                If IA.Intervals IsNot Nothing AndAlso IA.Intervals.mLegends.Count > 0 Then
                     mCarte.FilesID.Clear()
                     mCarte.AddFilesID(IA.Intervals.mLegends.mLeg.[GetBounds]())
                     ' The new bounds are added and the map redrawn only when SetTextePerso returns
