@@ -332,6 +332,7 @@ Partial Public Class CartesControl
         mCopyPoly = Nothing
         mCopyReseau = Nothing
         mCopyFlu = Nothing
+        mCopyCercle = Nothing
 
     End Sub
     ''' <summary>
@@ -427,6 +428,7 @@ Partial Public Class CartesControl
             AddHandler frmSortieCoord.ExporterTable, AddressOf onExporterTable
             AddHandler frmSortieCoord.ProprietesTable, AddressOf onProprietesTable
             frmSortieCoord.ShowDialog()
+            frmSortieCoord.Dispose()
 
             ' For exactly one selected network, a profile dialog follows. It works on the points
             ' of the first part only, and on OK that part takes a clone of the edited points.
