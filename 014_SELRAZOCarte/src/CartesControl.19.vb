@@ -80,6 +80,7 @@ Partial Public Class CartesControl
 
             Me.P.Cursor = Cursors.WaitCursor
             If Not mCarte.CarteBMPIsOK Then
+                Me.P.Cursor = Cursors.Default
                 LANGMESSAGES.GetAvertissement("Carte.19")
                 Exit Sub
             End If
@@ -501,7 +502,7 @@ Partial Public Class CartesControl
                                         End If
                                     Case TypeIntersection.Inclusion
                                         Dim R As RectangleF = ICF.GetCarteBounds.ToRectangleF
-                                        If myRegion.IsVisible(R) Then
+                                        If myRegion.IsVisible(R.Left, R.Top) And myRegion.IsVisible(R.Right, R.Top) And myRegion.IsVisible(R.Left, R.Bottom) And myRegion.IsVisible(R.Right, R.Bottom) Then
                                             NewIdx.Add(Idx(i))
                                         End If
                                     Case TypeIntersection.Intersection
@@ -516,6 +517,7 @@ Partial Public Class CartesControl
                     Next
 
                     myRegion.Dispose()
+                    Gp.Dispose()
 
                     Me.AddIDToSelection(NewIdx)
                     If Me.IsControlPressed Then
@@ -577,11 +579,16 @@ Partial Public Class CartesControl
 
         onSelectionChanged()
         Me.P.Invalidate()
-        Me.SetMenuSelection(IA)
+        If Not IA Is Nothing Then
+            Me.SetMenuSelection(IA)
+        End If
     End Sub
     Public Sub AddToSelectionDoubleClick()
         Dim Idx As Integer = mSelectedIndice
         Dim IA As Couches.MyCoucheFactory = Me.GetCoucheFactorySelected
+        If IA Is Nothing Then
+            Exit Sub
+        End If
 
         ' The snapshot taken when the drag began is reapplied first, so the toggle below acts
         ' on the selection as it was before the click.
