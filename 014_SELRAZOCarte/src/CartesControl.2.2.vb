@@ -368,7 +368,7 @@ Partial Public Class CartesControl
         ' Cursors and event handlers are attached only after the map is opened. IsLoad is
         ' cleared last, so code that checks it sees the whole load as in progress.
         RecuperationCurseurs()
-        SetHandlersPanel()
+        If Not mPanelDC Is Nothing Then SetHandlersPanel()
         SetHandlers()
         IsLoad = False
     End Sub
