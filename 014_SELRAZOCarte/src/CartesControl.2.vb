@@ -472,7 +472,7 @@ Partial Public Class CartesControl
     Public Sub SetHandlersPanel()
         ' The flag stops the same handlers being added twice; a second AddHandler would make each
         ' event run its handler twice. RemoveHandlersPanel must remove exactly the same set.
-        If IsDCHandled = False Then
+        If IsDCHandled = False AndAlso mPanelDC IsNot Nothing Then
             AddHandler mPanelDC.GroupeChanged, AddressOf mPanelDC_GroupeChanged
             AddHandler mPanelDC.NomGroupeChanged, AddressOf mPanelDC_NomGroupeChanged
 
