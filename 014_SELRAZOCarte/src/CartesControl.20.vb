@@ -162,7 +162,7 @@ Partial Public Class CartesControl
             mSelGraphique.SetBounds(RO)
             P.Invalidate()
         Catch ex As Exception
-            DefinitionDeplacementOBJETFin()
+            DefinitionDeplacementGRAPHIQUEFin()
         End Try
     End Function
     Private Function IsOnBorderGRAPHIQUE(ByVal x As Integer, ByVal y As Integer) As TypeDeBordObjet
@@ -212,6 +212,7 @@ Partial Public Class CartesControl
         onDemarreProgress()
         mCarte.RedrawGraphiques()
         mCarte.RedrawBMPFinalPartiel()
+        onFinProgress()
         mSelGraphique = Nothing
         P.Invalidate()
     End Function
