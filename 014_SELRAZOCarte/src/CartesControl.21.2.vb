@@ -127,13 +127,13 @@ Partial Public Class CartesControl
             Case 16
                 If mSelectedIDs.Count = 1 Then
                     If mCarte.mPolygones(mPanelDC.NomGroupe.Text).mIDIndex > -1 Then
-                        mMode = Fonctions.ModificationMode.DecoupePolygones
 
                         Dim C As MyPolygones = mCarte.mPolygones(mPanelDC.NomGroupe.Text)
                         Dim Po As MyPolygone = C.Item(mSelectedIDs(0))
                         ' Splitting by zones needs at least two parts. A polygon whose mPts holds
                         ' one entry is refused with a message.
                         If Po.mPts.Count > 1 Then
+                            mMode = Fonctions.ModificationMode.DecoupePolygones
                             Dim Cercles As New DessinPolygonesScinderZones(Me.AppliForm, Me, mPanelDC.NomGroupe.Text, C.Item(mSelectedIDs(0)))
                             Cercles.Show()
                         Else
@@ -350,10 +350,10 @@ Partial Public Class CartesControl
             Case 2 'Découper par zones
                 If mSelectedIDs.Count = 1 Then
                     If mCarte.mIDIndex > -1 Then
-                        mMode = Fonctions.ModificationMode.DecoupePolygones
                         Dim Po As MyCarte = mCarte(mSelectedIDs(0))
                         ' Splitting by zones is refused when the selected zone has only one part.
                         If Po.mPts.Count > 1 Then
+                            mMode = Fonctions.ModificationMode.DecoupePolygones
                             Dim Cercles As New DessinPolygonesScinderZones(Me.AppliForm, Me, mSelectedIDs(0))
                             Cercles.Show()
                         Else
