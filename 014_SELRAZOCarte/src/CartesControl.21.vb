@@ -105,13 +105,14 @@ Partial Public Class CartesControl
             ' The selection was cleared before the dialog, so the zones kept for M replace any
             ' earlier selection instead of adding to it.
             For Each dentry In dicDist
-                CoucheFactory.SelectedIDs.Add(dentry.Key)
+                mCarte.SelectedIDs.Add(dentry.Key)
             Next
             P.Invalidate()
             dist.Clear()
             dicDist.Clear()
             DistancesIndexee.Clear()
         End If
+        AncienneDistance.Dispose()
 
         P.Cursor = Cursors.Default
     End Sub
@@ -353,12 +354,12 @@ Partial Public Class CartesControl
         mSelEtiq = CType(EtiSel.Clone, MyEtiquette)
 
         ItemCF = CF.ItemByPositionDansFichier(mSelEtiq.T.IndexPositionDansFichier)
+        If ItemCF Is Nothing Then Exit Sub
+
         ph = ItemCF.GetPositionCarte
 
         Rec = EtiSel.GetFullBoundsForme(ph, EtiSel.PositionTemporaire.X, EtiSel.PositionTemporaire.Y)
         mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, Rec)
-
-        If ItemCF Is Nothing Then Exit Sub
 
         ListIDFusion = ItemCF.Etiquettes.GetListeFusionnedChilds(mSelEtiq.ID)
         For i = 0 To ListIDFusion.Count - 1
@@ -405,11 +406,11 @@ Partial Public Class CartesControl
                 r = EtiPrinc.T.GetBounds(EtiPrinc.PositionTemporaire.X, EtiPrinc.PositionTemporaire.Y)
                 EtiPrinc.T.SetBoundsFusion(New Rectangle(r.X + Poffset.X, r.Y + Poffset.Y, r.Width, r.Height))
 
-                ' For a merged child, only the clone mSelEtiq receives the position relative
-                ' to its parent. EtiPrinc keeps the value set above.
+                ' For a merged child, the stored label EtiPrinc receives the position relative
+                ' to its parent.
                 If ItemCF.Etiquettes.IsFusionned(mSelEtiq.ID) Then
                     Dim EtiParent As IEtiquettes = ItemCF.Etiquettes.GetFusionnedParent(mSelEtiq.ID)
-                    mSelEtiq.PositionRelative = New Point(EtiPrinc.PositionRelative.X - EtiParent.PositionRelative.X, EtiPrinc.PositionRelative.Y - EtiParent.PositionRelative.Y)
+                    EtiPrinc.PositionRelative = New Point(EtiPrinc.PositionRelative.X - EtiParent.PositionRelative.X, EtiPrinc.PositionRelative.Y - EtiParent.PositionRelative.Y)
                 End If
 
                 ph = ItemCF.GetPositionCarte
