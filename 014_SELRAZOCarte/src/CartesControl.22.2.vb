@@ -396,7 +396,9 @@ Partial Public Class CartesControl
                         For i = 0 To mSelectedIDs.Count - 1
                             m = mCarte(mSelectedIDs(i))
                             m.mBack.GetProprietesFromBackground(mCopyCarte.mBack)
-                            For Each me1 As MyEtiquette In m.mEtiquettes
+                            ' Map labels are enumerated as dictionary entries, as in the copy.
+                            For Each d As DictionaryEntry In m.mEtiquettes
+                                Dim me1 As MyEtiquette = CType(d.Value, MyEtiquette)
                                 ' Copied labels are looked up by ID, so the copy's labels and the
                                 ' target's labels must use the same IDs to transfer.
                                 Dim me2 As MyEtiquette = CType(mCopyCarte.mEtiquettes(me1.ID), MyEtiquette)
@@ -536,6 +538,7 @@ Partial Public Class CartesControl
         mCopyPoly = Nothing
         mCopyReseau = Nothing
         mCopyFlu = Nothing
+        mCopyCercle = Nothing
     End Sub
 
     ''' <summary>
