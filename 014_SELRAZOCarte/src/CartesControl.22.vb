@@ -497,7 +497,7 @@ SortieNR:
             IsPucesFlottantes = False
         End If
         IsPucesFlottantes = False
-        If onLegende.Ancre = Selrazo.Carte.Base.Divers.AncreEnum.Flottant Then
+        If Cf.Graphs.Legend.Ancre = Selrazo.Carte.Base.Divers.AncreEnum.Flottant Then
             ' Same old-then-new tile collection as for the interval legend.
             mCarte.mFileIDs = MyBMPCalques.GetFileIDs(mCarte.mWidth, mCarte.mHeight, Cf.Graphs.Legend.mLeg.GetBounds)
             Cf.Graphs.Legend.mLeg.mPosition = onLegende.mLeg.mPosition
