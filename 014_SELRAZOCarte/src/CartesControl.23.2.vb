@@ -734,6 +734,8 @@ Partial Public Class CartesControl
 
             File.Copy(TFile, IA.TableSELRAZO.Fichier, True)
             File.Delete(TFile)
+            IA.TableSELRAZO.Fichier = IA.TableSELRAZO.Fichier
+            IA.Variables.AddImport(IA.TableSELRAZO.VariablesAttributs)
 
             ID.SetValeurIndex(IndexVariable)
 
