@@ -260,7 +260,7 @@ Partial Public Class CartesControl
                     ' The "# ### ##0" format groups thousands with spaces and drops decimals.
                     onAffichePanel(mCarte, 2, "Distance = " & Format$(Valeur, "0.0") & " " & mCarte.mEchelle.Unit.ToString() & "; Distance = " & Format$(DistanceReelle, "# ### ##0") & " " & MyProjectionFactory.ToStringUnite(mCarte.Projection.Unite), Base.Divers.ModeDonneesPanel.Normal)
                 Else
-                    onAffichePanel(mCarte, 2, "Distance = " & Format$(Valeur, mCarte.mEchelle.VFormat) & " " & mCarte.mEchelle.Unit.ToString() & Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Carte.21") & "; Distance = " & Format$(DistanceReelle, "# ### ##0") & " " & MyProjectionFactory.ToStringUnite(mCarte.Projection.Unite), Base.Divers.ModeDonneesPanel.Normal)
+                    onAffichePanel(mCarte, 2, "Distance = " & Format$(Valeur, mCarte.mEchelle.VFormat) & " " & mCarte.mEchelle.Unit.ToString() & Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Carte.21") & Format$(Ratio, "0.000") & "; Distance = " & Format$(DistanceReelle, "# ### ##0") & " " & MyProjectionFactory.ToStringUnite(mCarte.Projection.Unite), Base.Divers.ModeDonneesPanel.Normal)
                 End If
             End If
         ElseIf mCarte.Projection Is Nothing Then
