@@ -302,6 +302,7 @@ Partial Public Class CartesControl
                                 End If
                             End If
                         End If
+                        aRegroupe.Dispose()
                     End If
                     mMode = ModificationMode.Normal
                     mSelectedIDs.Clear()
@@ -328,12 +329,14 @@ Partial Public Class CartesControl
                 aGroupesZones.SetCarteControl(Me)
                 aGroupesZones.ShowDialog()
                 aGroupesZones.Close()
+                aGroupesZones.Dispose()
                 mMode = ModificationMode.Normal
                 mSelectedIDs.Clear()
                 mTranslateItems = Nothing
                 mPoint = Nothing
                 Me.P.Invalidate()
             End If
+            gNom.Dispose()
         End If
     End Function
     ''' <summary>
@@ -523,6 +526,7 @@ Partial Public Class CartesControl
                     End If
                     b = b + 1
                 Next
+                ClearSelected()
             End If
             ' The handler is detached before saving, so progress events from the save no
             ' longer reach this control.
@@ -530,7 +534,7 @@ Partial Public Class CartesControl
             Me.P.Cursor = Cursors.Default
             If IsChaned Then
                 ' SaveAs is retried for as long as the user answers Yes. A No returns "", and
-                ' aRegroupe is then left undisposed. On success the path of the new .msh file
+                ' aRegroupe is disposed first. On success the path of the new .msh file
                 ' is returned.
                 Do
                     If aRegroupe.SaveAs(IA, Pref) Then
@@ -542,6 +546,7 @@ Partial Public Class CartesControl
                     End If
                 Loop While MsgBox("Vous devez enregistrer le résultat sous un nouveau nom de fichier, réessayez !", MsgBoxStyle.YesNo, "Avertissement") = MsgBoxResult.Yes
             End If
+            aRegroupe.Dispose()
         End If
         d.Clear()
         Return ""
