@@ -43,6 +43,7 @@ Partial Public Class CartesControl
             If IO.File.Exists(RT) Then AjouteMSH(RT, "", True)
             GV.Close()
         End If
+        GV.Dispose()
         RemoveHandler P.Paint, AddressOf P_Paint
         SetHandlers()
 
@@ -248,7 +249,7 @@ Partial Public Class CartesControl
                         r.Dispose()
                         ' With Ctrl held, the selection saved when the rectangle started is merged
                         ' after the new hits. In AddRemove mode this toggles those IDs.
-                        If IsControlPressed = True Then
+                        If IsControlPressed = True AndAlso onArrayIDBeforeDoubleClick.Count > 0 Then
                             SetOldIDToSelection()
                         End If
                         If mSelectedIDs.Count > 0 Then
