@@ -547,6 +547,8 @@ Partial Class CartesControl
             Syntaxe = Syntaxe & " IsGroupe ;" & vbCrLf
         ElseIf IsDiagramme Then
             Syntaxe = Syntaxe & " IsDiagramme ;" & vbCrLf
+        Else
+            Syntaxe = Syntaxe & " ;" & vbCrLf
         End If
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         If Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then onAffichePGM(Syntaxe)
