@@ -268,7 +268,7 @@ Partial Public Class CartesControl
             mSelGraphique.SetBounds(Rect)
             P.Invalidate()
         Catch ex As Exception
-            DefinitionDeplacementOBJETFin()
+            DefinitionDeplacementGRAPHIQUEFin()
         End Try
     End Function
     Private Function IsOnBorderGRAPHIQUE(ByVal x As Integer, ByVal y As Integer) As Fonctions.TypeDeBordObjet
@@ -322,6 +322,7 @@ Partial Public Class CartesControl
         Me.onDemarreProgress()
         Me.mCarte.RedrawGraphiques()
         Me.mCarte.RedrawBMPFinalPartiel()
+        Me.onFinProgress()
         mSelGraphique = Nothing
         P.Invalidate()
     End Function
