@@ -309,7 +309,6 @@ Partial Public Class CartesControl
                 Next
                 ors.SetParentCarte(mCarte)
                 H = MyIntersection.GetDistance(ors, mCarte, TI)
-                H = MyIntersection.GetDistance(orx, mCarte, TI)
                 Dim HM As New Hashtable(H.Count)
                 For Each de As DictionaryEntry In H
                     HM.Add(de.Key, CDbl(de.Value) * mCarte.OrigineBounds.Width / mCarte.Bounds.Width)
