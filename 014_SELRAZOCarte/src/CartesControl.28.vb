@@ -452,14 +452,16 @@ Partial Public Class CartesControl
             oAttr.Intervals.mLegends.Bounds = oAttr.Intervals.mLegends.Bounds
             mCarte.RedrawBMPFinal() 'enleve la puce du bmp final
             mRectIsOn = Nothing
-            onLegende = Nothing
             oldAncrage = AncreEnum.Flottant
             NewAncrage = AncreEnum.Flottant
             P.Invalidate()
             Me.IsPucesFlottantes = False
-            ' A drag that changed the anchor ends here with a full redraw, and no move command is
+            ' A drag that docks the legend ends here with a full redraw, and no move command is
             ' generated.
-            Exit Sub
+            If oAttr.Intervals.mLegends.Ancre <> AncreEnum.Flottant Then
+                onLegende = Nothing
+                Exit Sub
+            End If
         End If
         Me.IsPucesFlottantes = False
         ' The legend stayed docked, so only the selection is cleared.
