@@ -446,10 +446,10 @@ Partial Public Class CartesControl
 
     Public Sub AjouteCouche(ByVal PathSELRAZO As String)
         If IO.File.Exists(PathSELRAZO) Then
-            ' Replaces the last three characters with "msh", so the extension is expected to be
-            ' three letters long, e.g. "Zones.abc" gives "Zones.msh". The MSH and SELRAZO files
+            ' Replaces the extension with "msh", whatever its length, e.g. "Zones.abc" gives
+            ' "Zones.msh". The MSH and SELRAZO files
             ' must share the name and folder.
-            Dim path As String = PathSELRAZO.Substring(0, PathSELRAZO.Length - 3) + "msh"
+            Dim path As String = IO.Path.ChangeExtension(PathSELRAZO, "msh")
             If mCarte Is Nothing Then
                 ' With no map open, the file becomes the new map. Otherwise an already open layer
                 ' is just made visible again, and only an unknown file is added.
@@ -561,8 +561,8 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then Exit Sub
         If IO.File.Exists(PathSELRAZO) = False Then Exit Sub
 
-        ' Same three-character swap as in AjouteCouche, e.g. "Zones.abc" gives "Zones.msh".
-        Dim path As String = PathSELRAZO.Substring(0, PathSELRAZO.Length - 3) + "msh"
+        ' Same extension swap as in AjouteCouche, e.g. "Zones.abc" gives "Zones.msh".
+        Dim path As String = IO.Path.ChangeExtension(PathSELRAZO, "msh")
 
         Dim IA As Couches.MyCoucheFactory
         IA = Me.GetIAFromPathMSH(path)
@@ -582,8 +582,8 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then Exit Sub
         If IO.File.Exists(PathSELRAZO) = False Then Exit Sub
 
-        ' Same three-character swap as in AjouteCouche.
-        Dim path As String = PathSELRAZO.Substring(0, PathSELRAZO.Length - 3) + "msh"
+        ' Same extension swap as in AjouteCouche.
+        Dim path As String = IO.Path.ChangeExtension(PathSELRAZO, "msh")
 
         Dim IA As Couches.MyCoucheFactory
         IA = Me.GetIAFromPathMSH(path)
