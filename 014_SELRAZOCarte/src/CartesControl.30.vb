@@ -496,7 +496,7 @@ Partial Public Class CartesControl
     Public Sub DeActivate()
         mDC.Close()
         RemoveHandlersPanel()
-        onAttributsActivate()
+        onAttributsDeActivate()
     End Sub
 
     Private Sub CloseAllPts()
