@@ -67,7 +67,9 @@ Partial Public Class CartesControl
                             mCarte.OpenPTSItems()
                             mCarte.OpenPaths()
                         End If
+                        mDC.OuvreDonnees(mCarte.TaSELRAZO.Fichier)
                         mPanelDC.Text = mCarte.TaSELRAZO.Fichier
+                        DCBind()
                         onAttributsActivate()
                     Else
                         onAttributsDeActivate()
