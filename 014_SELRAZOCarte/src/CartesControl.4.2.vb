@@ -216,7 +216,7 @@ Partial Public Class CartesControl
                 DCBind()
             End If
         Else
-            If Not mCarte Is Nothing Then mCarte.Dispose()
+            Dim AncienneCarte As SELRAZO.Carte.Base.MyCartes = mCarte
             mCarte = New SELRAZO.Carte.Base.MyCartes
             SetFonctionnement()
             mCarte.SetPictureBox(Me)
@@ -231,8 +231,17 @@ Partial Public Class CartesControl
                 GenereSyntaxeFONDDECARTE(Path, NomCouche)
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Information, Lang.GetString("CarteControl.Message10"))
+                mCarte.Dispose()
+                mCarte = AncienneCarte
+                If Not mCarte Is Nothing Then
+                    SetFonctionnement()
+                    mCarte.SetPictureBox(Me)
+                    P.Invalidate()
+                End If
+                onFinProgress()
                 Exit Function
             End Try
+            If Not AncienneCarte Is Nothing Then AncienneCarte.Dispose()
 
             AjusteCarteTailleCadre()
             onProjectionChanged()
