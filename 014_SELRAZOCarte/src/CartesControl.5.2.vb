@@ -31,8 +31,12 @@ Partial Public Class CartesControl
 
         Try
             Base.MyFichier.SetHandle(Me)
-            Dim PathOut As String = Base.MyFichier.TriKeepOrder(TaSELRAZO.Fichier, ByVars, True)
-            Base.MyFichier.RemoveHandle(Me)
+            Dim PathOut As String = Nothing
+            Try
+                PathOut = Base.MyFichier.TriKeepOrder(TaSELRAZO.Fichier, ByVars, True)
+            Finally
+                Base.MyFichier.RemoveHandle(Me)
+            End Try
             Dim myTaSELRAZOOut As New Data.MyTable
             myTaSELRAZOOut.Fichier = Config.Fonctions.RenvoiFichier(PathOut)
 
