@@ -316,6 +316,7 @@ Partial Public Class CartesControl
     Public Sub AjouterIdentifiantIA()
         Dim mCF As Couches.MyCoucheFactory
         mCF = GetCoucheFactorySelected()
+        If mCF Is Nothing Then Exit Sub
         With mCF
             Select Case .TypeParent
                 Case Fonctions.TypeDeParent.Carte
@@ -424,6 +425,7 @@ Partial Public Class CartesControl
                     ' is still being read row by row.
                     SelrazoT.NouveauFichier = Selrazo.Config.Fonctions.GetFreeFile("TEMP", "Points", "selrazo")
                     SelrazoT.InitTab(mVA)
+                    Try
                     For i As Integer = 1 To SelrazoV.N
                         Dim S() As String
                         S = SelrazoV.RecupLigneTexte(i)
@@ -446,6 +448,12 @@ Partial Public Class CartesControl
                         SelrazoT.RempliTab(mVA, True)
                     Next
                     SelrazoT.RempliFin()
+                    Catch
+                        SelrazoT.CloseTable()
+                        SelrazoV.CloseTable()
+                        System.IO.File.Delete(SelrazoT.Fichier)
+                        Throw
+                    End Try
                     ' Both tables are closed before the copy, so the temporary file replaces the
                     ' original .selrazo in full and is then deleted.
                     SelrazoT.CloseTable()
