@@ -75,6 +75,7 @@ Partial Public Class CartesControl
 
         iGroupe = InfoGroupes.IndiceVar("GROUPE")
 
+        Try
         For i = 1 To InfoGroupes.N
             Ligne = InfoGroupes.RecupLigneTexte(i)
 
@@ -98,8 +99,9 @@ Partial Public Class CartesControl
 
             End If
         Next i
-
-        InfoGroupes.CloseTable()
+        Finally
+            InfoGroupes.CloseTable()
+        End Try
     End Sub
 
 #End Region
@@ -393,7 +395,7 @@ Partial Public Class CartesControl
 
                     mCarte.mRasters(grp).Redraw(grp)
 
-                    mCarte.ListeBMP.Contains(("RASTERS").ToUpper & " " & grp)
+                    If mCarte.ListeBMP.Contains(("RASTERS").ToUpper & " " & grp) Then mCarte.ListeBMP.InsertOrder(1, ("RASTERS").ToUpper & " " & grp)
 
 
                     mCarte.RedrawBMPFinal()
@@ -690,13 +692,15 @@ Partial Public Class CartesControl
         End If
 
         Dim f As New Formes.Transformations.Rotation
-        f.ShowDialog()
+        If f.ShowDialog() = DialogResult.OK Then
 
         mCarte.RotateSansRedraw([Enum].Parse(GetType(TypeRotation), f.Rot.Text))
 
         mCarte.ReDraw(Me.Width, Me.Height)
 
         P.Invalidate()
+
+        End If
 
         f.Close()
 
@@ -713,10 +717,10 @@ Partial Public Class CartesControl
         Dim f As New Formes.Transformations.Rapport(mCarte)
         If f.ShowDialog() = DialogResult.OK Then
 
-            ' The conversion follows the current culture. The replacement lets a typed point
-            ' be read as the comma decimal separator, so "1.5" becomes "1,5" and then 1.5.
+            ' The conversion follows the current culture. The replacement turns a typed point
+            ' into the culture's decimal separator, so "1.5" is read as 1.5.
             ' Text that is not a number throws an InvalidCastException.
-            Dim R As String = f.Rapp.Text.Replace(".", ",")
+            Dim R As String = f.Rapp.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
             Dim Rapport As Single
 
             Rapport = CType(R, Single)
@@ -745,7 +749,7 @@ Partial Public Class CartesControl
 
         If f.ShowDialog() = DialogResult.OK Then
 
-            Dim R As String = f.Rapp.Text.Replace(".", ",")
+            Dim R As String = f.Rapp.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
             Dim Rapport As Single
 
             Rapport = CType(R, Single)
@@ -928,6 +932,7 @@ Partial Public Class CartesControl
         If mCarte Is Nothing Then
             MsgBox("Vous devez d'abord ouvrir ou créer une carte modèle avec une variable de classe permettant de créer les sous-cartes" _
                    & " avant de lancer l'automatisation", MsgBoxStyle.Exclamation, "Avertissement")
+            Exit Function
 
         End If
 
