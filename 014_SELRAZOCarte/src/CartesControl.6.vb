@@ -768,7 +768,7 @@ Partial Public Class CartesControl
                 Next
                 ' The first free name is NomEx followed by a counter that starts at 1. For
                 ' example, if NomEx1 is taken, the layer becomes NomEx2.
-                NomEx = NewPt.NomCouche & "_POITNS"
+                NomEx = St & "_POITNS"
                 i = 1
                 Do While mCarte.mListeCouches.CleExiste(NomEx & i.ToString)
                     i += 1
@@ -784,7 +784,7 @@ Partial Public Class CartesControl
                         ' the copied table.
                         NewPt.TableSELRAZO.CloseTable()
                         IO.File.Copy(CC.TableSELRAZO.Fichier, NewPt.TableSELRAZO.Fichier, True)
-                        CC.DataBind(False)
+                        NewPt.DataBind(False)
 
                     End If
 
