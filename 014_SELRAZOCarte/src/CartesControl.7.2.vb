@@ -133,7 +133,7 @@ Partial Public Class CartesControl
             Dim mIA As IAttributable = GetIAttributableSelected()
             ' Point layers edit the bullet of the selected group itself. The change is pushed
             ' to each item before the group is redrawn.
-            If mIA.TypeParent = TypeDeParent.Point Then 'Cas particuliers, les puces des points peuvent être modifiées pour chaque ville
+            If Not mIA Is Nothing AndAlso mIA.TypeParent = TypeDeParent.Point Then 'Cas particuliers, les puces des points peuvent être modifiées pour chaque ville
                 Dim mVilles As MyVilles = mIA
                 mPuce = mVilles.Puce.mPuce
                 If mPuce.SetProprietes Then
