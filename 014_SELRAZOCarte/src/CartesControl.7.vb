@@ -61,7 +61,7 @@ Partial Public Class CartesControl
                 Dim Nc As String = mPanelDC.NomGroupe.Text
                 Dim Groupe As Couches.MyVilles = mCarte.Points.Item(Nc)
 
-                If Groupe.CreerRoutesFromPoints(IsRecalcul) Then
+                If Groupe IsNot Nothing AndAlso Groupe.CreerRoutesFromPoints(IsRecalcul) Then
                     SaveRoutes()
                 End If
             Case Else
@@ -190,8 +190,10 @@ Partial Public Class CartesControl
             Case Fonctions.TypeDeParent.Point
                 Dim Nc As String = mPanelDC.NomGroupe.Text
                 Dim Groupe As Couches.MyVilles = mCarte.Points.Item(Nc)
-                Dim Rs As Couches.MyReseaux = Groupe.CreerReseauxFromPoints
-                EnregistrerReseauxSous(Rs)
+                If Groupe IsNot Nothing Then
+                    Dim Rs As Couches.MyReseaux = Groupe.CreerReseauxFromPoints
+                    EnregistrerReseauxSous(Rs)
+                End If
             Case Else
                 LANGMESSAGES.GetAvertissement("Vous devez activer une couche de points.")
         End Select
@@ -420,8 +422,8 @@ Partial Public Class CartesControl
         Dim Indexe As Integer  'Permet de choisir un nom pour la couche différent d'une autre couche
 
         Dim ip As Integer       ' Index Variables de positions LNG/LAT et d'identifiant
-        Dim ix As Integer       ' --
-        Dim iy As Integer       ' --
+        Dim ix As Integer = -1  ' --
+        Dim iy As Integer = -1  ' --
 
         Dim Tb As MyTable       ' Fichier MMT
         Dim PT As MyProjectionTransform
@@ -486,11 +488,13 @@ Partial Public Class CartesControl
         ' A negative column index stops the import before any layer is created.
         If ix < 0 Or iy < 0 Then
             LANGMESSAGES.GetAvertissement("Carte.40")
+            Tb.CloseTable()
             Exit Function
         End If
         ' Both coordinate columns must have a numeric type.
         If Not (MyVariable.IsTypeNumeric(Tb.mVariables.Item(ix).mType)) Or Not (MyVariable.IsTypeNumeric(Tb.mVariables.Item(iy).mType)) Then
             LANGMESSAGES.GetAvertissement(LANGMESSAGES.GetStringByNumber("Carte.41", "LNG", Tb.mVariables.Item(ix).Nom).Replace("##LAT##", Tb.mVariables.Item(iy).Nom))
+            Tb.CloseTable()
             Exit Function
         End If
 
@@ -509,7 +513,7 @@ Partial Public Class CartesControl
         Dim FI As New IO.FileInfo(Path)
         ' The layer name is the upper-cased file name without its extension, for example
         ' "clients.csv" gives "CLIENTS".
-        Nom = FI.Name.ToUpper.Substring(0, FI.Name.LastIndexOf("."))
+        Nom = IO.Path.GetFileNameWithoutExtension(FI.Name).ToUpper
 
 
         'Pour choisir le nom de la couche
