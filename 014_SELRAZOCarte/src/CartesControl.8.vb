@@ -598,6 +598,7 @@ Partial Public Class CartesControl
 	End Function
 
 	Sub DessinTableaux()
+		If mCarte Is Nothing Then Exit Sub
 		Dim SP As Utilities.Formes.Tableaux.DessinTableaux = New Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux)
 		SP.ShowDialog()
 	End Sub
