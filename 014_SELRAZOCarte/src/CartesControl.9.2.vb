@@ -472,6 +472,7 @@ Partial Public Class CartesControl
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub ExportCerclesToPoints() Implements Divers.ICarteControl.ExportCerclesToPoints
+        If Me.mCarte Is Nothing Then Return
         Dim Type As Fonctions.TypeDeParent = CType([Enum].Parse(GetType(Fonctions.TypeDeParent), mPanelDC.ListeGroupe.Text), Fonctions.TypeDeParent)
 
         Select Case Type
@@ -516,7 +517,7 @@ Partial Public Class CartesControl
                             ' overwrites that file with the circle layer's table.
                             ps.TableSELRAZO.CloseTable()
                             File.Copy(cs.TableSELRAZO.Fichier, ps.TableSELRAZO.Fichier, True)
-                            cs.DataBind(False)
+                            ps.DataBind(False)
                         End If
                         'Dessin des nouveaux points
                         InitialiseProgressBar(3)
