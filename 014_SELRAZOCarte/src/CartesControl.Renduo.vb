@@ -449,7 +449,7 @@ Partial Public Class CartesControl
     End Sub
 
     Private Overloads Sub DrawPuceCARTECTRL(ByVal g As System.Drawing.Graphics)
-        If mMode <> ModificationMode.DeplacementPucesCarte Then Exit Sub
+        If Not (mMode = ModificationMode.DeplacementPucesCarte Or mMode = ModificationMode.IsOnCoinCarte Or mMode = ModificationMode.TailleFenetre) Then Exit Sub
         Dim R As Rectangle
         ' A 7 by 7 box whose outline ends on the last pixel row and column of the control. With
         ' Width 400 it spans x 392 to 399.
