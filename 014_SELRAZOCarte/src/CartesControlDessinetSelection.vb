@@ -210,7 +210,11 @@ Partial Public Class CartesControl
         Dim MAC As New ContextMenu
         SetItemsMenuSELECTION(New System.Windows.Forms.Menu.MenuItemCollection(MAC), True)
         P.ContextMenu = MAC
+        If mMenuContexteSelectionPrecedent IsNot Nothing Then mMenuContexteSelectionPrecedent.Dispose()
+        mMenuContexteSelectionPrecedent = MAC
     End Function
+
+    Private mMenuContexteSelectionPrecedent As ContextMenu
 
 #Region "données"
 
