@@ -107,29 +107,32 @@ Partial Public Class CartesControl
                 DCBind()
             End If
         Else
-            If mCarte IsNot Nothing Then
-                mCarte.Dispose()
-            End If
-
-            mCarte = New MyCartes
-
-            SetFonctionnement()
-            mCarte.SetPictureBox(Me)
-
-            mDC.Close()
+            Dim NouvelleCarte As New MyCartes
 
             ' The bounds are set from the header before Lance, which loads into the map passed
             ' to it.
-            mCarte.OrigineBounds = MSH.Bounds
-            mCarte.Bounds = MSH.Bounds
+            NouvelleCarte.OrigineBounds = MSH.Bounds
+            NouvelleCarte.Bounds = MSH.Bounds
             Try
-                Msh2.Lance(mCarte, Path, NomCouche)
+                Msh2.Lance(NouvelleCarte, Path, NomCouche)
                 GenereSyntaxeFONDDECARTE(Path, NomCouche)
             Catch ex As Exception
                 LANGMESSAGES.GetAvertissement(ex.Message)
                 onFinProgress()
                 Exit Function
             End Try
+
+            Reset()
+            If mCarte IsNot Nothing Then
+                mCarte.Dispose()
+            End If
+
+            mCarte = NouvelleCarte
+
+            SetFonctionnement()
+            mCarte.SetPictureBox(Me)
+
+            mDC.Close()
 
             AjusteCarteTailleCadre()
             onProjectionChanged()
@@ -239,15 +242,20 @@ Partial Public Class CartesControl
     End Sub
 
     Public Sub SauverMSH(ByVal Path As String)
+        SauverMSHReussi(Path)
+    End Sub
+
+    Private Function SauverMSHReussi(ByVal Path As String) As Boolean
         Dim oMyMIGtoMSH As New MyMIGtoMSH
         AddHandler oMyMIGtoMSH.Infolog, AddressOf onInfoLog
         Try
             oMyMIGtoMSH.Save(Path, mCarte, mCarte.IsOpenPTS)
         Catch ex As Exception
             LANGMESSAGES.GetAvertissement(ex.Message)
+            Return False
         End Try
-
-    End Sub
+        Return True
+    End Function
 
     Public Sub TriMSH()
         If mCarte Is Nothing Then Return
@@ -352,7 +360,7 @@ Partial Public Class CartesControl
             ' Yes saves before opening, No discards the current map, and Cancel leaves it
             ' open.
             If dr = DialogResult.Yes Then
-                EnregistrerMICSous()
+                If Not EnregistrerMICSousReussi() Then Exit Sub
             ElseIf dr = DialogResult.Cancel Then
                 Exit Sub
             End If
@@ -406,6 +414,10 @@ Partial Public Class CartesControl
     End Sub
 
     Public Sub EnregistrerMICSous()
+        EnregistrerMICSousReussi()
+    End Sub
+
+    Private Function EnregistrerMICSousReussi() As Boolean
         Dim dlg As New SaveFile
         dlg.Filter = LANGMESSAGES.GetStringByNumber("Filtre.1")
         Dim Ret As DialogResult = dlg.ShowDialog()
@@ -413,9 +425,10 @@ Partial Public Class CartesControl
         If Ret = DialogResult.OK Then
             mCarte.SaveXML(dlg.FileName)
             onSaveMIC(dlg.FileName)
+            Return True
         End If
-
-    End Sub
+        Return False
+    End Function
 
 #End Region
 
@@ -604,21 +617,22 @@ Partial Public Class CartesControl
 
         mCarte.SetOrigineBounds()
 
-        ' SauverMSH only shows save errors and does not rethrow them. If the save fails,
-        ' OuvreMSH below finds no file and warns instead of loading.
-        SauverMSH(SavePath)
-        ' The data table is looked for beside the source, with its last four characters (a dot
-        ' and a three-letter extension) replaced by "_Data.selrazo". For example
-        ' "C:\cartes\pays.mmt" gives "C:\cartes\pays_Data.selrazo", which is copied to
-        ' SavePath & ".selrazo" so that it sits beside the saved MSH.
-        If File.Exists(Path.Substring(0, Path.Length - 4) & "_Data.selrazo") Then
-            File.Copy(Path.Substring(0, Path.Length - 4) & "_Data.selrazo", SavePath & ".selrazo", True)
-        End If
+        ' Save errors are shown and not rethrown. If the save fails, the data table is not
+        ' copied and the saved file is not reopened.
+        If SauverMSHReussi(SavePath) Then
+            ' The data table is looked for beside the source, with its last four characters (a dot
+            ' and a three-letter extension) replaced by "_Data.selrazo". For example
+            ' "C:\cartes\pays.mmt" gives "C:\cartes\pays_Data.selrazo", which is copied to
+            ' SavePath & ".selrazo" so that it sits beside the saved MSH.
+            If File.Exists(Path.Substring(0, Path.Length - 4) & "_Data.selrazo") Then
+                File.Copy(Path.Substring(0, Path.Length - 4) & "_Data.selrazo", SavePath & ".selrazo", True)
+            End If
 
-        ' The map built above is written to disk, then replaced here by reopening the saved
-        ' file. OuvreMSH disposes of it, so the displayed map is the one read back from
-        ' SavePath & ".msh". SavePath is therefore given without an extension.
-        OuvreMSH(SavePath & ".msh", "", Redessine)
+            ' The map built above is written to disk, then replaced here by reopening the saved
+            ' file. OuvreMSH disposes of it, so the displayed map is the one read back from
+            ' SavePath & ".msh". SavePath is therefore given without an extension.
+            OuvreMSH(SavePath & ".msh", "", Redessine)
+        End If
 
         If Redessine Then
             mCarte.ReDraw(Me.Width, Me.Height)
