@@ -104,6 +104,7 @@ Namespace Couches.Carte3D
                             g.FillPath(SolidBr, p1)
 
                             SolidBr.Dispose()
+                            p1.Dispose()
                         Next
                     Next jp
                     ' Top faces are painted after their walls so they cover them.
@@ -257,7 +258,7 @@ Namespace Couches.Carte3D
             Dim x1, y1, z1 As Double
 
             x1 = Point.X * (Math.Cos(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Sin(R.Z) * Math.Cos(R.X) - Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Sin(R.Z) * Math.Sin(R.X) + Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
-            y1 = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
+            y1 = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) - Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
             z1 = Point.X * (-Math.Sin(R.Y)) + Point.Y * (-Math.Cos(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Y) * Math.Cos(R.X))
             Return New MyTriPoint(x1, y1, z1)
         End Function
@@ -267,7 +268,7 @@ Namespace Couches.Carte3D
             ' Same formula as Rotate with every angle negated.
             Dim R As New MyTriPoint(-R2.X, -R2.Y, -R2.Z)
             x1 = Point.X * (Math.Cos(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Sin(R.Z) * Math.Cos(R.X) - Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Sin(R.Z) * Math.Sin(R.X) + Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
-            y1 = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
+            y1 = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) - Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
             z1 = Point.X * (-Math.Sin(R.Y)) + Point.Y * (-Math.Cos(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Y) * Math.Cos(R.X))
             Return New MyTriPoint(x1, y1, z1)
         End Function
