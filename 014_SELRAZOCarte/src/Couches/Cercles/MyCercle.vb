@@ -46,7 +46,7 @@ Namespace Couches.Cercles
                     Dim k As MyEtiquette = mEtiquettes(Nom)
                     k.SetXML(It2)
                 Else
-                    Dim k As New MyEtiquette
+                    Dim k As New MyCercleEtiquette
                     k.mNom = Nom
                     k.SetXML(It2)
                     mEtiquettes.Add(Nom, k)
@@ -89,7 +89,7 @@ Namespace Couches.Cercles
                 Else
                     ' esp1 plus one tab gives niveau + 2 tabs, the same depth used for changed
                     ' labels.
-                    Texte.Append(esp1 & vbTab & "<Etiquette Nom='" & et.mNom & "' />" & vbCrLf)
+                    Texte.Append(esp1 & vbTab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(et.mNom) & "' />" & vbCrLf)
                 End If
             Next
             SELRAZO.Config.MyXML.SetBaliseFerme(Texte, niveau + 1, "Etiquettes")
@@ -171,14 +171,16 @@ Namespace Couches.Cercles
         If P IsNot Nothing AndAlso P.PointCount <> 0 AndAlso P.PathPoints.Length > 1 Then
             R.Union(P)
         End If
+        If P IsNot Nothing Then P.Dispose()
         Return R
     End Function
     Public Function IsOnObject(ByVal x As Single, ByVal y As Single) As Boolean Implements ICoucheItemMSH.IsOnObject
         ' The screen point is turned into real coordinates because Bounds is held in real
         ' coordinates, as GetCarteBounds shows.
         Dim p As MyTriPoint = oP.oC.GetReelCoordonneesFromPTPBox(x, y)
-        Dim r As System.Drawing.Region = GetRegion()
-        Return r.IsVisible(CSng(p.X), CSng(p.Y))
+        Using r As System.Drawing.Region = GetRegion()
+            Return r.IsVisible(CSng(p.X), CSng(p.Y))
+        End Using
     End Function
 
     Public Sub SetVarRayonIndex(ByVal Index As Integer)
