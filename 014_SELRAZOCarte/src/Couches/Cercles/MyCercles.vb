@@ -690,7 +690,12 @@ Namespace Couches.Cercles
                 Return Nothing
             End Get
             Set(ByVal value As MyCercle)
-                Me.Item(Index) = value
+                For I As Integer = 0 To Me.Count - 1
+                    If Me.Item(I).IndexPostionDansFichier = Index Then
+                        Me.Item(I) = value
+                        Exit For
+                    End If
+                Next
             End Set
         End Property
 
@@ -809,10 +814,9 @@ Namespace Couches.Cercles
                 Return Nothing
             End Get
             Set(ByVal Value As MyCercle)
-                Dim Elt As MyCercle
-                For Each Elt In Me.List
-                    If Elt.ID = ID Then
-                        Elt = Value
+                For I As Integer = 0 To Me.List.Count - 1
+                    If CType(Me.List.Item(I), MyCercle).ID = ID Then
+                        Me.List.Item(I) = Value
                     End If
                 Next
             End Set
@@ -2270,7 +2274,7 @@ Namespace Couches.Cercles
             For IS1 = 0 To A.Count - 1
                 Dim I As MyCercle = CType(Me.ItemByPositionDansFichier(A(IS1)), MyCercle)
                 If I IsNot Nothing Then
-                    Me.oC.mP.mSelectedIDs.Add(IS1)
+                    Me.oC.mP.mSelectedIDs.Add(Me.IndexOf(I))
                 End If
             Next
             Me.oC.Invalidate()
@@ -2438,8 +2442,8 @@ Namespace Couches.Cercles
                         For I = S.Count To Intervals.Count - 1
 
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - I - 1).mLeg.mBack.Back.IsBack = False
-                                Intervals.mLegends.Item(Intervals.Count - I - 1).mLeg.mBack.Bord = DirectCast(Me.mBack.Bord.Clone, MyBordReseau)
+                                Intervals.mLegends.Item(I).mLeg.mBack.Back.IsBack = False
+                                Intervals.mLegends.Item(I).mLeg.mBack.Bord = DirectCast(Me.mBack.Bord.Clone, MyBordReseau)
                             Else
 
                                 Intervals.mLegends.Item(I).mLeg.mBack.Back.IsBack = False
@@ -2560,7 +2564,7 @@ Namespace Couches.Cercles
                         For I = S.Count To Intervals.Count - 1
 
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - I - 1).mLeg.mBack = DirectCast(Me.mBack.Clone, MyPathBackground)
+                                Intervals.mLegends.Item(I).mLeg.mBack = DirectCast(Me.mBack.Clone, MyPathBackground)
                             Else
 
                                 Intervals.mLegends.Item(I).mLeg.mBack = DirectCast(Me.mBack.Clone, MyPathBackground)
@@ -2673,8 +2677,8 @@ Namespace Couches.Cercles
                         ' Classes beyond the scheme get a default MyPuce.
                         For I = S.Count To Intervals.Count - 1
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - I - 1).mSymbole = New MyPuce
-                                Intervals.mLegends.Item(Intervals.Count - I - 1).IsSymbole = True
+                                Intervals.mLegends.Item(I).mSymbole = New MyPuce
+                                Intervals.mLegends.Item(I).IsSymbole = True
                             Else
                                 Intervals.mLegends.Item(I).mSymbole = New MyPuce
                                 Intervals.mLegends.Item(I).IsSymbole = True
@@ -3662,9 +3666,10 @@ Namespace Couches.Cercles
                             If Me.oC.mCercles.IsDrawOnlyIntersect Then
                                 ' Clipped to the intersection of the drawn region and the
                                 ' background frame.
-                                ReelRect.Intersect(Me.oC.mBackGround.GetRoundedReelRect)
-                                g.SetClip(ReelRect, Drawing2D.CombineMode.Intersect)
-                                ReelRect.Dispose()
+                                Dim RTile As Region = ReelRect.Clone()
+                                RTile.Intersect(Me.oC.mBackGround.GetRoundedReelRect)
+                                g.SetClip(RTile, Drawing2D.CombineMode.Intersect)
+                                RTile.Dispose()
                             Else
                                 g.SetClip(Me.oC.mBackGround.GetRoundedReelRect)
                             End If
@@ -3808,9 +3813,10 @@ Namespace Couches.Cercles
                                     ' 1 avec le cliptbounds et l'interfaceclip
                                     ' 2 puis a l'interieur on dessine chaque objet en limitant le clip par rapport à la zone de l'objet
 
-                                    ReelRect.Intersect(Me.oC.mBackGround.GetRoundedReelRect)
-                                    g.SetClip(ReelRect, Drawing2D.CombineMode.Intersect)
-                                    ReelRect.Dispose()
+                                    Dim RTile As Region = ReelRect.Clone()
+                                    RTile.Intersect(Me.oC.mBackGround.GetRoundedReelRect)
+                                    g.SetClip(RTile, Drawing2D.CombineMode.Intersect)
+                                    RTile.Dispose()
                                 Else
                                     g.SetClip(Me.oC.mBackGround.GetRoundedReelRect)
                                 End If
@@ -3852,7 +3858,7 @@ Namespace Couches.Cercles
             Dim Nc As String = Me.NomCouche.ToUpper
             '---On ajoute tous les rapports si il y en a
             Me.mRapportStat.SetParentCarte(Me.oC, Me)
-            Dim NomCalqueG As String = "RAPPORT STAT DES CERCLES".ToUpper & " CERCLES " & Nc
+            Dim NomCalqueG As String = "RAPPORT STAT DES CERCLES".ToUpper & " " & Nc
             ' With no report, the report calque is removed.
             If Me.mRapportStat.Count > 0 Then
 
@@ -4187,9 +4193,10 @@ Namespace Couches.Cercles
                                         '----On définit la zone de clipping
                                         ' 1 avec le cliptbounds et l'interfaceclip
                                         ' 2 puis a l'interieur on dessine chaque objet en limitant le clip par rapport à la zone de l'objet
-                                        ReelRect.Intersect(Me.oC.mBackGround.GetRoundedRectPath)
-                                        g.SetClip(ReelRect, Drawing2D.CombineMode.Intersect)
-                                        ReelRect.Dispose()
+                                        Dim RTile As Region = ReelRect.Clone()
+                                        RTile.Intersect(Me.oC.mBackGround.GetRoundedRectPath)
+                                        g.SetClip(RTile, Drawing2D.CombineMode.Intersect)
+                                        RTile.Dispose()
                                     Else
                                         g.SetClip(Me.oC.mBackGround.GetRoundedRectPath)
                                     End If
