@@ -24,8 +24,8 @@ Namespace Couches.Cercles
         Sub SetXML(ByVal It2 As Xml.XPath.XPathNodeIterator)
             Dim it As Xml.XPath.XPathNodeIterator
             it = It2.Current.Select("Legendes")
-            If It2.MoveNext Then
-                mLegend.SetXML(It2)
+            If it.MoveNext Then
+                mLegend.SetXML(it)
             End If
             ' Boolean.TryParse writes False when the text does not parse, so an unreadable
             ' IsLegende value turns the legend off.
@@ -36,8 +36,8 @@ Namespace Couches.Cercles
         Sub SetXMLStyle(ByVal It2 As Xml.XPath.XPathNodeIterator)
             Dim it As Xml.XPath.XPathNodeIterator
             it = It2.Current.Select("Legendes")
-            If It2.MoveNext Then
-                mLegend.SetXMLStyle(It2)
+            If it.MoveNext Then
+                mLegend.SetXMLStyle(it)
             End If
             it = It2.Current.Select("IsLegende") : it.MoveNext() : Boolean.TryParse(it.Current.Value, IsLegend)
             it = It2.Current.Select("Libelle") : If it.MoveNext Then mLabelCouche = it.Current.Value
@@ -215,7 +215,7 @@ Namespace Couches.Cercles
                     SFD.IsValideNameCouche = True
                     ' Returns True after a save and False on cancel. An unknown key shows a
                     ' message and returns False. A key whose entry is Nothing also shows the
-                    ' message but returns True.
+                    ' message and returns False.
                     If SFD.ShowDialog() = DialogResult.OK Then
                         NomFin = SFD.FileName.Substring(0, SFD.FileName.LastIndexOf("."))
                         mCercles.SauverMSH(SFD.FileName)
@@ -225,7 +225,7 @@ Namespace Couches.Cercles
                     End If
                 Else
                     MsgBox("Le groupe sélectionné n'existe pas", MsgBoxStyle.Information, "Avertissement")
-                    Return True
+                    Return False
                 End If
             Else
                 MsgBox("Le groupe sélectionné n'existe pas", MsgBoxStyle.Information, "Avertissement")
@@ -305,11 +305,10 @@ Namespace Couches.Cercles
                         If Not cc Is Nothing Then ooc.PositionRelative = cc.PositionRelative
                         mLegend.Add(ooc)
                     End With
+                    ' n counts only the groups that add an entry, so n stays the legend-entry
+                    ' index and each entry receives the saved position at the same index.
+                    n = n + 1
                 End If
-                ' n counts every group, including empty ones that add no entry, so n stays the
-                ' group's enumeration index. Positions are matched by that index, so adding or
-                ' removing a group can shift which saved position an entry receives.
-                n = n + 1
             Next
         End Sub
 
