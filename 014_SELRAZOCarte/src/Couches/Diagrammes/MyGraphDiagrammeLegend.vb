@@ -384,10 +384,12 @@ Namespace Couches.Diagrammes
                 Me.mFormat = F.mGraph.mFormat
 
                 F.Close()
+                F.Dispose()
                 Return True
             End If
 
             F.Close()
+            F.Dispose()
             Return False
 
         End Function
@@ -444,10 +446,11 @@ Namespace Couches.Diagrammes
                 Dim tmp As String
                 For i As Integer = 0 To Split.Length - 1
                     If Split(i) <> Nothing Then
-                        ' Dots are turned into commas before IsNumeric and CDbl, which read the
-                        ' text with the current culture. Empty and non-numeric entries are
-                        ' dropped, and the kept values stay in the order given.
-                        tmp = Split(i).Replace(".", ",")
+                        ' Dots and commas are turned into the current culture's decimal separator
+                        ' before IsNumeric and CDbl, which read the text with the current culture.
+                        ' Empty and non-numeric entries are dropped, and the kept values stay in
+                        ' the order given.
+                        tmp = Split(i).Replace(",", ".").Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                         If IsNumeric(tmp) Then A.Add(CDbl(tmp))
                     End If
                 Next
@@ -596,6 +599,7 @@ Namespace Couches.Diagrammes
 
             Dim arr() As Object = A.ToArray
             Array.Sort(arr) ' Les valeurs dans l'ordre croissant
+            A = New ArrayList(arr)
 
             '-----------------------------------------------
             'Determination des dimensions des images
@@ -668,7 +672,7 @@ Namespace Couches.Diagrammes
 
                             Case MyGraphs.TypeDiagramme.Batons
 
-                                DrawItemBatons(g, f, Me.Parent.LargeurMax + (A.Count - 1 - i) * Me.Parent.LargeurMax, 1 + (Me.SizeGraph.Height - 4 - HItem), HauteurMaxAbs, A.Count - i - 1, A.Count)
+                                DrawItemBatons(g, f, Me.Parent.LargeurMax, 1 + (Me.SizeGraph.Height - 4 - HItem), HauteurMaxAbs, A.Count - i - 1, A.Count)
 
                         End Select
 
