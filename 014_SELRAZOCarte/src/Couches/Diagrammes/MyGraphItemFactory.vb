@@ -211,7 +211,6 @@ Namespace Couches.Diagrammes
                 R = New Rectangle(-Largeur / 2 + Me.Var.PositionLibre.X, -Largeur / 2 + Me.Var.PositionLibre.Y, Largeur, Largeur)
             Else
                 R = Me.GetCase(i, Me.GetCase)
-                R.Offset(x, y)
                 R = New Rectangle(CInt(R.X + (R.Width - Largeur) / 2), CInt(R.Y + (R.Height - Largeur) / 2), Largeur, Largeur)
             End If
             If R.Contains(x, y) Then Return True
