@@ -28,6 +28,7 @@ Namespace Couches.Diagrammes
             If Largeur <= 0 Then Exit Sub
             Dim S As Object
             Dim OldMacro As String = Etiquette.T.MacroTexte
+            Dim OldTexte As String = Etiquette.T.Texte
             Etiquette.T.MacroTexte = Me.Var.Nom
             Etiquette.T.Texte = Var.Nom
             ' The size is kept before the font is replaced so it can be restored after drawing.
@@ -37,7 +38,7 @@ Namespace Couches.Diagrammes
             Etiquette.Draw(g, R.X + R.Width / 2, R.Y + R.Height / 2)
             Etiquette.F = New Font(Etiquette.T.F.FontFamily, CSng(S))
             Etiquette.T.MacroTexte = OldMacro
-            Etiquette.T.Texte = OldMacro
+            Etiquette.T.Texte = OldTexte
         End Sub
 
         ''' <summary>
