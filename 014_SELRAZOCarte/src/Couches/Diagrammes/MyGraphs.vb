@@ -688,7 +688,7 @@ Namespace Couches.Diagrammes
                 End If
             Next
             If AlreadyOpen = False Then
-                mCouche.ClosePTS()
+                Couche.ClosePTS()
             End If
         End Sub
 
@@ -915,9 +915,9 @@ Namespace Couches.Diagrammes
                 '      dans la légendes elle-même
                 If mCouche IsNot Nothing Then
                     mCouche.RedrawLegendeDiagrammes()
+                    Me.mCouche.Carte.RedrawBMPFinal()
+                    Me.mCouche.Carte.Invalidate()
                 End If
-                Me.mCouche.Carte.RedrawBMPFinal()
-                Me.mCouche.Carte.Invalidate()
             End If
         End Sub
 
