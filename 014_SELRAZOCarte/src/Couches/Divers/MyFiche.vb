@@ -345,7 +345,7 @@ Namespace Couches.Divers
             For i = 1 To niveau
                 Tabs &= ControlChars.Tab
             Next
-            S &= Tabs & "<Fiche Nom=""" & Nom & """/>" & ControlChars.NewLine
+            S &= Tabs & "<Fiche Nom=""" & System.Security.SecurityElement.Escape(Nom) & """/>" & ControlChars.NewLine
             Return S
         End Function
 
@@ -357,9 +357,12 @@ Namespace Couches.Divers
             S &= ".xml"
             FS = New FileStream(S, FileMode.Create)
             SW = New StreamWriter(FS)
-            SW.Write(Me.GetXML(True, 0, True))
-            SW.Close()
-            FS.Close()
+            Try
+                SW.Write(Me.GetXML(True, 0, True))
+            Finally
+                SW.Close()
+                FS.Close()
+            End Try
 
             Me.Nom = Nom
             GetListe(True)
@@ -372,7 +375,12 @@ Namespace Couches.Divers
             Dim MyF As New MyFiche(False)
             If File.Exists(Path) Then
                 FS = New FileStream(Path, FileMode.Open)
-                XPathD = New XPathDocument(FS)
+                Try
+                    XPathD = New XPathDocument(FS)
+                Catch
+                    FS.Close()
+                    Throw
+                End Try
                 Try
                     MyF.SetXML(XPathD, "", Nom)
                 Catch ex As Exception
@@ -404,8 +412,14 @@ Namespace Couches.Divers
 
             If IsAssemblyListe(Nom) Then
                 Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                Dim F1 = Open(assembly.GetManifestResourceStream(GetAssemblyName(Nom)), Nom)
-                F1.Nom = Nom
+                Dim RS As Stream = assembly.GetManifestResourceStream(GetAssemblyName(Nom))
+                Dim F1 As MyFiche = Nothing
+                If RS IsNot Nothing Then
+                    Using RS
+                        F1 = Open(RS, Nom)
+                    End Using
+                End If
+                If F1 IsNot Nothing Then F1.Nom = Nom
                 Return F1
             End If
 
@@ -857,8 +871,9 @@ Namespace Couches.Divers
             End If
         End Function
         Private Function GetLinkSize(ByVal g As Graphics) As SizeF
-            Dim AF As New Font(Me.mTexte.F.FontFamily, Me.mTexte.F.Size, FontStyle.Underline)
-            Return g.MeasureString(Me.mTexte.GetTexte(Me.mLinkText), AF)
+            Using AF As New Font(Me.mTexte.F.FontFamily, Me.mTexte.F.Size, FontStyle.Underline)
+                Return g.MeasureString(Me.mTexte.GetTexte(Me.mLinkText), AF)
+            End Using
         End Function
         Private Function IsOnLink(ByVal x As Integer, ByVal y As Integer) As Boolean
 
