@@ -421,7 +421,7 @@ Public Class MyEncart
                 Case Else
                     mTexte.Draw(g, ScreenBounds.Centre.X, ScreenBounds.Centre.Y)
             End Select
-
+            g.Restore(State)
         End If
         oC.Picture.IsLockProgress = False
     End Sub
@@ -589,7 +589,7 @@ Public Class MyEncart
                 Case Else
                     mTexte.Draw(g, ScreenBounds.Centre.X, ScreenBounds.Centre.Y)
             End Select
-
+            g.Restore(State)
         End If
         oC.Picture.IsLockProgress = False
     End Sub
@@ -684,6 +684,7 @@ Public Class MyEncart
         Encart.BackOrigine = BackOrigine.Clone
 
         Encart.mTexte = mTexte.Clone
+        Encart.IsTexte = IsTexte
         Encart.mPositionTexte = mPositionTexte
         Encart.mMarge = mMarge
         Encart.mLibelle = mLibelle
