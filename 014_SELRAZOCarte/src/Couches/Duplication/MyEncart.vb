@@ -72,6 +72,8 @@ Partial Public Class MyEncart
 
         Its = It.Current.Select("Origine/IsVisible")
         If Its.MoveNext Then IsBackOrigine = Boolean.Parse(Its.Current.Value)
+        Its = It.Current.Select("Origine/Background")
+        If Its.MoveNext Then Me.BackOrigine.SetXMLAll(Its)
 
         Its = It.Current.Select("Texte/IsTexte")
         If Its.MoveNext Then IsTexte = Boolean.Parse(Its.Current.Value)
@@ -469,6 +471,7 @@ Partial Public Class MyEncart
                 Case Else
                     mTexte.Draw(g, ScreenBounds.Centre.X, ScreenBounds.Centre.Y)
             End Select
+            g.Restore(old)
         End If
 
         oC.Picture.IsLockProgress = False
@@ -621,6 +624,7 @@ Partial Public Class MyEncart
                 Case Else
                     mTexte.Draw(g, ScreenBounds.Centre.X, ScreenBounds.Centre.Y)
             End Select
+            g.Restore(old)
         End If
         oC.Picture.IsLockProgress = False
 
