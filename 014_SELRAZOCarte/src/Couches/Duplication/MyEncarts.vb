@@ -96,8 +96,8 @@ Namespace Couches.Duplication
                 Return Nothing
             End Get
             Set(ByVal Value As MyEncart)
-                For Each ctmp As MyEncart In Me
-                    If ctmp.Calque.ToUpper = Calque.ToUpper Then ctmp = Value
+                For i As Integer = 0 To Me.Count - 1
+                    If MyBase.Item(i).Calque.ToUpper = Calque.ToUpper Then MyBase.Item(i) = Value
                 Next
 
             End Set
@@ -111,8 +111,8 @@ Namespace Couches.Duplication
                 Return Nothing
             End Get
             Set(ByVal Value As MyEncart)
-                For Each ctmp As MyEncart In Me
-                    If ctmp.mLibelle.ToUpper = Libelle.ToUpper Then ctmp = Value
+                For i As Integer = 0 To Me.Count - 1
+                    If MyBase.Item(i).mLibelle.ToUpper = Libelle.ToUpper Then MyBase.Item(i) = Value
                 Next
 
             End Set
