@@ -151,12 +151,12 @@ Namespace Couches.Echelle
                 Me.mBack.SetXML(t)
             End If
 
-            t = It.Current.Select("ArrierePlan/Couleur1")
+            t = It.Current.Select("Couleur1/Background")
             If t.MoveNext Then
                 Me.mCol1.SetXML(t)
             End If
 
-            t = It.Current.Select("ArrierePlan/Couleur2")
+            t = It.Current.Select("Couleur2/Background")
             If t.MoveNext Then
                 Me.mCol2.SetXML(t)
             End If
