@@ -113,7 +113,7 @@ Namespace Couches.Flux
                     Else
                         ' s2 plus one more tab gives niveau + 2 tabs, which matches the depth of
                         ' the full label elements.
-                        st.Append(s2 & vbTab & "<Etiquette Nom='" & Etiq.mNom & "' />" & vbNewLine)
+                        st.Append(s2 & vbTab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(Etiq.mNom) & "' />" & vbNewLine)
                     End If
                 Next
                 Config.MyXML.SetBaliseFerme(st, niveau + 1, "Etiquettes")
@@ -393,9 +393,9 @@ Namespace Couches.Flux
         Public Function GetPointMilieu() As Parseur.GeoProjections.MyTriPoint
             Dim Pts As Parseur.GeoProjections.MyTriPointArray = GetTriPointArray()
             If Pts.Length > 0 Then
-                ' Length / 2 is a floating division, and converting it to an index rounds to even.
-                ' Length 2 gives index 1, 3 gives 2, and 5 gives 2.
-                Return Pts(Pts.Length / 2)
+                ' Length \ 2 is an integer division, so the index is truncated.
+                ' Length 2 gives index 1, 3 gives 1, and 5 gives 2.
+                Return Pts(Pts.Length \ 2)
             End If
             Return Nothing
         End Function
@@ -553,15 +553,20 @@ Namespace Couches.Flux
             Dim Str As String = St
             Str = Str.Replace("&idori", IDOri)
             Str = Str.Replace("&iddest", IDDest)
-            ' "&idori" and "&iddest" must be replaced before "&id"; done the other way, "&id"
-            ' would eat the start of both longer tokens and leave "ori" or "dest" behind.
-            Str = Str.Replace("&id", Me.ID)
+            ' "&id" is only matched when no letter, digit or underscore follows it, so longer
+            ' tokens such as "&idori", "&iddest" or variable names starting with "id" stay intact.
+            Str = System.Text.RegularExpressions.Regex.Replace(Str, "&id(?!\w)", Function(m As System.Text.RegularExpressions.Match) If(Me.ID, ""))
             If oFs IsNot Nothing AndAlso oFs.TaSELRAZO IsNot Nothing AndAlso oFs.TaSELRAZO.N >= IndexPostionDansFichier AndAlso oFs.Vars IsNot Nothing Then
                 Dim T() As String = oFs.TaSELRAZO.RecupLigneTexte(IndexPostionDansFichier)
                 oFs.Vars.SetValues(T, oFs.TaSELRAZO.mVariables)
                 ' A replacement that leaves the text empty makes the method return Nothing, not
                 ' "".
-                For Each v As DictionaryEntry In oFs.Vars
+                Dim Ordre As New System.Collections.Generic.List(Of DictionaryEntry)
+                For Each e As DictionaryEntry In oFs.Vars
+                    Ordre.Add(e)
+                Next
+                Ordre.Sort(Function(a As DictionaryEntry, b As DictionaryEntry) CType(b.Value, Variables.MyVariable).Nom.Length.CompareTo(CType(a.Value, Variables.MyVariable).Nom.Length))
+                For Each v As DictionaryEntry In Ordre
                     If Str = Nothing Then
                         Return Nothing
                     End If
