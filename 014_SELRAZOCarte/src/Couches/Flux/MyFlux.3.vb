@@ -109,7 +109,7 @@ Namespace Couches.Flux
                         'Plus grand ou égal
                         For j = sBordures.Count To Me.Intervals.Count - 1
                             If Inverse Then
-                                Me.Intervals.mLegends(Me.Intervals.Count - j - 1).mLeg.mBack = mBack.Clone
+                                Me.Intervals.mLegends(j).mLeg.mBack = mBack.Clone
                             Else
                                 ' Classes past the end of the schema get a copy of the layer's
                                 ' mBack: 2 entries over 4 classes reset classes 2 and 3. When the
@@ -219,7 +219,7 @@ Namespace Couches.Flux
                         'Plus grand ou égal
                         For j = sCouleurs.Count To Me.Intervals.Count - 1
                             If Inverse Then
-                                Me.Intervals.mLegends(Me.Intervals.Count - j - 1).mLeg.mBack = mBack.Clone
+                                Me.Intervals.mLegends(j).mLeg.mBack = mBack.Clone
                             Else
                                 Me.Intervals.mLegends(j).mLeg.mBack = mBack.Clone
                             End If
@@ -317,8 +317,8 @@ Namespace Couches.Flux
                         'Plus grand ou égal
                         For j = sPuces.Count To Me.Intervals.Count - 1
                             If Inverse Then
-                                Me.Intervals.mLegends(Me.Intervals.Count - j - 1).mSymbole = New MyPuce
-                                Me.Intervals.mLegends(Me.Intervals.Count - j - 1).IsSymbole = True
+                                Me.Intervals.mLegends(j).mSymbole = New MyPuce
+                                Me.Intervals.mLegends(j).IsSymbole = True
                             Else
                                 ' Classes past the end of the schema get a new default MyPuce.
                                 Me.Intervals.mLegends(j).mSymbole = New MyPuce
@@ -726,10 +726,9 @@ Namespace Couches.Flux
                     Dim n As Integer
                     For n = 0 To Me.Count - 1
                         With Me.Item(n)
-                            ' The position is set before the check below, so a flow not pending
-                            ' drawing takes old row n + 1, the row at the same ordinal. Past the
-                            ' old row count it falls back to row 1.
-                            .IndexPostionDansFichier = n + 1
+                            ' The position is set after the check below, so a flow not pending
+                            ' drawing takes its own stored row. Past the old row count it falls
+                            ' back to row 1.
                             Dim NvLigne() As String
                             ' A flow pending drawing has no row yet, so row 1 serves as a template
                             ' for its non-ID columns.
@@ -750,6 +749,7 @@ Namespace Couches.Flux
                             Else
                                 NvLigne = Me.TaSELRAZO.RecupLigneTexte(1)
                             End If
+                            .IndexPostionDansFichier = n + 1
                             ' The ID columns are written for every row, so a template row never
                             ' keeps another flow's IDs.
                             If Me.mIDIndex > -1 Then NvLigne(Me.mIDIndex) = .ID
