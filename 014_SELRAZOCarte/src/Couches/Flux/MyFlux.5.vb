@@ -622,9 +622,9 @@ Partial Public Class MyFlux
                         f = CType(fluxs(c), MyFlu)
 
                         ' A flux is drawn into a tile only when its stored bounds intersect the
-                        ' tile's bounds. bounds(c) matches fluxs(c) because both lists were filled
-                        ' in the same order.
-                        If _bImage.IntersectsWith(CType(bounds(c), MyRectangleF).ToRectangle) Then
+                        ' tile's real-coordinate bounds. bounds(c) matches fluxs(c) because both
+                        ' lists were filled in the same order.
+                        If _reelBounds.ToRectangleF.IntersectsWith(CType(bounds(c), MyRectangleF).ToRectangleF) Then
                             f.Draw(cardGraphics)
                         End If
                     Next
