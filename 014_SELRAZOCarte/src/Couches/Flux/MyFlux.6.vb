@@ -590,6 +590,7 @@ Namespace Couches.Flux
                     Return i
                 End If
             Next
+            Return -1
         End Function
 
         '''<summary>Renvoie vrai si la position des coordonnées en entrées sont sur une étiquette</summary>
