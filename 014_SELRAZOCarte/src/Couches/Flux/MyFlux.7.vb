@@ -109,9 +109,9 @@ Namespace Couches.Flux
             NewFlu.mRapportStat = mRapportStat.Clone
 
             NewFlu.mGraphs = mGraphs.Clone
-            ' OFl is copied after the clone. When a map is set, the graphs are re-parented to the
-            ' new layer so they do not point back at this one.
-            NewFlu.mGraphs.OFl = mGraphs.OFl
+            ' OFl is set to the new layer after the clone. When a map is set, the graphs are
+            ' re-parented to the new layer so they do not point back at this one.
+            NewFlu.mGraphs.OFl = NewFlu
             If mGraphs.Oc IsNot Nothing Then
                 NewFlu.mGraphs.SetParentCarte(mGraphs.Oc, NewFlu)
             End If
