@@ -610,7 +610,7 @@ Partial Public Class MyFlux
             mIDIndex = TaSELRAZO.mVariables.IndiceVariable(IdName)
         End If
 
-        If ValeurI >= 0 Then
+        If ValeurI >= 0 And Vars.Count > ValeurI Then
 
             ValuName = Vars(ValeurI).Nom
             Try
@@ -785,14 +785,14 @@ Partial Public Class MyFlux
 
         Dim i As Integer
         Dim CF As MyFlu
-        ' The selection is cleared first. It then receives the positions within A of rows that
-        ' match a flow, not the row values themselves. Rows with no flow are skipped.
+        ' The selection is cleared first. It then receives the rows of A that match a flow, 0-based.
+        ' Rows with no flow are skipped.
         oC.mP.mSelectedIDs.Clear()
 
         For i = 0 To A.Count - 1
             CF = Me.ItemByPositionDansFichier(A.Item(i))
             If Not CF Is Nothing Then
-                oC.mP.mSelectedIDs.Add(i)
+                oC.mP.mSelectedIDs.Add(A.Item(i) - 1)
             End If
         Next
 
