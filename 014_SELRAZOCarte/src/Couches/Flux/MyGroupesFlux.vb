@@ -51,8 +51,8 @@ Namespace Couches.Flux
 #Region "Gestion du XML..."
         Public Sub SetXML(ByVal It2 As XPathNodeIterator)
             Dim It As XPathNodeIterator = It2.Current.Select("Legendes")
-            If It2.MoveNext() Then
-                mLegend.SetXML(It2)
+            If It.MoveNext() Then
+                mLegend.SetXML(It)
             End If
             ' The result of MoveNext is not checked before reading Current.
             It = It2.Current.Select("IsLegende")
@@ -70,8 +70,8 @@ Namespace Couches.Flux
 
         Public Sub SetXMLStyle(ByVal It2 As XPathNodeIterator)
             Dim It As XPathNodeIterator = It2.Current.Select("Legendes")
-            If It2.MoveNext() Then
-                mLegend.SetXMLStyle(It2)
+            If It.MoveNext() Then
+                mLegend.SetXMLStyle(It)
             End If
             It = It2.Current.Select("IsLegende")
             It.MoveNext()
@@ -275,7 +275,7 @@ Namespace Couches.Flux
                     End If
                 Else
                     MsgBox("Le groupe sélectionné n'existe pas", MsgBoxStyle.Information, "Avertissement")
-                    Return True
+                    Return False
                 End If
             Else
                 MsgBox("Le groupe sélectionné n'existe pas", MsgBoxStyle.Information, "Avertissement")
