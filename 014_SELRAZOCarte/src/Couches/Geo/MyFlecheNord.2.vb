@@ -84,9 +84,9 @@ Partial Public Class MyFlecheNord
             If ItChild.MoveNext Then mTexte.SetXML(ItChild)
             ItChild = It.Current.Select("ArrierePlan/Background")
             If ItChild.MoveNext Then mBack.SetXML(ItChild)
-            ItChild = It.Current.Select("ArrierePlan/Couleur1")
+            ItChild = It.Current.Select("Couleur1/Background")
             If ItChild.MoveNext Then mCol1.SetXML(ItChild)
-            ItChild = It.Current.Select("ArrierePlan/Couleur2")
+            ItChild = It.Current.Select("Couleur2/Background")
             If ItChild.MoveNext Then mCol2.SetXML(ItChild)
 
         End Sub
@@ -320,6 +320,7 @@ Partial Public Class MyFlecheNord
                     mCol1.Bord.Draw(g, GP1, True)
                     mCol1.Bord.Draw(g, GP2, True)
                     g.Restore(gS)
+                    GP1.Dispose() : GP2.Dispose() : myMatr.Dispose()
 
                     DrawText(g, GetText(FlecheEnum.Est), ptE2)
                     DrawText(g, GetText(FlecheEnum.Ouest), ptO2)
@@ -539,10 +540,12 @@ Partial Public Class MyFlecheNord
                 If GPF.ShowDialog = Windows.Forms.DialogResult.OK Then
                     GetProprietesFrom(GPF.mFlecheNord)
                     GPF.Close()
+                    GPF.Dispose()
 
                     Return True
                 Else
                     GPF.Close()
+                    GPF.Dispose()
                     Return False
                 End If
             Else
