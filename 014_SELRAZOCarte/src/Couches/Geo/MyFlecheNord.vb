@@ -463,6 +463,10 @@ Public Class MyFlecheNord
 
                 g.Restore(oState)
 
+                myGraphicsPath.Dispose()
+                myGraphicsPath2.Dispose()
+                myInvPoint.Dispose()
+
                 Me.DrawText(g, GetText(FlecheEnum.Est), pTexteE)
                 Me.DrawText(g, GetText(FlecheEnum.Ouest), pTexteO)
                 Me.DrawText(g, GetText(FlecheEnum.Nord), pTexteN)
@@ -777,10 +781,10 @@ Public Class MyFlecheNord
             Dim F As New Formes.Transformations.FlecheNord(Me)
             If F.ShowDialog = DialogResult.OK Then
                 GetProprietesFrom(F.mFlecheNord)
-                F.Close()
+                F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Dispose()
                 Return False
             End If
 
