@@ -57,9 +57,9 @@ Namespace Couches.Geo
                 Return mMinLat
             End Get
             Set(ByVal value As Single)
-                ' Latitude limits accept the same -180..180 range as longitudes and keep MinLat <=
-                ' MaxLat the same way.
-                If value <= 180 And value >= -180 Then
+                ' Latitude limits accept the -90..90 range and keep MinLat <= MaxLat the same way
+                ' as longitudes.
+                If value <= 90 And value >= -90 Then
                     If value > mMaxLat Then MaxLat = value
                     mMinLat = value
                 End If
@@ -71,7 +71,7 @@ Namespace Couches.Geo
 
             End Get
             Set(ByVal value As Single)
-                If value <= 180 And value >= -180 Then
+                If value <= 90 And value >= -90 Then
                     If value < mMinLat Then MinLat = value
                     mMaxLat = value
 
@@ -118,6 +118,7 @@ Namespace Couches.Geo
                 gp.CloseFigure()
                 Back.Back.Draw(g, gp)
                 Back.Bord.Draw(g, gp, True)
+                gp.Dispose()
             End If
         End Sub
         ''' <summary>
