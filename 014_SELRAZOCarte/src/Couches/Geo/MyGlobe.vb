@@ -71,7 +71,7 @@ Partial Public Class MyGlobe
         End Get
         Set(ByVal Value As Single)
             ' Keeps MinLat <= MaxLat the same way MinLon keeps the longitude pair ordered.
-            If Value <= 180 And Value >= -180 Then
+            If Value <= 90 And Value >= -90 Then
                 If Value > mMaxLat Then
                     MaxLat = Value
                 End If
@@ -85,7 +85,7 @@ Partial Public Class MyGlobe
             Return mMaxLat
         End Get
         Set(ByVal Value As Single)
-            If Value <= 180 And Value >= -180 Then
+            If Value <= 90 And Value >= -90 Then
                 If Value < mMinLat Then
                     MinLat = Value
                 End If
@@ -177,6 +177,7 @@ Partial Public Class MyGlobe
             ' The fill is drawn before the border so the border stays visible on top.
             Back.Interieur.Draw(g, GP)
             Back.Bord.Draw(g, GP, True)
+            GP.Dispose()
 
         End If
 
@@ -234,8 +235,10 @@ Partial Public Class MyGlobe
             Dim F As New Selrazo.Carte.Formes.Transformations.Globe(Me)
             If F.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 GetProprietesFrom(F.mGlobe)
+                F.Dispose()
                 Return True
             Else
+                F.Dispose()
                 Return False
             End If
         Else
