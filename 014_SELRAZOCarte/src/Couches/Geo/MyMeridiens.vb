@@ -120,6 +120,10 @@ Partial Public Class MyMeridiens
         Dim L As ArrayList
         Dim line() As PointF
 
+        If CInt(mPas) = 0 Then
+            Exit Sub
+        End If
+
         ' Bounds and step are rounded to integers by CInt, which rounds halves to even. Example:
         ' Pas 2.5 steps by 2, and Pas 7.5 steps by 8.
         For Lon As Integer = CInt(mMin) To CInt(mMax) Step CInt(mPas)
