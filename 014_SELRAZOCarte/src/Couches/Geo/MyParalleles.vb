@@ -121,6 +121,10 @@ Partial Public Class MyParalleles
         Dim P As ArrayList
         Dim line() As PointF
 
+        If CInt(mPas) = 0 Then
+            Exit Sub
+        End If
+
         ' Bounds and step are rounded by CInt, which rounds halves to even. Example: Min -90, Max
         ' 90, Pas 10 gives 19 lines.
         For Lat As Integer = CInt(mMin) To CInt(mMax) Step CInt(mPas)
