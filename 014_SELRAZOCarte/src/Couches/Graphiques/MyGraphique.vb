@@ -246,7 +246,7 @@ Namespace Couches.Graphiques
                 St.Append(vbCrLf)
             End If
 
-            St.Append(ESP & "<Graphique Nom='" & ID & "'>" & vbCrLf)
+            St.Append(ESP & "<Graphique Nom='" & System.Security.SecurityElement.Escape(ID) & "'>" & vbCrLf)
             MyXML.SetBalise(St, niveau + 1, "IsCouleurTransparent", IsCouleurTransparent.ToString)
             MyXML.SetBaliseColor(St, niveau + 1, "CouleurTransparent", Me.CouleurTransparent)
             MyXML.SetBalise(St, niveau + 1, "Position", MyXML.GetXMLPoint(Position))
@@ -263,6 +263,7 @@ Namespace Couches.Graphiques
                 Dim Fi As New IO.FileInfo(Me.Fichier)
                 If Fi.LastWriteTime > LastWrite Then
                     LastWrite = Fi.LastWriteTime
+                    If mGR IsNot Nothing Then mGR.Dispose()
                     mGR = MyGraph.Open(Me.Fichier, Me.Size.Width, Me.Size.Height, True)
                 Else
                     'Cree le graph si necessaire ou si les width hauteurs ont change
@@ -270,6 +271,7 @@ Namespace Couches.Graphiques
                         mGR = MyGraph.Open(Me.Fichier, Me.Size.Width, Me.Size.Height, True)
                     Else
                         If mGR.Fichier.ToUpper <> Me.Fichier.ToUpper Then
+                            mGR.Dispose()
                             mGR = MyGraph.Open(Me.Fichier, Me.Size.Width, Me.Size.Height, True)
                         Else
                             If Not mGR.BMP_WIDTH = Me.Size.Width Or Not mGR.BMP_HEIGHT = Size.Height Then
