@@ -30,7 +30,7 @@ Namespace Couches.Icones
         End Property
 
         Public Function Add(ByVal Cle As String, ByVal V As MyIcone) As Object
-            If Not Dictionary.Contains(Cle.ToUpper) Then Dictionary.Add(Cle, V)
+            If Not Dictionary.Contains(Cle) Then Dictionary.Add(Cle, V)
         End Function
 
         Public Function Remove(ByVal Cle As String) As Object
