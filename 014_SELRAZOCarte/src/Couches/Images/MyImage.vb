@@ -490,10 +490,11 @@ Namespace Couches.Images
                 oIA.SetColorMatrix(cm)
 
                 Dim destRect = New Rectangle(X, Y, Width, Height)
-                bm = New Bitmap(FullPath)
+                Dim bmSrc As New Bitmap(FullPath)
                 ' Converts to 32bpp RGB, which drops any alpha channel in the source. Transparency
                 ' then comes only from ColorTransparent and the opacity matrix.
-                bm = bm.Clone(New Rectangle(0, 0, bm.Width, bm.Height), System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                bm = bmSrc.Clone(New Rectangle(0, 0, bmSrc.Width, bmSrc.Height), System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                bmSrc.Dispose()
                 If IsTransparent = True Then
                     bm.MakeTransparent(ColorTransparent)
                 End If
@@ -503,12 +504,15 @@ Namespace Couches.Images
                 Try
                     ' If the thumbnail cannot be made, the failure is ignored and drawing has
                     ' already happened.
+                    Dim oldThumb = mThumb
                     mThumb = bm.GetThumbnailImage(48, 48, Nothing, Nothing)
+                    If oldThumb IsNot Nothing Then oldThumb.Dispose()
                 Catch ex As Exception
 
                 End Try
 
                 bm.Dispose()
+                oIA.Dispose()
             End If
         End Sub
 
@@ -565,8 +569,9 @@ Namespace Couches.Images
                 oIA.SetColorMatrix(cm)
 
                 Dim destRect = New Rectangle(X, Y, Width, Height)
-                bm = New Bitmap(FullPath)
-                bm = bm.Clone(New Rectangle(0, 0, bm.Width, bm.Height), System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                Dim bmSrc As New Bitmap(FullPath)
+                bm = bmSrc.Clone(New Rectangle(0, 0, bmSrc.Width, bmSrc.Height), System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                bmSrc.Dispose()
                 If IsTransparent = True Then
                     bm.MakeTransparent(ColorTransparent)
                 End If
