@@ -100,13 +100,14 @@ Namespace Couches.Isochrones
         End Function
 
         Public Function SetProprietes() As Boolean
-            Dim MaCourbe As New Formes.Dessin.Isochrones.DessinIsochrone(Me)
-            ' Settings are copied from the dialog's mIso only on OK.
-            If MaCourbe.ShowDialog = DialogResult.OK Then
-                GetProprietesFrom(MaCourbe.mIso)
-                Return True
-            Else : Return False
-            End If
+            Using MaCourbe As New Formes.Dessin.Isochrones.DessinIsochrone(Me)
+                ' Settings are copied from the dialog's mIso only on OK.
+                If MaCourbe.ShowDialog = DialogResult.OK Then
+                    GetProprietesFrom(MaCourbe.mIso)
+                    Return True
+                Else : Return False
+                End If
+            End Using
         End Function
         ''' <summary>
         ''' ID, Oc, Pas and mInterval are not copied.
@@ -175,16 +176,16 @@ Namespace Couches.Isochrones
 
                         If Not Oc.mProjection Is Nothing Then
                             ' The conversion takes a point, so the distance is passed as both
-                            ' coordinates and X is read back. Distances become metres only when a
+                            ' coordinates and X is read back. Distances become kilometres only when a
                             ' projection is set. Otherwise they stay in map units and Vitesse is
                             ' not applied.
                             Dim DistanceM As New MyTriPoint(Distance, Distance)
                             DistanceM = ConversionDistancesEntree(DistanceM, Oc.mProjection.Unite)
                             DistanceM = ConversionDistancesSortie(DistanceM, IProjection.UniteLongueur.Metre)
-                            Distance = DistanceM.X
+                            Distance = DistanceM.X / 1000
 
                             If Me.IsVitesse Then
-                                ' For example, 1500 m at Vitesse 90 gives 1500 / 90 × 60 = 1000. A
+                                ' For example, 1.5 km at Vitesse 90 gives 1.5 / 90 × 60 = 1. A
                                 ' Vitesse of 0 yields Infinity, or NaN for a zero distance.
                                 Distance = Distance / Me.Vitesse * 60
                             End If
