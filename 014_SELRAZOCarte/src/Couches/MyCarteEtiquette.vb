@@ -61,6 +61,7 @@ Public Class MyCarteEtiquette
         P1.IsChevauchement = Me.IsChevauchement
         P1.TriIndex = Me.TriIndex
         P1.IsTriAscendant = Me.IsTriAscendant
+        P1.PositionRelative = Me.PositionRelative
 
         P1.PositionTemporaire = Me.PositionTemporaire
         P1.REtiquette = Me.REtiquette
