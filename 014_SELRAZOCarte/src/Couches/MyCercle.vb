@@ -28,6 +28,7 @@ Partial Public Class MyCercle
         If path IsNot Nothing AndAlso path.PointCount <> 0 AndAlso path.PathPoints.Length > 1 Then
             Reg.Union(path)
         End If
+        If path IsNot Nothing Then path.Dispose()
         Return Reg
     End Function
     Public Sub SetVarRayonIndex(ByVal Index As Integer)
@@ -62,8 +63,9 @@ Partial Public Class MyCercle
         ' The mouse position is converted to map coordinates because Bounds, and so the region,
         ' are in map coordinates.
         Dim T = ParentCarte.GetReelCoordonneesFromPTPBox(x, y)
-        Dim Reg = GetRegion()
-        Return Reg.IsVisible(CSng(T.X), CSng(T.Y))
+        Using Reg = GetRegion()
+            Return Reg.IsVisible(CSng(T.X), CSng(T.Y))
+        End Using
 
     End Function
 
