@@ -35,7 +35,7 @@ Namespace Couches
                 If (ET.ParentObjet Is Me) Then 'MODIF DE LA COUCHE ?
                     For Each CI As ICoucheItemMSH In Me
                         ' Relies on every item having a label under this ID.
-                        CI.Etiquettes(ID).GetProprietesFromSansTexte(CI.Etiquettes(ID))
+                        CI.Etiquettes(ID).GetProprietesFromSansTexte(ET)
                     Next
                 End If
             End If
