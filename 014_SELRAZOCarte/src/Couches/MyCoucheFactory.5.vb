@@ -664,8 +664,8 @@ Partial Public MustInherit Class MyCoucheFactory
         End If
     End Sub
     ''' <summary>
-    ''' Categories are gathered by item index but written by file row i as liste(i-1), so item i-1
-    ''' must be file row i. Items with no category write "".
+    ''' Categories are gathered by file row through ItemByPositionDansFichier and written by file
+    ''' row i as liste(i-1). Rows with no item or no category write "".
     ''' </summary>
     Friend Sub EnregistrerValeursCategorielles(ByVal VarName As String)
         If Me.ValueType <> Fonctions.TypeValeur.Categorielle Then Return
@@ -673,8 +673,8 @@ Partial Public MustInherit Class MyCoucheFactory
 
         Dim liste As New ArrayList
         Dim MaxLen As Integer = 0
-        For i As Integer = 0 To Me.Count - 1
-            Dim t As MyCoucheItemFactory = Me.Item(i)
+        For i As Integer = 1 To TableSELRAZO.N
+            Dim t As MyCoucheItemFactory = Me.ItemByPositionDansFichier(i)
             If t IsNot Nothing Then
                 If t.Categorie.Length > 0 Then
                     Dim Value As String
@@ -809,6 +809,10 @@ Partial Public MustInherit Class MyCoucheFactory
             System.IO.File.Copy(Fichier, TableSELRAZO.Fichier, True)
             System.IO.File.Delete(Fichier)
 
+            TableSELRAZO.Fichier = TableSELRAZO.Fichier
+            If NewVar Then
+                Me.Variables.AddImport(TableSELRAZO.VariablesAttributs)
+            End If
             Me.SetValeurIndex(ipos)
             CarteControl.DataBind(False)
             CarteControl.mDC.OuvreDonnees(TableSELRAZO.Fichier)
