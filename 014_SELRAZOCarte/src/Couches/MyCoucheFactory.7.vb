@@ -482,6 +482,8 @@ Namespace Couches
             ' At an undrawable zoom, the result is the default False.
             If Not IsDrawableZoom() Then Exit Function
 
+            If TreeQuadIndex Is Nothing Then Return GetItem(x, y) IsNot Nothing
+
             Dim ReelPoint As Parseur.GeoProjections.MyTriPoint = Carte.GetReelCoordonneesFromPTPBox(x, y)
             ' The query box is 2 units wide in map coordinates, centred on the click: a click
             ' mapped to (100, 50) searches from (99, 49) to (101, 51).
@@ -499,6 +501,19 @@ Namespace Couches
         ''' <returns>L'objet à la localisation sinon Nothing.</returns>
         Public Function GetItem(ByVal x As Integer, ByVal y As Integer) As ICoucheItemMSH Implements ICoucheMSH.GetItem
             If Not IsDrawableZoom() Then Exit Function
+
+            If TreeQuadIndex Is Nothing Then
+                For j As Integer = 0 To Me.Count - 1
+                    Select Case TypeParent
+                        Case Fonctions.TypeDeParent.Flux
+                            If Me.Item(j).ToFlu.IsOnObject(x, y) = True Then Return Me.Item(j)
+
+                        Case Else
+                            If Me.Item(j).GetCarteBounds().Contains(New System.Drawing.Point(x, y)) Then Return Me.Item(j)
+                    End Select
+                Next
+                Return Nothing
+            End If
 
             Dim ReelPoint As Parseur.GeoProjections.MyTriPoint = Carte.GetReelCoordonneesFromPTPBox(x, y)
             Dim ObjQuad As List(Of Parseur.GeoProjections.IQuadObject) = TreeQuadIndex.Query(New Parseur.GeoProjections.MyRectangleF(ReelPoint.X - 1, ReelPoint.Y - 1, 2, 2))
