@@ -370,9 +370,8 @@ Namespace Couches
                 Carte.ListeBMP.Remove(ID)
                 Exit Sub
             Else
-                ' Here the label is rebound by parent type alone, without comparing the layer
-                ' name.
-                If myEti.ParentObjet.TypeParent = Me.TypeParent Then myEti.ParentObjet = Me
+                ' Here the label is rebound when its parent has the same layer name and type.
+                If myEti.ParentObjet.NomCouche = Me.NomCouche And myEti.ParentObjet.TypeParent = Me.TypeParent Then myEti.ParentObjet = Me
             End If
             If Etiquettes.IsFusionned(ID) Then
                 Carte.ListeBMP.Remove(ID)
