@@ -363,7 +363,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
         End If
 
         If IsKey Then
-            schema.Append(Espace1 & "<CoucheItem Index='" & Indice.ToString & "' Key='" & Identifiant & "'>" & vbCrLf)
+            schema.Append(Espace1 & "<CoucheItem Index='" & Indice.ToString & "' Key='" & System.Security.SecurityElement.Escape(Identifiant) & "'>" & vbCrLf)
         Else
             schema.Append(Espace1 & "<CoucheItem Index='" & Indice.ToString & "'>" & vbCrLf)
         End If
@@ -432,7 +432,7 @@ Partial Public MustInherit Class MyCoucheItemFactory
                     Else
                         ' Unchanged labels are still written with their name only, so loading
                         ' finds or creates a label of that name.
-                        schema.Append(Espace2 & vbTab & "<Etiquette Nom='" & ev.mNom & "' />" & vbCrLf)
+                        schema.Append(Espace2 & vbTab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(ev.mNom) & "' />" & vbCrLf)
                     End If
                 Next
                 Config.MyXML.SetBaliseFerme(schema, niveau + 1, "Etiquettes")
