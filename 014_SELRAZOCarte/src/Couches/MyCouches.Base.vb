@@ -117,8 +117,8 @@ Namespace Couches
 		End Sub
 
 		Public Overridable Sub ClosePTS() Implements ICoucheMSH.ClosePTS
-			' MSH is disposed only while the source file still exists on disk.
-			If File.Exists(Me.FichierSourceMSH) Then
+			' MSH is disposed whenever it is open, even if the source file has left the disk.
+			If File.Exists(Me.FichierSourceMSH) OrElse Me.MSH IsNot Nothing Then
 				If Me.MSH IsNot Nothing Then
 					Me.MSH.Dispose()
 					Me.MSH = Nothing
