@@ -106,7 +106,7 @@ Public Class MyEtiquette
             sXml.Append(vbCrLf)
             sXml.Append(vbCrLf)
         End If
-        sXml.Append(s & "<Etiquette Nom='" & Me.mNom & "'>" & vbCrLf)
+        sXml.Append(s & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(Me.mNom) & "'>" & vbCrLf)
         MyXML.SetBalise(sXml, niveau + 1, "NomCouche", MyXML.GetXMLString(Me.mNomCoucheParent))
         MyXML.SetBalise(sXml, niveau + 1, "Libelle", MyXML.GetXMLString(Me.mLabel))
         MyXML.SetBalise(sXml, niveau + 1, "IsChevauchement", Me.mIsChevauchement.ToString)
@@ -500,9 +500,11 @@ Public Class MyEtiquette
                 Me.PositionRelative = D.Position
             End If
             D.Close()
+            D.Dispose()
             Return True
         End If
         D.Close()
+        D.Dispose()
         Return False
 
     End Function
@@ -543,6 +545,7 @@ Public Class MyEtiquette
                 Dim emp As New RectangleF(-s.Width / 2, -s.Height / 2, s.Width, s.Height)
                 Me.REtiquette = emp
             End If
+            RegionCarte.Dispose()
 
         End If
     End Sub
@@ -571,9 +574,9 @@ Public Class MyEtiquette
     ''' <remarks></remarks>
     Public Overloads Sub Draw(ByVal g As System.Drawing.Graphics, ByVal Pa As System.Drawing.Drawing2D.GraphicsPath) Implements IEtiquettes.Draw
 
-        ' This tests the base field mParentObjet, which the subclass ParentObjet setters do not
-        ' assign.
-        If Me.mParentObjet Is Nothing Then Exit Sub
+        ' This tests the ParentObjet property, so subclass ParentObjet overrides are taken into
+        ' account.
+        If Me.ParentObjet Is Nothing Then Exit Sub
 
         If Me.IsAffiche Then
             Me.mT.Arc.Draw(g, Me.mT, Me.PositionTemporaire, Pa)
