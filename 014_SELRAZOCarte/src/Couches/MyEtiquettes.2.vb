@@ -347,8 +347,9 @@ Public Class MyEtiquettes
         SetParentCarte(Cs)
 
         ' The labels must know the map before the dialog reads them.
-        Dim FE As New DessinEtiquettes(Cs, Me)
-        If FE.ShowDialog = DialogResult.OK Then Return True
+        Using FE As New DessinEtiquettes(Cs, Me)
+            If FE.ShowDialog = DialogResult.OK Then Return True
+        End Using
         Return False
     End Function
     ''' <summary>
@@ -364,11 +365,11 @@ Public Class MyEtiquettes
                 End If
                 ' Properties are copied back only when the dialog ends with OK.
                 Me.Item(ID).GetProprietesFrom(FL.mEtiquette)
-                FL.Close()
+                FL.Dispose()
                 Return True
 
             End If
-            FL.Close()
+            FL.Dispose()
         End If
         Return False
     End Function
@@ -386,7 +387,7 @@ Public Class MyEtiquettes
 
                 Dim SP As IEtiquettes = kvp.Value
                 ET.GetProprietesFrom(SP)
-                ET.ParentObjet.ChangeProprietesItemsEtiquettes(ET.ID)
+                If ET.ParentObjet IsNot Nothing Then ET.ParentObjet.ChangeProprietesItemsEtiquettes(ET.ID)
             End If
         Next
     End Sub
