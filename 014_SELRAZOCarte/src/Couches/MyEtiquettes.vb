@@ -322,7 +322,7 @@ Namespace Couches
                 If I IsNot Nothing Then
                     Dim s As IEtiquettes = Entry.Value
                     I.GetProprietesFrom(s)
-                    I.ParentObjet.ChangeProprietesItemsEtiquettes(I.ID)
+                    If I.ParentObjet IsNot Nothing Then I.ParentObjet.ChangeProprietesItemsEtiquettes(I.ID)
                 End If
             Next
         End Sub
