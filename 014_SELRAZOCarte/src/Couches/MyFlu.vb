@@ -533,7 +533,6 @@ Partial Public Class MyFlu
 
         g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.HighQuality
 
-        Cap = Fleche.GetAdjustableArrowCap
         Fle = Fleche
         ' In proportional analysis the layer's arrow replaces the item's arrow.
         If Not Me.IsMissing And Not Me.Parent Is Nothing Then
@@ -541,6 +540,7 @@ Partial Public Class MyFlu
                 Fle = Me.Parent.Fleche
             End If
         End If
+        Cap = Fle.GetAdjustableArrowCap
         Select Case Fle.TypeFleche
             Case TypeLigneEnum.CourbeNormale
                 'Simple
