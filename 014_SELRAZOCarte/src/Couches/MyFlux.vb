@@ -56,7 +56,8 @@ Namespace Couches
 
 #Region "SetXML"
         Public Overrides Function HasBackgroundChanged(Ob As MyCoucheItemFactory) As Boolean
-            Dim MyFleche As MyFleche = Fleche
+            Dim MyFleche As New MyFleche(True)
+            MyFleche.GetProprietesFromFleche(Fleche)
             If ValeurIndex > -1 Then
                 Select Case ValueType
                     Case Fonctions.TypeValeur.Numerique
@@ -719,7 +720,7 @@ Namespace Couches
                 Me.TreeQuadIndex.Insert(Me(i))
                 Me(i).ClosePTS()
             Next i
-            Me.OpenPTS()
+            Me.ClosePTS()
         End Sub
 
         ''' <summary>
@@ -793,6 +794,7 @@ Namespace Couches
                 TreeQ.Insert(Flu)
                 Flu.ClosePTS()
             Next
+            Me.ClosePTS()
             Me.TreeQuadIndex = TreeQ
         End Sub
 
@@ -904,12 +906,13 @@ Namespace Couches
         ''' not through the base type.
         ''' </summary>
         Public Shadows Sub SetSupprimeVar(NomVar As String, Redessine As Boolean)
+            Dim IndexSupprime As Integer = Variables.IndiceVariable(NomVar)
             MyBase.SetSupprimeVar(NomVar, Redessine)
             ' After a column is removed, later columns shift down by one. Example: removing column
             ' 2 while the origin is column 5 makes it column 4. Removing the origin's own column
             ' sets it to -1.
             If mIDOriIndex > -1 Then
-                Dim Index As Integer = Variables.IndiceVariable(NomVar)
+                Dim Index As Integer = IndexSupprime
                 If Index = mIDOriIndex Then
                     mIDOriIndex = -1
                 ElseIf Index < mIDOriIndex Then
@@ -917,7 +920,7 @@ Namespace Couches
                 End If
             End If
             If mIDDestIndex > -1 Then
-                Dim Index As Integer = Variables.IndiceVariable(NomVar)
+                Dim Index As Integer = IndexSupprime
                 If Index = mIDDestIndex Then
                     mIDDestIndex = -1
                 ElseIf Index < mIDDestIndex Then
@@ -1210,7 +1213,7 @@ Namespace Couches
                         Me.TableSELRAZO.Fichier = NomFichierSMIF & ".selrazo"
                         'Mise à jour de la cartecontrol
                         If IsReInitialise Then
-                            ParentCarte.CarteControl.mPanelDC.ListeGroupe.Text = Fonctions.TypeDeParent.Polygone.ToString
+                            ParentCarte.CarteControl.mPanelDC.ListeGroupe.Text = Fonctions.TypeDeParent.Flux.ToString
                             ParentCarte.CarteControl.mPanelDC.NomGroupe.Text = NomGR
                             ParentCarte.CarteControl.DataBind(False)
                         End If
@@ -1386,6 +1389,7 @@ Namespace Couches
                 Else
                     oC.ListeBMP.Remove(("LEGENDE DES COUCHES").ToUpper)
                 End If
+                If RG IsNot Nothing Then RG.Dispose()
             End If
         End Sub
 
@@ -1453,7 +1457,6 @@ Namespace Couches
                     If oC.mListeCouches.IsDrawOnlyIntersect Then
                         RG.Intersect(oC.mBackGround.GetRoundedReelRect)
                         G2.SetClip(RG, CombineMode.Intersect)
-                        RG.Dispose()
                     End If
                     If Me.TreeQuadIndex IsNot Nothing Then
                         Dim LstFlu As List(Of IQuadObject)
@@ -1477,9 +1480,18 @@ Namespace Couches
                     oC.SaveCalque(BMP, CalqueFlux, ImageIndex - 1)
                     BMP.Dispose()
                 Next
+                If Me.TreeQuadIndex IsNot Nothing Then
+                    For i As Integer = 0 To Objects.Count - 1
+                        Dim F As MyFlu = Objects(i)
+                        F.ClosePTS()
+                    Next
+                Else : Me.ClosePTSItems()
+                End If
+                Me.ClosePTS()
             Else
                 RemoveCalques()
             End If
+            If RG IsNot Nothing Then RG.Dispose()
             oC.mListeCouches.RedrawLegende()
         End Sub
 
@@ -1786,7 +1798,7 @@ Namespace Couches
                 Case 2
                     Dim GP As New Drawing2D.GraphicsPath
                     GP.AddRectangle(R)
-                    Me.Back.Interieur.Draw(G, GP)
+                    Me.Fleche.Interieur.Draw(G, GP)
                     GP.Dispose()
                 Case 3
                     Config.Symboles.MySymbole.DrawMIS(G, "Texte", True, R)
