@@ -93,8 +93,9 @@ Public Class MyListeCouches
 
         'Visible
         It1 = It2.Current.Select("IsLegende")
-        It1.MoveNext()
-        Boolean.TryParse(It1.Current.Value, IsLegend)
+        If It1.MoveNext Then
+            Boolean.TryParse(It1.Current.Value, IsLegend)
+        End If
 
         'Libelle
         It1 = It2.Current.Select("Libelle")
@@ -659,14 +660,14 @@ Public Class MyListeCouches
                 NewL.mCoucheItem = s.Value.Item(0).Clone
                 NewL.mCoucheItem.Parent = s.Value
 
-                ' The index i advances for every layer, including those skipped above, so a kept
-                ' position comes from the old legend entry whose index equals this layer's
-                ' position in the collection.
+                ' The index i advances only for layers kept in the legend, so a kept position
+                ' comes from the old legend entry whose index equals this entry's position
+                ' among the rebuilt entries.
                 LTMP = OldGroup.Item(i)
                 If LTMP IsNot Nothing Then NewL.PositionRelative = LTMP.PositionRelative
                 mLegend.Add(NewL)
+                i += 1
             End If
-            i += 1
         Next
         ' The drawing order follows the rebuilt entries.
         mLegend.TriDessin()
