@@ -183,7 +183,7 @@ Public Class MyPolygones
         Dim QuadObjects As List(Of Parseur.GeoProjections.IQuadObject)
         Dim RF As New Parseur.GeoProjections.MyRectangleF
         ' With an empty list the query box stays at its default and the inner loops add nothing.
-        If RFList.Count > 0 Then RF = RFList.Item(0)
+        If RFList.Count > 0 Then RF = CType(RFList.Item(0).Clone, Parseur.GeoProjections.MyRectangleF)
         For i = 1 To RFList.Count - 1
             RF.Union(RFList.Item(i))
         Next
@@ -244,9 +244,11 @@ Public Class MyPolygones
                 GetProprietesFromPolygones(Form.mPolys)
                 LabelCouche = Form.LabelCouche.Text
                 Form.Close()
+                Form.Dispose()
                 Return True
             Else
                 Form.Close()
+                Form.Dispose()
             End If
         End If
     End Function
@@ -307,12 +309,18 @@ Public Class MyPolygones
                 If B2 = False Then
                     P.OpenPTS()
                 End If
-                QuadIndex.Insert(P)
+                Try
+                    QuadIndex.Insert(P)
+                Finally
+                    If B2 = False Then P.ClosePTS()
+                End Try
             Catch ex As Exception
                 IsTreeQuadLoading = False
+                If B = False Then Me.ClosePTS()
                 Exit Sub
             End Try
         Next
+        If B = False Then Me.ClosePTS()
         IsTreeQuadLoading = False
         TreeQuadIndex = QuadIndex
     End Sub
@@ -1017,9 +1025,10 @@ Public Class MyPolygones
                     ' uncovered strips receive new drawing.
                     If Not oC.TranslateDeplacement Is Nothing And Not TreeQuadIndex Is Nothing Then G.ExcludeClip(VisibleScreenReelBounds.ToRectangle)
                     If oC.mListeCouches.IsDrawOnlyIntersect Then
-                        ExportRegion.Intersect(oC.mBackGround.GetRoundedReelRect)
-                        G.SetClip(ExportRegion, Drawing.Drawing2D.CombineMode.Intersect)
-                        ExportRegion.Dispose()
+                        Dim TileRegion As System.Drawing.Region = ExportRegion.Clone
+                        TileRegion.Intersect(oC.mBackGround.GetRoundedReelRect)
+                        G.SetClip(TileRegion, Drawing.Drawing2D.CombineMode.Intersect)
+                        TileRegion.Dispose()
                     End If
                     If IsDrawableZoom() Then
                         'Ajouté 24 02 05 modif PATCH DRAW POLY avec TRANSLATE
@@ -1038,6 +1047,7 @@ Public Class MyPolygones
                                     Dim PS As Drawing2D.GraphicsPath = PathRegion(ii)
                                     Dim RegionToClip As Region = New Region(PathRegion(ii))
                                     G.ExcludeClip(RegionToClip)
+                                    RegionToClip.Dispose()
                                 Next
                                 ' The fill or border is skipped when its style is named "Vierge".
                                 If Not CType(P.Back.Interieur, Utilities.MyXMLObjectFactory).Nom = "Vierge" Then P.DrawInterieur(G, ArrayPath.Item(index))
@@ -1056,6 +1066,7 @@ Public Class MyPolygones
                                     Dim PS As Drawing2D.GraphicsPath = PathRegion(jj)
                                     Dim RegionToClip As Region = New Region(PathRegion(jj))
                                     G.ExcludeClip(RegionToClip)
+                                    RegionToClip.Dispose()
                                 Next
                                 Dim P As MyPolygone = VisibleQuad.Item(j)
                                 ' Without a per-tile query, every collected polygon is tested
@@ -1122,6 +1133,7 @@ Public Class MyPolygones
                 If MyObj Is Me Then oC.ListeBMP.Remove(MyEtiquette.ID)
             Next
         End If
+        If Not ExportRegion Is Nothing Then ExportRegion.Dispose()
         oC.mListeCouches.RedrawLegende()
     End Sub
 
@@ -1162,9 +1174,10 @@ Public Class MyPolygones
                         G.Clear(Color.Transparent)
                         If IsDrawableZoom() Then
                             If oC.mListeCouches.IsDrawOnlyIntersect Then
-                                ExportRegion.Intersect(oC.mBackGround.GetRoundedRectPath)
-                                G.SetClip(ExportRegion, Drawing.Drawing2D.CombineMode.Intersect)
-                                ExportRegion.Dispose()
+                                Dim TileRegion As System.Drawing.Region = ExportRegion.Clone
+                                TileRegion.Intersect(oC.mBackGround.GetRoundedRectPath)
+                                G.SetClip(TileRegion, Drawing.Drawing2D.CombineMode.Intersect)
+                                TileRegion.Dispose()
                             End If
                             DrawIcones(G, ReelScreenBounds.ToRectangleF)
                         End If
@@ -1193,6 +1206,7 @@ Public Class MyPolygones
                 If MyObj Is Me Then oC.ListeBMP.Remove(MyEtq.ID)
             Next
         End If
+        If Not ExportRegion Is Nothing Then ExportRegion.Dispose()
         oC.mListeCouches.RedrawLegende()
     End Sub
 
