@@ -87,9 +87,9 @@ Partial Public Class MyPolygone
         Dim P() As Drawing2D.GraphicsPath = GetPath()
         GetRegion = New Region
         GetRegion.MakeEmpty()
-        ' Only even-indexed paths are merged here; odd ones and exclusion flags are not
+        ' All paths are merged here; exclusion flags are not
         ' considered.
-        For i As Integer = 0 To P.Length - 1 Step 2
+        For i As Integer = 0 To P.Length - 1
             If Not P(i) Is Nothing Then
                 If P(i).PointCount <> 0 Then
                     If P(i).PathPoints.Length > 2 Then
@@ -240,6 +240,10 @@ Partial Public Class MyPolygone
                                     End If
                                 End If
                             Next
+                        Next
+                        For i As Integer = 0 To CA.Count - 1
+                            If Mreg(i) IsNot Nothing Then Mreg(i).Dispose()
+                            If Mpaths(i) IsNot Nothing Then Mpaths(i).Dispose()
                         Next
                     End If
 
