@@ -345,11 +345,20 @@ Fin:
                     R.OpenPTS()
                 End If
                 Index.Insert(R)
+                If Not IsOpenPTS Then
+                    R.ClosePTS()
+                End If
             Catch ex As Exception
+                If Not mIsOpenPTSMin Then
+                    Me.ClosePTS()
+                End If
                 IsTreeQuadLoading = False
                 Exit Sub
             End Try
         Next
+        If Not mIsOpenPTSMin Then
+            Me.ClosePTS()
+        End If
         IsTreeQuadLoading = False
         Me.TreeQuadIndex = Index
     End Sub
@@ -575,9 +584,9 @@ Fin:
     ''' origin at 5, removing column 2 moves it to 4, and removing column 5 clears it to -1.
     ''' </summary>
     Public Overloads Sub SetSupprimeVar(ByVal NomVar As String, ByVal Redessine As Boolean)
+        Dim VarSup As Integer = Me.Variables.IndiceVariable(NomVar)
         MyBase.SetSupprimeVar(NomVar, Redessine)
         If mNoeudOriIndex > -1 Then
-            Dim VarSup As Integer = Me.Variables.IndiceVariable(NomVar)
             If VarSup = mNoeudOriIndex Then
                 mNoeudOriIndex = -1
             ElseIf VarSup < mNoeudOriIndex Then
@@ -585,7 +594,6 @@ Fin:
             End If
         End If
         If mNoeudDestIndex > -1 Then
-            Dim VarSup As Integer = Me.Variables.IndiceVariable(NomVar)
             If VarSup = mNoeudDestIndex Then
                 mNoeudDestIndex = -1
             ElseIf VarSup < mNoeudDestIndex Then
