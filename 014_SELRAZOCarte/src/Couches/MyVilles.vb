@@ -542,7 +542,7 @@ Namespace Couches
             Dim TA As New MyRowIDArray
             Dim mList As List(Of IQuadObject)
             Dim R As New MyRectangleF
-            If RFList.Count > 0 Then R = RFList(0)
+            If RFList.Count > 0 Then R = CType(RFList(0).Clone, MyRectangleF)
             For i As Integer = 1 To RFList.Count - 1
                 R.Union(RFList(i))
             Next
@@ -805,7 +805,7 @@ Namespace Couches
                         TableSELRAZO = New MyTable
                         TableSELRAZO.Fichier = Name & ".selrazo"
                         If IsReInitialise Then
-                            ParentCarte.CarteControl.mPanelDC.ListeGroupe.Text = Fonctions.TypeDeParent.Polygone.ToString
+                            ParentCarte.CarteControl.mPanelDC.ListeGroupe.Text = Fonctions.TypeDeParent.Point.ToString
                             ParentCarte.CarteControl.mPanelDC.NomGroupe.Text = NomGR
                             ParentCarte.CarteControl.DataBind(False)
                         End If
@@ -1063,9 +1063,10 @@ Namespace Couches
                         GrCal.Clear(Color.Transparent)
                         If Me.IsDrawableZoom Then
                             If oC.mListeCouches.IsDrawOnlyIntersect Then
-                                mRegion.Intersect(oC.mBackGround.GetRoundedReelRect)
-                                GrCal.SetClip(mRegion, Drawing2D.CombineMode.Intersect)
-                                mRegion.Dispose()
+                                Dim mRegionImage As Region = mRegion.Clone
+                                mRegionImage.Intersect(oC.mBackGround.GetRoundedReelRect)
+                                GrCal.SetClip(mRegionImage, Drawing2D.CombineMode.Intersect)
+                                mRegionImage.Dispose()
                             End If
                             Dim RapL As Single = oC.GetTransformRapportTrait
                             If Not (TreeQuadIndex Is Nothing) Then
@@ -1092,6 +1093,7 @@ Namespace Couches
                         ImCal.Dispose()
                     End If
                 Next
+                If Not mRegion Is Nothing Then mRegion.Dispose()
             Else : RemoveCalques()
             End If
         End Sub
@@ -1131,9 +1133,10 @@ Namespace Couches
                             GrCal.TranslateTransform(-BoundImage.X, -BoundImage.Y)
                             GrCal.Clear(Color.Transparent)
                             If oC.mListeCouches.IsDrawOnlyIntersect Then
-                                mRegion.Intersect(oC.mBackGround.GetRoundedRectPath)
-                                GrCal.SetClip(mRegion, Drawing2D.CombineMode.Intersect)
-                                mRegion.Dispose()
+                                Dim mRegionImage As Region = mRegion.Clone
+                                mRegionImage.Intersect(oC.mBackGround.GetRoundedRectPath)
+                                GrCal.SetClip(mRegionImage, Drawing2D.CombineMode.Intersect)
+                                mRegionImage.Dispose()
                             End If
 
                             DrawIcones(GrCal)
@@ -1143,6 +1146,7 @@ Namespace Couches
                             ImCal.Dispose()
                         End If
                     Next
+                    If Not mRegion Is Nothing Then mRegion.Dispose()
                 Else : oC.ListeBMP.Remove(NomCalque)
                 End If
             Else : RemoveCalques()
