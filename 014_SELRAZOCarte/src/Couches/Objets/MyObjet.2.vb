@@ -73,8 +73,9 @@ Namespace Couches.Objets
             Case TypeObjet.Rectangle, TypeObjet.Ellipse
                 Return Rect
             Case TypeObjet.Polygone, TypeObjet.Ligne, TypeObjet.Courbe
-                Dim P As GraphicsPath = GetPath(mOp)
-                If P IsNot Nothing Then Return Rectangle.Round(P.GetBounds)
+                Using P As GraphicsPath = GetPath(mOp)
+                    If P IsNot Nothing Then Return Rectangle.Round(P.GetBounds)
+                End Using
         End Select
     End Function
     '-----------------------------------------------------------------------------------
@@ -225,9 +226,8 @@ Namespace Couches.Objets
         P.Tension = Tension
         P.mType = mType
         P.Rect = Rect
-        ' The point array is shared, not copied. Changing an element in one object shows in the
-        ' other until either object ReDims mOp.
-        If Not IsNothing(mOp) Then P.mOp = mOp
+        ' The point array is copied, so each object has its own points.
+        If Not IsNothing(mOp) Then P.mOp = CType(mOp.Clone, PointF())
         Return P
     End Function
     '-------------------------------------------------------------------------------------------------------------------------
