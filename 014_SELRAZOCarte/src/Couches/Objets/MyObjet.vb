@@ -561,7 +561,7 @@ Namespace Couches.Objets
         Sub DrawCourbe(ByVal g As Graphics)
             If mOp IsNot Nothing Then
                 If mBack.Bord.IsBord Then
-                    mBack.Bord.Draw(g, mOp, CInt(Tension), False)
+                    mBack.Bord.Draw(g, mOp, CInt(Tension * 100), False)
                 End If
             End If
         End Sub
@@ -587,7 +587,7 @@ Namespace Couches.Objets
             ' Rectangle is a structure, so the clone gets its own copy.
             R.Rect = Rect
             If Not IsNothing(mOp) Then
-                R.mOp = mOp
+                R.mOp = DirectCast(mOp.Clone(), PointF())
             End If
             Return R
         End Function
