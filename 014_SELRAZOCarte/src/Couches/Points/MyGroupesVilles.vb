@@ -60,8 +60,8 @@ Public Class MyGroupesVilles
    Public Sub SetXML(ByVal It2 As XPathNodeIterator)
       Dim it As XPathNodeIterator
       it = It2.Current.Select("Legendes")
-      If It2.MoveNext Then
-         mLegend.SetXML(It2)
+      If it.MoveNext Then
+         mLegend.SetXML(it)
       End If
 
       ' Boolean.TryParse sets IsLegend to False when the text does not parse, so a bad value turns
@@ -81,8 +81,8 @@ Public Class MyGroupesVilles
    Public Sub SetXMLStyle(ByVal It2 As XPathNodeIterator)
       Dim it As XPathNodeIterator
       it = It2.Current.Select("Legendes")
-      If It2.MoveNext Then
-         mLegend.SetXMLStyle(It2)
+      If it.MoveNext Then
+         mLegend.SetXMLStyle(it)
       End If
 
       it = It2.Current.Select("IsLegende")
@@ -327,7 +327,7 @@ Public Class MyGroupesVilles
             Else
                 txt = "Le groupe sélectionné n'existe pas"
                 MsgBox(txt, MsgBoxStyle.Information, "Avertissement")
-                Return True
+                Return False
             End If
         Else
             txt = "Le groupe sélectionné n'existe pas"
@@ -452,16 +452,16 @@ Public Class MyGroupesVilles
             ' same oVs as that point, so the sample draws with the group's current style.
             NewLegende.mPoint = CType(CType(de.Value, MyVilles).Item(0).Clone, MyVille)
             CType(NewLegende.mPoint, MyVille).oVs = CType(de.Value, MyVilles).Item(0).oVs
-            ' Old positions are matched by enumeration index, not by key. count also advances for
-            ' empty groups, so each position stays tied to the same slot as long as the key set
-            ' and enumeration order do not change.
+            ' Old positions are matched by enumeration index, not by key. count advances only for
+            ' groups that get an entry, so each position stays tied to the same slot as long as the
+            ' key set and enumeration order do not change.
             MyLegD = MyLeg(count)
             If Not MyLegD Is Nothing Then
                NewLegende.PositionRelative = MyLegD.PositionRelative
             End If
             mLegend.Add(NewLegende)
+            count += 1
          End If
-         count += 1
       End While
 
    End Sub
@@ -680,7 +680,8 @@ Public Class MyGroupesVilles
       While Ide.MoveNext
          de = CType(Ide.Current, DictionaryEntry)
          MyVilles = Me.Item(CStr(de.Key))
-         Return MyVilles.mRapportStat.GetRapport(x, y)
+         Dim MyR As MyRapportStatistique = MyVilles.mRapportStat.GetRapport(x, y)
+         If Not MyR Is Nothing Then Return MyR
       End While
 
 
