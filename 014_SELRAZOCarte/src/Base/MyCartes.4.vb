@@ -232,14 +232,16 @@ Namespace Base
         End Sub
 
         Public Sub TranslateSansRedraw(ByVal Indices As MyRowIDArray, ByVal x As Double, ByVal y As Double)
-            ' x and y are picture-box offsets that are converted to real coordinates. Only the
+            ' x and y are picture-box offsets that are converted to a real displacement. Only the
             ' listed objects move, and then the whole-map bounds and the spatial index are
             ' rebuilt.
             Dim TXY As MyTriPoint = GetReelCoordonneesFromPTPBox(x, y)
+            Dim T0 As MyTriPoint = GetReelCoordonneesFromPTPBox(0.0, 0.0)
             Dim K As Integer
             For K = 0 To Indices.Count - 1
                 Dim Obj As MyCarte = Me(Indices(K))
-                Obj.mPts.Translate(TXY.X, TXY.Y)
+                Obj.mPts.Translate(TXY.X - T0.X, TXY.Y - T0.Y)
+                Obj.SetReelBounds()
             Next
             SetOrigineBounds()
             Dim R As RectangleF = GetBoundsPBoxFromReelCoordonnees(mOrigineBounds)
@@ -289,10 +291,9 @@ Namespace Base
                 IsReflected = 0 - IsReflected
             End If
             mLockTreeQuadAsync = True
-            Dim Re As MyRectangleF = GetReelBounds()
             Dim obj As MyCarte
             For Each obj In Me
-                obj.mPts.Rotate(R, Re.X, Re.Y, Re.Width, Re.Height)
+                obj.mPts.Rotate(R, X, Y, W, H)
                 obj.SetReelBounds()
             Next
             SetOrigineBounds()
