@@ -464,7 +464,7 @@ Namespace Base
                         ListQuadObjet = Me.TreeQuadIndex.Query(ReelRectangleMove)
                         Dim ListQuadObjetComplet As List(Of IQuadObject) = Me.TreeQuadIndex.Query(ReelRectangleComplet)
                         For Idx As Integer = 0 To ListQuadObjetComplet.Count - 1
-                            ListQuadObjet.Add(ListQuadObjetComplet(Idx))
+                            If Not ListQuadObjet.Contains(ListQuadObjetComplet(Idx)) Then ListQuadObjet.Add(ListQuadObjetComplet(Idx))
                         Next
                     End If
                     For Idx As Integer = 0 To ListQuadObjet.Count - 1
