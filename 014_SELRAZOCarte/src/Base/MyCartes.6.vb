@@ -490,7 +490,7 @@ Namespace Base
             Me.mBackGround.Oc = CType(Me, Divers.ICarte)
             Me.mRasters.SetParentCarte(Me)
 
-            Dim Region As Drawing.Region
+            Dim Region As Drawing.Region = Nothing
             If Me.mRasters.IsDrawOnlyIntersect Then Region = Me.GetRegion()
 
             Dim e As IDictionaryEnumerator = Me.mRasters.GetEnumerator()
@@ -510,6 +510,7 @@ Namespace Base
                     Me.ListeBMP.Remove("RASTERS " & K)
                 End If
             Loop
+            If Region IsNot Nothing Then Region.Dispose()
         End Sub
 
         Friend Sub RedrawContours3D()
