@@ -447,7 +447,7 @@ Partial Public Class MyCartes
         SetBalise(strBuild, niveau + 1, "BoundsWidth", Bounds.Width.ToString)
         SetBalise(strBuild, niveau + 1, "BoundsHeight", Bounds.Height.ToString)
 
-        strBuild.Append(Me.mBackGround.GetXML(False, 1))
+        strBuild.Append(Me.mBackGround.GetXML(False, niveau + 1))
         If Not Projection Is Nothing Then
             SetBaliseOuvre(strBuild, niveau + 1, "Projection")
 
@@ -524,7 +524,7 @@ Partial Public Class MyCartes
         Dim xnav As XPathNavigator
 
         If File.Exists(Path) Then
-            Dim Fso As New FileStream(Path, FileMode.Open)
+            Dim Fso As New FileStream(Path, FileMode.Open, FileAccess.Read)
             If Not CarteControl Is Nothing Then
                 CarteControl.Reset()
             End If
@@ -597,7 +597,7 @@ Partial Public Class MyCartes
     Public Sub SetOpenStyleXML(ByVal Path As String)
         Dim xPathDoc As XPathDocument
         If File.Exists(Path) Then
-            Dim Fso As New FileStream(Path, FileMode.Open)
+            Dim Fso As New FileStream(Path, FileMode.Open, FileAccess.Read)
             Try
                 Dim Settings As New XmlReaderSettings()
                 Settings.DtdProcessing = DtdProcessing.Ignore
