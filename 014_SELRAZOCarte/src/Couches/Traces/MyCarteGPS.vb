@@ -478,7 +478,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Sub SetOpenXML(ByVal Path As String, ByVal FromUndo As Boolean)
             If IO.File.Exists(Path) Then
-                Dim FS As New IO.FileStream(Path, IO.FileMode.Open)
+                Dim FS As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
                 If Me.mP IsNot Nothing Then
                     Me.mP.Reset()
                 End If
@@ -541,7 +541,7 @@ Namespace Couches.Traces
         ''' </summary>
         Public Sub SetOpenStyleXML(ByVal Path As String)
             If IO.File.Exists(Path) Then
-                Dim FS As New IO.FileStream(Path, IO.FileMode.Open)
+                Dim FS As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
                 Try
                     Dim xPathDoc As New XPathDocument(CreateXmlReader(FS))
                     SetXMLStyle(xPathDoc, "")
@@ -1300,12 +1300,12 @@ Namespace Couches.Traces
         Public Sub SaveSnapshot()
             If Me.mLockSnapShot Then Exit Sub
             If Not Me.mIsUndoRedoPossible Then Exit Sub
-            ' Drops the redo branch. Removing at index m_CurrentSnapshot repeatedly stops when
-            ' Count equals m_CurrentSnapshot + 1. With 10 entries and m_CurrentSnapshot 4, five
-            ' removals leave entries 0 to 4.
-            While m_CurrentSnapshot < m_UndoStack.Count - 1
+            ' Drops the redo branch: the cursor counts from 1 as the stack's getter does, so the
+            ' current state is entry m_CurrentSnapshot - 1. With 10 entries and m_CurrentSnapshot 4,
+            ' six removals leave entries 0 to 3.
+            While m_CurrentSnapshot < m_UndoStack.Count
                 ' Remove all elements after the current index
-                m_UndoStack.Remove(m_CurrentSnapshot)
+                m_UndoStack.Remove(m_UndoStack.Count - 1)
             End While
 
             Dim Snapshot As UndoFile
@@ -1325,8 +1325,8 @@ Namespace Couches.Traces
                 ' remove old items
                 m_UndoStack.Remove(0)
             End While
-            ' After a save, m_CurrentSnapshot equals Count, one past the last index. The next Undo
-            ' therefore steps to index Count - 1, the snapshot just written.
+            ' After a save, m_CurrentSnapshot equals Count: the getter counts from 1, so that is the
+            ' snapshot just written, and the next Undo reloads the one before it.
             m_CurrentSnapshot = m_UndoStack.Count
             EnableUndo()
         End Sub
@@ -2329,7 +2329,7 @@ Namespace Couches.Traces
         End Sub
 
         Friend Function GetFlecheNordObject() As Object
-            Return Me.mEchelle
+            Return Me.mFlecheNord
         End Function
         Friend Sub RedrawFlecheNord()
             Dim [lib] As String
