@@ -99,9 +99,11 @@ Partial Public MustInherit Class MyCoucheFactory
                 Carte.onFinProgress()
                 Carte.Invalidate()
                 IC.Close()
+                IC.Dispose()
                 Return True
             Else
                 IC.Close()
+                IC.Dispose()
                 Return False
             End If
         End If
