@@ -471,16 +471,17 @@ Partial Public MustInherit Class MyCoucheFactory
 
                 It3 = It2.Current.Select("MaxWidthObjects")
                 It3.MoveNext()
-                ' Written by ToString and read by Single.Parse under the current culture, so these
-                ' values round-trip only with the same decimal separator.
-                Me.MaxWidthObjects = Single.Parse(It3.Current.Value)
+                ' Written by ToString under the current culture; a comma separator is read as a
+                ' dot so values load whatever the decimal separator.
+                Me.MaxWidthObjects = Single.Parse(It3.Current.Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
                 It3 = It2.Current.Select("MinWidthObjects")
                 It3.MoveNext()
-                Me.MinWidthObjects = Single.Parse(It3.Current.Value)
+                Me.MinWidthObjects = Single.Parse(It3.Current.Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
-                ' VarItem still holds the key variable here, so ValeurIndex is only read from the
-                ' numeric element when the ValeurKey lookup reset it to Nothing.
+                ' VarItem is reset here, so ValeurIndex is read from the numeric element unless
+                ' the ValeurKey lookup resolves a variable.
+                VarItem = Nothing
                 It3 = It2.Current.Select("ValeurKey")
                 Dim NewValKey As String
                 If It3.MoveNext Then
@@ -689,6 +690,10 @@ Partial Public MustInherit Class MyCoucheFactory
         'SchemaDeBordures
         It3 = It2.Current.Select("SchemaBordure")
         If It3.MoveNext Then Me.SchemaDeBordures = It3.Current.Value
+
+        'SchemaDeFleches
+        It3 = It2.Current.Select("SchemaFleche")
+        If It3.MoveNext Then Me.SchemaDeFleches = It3.Current.Value
 
 
         It3 = It2.Current.Select("TypeSchema")
