@@ -95,7 +95,7 @@ Public Class MyEtiquette
             s.Append(vbCrLf)
             s.Append(vbCrLf)
         End If
-        s.Append(tab + "<Etiquette Nom='" + mNom + "'>" + vbCrLf)
+        s.Append(tab + "<Etiquette Nom='" + System.Security.SecurityElement.Escape(mNom) + "'>" + vbCrLf)
 
         Selrazo.Config.MyXML.SetBalise(s, niveau + 1, "NomCouche", Config.MyXML.GetXMLString(mNomCoucheParent))
         Selrazo.Config.MyXML.SetBalise(s, niveau + 1, "Libelle", Config.MyXML.GetXMLString(mLabel))
@@ -562,9 +562,11 @@ Public Class MyEtiquette
             GetProprietesFromSansTexte(CType(D.mEtiquette, MyEtiquette))
             If D.HasPositionChanged Then PositionRelative = D.Position
             D.Close()
+            D.Dispose()
             Return True
         End If
         D.Close()
+        D.Dispose()
         Return False
     End Function
     ''' <summary>
@@ -591,8 +593,9 @@ Public Class MyEtiquette
             ' falls outside the clip. REtiquette is only updated when the label is drawn.
             PositionTemporaire = New Point(x, y)
             Dim R As RectangleF
-            Dim Cl As Region = g.Clip
-            If Not Cl.IsVisible(x, y) Then Exit Sub
+            Using Cl As Region = g.Clip
+                If Not Cl.IsVisible(x, y) Then Exit Sub
+            End Using
             mT.Draw(g, Texte, CInt(x), CInt(y))
             Dim s As SizeF = mT.GetSize(g)
             R = New RectangleF(-s.Width / 2, -s.Height / 2, s.Width, s.Height)
@@ -609,8 +612,9 @@ Public Class MyEtiquette
         If IsAffiche Then
             PositionTemporaire = New Point(x, y)
             Dim R As RectangleF
-            Dim Cl As Region = g.Clip
-            If Not Cl.IsVisible(x, y) Then Exit Sub
+            Using Cl As Region = g.Clip
+                If Not Cl.IsVisible(x, y) Then Exit Sub
+            End Using
 
 
             Dim Max As SizeF = New SizeF(0, 0)
