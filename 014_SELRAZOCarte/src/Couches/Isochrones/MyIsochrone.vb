@@ -285,13 +285,14 @@ Namespace Couches.Isochrones
     End Function
 
     Public Function SetProprietes() As Boolean
-        Dim D As New DessinIsochrone(Me)
-        ' Settings are copied back only when the dialog closes with OK; otherwise this instance is
-        ' unchanged.
-        If CType(D, System.Windows.Forms.Form).ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            GetProprietesFrom(D.mIso)
-            Return True
-        End If
+        Using D As New DessinIsochrone(Me)
+            ' Settings are copied back only when the dialog closes with OK; otherwise this instance
+            ' is unchanged.
+            If CType(D, System.Windows.Forms.Form).ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                GetProprietesFrom(D.mIso)
+                Return True
+            End If
+        End Using
         Return False
     End Function
     Public Sub GetProprietesFrom(C As MyIsochrone)
