@@ -353,10 +353,11 @@ Namespace Couches.Objets
                 Case TypeObjet.Rectangle, TypeObjet.Ellipse
                     Return Rect
                 Case TypeObjet.Polygone, TypeObjet.Ligne, TypeObjet.Courbe
-                    Dim P As Drawing2D.GraphicsPath = GetPath(mOp)
-                    If P IsNot Nothing Then
-                        Return Rectangle.Round(P.GetBounds)
-                    End If
+                    Using P As Drawing2D.GraphicsPath = GetPath(mOp)
+                        If P IsNot Nothing Then
+                            Return Rectangle.Round(P.GetBounds)
+                        End If
+                    End Using
                 Case Else
                     Return Nothing
             End Select
