@@ -204,7 +204,7 @@ Namespace Couches.Objets
         If Not mOp Is Nothing Then
             ' Curves get a border only, never a fill. With the default Tension of 0.5, CInt gives
             ' 0, because VB rounds halves to even.
-            If mBack.Bord.IsBord Then mBack.Bord.Draw(g, mOp, CInt(Tension), False)
+            If mBack.Bord.IsBord Then mBack.Bord.Draw(g, mOp, CInt(Tension * 100), False)
         End If
     End Sub
     '----------------------------------------------------------------------------------------------------------------------
