@@ -88,7 +88,7 @@ Public Class MyListeCouches
         'Legende
         It1 = It2.Current.Select("Legendes")
         If It1.MoveNext Then
-            mLegend.SetXMLStyle(It2)
+            mLegend.SetXMLStyle(It1)
         End If
 
         'Visible
