@@ -37,7 +37,7 @@ Partial Public Class MyCartes
         Dim RowL As New Selrazo.Config.Index.MyRowIDArray
         Dim Objets As List(Of IQuadObject)
         Dim R As MyRectangleF = New MyRectangleF()
-        If RFList.Count > 0 Then R = RFList(0)
+        If RFList.Count > 0 Then R = CType(RFList(0).Clone, MyRectangleF)
         For i As Integer = 1 To RFList.Count - 1
             R.Union(RFList(i))
         Next
