@@ -230,7 +230,7 @@ Namespace Couches
             Dim List As List(Of IQuadObject)
             Dim RF As New MyRectangleF
             If RFList.Count > 0 Then
-                RF = RFList(0)
+                RF = CType(RFList(0).Clone, MyRectangleF)
             End If
             Dim i As Integer
             For i = 1 To RFList.Count - 1
