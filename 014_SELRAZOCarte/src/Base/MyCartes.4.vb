@@ -543,7 +543,7 @@ Namespace Base
         ' L'historique est limitée à 30 Etats
 
         ' Liste contenant les états de carte
-        Private m_UndoStack As List(Of UndoFile)
+        Private m_UndoStack As New List(Of UndoFile)
         ' Index pour se situer dans la liste
         Private m_CurrentSnapshot As Integer
         Private mUndoEnabled As Boolean

@@ -772,7 +772,7 @@ Namespace Couches.Traces
         Public mWidth As Integer
         Public mHeight As Integer
         Public mIsUndoRedoPossible As Boolean
-        Private m_UndoStack As Base.UndoFiles
+        Private m_UndoStack As New Base.UndoFiles
         Private m_CurrentSnapshot As Integer
         Private mUndoEnabled As Boolean
         Private mRedoEnabled As Boolean
