@@ -501,7 +501,7 @@ Partial Public Class CartesControl
                     Next
                     Dim j As Integer = 0
                     'Création du nom de la couche
-                    Dim t As String = ps.NomCouche & "_POITNS"
+                    Dim t As String = Nom & "_POITNS"
                     Dim temp As String = t
                     j = 1
                     While mCarte.mVilles.CleExiste(temp & j.ToString)
