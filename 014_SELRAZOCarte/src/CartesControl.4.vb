@@ -134,7 +134,7 @@ Partial Public Class CartesControl
                             Dim gr As String = mCarte.mRasters.GetFreeGroupe(.ImageFile.Name.ToUpper)
                             mCarte.mRasters.Add(gr, mgr)
                             mCarte.mRasters(gr).Redraw(gr)
-                            mCarte.ListeBMP.Contains("RASTERS".ToUpper & " " & gr)
+                            If mCarte.ListeBMP.Contains("RASTERS".ToUpper & " " & gr) Then mCarte.ListeBMP.InsertOrder(1, "RASTERS".ToUpper & " " & gr)
                             mCarte.RedrawBMPFinal()
                             P.Invalidate()
                         End With
@@ -384,12 +384,13 @@ Partial Public Class CartesControl
             Exit Sub
         End If
         With New Formes.Transformations.Rotation
-            .ShowDialog()
-            mCarte.RotateSansRedraw(CType([Enum].Parse(GetType(TypeRotation), .Rot.Text), TypeRotation))
-            ' The turned map's extent is its new origin: it is fitted to the drawing frame again.
-            mCarte.AjusterRapportSansRedraw()
-            mCarte.ReDraw(Me.Width, Me.Height)
-            P.Invalidate()
+            If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                mCarte.RotateSansRedraw(CType([Enum].Parse(GetType(TypeRotation), .Rot.Text), TypeRotation))
+                ' The turned map's extent is its new origin: it is fitted to the drawing frame again.
+                mCarte.AjusterRapportSansRedraw()
+                mCarte.ReDraw(Me.Width, Me.Height)
+                P.Invalidate()
+            End If
             .Close()
         End With
     End Sub
@@ -401,10 +402,9 @@ Partial Public Class CartesControl
         End If
         With New Formes.Transformations.Rapport(mCarte)
             If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                ' The dot becomes a comma so that the text parses under a culture whose
-                ' decimal separator is the comma. For example, "1.5" becomes "1,5", which is
-                ' read as 1.5.
-                Dim f As Single = CType(.Rapp.Text.Replace(".", ","), Single)
+                ' The dot becomes the culture's decimal separator, so "1.5" is read as 1.5
+                ' whatever the culture.
+                Dim f As Single = CType(.Rapp.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), Single)
                 ' Only the objects are rescaled; the size of the control stays the same.
                 mCarte.ChangeRapportObjects(f)
                 mCarte.ReDraw(Me.Width, Me.Height)
@@ -421,7 +421,7 @@ Partial Public Class CartesControl
         End If
         With New Formes.Transformations.Rapport(mCarte)
             If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                Dim f As Single = CType(.Rapp.Text.Replace(".", ","), Single)
+                Dim f As Single = CType(.Rapp.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), Single)
                 ' The control size is scaled before the map ratio changes, so ReDraw gets the
                 ' new size. For example, 800x600 with f 1.5 becomes 1200x900, and CInt rounds
                 ' halves to even.
@@ -587,7 +587,7 @@ Partial Public Class CartesControl
     '   Gestion des automatismes lors du dessin
 
     Public Function Automatisation()
-        If mCarte Is Nothing Then Déclarations.LANGMESSAGES.GetAvertissement("Carte.31")
+        If mCarte Is Nothing Then Déclarations.LANGMESSAGES.GetAvertissement("Carte.31") : Exit Function
 
         With New Formes.Automate2(Me)
             AddHandler .Compile, AddressOf onCompile
