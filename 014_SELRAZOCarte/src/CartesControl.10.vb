@@ -64,10 +64,10 @@ Partial Public Class CartesControl
 
         DrawVide(e)
 
-        Try
+        Dim bmp As Bitmap = Nothing
+        Dim g As Graphics = Nothing
 
-            Dim bmp As Bitmap
-            Dim g As Graphics
+        Try
 
             If mMode = Fonctions.ModificationMode.Main Then
 
@@ -182,6 +182,10 @@ Partial Public Class CartesControl
             DrawAdresses(e.Graphics)
 
         Catch ex As Exception
+
+            ' A Main mode draw that threw leaves its bitmap and graphics undisposed above.
+            If g IsNot Nothing Then g.Dispose()
+            If bmp IsNot Nothing Then bmp.Dispose()
 
         End Try
 
