@@ -715,6 +715,7 @@ Partial Public Class CartesControl
     Public Function OptionsParDefaut()
         Dim d As New Formes.Divers.ConfigOPTIONS
         d.ShowDialog()
+        d.Dispose()
     End Function
 
 #End Region
