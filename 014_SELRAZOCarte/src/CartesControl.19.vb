@@ -256,6 +256,8 @@ Partial Public Class CartesControl
             Rc = mCarte.Bounds
 
             mCarte.TranslateSansRedraw(mCarte.SelectedIDs, mTranslateItems.X, mTranslateItems.Y)
+            ' The moved zones' extent is the map's new origin: it is fitted to the drawing frame again, as after a rotation.
+            mCarte.AjusterRapportSansRedraw()
 
             ' Centres are recomputed after the translation because they come from the moved
             ' points.
