@@ -146,9 +146,9 @@ Namespace Base.Regroupement
                 If NewPS.ItemExiste(P.Identifiant) Then
                     NewPS.Remove(P.Identifiant)
                 End If
-                Polygones.Clear()
                 NewPS.Add(P)
             Next
+            Polygones.Clear()
             Return NewPS
         End Function
 
@@ -322,12 +322,9 @@ Namespace Base.Regroupement
                     ' skipped.
                     If Not Comp.IsAlreadyCompared(IDs(i), NewIDS(ii)) Then
                         ' Keys are "ID" plus an index, and merged rings carry concatenated keys; j
-                        ' is the number after the first "ID", so "ID3ID7" gives 3.
-                        Dim Pos As String = CStr(NewIDS(ii)).Substring(2)
-                        If Pos.IndexOf("ID") > 0 Then
-                            Pos = Pos.Substring(0, Pos.IndexOf("ID"))
-                        End If
-                        j = CInt(Pos)
+                        ' is the key's current position in IDs, which removals keep aligned with
+                        ' mPts.
+                        j = IDs.IndexOf(NewIDS(ii))
                         ' An exception on one pair is swallowed and the loop goes on with the next
                         ' candidate.
                         Try
@@ -458,6 +455,10 @@ Namespace Base.Regroupement
                                                         End If
                                                     End If
 
+                                                    For n As Integer = 0 To 1
+                                                        Regs(n).Dispose()
+                                                        GrPs(n).Dispose()
+                                                    Next
                                                     ' The ring count is unchanged, so i is decremented
                                                     ' normally at the end of the pass.
                                                     ModifMenu = False
@@ -567,11 +568,7 @@ Namespace Base.Regroupement
                     End If
 
                     If Not Comp.IsAlreadyCompared(IDs(i), NewIDS(ii)) Then
-                        Dim Pos As String = CStr(NewIDS(ii)).Substring(2)
-                        If Pos.IndexOf("ID") > 0 Then
-                            Pos = Pos.Substring(0, Pos.IndexOf("ID"))
-                        End If
-                        j = CInt(Pos)
+                        j = IDs.IndexOf(NewIDS(ii))
                         Try
                             If i <> j Then
 
@@ -685,6 +682,10 @@ Namespace Base.Regroupement
                                                             C.mPts(j).IsExclude = False
                                                         End If
                                                     End If
+                                                    For n As Integer = 0 To 1
+                                                        Regs(n).Dispose()
+                                                        GrPs(n).Dispose()
+                                                    Next
 
                                                     ModifMenu = False
                                                 End If
@@ -998,7 +999,7 @@ Namespace Base.Regroupement
                         If Not Config.Fonctions.IsValidePathMSHorSELRAZO(Prefixe) Then GoTo fin
                         ' The source attribute table's name is refused with a warning and the user
                         ' is asked again.
-                        If Prefixe.ToUpper & ".SELRAZO" = OldCS.TableSELRAZO.Fichier.ToUpper Then
+                        If Prefixe.ToUpper & ".SELRAZO" = CType(IA, MyCartes).TableSELRAZO.Fichier.ToUpper Then
                             Prefixe = ""
                             Config.Déclarations.LANGMESSAGES.GetAvertissement("Carte.117")
                         Else
@@ -1015,7 +1016,7 @@ fin:
                     Do
                         Prefixe = MyFichier.SaveDialog_Prefixe(Config.Déclarations.LANGMESSAGES.GetStringByNumber("Filtre.2"))
                         If Not Config.Fonctions.IsValidePathMSHorSELRAZO(Prefixe) Then GoTo fin2
-                        If Prefixe.ToUpper & ".SELRAZO" = OldPS.TableSELRAZO.Fichier.ToUpper Then
+                        If Prefixe.ToUpper & ".SELRAZO" = CType(IA, Couches.MyPolygones).TableSELRAZO.Fichier.ToUpper Then
                             Prefixe = ""
                             Config.Déclarations.LANGMESSAGES.GetAvertissement("Carte.117")
                         Else
@@ -1041,7 +1042,11 @@ fin2:
             OldCS = Cs
             NewCS = Cs
             'SAUVEGARDE table MSH AVEC ARRAYCHANGEMENT (ID, DELTAX, DELTAY, DELTAYPOINTS)
-            SauvegardeTableMSH()
+            Try
+                SauvegardeTableMSH()
+            Catch ex As Exception
+                Return False
+            End Try
             'SAUVEGARDE de la table SELRAZO
             SauvegardeTableSELRAZO()
             NewCS.ConstruitIDIndex()
@@ -1059,7 +1064,11 @@ fin2:
             NewPS = Ps
 
             'SAUVEGARDE table MSH AVEC ARRAYCHANGEMENT (ID, DELTAX, DELTAY, DELTAYPOINTS)
-            SauvegardeTableMSH()
+            Try
+                SauvegardeTableMSH()
+            Catch ex As Exception
+                Return False
+            End Try
             'SAUVEGARDE de la table SELRAZO
             SauvegardeTableSELRAZO()
             Return True
@@ -1069,8 +1078,8 @@ fin2:
             Dim SaveTableMSH As New MyMIGtoMSH
 
             Try
-                ' A map collection takes precedence when both are set. Errors are swallowed, so
-                ' the attribute table is still written.
+                ' A map collection takes precedence when both are set. Errors go on to the
+                ' caller, so no attribute table is written without its shape file.
                 If NewCS IsNot Nothing Then
                     SaveTableMSH.SaveSansSELRAZO(Prefixe, NewCS, True)
                     SaveTableMSH.SaveSansSELRAZO(Prefixe, NewCS, True)
@@ -1080,7 +1089,7 @@ fin2:
 
 
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
