@@ -82,6 +82,7 @@ Namespace Base
             If C2.Identifiant = C1.Identifiant Then Return False
             pa = C1.GetMajeurPath(C1.GetPath)
             Dim R1 As New Region(pa)
+            pa.Dispose()
             pb = C2.GetMajeurPath(C2.GetPath)
             If IsInclus(R1, pb) Then
                 R1.Dispose()
@@ -98,6 +99,7 @@ Namespace Base
             If C2.Identifiant = C1.Identifiant Then Return False
             pa = C1.GetMajeurPoints.GetPath
             Dim R1 As New Region(pa)
+            pa.Dispose()
             pb = C2.GetMajeurPoints.GetPath
             If IsInclus(R1, pb) Then
                 R1.Dispose()
