@@ -40,7 +40,7 @@ Public Class MyPoint
         Dim B As Parseur.GeoProjections.MyRectangleF
         Dim Gp As Drawing2D.GraphicsPath
 
-        B = mOp.Bounds
+        B = GetBounds()
         ' The view R is widened by 20 units on each side, so a 100x50 view at (0,0) gives CB at
         ' (-20,-20) sized 140x90.
         Dim CB As New Parseur.GeoProjections.MyRectangleF(R.X - 20, R.Y - 20, R.Width + 40, R.Height + 40)
@@ -397,10 +397,10 @@ Public Class MyPoint
 
         If Not mOp Is Nothing Then
             c.mOp = mOp.Clone
+            ' Center is assigned after mOp because its setter writes into mOp.
+            c.Center = Center
         End If
 
-        ' Center is assigned after mOp because its setter writes into mOp.
-        c.Center = Center
         Return c
 
     End Function
