@@ -118,7 +118,7 @@ Namespace Base
                     p = m.GetPath
                     ' Each kept outline fills the last slot and the array grows by one, so one
                     ' empty slot always trails.
-                    GP(UBound(GP)) = m.GetPath
+                    GP(UBound(GP)) = p
                     ReDim Preserve GP(UBound(GP) + 1)
                 End If
             End If
@@ -134,7 +134,6 @@ Namespace Base
     Public Function GetDrawablePaths(ByVal R As MyRectangleF) As System.Drawing.Drawing2D.GraphicsPath()
         Dim GP() As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath(0) {}
         Dim m As MyPoint, p As System.Drawing.Drawing2D.GraphicsPath
-        GP(0) = New System.Drawing.Drawing2D.GraphicsPath
         For Each m In List
             ' Drawable paths are chosen by winding direction (clockwise), not by IsExclude as in
             ' GetPaths.
@@ -144,6 +143,8 @@ Namespace Base
                 If p.PathData.Points.Length <> 0 Then
                     GP(UBound(GP)) = p
                     ReDim Preserve GP(UBound(GP) + 1)
+                Else
+                    p.Dispose()
                 End If
             End If
         Next
@@ -157,13 +158,14 @@ Namespace Base
     Public Function GetExcludePaths() As System.Drawing.Drawing2D.GraphicsPath()
         Dim GP() As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath(0) {}
         Dim m As MyPoint, p As System.Drawing.Drawing2D.GraphicsPath
-        GP(0) = New System.Drawing.Drawing2D.GraphicsPath
         For Each m In List
             If m.IsExclude AndAlso m.mOp.Length >= 2 Then
                 p = m.GetPath
                 If p.PathData.Points.Length <> 0 Then
                     GP(UBound(GP)) = p
                     ReDim Preserve GP(UBound(GP) + 1)
+                Else
+                    p.Dispose()
                 End If
             End If
         Next
@@ -178,7 +180,6 @@ Namespace Base
     Public Function GetDrawableExcludePaths(ByVal R As MyRectangleF) As System.Drawing.Drawing2D.GraphicsPath()
         Dim GP() As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath(0) {}
         Dim m As MyPoint, p As System.Drawing.Drawing2D.GraphicsPath
-        GP(0) = New System.Drawing.Drawing2D.GraphicsPath
         For Each m In List
             ' Counter-clockwise outlines are the drawable holes.
             If Not m.mOp.ClockWise AndAlso m.mOp.Length >= 2 Then
@@ -186,6 +187,8 @@ Namespace Base
                 If p.PathData.Points.Length <> 0 Then
                     GP(UBound(GP)) = p
                     ReDim Preserve GP(UBound(GP) + 1)
+                Else
+                    p.Dispose()
                 End If
             End If
         Next
@@ -212,9 +215,9 @@ Namespace Base
                 ' A region needs at least three points, while the path builders accept two.
                 If m.mOp.Length > 2 Then
                     If m.IsExclude Then
-                        R.Exclude(m.GetPath())
+                        R.Exclude(p)
                     Else
-                        R.Union(m.GetPath())
+                        R.Union(p)
                     End If
                 End If
                 p.Dispose()
@@ -239,6 +242,7 @@ Namespace Base
                         R.Union(p)
                     End If
                 End If
+                p.Dispose()
             End If
         Next
         Return R
