@@ -206,6 +206,9 @@ Public Class MyParseurSpatial
                     End If
                 Else
                     'variables non détectées
+                    sntA.P = i
+                    ReDim sntA.T(0)
+                    GoTo finn
                 End If
             End If
         Next
@@ -227,10 +230,10 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
         Dim rVal As Object
         Dim tmp() As Object
 
-        ' For function tokens 300-999 the arguments are collected first, then each case resumes at
-        ' sntA.P, which must point past the call. A call with the wrong argument count leaves rVal
-        ' as Nothing instead of raising an error.
-        If ((sntA.T(i) >= 300) And (sntA.T(i) < 1000)) Then
+        ' For function tokens 100-105 and 300-999 the arguments are collected first, then each
+        ' case resumes at sntA.P, which must point past the call. A call with the wrong argument
+        ' count leaves rVal as Nothing instead of raising an error.
+        If ((sntA.T(i) >= 300) And (sntA.T(i) < 1000)) Or ((sntA.T(i) >= 100) And (sntA.T(i) <= 105)) Then
 
             Dim vps As Collections.ArrayList = GetParams(i)
             Dim d1, d2 As Date, jj As Integer
@@ -243,7 +246,7 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                 Case 101
                     rVal = Perimetre() : i = sntA.P
                 Case 102
-                    rVal = CentroidX() : i = sntA.P
+                    rVal = Longueur() : i = sntA.P
                 Case 103
                     rVal = CentroidX() : i = sntA.P
                 Case 104
@@ -422,17 +425,17 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
                         ElseIf s = "DAY" OrElse s = "JOU" Then
                             rVal = Microsoft.VisualBasic.DateAndTime.DateDiff(DateInterval.Day, d1, d2)
                         ElseIf s = "HEU" OrElse s = "HOU" Then
-                            Dim tSpan As TimeSpan = d1.Subtract(d2)
-                            rVal = tSpan.Hours
+                            Dim tSpan As TimeSpan = d2.Subtract(d1)
+                            rVal = CLng(Fix(tSpan.TotalHours))
                         ElseIf s = "MIN" Then
-                            Dim tSpan As TimeSpan = d1.Subtract(d2)
-                            rVal = tSpan.Minutes
+                            Dim tSpan As TimeSpan = d2.Subtract(d1)
+                            rVal = CLng(Fix(tSpan.TotalMinutes))
                         ElseIf s = "SEC" Then
-                            Dim tSpan As TimeSpan = d1.Subtract(d2)
-                            rVal = tSpan.Seconds
+                            Dim tSpan As TimeSpan = d2.Subtract(d1)
+                            rVal = CLng(Fix(tSpan.TotalSeconds))
                         ElseIf s = "MIL" Then
-                            Dim tSpan As TimeSpan = d1.Subtract(d2)
-                            rVal = tSpan.Milliseconds
+                            Dim tSpan As TimeSpan = d2.Subtract(d1)
+                            rVal = CLng(Fix(tSpan.TotalMilliseconds))
                         End If
 
                     End If
@@ -767,10 +770,15 @@ finn:   mErreur = "Un problème est survenu lors de la conversion"
             i = i + 1
             ' Literal characters were stored in their original case by Conversion. The loop stops
             ' at the closing quote, which is then skipped.
-            While (sntA.T(i) <> Asc("'"))
+            While (sntA.T(i) <> Asc("'")) And (sntA.T(i) <> 0)
                 rVal = rVal & Chr(sntA.T(i))
                 i = i + 1
             End While
+            If sntA.T(i) = 0 Then
+                mErreur = "Erreur: Problème de syntaxe"
+                sntA.P = i
+                Return Nothing
+            End If
             i = i + 1
         End If
 
