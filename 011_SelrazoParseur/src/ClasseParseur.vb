@@ -684,20 +684,19 @@ AfficheErreur:
                             Case "DAY", "JOU"
                                 Nmbre = DateDiff(DateInterval.Day, d1, d2)
                             Case "HEU", "HOU"
-                                ' Hours, minutes, seconds and milliseconds come from d1 - d2, the
-                                ' opposite direction to DateDiff, and are TimeSpan components
-                                ' rather than totals: dates 26 hours apart give 2.
-                                Dim t As TimeSpan = d1.Subtract(d2)
-                                Nmbre = t.Hours
+                                ' Hours, minutes, seconds and milliseconds are whole totals from d1
+                                ' to d2, as DateDiff counts: dates 26 hours apart give 26.
+                                Dim t As TimeSpan = d2.Subtract(d1)
+                                Nmbre = CLng(Fix(t.TotalHours))
                             Case "MIN"
-                                Dim t As TimeSpan = d1.Subtract(d2)
-                                Nmbre = t.Minutes
+                                Dim t As TimeSpan = d2.Subtract(d1)
+                                Nmbre = CLng(Fix(t.TotalMinutes))
                             Case "SEC"
-                                Dim t As TimeSpan = d1.Subtract(d2)
-                                Nmbre = t.Seconds
+                                Dim t As TimeSpan = d2.Subtract(d1)
+                                Nmbre = CLng(Fix(t.TotalSeconds))
                             Case "MIL"
-                                Dim t As TimeSpan = d1.Subtract(d2)
-                                Nmbre = t.Milliseconds
+                                Dim t As TimeSpan = d2.Subtract(d1)
+                                Nmbre = CLng(Fix(t.TotalMilliseconds))
                         End Select
 
                     End If
