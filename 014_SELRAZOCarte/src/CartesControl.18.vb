@@ -165,7 +165,8 @@ Partial Public Class CartesControl
                             ' Each selected map takes settings from the copied background.
                             lCarte.GetProprietesFrom(mCopyCarte.Back)
 
-                            For Each lEtiquette As Couches.MyEtiquette In lCarte.Etiquettes
+                            For Each iDictEntry As DictionaryEntry In lCarte.Etiquettes
+                                Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                 Dim lEtiquetteSource As Couches.MyEtiquette = mCopyCarte.Etiquettes(lEtiquette.ID)
                                 If Not lEtiquetteSource Is Nothing Then
                                     lEtiquette.GetProprietesFrom(lEtiquetteSource)
@@ -207,7 +208,8 @@ Partial Public Class CartesControl
                                 lVille = lPts(Lf.SelectedIDs(i))
                                 lVille.Puce.GetProprietesFromPuce(mCopyVille.Puce)
 
-                                For Each lEtiquette As Couches.MyEtiquette In lVille.Etiquettes
+                                For Each iDictEntry As DictionaryEntry In lVille.Etiquettes
+                                    Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                     Dim lEtiquetteSource As Couches.MyEtiquette = mCopyVille.Etiquettes(lEtiquette.ID)
                                     If Not lEtiquetteSource Is Nothing Then
                                         lEtiquette.GetProprietesFrom(lEtiquetteSource)
@@ -233,7 +235,8 @@ Partial Public Class CartesControl
                                 lVille = lPts(Lf.SelectedIDs(i))
                                 lVille.Back.GetProprietesFromBackground(mCopyPoly.Back)
 
-                                For Each lEtiquette As Couches.MyEtiquette In lVille.Etiquettes
+                                For Each iDictEntry As DictionaryEntry In lVille.Etiquettes
+                                    Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                     Dim lEtiquetteSource As Couches.MyEtiquette = mCopyPoly.Etiquettes(lEtiquette.ID)
                                     If Not lEtiquetteSource Is Nothing Then
                                         lEtiquette.GetProprietesFrom(lEtiquetteSource)
@@ -259,7 +262,8 @@ Partial Public Class CartesControl
                                 lVille = lPts(Lf.SelectedIDs(i))
                                 lVille.GetProprietesFromBord(mCopyReseau.Back.Bord)
 
-                                For Each lEtiquette As Couches.MyEtiquette In lVille.Etiquettes
+                                For Each iDictEntry As DictionaryEntry In lVille.Etiquettes
+                                    Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                     Dim lEtiquetteSource As Couches.MyEtiquette = mCopyReseau.Etiquettes(lEtiquette.ID)
                                     If Not lEtiquetteSource Is Nothing Then
                                         lEtiquette.GetProprietesFrom(lEtiquetteSource)
@@ -284,7 +288,8 @@ Partial Public Class CartesControl
                                 lVille = lPts(Lf.SelectedIDs(i))
                                 lVille.GetProprietesFrom(mCopyCercle.Back)
 
-                                For Each lEtiquette As Couches.MyEtiquette In lVille.Etiquettes
+                                For Each iDictEntry As DictionaryEntry In lVille.Etiquettes
+                                    Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                     Dim lEtiquetteSource As Couches.MyEtiquette = mCopyCercle.Etiquettes(lEtiquette.ID)
                                     If Not lEtiquetteSource Is Nothing Then
                                         lEtiquette.GetProprietesFrom(lEtiquetteSource)
@@ -311,7 +316,8 @@ Partial Public Class CartesControl
                             lVille = lPts(Lf.SelectedIDs(i))
                             lVille.GetProprietesFromFleche(mCopyFlu.Fleche)
 
-                            For Each lEtiquette As Couches.MyEtiquette In lVille.Etiquettes
+                            For Each iDictEntry As DictionaryEntry In lVille.Etiquettes
+                                Dim lEtiquette As Couches.MyEtiquette = iDictEntry.Value
                                 Dim lEtiquetteSource As Couches.MyEtiquette = mCopyFlu.Etiquettes(lEtiquette.ID)
                                 If Not lEtiquetteSource Is Nothing Then
                                     lEtiquette.GetProprietesFrom(lEtiquetteSource)
