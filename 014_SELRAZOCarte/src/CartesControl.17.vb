@@ -204,12 +204,12 @@ Partial Public Class CartesControl
             Case 15
                 If aCoucheFactory.SelectedIDs.Count = 1 Then
                     If aCoucheFactory.IDIndex > -1 Then
-                        mMode = ModificationMode.DecoupePolygones
                         Dim aCouchePolygones As MyPolygones = aCoucheFactory
                         Dim aCouchePolygone As MyPolygone = aCouchePolygones(aCoucheFactory.SelectedIDs(0))
                         ' Splitting by zones needs more than one entry in mPts, otherwise it warns
                         ' with Carte.53.
                         If aCouchePolygone.mPts.Count > 1 Then
+                            mMode = ModificationMode.DecoupePolygones
                             Dim dp As DessinPolygonesScinderZones
                             dp = New DessinPolygonesScinderZones(AppliForm, Me, mPanelDC.NomGroupe.Text, CType(aCouchePolygones(aCoucheFactory.SelectedIDs(0)), MyPolygone))
                             dp.Show()
@@ -346,11 +346,11 @@ Partial Public Class CartesControl
             Case 2  'Decoupe des zones suivant les tableaux de values
                 If aCoucheFactory.SelectedIDs.Count = 1 Then
                     If mCarte.IDIndex > -1 Then
-                        mMode = ModificationMode.DecoupePolygones
                         ' The zone is read from mCarte by the first selected ID, so that ID has to
                         ' belong to the map background.
                         aBackGround = mCarte.Item(aCoucheFactory.SelectedIDs(0))
                         If aBackGround.mPts.Count > 1 Then
+                            mMode = ModificationMode.DecoupePolygones
                             Dim dp As DessinPolygonesScinderZones
                             dp = New DessinPolygonesScinderZones(AppliForm, Me, aCoucheFactory.SelectedIDs(0))
                             dp.Show()
