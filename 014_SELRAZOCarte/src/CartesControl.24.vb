@@ -366,7 +366,7 @@ Partial Public Class CartesControl
         ' Windows are hidden and the data source closed before the panel handlers are removed.
         mDC.Close()
         RemoveHandlersPanel()
-        onAttributsActivate()
+        onAttributsDeActivate()
     End Sub
 
 #End Region
