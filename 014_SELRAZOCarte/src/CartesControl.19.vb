@@ -411,9 +411,9 @@ Partial Public Class CartesControl
                     Dim idx As MyRowIDArray = IA.SelectRegion(L, mIntersection)
 
                     Me.AddIDToSelection(idx)
-                    ' With Control held, the snapshot from the drag start is passed back
+                    ' With Control held, a non-empty snapshot from the drag start is passed back
                     ' through AddIDToSelection after the new ids.
-                    If Me.IsControlPressed Then
+                    If Me.IsControlPressed And Me.onArrayIDBeforeDoubleClick.Count > 0 Then
                         Me.SetOldIDToSelection()
                     End If
                     mMode = ModificationMode.Normal
@@ -522,7 +522,7 @@ Partial Public Class CartesControl
                     Gp.Dispose()
 
                     Me.AddIDToSelection(NewIdx)
-                    If Me.IsControlPressed Then
+                    If Me.IsControlPressed And Me.onArrayIDBeforeDoubleClick.Count > 0 Then
                         Me.SetOldIDToSelection()
                     End If
                     mMode = ModificationMode.Normal

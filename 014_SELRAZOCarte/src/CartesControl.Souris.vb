@@ -762,7 +762,7 @@ Partial Public Class CartesControl
                     myRegion.Dispose()
                     Gp.Dispose()
                     Me.AddIDToSelection(NewIdx)
-                    If Me.IsControlPressed Then Me.SetOldIDToSelection()
+                    If Me.IsControlPressed And Me.onArrayIDBeforeDoubleClick.Count > 0 Then Me.SetOldIDToSelection()
                 Else
                     If LANGMESSAGES.GetOuiNon("Carte.16") = System.Windows.Forms.DialogResult.Yes Then
                         Me.OpenLoadPoints()
