@@ -593,12 +593,12 @@ Partial Public Class CartesControl
     End Sub
 
     ''' <summary>
-    ''' This draws the resize handle at the bottom-right corner of the control, only in
-    ''' DeplacementPucesCarte mode.
+    ''' This draws the resize handle at the bottom-right corner of the control in
+    ''' DeplacementPucesCarte mode, with the arrows while the corner is hovered or dragged.
     ''' </summary>
     Private Sub DrawPuceCARTECTRL(ByVal g As Graphics)
         'Traite le cas spécial des poignées de redimensionnement de le carte
-        If (mMode <> Fonctions.ModificationMode.DeplacementPucesCarte) Then Exit Sub
+        If Not (mMode = ModificationMode.DeplacementPucesCarte Or mMode = ModificationMode.IsOnCoinCarte Or mMode = ModificationMode.TailleFenetre) Then Exit Sub
         ' DrawRectangle covers width+1 pixels, so a 7x7 square at Width-8 ends on the last pixel
         ' column and row of the control.
         Dim RCoin As Rectangle = New Rectangle(Width - 8, Height - 8, 7, 7)
