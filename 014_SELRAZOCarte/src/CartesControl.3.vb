@@ -668,7 +668,7 @@ Partial Public Class CartesControl
                         'Souhaitez vous enregistrer vos modificatios ?
                         Select Case CONFIG.LANGMESSAGES.GetOuiNonAnnuler("Carte.111")
                             Case DialogResult.Yes
-                                EnregistrerMICSous()
+                                If Not EnregistrerMICSousReussi() Then Exit Sub
                             Case DialogResult.Cancel
                                 Exit Sub
                         End Select
@@ -809,7 +809,7 @@ Partial Public Class CartesControl
                         'Souhaitez vous enregistrer vos modificatios ?
                         Select Case CONFIG.LANGMESSAGES.GetOuiNonAnnuler("Carte.111")
                             Case DialogResult.Yes
-                                EnregistrerMICSous()
+                                If Not EnregistrerMICSousReussi() Then Exit Sub
                             Case DialogResult.Cancel
                                 Exit Sub
                         End Select
