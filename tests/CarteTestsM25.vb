@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 75: selected zones moved with the mouse. CartesControl is hosted as 016's map window hosts it, on a grid of six
+''' Issue 75: selected zones moved with the mouse, Rétablir with nothing to redo. CartesControl is hosted as 016's map window hosts it, on a grid of six
 ''' square zones (two rows of three, 1 degree a side) made by the program's MIF to MSH converter, in a new data folder,
 ''' in the fr-FR culture. Any modal window is answered with Reponse and its text kept in Messages.
 ''' </summary>
@@ -106,6 +106,20 @@ Public Class CarteTestsM25
         Assert.Equal(Attendu.X, Zone.Bounds.X, 6)
         Assert.Equal(Attendu.Y, Zone.Bounds.Y, 6)
         Assert.Equal({Voisin.X, Voisin.Y}, {Voisine.Bounds.X, Voisine.Bounds.Y})
+        ' The map is fitted to the drawing frame again (it shrank to its size in degrees, a few pixels).
+        Assert.True(CC.mCarte.Bounds.Width > 100, CC.mCarte.Bounds.Width.ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Outils > Rétablir on a map just opened, with nothing to redo, leaves the map as it is (the history was never
+    ''' created, so the program ended on a NullReferenceException).
+    ''' </summary>
+    <Fact>
+    Public Sub RetablirSansHistorique()
+        Dim Avant As MyRectangleF = CC.mCarte.Bounds.Clone
+        CC.Redo()
+        CC.Undo()
+        Assert.Equal({Avant.X, Avant.Width}, {CC.mCarte.Bounds.X, CC.mCarte.Bounds.Width})
     End Sub
 
 End Class
