@@ -119,6 +119,7 @@ Namespace Couches.Carte3D
                         Dim b2 As New SolidBrush(coul)
                         g.FillPath(b2, gs2)
                         b2.Dispose()
+                        gs2.Dispose()
                     Next
                 Next
                 Carte_Clone.DrawInterieur(g)
@@ -306,7 +307,7 @@ Namespace Couches.Carte3D
 
         Y = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + _
             Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + _
-            Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
+            Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) - Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
 
         Z = Point.X * (-Math.Sin(R.Y)) + _
             Point.Y * (-Math.Cos(R.Y) * Math.Sin(R.X)) + _
