@@ -265,7 +265,7 @@ Namespace Formes.Transformations
 
     Private Function Rotate(ByVal Point As MyTriPoint, ByVal R As MyTriPoint) As MyTriPoint
         Dim xR As Double = Point.X * (Math.Cos(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Sin(R.Z) * Math.Cos(R.X) - Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Sin(R.Z) * Math.Sin(R.X) + Math.Cos(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
-        Dim yr As Double = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
+        Dim yr As Double = Point.X * (-Math.Sin(R.Z) * Math.Cos(R.Y)) + Point.Y * (Math.Cos(R.Z) * Math.Cos(R.X) + Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Z) * Math.Sin(R.X) - Math.Sin(R.Z) * Math.Sin(R.Y) * Math.Cos(R.X))
         Dim zr As Double = Point.X * (-Math.Sin(R.Y)) + Point.Y * (-Math.Cos(R.Y) * Math.Sin(R.X)) + Point.Z * (Math.Cos(R.Y) * Math.Cos(R.X))
 
         Return New MyTriPoint(xR, yr, zr)
