@@ -710,6 +710,7 @@ Partial Public Class MyEncart
         a.BackEncart = BackEncart.Clone
         a.BackOrigine = BackOrigine.Clone
         a.mTexte = mTexte.Clone
+        a.IsTexte = IsTexte
         a.mPositionTexte = mPositionTexte
         a.mMarge = mMarge
         a.mLibelle = mLibelle
