@@ -449,7 +449,7 @@ Namespace Couches
                         'la légende contient plus de bords que le schéma
                         For j = S.Count To Intervals.Count - 1
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - j - 1).mLeg.Fleche = CType(Fleche.Clone, MyFleche)
+                                Intervals.mLegends.Item(j).mLeg.Fleche = CType(Fleche.Clone, MyFleche)
                             Else
                                 Intervals.mLegends.Item(j).mLeg.Fleche = CType(Fleche.Clone, MyFleche)
                             End If
@@ -542,7 +542,7 @@ Namespace Couches
                         'la légende contient plus de bords que le schéma
                         For j = S.Count To Intervals.Count - 1
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - j - 1).mLeg.Back.Bord = CType(Bord.Clone, MyBord)
+                                Intervals.mLegends.Item(j).mLeg.Back.Bord = CType(Bord.Clone, MyBord)
                             Else
                                 Intervals.mLegends.Item(j).mLeg.Back.Bord = CType(Bord.Clone, MyBord)
                             End If
@@ -641,8 +641,8 @@ Namespace Couches
                         'la légende contient plus de bords que le schéma
                         For j = S.Count To Intervals.Count - 1
                             If Inverse Then
-                                Intervals.mLegends.Item(Intervals.Count - j - 1).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
-                                Intervals.mLegends(Intervals.Count - j - 1).IsSymbole = True
+                                Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
+                                Intervals.mLegends(j).IsSymbole = True
 
                             Else
                                 Intervals.mLegends.Item(j).mSymbole = CType(R.Clone, Utilities.Dessin.MyPuce)
