@@ -335,7 +335,7 @@ Namespace Couches
             For j = 0 To Count - 1
                 TreeQuadIndex.Insert(Item(j))
             Next
-            OpenPTS()
+            ClosePTS()
         End Sub
         Public Overloads Overrides Sub LoadAsyncSpatialIndex()
             ReBuildSpatialIndex()
@@ -410,6 +410,7 @@ Namespace Couches
                     C = List(j)
                     nTree.Insert(C)
                 Next
+                ClosePTS()
                 TreeQuadIndex = nTree
             End If
         End Sub
@@ -1149,7 +1150,7 @@ Namespace Couches
             Dim NomBMP As String
             Dim nm As String
             nm = NomCouche.ToUpper
-            NomBMP = "RAPPORT STAT DES CERCLES".ToUpper & " " & "CERCLES" & " " & nm
+            NomBMP = "RAPPORT STAT DES CERCLES".ToUpper & " " & nm
             Dim NbImages As Integer
             Dim Bounds1 As Drawing.Rectangle
             Dim isDraw As Boolean
