@@ -321,11 +321,12 @@ Partial Public Class MyFlu
 
         If St IsNot Nothing Then
             Dim Txt As String = St
-            ' "&idori" and "&iddest" must be replaced before "&id". Otherwise "&id" would eat
-            ' their prefix and leave "ori" or "dest" in the text.
+            ' "&idori" and "&iddest" must be replaced before "&id". "&id" is only matched when no
+            ' letter, digit or underscore follows it, so a variable whose name starts with "id"
+            ' keeps its token.
             Txt = Txt.Replace("&idori", IDOri)
             Txt = Txt.Replace("&iddest", IDDest)
-            Txt = Txt.Replace("&id", Me.Identifiant)
+            Txt = System.Text.RegularExpressions.Regex.Replace(Txt, "&id(?!\w)", Function(m As System.Text.RegularExpressions.Match) If(Me.Identifiant, ""))
 
             If Parent IsNot Nothing Then
                 If Parent.TableSELRAZO IsNot Nothing Then
@@ -335,7 +336,14 @@ Partial Public Class MyFlu
                             ' substitution, so values belong to this flow.
                             mR = Parent.TableSELRAZO.RecupLigneTexte(Me.IndexPostionDansFichier)
                             Parent.Variables.SetValues(mR, Parent.TableSELRAZO.mVariables)
+                            ' Longer names are replaced first, so "&pop" does not eat the start of
+                            ' "&pop2010".
+                            Dim Ordre As New List(Of DictionaryEntry)
                             For Each Struct In Parent.Variables
+                                Ordre.Add(Struct)
+                            Next
+                            Ordre.Sort(Function(a As DictionaryEntry, b As DictionaryEntry) CType(b.Value, MyVariable).Nom.Length.CompareTo(CType(a.Value, MyVariable).Nom.Length))
+                            For Each Struct In Ordre
                                 ' In VB an empty string equals Nothing, so text that became empty
                                 ' is returned as Nothing.
                                 If Txt = Nothing Then Return Nothing
