@@ -95,7 +95,7 @@ Partial Public Class CartesControl
                 End Select
 
             Catch ex As Exception
-                MessageBox.Show(ex.Message)
+                LANGMESSAGES.GetAvertissement(ex.Message)
             End Try
         End If
     End Sub

@@ -149,7 +149,7 @@ Partial Public Class CartesControl
             Case 6 'Titre legende
                 Dim cdm As MyCoucheFactory = GetCoucheFactorySelected()
                 ' Runs only when the layer has at least one legend entry.
-                If cdm.Intervals Is Nothing = False AndAlso cdm.Intervals.mLegends.Count > 0 Then
+                If cdm.Intervals IsNot Nothing AndAlso cdm.Intervals.mLegends.Count > 0 Then
                     mCarte.FilesID.Clear()
                     mCarte.AddFilesID(cdm.Intervals.mLegends.mLeg.GetBounds)
                     If cdm.Intervals.mLegends.SetTextePerso = True Then

@@ -447,8 +447,7 @@ Partial Public Class CartesControl
     Public Sub AjouteCouche(ByVal PathSELRAZO As String)
         If IO.File.Exists(PathSELRAZO) Then
             ' Replaces the extension with "msh", whatever its length, e.g. "Zones.abc" gives
-            ' "Zones.msh". The MSH and SELRAZO files
-            ' must share the name and folder.
+            ' "Zones.msh". The MSH and SELRAZO files must share the name and folder.
             Dim path As String = IO.Path.ChangeExtension(PathSELRAZO, "msh")
             If mCarte Is Nothing Then
                 ' With no map open, the file becomes the new map. Otherwise an already open layer
@@ -668,7 +667,7 @@ Partial Public Class CartesControl
                         'Souhaitez vous enregistrer vos modificatios ?
                         Select Case CONFIG.LANGMESSAGES.GetOuiNonAnnuler("Carte.111")
                             Case DialogResult.Yes
-                                If Not EnregistrerMICSousReussi() Then Exit Sub
+                                If Not EnregistrerMICSous() Then Exit Sub
                             Case DialogResult.Cancel
                                 Exit Sub
                         End Select
@@ -809,7 +808,7 @@ Partial Public Class CartesControl
                         'Souhaitez vous enregistrer vos modificatios ?
                         Select Case CONFIG.LANGMESSAGES.GetOuiNonAnnuler("Carte.111")
                             Case DialogResult.Yes
-                                If Not EnregistrerMICSousReussi() Then Exit Sub
+                                If Not EnregistrerMICSous() Then Exit Sub
                             Case DialogResult.Cancel
                                 Exit Sub
                         End Select

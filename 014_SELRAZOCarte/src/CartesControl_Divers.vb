@@ -241,11 +241,7 @@ Partial Public Class CartesControl
 
     End Sub
 
-    Public Sub SauverMSH(ByVal Path As String)
-        SauverMSHReussi(Path)
-    End Sub
-
-    Private Function SauverMSHReussi(ByVal Path As String) As Boolean
+    Public Function SauverMSH(ByVal Path As String) As Boolean
         Dim oMyMIGtoMSH As New MyMIGtoMSH
         AddHandler oMyMIGtoMSH.Infolog, AddressOf onInfoLog
         Try
@@ -360,7 +356,7 @@ Partial Public Class CartesControl
             ' Yes saves before opening, No discards the current map, and Cancel leaves it
             ' open.
             If dr = DialogResult.Yes Then
-                If Not EnregistrerMICSousReussi() Then Exit Sub
+                If Not EnregistrerMICSous() Then Exit Sub
             ElseIf dr = DialogResult.Cancel Then
                 Exit Sub
             End If
@@ -413,11 +409,7 @@ Partial Public Class CartesControl
         End If
     End Sub
 
-    Public Sub EnregistrerMICSous()
-        EnregistrerMICSousReussi()
-    End Sub
-
-    Private Function EnregistrerMICSousReussi() As Boolean
+    Public Function EnregistrerMICSous() As Boolean
         Dim dlg As New SaveFile
         dlg.Filter = LANGMESSAGES.GetStringByNumber("Filtre.1")
         Dim Ret As DialogResult = dlg.ShowDialog()
@@ -619,7 +611,7 @@ Partial Public Class CartesControl
 
         ' Save errors are shown and not rethrown. If the save fails, the data table is not
         ' copied and the saved file is not reopened.
-        If SauverMSHReussi(SavePath) Then
+        If SauverMSH(SavePath) Then
             ' The data table is looked for beside the source, with its last four characters (a dot
             ' and a three-letter extension) replaced by "_Data.selrazo". For example
             ' "C:\cartes\pays.mmt" gives "C:\cartes\pays_Data.selrazo", which is copied to

@@ -118,11 +118,9 @@ Namespace Couches
 
 		Public Overridable Sub ClosePTS() Implements ICoucheMSH.ClosePTS
 			' MSH is disposed whenever it is open, even if the source file has left the disk.
-			If File.Exists(Me.FichierSourceMSH) OrElse Me.MSH IsNot Nothing Then
-				If Me.MSH IsNot Nothing Then
-					Me.MSH.Dispose()
-					Me.MSH = Nothing
-				End If
+			If Me.MSH IsNot Nothing Then
+				Me.MSH.Dispose()
+				Me.MSH = Nothing
 			End If
 		End Sub
 

@@ -906,13 +906,12 @@ Namespace Couches
         ''' not through the base type.
         ''' </summary>
         Public Shadows Sub SetSupprimeVar(NomVar As String, Redessine As Boolean)
-            Dim IndexSupprime As Integer = Variables.IndiceVariable(NomVar)
+            Dim Index As Integer = Variables.IndiceVariable(NomVar)
             MyBase.SetSupprimeVar(NomVar, Redessine)
             ' After a column is removed, later columns shift down by one. Example: removing column
             ' 2 while the origin is column 5 makes it column 4. Removing the origin's own column
             ' sets it to -1.
             If mIDOriIndex > -1 Then
-                Dim Index As Integer = IndexSupprime
                 If Index = mIDOriIndex Then
                     mIDOriIndex = -1
                 ElseIf Index < mIDOriIndex Then
@@ -920,7 +919,6 @@ Namespace Couches
                 End If
             End If
             If mIDDestIndex > -1 Then
-                Dim Index As Integer = IndexSupprime
                 If Index = mIDDestIndex Then
                     mIDDestIndex = -1
                 ElseIf Index < mIDDestIndex Then

@@ -87,8 +87,7 @@ Partial Public Class MyPolygone
         Dim P() As Drawing2D.GraphicsPath = GetPath()
         GetRegion = New Region
         GetRegion.MakeEmpty()
-        ' All paths are merged here; exclusion flags are not
-        ' considered.
+        ' All paths are merged here; exclusion flags are not considered.
         For i As Integer = 0 To P.Length - 1
             If Not P(i) Is Nothing Then
                 If P(i).PointCount <> 0 Then
