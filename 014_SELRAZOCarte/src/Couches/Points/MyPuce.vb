@@ -62,11 +62,12 @@ Public Class MyPuce
 
 #Region "Draw"
         Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal x As Double, ByVal y As Double)
-            Dim R As Region = g.Clip
-            ' Only the anchor point is tested against the clip, before the translation, so a
-            ' marker whose point lies outside the clip is skipped even if part of its symbol would
-            ' show.
-            If Not R.IsVisible(CSng(x), CSng(y)) Then Exit Sub
+            Using R As Region = g.Clip
+                ' Only the anchor point is tested against the clip, before the translation, so a
+                ' marker whose point lies outside the clip is skipped even if part of its symbol would
+                ' show.
+                If Not R.IsVisible(CSng(x), CSng(y)) Then Exit Sub
+            End Using
             ' The state is saved and restored so the translation to the marker position does not
             ' stay on the caller's Graphics.
             Dim SG As Drawing2D.GraphicsState = g.Save
@@ -76,10 +77,11 @@ Public Class MyPuce
         End Sub
 
         Public Sub DrawPuce(ByVal g As System.Drawing.Graphics, ByVal RG As RectangleF)
-            Dim R As Region = g.Clip
-            ' Passing g makes the test use the current transform, so RG is checked at the
-            ' translated position.
-            If Not R.IsVisible(RG, g) Then Exit Sub
+            Using R As Region = g.Clip
+                ' Passing g makes the test use the current transform, so RG is checked at the
+                ' translated position.
+                If Not R.IsVisible(RG, g) Then Exit Sub
+            End Using
             mPuce.DrawPuce(g, RG)
         End Sub
         Public Sub Draw(ByVal g As System.Drawing.Graphics, ByVal P() As System.Drawing.Drawing2D.GraphicsPath, ByVal Closed As Boolean)
