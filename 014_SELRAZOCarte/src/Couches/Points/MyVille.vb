@@ -157,7 +157,7 @@ Namespace Couches.Points
                     Else
                         ' tabmoinsun plus one tab gives niveau + 2 tabs, the same depth as a
                         ' changed label written by lEti.GetXML.
-                        MyStringBuilder.Append(tabmoinsun & vbTab & "<Etiquette Nom='" & lEti.mNom & "' />" & vbCrLf)
+                        MyStringBuilder.Append(tabmoinsun & vbTab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(lEti.mNom) & "' />" & vbCrLf)
                     End If
                 Next
                 SetBaliseFerme(MyStringBuilder, niveau + 1, "Etiquettes")
@@ -657,6 +657,10 @@ Namespace Couches.Points
 
                 Dim Pt As PointF = oC.GetPTPBoxFromReelCoordonnees(Coord)
 
+                ' The hit area is cleared before any early exit, so a label that is not drawn
+                ' leaves no stale clickable region.
+                Etiq.REtiquette = Nothing
+
                 'Gestion de l'encart
                 If Etiq.IsChevauchement = False Then
                     If oC.RectangleEncart Is Nothing Then
@@ -666,9 +670,6 @@ Namespace Couches.Points
                     End If
                 End If
 
-                ' The hit area is cleared before any early exit, so a label that is not drawn
-                ' leaves no stale clickable region.
-                Etiq.REtiquette = Nothing
                 If Etiq.MacroTexte = "" And Etiq.Texte = "" Then Exit Sub
 
                 If IsFiltreApplied = False Then
