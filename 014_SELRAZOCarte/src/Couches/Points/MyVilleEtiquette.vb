@@ -57,6 +57,7 @@ Namespace Couches.Points
             Et.IsChevauchement = IsChevauchement
             Et.TriIndex = TriIndex
             Et.IsTriAscendant = IsTriAscendant
+            Et.PositionRelative = PositionRelative
             Et.PositionTemporaire = PositionTemporaire
             Et.REtiquette = REtiquette
             Et.ParentObjet = ParentObjet
