@@ -38,7 +38,7 @@ Public Class MyGroupesPolygones
     Public Sub SetXML(ByVal It2 As System.Xml.XPath.XPathNodeIterator)
         '<Polygones>
         Dim It As System.Xml.XPath.XPathNodeIterator = It2.Current.Select("Legendes")
-        If It2.MoveNext = True Then mLegend.SetXML(It2)
+        If It.MoveNext = True Then mLegend.SetXML(It)
 
         It = It2.Current.Select("IsLegende")
         It.MoveNext()
@@ -55,7 +55,7 @@ Public Class MyGroupesPolygones
 
     Public Sub SetXMLStyle(ByVal It2 As System.Xml.XPath.XPathNodeIterator)
         Dim It As System.Xml.XPath.XPathNodeIterator = It2.Current.Select("Legendes")
-        If It2.MoveNext = True Then mLegend.SetXMLStyle(It2)
+        If It.MoveNext = True Then mLegend.SetXMLStyle(It)
 
         It = It2.Current.Select("IsLegende")
         It.MoveNext()
@@ -258,7 +258,7 @@ Public Class MyGroupesPolygones
                 Return False
             Else
                 MsgBox("Le groupe sélectionné n'existe pas", MsgBoxStyle.Information, "Avertissement")
-                Return True
+                Return False
             End If
         End If
         Return False
@@ -296,7 +296,7 @@ Public Class MyGroupesPolygones
 
 
     Private Function GetCalqueLegendeObject() As Object
-        Return oC.mVilles.mLegend
+        Return mLegend
     End Function
     Private Function GetCalqueLegendeName() As String
         Return "LEGENDE DES POLYGONES".ToUpper
@@ -499,7 +499,8 @@ Public Class MyGroupesPolygones
     Function GetRapport(ByVal x As Integer, ByVal y As Integer) As Couches.Rapports.MyRapportStatistique
         For Each KVP As System.Collections.DictionaryEntry In Me
             Dim Pls As MyPolygones = Item(CStr(KVP.Key))
-            Return Pls.mRapportStat.GetRapport(x, y)
+            Dim Rapp As Couches.Rapports.MyRapportStatistique = Pls.mRapportStat.GetRapport(x, y)
+            If Rapp IsNot Nothing Then Return Rapp
         Next
         Return Nothing
     End Function
