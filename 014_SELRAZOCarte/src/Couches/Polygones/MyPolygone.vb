@@ -119,7 +119,7 @@ Namespace Couches.Polygones
                 Else
                     ' Sep2 plus one tab gives niveau + 2 tabs, the same depth as the full label
                     ' elements.
-                    t.Append(Sep2 & ControlChars.Tab & "<Etiquette Nom='" & Etiquette.mNom & "' />" & ControlChars.CrLf)
+                    t.Append(Sep2 & ControlChars.Tab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(Etiquette.mNom) & "' />" & ControlChars.CrLf)
                 End If
             End While
             MyXML.SetBaliseFerme(t, niveau + 1, "Etiquettes")
@@ -267,6 +267,7 @@ Namespace Couches.Polygones
                     t.Union(P(i))
                 End If
             End If
+            If P(i) IsNot Nothing Then P(i).Dispose()
         Next
         Return t
     End Function
@@ -397,6 +398,10 @@ Namespace Couches.Polygones
                                     End If
                                 End If
                             Next
+                        Next
+                        For i = 0 To T.Count - 1
+                            If P(i) IsNot Nothing Then P(i).Dispose()
+                            R(i).Dispose()
                         Next
                     End If
                     Dim mAR As MyPoint
