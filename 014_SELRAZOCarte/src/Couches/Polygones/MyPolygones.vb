@@ -2451,11 +2451,13 @@ Namespace Couches.Polygones
                         If i <= Me.Count Then
                             Dim Pol As MyPolygone = Me.ItemByPositionDansFichier(i)
                             If Not Pol Is Nothing Then
-                                Pol.oP = Msh
-                                Msh.Add(Pol)
-                                If Msh.Count = 1 Then
+                                If Msh.Count = 0 Then
                                     Msh.mBack.GetProprietesFromBackground(Pol.mBack)
                                 End If
+                                Dim PolCopie As MyPolygone = CType(Pol.Clone, MyPolygone)
+                                PolCopie.oP = Msh
+                                PolCopie.oC = Me.oC
+                                Msh.Add(PolCopie)
 
                                 'Traitement tableaux de données 
                                 Dim Tx() As String = TableSELRAZO.RecupLigneTexte(i)
@@ -2753,9 +2755,10 @@ Namespace Couches.Polygones
                         Gr.Transform = M
                         Gr.Clear(Color.Transparent)
                         If oC.mPolygones.IsDrawOnlyIntersect Then
-                            ExcludeRegion.Intersect(oC.mBackGround.GetRoundedReelRect())
-                            Gr.SetClip(ExcludeRegion, CombineMode.Intersect)
-                            ExcludeRegion.Dispose()
+                            Dim RgTuile As Region = ExcludeRegion.Clone()
+                            RgTuile.Intersect(oC.mBackGround.GetRoundedReelRect())
+                            Gr.SetClip(RgTuile, CombineMode.Intersect)
+                            RgTuile.Dispose()
                         Else
                             Gr.SetClip(oC.mBackGround.GetRoundedReelRect())
                         End If
@@ -2795,6 +2798,7 @@ Namespace Couches.Polygones
                                         ' of this tile is filled. It therefore affects every
                                         ' polygon drawn afterwards on the same tile.
                                         Gr.ExcludeClip(rg)
+                                        rg.Dispose()
                                     Next
                                 End If
                             Next
@@ -2833,6 +2837,7 @@ Namespace Couches.Polygones
                         BmpB.Dispose()
                     End If
                 Next
+                If ExcludeRegion IsNot Nothing Then ExcludeRegion.Dispose()
                 ' Every prepared path is disposed once all tiles are done. The lists are emptied
                 ' from the end so the positions still to be processed do not shift.
                 For j = list.Count - 1 To 0 Step -1
@@ -2920,9 +2925,10 @@ Namespace Couches.Polygones
                             Gr.Clear(Color.Transparent)
                             If IsDrawableZoom() Then
                                 If oC.mPolygones.IsDrawOnlyIntersect Then
-                                    ExcludeRegion.Intersect(oC.mBackGround.GetRoundedRectPath())
-                                    Gr.SetClip(ExcludeRegion, CombineMode.Intersect)
-                                    ExcludeRegion.Dispose()
+                                    Dim RgTuile As Region = ExcludeRegion.Clone()
+                                    RgTuile.Intersect(oC.mBackGround.GetRoundedRectPath())
+                                    Gr.SetClip(RgTuile, CombineMode.Intersect)
+                                    RgTuile.Dispose()
                                 Else
                                     Gr.SetClip(oC.mBackGround.GetRoundedRectPath())
                                 End If
@@ -2934,6 +2940,7 @@ Namespace Couches.Polygones
                             Bmp.Dispose()
                         End If
                     Next
+                    If ExcludeRegion IsNot Nothing Then ExcludeRegion.Dispose()
                 Else
                     oC.ListeBMP.Remove(IconeKey)
                 End If
@@ -3216,9 +3223,10 @@ Namespace Couches.Polygones
 
                                     'Si on utilise la fonction exclusion dans le menu presentation 
                                     If oC.mPolygones.IsDrawOnlyIntersect Then
-                                        ExcludeRegion.Intersect(oC.mBackGround.GetRoundedRectPath())
-                                        Gr.SetClip(ExcludeRegion, CombineMode.Intersect)
-                                        ExcludeRegion.Dispose()
+                                        Dim RgTuile As Region = ExcludeRegion.Clone()
+                                        RgTuile.Intersect(oC.mBackGround.GetRoundedRectPath())
+                                        Gr.SetClip(RgTuile, CombineMode.Intersect)
+                                        RgTuile.Dispose()
                                     Else
                                         Gr.SetClip(oC.mBackGround.GetRoundedRectPath())
                                     End If
@@ -3236,6 +3244,7 @@ Namespace Couches.Polygones
                         End If
                     End If
                 Next
+                If ExcludeRegion IsNot Nothing Then ExcludeRegion.Dispose()
             Else
                 RemoveCalques()
             End If
@@ -3413,9 +3422,10 @@ Namespace Couches.Polygones
 
                             If IsDrawableZoom() Then
                                 If oC.mPolygones.IsDrawOnlyIntersect Then
-                                    ExcludeRegion.Intersect(oC.mBackGround.GetRoundedReelRect())
-                                    Gr.SetClip(ExcludeRegion, CombineMode.Intersect)
-                                    ExcludeRegion.Dispose()
+                                    Dim RgTuile As Region = ExcludeRegion.Clone()
+                                    RgTuile.Intersect(oC.mBackGround.GetRoundedReelRect())
+                                    Gr.SetClip(RgTuile, CombineMode.Intersect)
+                                    RgTuile.Dispose()
                                 Else
                                     Gr.SetClip(oC.mBackGround.GetRoundedReelRect())
                                 End If
@@ -3429,6 +3439,7 @@ Namespace Couches.Polygones
                             Bmp.Dispose()
                         End If
                     Next
+                    If ExcludeRegion IsNot Nothing Then ExcludeRegion.Dispose()
                 Else
                     oC.ListeBMP.Remove(DiagrammeKey)
                     oC.mDockManager.Remove(mGraphs.mLegend.Calque)
@@ -3763,6 +3774,7 @@ Namespace Couches.Polygones
                     Return i
                 End If
             Next
+            Return -1
         End Function
         ''' <summary>
         ''' True when a polygon has its icon on and either uses a built-in icon or names an existing
