@@ -168,7 +168,7 @@ Namespace Couches.Rapports
                     Return i
                 End If
             Next
-            Return 0
+            Return -1
         End Function
 
 #Region "IDisposable Support"
