@@ -13,11 +13,12 @@ Namespace Couches.Rasters
         Friend ResX, ResY As Double, BoundsX, BoundsY As Double
         ''' <summary>
         ''' B1 holds the last chunk read, Buffer - 1 bytes long. A file offset X is found at index X
-        ''' + Buffer - 1 - Str.Position. After the first read Position is 31999, so offset 8 sits at
-        ''' index 8.
+        ''' - ChunkStart, where ChunkStart is the file position of the chunk's first byte. In the
+        ''' first chunk offset 8 sits at index 8.
         ''' </summary>
         Private Buffer As Integer = 32000
         Private Str As System.IO.Stream
+        Private ChunkStart As Long = 0
         Private B1() As Byte = New Byte((Buffer - 1)) {}
         Public Sub New(ByVal Fichier As String)
             Str = New FileStream(Fichier, FileMode.Open, FileAccess.Read)
@@ -33,7 +34,7 @@ Namespace Couches.Rasters
                         offset = BitConverter.ToInt32(B1, 4)
                         ' Reads forward until the chunk covering the first IFD is loaded.
                         Positionne(offset)
-                        Dim IndexIFD As Long = CLng(offset) + Buffer - 1 - Str.Position
+                        Dim IndexIFD As Long = CLng(offset) - ChunkStart
                         ' An IFD outside the loaded chunk gives NbProp = -1, so the entry loop
                         ' below runs no times.
                         If offset >= 0 AndAlso IndexIFD >= 0 AndAlso IndexIFD + 2 <= B1.Length Then
@@ -45,10 +46,10 @@ Namespace Couches.Rasters
                         Dim i As Integer
                         ' Entries are 12 bytes each after the 2-byte count. With the IFD at 8,
                         ' entry 0 starts at 10 and entry 1 at 22.
-                        For i = 0 To NbProp
+                        For i = 0 To NbProp - 1
 
                             Positionne(offset + 2 + i * 12)
-                            Dim IndexProp As Long = CLng(offset) + 2 + CLng(i) * 12 + Buffer - 1 - Str.Position
+                            Dim IndexProp As Long = CLng(offset) + 2 + CLng(i) * 12 - ChunkStart
                             ' An entry not wholly inside the loaded chunk ends the scan.
                             If IndexProp < 0 OrElse IndexProp + 12 > B1.Length Then Exit For
                             SetProperty(B1, CInt(IndexProp))
@@ -80,7 +81,9 @@ Namespace Couches.Rasters
             ' Moves only forward by whole chunks and stops at end of file; a position behind the
             ' current chunk is never reloaded.
             While (Str.Position < Pos)
+                Dim Debut As Long = Str.Position
                 If Str.Read(B1, 0, Buffer - 1) <= 0 Then Exit While
+                ChunkStart = Debut
             End While
         End Sub
         'Affiche le contenu de PropertyBag (ne pas utiliser)
@@ -99,7 +102,7 @@ Namespace Couches.Rasters
         ''' <summary>
         ''' Decodes one 12-byte IFD entry at Index: code (2 bytes), type (2), count (4), value or
         ''' offset (4), in the machine's byte order. The value or offset is used directly as an
-        ''' index into B.
+        ''' index into B, except for doubles, which are read from the file at that offset.
         ''' </summary>
         Public Sub SetProperty(ByVal B() As Byte, ByVal Index As Integer)
             'Code,Type,Nb,ValueOrOffset
@@ -122,15 +125,24 @@ Namespace Couches.Rasters
 
             ' Type 12 is an 8-byte double, so Nb values take Nb * 8 bytes; 3 doubles copy 24
             ' bytes. Only this type reaches Props and GetValue.
-            If type = 12 AndAlso Nb >= 0 AndAlso ValueOroffset >= 0 AndAlso CLng(ValueOroffset) + CLng(Nb) * 8 <= B.Length Then '0xc Double
-                Dim t As Byte() = New Byte((Nb * 8 - 1)) {}
-                Dim t2 As Integer
-                For t2 = 0 To Nb * 8 - 1
-                    t(t2) = B(ValueOroffset + t2)
-                Next
+            If type = 12 AndAlso Nb >= 0 AndAlso ValueOroffset >= 0 AndAlso CLng(ValueOroffset) + CLng(Nb) * 8 <= Str.Length Then '0xc Double
+                Dim t As Byte() = LitOctets(ValueOroffset, Nb * 8)
                 Props.Add(Prop, t)
             End If
         End Sub
+        Private Function LitOctets(ByVal Pos As Long, ByVal Nb As Integer) As Byte()
+            Dim T As Byte() = New Byte(Nb - 1) {}
+            Dim Courant As Long = Str.Position
+            Str.Position = Pos
+            Dim Lus As Integer = 0
+            While Lus < Nb
+                Dim n As Integer = Str.Read(T, Lus, Nb - Lus)
+                If n <= 0 Then Exit While
+                Lus += n
+            End While
+            Str.Position = Courant
+            Return T
+        End Function
         ''' <summary>
         ''' Nb counts from 1. Returns 0 when the tag is absent or its stored bytes are too short for
         ''' the requested value.
@@ -140,7 +152,7 @@ Namespace Couches.Rasters
             'Nb commence à 1
             If Props.Contains(CStr(PropID)) Then
                 P = CType(Props(CStr(PropID)), Byte())
-                If P.Length > Nb * 8 Then
+                If P.Length >= Nb * 8 Then
                     Dim D As Double = BitConverter.ToDouble(P, (Nb - 1) * 8)
                     Return D
                 End If
