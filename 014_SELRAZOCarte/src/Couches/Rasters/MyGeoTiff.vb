@@ -15,6 +15,7 @@ Public Class MyGEOTIFF
     Private Buffer As Integer = 32000
     Private Str As IO.Stream
     Private B1 As Byte() = New Byte(31999) {}
+    Private BufStart As Long = 0
 
 
     Public Class MyProperty
@@ -78,7 +79,7 @@ Public Class MyGEOTIFF
             Select Case T
                 Case 1 : For i = 1 To Nb : Valeurs(i - 1) = B2(i - 1).ToString : Next
                 Case 2 : ReDim Valeurs(0)
-                    Dim N As String = BitConverter.ToString(B2, 0, Nb)
+                    Dim N As String = System.Text.Encoding.ASCII.GetString(B2, 0, Nb).TrimEnd(ChrW(0))
                     Valeurs(0) = N
                 Case 3
                     For i As Integer = 1 To Nb
@@ -95,7 +96,7 @@ Public Class MyGEOTIFF
                     For i As Integer = 1 To Nb
                         Dim O1 As String = BitConverter.ToInt32(B2, (i - 1) * NB2).ToString
                         Dim O2 As String = BitConverter.ToInt32(B2, (i - 1) * NB2 + 4).ToString
-                        V = O1
+                        V = (CDbl(O1) / CDbl(O2)).ToString
                         Valeurs(i - 1) = V
                     Next
                 Case 6
@@ -119,7 +120,7 @@ Public Class MyGEOTIFF
                     For i As Integer = 1 To Nb
                         Dim O1 As String = BitConverter.ToInt32(B2, (i - 1) * NB2).ToString
                         Dim O2 As String = BitConverter.ToInt32(B2, (i - 1) * NB2 + 4).ToString
-                        V = O1
+                        V = (CDbl(O1) / CDbl(O2)).ToString
                         Valeurs(i - 1) = V
                     Next
                 Case 11
@@ -160,16 +161,17 @@ Public Class MyGEOTIFF
 
     Public Sub New(ByVal Fichier As String)
         Str = New IO.FileStream(Fichier, IO.FileMode.Open, IO.FileAccess.Read)
+        Try
         Str.Read(B1, 0, 31999)
         If B1.Length > 8 Then
             If ((B1(0) = Asc("I") And B1(1) = Asc("I")) Or (B1(0) = Asc("M") And B1(1) = Asc("M"))) AndAlso (B1(2) = 42 And B1(3) = 0) Then
                 offset = BitConverter.ToInt32(B1, 4)
                 Positionne(offset)
-                Me.NbProp = BitConverter.ToInt16(B1, offset + 31999 - Str.Position)
+                Me.NbProp = BitConverter.ToInt16(B1, CInt(offset - BufStart))
                 Props.Clear()
-                For i = 0 To NbProp
+                For i = 0 To NbProp - 1
                     Positionne(offset + 2 + (i * 12))
-                    SetProperty(B1, offset + 2 + (i * 12) + 31999 - Str.Position)
+                    SetProperty(B1, CInt(offset + 2 + (i * 12) - BufStart))
                 Next
                 If Props.Contains("33550") And Props.Contains("33922") Then
                     Me.IsRaster = True
@@ -187,13 +189,17 @@ Public Class MyGEOTIFF
             Me.IsRaster = False
         End If
 
-        Str.Close()
+        Finally
+            Str.Close()
+        End Try
 
     End Sub
 
     Private Sub Positionne(ByVal Pos As Integer)
         Do While (Str.Position < Pos)
+            Dim Debut As Long = Str.Position
             If Str.Read(B1, 0, 31999) <= 0 Then Exit Do
+            BufStart = Debut
         Loop
     End Sub
 
@@ -218,8 +224,15 @@ Public Class MyGEOTIFF
         Dim Nb As Integer = BitConverter.ToInt32(B, Index + 4)      '4 Bytes
         Dim Offset As Integer = BitConverter.ToInt32(B, Index + 8)  '4 Bytes
 
+        Dim ValOffset As Integer = Offset
+        Select Case T
+            Case 1, 2, 6, 7 : If Nb <= 4 Then ValOffset = Index + 8
+            Case 3, 8 : If Nb <= 2 Then ValOffset = Index + 8
+            Case 4, 9, 11 : If Nb <= 1 Then ValOffset = Index + 8
+        End Select
+
         Try
-            PropertyBag.Add(iD.ToString, New MyProperty(T, Nb, B, Offset))
+            PropertyBag.Add(iD.ToString, New MyProperty(T, Nb, B, ValOffset))
         Catch ex As Exception
         End Try
 
