@@ -131,10 +131,10 @@ Public Class MyRaster
                         For i As Integer = 0 To Files.Length - 1
                             ImageFile = Files(i)
                             Try
-                                Dim BMP As New Drawing.Bitmap(Files(i).FullName)
-                                ImageSize = BMP.PhysicalDimension
-                                GetBoundsAndImageWorldFileWithoutDalles(Temps)
-                                BMP.Dispose()
+                                Using BMP As New Drawing.Bitmap(Files(i).FullName)
+                                    ImageSize = BMP.PhysicalDimension
+                                    GetBoundsAndImageWorldFileWithoutDalles(Temps)
+                                End Using
                             Catch ex As Exception
                                 Continue For
                             End Try
@@ -167,16 +167,15 @@ Public Class MyRaster
             If Ligne <> Nothing Then
                 Select Case j
                     Case 0
-                        ' The dot becomes a comma before the implicit String-to-Double conversion,
-                        ' which parses with the current culture; GetLigne does the reverse swap
-                        ' when writing.
-                        ResX = Ligne.Replace(".", ",")
+                        ' A comma becomes a dot and the value is parsed with the invariant culture;
+                        ' GetLigne also writes a dot as the decimal separator.
+                        ResX = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 3
-                        ResY = Ligne.Replace(".", ",")
+                        ResY = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 4
-                        BoundsX = Ligne.Replace(".", ",")
+                        BoundsX = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 5
-                        BoundsY = Ligne.Replace(".", ",")
+                        BoundsY = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End Select
                 j += 1
             End If
@@ -317,10 +316,10 @@ Public Class MyRaster
                         For i As Integer = 0 To Files.Length - 1
                             ImageFile = Files(i)
                             Try
-                                Dim BMP As New Drawing.Bitmap(Files(i).FullName)
-                                ImageSize = BMP.PhysicalDimension
-                                GetBoundsAndImageWorldFile(B)
-                                BMP.Dispose()
+                                Using BMP As New Drawing.Bitmap(Files(i).FullName)
+                                    ImageSize = BMP.PhysicalDimension
+                                    GetBoundsAndImageWorldFile(B)
+                                End Using
                             Catch ex As Exception
                                 Continue For
                             End Try
@@ -355,13 +354,13 @@ Public Class MyRaster
             If Ligne <> Nothing Then
                 Select Case j
                     Case 0
-                        ResX = Ligne.Replace(".", ",")
+                        ResX = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 3
-                        ResY = Ligne.Replace(".", ",")
+                        ResY = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 4
-                        BoundsX = Ligne.Replace(".", ",")
+                        BoundsX = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                     Case 5
-                        BoundsY = Ligne.Replace(".", ",")
+                        BoundsY = Double.Parse(Ligne.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End Select
                 j += 1
             End If
@@ -826,7 +825,7 @@ Public Class MyRaster
     End Sub
 
     Public Function SaveMIR(ByVal Recreer As Boolean)
-        If Pts.Count = PtsREF.Count Then
+        If Pts.Count = PtsREF.Count AndAlso ImageFile IsNot Nothing Then
 
             ' Written only when every coordinate has a pixel position. With Recreer False an
             ' existing .mir is left as is.
@@ -1082,9 +1081,9 @@ Public Class MyRaster
         Dim FI As System.IO.FileInfo = ImageFile
         Dim NF As String = FI.Name.Substring(0, FI.Name.LastIndexOf(".")) & "_"
         Dim Ni As Integer = CInt(i / DalleX)
-        Dim Nj As Integer = CInt(j / DalleX)
+        Dim Nj As Integer = CInt(j / DalleY)
         ' Tile files are named from the grid index with two digits: at i = 2000, j = 1000 and
-        ' DalleX 1000 the suffix is _02-01. They go in Dalles\<image name> beside the image.
+        ' DalleX and DalleY 1000 the suffix is _02-01. They go in Dalles\<image name> beside the image.
         NF &= Format(Ni, "00") & "-" & Format(Nj, "00")
         Dim Dr As System.IO.DirectoryInfo = FI.Directory
         If Not System.IO.Directory.Exists(Dr.FullName & "\" & "Dalles" & "\" & FI.Name.Substring(0, FI.Name.LastIndexOf("."))) Then
@@ -1128,7 +1127,7 @@ Public Class MyRaster
         BD = Original.LockBits(RECT, Drawing.Imaging.ImageLockMode.ReadWrite, Drawing.Imaging.PixelFormat.Format32bppArgb)
         Dim BDBuf As IntPtr
         BDBuf = BD.Scan0
-        ReDim TabARGB(BD.Stride \ 4 * BD.Height)
+        ReDim TabARGB(BD.Stride \ 4 * BD.Height - 1)
         System.Runtime.InteropServices.Marshal.Copy(BDBuf, TabARGB, 0, TabARGB.Length)
         Original.UnlockBits(BD)
 
@@ -1267,8 +1266,8 @@ Public Class MyRaster
         ' Tile pixel corners (0,0) and (DalleX,DalleY) are matched to projected corners widened by
         ' one pixel on each side. Rows are counted from the bottom because projected Y grows
         ' upward. Example: an image 2500 px high at 2 units per pixel, bounds at (0,0), tile at i
-        ' = j = 1000, tile size 1000, gives (1998, 2998) and (4002, 998).
-        PtsRasterREF.Add(New Selrazo.Parseur.GeoProjections.MyTriPoint(RectProjectedBounds.X + (i - 1) * EchellePixels.Width, RectProjectedBounds.Y + (ImageSize.Height - (j + 1)) * EchellePixels.Height))
+        ' = j = 1000, tile size 1000, gives (1998, 3002) and (4002, 998).
+        PtsRasterREF.Add(New Selrazo.Parseur.GeoProjections.MyTriPoint(RectProjectedBounds.X + (i - 1) * EchellePixels.Width, RectProjectedBounds.Y + (ImageSize.Height - j + 1) * EchellePixels.Height))
         PtsRasterREF.Add(New Selrazo.Parseur.GeoProjections.MyTriPoint(RectProjectedBounds.X + (i + DalleX + 1) * EchellePixels.Width, RectProjectedBounds.Y + (ImageSize.Height - j - DalleY - 1) * EchellePixels.Height))
 
         ' In a tile, Pts holds pixel corners and PtsRef holds projected ones, the reverse of this
@@ -1334,13 +1333,14 @@ Public Class MyRaster
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Builds through the constructor, which re-reads the reference file, may rewrite its .mir
-        ' and may already add a whole-image tile. The source's tiles are appended after that.
+        ' and may already add a whole-image tile. The source's tiles then replace it.
         Dim TIF As New MyRaster(FullPath, oP)
         TIF.ColorTransparent = ColorTransparent
         TIF.IsTransparent = IsTransparent
         TIF.Opacite = Opacite
         TIF.oP = oP
 
+        TIF.ArrayTAB.Clear()
         Dim RR As MyTabRaster
         For Each RR In ArrayTAB
             TIF.ArrayTAB.Add(RR.Clone)
