@@ -386,7 +386,7 @@ Public Class MyRasters
                         If Not P(j).ToUpper.StartsWith("MMPXY") Then Return False
                         If Not P(NbPoints + j).ToUpper.StartsWith("MMPLL") Then Return False
                     Next
-                    Return True
+                    Return RasterFile
                 End If
 
             End If
@@ -582,7 +582,6 @@ Public Class MyRasters
                         If Me.oC.Rasters.IsDrawOnlyIntersect Then
                             r.Intersect(Me.oC.BackGround.GetRoundedRectPath)
                             g.SetClip(r, Drawing2D.CombineMode.Intersect)
-                            r.Dispose()
                         Else
                             g.SetClip(Me.oC.BackGround.GetRoundedRectPath)
                         End If
@@ -624,6 +623,7 @@ Public Class MyRasters
             ' With no rasters left, the layer bitmap entry is dropped rather than redrawn empty.
             Me.oC.BmpListe.Remove(NomBMP)
         End If
+        If r IsNot Nothing Then r.Dispose()
     End Sub
     Public Sub onChargementEnCours(ByVal St As String)
         RaiseEvent ChargementEnCours(St)
