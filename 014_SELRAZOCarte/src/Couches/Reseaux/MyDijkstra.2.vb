@@ -157,7 +157,26 @@ Namespace Couches.Reseaux
             Dim myRs As New MyReseaux
             myRs.SetParentCarte(Me.oRs.oC)
             oRs.OpenPTS()
-            If oRs.mNoeudOriIndex > -1 And oRs.mNoeudDestIndex > -1 Then
+            If IsAllPoints Then
+                ' Path keys are vertex positions: each consecutive pair is looked up among the
+                ' consecutive vertices of each segment, and a segment is added once.
+                Dim Ajoutes As New ArrayList
+                For i As Integer = 1 To SommetMinimum.Chemin.Count - 1
+                    Dim Ori As String = CType(SommetMinimum.Chemin.Item(i - 1), String)
+                    Dim Dest As String = CType(SommetMinimum.Chemin.Item(i), String)
+                    For j As Integer = 0 To oRs.Count - 1
+                        Dim myR As MyReseau = oRs.Item(j)
+                        If myR.mPts.Count = 0 Then myR.OpenPTS()
+                        If SegmentContient(myR, Ori, Dest) Then
+                            If Not Ajoutes.Contains(myR.ID) Then
+                                Ajoutes.Add(myR.ID)
+                                myRs.Add(myR.Clone)
+                            End If
+                            Exit For
+                        End If
+                    Next
+                Next
+            ElseIf oRs.mNoeudOriIndex > -1 And oRs.mNoeudDestIndex > -1 Then
                 Dim Ori As String
                 Dim Dest As String
                 'Récupère le chemin minimum
@@ -208,6 +227,16 @@ Namespace Couches.Reseaux
             ' Releases the points opened at the start.
             oRs.ClosePTS()
             Return myRs
+        End Function
+        Private Function SegmentContient(ByVal myR As MyReseau, ByVal Ori As String, ByVal Dest As String) As Boolean
+            Dim mPts As MyTriPointArray = myR.mPts.Item(0).mOp
+            If mPts Is Nothing Then Return False
+            For k As Integer = 1 To CType(mPts, ArrayList).Count - 1
+                Dim Pa As String = mPts.Item(k - 1).ToString
+                Dim Pb As String = mPts.Item(k).ToString
+                If (Pa = Ori And Pb = Dest) Or (Pa = Dest And Pb = Ori) Then Return True
+            Next
+            Return False
         End Function
         Public Function SetCheminDijkstra(ByVal NoeudOri As String, ByVal NoeudDest As String, ByVal IndexDistance As Integer) As String
             ' Node state is reset and edge weights are recomputed for IndexDistance on every call,
@@ -437,11 +466,10 @@ Namespace Couches.Reseaux
             Dim mDistance As Double = 0
             For Each de As DictionaryEntry In mSommets
                 Dim mS As MySommet = de.Value
-                ' Distance 0 means "not reached yet", because Initialise resets every node to 0.
-                ' Only unvisited nodes with a positive total are candidates, so a node whose total
-                ' is still 0 is never picked. When no node qualifies, the empty string is returned
-                ' and the search loop stops.
-                If Not mS.Visited And mS.Distance > 0 Then
+                ' IsInfini True means "not reached yet", because Initialise resets every node.
+                ' Only unvisited reached nodes are candidates, whatever their total. When no node
+                ' qualifies, the empty string is returned and the search loop stops.
+                If Not mS.Visited And Not mS.IsInfini Then
                     If Noeud = "" Then
                         Noeud = mS.Noeud
                         mDistance = mS.Distance
