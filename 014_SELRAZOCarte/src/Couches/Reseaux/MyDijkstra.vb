@@ -222,14 +222,14 @@ Partial Public Class MyDijkstra
                 Dim Result As List(Of IQuadObject) = mTreeQuad.Query(B)
                 For i = 0 To Result.Count - 1
                     Dim V As MyArete = CType(Result(i), MyArete)
-                    ' Edges are matched by bounding rectangle, so the quad-tree result is filtered
-                    ' to exact rectangle equality.
-                    If V.Bounds.Equals(B) Then Return True
+                    ' The quad-tree result is filtered to edges whose two end points are exactly
+                    ' these two nodes, in either orientation.
+                    If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return True
                 Next
             Else
                 Dim Results As List(Of MyArete) = FindAll(Function(o As MyArete) o.CoordA.Equals(NoeudA) Or o.CoordB.Equals(NoeudB))
                 For Each V As MyArete In Results
-                    If V.Bounds.Equals(B) Then Return True
+                    If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return True
                 Next
             End If
             Return False
@@ -246,7 +246,7 @@ Partial Public Class MyDijkstra
             Dim Result As List(Of IQuadObject) = mTreeQuad.Query(B)
             For i = 0 To Result.Count - 1
                 Dim V As MyArete = CType(Result(i), MyArete)
-                If V.Bounds.Equals(B) Then Return V
+                If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return V
             Next
             Return Nothing
         End Function
@@ -639,12 +639,12 @@ Partial Public Class MyDijkstra
             Dim mAretesIn2 As List(Of MyArete) = Aretes.FindAll(Function(o As MyArete) o.mNoeudB = Noeud)
             Dim Matrices As New MySommets
             For Each V As MyArete In mAretesIn1
-                ' Neighbours are looked up by the opposite end's coordinate text. Repeated
+                ' Neighbours are looked up by the opposite end's node name. Repeated
                 ' neighbours collapse because Add ignores duplicate keys.
-                Matrices.Add(V.CoordB.ToString, Item(V.CoordB.ToString))
+                Matrices.Add(V.mNoeudB, Item(V.mNoeudB))
             Next
             For Each V As MyArete In mAretesIn2
-                Matrices.Add(V.CoordA.ToString, Item(V.CoordA.ToString))
+                Matrices.Add(V.mNoeudA, Item(V.mNoeudA))
             Next
             Return Matrices
         End Function
@@ -679,13 +679,13 @@ Partial Public Class MyDijkstra
             Dim Matrices As New MySommets
 
             For Each V As MyArete In mAretesIn1
-                Dim S As MySommet = Item(V.CoordB.ToString)
+                Dim S As MySommet = Item(V.mNoeudB)
                 ' Only neighbours whose Visited equals the argument are returned, keyed by their
                 ' Noeud.
                 If S.Visited = Visited Then Matrices.Add(S.Noeud, S)
             Next
             For Each V As MyArete In mAretesIn2
-                Dim S As MySommet = Item(V.CoordA.ToString)
+                Dim S As MySommet = Item(V.mNoeudA)
                 If S.Visited = Visited Then Matrices.Add(S.Noeud, S)
             Next
             Return Matrices
@@ -958,8 +958,8 @@ Partial Public Class MyDijkstra
                         For i = 0 To Pts.Count - 2
                             Dim CoordOri As MyTriPoint = Pts(i)
                             Dim CoordDest As MyTriPoint = Pts(i + 1)
-                            ' A segment whose rectangle matches one already present is not added
-                            ' again.
+                            ' A segment joining the same two points as one already present is not
+                            ' added again.
                             If Not mAretes.SommetExiste(CoordOri, CoordDest) Then
                                 ' Every segment of one item carries the same file position as its
                                 ' ID, so lookups by ID find only the first of them.
@@ -1442,7 +1442,9 @@ Partial Public Class MyDijkstra
                 ' The edge is looked up from the candidate to the last stop, and candidates are
                 ' compared on its raw Distance field, not on Valeur or travel time.
                 Dim ArreteMin As MyArete = mAretes.GetArete(SommetRetourne.Coordonnees, mSommets(Noeud).Coordonnees)
-                If GetMinimumNoeudNotVisitedFrom = "" Then
+                If ArreteMin Is Nothing Then
+                    ' A candidate without a direct edge to the last stop is not considered.
+                ElseIf GetMinimumNoeudNotVisitedFrom = "" Then
                     GetMinimumNoeudNotVisitedFrom = SommetRetourne.Noeud
                     distance = ArreteMin.Distance
                 Else
