@@ -260,7 +260,7 @@ Namespace Couches.Reseaux
                     End If
                 Else
                     MsgBox("Le groupe sélectionné n'existe pas", vbInformation, "Avertissement")
-                    Return True
+                    Return False
                 End If
             Else
                 MsgBox("Le groupe sélectionné n'existe pas", vbInformation, "Avertissement")
@@ -345,15 +345,15 @@ Namespace Couches.Reseaux
                     l.mReseau = CType(CType(newDictionaryEntry.Value, MyReseaux).Item(0).Clone, MyReseau)
                     ' The clone is given the original item's oRs reference.
                     l.mReseau.oRs = CType(newDictionaryEntry.Value, MyReseaux).Item(0).oRs
-                    ' Positions are carried over by enumeration index. i advances for every entry,
-                    ' including networks that get no legend entry.
+                    ' Positions are carried over by legend entry index. i advances only for
+                    ' networks that get a legend entry.
                     lg = AncienLegend.Item(i)
                     If lg IsNot Nothing Then
                         l.PositionRelative = lg.PositionRelative
                     End If
                     Me.mLegend.Add(l)
+                    i += 1
                 End If
-                i += 1
             Next
         End Sub
         Public Sub DrawLegende(ByVal g As Graphics) Implements ICoucheGroupeMSH.DrawLegende
@@ -428,7 +428,11 @@ Namespace Couches.Reseaux
             Next
         End Function
         Public Function GetReseauxGraphLegendeBounds(ByVal x As Integer, ByVal y As Integer) As Rectangle
-            Return Me.GetReseauxGraphLegende(x, y).mGraphs.mLegend.GetBounds
+            Dim Reseau As MyReseaux = Me.GetReseauxGraphLegende(x, y)
+            If Reseau IsNot Nothing Then
+                Return Reseau.mGraphs.mLegend.GetBounds
+            End If
+            Return New Rectangle(0, 0, 0, 0)
         End Function
         ''' <summary>
         ''' An empty rectangle means no network graph legend lies under the point.
@@ -507,7 +511,10 @@ Namespace Couches.Reseaux
 
             For Each newDictionaryEntry In Me
                 Reseau = Me.Item(newDictionaryEntry.Key)
-                Return Reseau.mRapportStat.GetRapport(x, y)
+                Dim Rp As MyRapportStatistique = Reseau.mRapportStat.GetRapport(x, y)
+                If Rp IsNot Nothing Then
+                    Return Rp
+                End If
             Next
             Return Nothing
         End Function
