@@ -3002,6 +3002,7 @@ Namespace Couches.Reseaux
 
 
                         g.Dispose()
+                        CONFIG.CARTE.ModeExport = False
                         oC.SaveCalque(BMP, NomCalque, Ni - 1)
                         BMP.Dispose()
                     End If
@@ -3010,6 +3011,7 @@ Namespace Couches.Reseaux
                 RemoveCalques()
             End If
             oC.mReseaux.RedrawLegende()
+            If Not R Is Nothing Then R.Dispose()
         End Sub
         ''' <summary>
         ''' Diagram tiles exist only when mGraphs has diagrams. Otherwise their tile layer and both
@@ -3078,7 +3080,6 @@ Namespace Couches.Reseaux
                             If oC.mReseaux.IsDrawOnlyIntersect Then
                                 R.Intersect(oC.mBackGround.GetRoundedReelRect)
                                 g.SetClip(R, CombineMode.Intersect)
-                                R.Dispose()
                             Else
                                 g.SetClip(oC.mBackGround.GetRoundedReelRect)
                             End If
@@ -3100,6 +3101,7 @@ Namespace Couches.Reseaux
             Else
                 RemoveCalques()
             End If
+            If Not R Is Nothing Then R.Dispose()
         End Sub
         ''' <summary>
         ''' Returns True when at least one item shows label ID with non-empty text, and False
@@ -3316,7 +3318,6 @@ Namespace Couches.Reseaux
                                     If oC.mReseaux.IsDrawOnlyIntersect Then
                                         R.Intersect(oC.mBackGround.GetRoundedRectPath)
                                         g.SetClip(R, CombineMode.Intersect)
-                                        R.Dispose()
                                     Else
                                         g.SetClip(oC.mBackGround.GetRoundedRectPath)
                                     End If
@@ -3340,6 +3341,7 @@ Namespace Couches.Reseaux
             Else
                 RemoveCalques()
             End If
+            If Not R Is Nothing Then R.Dispose()
         End Sub
         'Affiche la legende
         Private Function GetCalqueLegendeObject() As Object
