@@ -54,6 +54,7 @@ Public Class MyReseauxEtiquette
         E.IsChevauchement = Me.IsChevauchement
         E.TriIndex = Me.TriIndex
         E.IsTriAscendant = Me.IsTriAscendant
+        E.PositionRelative = Me.PositionRelative
         E.PositionTemporaire = Me.PositionTemporaire
         E.REtiquette = Me.REtiquette
         E.ParentObjet = Me.ParentObjet
