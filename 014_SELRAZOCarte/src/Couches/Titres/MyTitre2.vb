@@ -92,7 +92,7 @@ Public Class MyTitre2
         Dim F As FileStream
 
         If System.IO.File.Exists(Path) Then
-            F = New FileStream(Path, FileMode.Open)
+            F = New FileStream(Path, FileMode.Open, FileAccess.Read)
             Try
                 Doc = New XPathDocument(F)
                 Nav = Doc.CreateNavigator
@@ -230,7 +230,7 @@ Public Class MyTitre2
             st &= " " & mT.GetSyntaxeCOUCHEMSH("TEXTE", False) & " ;" & vbCrLf
         Else
             ' In file form, Ajouter is always written and Clear comes after the file name.
-            st &= "  Titre Ajouter Fichier = '" & Fichier & "'"
+            st &= "  Titre Ajouter Fichier = '" & MyCodeFonctions.SetEchappement(Fichier) & "'"
             If IsClear Then
                 st &= " Clear "
             End If
