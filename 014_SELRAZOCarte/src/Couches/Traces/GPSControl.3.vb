@@ -669,7 +669,7 @@ Namespace Couches.Traces
 
                 End If
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
 
             'Dessiner le cadre de la carte dernière ou d'ajout
