@@ -219,7 +219,7 @@ Namespace Couches.Traces
             DrawCoin(g, RectFromCoin(centre, 3), Color.OrangeRed)
         End Sub
         Private Sub DrawPuceCARTECTRL(ByVal g As Graphics)
-            If mMode = ModificationMode.DeplacementPucesCarte Then
+            If mMode = ModificationMode.DeplacementPucesCarte Or mMode = ModificationMode.IsOnCoinCarte Or mMode = ModificationMode.TailleFenetre Then
                 ' The 7 by 7 square sits 1 px inside the bottom-right corner of the control.
                 Dim ptBD As New Rectangle(Width - 8, Height - 8, 7, 7)
                 If mMode = ModificationMode.IsOnCoinCarte Or mMode = ModificationMode.TailleFenetre Then
@@ -426,7 +426,7 @@ Namespace Couches.Traces
         Private Sub DrawCadre(ByVal g As Graphics)
             ' Width - 1 and Height - 1 keep the one-pixel frame inside the box, since
             ' DrawRectangle covers width + 1 pixels.
-            g.DrawRectangle(New Pen(Color.Black), New Rectangle(0, 0, P.Width - 1, P.Height - 1))
+            g.DrawRectangle(Pens.Black, New Rectangle(0, 0, P.Width - 1, P.Height - 1))
         End Sub
 
         Friend Sub DessinRectangleSelectionTemporaire(ByVal g As Graphics)
