@@ -164,7 +164,7 @@ Partial Public Class GPSControl
         End With
     End Sub
     Private Sub DrawPuceCARTECTRL(g As Graphics)
-        If mMode = Fonctions.ModificationMode.DeplacementPucesCarte Then
+        If mMode = Fonctions.ModificationMode.DeplacementPucesCarte Or mMode = Fonctions.ModificationMode.IsOnCoinCarte Or mMode = Fonctions.ModificationMode.TailleFenetre Then
             With Me
                 Dim RectBord = New Rectangle(CInt(.Width - 8), CInt(.Height - 8), 7, 7)
                 If mMode = Fonctions.ModificationMode.IsOnCoinCarte Or mMode = Fonctions.ModificationMode.TailleFenetre Then
@@ -386,7 +386,9 @@ Partial Public Class GPSControl
     Private Sub DrawCadre(g As Graphics)
         ' The rectangle is inset by one pixel. Example: a 400x300 P gives Rectangle(0, 0, 399,
         ' 299), whose right and bottom edges fall on the last pixel column and row.
-        g.DrawRectangle(New Pen(Color.Black), New Rectangle(0, 0, P.Width - 1, P.Height - 1))
+        Using PnCadre As New Pen(Color.Black)
+            g.DrawRectangle(PnCadre, New Rectangle(0, 0, P.Width - 1, P.Height - 1))
+        End Using
     End Sub
 
     ''' <summary>
