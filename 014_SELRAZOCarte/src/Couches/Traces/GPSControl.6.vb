@@ -576,16 +576,16 @@ Partial Public Class GPSControl
 
             If b Then
                 Dim mR As MyRectangleF = mCarte.GetReelBoundsFromPTPBox(mTempRectSelection)
-                Dim MReg As New Region(mR.ToRectangleF)
-                Dim mIDs As MyRowIDArray = mCarte.mTracesGPS.SelectRegion(MReg, Fonctions.mIntersection)
-                ' Only the first trace found in the rectangle becomes the selection. An empty
-                ' result clears it.
-                If mIDs.Count > 0 Then
-                    SelectedTrace = mCarte.mTracesGPS(mIDs(0))
-                Else
-                    SelectedTrace = Nothing
-                End If
-                MReg.Dispose()
+                Using MReg As New Region(mR.ToRectangleF)
+                    Dim mIDs As MyRowIDArray = mCarte.mTracesGPS.SelectRegion(MReg, Fonctions.mIntersection)
+                    ' Only the first trace found in the rectangle becomes the selection. An empty
+                    ' result clears it.
+                    If mIDs.Count > 0 Then
+                        SelectedTrace = mCarte.mTracesGPS(mIDs(0))
+                    Else
+                        SelectedTrace = Nothing
+                    End If
+                End Using
                 mMode = Fonctions.ModificationMode.Normal
             End If
 
@@ -598,7 +598,11 @@ Partial Public Class GPSControl
             P.Invalidate()
 
         Catch ex As Exception
-
+            mMode = Fonctions.ModificationMode.Normal
+            mTempRectSelection = Nothing
+            mPoint = Nothing
+            P.Invalidate()
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
