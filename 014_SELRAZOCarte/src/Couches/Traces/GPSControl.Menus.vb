@@ -227,6 +227,7 @@ Partial Public Class GPSControl
             Case 5 ' propriétés du tableau
                 Dim mDessinTableaux = New DessinTableaux(AppliForm, mCarte.mTableaux)
                 mDessinTableaux.ShowDialog()
+                mDessinTableaux.Dispose()
             Case 6 'supprimer tableau
                 ' The area is computed before Remove, because the table's bounds are needed to
                 ' clear its old image.
