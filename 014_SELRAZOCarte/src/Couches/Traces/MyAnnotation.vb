@@ -476,6 +476,7 @@ Namespace Couches.Traces
             a.mFormat = Me.mFormat
             a.mFormatTemps = Me.mFormatTemps
             a.mRapportPolice = Me.mRapportPolice
+            a.IsAffiche = Me.IsAffiche
             For i = 0 To Count - 1
                 a.Add(Me(i).Clone)
             Next
