@@ -165,19 +165,20 @@ Namespace Couches.Traces
 
 
         Public Function SetProprietes() As Boolean Implements Selrazo.Utilities.Tableaux.IBmpCalque.SetProprietes
-            Dim fBMP As New DessinCalqueProprietes(Me)
-            If fBMP.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                Me.mBack.GetProprietesFromBackground(fBMP.mBack)
-                Me.Label = fBMP.LabelCalque.Text
-                Me.Opacite = fBMP.Opacite.Value
-                ' Values are read from the dialog before it is closed. Cancel leaves the layer
-                ' untouched.
-                fBMP.Close()
-                RaiseEvent PropertyChanged(True)
-                Return True
-            Else
-                Return False
-            End If
+            Using fBMP As New DessinCalqueProprietes(Me)
+                If fBMP.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    Me.mBack.GetProprietesFromBackground(fBMP.mBack)
+                    Me.Label = fBMP.LabelCalque.Text
+                    Me.Opacite = fBMP.Opacite.Value
+                    ' Values are read from the dialog before it is closed. Cancel leaves the layer
+                    ' untouched.
+                    fBMP.Close()
+                    RaiseEvent PropertyChanged(True)
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
         End Function
 
         Public Sub SetFichier(ByVal Suffixe As String)
@@ -355,9 +356,14 @@ Namespace Couches.Traces
             B.mLabel = Me.mLabel
             B.mOpacite = Me.mOpacite
             B.mBack = Me.mBack.Clone
-            ' ArrayList.Clone is shallow, so both layers name the same paths. Disposing either one
-            ' deletes files that the other still lists.
-            B.Fichier = Me.Fichier.Clone
+            ' Each tile file is copied under a new name, so disposing either layer leaves the
+            ' other's files in place.
+            B.Fichier = New ArrayList
+            For i As Integer = 0 To Me.Fichier.Count - 1
+                Dim fic As String = GetFreeFile("TEMP", Format(i, "000") & "_", "bmp")
+                If IO.File.Exists(Me.Fichier(i)) Then IO.File.Copy(Me.Fichier(i), fic, True)
+                B.Fichier.Add(fic)
+            Next
             B.IsFile = Me.IsFile.Clone
             If Me.mThumb IsNot Nothing Then
                 B.mThumb = Me.mThumb.Clone
