@@ -68,7 +68,7 @@ Namespace Couches.Traces
                 c = CType(de.Value, MyBMPCalque)
                 ' Written as -1 when the key is missing from the draw order.
                 IndexOrder = GetIndiceOrder(CStr(de.Key))
-                s &= tabsplus & "<Calque Nom='" & c.Nom & "'>" & vbCrLf
+                s &= tabsplus & "<Calque Nom='" & System.Security.SecurityElement.Escape(c.Nom) & "'>" & vbCrLf
                 s &= tabsplus & vbTab & "<Visible>" & c.IsVisible.ToString & "</Visible>" & vbCrLf
                 s &= tabsplus & vbTab & "<Indice>" & IndexOrder.ToString & "</Indice>" & vbCrLf
                 s &= tabsplus & vbTab & "<Label>" & MyXML.GetXMLString(c.Label) & "</Label>" & vbCrLf
@@ -84,7 +84,7 @@ Namespace Couches.Traces
             Dim n As XPathNavigator
             While It.MoveNext
                 n = It.Current
-                Nom = n.GetAttribute("Nom", "")
+                Nom = n.GetAttribute("Nom", "").ToUpper()
                 ' Only layers already in the collection are updated; entries with other names are
                 ' ignored.
                 If Me.Contains(Nom) Then
@@ -196,7 +196,7 @@ Namespace Couches.Traces
         ''' <param name="B"></param>
         ''' <remarks></remarks>
         Public Sub Add(ByVal NomCalque As String, ByVal B As IBmpCalque) Implements IBmpListe.Add
-            ' A name already present as a key, compared exactly as passed, is ignored and
+            ' A name already present as a key, compared without regard to case, is ignored and
             ' AddCalque is not raised.
             If Not Contains(NomCalque) Then
                 ' Keys and draw-order entries are upper-cased, while B.Nom keeps the case as
@@ -217,9 +217,9 @@ Namespace Couches.Traces
         ''' <remarks></remarks>
         Public Sub Remove(ByVal NomCalque As String) Implements IBmpListe.Remove
             If Me.Contains(NomCalque) Then
-                Dim i As Integer = GetIndiceOrder(NomCalque)
+                Dim i As Integer = GetIndiceOrder(NomCalque.ToUpper())
                 If i > -1 Then OrderDraw.RemoveAt(i)
-                Me.Dictionary.Remove(NomCalque)
+                Me.Dictionary.Remove(NomCalque.ToUpper())
                 Me.onRemoveCalque()
             End If
         End Sub
@@ -230,8 +230,8 @@ Namespace Couches.Traces
         ''' <param name="Key"></param>
         ''' <remarks></remarks>
         Public Function Contains(ByVal Key As String) As Boolean Implements IBmpListe.Contains
-            ' Matches the key exactly as passed, while stored keys are upper-cased.
-            Return Me.Dictionary.Contains(Key)
+            ' Stored keys are upper-cased, so the key is upper-cased before the lookup.
+            Return Me.Dictionary.Contains(Key.ToUpper())
         End Function
 
         ''' <summary>
@@ -440,7 +440,7 @@ Namespace Couches.Traces
             Dim nb As Integer = GetNbImages(Width, Height)
             Dim R As Rectangle
             For i As Integer = 0 To nb - 1
-                R = GetBoundsImage(i, Width, Height)
+                R = GetBoundsImage(i + 1, Width, Height)
                 If R.Contains(x, y) Then Return i
             Next
             ' Scans every tile in turn and returns -1 when no tile contains (x, y).
