@@ -318,13 +318,14 @@ Namespace Couches.Traces
                             Clipboard.SetDataObject(mCC.mCarte.GetBitmap())
                         End If
                     Catch ex As Exception
-
+                        System.Windows.Forms.MessageBox.Show(ex.Message)
                     End Try
                 Case 11 : mCC.Undo()
                 Case 12 : mCC.Redo()
                 Case 13
-                    Dim frm As New ProxyInternet
-                    frm.ShowDialog()
+                    Using frm As New ProxyInternet
+                        frm.ShowDialog()
+                    End Using
             End Select
 
         End Sub
