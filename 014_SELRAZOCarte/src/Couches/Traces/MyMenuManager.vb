@@ -325,6 +325,7 @@ Partial Public Class MyMenuManager
                 ' The proxy dialog is modal and is created anew on each click.
                 Dim fp As New Selrazo.Carte.Formes.Configuration.ProxyInternet
                 fp.ShowDialog()
+                fp.Dispose()
         End Select
     End Sub
     Private Shared Sub MenuModes_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -497,6 +498,8 @@ Partial Public Class MyMenuManager
             Dim Assist As New Data.Formes.Variables.DonneesImportExcel(Path)
             AddHandler Assist.VisualiserPGM, AddressOf Utilities.Fonctions.EventRaiser.onVisualiserPGM
             Assist.ShowDialog()
+            RemoveHandler Assist.VisualiserPGM, AddressOf Utilities.Fonctions.EventRaiser.onVisualiserPGM
+            Assist.Dispose()
         End If
     End Sub
 
