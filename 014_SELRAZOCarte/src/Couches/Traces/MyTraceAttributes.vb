@@ -239,11 +239,12 @@ Namespace Couches.Traces
         End Function
 
         ''' <summary>
-        ''' Only the series are copied; mIsInit stays False in the copy.
+        ''' The series are copied and mIsInit is carried over to the copy.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
             Dim result As New MyTraceAttributes
             result.mSeries = mSeries.clone()
+            result.mIsInit = mIsInit
             Return result
         End Function
 
