@@ -150,7 +150,7 @@ Namespace Couches.Traces
             ' Each later value becomes its old value minus the old end tfin, plus the interval's
             ' new duration converted to days.
             For i As Integer = ifin + 1 To sert2.Count - 1
-                Dim inter As Double = sert2(i).Valeur + tinter * 10000000 / 864000000000 - tfin
+                Dim inter As Double = sert2(i).Valeur + tini + tinter * 10000000 / 864000000000 - tfin
                 sert2(i).SetValue(inter.ToString, sert2.mT)
             Next
             ' HEURE is rebuilt as the first point's clock time plus the elapsed TEMPS, and point 0
@@ -187,13 +187,15 @@ Namespace Couches.Traces
                 Next
             End If
             Dim sert2 As MySerie = mAttributeSeries(VAR_TEMPS)
-            tini = GetIntervalleSerieMaximum(sert2, 0, ideb - 1)
+            ' The interval starts at its first point's own time, so the segment before it keeps
+            ' its duration.
+            tini = GetIntervalleSerieMaximum(sert2, 0, ideb)
             tfin = GetIntervalleSerieMaximum(sert2, ideb, ifin)
             Dim dinter As Double = GetIntervalleDistance(ideb, ifin)
             Dim tinter As Double = 0
             sert2(ideb).SetValue(tini.ToString, sert2.mT)
             For i As Integer = ideb To ifin
-                If i > 0 Then
+                If i > ideb Then
                     Dim dif As Double = 0
                     Dim inter As Double = serd(i).Valeur - serd(i - 1).Valeur
                     ' Each segment gets a share of t in proportion to its distance, so a segment
@@ -208,7 +210,7 @@ Namespace Couches.Traces
                 End If
             Next
             For i As Integer = ifin + 1 To sert2.Count - 1
-                Dim inter As Double = sert2(i).Valeur + tinter / 864000000000 - tfin
+                Dim inter As Double = sert2(i).Valeur + tini + tinter / 864000000000 - tfin
                 sert2(i).SetValue(inter.ToString, sert2.mT)
             Next
             Dim serh = mAttributeSeries(VAR_HEURE)
