@@ -148,14 +148,18 @@ Namespace Couches.Traces
         ''' <remarks></remarks>
         Public Overloads Sub Remove(ByVal g As MyTraceGraph)
             Dim index As Integer = IndexOf(g)
+            Dim pos As Integer = -1
+            For C As Integer = 0 To mOrderDraw.Count - 1
+                If mOrderDraw(C) = index Then pos = C
+            Next
 
             For C As Integer = 0 To mOrderDraw.Count - 1
-                If mOrderDraw(C) > mOrderDraw(index) Then
+                If mOrderDraw(C) > index Then
                     mOrderDraw(C) -= 1
                 End If
             Next
 
-            mOrderDraw.RemoveAt(index)
+            mOrderDraw.RemoveAt(pos)
             RemoveAt(index)
         End Sub
 
@@ -165,14 +169,15 @@ Namespace Couches.Traces
         ''' <param name="i">L'index</param>
         ''' <remarks></remarks>
         Public Overloads Sub Remove(ByVal i As Integer)
+            Dim index As Integer = mOrderDraw(i)
             For C As Integer = 0 To mOrderDraw.Count - 1
-                If mOrderDraw(C) > mOrderDraw(i) Then
+                If mOrderDraw(C) > index Then
                     mOrderDraw(C) -= 1
                 End If
             Next
 
-            mOrderDraw.RemoveAt(mOrderDraw(i))
-            RemoveAt(mOrderDraw(i))
+            mOrderDraw.RemoveAt(i)
+            RemoveAt(index)
         End Sub
 
         Public Overloads Sub Clear()
@@ -313,6 +318,7 @@ Namespace Couches.Traces
             NewList.mSpline = mSpline
             NewList.mBord = mBord
             NewList.mCadre = mCadre
+            NewList.mAncre = mAncre
             NewList.mBoundsGraph = mBoundsGraph
             NewList.mIsAutoAxe = mIsAutoAxe
 
