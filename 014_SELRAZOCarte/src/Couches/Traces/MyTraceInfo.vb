@@ -121,7 +121,7 @@ Namespace Couches.Traces
             Texte2.Texte = ":"
             ' Colon column x = label width + 5; it is 5 px wide, and the values start 5 px further
             ' on.
-            For i = 0 To Me.GetNbItem
+            For i = 0 To Me.GetNbItem - 1
                 Dim LocalRect = New Rectangle(0, 0, 5, TailleMax.Height)
                 Texte2.DrawTexte(g, LocalRect, LocalFormat)
                 g.TranslateTransform(0, PasItem)
@@ -163,7 +163,7 @@ Namespace Couches.Traces
         ''' px high or less get a pitch of 0.
         ''' </summary>
         Private Function GetPasItem() As Integer
-            If Me.mBounds.Height > 10 Then
+            If Me.mBounds.Height > 10 AndAlso Me.GetNbItem > 0 Then
                 Return CInt((Me.mBounds.Height - 10) / Me.GetNbItem)
             Else
                 Return 0
@@ -181,7 +181,7 @@ Namespace Couches.Traces
                 Else
                     If Me.IsParcours Then
                         Return Me.mListeParcours.Count
-                    ElseIf Me.oP.InfosParcours.HasVitesse Then
+                    ElseIf Me.IsVitesse And Me.oP.InfosParcours.HasVitesse Then
                         Return Me.mListeTemps.Count
                     Else
                         Return 0
