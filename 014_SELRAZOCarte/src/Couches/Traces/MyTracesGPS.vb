@@ -273,9 +273,8 @@ Namespace Couches.Traces
                     For j As Integer = 0 To L.Count - 1
                         Dim T As MyTraceGPS = CType(L(j), MyTraceGPS)
                         B = T.GetBoundsReelsCarte
-                        Dim PH As New GraphicsPath
-                        PH.AddRectangle(B.ToRectangleF)
-                        If Base.MyIntersection.IsIntersect(R, PH) Then
+                        Dim RF As System.Drawing.RectangleF = B.ToRectangleF
+                        If Base.MyIntersection.IsCentroid(R, New System.Drawing.PointF(RF.X + RF.Width / 2, RF.Y + RF.Height / 2)) Then
                             a.Add(L(j).Row)
                         End If
                     Next
@@ -284,22 +283,24 @@ Namespace Couches.Traces
                     For j As Integer = 0 To L.Count - 1
                         Dim T As MyTraceGPS = CType(L(j), MyTraceGPS)
                         B = T.GetBoundsReelsCarte
-                        Dim PH As New GraphicsPath
-                        PH.AddRectangle(B.ToRectangleF)
-                        If Base.MyIntersection.IsInclus(R, PH) Then
-                            a.Add(L(j).Row)
-                        End If
+                        Using PH As New GraphicsPath
+                            PH.AddRectangle(B.ToRectangleF)
+                            If Base.MyIntersection.IsInclus(R, PH) Then
+                                a.Add(L(j).Row)
+                            End If
+                        End Using
                     Next
                 Case Fonctions.TypeIntersection.Intersection
                     Dim B As MyRectangleF
                     For j As Integer = 0 To L.Count - 1
                         Dim T As MyTraceGPS = CType(L(j), MyTraceGPS)
                         B = T.GetBoundsReelsCarte
-                        Dim PH As New GraphicsPath
-                        PH.AddRectangle(B.ToRectangleF)
-                        If Base.MyIntersection.IsIntersect(R, PH) Then
-                            a.Add(L(j).Row)
-                        End If
+                        Using PH As New GraphicsPath
+                            PH.AddRectangle(B.ToRectangleF)
+                            If Base.MyIntersection.IsIntersect(R, PH) Then
+                                a.Add(L(j).Row)
+                            End If
+                        End Using
                     Next
             End Select
             Return a
