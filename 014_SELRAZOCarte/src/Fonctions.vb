@@ -383,7 +383,7 @@ Public Module Fonctions
                 End While
                 Param &= "'"
             ElseIf Mid$(St, deb, 1) = """" Then
-                Param = """"
+                Param &= """"
                 deb = deb + 1
                 While Mid$(St, deb, 1) <> """" And deb <= Len(St)
                     Param &= Mid$(St, deb, 1)
