@@ -67,7 +67,11 @@ Public Class MyAItoMSH
         Me.AICouche = AICouche
         mRep = RacineMSH
         OpenReader(PathAI)
-        Ouvre()
+        Try
+            Ouvre()
+        Finally
+            FreadAI.Close()
+        End Try
     End Sub
     Private Sub OpenReader(ByVal Path As String)
         Dim inFI As New System.IO.FileInfo(Path)
@@ -135,6 +139,7 @@ Public Class MyAItoMSH
 
         'LECTURE DES LIGNES
         While IndiceLecture < AICouche.IndexFin
+            Dim IndiceAvant As Integer = IndiceLecture
             Try
                 ' A line such as "%AI3_NOTE:12" gives the ID "12" and adds one table row. With no
                 ' colon, or more than one, the ID is the object counter and no row is inserted.
@@ -172,7 +177,10 @@ Public Class MyAItoMSH
                 'FIN DE LA LECTURE DES OBJETS DE LA COUCHEs
 
             Catch ex As Exception
-
+                System.Diagnostics.Trace.WriteLine(ex.ToString())
+                If IndiceLecture = IndiceAvant Then
+                    LigneEnCours = GetLigne()
+                End If
             End Try
         End While
 
@@ -180,7 +188,7 @@ Public Class MyAItoMSH
         Dim MyExportMSH As New MyMIGtoMSH
         'Sauve les Réseaux
         'Sauvegarde les Objets
-        If AICouche.Shape = MyAICouche.ShapesEnum.Reseau AndAlso Cs.mReseaux.CleExiste(AICouche.LayerName) Then
+        If (AICouche.Shape = MyAICouche.ShapesEnum.Reseau OrElse AICouche.Shape = MyAICouche.ShapesEnum.PLineMultiple OrElse AICouche.Shape = MyAICouche.ShapesEnum.Line) AndAlso Cs.mReseaux.CleExiste(AICouche.LayerName) Then
             Cs.mReseaux.SetParentCarte(Cs)
 
             MyExportMSH.Save(mRep & "\" & AICouche.LayerName & ".msh", Cs.mReseaux(AICouche.LayerName), Cs.mProjection, Cs.OrigineBounds, False, False)
@@ -229,7 +237,7 @@ Public Class MyAItoMSH
         Dim CurrentPoint As MyPoint
         Dim CurrentDimClick As New MyTriPointArray
         Dim TabS() As String
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
 
             'Crerr les POINTs si Nouvelle ligne
             If LigneEnCours.ToUpper.EndsWith(" M") Then
@@ -320,7 +328,7 @@ Public Class MyAItoMSH
         CurrentReseau.mPts(IndexContour.ToString).mOp = New MyTriPointArray
 
 #Region "Traitement du curseur point"
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
             'AVec ces données on crée les POINTs
             If LigneEnCours.ToUpper.EndsWith(" M") Then
                 'Crerr les POINTs si Nouvelle ligne
@@ -390,7 +398,7 @@ Public Class MyAItoMSH
         LigneEnCours = GetLigne()
 
 #Region "Traitement du curseur point"
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
             ' Only " m" lines are read, and the last one sets Coord. Lines ending in " l" are
             ' ignored for points.
             If LigneEnCours.ToUpper.EndsWith(" M") Then
@@ -407,7 +415,6 @@ Public Class MyAItoMSH
                         Dim PX As Double = CDbl(TabS(0))
                         Dim PY As Double = CDbl(TabS(1))
                         CurrentVille.Coord = New MyTriPoint(PX, PY)
-                        Cs.mVilles(AICouche.LayerName).AddMSH(CurrentVille, False, False)
 
                     End If
                 End If
