@@ -46,7 +46,7 @@ Public Class MyDEM
         Dim Index As Integer = GetIndexLocation(Location)
         ' A negative index returns 0 without opening the file.
         If Not Index > -1 Then Exit Function
-        Dim FS As New FileStream(mRep & mName & ".dem", FileMode.Open)
+        Dim FS As New FileStream(mRep & mName & ".dem", FileMode.Open, FileAccess.Read, FileShare.Read)
 
         FS.Seek(0, SeekOrigin.Begin)
         Dim R As BinaryReader = New BinaryReader(FS)
@@ -54,8 +54,9 @@ Public Class MyDEM
         Try
             R.BaseStream.Seek(Index, SeekOrigin.Begin)
             bytes = R.ReadBytes(2)
-            ' BitConverter uses the machine's byte order. If fewer than 2 bytes are read past the
-            ' end, the exception is swallowed and the result stays 0.
+            ' The file is big-endian, so the bytes are reversed on little-endian machines. If fewer
+            ' than 2 bytes are read past the end, the exception is swallowed and the result stays 0.
+            If BitConverter.IsLittleEndian Then Array.Reverse(bytes)
             Dim I As Short = BitConverter.ToInt16(bytes, 0)
             GetAltitude = I
         Catch ex As Exception
@@ -72,12 +73,13 @@ Public Class MyDEM
         Dim Xindex As Integer
         Dim Yindex As Integer
         ' CInt rounds to the nearest integer, so each location snaps to the nearest grid index.
-        ' Locations outside the grid are not clamped.
+        ' Locations outside the grid are not clamped; a column past the east edge gives -1.
         Dim ygrid As Integer = CInt((ULYMAP - Location.Y) / YDIM)
         Xindex = CInt((Location.X - ULXMAP) / XDIM)
-        ' Gives the byte offset, 2 bytes per cell, plus 1. For example, row 2 and column 3 give 2
-        ' × (2 × 4800 + 3) + 1 = 19207.
-        IndexLocation = ((2 * ((ygrid * NCols) + Xindex)) + 1)
+        If Xindex >= NCols Then Return -1
+        ' Gives the byte offset, 2 bytes per cell. For example, row 2 and column 3 give 2
+        ' × (2 × 4800 + 3) = 19206.
+        IndexLocation = (2 * ((ygrid * NCols) + Xindex))
         Return IndexLocation
 
     End Function
