@@ -146,7 +146,7 @@ Namespace Formats.Externes
             Sub SetVarsInfo(ByVal Lignes() As String, ByVal IDeb As Integer, ByVal Precision As PrecisionEnum)
                 Dim Var As VarInfo
 
-                For i As Integer = IDeb To IDeb + GetNbVars()
+                For i As Integer = IDeb To IDeb + GetNbVars() - 1
                     Var = New VarInfo(Lignes(i), Precision)
                     Vars.Add(Var)
                 Next
@@ -374,7 +374,7 @@ Namespace Formats.Externes
             polygons.Clear()
 
             Try
-                FStream = New System.IO.FileStream(filename, IO.FileMode.Open)
+                FStream = New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
                 Fr = New System.IO.StreamReader(FStream)
 
                 'Lire les données dans
@@ -398,6 +398,7 @@ Namespace Formats.Externes
 
             'Si c'est un .E00 standart on vas l'interprété avec MyE00TOMSH
             Curpos = SetTypeShapeAndPrecision()
+            If Shape = ShapesEnum.Aucun Then Return False
             ' The first record header follows the section header.
             Curpos += 1 'Va au debut de la ligne ARC
             LInfo = New MyE00TOMSH.LigneInfo(Lignes(Curpos))
@@ -420,15 +421,19 @@ Namespace Formats.Externes
                         Curpos += 1 'Acces aux points de la ligne suivante.
                         LInfo = New MyE00TOMSH.LigneInfo(Lignes(Curpos))
 
-                    ' A label's point sits on its own header line, from column 20. The line after
-                    ' it is skipped to reach the next header.
+                    ' A label's point sits on its own header line, from column 20. The lines after
+                    ' it are skipped to reach the next header.
                     Case ShapesEnum.LAB
                         'Un seul coordonnné pour les labels
                         SetPointValues(CurPoly, Lignes(Curpos))
                         CurPoly.vertices.TrimToSize()
                         polygons.Add(CurPoly)
                         'Incrementer quand meme Curpos pour avoir la prochaine ligne de shapes
-                        Curpos += 2
+                        If Me.Precision = PrecisionEnum.Doubles Then
+                            Curpos += 3
+                        Else
+                            Curpos += 2
+                        End If
                         LInfo = New MyE00TOMSH.LigneInfo(Lignes(Curpos))
                 End Select
             Loop
