@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.Globalization
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.Linq
@@ -457,15 +458,13 @@ Partial Public Class MyMGP
 
                     Dim b As Boolean = True
 
-                    ' Dots are turned into commas before parsing with the current culture, so
-                    ' reading relies on a culture whose decimal separator is the comma. The save
-                    ' methods do the reverse, so saved files hold dots.
-                    If Double.TryParse(TrSegs.Longitude.Replace(".", ","), GeoX) = False Then b = False
-                    If Double.TryParse(TrSegs.Latitude.Replace(".", ","), GeoY) = False Then b = False
+                    ' Numbers are parsed with the invariant culture, so the dot is the decimal
+                    ' separator whatever the current culture. The save methods write dots too.
+                    If Double.TryParse(TrSegs.Longitude, NumberStyles.Float, CultureInfo.InvariantCulture, GeoX) = False Then b = False
+                    If Double.TryParse(TrSegs.Latitude, NumberStyles.Float, CultureInfo.InvariantCulture, GeoY) = False Then b = False
                     Dim V As Double = 0
-                    ' A trkpt without ele, or with an unreadable ele, is left out of the geometry,
-                    ' like one with an unreadable lon or lat.
-                    If TrSegs.Elevation Is Nothing OrElse Double.TryParse(TrSegs.Elevation.Replace(".", ","), V) = False Then b = False
+                    ' A trkpt without ele, or with an unreadable ele, keeps elevation 0.
+                    If TrSegs.Elevation IsNot Nothing Then Double.TryParse(TrSegs.Elevation, NumberStyles.Float, CultureInfo.InvariantCulture, V)
 
                     If b = True Then
                         xTrace.mOp.AddSansBounds(New Parseur.GeoProjections.MyTriPoint(GeoX, GeoY, V))
@@ -477,13 +476,15 @@ Partial Public Class MyMGP
                         b = False
                     End If
 
-                    ' These three lists get an entry for every trkpt, whether or not the point was
-                    ' kept above. A time that does not parse falls back to t, the moment this
-                    ' trace started loading. The third list stays at zero because no heart rate is
-                    ' read from GPX here.
-                    ATPS.Add(TP)
-                    ADEG.Add(V)
-                    AT.Add(0)
+                    ' These three lists get an entry only for a trkpt kept above, so they stay the
+                    ' same length as the geometry. A time that does not parse falls back to t, the
+                    ' moment this trace started loading. The third list stays at zero because no
+                    ' heart rate is read from GPX here.
+                    If ATPS.Count < xTrace.mOp.Count Then
+                        ATPS.Add(TP)
+                        ADEG.Add(V)
+                        AT.Add(0)
+                    End If
 
                 Next
                 xTrace.mAttributeSeries = New Couches.Traces.MyTraceAttributes(ADEG, ATPS, AT)
@@ -715,15 +716,10 @@ Partial Public Class MyMGP
 
 
                 xTrace.mOp.CalculBounds()
-                ' The no-namespace retry only starts when a Track was matched but gave no point.
-                ' If the FITLOG namespace matches no Track at all, the loop exits without trying
-                ' it. On a retry, traces already added in the pass stay in mTraces, the query is
-                ' rebuilt and lap numbering restarts at 0. In the retry pass empty traces are
-                ' added as they are.
+                ' A Track that gave no point is skipped and the following Tracks are still read.
+                ' If the FITLOG namespace matches no Track at all, the loop exits.
                 If xTrace.mOp.Count = 0 And NS0 = False Then
-                    xGpxNamespace = XNamespace.Get("")
-                    NS0 = True
-                    Continue Do
+                    Continue For
                 End If
                 mTraces.Add(xTrace, False, True)
 
@@ -842,13 +838,10 @@ Partial Public Class MyMGP
                     xTrace.mAttributeSeries = New Couches.Traces.MyTraceAttributes(AT, ATPS, ATFC)
 
                     xTrace.mOp.CalculBounds()
-                    ' Same retry rule as the FITLOG reader. Continue Do leaves both For Each loops
-                    ' and rebuilds the query with no namespace. Traces already added stay, the lap
-                    ' counter restarts at 0, and after the retry empty traces are added too.
+                    ' Same rule as the FITLOG reader: a Track that gave no point is skipped and
+                    ' the following Tracks are still read.
                     If xTrace.mOp.Count = 0 And NS0 = False Then
-                        xGpxNamespace = XNamespace.Get("")
-                        NS0 = True
-                        Continue Do
+                        Continue For
                     End If
                     mTraces.Add(xTrace, False, True)
 
