@@ -12,10 +12,15 @@ Public Class MyOSM
 
     Sub New(ByVal Path As String)
         Dim filtre As String = "secondary"
-        Path = "E:\Cynorel\Cynorel - Donnees et outils\OSM\bretagne.highway.osm"
-        Dim Pathto As String = "E:\Cynorel\Cynorel - Donnees et outils\OSM\bretagne_" & filtre & ".xml"
+        Dim Pathto As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Path), System.IO.Path.GetFileNameWithoutExtension(Path) & "_" & filtre & ".xml")
         Dim fs As New FileStream(Path, FileMode.Open)
-        Dim fsto As New FileStream(Pathto, FileMode.Create)
+        Dim fsto As FileStream
+        Try
+            fsto = New FileStream(Pathto, FileMode.Create)
+        Catch
+            fs.Close()
+            Throw
+        End Try
 
         fs.Seek(0, SeekOrigin.Begin)
 
@@ -64,8 +69,6 @@ Public Class MyOSM
                         End If
                     End While
 
-                    sts.AppendLine(s)
-
                     If val = filtre Then
                         rtto.Write(sts.ToString)
                     End If
@@ -97,7 +100,7 @@ Public Class MyOSM
     Private Function GetTagValue(ByVal s As String) As String
         If s.IndexOf("""highway""") > 0 Then
             Dim pos As Integer = s.IndexOf("v=")
-            Dim endpos As Integer = s.IndexOf("""", pos + 4)
+            Dim endpos As Integer = s.IndexOf("""", pos + 3)
 
             Return s.Substring(pos + 3, endpos - pos - 3)
         End If
