@@ -79,12 +79,14 @@ Namespace Formats.Externes
             mLastIndex = ""
             mPathSHP = ""
             mPathMSH = ""
+            IsDBF = False
             If TabShapeSELRAZO IsNot Nothing Then
                 Try
                     TabShapeSELRAZO.EffaceFichier()
                 Catch ex As Exception
 
                 End Try
+                TabShapeSELRAZO = Nothing
 
             End If
         End Sub
@@ -114,10 +116,12 @@ Namespace Formats.Externes
             Catch ex As InvalidCastException
                 DBA.CloseRecordset()
                 DBA.CloseConnexion()
+                If IsREadOnly Then IO.File.SetAttributes(mRep & mName & ".dbf", FileAttributes.ReadOnly)
                 Exit Sub
             Catch ex As Exception
                 DBA.CloseRecordset()
                 DBA.CloseConnexion()
+                If IsREadOnly Then IO.File.SetAttributes(mRep & mName & ".dbf", FileAttributes.ReadOnly)
                 Exit Sub
             End Try
 
@@ -154,15 +158,17 @@ Namespace Formats.Externes
                     IO.File.SetAttributes(mRep & mName & ".shx", FileAttributes.Normal)
                 End If
                 FD = New IO.FileInfo(mRep & mName & ".shx")
-                ' Any failure while reading the index is ignored, leaving the offset lists as far
-                ' as they were filled.
+                ' Any failure while reading the index empties the offset lists and marks the index
+                ' as missing.
                 TabByteIndex = GetByteArray(mRep & mName & ".shx")
                 GetTabIndex()
                 If IsREadOnly Then
                     IO.File.SetAttributes(mRep & mName & ".shx", FileAttributes.ReadOnly)
                 End If
             Catch ex As Exception
-
+                mOffsetIndex.Clear()
+                mLengthIndex.Clear()
+                IsSHX = False
             End Try
         End Sub
 
@@ -231,7 +237,7 @@ Namespace Formats.Externes
         End Function
 
         Private Sub OpenReader(ByVal Path As String)
-            mFR = New FileStream(Path, FileMode.Open)
+            mFR = New FileStream(Path, FileMode.Open, FileAccess.Read)
             mSR = New BinaryReader(mFR)
         End Sub
 
@@ -342,8 +348,8 @@ Namespace Formats.Externes
             mName = FD.Name.Substring(0, FD.Name.LastIndexOf("."))
             mRep = FD.DirectoryName & IO.Path.DirectorySeparatorChar
             If IO.File.Exists(mRep & mName & ".shx") Then
-                GetSHX()
                 IsSHX = True
+                GetSHX()
             End If
         End Sub
 
@@ -367,16 +373,17 @@ Namespace Formats.Externes
             FD = New IO.FileInfo(mRep & mName & ".shp")
 
             OpenReader(mRep & mName & ".shp")
-            ' Conversion errors are swallowed and the reader is always closed. The attribute table
-            ' is still written afterwards.
+            ' Conversion errors are passed to the caller and the reader is always closed. The
+            ' attribute table is written afterwards when one was loaded.
             Try
                 SaveSHPtoMSH()
             Catch ex As Exception
-
+                If IsREadOnly Then IO.File.SetAttributes(mRep & mName & ".shp", FileAttributes.ReadOnly)
+                Throw
             Finally
                 CloseReader()
             End Try
-            SetFiltreTable(mPathMSH)
+            If TabShapeSELRAZO IsNot Nothing Then SetFiltreTable(mPathMSH)
             If IsREadOnly Then
                 IO.File.SetAttributes(mRep & mName & ".shp", FileAttributes.ReadOnly)
             End If
@@ -406,9 +413,10 @@ Namespace Formats.Externes
                     TabShapeSELRAZO.Fichier = TabShapeSELRAZO.Fichier
                 End If
 
-                ' The loop count comes from the attribute table, so the index must hold at least N
-                ' entries, one for each attribute row in the same order.
-                Dim Nombre As Integer = TabShapeSELRAZO.N
+                ' The loop count comes from the attribute table when one was loaded, else from the
+                ' index. With a table, the index must hold at least N entries, one for each
+                ' attribute row in the same order.
+                Dim Nombre As Integer = If(TabShapeSELRAZO IsNot Nothing, TabShapeSELRAZO.N, mOffsetIndex.Count)
                 ' An empty FiltreIndex means no filter, so every record is exported. A filter that
                 ' matches nothing also leaves the list empty.
                 If FiltreIndex.Count > 0 Then
@@ -450,7 +458,7 @@ Namespace Formats.Externes
                 Next
 
             Catch ex As Exception
-
+                Throw
             Finally
                 MSH.CloseWriter()
             End Try
