@@ -72,7 +72,8 @@ Public Class MyDEM
                 myBinary.BaseStream.Seek(Index, IO.SeekOrigin.Begin)
                 Dim myRead(2) As Byte
                 myRead = myBinary.ReadBytes(2)
-                ' BitConverter uses the machine's byte order.
+                ' The file is big-endian, so the bytes are reversed on little-endian machines.
+                If BitConverter.IsLittleEndian Then Array.Reverse(myRead)
                 MyInt16 = System.BitConverter.ToInt16(myRead, 0)
             Catch ex As Exception
 
@@ -94,10 +95,13 @@ Public Class MyDEM
         ' ULXMAP and ULYMAP are pixel centres, this picks the nearest cell.
         Dim Ligne As Integer = (ULYMAP - Location.Y) / YDIM
         Dim Colonne As Integer = (Location.X - ULXMAP) / XDIM
+        If Colonne >= NCols Then
+            Return -1
+        End If
 
         ' For example, X = -19.9125 and Y = 89.9125 give row 10 and column 10, so Index = 2 * (10
-        ' * 4800 + 10) + 1 = 96021.
-        Index = 2 * (Ligne * NCols + Colonne) + 1
+        ' * 4800 + 10) = 96020.
+        Index = 2 * (Ligne * NCols + Colonne)
         Return Index
     End Function
 End Class
