@@ -195,6 +195,7 @@ Partial Public Class MyMIGtoMSH
             Dim x As Double = Buffer(IndX - 1)
             Dim y As Double = Buffer(IndY - 1)
             PointTmp = New Carte.Couches.Points.MyVille
+            PointTmp.ID = NumPoint
             PointTmp.Coord = New MyTriPoint(x, y)
 
             SetPointToMSH(PointTmp)
@@ -1182,6 +1183,7 @@ Partial Public Class MyMIGtoMSH
         SetNameEtPath(Path)
 
         For Each Calc In Cers
+            Pt = Nothing
             If CType(Calc, Carte.Couches.Cercles.MyCercle).oP IsNot Nothing AndAlso CType(Calc, Carte.Couches.Cercles.MyCercle).oP.oC IsNot Nothing Then
                 Pttmp = CType(Calc, Carte.Couches.Cercles.MyCercle).Coord
                 p = CType(Calc, Carte.Couches.Cercles.MyCercle).Rayon
@@ -1291,7 +1293,7 @@ Partial Public Class MyMIGtoMSH
 
         ' Only these shapes close the files, and Point3D matches through PolyLine3D.
         Select Case Shape
-            Case ShapesEnum.Point, ShapesEnum.PolyLine, ShapesEnum.Polygon, ShapesEnum.PolyLine3D
+            Case ShapesEnum.Point, ShapesEnum.PolyLine, ShapesEnum.Polygon, ShapesEnum.PolyLine3D, ShapesEnum.Flux, ShapesEnum.Cercle
                 CloseFiles(False, False)
         End Select
     End Sub
