@@ -255,6 +255,7 @@ Namespace Formats.MSH
 
                 ' Each row becomes one 20-byte point record.
                 T1 = New Carte.Couches.MyVille
+                T1.Identifiant = NomFichier
                 T1.Coord = New MyTriPoint(X, Y)
                 SetPointToMSH(T1)
             Next
@@ -827,6 +828,9 @@ Namespace Formats.MSH
             FWMSH.Write(BitConverter.GetBytes(C.mPts((0)).mOp(0).Y))
             FWMSH.Write(BitConverter.GetBytes(C.mPts((0)).mOp(1).X))
             FWMSH.Write(BitConverter.GetBytes(C.mPts((0)).mOp(1).Y))
+
+            Me.FWMSX.Write(BitConverter.GetBytes(Me.NumItem))
+            Me.FWMSX.Write(BitConverter.GetBytes(Me.PosItem))
 
             Me.NumItem += 1
             Me.PosItem += (36)
