@@ -122,7 +122,7 @@ Public Class MyMSH
     End Sub
 
     Friend Function GetByteArray(ByVal Path As String) As Byte()
-        Dim mFR As New System.IO.FileStream(Path, IO.FileMode.Open)
+        Dim mFR As New System.IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         mFR.Seek(0, IO.SeekOrigin.Begin)
         Dim mSR As New IO.BinaryReader(mFR)
         mSR.BaseStream.Seek(0, IO.SeekOrigin.Begin)
@@ -430,8 +430,9 @@ Public Class MyMSH
 
         End If
 
-        ' IA must have been assigned above. A file with no record of its declared shape creates no
-        ' layer and reaches here with IA still Nothing.
+        ' IA is normally assigned above. A file with no record of its declared shape creates no
+        ' layer and reaches here with IA still Nothing, leaving nothing to close or index.
+        If Me.IA Is Nothing Then Exit Sub
         If Not Me.IA.TableSELRAZO Is Nothing Then
             Me.IA.TableSELRAZO.CloseTable()
         End If
@@ -1030,6 +1031,11 @@ Public Class MyMSH
         Dim X2 As Double = BitConverter.ToDouble(B, Me.Index + 16)
         Dim Y2 As Double = BitConverter.ToDouble(B, Me.Index + 24)
 
+        If Version < 91 AndAlso (Me.Bounds.Width > 0 And Me.Bounds.Height > 0) Then
+            Y1 = Me.Bounds.Y + (Me.Bounds.Bottom - Y1)
+            Y2 = Me.Bounds.Y + (Me.Bounds.Bottom - Y2)
+        End If
+
         'Projection
         Dim IsTransformed As Boolean = False
         If (Not Me.Cs.mProjection Is Nothing) AndAlso (Not Me.mProjection Is Nothing) Then
@@ -1043,11 +1049,6 @@ Public Class MyMSH
             X2 = PF2.X
             Y2 = PF2.Y
             IsTransformed = TR.HasTransformed
-        End If
-
-        If Version < 91 AndAlso (Me.Bounds.Width > 0 And Me.Bounds.Height > 0) Then
-            Y1 = Me.Bounds.Y + (Me.Bounds.Bottom - Y1)
-            Y2 = OrigineBounds.Bottom - (Y2 - OrigineBounds.Y)
         End If
 
         ' The radius is half the distance from (X1, Y1) to (X2, Y1), so only the X span counts.
@@ -1371,8 +1372,8 @@ Public Class MyMSH
         End If
 
         If ReflectFactor = -1 Then
-            Y1 = 1 - Y1
-            Y2 = 1 - Y2
+            Y1 = OrigineBounds.Bottom - Y1
+            Y2 = OrigineBounds.Bottom - Y2
         End If
 
         Rayon = MyTriPoint.Distance(New MyTriPoint(X1, Y1), New MyTriPoint(X2, Y1)) / 2
