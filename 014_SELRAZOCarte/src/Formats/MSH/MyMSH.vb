@@ -197,6 +197,7 @@ Partial Public Class MyMSH
     Public Sub Ouvre()
 
         B = GetByteArray(Path:=IO.Path.Combine(mRep, mName & ".msh"))
+        If B Is Nothing Then Return
 
         TraiteBytes()
 
@@ -900,7 +901,7 @@ Partial Public Class MyMSH
                 If VT >= DebPart(VI) Then
                     VI += 1
                     NOV1 = NbPts(VI - 1, DebPart, VT2)
-                    C.PtsChemin = New MyTriPointArray
+                    If VI = 1 Then C.PtsChemin = New MyTriPointArray
                     cmpt = 0
                 End If
             End If
@@ -1150,7 +1151,7 @@ Partial Public Class MyMSH
         If Version < 91 Then
             If Bounds.Width > 0 And Bounds.Height > 0 Then
                 Y = (Bounds.Y + (Bounds.Bottom - Y))
-                Y2 = (OrigineBounds.Bottom - (Y2 - OrigineBounds.Y))
+                Y2 = (Bounds.Y + (Bounds.Bottom - Y2))
             End If
         End If
 
@@ -1546,7 +1547,7 @@ Partial Public Class MyMSH
         End If
 
         If ReflectFactor = -1 Then
-            Y = 1 - Y : Y2 = 1 - Y2
+            Y = OrigineBounds.Bottom - Y : Y2 = OrigineBounds.Bottom - Y2
         End If
 
         VRay = MyTriPoint.Distance(New MyTriPoint(X, Y), New MyTriPoint(X2, Y)) / 2
@@ -1739,6 +1740,7 @@ Partial Public Class MyMSH
             End If
             Longueur -= Debut
             OpenReader()
+            If mSR Is Nothing Then Return Nothing
             ' The reader is closed on both paths, so no handle on the .msh outlives a single item
             ' read.
             If CLng(Debut) + Longueur > mSR.BaseStream.Length Then
@@ -1764,6 +1766,7 @@ Partial Public Class MyMSH
         mRep = F.DirectoryName
 
         OpenReader()
+        If mSR Is Nothing Then Exit Function
         mSRLength = mSR.BaseStream.Length
         B = GetByteArrayAlaVolee(0, 100)
         CloseReader()
