@@ -124,16 +124,17 @@ Namespace Formats.MSH
 			End If
 		End Function
 		Friend Function GetByteArray(ByVal Path As String) As Byte()
-			Dim _Fstr As New System.IO.FileStream(Path, IO.FileMode.Open)
-			_Fstr.Seek(0, IO.SeekOrigin.Begin)
-			Dim Breader As New IO.BinaryReader(_Fstr)
-			Breader.BaseStream.Seek(0, IO.SeekOrigin.Begin)
-			' CInt throws OverflowException for files longer than Int32.MaxValue bytes.
-			Dim Bytes(CInt(Breader.BaseStream.Length)) As Byte
-			Bytes = Breader.ReadBytes(CInt(Breader.BaseStream.Length))
-			Breader.Close()
-			_Fstr.Close()
-			Return Bytes
+			Using _Fstr As New System.IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+				_Fstr.Seek(0, IO.SeekOrigin.Begin)
+				Dim Breader As New IO.BinaryReader(_Fstr)
+				Breader.BaseStream.Seek(0, IO.SeekOrigin.Begin)
+				' CInt throws OverflowException for files longer than Int32.MaxValue bytes.
+				Dim Bytes(CInt(Breader.BaseStream.Length)) As Byte
+				Bytes = Breader.ReadBytes(CInt(Breader.BaseStream.Length))
+				Breader.Close()
+				_Fstr.Close()
+				Return Bytes
+			End Using
 
 		End Function
 		Friend Sub GetFileInfo(ByVal Path As String)
@@ -322,7 +323,8 @@ Namespace Formats.MSH
 			Dim Minmax As New MyMINMAX
 			If x > 10000 Or x < 0 Then Return Minmax
 			If y > 100000 Or y < 0 Then Return Minmax
-			If Pos + 44 + x * 4 + y * 16 > B.Length Then Return Minmax
+			' A 3D point takes 24 bytes, X, Y and Z, as the writer puts them.
+			If Pos + 44 + x * 4 + y * 24 > B.Length Then Return Minmax
 			Dim Part(x - 1) As Integer
 
 
@@ -337,9 +339,9 @@ Namespace Formats.MSH
 			Dim NbPoints As Integer
 			Dim j As Integer = 0
 			For i2 As Integer = 0 To y - 1
-				Dim XX As Double = BitConverter.ToDouble(B, Index + (i2) * 16)
-				Dim YY As Double = BitConverter.ToDouble(B, Index + 8 + (i2) * 16)
-				Dim ZZ As Double = BitConverter.ToDouble(B, Index + 16 + (i2) * 16)
+				Dim XX As Double = BitConverter.ToDouble(B, Index + (i2) * 24)
+				Dim YY As Double = BitConverter.ToDouble(B, Index + 8 + (i2) * 24)
+				Dim ZZ As Double = BitConverter.ToDouble(B, Index + 16 + (i2) * 24)
 
 				If CurPart < Part.Length Then
 					If i2 >= Part(CurPart) Then
