@@ -109,7 +109,7 @@ Public Class AssistCARTE
     Private Sub NotOKForSuivant() Handles MSHOuvre1.NotOKForSuivant, MSHChoixIDVar1.NotOKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMSH
-                MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantKOPrecedentKO
+                MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantKOPrecedentOK
             Case EtapeEnum.ChoixID
                 MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantKOPrecedentOK
         End Select
@@ -118,7 +118,7 @@ Public Class AssistCARTE
     Private Sub OKForSuivant() Handles MSHOuvre1.OKForSuivant, MSHChoixIDVar1.OKForSuivant
         Select Case Etape
             Case EtapeEnum.OuvreMSH
-                MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantOKPrecedentKO
+                MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantOKPrecedentOK
             Case EtapeEnum.ChoixID
                 MSHBoutons1.State = MSHBoutons.TypeDeBarre.SuivantOKPrecedentOK
             Case EtapeEnum.ImportXLS
@@ -139,6 +139,7 @@ Public Class AssistCARTE
             If MSHBoutons1.Genere.Checked Then
                 RaiseEvent AffichePGM(Syntaxe)
             End If
+            RaiseEvent Compile(Syntaxe)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
     End Sub
