@@ -180,12 +180,21 @@ Namespace Formes.Assistants
             If Code <> Nothing Then
                 ' A single existing .shp is converted here directly; otherwise (folder mode) the
                 ' generated script is raised for compiling.
-                If System.IO.File.Exists(RenvoiFichier(FSource.Text, ".shp", False)) Then
+                If Not IO.Directory.Exists(RenvoiPath(RSource.Text)) AndAlso System.IO.File.Exists(RenvoiFichier(FSource.Text, ".shp", False)) Then
                     If FDest.Text <> "" Then
+                        If Not IO.File.Exists(Me.SHP.mPathSHP) OrElse Me.SHP.mPathSHP.ToUpper <> RenvoiFichier(FSource.Text, ".shp", False).ToUpper Then
+                            Me.SHP.Init(RenvoiFichier(FSource.Text, ".shp", False))
+                            Me.NbObjets.Text = Me.SHP.mOffsetIndex.Count.ToString
+                        End If
                         ' The chosen projection is given to the buffer before saving so the .msh
                         ' file uses it.
                         If Not (Me.mProjection Is Nothing) Then Me.SHP.mProjection = Me.mProjection
-                        Me.SHP.SaveAs(RenvoiFichier(FDest.Text, ".msh", False))
+                        Try
+                            Me.SHP.SaveAs(RenvoiFichier(FDest.Text, ".msh", False))
+                        Catch ex As Exception
+                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Sauvegarde")
+                            Exit Sub
+                        End Try
                         If Genere.Checked Then
                             RaiseEvent AffichePGM(Code)
                         End If
