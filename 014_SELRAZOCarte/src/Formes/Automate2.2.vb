@@ -191,6 +191,8 @@ Public Class Automate2
         Cmd = Cmd & "  Keep " & Variable.Nom & " ;" & vbCrLf
         Cmd = Cmd & "Fintab ;" & vbCrLf
 
+        IO.File.Delete(RenvoiFichier("TEMP._ListeIDClasse"))
+
         RaiseEvent Compile(Cmd, False, False)
 
         If IO.File.Exists(RenvoiFichier("TEMP._ListeIDClasse")) Then
@@ -268,7 +270,6 @@ Public Class Automate2
                 Next
 
                 mCC.mCarte.Remove(ArrID, True)
-                Table.CloseTable()
 
                 mCC.mCarte.ConstruitIDIndex()
 
@@ -278,14 +279,14 @@ Public Class Automate2
                 Application.DoEvents()
                 Me.Invalidate(True)
                 Dim MSH As New MyMSH
-                If mCs.TaSELRAZO Is Nothing Then Exit Function
-                If Not File.Exists(mCs.TaSELRAZO.Fichier) Then Exit Function
+                If mCs.TaSELRAZO Is Nothing Then Exit For
+                If Not File.Exists(mCs.TaSELRAZO.Fichier) Then Exit For
                 Dim FInfo As New FileInfo(mCs.TaSELRAZO.Fichier)
                 ' The mesh file sits beside the table and has the same base name, for example
-                ' zones.tab gives zones.msh. If the table or this file is missing, the method
-                ' returns at once, and the restore and deletions at the end are not reached.
+                ' zones.tab gives zones.msh. If the table or this file is missing, the loop
+                ' stops at once, and the restore and deletions at the end still run.
                 Dim FichierMSH As String = FInfo.DirectoryName & "\" & FInfo.Name.Substring(0, FInfo.Name.LastIndexOf(".")) & ".msh"
-                If Not File.Exists(FichierMSH) Then Exit Function
+                If Not File.Exists(FichierMSH) Then Exit For
                 MSH.GetFileInfoAlaVolee(FichierMSH, mCC.mCarte.mProjection)
                 ' Geometry is read again from the .msh file by each zone's original position in
                 ' the file. Because of this, the indices stay valid after other zones have been
@@ -442,6 +443,8 @@ Public Class Automate2
             End If
         Next
 
+        Table.CloseTable()
+
         TInfo.Text = "Fin du traitement."
 
         IO.File.Delete(RenvoiFichier("TEMP._ListeClasses"))
@@ -449,6 +452,9 @@ Public Class Automate2
 
         ' After the loop the map shown by CartesControl is rebuilt from mCs, so the full map is
         ' back on screen once processing ends or is interrupted.
+        If Not mCC.mCarte Is Nothing Then
+            mCC.mCarte.Dispose()
+        End If
         mCC.mCarte = CType(mCs.Clone, SELRAZO.Carte.Base.MyCartes)
         mCC.mCarte.OpenPathMIGetMSH()
         mCC.mCarte.SetPictureBox(mCC)
@@ -521,23 +527,25 @@ Public Class Automate2
 
     Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click
         If IsApplique Then
+            Dim WasLock As Boolean = IsLock
             IsLock = True
             Dim I As Integer
             For I = 0 To ListeClasses.Items.Count - 1
                 ListeClasses.Items(I).Checked = True
             Next
-            IsLock = False
+            IsLock = WasLock
         End If
     End Sub
 
     Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
         If IsApplique Then
+            Dim WasLock As Boolean = IsLock
             IsLock = True
             Dim I As Integer
             For I = 0 To ListeClasses.Items.Count - 1
                 ListeClasses.Items(I).Checked = False
             Next
-            IsLock = False
+            IsLock = WasLock
         End If
     End Sub
 
