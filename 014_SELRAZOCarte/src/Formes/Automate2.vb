@@ -203,7 +203,7 @@ Partial Public Class Automate2
         Dim SELRAZOCode As String = "Tab TEMP._ListeIDClasse ;" & vbCrLf
         SELRAZOCode &= "  Ouvre TEMP._ListeID ;" & vbCrLf
 
-        Dim v As Carte.Base.Variables.MyVariable = mSelectedCouches.Variables(mCs.IDIndex)
+        Dim v As Carte.Base.Variables.MyVariable = mSelectedCouches.Variables(mSelectedCouches.IDIndex)
         Dim Atr As Carte.Base.Variables.MyVariable = mSelectedCouches.Variables.Variable(ListVar.Text)
         If MyVariable.IsTypeNumeric(Atr.mType) Then
             ' A numeric class shown with a decimal comma is written with a dot, e.g. "3,5" becomes
@@ -214,6 +214,7 @@ Partial Public Class Automate2
         End If
         SELRAZOCode &= "  Keep " & v.Nom & " ;" & vbCrLf
         SELRAZOCode &= "Fintab ;" & vbCrLf
+        File.Delete(Selrazo.Config.Fonctions.RenvoiFichier("TEMP._ListeIDClasse", ".selrazo", False))
         RaiseEvent Compile(SELRAZOCode, False, False)
         If File.Exists(Selrazo.Config.Fonctions.RenvoiFichier("TEMP._ListeIDClasse", ".selrazo", False)) Then BindListeID()
         Return File.Exists(Selrazo.Config.Fonctions.RenvoiFichier("TEMP._ListeIDClasse", ".selrazo", False))
