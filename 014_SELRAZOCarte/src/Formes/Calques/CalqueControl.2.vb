@@ -74,6 +74,9 @@ Namespace Formes.Calques
 
             ' Rows are rebuilt from scratch: row i shows the layer at OrderDraw(i), not the layer
             ' at index i.
+            For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+                Me.Controls(i).Dispose()
+            Next
             Me.Controls.Clear()
             For i As Integer = 0 To mGR.Carte.BmpListe.Count - 1
                 Dim bmp As IBmpCalque = mGR.Carte.BmpListe(i)
@@ -278,7 +281,7 @@ Namespace Formes.Calques
                         ' Dragging up puts it before.
                         If c.Top < ci.Top Then
                             mGR.Carte.BmpListe.InsertAfter(mGR.Carte.BmpListe.GetIndiceOrder(ci.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
-                        ElseIf c.Top > ci.Top + ci.Height Then
+                        ElseIf c.Top >= ci.Top + ci.Height Then
                             mGR.Carte.BmpListe.InsertBefore(mGR.Carte.BmpListe.GetIndiceOrder(ci.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
                         End If
                         ClearTempCalque()
