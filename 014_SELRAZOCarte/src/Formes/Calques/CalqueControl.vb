@@ -285,7 +285,7 @@ Namespace Formes.Calques
             ' layer and notify the host, and that happens after IsLock is released.
             C.BMPCalque.IsVisible = C.IsVisible
             If TypeOf C.BMPCalque.oB Is MyCoucheFactory Then
-                If IsLock Then Exit Sub
+                If IsLock Then Me.Cursor = Cursors.Default : Exit Sub
                 IsLock = True
                 Dim IA As MyCoucheFactory = C.BMPCalque.oB
                 IA.IsCoucheVisible(False) = C.IsVisible
@@ -391,6 +391,7 @@ Namespace Formes.Calques
 
                 If Me.Controls.Contains(TempCalque) Then Me.Controls.Remove(TempCalque)
                 TempCalque.Dispose()
+                TempCalque = Nothing
 
                 IsLock = False
             End If
