@@ -38,6 +38,9 @@ Public Class Calques
         If mGR Is Nothing Then Exit Sub
 
         If mGR.mCarte Is Nothing Then Exit Sub
+        For I As Integer = Me.Controls.Count - 1 To 0 Step -1
+            Me.Controls.Item(I).Dispose()
+        Next
         Me.Controls.Clear()
         Dim C1 As Selrazo.Carte.Base.Divers.MyBMPCalque
         For I As Integer = 0 To mGR.mCarte.ListeBMP.Count - 1
@@ -155,7 +158,7 @@ Public Class Calques
                     ' dragged upward, it goes right before it.
                     If C.Top < C1.Top Then
                         mGR.mCarte.ListeBMP.InsertAfter(mGR.mCarte.ListeBMP.GetIndiceOrder(C1.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
-                    ElseIf C.Top > C1.Top + C1.Height Then
+                    ElseIf C.Top > C1.Top Then
                         mGR.mCarte.ListeBMP.InsertBefore(mGR.mCarte.ListeBMP.GetIndiceOrder(C1.BMPCalque.Nom), TempCalque.BMPCalque.Nom)
                     End If
                     ' The ghost must go before ReInitialisationPartielle, because BringToFront
