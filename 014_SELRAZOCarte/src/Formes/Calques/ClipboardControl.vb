@@ -41,11 +41,9 @@ Public Class ClipBoardControl
                 Exit Sub
             Else
 
-                ' The handler was only added when mCarte was set, so it is only removed under the
-                ' same condition.
-                If mGR.mCarte IsNot Nothing Then
-                    RemoveHandler mGR.ClipBoardChanged, AddressOf Initialisation
-                End If
+                ' The handler is removed whatever the current map state, since it was added when
+                ' mGR was set.
+                RemoveHandler mGR.ClipBoardChanged, AddressOf Initialisation
 
                 mGR = GR
                 If mGR IsNot Nothing AndAlso mGR.mCarte IsNot Nothing Then
@@ -102,7 +100,11 @@ Public Class ClipBoardControl
     Friend Sub Supprimer(ByVal Sender As Object)
         For i As Integer = Me.Controls.Count - 1 To 0 Step -1
             If Me.Controls.Item(i) Is Sender Then
+                Dim C1 As MyClipBoard = CType(Me.Controls.Item(i), MyClipBoard)
                 Me.Controls.RemoveAt(i)
+                RemoveHandler C1.Coller, AddressOf ClipClick
+                RemoveHandler C1.Supprimer, AddressOf Supprimer
+                C1.Dispose()
                 Me.Invalidate(True)
                 mGR.Focus()
                 Exit For
@@ -145,9 +147,8 @@ Public Class ClipBoardControl
                     Dim Ca As Selrazo.Carte.Base.MyCarte
                     For i As Integer = 0 To CoucheF.SelectedIDs.Count - 1
                         Ca = CType(mGR.mCarte.Item(CoucheF.SelectedIDs.Item(i)), Selrazo.Carte.Base.MyCarte)
-                        ' A copied label goes only to the map's labels with the same ID. Any other
-                        ' item is cast to MyBackground, and a different type throws
-                        ' InvalidCastException.
+                        ' A copied label goes only to the map's labels with the same ID. A copied
+                        ' background goes to the map itself, and any other type changes nothing.
                         If TypeOf ICLIP Is Selrazo.Carte.Couches.MyEtiquette Then
                             Dim etq As Selrazo.Carte.Couches.MyEtiquette = CType(ICLIP, Selrazo.Carte.Couches.MyEtiquette)
 
@@ -158,7 +159,7 @@ Public Class ClipBoardControl
                                 End If
                             Next
 
-                        Else
+                        ElseIf TypeOf ICLIP Is Selrazo.Utilities.Dessin.MyBackground Then
                             Ca.GetProprietesFrom(CType(ICLIP, Selrazo.Utilities.Dessin.MyBackground))
                         End If
                     Next
