@@ -53,7 +53,7 @@ Namespace Formes.Calques
             Dim sb As New SolidBrush(C)
 
             ' The text is centred both ways in the whole client area.
-            e.Graphics.DrawString(T, F, sb, r)
+            e.Graphics.DrawString(T, F, sb, r, sf)
             sb.Dispose()
             sf.Dispose()
         End Sub
@@ -61,13 +61,17 @@ Namespace Formes.Calques
         Private Sub MyLink_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MouseEnter
             ' The new font keeps the current family and size with only Underline set. Leave
             ' restores Regular.
-            F = New Font(F, FontStyle.Underline)
+            Dim old As Font = F
+            F = New Font(old, FontStyle.Underline)
+            If old IsNot Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font Then old.Dispose()
             C = Color.Blue
             Invalidate()
         End Sub
 
         Private Sub MyLink_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MouseLeave
-            F = New Font(F, FontStyle.Regular)
+            Dim old As Font = F
+            F = New Font(old, FontStyle.Regular)
+            If old IsNot Global.SELRAZO.Config.Déclarations.CONFIG.DONNEES.Font Then old.Dispose()
             C = Color.Black
             Invalidate()
         End Sub
