@@ -49,14 +49,15 @@ Public Class DessinCalqueProprietes
 	Private Sub PApercu_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PApercu.Paint
 		If mBack Is Nothing Then Exit Sub
 
-		Dim pRect As New Rectangle(e.ClipRectangle.X, e.ClipRectangle.Y, e.ClipRectangle.Width, e.ClipRectangle.Height)
+		Dim pRect As Rectangle = PApercu.ClientRectangle
 		Dim oRect As New RectangleF(pRect.X, pRect.Y, pRect.Width, pRect.Height)
 
 		Dim o As New Drawing2D.GraphicsPath
-		o.AddRectangle(e.ClipRectangle)
+		o.AddRectangle(pRect)
 
 		' The background is drawn before the text so the label sits on top of it.
 		mBack.Draw(e.Graphics, o, True)
+		o.Dispose()
 
 		Dim gCol As Color = Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
 
@@ -65,12 +66,14 @@ Public Class DessinCalqueProprietes
 		pSF.Alignment = StringAlignment.Near
 
 		' An empty label falls back to the layer name, so the preview always shows some text.
+		Dim gBrush As New SolidBrush(gCol)
 		If LabelCalque.Text <> "" Then
-			e.Graphics.DrawString(LabelCalque.Text, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(gCol), oRect, pSF)
+			e.Graphics.DrawString(LabelCalque.Text, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, gBrush, oRect, pSF)
 		Else
-			e.Graphics.DrawString(mNom, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(gCol), oRect, pSF)
+			e.Graphics.DrawString(mNom, Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont, gBrush, oRect, pSF)
 		End If
 
+		gBrush.Dispose()
 		pSF.Dispose()
 	End Sub
 #End Region
@@ -81,6 +84,7 @@ Public Class DessinCalqueProprietes
 
 
 	Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+		If mBack Is Nothing Then Exit Sub
 		mBack.SetBackgroundSimple()
 
 		PApercu.Invalidate()
