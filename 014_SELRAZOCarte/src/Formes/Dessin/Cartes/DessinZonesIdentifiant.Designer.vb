@@ -566,6 +566,7 @@ Partial Class DessinZonesIdentifiant
         Me.Text = "Dessin de zone"
         Me.PanelControls.ResumeLayout(False)
         Me.HBBand1.ResumeLayout(False)
+        Me.HBBand2.ResumeLayout(False)
         CType(Me.NumZone, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
