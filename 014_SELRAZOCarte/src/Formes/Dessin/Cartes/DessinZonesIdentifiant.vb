@@ -913,8 +913,11 @@ Public Class DessinZonesIdentifiant
             ' GetPolysPoint snaps through TreeQuadIndex, so the index is rebuilt after Bounds is
             ' updated. This lets the new outline be snapped to at once.
             mPolys.ReBuildSpatialIndex()
+            Dim WasLocked As Boolean = IsLock
+            IsLock = True
             ReInitLID()
             ListeID.Text = AddID.Text
+            IsLock = WasLocked
             mSelPoints.Clear()
             ' Clearing mPoly here means a successful finalization never triggers the empty-shape
             ' removal in Button1_Click.
