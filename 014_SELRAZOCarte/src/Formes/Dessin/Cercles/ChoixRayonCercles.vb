@@ -56,6 +56,7 @@ Public Class ChoixRayonCercles
         If mCC.mCarte Is Nothing Then
             MsgBox("Vous devez d'abord ouvrir un fond de carte Cynorel (.msh) avant de continuer", MsgBoxStyle.Information, "Rayon")
             Me.Close()
+            Exit Sub
         End If
 
         ' Without TableSELRAZO there are no attributes to list, so loading stops here before
