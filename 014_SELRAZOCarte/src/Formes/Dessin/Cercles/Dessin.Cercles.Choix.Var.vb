@@ -93,6 +93,7 @@ Public Class ChoixRayonCercles
 
 
         If Me.ArraySelection Is Nothing = False Then
+            If VR Is Nothing Then Exit Sub
             For k As Integer = 0 To ArraySelection.Count - 1
                 ' Selection entries are positions in the file. An entry with no matching circle is
                 ' skipped.
