@@ -77,7 +77,7 @@ Public Class DessinCercles
             For i = 0 To group.Count - 1
                 ListeID.Items.Add(group.Item(i).ID)
             Next
-            If mCercles.CleExiste(SelGR.Text) Then
+            If group.ItemExiste(SelID.Text) Then
                 ListeID.Text = SelID.Text
             Else
                 If group.Count > 0 Then ListeID.Text = ListeID.Items(0)
@@ -209,7 +209,7 @@ Public Class DessinCercles
                 mCercles.Item(SelGR.Text).Remove(SelID.Text)
                 mCercles.Item(SelGR.Text).IsRecreerSelrazo = False
                 ReInitLID()
-                ' ReInitLID sets ListeID to the removed identifier. Clearing it leaves nothing
+                ' ReInitLID may select another identifier of the group. Clearing it leaves nothing
                 ' selected.
                 ListeID.Text = ""
                 Redraw()
