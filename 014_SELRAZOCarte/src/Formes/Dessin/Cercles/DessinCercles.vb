@@ -60,7 +60,7 @@ Public Class DessinCercles
             For I = 0 To GR.Count - 1 Step 1
                 ListeID.Items.Add(GR(I).Identifiant)
             Next
-            If mCercles.CleExiste(SelGR.Text) Then
+            If GR.ItemExiste(SelID.Text) Then
                 ListeID.Text = SelID.Text
             Else
                 If GR.Count > 0 Then ListeID.Text = ListeID.Items(0)
