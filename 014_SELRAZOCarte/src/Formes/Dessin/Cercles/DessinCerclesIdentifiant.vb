@@ -363,7 +363,9 @@ Partial Public Class DessinCerclesIdentifiant
         End If
 
         ' Rewrites the current point in the newly chosen unit system.
-        SetCoordonnees()
+        If Not mSelPoint Is Nothing Then
+            SetCoordonnees()
+        End If
     End Sub
 #End Region
 
@@ -455,11 +457,13 @@ Partial Public Class DessinCerclesIdentifiant
         Return VR
     End Function
     ''' <summary>
-    ''' Scales the entered radius by the ratio of current to original bounds width. For example,
-    ''' radius 10000 with Bounds.Width 2000 and OrigineBounds.Width 1000 gives 20000.
+    ''' Converts the entered radius into pixels on the map box, measured along X from the selected
+    ''' point, so the preview grows when zooming in.
     ''' </summary>
     Private Function GetRayonCarte() As Double
-        Return GetRayon() * mCC.mCarte.Bounds.Width / mCC.mCarte.OrigineBounds.Width
+        Dim PtC As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(mSelPoint)
+        Dim PtR As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(mSelPoint.X + GetRayon(), mSelPoint.Y))
+        Return Math.Abs(PtR.X - PtC.X)
     End Function
 
     Private Function GetPointCarte(ByVal PtReel As MyTriPoint) As PointF
