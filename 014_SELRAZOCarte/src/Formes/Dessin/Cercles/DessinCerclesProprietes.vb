@@ -70,7 +70,7 @@ Partial Public Class DessinCerclesProprietes : Inherits Selrazo.Windows.Forms.My
     Private Sub DessinCerclesProprietes_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Gives the handlers a target when the dialog was built without a map.
         If mCercles Is Nothing Then mCercles = New MyCercles()
-        mBounds = mCarte.Bounds
+        If mCarte IsNot Nothing Then mBounds = mCarte.Bounds
  
     End Sub
 
