@@ -300,7 +300,7 @@ Public Class DiagrammeVSUP
     End Sub
     Private Sub Button4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button4.Click
 
-
+        If IA.Variables Is Nothing Then Exit Sub
         Dim LC As MyVariables
         LC = IA.Variables.GetVarsSupPotentielles
 
