@@ -54,8 +54,9 @@ Public Class DiagrammeVSUP
             Me.Liste.Items.Add(ss)
         Next
         Me.Liste.Text = Me.IA.Graphs.TypeGraph.ToString
+        Dim sameH As Boolean = Me.IA.Graphs.IsSameHeight
         Me.IsValueComparable.Checked = Me.IA.Graphs.IsValueComparable
-        Me.IsNotSameHeight.Checked = Me.IA.Graphs.IsSameHeight
+        Me.IsNotSameHeight.Checked = Not sameH
         Me.InitListeEtiquettes()
         Me.Initialise()
         ' Called directly so the symbol and label panels match the current type at load. The
@@ -125,8 +126,9 @@ Public Class DiagrammeVSUP
         If l.Count > 0 Then
             ' Defaults to the first label. The stored EtiquetteID is kept only if it is still in
             ' the list.
+            Dim storedID As String = Me.IA.Graphs.EtiquetteID
             Me.ListeEtiquettes.Text = l(0)
-            If l.Contains(Me.IA.Graphs.EtiquetteID) Then Me.ListeEtiquettes.Text = Me.IA.Graphs.EtiquetteID
+            If l.Contains(storedID) Then Me.ListeEtiquettes.Text = storedID
         End If
         Me.IsLock = False
     End Sub
