@@ -198,7 +198,7 @@ Partial Public Class DessinEncart
         If mEncart Is Nothing Then Exit Sub
         Dim r As Double
         ' Lets a dot be typed where the current culture expects a comma as decimal separator.
-        Dim sr As String = RGR.Text.Replace(".", ",")
+        Dim sr As String = RGR.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         ' Text that is non-numeric, zero or negative is ignored, so the previous ratio stays in
         ' force while the user is still typing.
         If Not IsNumeric(sr) Then Exit Sub
