@@ -240,6 +240,7 @@ Namespace Formes.Dessin.Duplication
                     ' The anchor is read before removal because the inset can no longer be found
                     ' by name afterwards.
                     Dim anchor As SELRAZO.Carte.Base.Divers.AncreEnum = mEncarts.ItemByLibelle(ListeGR.Text).Ancre
+                    If mEncart Is mEncarts.ItemByLibelle(ListeGR.Text) Then mEncart = Nothing
                     mEncarts.Remove(mEncarts.ItemByLibelle(ListeGR.Text).Calque)
                     mEncarts.oC.DockManager.RedrawByBlock(anchor)
                     mEncarts.oC.RedrawBMPFinal()
