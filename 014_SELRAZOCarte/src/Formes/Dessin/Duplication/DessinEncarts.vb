@@ -176,6 +176,7 @@ Public Class DessinEncarts
 				' The anchor is read before removal because the inset cannot be looked up by name
 				' afterwards; its dock block is then redrawn.
 				Dim Ancre As AncreEnum = mEncarts.ItemByLibelle(ListeGR.Text).Ancre
+				If Not mEncart Is Nothing AndAlso mEncart.mLibelle = Me.ListeGR.Text Then mEncart = Nothing
 				mEncarts.Remove(mEncarts.ItemByLibelle(Me.ListeGR.Text).Calque)
 				mEncarts.oC.DockManager.RedrawByBlock(Ancre)
 				mEncarts.oC.RedrawBMPFinal()
