@@ -26,8 +26,10 @@ Public Class Effet3D
     End Sub
 
     Private Sub ArrierePlan_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Init()
-        Lock = False
+        If mAP Is Nothing = False Then
+            Init()
+            Lock = False
+        End If
     End Sub
 
     Friend Sub ReinitProprietes()
