@@ -53,7 +53,7 @@ Partial Public Class DessinEtiquettesProprietes
         Filtre.Text = R.Filtre
         Libelle.Text = R.MacroTexte
         ' Runs under Lock so setting LTri.Text does not trigger a TriIndex write.
-        If R.mTriIndex > -1 AndAlso R.mTriIndex < mVs.Count Then LTri.Text = mVs.Item(R.mTriIndex).Nom
+        If Not mVs Is Nothing AndAlso R.mTriIndex > -1 AndAlso R.mTriIndex < mVs.Count Then LTri.Text = mVs.Item(R.mTriIndex).Nom
 
         Lock = False
     End Sub
