@@ -100,7 +100,7 @@ Public Class DessinEtiquettesProprietes
         Dim t As Couches.MyEtiquette
         ' Prefers the stored label with the same ID on the parent as the base, so the table file
         ' and index come from it rather than from the edited clone.
-        If mEtiquette.ParentObjet.CountEtiquette > 0 And Not String.IsNullOrEmpty(mEtiquette.ID) Then
+        If mEtiquette.ParentObjet.CountEtiquette > 0 And Not String.IsNullOrEmpty(mEtiquette.ID) AndAlso mEtiquette.ParentObjet.ItemEtiquette(mEtiquette.ID, 0) IsNot Nothing Then
             t = mEtiquette.ParentObjet.ItemEtiquette(mEtiquette.ID, 0).Clone
         Else
             t = mEtiquette.Clone
@@ -129,6 +129,7 @@ Public Class DessinEtiquettesProprietes
             Filtre.Text = Frm.GetSyntaxe
         End If
         Frm.Close()
+        Frm.Dispose()
     End Sub
 
     Private Sub ListVar_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListVar.SelectedIndexChanged
@@ -164,6 +165,8 @@ Public Class DessinEtiquettesProprietes
         Dim mybrush = New TextureBrush(b, System.Drawing.Drawing2D.WrapMode.Tile)
         ' The background is filled before the null check, so an empty preview is still painted.
         e.Graphics.FillRectangle(mybrush, Rect)
+        mybrush.Dispose()
+        b.Dispose()
         If Me.mEtiquette Is Nothing Then Exit Sub
         Dim t As Couches.MyEtiquette = mEtiquette.Clone
         Dim ox, oy As Integer
