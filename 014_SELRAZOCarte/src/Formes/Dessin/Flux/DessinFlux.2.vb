@@ -34,12 +34,12 @@ Namespace Formes.Dessin.Flux
 
         ''' <summary>
         ''' Setting Checked raises the CheckedChanged handlers only when the value actually changes.
-        ''' A change there copies the polygon layer's settings into mFlux and triggers a redraw
-        ''' while the window loads.
+        ''' A change there writes the flux layer's own settings back into mFlux and triggers a
+        ''' redraw while the window loads.
         ''' </summary>
         Private Sub DessinFlux_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-            IsDrawOnlyIntersect.Checked = mCC.mCarte.mPolygones.IsDrawOnlyIntersect
-            IsLegend.Checked = mCC.mCarte.mPolygones.IsLegend
+            IsDrawOnlyIntersect.Checked = mFlux.IsDrawOnlyIntersect
+            IsLegend.Checked = mFlux.IsLegend
             Init()
         End Sub
 
@@ -313,9 +313,8 @@ Namespace Formes.Dessin.Flux
             '
             Dim finfo As New System.IO.FileInfo(MT.Fichier)
             ' The group key is the file name without its extension. With "routes.csv" taken, it
-            ' tries "routes0", then "routes1", and so on. A file name with no dot makes Substring
-            ' throw ArgumentOutOfRangeException.
-            Dim cle As String = finfo.Name.Substring(0, finfo.Name.LastIndexOf("."))
+            ' tries "routes0", then "routes1", and so on. A file name with no dot is used whole.
+            Dim cle As String = System.IO.Path.GetFileNameWithoutExtension(finfo.Name)
             Dim Essai As String = cle
             Dim i As Integer = 0
             Do While mCC.mCarte.mFlux.CleExiste(Essai)
@@ -367,10 +366,10 @@ Namespace Formes.Dessin.Flux
                 MyGroupe.mTypeAnalyse = Couches.Flux.MyFlux.TypeAnalyse.Discret_et_Proportionnelle
             End If
             MT.CloseTable()
-            ReInitLGR()
-            ' SelGR is set after ReInitLGR, so the list may still show another group.
+            ' SelGR is set before ReInitLGR, so the list shows the newly opened group.
             ' Button3_Click below reads SelGR and therefore activates the newly opened group.
             SelGR.Text = Essai
+            ReInitLGR()
 
             Button3_Click(Nothing, Nothing)
             mCC.DataBind(False)
@@ -553,8 +552,8 @@ Namespace Formes.Dessin.Flux
             ' jointure
             If MF.TaSELRAZO Is Nothing Then
                 MsgBox("Aucune table .selrazo n'est associée aux flux." & vbCrLf & "Vous devez enregistrer les flux et réouvrir le fichier", MsgBoxStyle.Exclamation, "Mauvais format")
-                MF.TaSELRAZO = New SELRAZO.Data.MyTable
-                MF.TaSELRAZO.Fichier = MTA.Fichier
+                MTA.CloseTable()
+                Exit Sub
             End If
             '
             sf = MF.TaSELRAZO.mVariables(CInt(MF.mIDIndex)).Nom
