@@ -643,7 +643,7 @@ Namespace Formes.Dessin.Flux
         ''' or created, even if the ends were not assigned, so Button1 then closes the window.
         ''' </summary>
         Private Function Appliquer() As Boolean
-            mFlu = mFlux.Item(AddID.Text)
+            If Not IsModif Then mFlu = mFlux.Item(AddID.Text)
 
             If mFlu Is Nothing Then
                 If IndexOri > -1 And IndexDest > -1 Then
@@ -675,13 +675,19 @@ Namespace Formes.Dessin.Flux
 
 
                 mSelPoints.Clear()
-                mFlu = Nothing
+                If Not IsModif Then mFlu = Nothing
 
                 ' Reset the picked ends so the next flu starts with no origin or destination.
                 mIDOri = ""
                 mIDDest = ""
                 IndexOri = -1
                 IndexDest = -1
+                Mode = ModeEnum.Flux1
+                Dim IA As IAttributable = mCC.GetIAttributable(mFlux.TypeDeFluORI, mFlux.GRORI)
+                If IA IsNot Nothing Then
+                    IA.ActiverCouche()
+                End If
+                AfficheMode()
 
                 Redraw()
             End If
