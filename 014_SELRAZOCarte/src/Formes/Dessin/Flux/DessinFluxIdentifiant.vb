@@ -421,7 +421,7 @@ Partial Public Class DessinFluxIdentifiant
                 mCC.onMoveOnToolTip( e.X , e.Y )
                 mCC.IsCCHandled = False
             Catch ex As Exception
-
+                mCC.IsCCHandled = False
             End Try
             If Mode = ModeEnum.Flux2 Then
                 DessinFluxEnCours
@@ -537,9 +537,9 @@ Partial Public Class DessinFluxIdentifiant
         IsLock = False
     End Sub
     Private Function Appliquer( ) As Boolean
-        ' The link is looked up by the typed identifier, not by the list selection. A new link is
-        ' created only when both ends have been picked.
-        mFlu = mFlux( AddID.Text )
+        ' Outside edit mode, the link is looked up by the typed identifier, not by the list selection.
+        ' A new link is created only when both ends have been picked.
+        If Not IsModif Then mFlu = mFlux( AddID.Text )
         If mFlu Is Nothing Then
             If IndexOri > -1 And IndexDest > -1 Then
                 mFlu = New Selrazo.Carte.Couches.MyFlu
@@ -567,7 +567,7 @@ Partial Public Class DessinFluxIdentifiant
             ListeID.Text = AddID.Text
             OpenFluxPoints
             mSelPoints.Clear
-            mFlu = Nothing
+            If Not IsModif Then mFlu = Nothing
             mIDOri = ""
             mIDDest = ""
             IndexOri = -1
