@@ -571,6 +571,8 @@ Public Class DessinFluxIdentifiantsChemin
         If AddID.Text <> "" AndAlso mFlux.ItemExiste(AddID.Text) Then
             mFlux.Remove(AddID.Text)
             ReInitLID()
+            ChargeFluxPoints()
+            Redraw()
         End If
     End Sub
 
@@ -633,11 +635,12 @@ Public Class DessinFluxIdentifiantsChemin
             SupprimerFlux()
             mCC.P.Invalidate()
         ElseIf s = "C_AJOUTER" Then
-            Appliquer()
-            ' After saving, the route is cleared and the flow points are reloaded, so the saved
-            ' route can be snapped to.
-            mSelPoints.Clear()
-            ChargeFluxPoints()
+            If Appliquer() Then
+                ' After saving, the route is cleared and the flow points are reloaded, so the saved
+                ' route can be snapped to.
+                mSelPoints.Clear()
+                ChargeFluxPoints()
+            End If
         End If
     End Sub
 
@@ -653,7 +656,8 @@ Public Class DessinFluxIdentifiantsChemin
         End If
         ' With no current flow, an existing identifier has its path replaced, and an unknown
         ' identifier creates a new flow. When the typed identifier differs from the current
-        ' flow's, a new flow is made and the current one keeps its path.
+        ' flow's, the flow with that identifier is used or a new one is made, and the current one
+        ' keeps its path.
         If mFlu Is Nothing Then
             If mFlux.ItemExiste(AddID.Text) Then
                 mFlu = mFlux(AddID.Text) : mFlu.IsDessine = True
@@ -664,9 +668,13 @@ Public Class DessinFluxIdentifiantsChemin
             End If
         Else
             If mFlu.Identifiant <> AddID.Text Then
-                mFlu = New MyFlu : mFlu.Identifiant = AddID.Text : mFlu.IsDessine = True
-                mFlux.AddIfNotExist(mFlu)
-                ReInitLID()
+                If mFlux.ItemExiste(AddID.Text) Then
+                    mFlu = mFlux(AddID.Text) : mFlu.IsDessine = True
+                Else
+                    mFlu = New MyFlu : mFlu.Identifiant = AddID.Text : mFlu.IsDessine = True
+                    mFlux.AddIfNotExist(mFlu)
+                    ReInitLID()
+                End If
             End If
         End If
         ' Builds a fresh array instead of assigning mSelPoints, because the C_AJOUTER handler
