@@ -70,6 +70,7 @@ Namespace Formes.Dessin.Images
 		''' Clears the edited copy and repaints the map before detaching the handlers from it.
 		''' </summary>
 		Private Sub ArrierePlan_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+			If mCC.onImage IsNot Nothing Then mCC.onImage.Dispose()
 			mCC.onImage = Nothing
 			mCC.P.Invalidate()
 			RemoveHandlers()
@@ -144,6 +145,7 @@ Namespace Formes.Dessin.Images
 		Public Sub Supprime()
 			If IsNewCarte = False Then
 				' Removes by the combo's text, which can be typed rather than picked.
+				If mCC.onImage IsNot Nothing AndAlso mCC.onImage.Calque = LIm.Text Then TermineDeplacementIMAGE()
 				mImages.Remove(LIm.Text)
 				RedrawImages()
 				ReInitListeImages()
@@ -303,8 +305,10 @@ Namespace Formes.Dessin.Images
 					If mImages.IsOnImage(P.X, P.Y) = True Then
 						Dim MyIm As Carte.Couches.Images.MyImage = mImages.GetImage(P.X, P.Y)
 						If MsgBox("Voulez-vous supprimer l'image " & MyIm.FullPath & " ?", MsgBoxStyle.YesNo, "Suppression") = vbYes Then
+							If mCC.onImage IsNot Nothing AndAlso mCC.onImage.Calque = MyIm.Calque Then TermineDeplacementIMAGE()
 							mImages.Remove(MyIm.Calque)
 							RedrawImages()
+							ReInitListeImages()
 						End If
 					End If
 				End If
