@@ -228,8 +228,8 @@ Public Class CarteTestsM7
                 CynorelFenetresTests.Controle(Of Control)(S, "Nom").Text = "fondgeo"
                 CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(S, "Button2").PerformClick()
             End Sub
-        ' "Le raster est créé, souhaitez-vous l'importer maintenant ?": OK.
-        Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
+        ' "Le raster est créé, souhaitez-vous l'importer maintenant ?": Oui.
+        Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.Yes
         CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button5").PerformClick()
 
         Assert.Empty(Messages)

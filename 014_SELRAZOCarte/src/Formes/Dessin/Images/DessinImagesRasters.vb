@@ -340,7 +340,7 @@ Partial Public Class DessinImagesRasters
                     ' compared without regard to case.
                     If Path.Text.ToUpper <> o.FileName.ToUpper Then IO.File.Copy(Path.Text, o.FileName, True)
                     Me.CreeMIRFile(o.FileName)
-                    If MsgBox("Le raster est créé, souhaitez-vous l'importer maintenant sur la carte ?", MsgBoxStyle.Information, "Géoréférencement") = MsgBoxResult.Ok Then
+                    If MsgBox("Le raster est créé, souhaitez-vous l'importer maintenant sur la carte ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Géoréférencement") = MsgBoxResult.Yes Then
                         Dim k As String
                         k = Me.mCC.Carte.Rasters.GetFreeGroupe("Rasters ")
                         Me.mCC.Carte.Rasters.Add(k, New Selrazo.Carte.Couches.Rasters.MyRasters)
@@ -361,20 +361,23 @@ Partial Public Class DessinImagesRasters
         ' overwritten if present.
         Dim f As New IO.FileStream(Path.Substring(0, Path.LastIndexOf(".")) & ".mir", IO.FileMode.Create)
         Dim s As New IO.StreamWriter(f, System.Text.Encoding.GetEncoding("iso-8859-1"))
-        s.WriteLine("Fichier """ & FileName & """")
+        Try
+            s.WriteLine("Fichier """ & FileName & """")
 
-        ' A projection the user chose and checked takes priority over the map's projection. If
-        ' neither exists, no Projection line is written.
-        If Me.IsProj And Not mPr Is Nothing Then
-            s.WriteLine("Projection " & mPr.ProjID.ToString & "," & mPr.AngleUnite.ToString & "," & mPr.Unite.ToString & "," & mPr.TypeCoord.ToString)
-        ElseIf Not Me.mCC.Carte.Projection Is Nothing Then
-            s.WriteLine("Projection " & Me.mCC.Carte.Projection.ProjID.ToString & "," & Me.mCC.Carte.Projection.AngleUnite.ToString & "," & Me.mCC.Carte.Projection.Unite.ToString & "," & Me.mCC.Carte.Projection.TypeCoord.ToString)
-        End If
-        For i = 0 To Me.mPts.Count - 1
-            s.WriteLine(Me.GetLigne(i))
-        Next
-        s.Close()
-        f.Close()
+            ' A projection the user chose and checked takes priority over the map's projection. If
+            ' neither exists, no Projection line is written.
+            If Me.IsProj And Not mPr Is Nothing Then
+                s.WriteLine("Projection " & mPr.ProjID.ToString & "," & mPr.AngleUnite.ToString & "," & mPr.Unite.ToString & "," & mPr.TypeCoord.ToString)
+            ElseIf Not Me.mCC.Carte.Projection Is Nothing Then
+                s.WriteLine("Projection " & Me.mCC.Carte.Projection.ProjID.ToString & "," & Me.mCC.Carte.Projection.AngleUnite.ToString & "," & Me.mCC.Carte.Projection.Unite.ToString & "," & Me.mCC.Carte.Projection.TypeCoord.ToString)
+            End If
+            For i = 0 To Me.mPts.Count - 1
+                s.WriteLine(Me.GetLigne(i))
+            Next
+        Finally
+            s.Close()
+            f.Close()
+        End Try
     End Function
 
     Private Function GetLigne(ByVal i As Integer) As String
@@ -418,10 +421,11 @@ Partial Public Class DessinImagesRasters
     Private Sub XDest_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XDest.TextChanged, YDest.TextChanged
         If Me.Lock Then Exit Sub
         If Me.IsValideCoordonnees Then
-            ' The comma swap matches IsValideCoordonnees. The String to Double conversion follows
-            ' the current culture.
-            Dim x As Double = XDest.Text.Replace(".", ",")
-            Dim y As Double = YDest.Text.Replace(".", ",")
+            ' Both separators are mapped to the current culture's decimal separator before the
+            ' String to Double conversion.
+            Dim sep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            Dim x As Double = XDest.Text.Replace(".", sep).Replace(",", sep)
+            Dim y As Double = YDest.Text.Replace(".", sep).Replace(",", sep)
             If Me.IsLongLat.Checked Then
                 If mCC.Carte.Projection Is Nothing Then
                     Me.PtRefEnCours = New Parseur.GeoProjections.MyTriPoint(x, y)
@@ -466,8 +470,10 @@ Partial Public Class DessinImagesRasters
         If d = System.Windows.Forms.DialogResult.OK Then
             If IO.File.Exists(ldf.FileName) Then
                 Path.Text = ldf.FileName
+                Dim Ancienne As Bitmap = mImage
                 mImage = New Bitmap(Path.Text)
                 P.Image = mImage
+                If Not Ancienne Is Nothing Then Ancienne.Dispose()
                 TailleX.Text = mImage.Width
                 TailleY.Text = mImage.Height
                 ' A new image discards the current points. Saved points replace them only if the
@@ -510,10 +516,10 @@ Partial Public Class DessinImagesRasters
             pt1.ProjectionDestination = Me.mCC.Carte.Projection
             Try
                 Source = pt1.Transform(Source)
-                B.Add(Source)
             Catch ex As Exception
 
             End Try
+            B.Add(Source)
         Next
         Return B
     End Function
@@ -525,11 +531,11 @@ Partial Public Class DessinImagesRasters
             Exit Sub
         End If
         Dim DalleCreee As Boolean = False
-        ' Tiles start every DalleX pixels from 0 up to and including the image width. For example,
+        ' Tiles start every DalleX pixels from 0 up to but excluding the image width. For example,
         ' a width of 1000 with a step of 400 gives starts at 0, 400 and 800. The last tile runs
         ' past the edge, and that part is filled with the background colour.
-        For i As Integer = 0 To CInt(Me.TailleX.Text) Step CInt(Me.DalleX.Value)
-            For j As Integer = 0 To CInt(Me.TailleY.Text) Step CInt(Me.DalleY.Value)
+        For i As Integer = 0 To CInt(Me.TailleX.Text) - 1 Step CInt(Me.DalleX.Value)
+            For j As Integer = 0 To CInt(Me.TailleY.Text) - 1 Step CInt(Me.DalleY.Value)
                 Me.SetDalle(mImage, i, j)
                 DalleCreee = True
             Next
@@ -574,6 +580,7 @@ Partial Public Class DessinImagesRasters
             Case ".JPG" : ImgFormat = System.Drawing.Imaging.ImageFormat.Jpeg
             Case ".GIF" : ImgFormat = System.Drawing.Imaging.ImageFormat.Gif
             Case ".PNG" : ImgFormat = System.Drawing.Imaging.ImageFormat.Png
+            Case Else : ImgFormat = System.Drawing.Imaging.ImageFormat.Png
         End Select
         ImageBitmap.Save(FileName, ImgFormat)
         ImageBitmap.Dispose()
@@ -590,7 +597,11 @@ Partial Public Class DessinImagesRasters
         Dim f As New IO.FileStream(Path.Substring(0, Path.LastIndexOf(".")) & ".mir", IO.FileMode.Create)
         Dim s As New IO.StreamWriter(f, System.Text.Encoding.GetEncoding("iso-8859-1"))
         s.WriteLine("Fichier """ & FileName & """")
-        If Not Me.mPr Is Nothing Then s.WriteLine("Projection " & mPr.ProjID.ToString & "," & mPr.AngleUnite.ToString & "," & mPr.Unite.ToString & "," & mPr.TypeCoord.ToString)
+        If Me.IsProj And Not mPr Is Nothing Then
+            s.WriteLine("Projection " & mPr.ProjID.ToString & "," & mPr.AngleUnite.ToString & "," & mPr.Unite.ToString & "," & mPr.TypeCoord.ToString)
+        ElseIf Not Me.mCC.Carte.Projection Is Nothing Then
+            s.WriteLine("Projection " & Me.mCC.Carte.Projection.ProjID.ToString & "," & Me.mCC.Carte.Projection.AngleUnite.ToString & "," & Me.mCC.Carte.Projection.Unite.ToString & "," & Me.mCC.Carte.Projection.TypeCoord.ToString)
+        End If
 
         ' Each tile's reference file has two control points. Tile pixel (0,0) pairs with ptHaut1,
         ' and pixel (DalleX, DalleY) pairs with ptHaut2. Both map points come from the image
@@ -598,9 +609,9 @@ Partial Public Class DessinImagesRasters
         Dim ptBas1 As New PointF(0, 0)
         Dim ptBas2 As New PointF(Me.DalleX.Value, Me.DalleY.Value)
         ' The Y term flips rows because image rows grow downward while map Y grows upward. For
-        ' example, with BRef.X 1000, Pas.Width 2 and i 400, ptHaut1.X is 1000 + 399 * 2 = 1798.
-        Dim ptHaut1 As New PointF(BRef.X + (i - 1) * Pas.Width, BRef.Y + (CInt(Me.TailleY.Text) - (j + 1)) * Pas.Height)
-        Dim ptHaut2 As New PointF(BRef.X + (i + Me.DalleX.Value + 1) * Pas.Width, BRef.Y + (CInt(Me.TailleY.Text) - j - Me.DalleY.Value - 1) * Pas.Height)
+        ' example, with BRef.X 1000, Pas.Width 2 and i 400, ptHaut1.X is 1000 + 400 * 2 = 1800.
+        Dim ptHaut1 As New PointF(BRef.X + i * Pas.Width, BRef.Y + (CInt(Me.TailleY.Text) - j) * Pas.Height)
+        Dim ptHaut2 As New PointF(BRef.X + (i + Me.DalleX.Value) * Pas.Width, BRef.Y + (CInt(Me.TailleY.Text) - j - Me.DalleY.Value) * Pas.Height)
 
         s.WriteLine(Me.GetLigne(0, ptHaut1, ptBas1))
         s.WriteLine(Me.GetLigne(1, ptHaut2, ptBas2))
