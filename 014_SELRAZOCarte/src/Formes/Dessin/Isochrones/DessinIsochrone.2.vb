@@ -163,14 +163,16 @@ Public Class DessinIsochrone
             mIso.IsReseau = IsReseau.Checked
             mIso.FichierReseau = oC.mReseaux.Item(ListeReseaux.Text).FichierSourceMSH
         End If
-        ' With the box unchecked or no variable named, VarPoids keeps its previous value. An
-        ' unknown variable fails without a message.
+        ' With the box unchecked, VarPoids is cleared; with no variable named, it keeps its
+        ' previous value. An unknown variable fails without a message.
         If IsPoids.Checked AndAlso ListeVars.Text <> "" Then
             Dim MonVille = oC.mVilles.Item(ListeVilles.Text)
             If Not MonVille.TableSELRAZO.VariablesAttributs.VariableExiste(ListeVars.Text) Then
                 Return False
             End If
             mIso.VarPoids = ListeVars.Text
+        ElseIf Not IsPoids.Checked Then
+            mIso.VarPoids = ""
         End If
 
         'Ano 396
