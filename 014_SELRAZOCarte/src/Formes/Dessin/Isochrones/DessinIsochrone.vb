@@ -187,7 +187,7 @@ Public Class DessinIsochrone
         Next
 
         'Controle du champ du fichier de sortie
-        If FichierSortie.Text = "" And IsPolysCible.Checked = False Then
+        If FichierSortie.Text = "" And mIso.IsPolysCible = False Then
             MsgBox("Vous devez spécifier un fichier de sortie.", MsgBoxStyle.Information, "Saisie invalide")
             Exit Function
         End If
