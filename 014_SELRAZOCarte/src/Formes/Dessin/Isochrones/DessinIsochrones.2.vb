@@ -127,6 +127,7 @@ Public Class DessinIsochrones
         If mIsochrones.IsochroneExiste(ListeGR.Text) Then
             Select Case MsgBox("Etes-vous sûr de vouloir supprimer l'isochrone " & ListeGR.Text & " ?", MsgBoxStyle.OkCancel, "Suppression de l'isochrone " & ListeGR.Text)
                 Case MsgBoxResult.Ok
+                    If Not mIsochrone Is Nothing AndAlso mIsochrone.ID = ListeGR.Text Then mIsochrone = Nothing
                     mIsochrones.Remove(ListeGR.Text)
                     ' The final bitmap is rebuilt before the panel is invalidated, so the repaint
                     ' no longer shows the deleted zone.
