@@ -118,6 +118,7 @@ Public Class DessinIsochrones
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         If mIsochrones.IsochroneExiste(ListeGR.Text) Then
             If LANGMESSAGES.GetOkCancel("Carte.143", "GR", ListeGR.Text) = DialogResult.OK Then
+                If Not mIsochrone Is Nothing AndAlso mIsochrone.ID = ListeGR.Text Then mIsochrone = Nothing
                 mIsochrones.Remove(ListeGR.Text)
                 ' The final bitmap is rebuilt before the panel is invalidated so the deleted zone
                 ' disappears from the map.
