@@ -153,10 +153,10 @@ Public Class DessinObjets
                 mCC.Mode = Fonctions.ModificationMode.Normal
                 mCC.mSelObjet = Nothing
                 Info.Text = "Le groupe d'objets a été supprimé"
-                Me.ReInitLGR()
                 SelGR.Text = ""
                 SelID.Text = ""
                 AddID.Text = ""
+                Me.ReInitLGR()
                 Me.Redraw()
             Else
                 Info.Text = "Le groupe d'objets n'a pas été supprimé"
@@ -213,6 +213,10 @@ Public Class DessinObjets
             If mObjets(SelGR.Text).ObjetExiste(SelID.Text) Then
                 Info.Text = "L'identifiant " & SelID.Text & " associé au groupe d'objets " & SelGR.Text & " a bien été supprimé"
                 Me.mObjets(SelGR.Text).Remove(SelID.Text)
+                If mCC.Mode = Fonctions.ModificationMode.DessinObjets Then
+                    mCC.Mode = Fonctions.ModificationMode.Normal
+                    mCC.mSelObjet = Nothing
+                End If
                 Me.ReInitLID()
                 Me.Redraw()
             Else
