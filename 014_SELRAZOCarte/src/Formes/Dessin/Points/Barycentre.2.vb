@@ -109,10 +109,10 @@ Namespace Formes.Dessin.Points
             mh = New SELRAZO.Carte.Formats.MSH.MyMIGtoMSH
             Try
                 ' The last four characters are removed, such as a dot plus a three-letter
-                ' extension. A failure here is ignored because the data file is already replaced.
+                ' extension. A failure here is reported to the user because the data file is already replaced.
                 mh.Save(Vs.TaSELRAZO.Fichier.Substring(0, Vs.TaSELRAZO.Fichier.Length - 4), Vs, mCC.mCarte.mProjection, mCC.mCarte.OrigineBounds, False)
             Catch ex As Exception
-
+                MsgBox("Le fichier carte (.msh) n'a pas pu être enregistré : " & ex.Message, MsgBoxStyle.Exclamation, "Calcul de barycentre")
             End Try
             'Recharger les données
             mCC.mDC.OuvreDonnees(Vs.TaSELRAZO.Fichier)
