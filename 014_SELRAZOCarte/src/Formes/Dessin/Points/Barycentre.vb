@@ -140,6 +140,7 @@ Partial Public Class Barycentre
             ' Drops the last four characters, the extension, e.g. "pts.msh" gives "pts".
             MyMotm.Save(Vs.TableSELRAZO.Fichier.Substring(0, Vs.TableSELRAZO.Fichier.Length - 4), Vs, mCC.mCarte.Projection, mCC.mCarte.OrigineBounds, False)
         Catch ex As Exception
+            MsgBox("L'enregistrement du groupe de points a échoué : " & ex.Message, MsgBoxStyle.Exclamation, "Calcul de barycentre")
         End Try
 
         ' The data is reopened from the rewritten file before rebinding and redrawing, so the new
