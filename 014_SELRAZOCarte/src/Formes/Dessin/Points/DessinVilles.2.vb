@@ -82,7 +82,7 @@ Partial Public Class DessinVilles
         For i = 0 To Noeud.Count - 1
             ListeID.Items.Add(Noeud.Item(i).ID)
         Next
-        If mVilles.CleExiste(SelGR.Text) Then
+        If Noeud.ItemExiste(SelID.Text) Then
             ListeID.Text = SelID.Text
         ElseIf Noeud.Count > 0 Then
             ListeID.Text = ListeID.Items(0)
@@ -142,7 +142,7 @@ Partial Public Class DessinVilles
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If mCC.Mode = Fonctions.ModificationMode.DessinVilles Then Button3_Click(Nothing, Nothing)
-        If mVilles.CleExiste(AddGR.Text) = False Then
+        If mVilles.CleExiste(AddGR.Text) = False AndAlso AddGR.Text <> "" Then
 
 
             Dim VILLESLiaisons As MyVilles
@@ -158,6 +158,8 @@ Partial Public Class DessinVilles
                 VillesProprietes.mVilles.Dispose()
                 Me.Visible = True
             Else
+                VillesProprietes.mVilles.Dispose()
+                VillesProprietes.Dispose()
                 Me.Visible = True
                 Exit Sub
             End If
@@ -308,6 +310,7 @@ Partial Public Class DessinVilles
 
                         mPoint = mGR.Item(SelID.Text)
                         mPoint.ID = AddID.Text
+                        SelID.Text = AddID.Text
                         ReInitLID()
                     End If
                 End If
@@ -378,13 +381,13 @@ Partial Public Class DessinVilles
         mIndVal = Vars.IndiceVariable(ValeursDialog.Valeur)
 
 
-        ' Without a table, the group gets one opened on the values file. The identifier name below
-        ' is then read from that file's variables.
+        ' Without a table, the join cannot be made; the user is told to save and reopen the map.
+        ' The values table is closed before leaving.
         If GR.TaSELRAZO Is Nothing Then
             MsgBox("Aucune table .selrazo n'est associée au fond de carte." + vbCrLf + _
                    "Vous devez enregistrer le fond de carte et le réouvrir", MsgBoxStyle.Exclamation, "Mauvais format")
-            GR.TaSELRAZO = New SELRAZO.Data.MyTable
-            GR.TaSELRAZO.Fichier = Tables.Fichier
+            Tables.CloseTable()
+            Exit Sub
         End If
 
 
@@ -558,6 +561,10 @@ Partial Public Class DessinVilles
     ''' </summary>
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim Diag As Diagrammes.DiagrammeVSUP
+        If mVilles.CleExiste(SelGR.Text) = False Then
+            Info.Text = "Le groupe sélectionné n'existe pas"
+            Exit Sub
+        End If
         Diag = New Dessin.Diagrammes.DiagrammeVSUP(mCC.mCarte, mVilles.Item(SelGR.Text))
         Me.Visible = False
         If Diag.ShowDialog <> System.Windows.Forms.DialogResult.OK Then
