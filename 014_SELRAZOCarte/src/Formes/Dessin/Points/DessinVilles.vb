@@ -77,7 +77,7 @@ Namespace Formes.Dessin.Points
                 ListeID.Items.Add(tmpVilles.Item(i).Identifiant)
             Next
 
-            If mVilles.CleExiste(SelGR.Text) Then
+            If tmpVilles.ItemExiste(SelID.Text) Then
                 ListeID.Text = SelID.Text
             Else
                 If tmpVilles.Count > 0 Then
@@ -455,6 +455,7 @@ Namespace Formes.Dessin.Points
 
 
         Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+            If Not mVilles.CleExiste(SelGR.Text) Then Exit Sub
             Dim tmp As New Selrazo.Carte.Formes.Dessin.Diagrammes.DiagrammeVSUP(mCC.mCarte, mVilles.Item(SelGR.Text))
             Visible = False
             If tmp.ShowDialog() = DialogResult.OK Then
