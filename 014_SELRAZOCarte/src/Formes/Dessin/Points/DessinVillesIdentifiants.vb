@@ -137,7 +137,13 @@ Namespace Formes.Dessin.Points
                     TY.Text = PTS.Y.ToString
                     IsLock = False
                 Catch ex As System.Exception
-
+                    IsLock = True
+                    IsLongLat.Checked = False
+                    LX.Text = "X"
+                    LY.Text = "Y"
+                    TX.Text = mSelPoint.X.ToString
+                    TY.Text = mSelPoint.Y.ToString
+                    IsLock = False
                 End Try
             Else
                 IsLock = True
@@ -219,7 +225,7 @@ Namespace Formes.Dessin.Points
             Next
 
             ' On Dessine le point défini par l'utilisateur
-            If mSelPoint IsNot Nothing AndAlso (mSelPoint.X > 0 And mSelPoint.Y > 0) Then
+            If mSelPoint IsNot Nothing AndAlso Not (mSelPoint.X = 0 And mSelPoint.Y = 0) Then
                 Dim R As PointF = mCC.mCarte.GetPTPBoxFromReelCoordonnees(mSelPoint)
                 Dim RcI As New Rectangle(R.X - 5, R.Y - 5, 10, 10)
                 ' Set after the loop, so only the selected point gets this colour. MP is created
@@ -403,6 +409,7 @@ Namespace Formes.Dessin.Points
                 Dim mV As MyVille = mVilles(AddID.Text)
                 mV.Coord = P
                 mV.IsDessine = True
+                mVilles.ReBuildSpatialIndex()
             Else
                 ' On ajoute une ville qui n'existe pas !
                 Dim mV As New MyVille
