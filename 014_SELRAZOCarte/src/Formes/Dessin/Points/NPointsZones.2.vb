@@ -81,9 +81,9 @@ Public Class NPointsZones
         Dim Vs_ As MyVariables = Vs.TaSELRAZO.VariablesAttributs
         Dim V As MyVariable = Vs_.Variable(VPoids.Text)
 
-        ' The weight variable must exist even in count mode. With no numeric variable, counting
+        ' The weight variable must exist unless counting by number. Without it, weighting
         ' stops with this message.
-        If V IsNot Nothing Then
+        If V IsNot Nothing OrElse BY_N.Checked Then
             Vs.SetParentCarte(mCarte)
             For i = 0 To Vs.Count - 1
                 Dim P As MyVille = Vs(i)
