@@ -191,6 +191,8 @@ Public Class NPointsZones
             Next
         Else
             MsgBox("La variable " & VPoids.Text & " n'existe pas.", MsgBoxStyle.Information, "Pondération")
+            ActivePolygones.ClosePTSItems()
+            ActivePolygones.ClosePTS()
             Exit Sub
         End If
 
