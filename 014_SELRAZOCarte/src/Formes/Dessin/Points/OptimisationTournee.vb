@@ -53,6 +53,13 @@ Public Class OptimisationTournee
 
     Private Sub OptimisationTournee_Closing(ByVal sender As Object, _
                                             ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' A close asked for during a run halts it, and the window closes once the run has returned.
+        If IsTraitement Then
+            mTsp.Halt = True
+            IsFermeture = True
+            e.Cancel = True
+            Exit Sub
+        End If
         ' The map's handlers are given back when the form closes.
         If IsHandled Then RemoveHandlers()
     End Sub
@@ -164,6 +171,7 @@ Public Class OptimisationTournee
     End Function
 
     Private IsTraitement As Boolean = False
+    Private IsFermeture As Boolean = False
     Private Function StartTSP()
         If Not IsValide() Then Exit Function
         IsTraitement = True
@@ -242,8 +250,13 @@ Public Class OptimisationTournee
         ' This blocks a re-entrant start from a click processed during DoEvents.
         If IsTraitement Then Exit Sub
         Interrompre.Visible = True
-        StartTSP()
-        Interrompre.Visible = False
+        Try
+            StartTSP()
+        Finally
+            IsTraitement = False
+            Interrompre.Visible = False
+        End Try
+        If IsFermeture Then Close()
     End Sub
 
     Private Sub Interrompre_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Interrompre.Click
@@ -412,6 +425,7 @@ Public Class OptimisationTournee
                 End If
             Next
             IsTraitement = False
+            If IsFermeture Then Close()
         End If
     End Sub
 
@@ -439,6 +453,7 @@ Public Class OptimisationTournee
 #End Region
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+        If IsTraitement Then Exit Sub
         If TspResult IsNot Nothing Then
             ' The road export runs only when every leg was fetched, one per city. A failed fetch
             ' in Button3_Click stops the loop early and leaves fewer legs, so this branch falls to
@@ -483,7 +498,7 @@ Public Class OptimisationTournee
                     Dim T As New MyTriPointArray
                     T.Add(V1.Coord.Clone)
                     T.Add(V2.Coord.Clone)
-                    RR.DistanceOriDest = currentCity.Distances(nextPoint)
+                    RR.DistanceOriDest = TspResult.CityList.Item(count).Distances(nextPoint)
                     Dim tr As New Carte.Base.MyPoint
                     tr.mOp = T
                     RR.mPts.Add(tr)
