@@ -77,6 +77,7 @@ Public Class PointsVersCercles
         'On recup l'index de la table de variables des attributs 
         l = Vs.TaSELRAZO.VariablesAttributs
         poids = l.Variable(VPoids.Text)
+        If poids Is Nothing Then Exit Sub
 
         ' Positions in the file are 1-based, from 1 to Count.
         For I As Integer = 1 To Vs.Count
