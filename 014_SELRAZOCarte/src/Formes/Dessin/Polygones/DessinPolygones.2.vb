@@ -50,7 +50,7 @@ Partial Public Class DessinPolygones
             For I As Integer = 0 To mPolys1.Count - 1
                 ListeID.Items.Add(mPolys1(I).ID)
             Next
-            If mPolys.CleExiste(SelGR.Text) Then
+            If mPolys1.ItemExiste(SelID.Text) Then
                 ListeID.Text = SelID.Text
             ElseIf mPolys1.Count > 0 Then
                 ListeID.Text = ListeID.Items(0)
@@ -100,8 +100,10 @@ Partial Public Class DessinPolygones
                 ' disposed.
                 mP.GetProprietesFromPolygones(dp.mPolys)
                 dp.mPolys.Dispose()
+                dp.Dispose()
                 Me.Visible = True
             Else
+                dp.Dispose()
                 Me.Visible = True
                 Return
             End If
@@ -197,8 +199,8 @@ Partial Public Class DessinPolygones
                 mPolys(SelGR.Text).Remove(SelID.Text)
                 mPolys(SelGR.Text).IsRecreerSelrazo = False
                 Me.ReInitLID()
-                ' ReInitLID copies SelID, which still holds the deleted ID, into the list text.
-                ' Clearing it keeps the removed ID from showing.
+                ' SelID still holds the deleted ID, so ReInitLID falls back to the first ID.
+                ' Clearing the list text leaves no ID selected.
                 ListeID.Text = ""
                 Me.Redraw()
             Else
