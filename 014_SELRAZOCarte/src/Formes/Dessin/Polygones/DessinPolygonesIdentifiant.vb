@@ -805,6 +805,7 @@ Public Class DessinPolygonesIdentifiant
     ''' </summary>
     Private Sub ReChargePoly()
         mSelPoints.Clear()
+        mSelectedIndex.Clear()
         mSelPoints = New MyTriPointArray
         mPoly = DirectCast(mPolys(AddID.Text), MyPolygone)
         If mPoly IsNot Nothing Then
@@ -1008,6 +1009,7 @@ Public Class DessinPolygonesIdentifiant
     ''' </summary>
     Private Sub ListeID_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListeID.SelectedIndexChanged
         If Me.IsLock Then Return
+        mSelectedIndex.Clear()
         Dim poly As Couches.MyPolygone = DirectCast(mPolys.Item(Me.ListeID.Text), Couches.MyPolygone)
         Me.AddID.Text = ListeID.Text
         If Not poly Is Nothing Then
@@ -1091,7 +1093,9 @@ Public Class DessinPolygonesIdentifiant
         ' trigger the identifier handlers.
         IsLock = True
         mPoly = DirectCast(mPolys.Item(AddID.Text), Couches.MyPolygone)
-        If mPoly IsNot Nothing Then
+        ' A new polygon is saved too once it has an identifier and 3 points, so its drawing is
+        ' kept under the zone it was drawn in.
+        If mPoly IsNot Nothing OrElse (AddID.Text <> "" AndAlso mSelPoints.Count > 2) Then
             Finalisation()
         End If
         ' NumZone is limited to 0–1000 in the designer, so the value always fits an Integer.
@@ -1120,6 +1124,7 @@ Public Class DessinPolygonesIdentifiant
     Private Sub AddID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddID.TextChanged
         If Me.IsLock Then Return
         IsLock = True
+        mSelectedIndex.Clear()
         Dim poly As Couches.MyPolygone = DirectCast(mPolys.Item(Me.AddID.Text), Couches.MyPolygone)
         If Not poly Is Nothing Then
             Me.ListeID.Text = AddID.Text
