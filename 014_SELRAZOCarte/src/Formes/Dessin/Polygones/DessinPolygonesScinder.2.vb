@@ -196,6 +196,7 @@ Partial Public Class DessinPolygonesScinder
                     If msg Then MsgBox("Le dernier point du dessin n'appartient pas au bord du polygone. Réessayez !", MsgBoxStyle.Information, "Découper des zones")
                     Return False
                 End If
+                If p.X = Me.mCC.mSelPoints(0).X And p.Y = Me.mCC.mSelPoints(0).Y Then Return False
             Else
                 If Me.IsOnContour(p) Then Return False
             End If
