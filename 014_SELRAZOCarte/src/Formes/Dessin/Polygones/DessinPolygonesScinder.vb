@@ -197,9 +197,9 @@ Public Class DessinPolygonesScinder
         Return False
     End Function
     ''' <summary>
-    ''' At least two points are needed. The first and last must sit on a border vertex, and every
-    ''' point in between must not. A middle point on the border fails silently, even when msg is
-    ''' True.
+    ''' At least two points are needed. The first and last must sit on two different border
+    ''' vertices, and every point in between must not. A middle point on the border, or a last point
+    ''' on the first one's vertex, fails silently, even when msg is True.
     ''' </summary>
     Private Function IsValide(ByVal msg As Boolean) As Boolean
 
@@ -225,6 +225,7 @@ Public Class DessinPolygonesScinder
                 End If
             Next
         End If
+        If GetIndiceDeb() = GetIndiceFin() Then Return False
         Return True
     End Function
 
@@ -374,12 +375,12 @@ Public Class DessinPolygonesScinder
 
         Next
         'Modif ID
-        sf(IDIndex) = NewID1
+        If IDIndex > -1 Then sf(IDIndex) = NewID1
         Vars.SetValues(sf)
         MTW.RempliTab(Vars, True)
 
         'Nouvelle Ligne   
-        sf(IDIndex) = NewID2
+        If IDIndex > -1 Then sf(IDIndex) = NewID2
 
         Vars.SetValues(sf)
         MTW.RempliTab(Vars, True)
@@ -655,7 +656,7 @@ Public Class DessinPolygonesScinder
         Dim iDeb As Integer = GetIndiceDeb()
         Dim iFin As Integer = GetIndiceFin()
 
-        ' When iDeb equals iFin, neither branch runs and both halves stay empty.
+        ' IsValide has refused iDeb = iFin, so one branch always fills both halves.
         If iFin < iDeb Then
             For i As Integer = iFin To iDeb
                 mPts1.Add(mOp(i))
@@ -692,8 +693,10 @@ Public Class DessinPolygonesScinder
             Next
         End If
 
+        If mCC.mDecoupePath1 IsNot Nothing Then mCC.mDecoupePath1.Dispose()
         mCC.mDecoupePath1 = New Drawing2D.GraphicsPath
         mCC.mDecoupePath1.AddPolygon(mPts1.ToTableauPointf)
+        If mCC.mDecoupePath2 IsNot Nothing Then mCC.mDecoupePath2.Dispose()
         mCC.mDecoupePath2 = New Drawing2D.GraphicsPath
         mCC.mDecoupePath2.AddPolygon(mPts2.ToTableauPointf)
     End Sub
