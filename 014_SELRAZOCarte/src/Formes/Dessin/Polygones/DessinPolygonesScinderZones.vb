@@ -106,6 +106,7 @@ Namespace Formes.Dessin.Polygones
         Private Sub NumZone_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumZone.ValueChanged
             ' The first preview outline is the major part and the second is the chosen part;
             ' Invalidate repaints the map so both are shown.
+            If Me.mOp1 Is Nothing Then Exit Sub
             Me.mCC.mDecoupePath1 = Me.mOp1.GetPath
 
 
@@ -224,9 +225,9 @@ Namespace Formes.Dessin.Polygones
         End Function
 
         Private Function IsValide(ByVal msg As Boolean) As Boolean
-            ' Apply accepts only a zone number of 1 or more, on an area that had more than one
+            ' Apply accepts any zone number from 0, on an area that had more than one
             ' part before the major part was removed.
-            If Me.mOp.Count > 1 And Me.NumZone.Value > 0 Then
+            If Not Me.mOp1 Is Nothing And Me.NumZone.Value >= 0 Then
                 Return True
             Else
                 Return False
@@ -287,12 +288,12 @@ Namespace Formes.Dessin.Polygones
             Next
 
             'Ajout de la ligne 1
-            Ligne(Index) = NewID1
+            If Index > -1 Then Ligne(Index) = NewID1
             Vars.SetValues(Ligne)
             Table2.RempliTab(Vars, True)
 
             'Ajout de la ligne 2
-            Ligne(Index) = NewID2
+            If Index > -1 Then Ligne(Index) = NewID2
             Vars.SetValues(Ligne)
             Table2.RempliTab(Vars, True)
 
