@@ -121,6 +121,7 @@ Public Class PositionRelativeEtiquettes
     End Sub
 
     Private Function IsOnEtiquette(ByVal px As Integer, ByVal py As Integer) As Boolean
+        If mEtiquette Is Nothing Then Return False
         Dim rel_x As Integer = CInt(px - PApercu.Width / 2)
         Dim rel_y As Integer = CInt(py - PApercu.Height / 2)
         Dim R As RectangleF = mEtiquette.REtiquette
