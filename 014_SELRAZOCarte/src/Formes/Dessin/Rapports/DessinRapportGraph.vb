@@ -72,16 +72,16 @@ Public Class DessinRapportGraph
         mParams.ListeHRef = ListeHRef.Text
 
 
-        Dim V1 As Double, V2 As Double
+        Dim V1 As Double = mParams.ParamLoi1, V2 As Double = mParams.ParamLoi2
         Try
-            ' The dot becomes a comma before CDbl, so "2.5" reads as 2,5 under a comma-decimal
-            ' culture. If the first parse throws, the second is skipped and both values stay 0.
-            V1 = CDbl(ParamLoi1.Text.Replace(".", ","))
-            V2 = CDbl(ParamLoi2.Text.Replace(".", ","))
+            ' A comma becomes a dot and the value is read with the invariant culture, so "2.5" and
+            ' "2,5" both read as 2.5 whatever the current culture. Each value is read on its own.
+            If Not Double.TryParse(ParamLoi1.Text.Replace(",", "."), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, V1) Then V1 = mParams.ParamLoi1
+            If Not Double.TryParse(ParamLoi2.Text.Replace(",", "."), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, V2) Then V2 = mParams.ParamLoi2
         Catch ex As Exception
 
         End Try
-        ' A value that cannot be read is stored as 0 rather than keeping the previous parameter.
+        ' A value that cannot be read keeps the previous parameter.
         mParams.ParamLoi1 = V1
         mParams.ParamLoi2 = V2
 
