@@ -12,6 +12,11 @@ Partial Public Class DessinRapportModeles
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        ' The preview bitmap and the report it shows are released with the dialog, however it closed.
+        If disposing Then
+            If mB IsNot Nothing Then mB.Dispose()
+            If mSelRapp IsNot Nothing Then mSelRapp.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 

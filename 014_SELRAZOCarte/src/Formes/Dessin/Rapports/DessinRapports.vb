@@ -211,6 +211,7 @@ Public Class DessinRapports
                 End If
             End If
         End If
+        DRM.Dispose()
 
     End Sub
 
