@@ -23,6 +23,7 @@ Partial Public Class DessinRapportModeles
             mSelRapp = Nothing
         End If
         If Not mB Is Nothing Then mB.Dispose()
+        mB = Nothing
         Dim D As New System.IO.DirectoryInfo(Repertoire)
         Dim ListeFichiers() As System.IO.FileInfo
         ' The folder shown in Rep must exist, or GetFiles throws before the list is rebuilt.
@@ -89,6 +90,7 @@ Partial Public Class DessinRapportModeles
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If Not mB Is Nothing Then mB.Dispose()
+        mB = Nothing
         If Not mSelRapp Is Nothing Then mSelRapp.Dispose()
         ' The path is rebuilt from the combo text, so a typed name works too; Fichier is set only
         ' when that file exists.
