@@ -24,10 +24,13 @@ Public Class DessinRastersProprietes
     End Sub
 
     Private Sub DessinRastersProprietes_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The parent is shown again in Fermer_Click.
+        ' The parent is shown again when this window closes.
         oP.Visible = False
         Init()
         Lock = False
+    End Sub
+    Private Sub DessinRastersProprietes_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        oP.Visible = True
     End Sub
     Private Sub Fermer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Fermer.Click
         oP.Visible = True
@@ -45,7 +48,7 @@ Public Class DessinRastersProprietes
         mRaster.Opacite = Me.Opac.Value
         If Redessine Then oP.Redraw()
     End Sub
-    Private Sub Opac_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Opac_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Opac.ValueChanged
         ReinitProprietes(True)
     End Sub
     Private Sub Button8_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button8.Click
@@ -74,7 +77,7 @@ Public Class DessinRastersProprietes
         ' This local oP hides the parent field here; the ReinitProprietes call below still reaches
         ' the field.
         Dim oP As New Selrazo.Utilities.Formes.Proprietes.ChoixCouleurTransparent(b, PTrans.BackColor)
-        If oP.ShowDialog <> DialogResult.None Then
+        If oP.ShowDialog = DialogResult.OK Then
             PTrans.BackColor = oP.P.BackColor
         End If
         b.Dispose()
@@ -82,8 +85,9 @@ Public Class DessinRastersProprietes
         ReinitProprietes(False)
     End Sub
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
+        ReinitProprietes(False)
         mRaster.ReCreerDalles()
-        ReinitProprietes(True)
+        oP.Redraw()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
