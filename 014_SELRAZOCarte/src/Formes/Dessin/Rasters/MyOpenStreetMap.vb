@@ -63,7 +63,8 @@ Public Class MyOpenStreetMap
     End Sub
 
     Private Sub Fermer_Click(sender As Object, e As EventArgs) Handles Fermer.Click
-        ' Changes are applied live, so closing only returns OK.
+        ' Opacity and activation are applied live; closing stores the API keys and returns OK.
+        SauveCles()
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 #Region "Proprietes"
@@ -74,6 +75,26 @@ Public Class MyOpenStreetMap
         ' reflects the state before this change.
         Dim MessageOpenStreet As Boolean = mCC.Carte.OpenRaster.IsActive()
 
+        SauveCles()
+        mO.mIsActive = Me.IsOpenStreet.Checked
+
+        ' CInt rounds to the nearest integer, with halves going to the even value.
+        mO.Opacite = CInt(Opac.Value)
+
+        If mO.mIsActive Then
+            mCC.OuvreOpenStreetMap(mO.mTileType, Redessine, Not MessageOpenStreet)
+        Else
+            ' Both handlers pass True, so turning the layer off always redraws.
+            If Redessine Then
+                mO.Redraw()
+                mCC.Carte.RedrawBMPFinal()
+                mCC.Picture.Invalidate()
+            End If
+        End If
+
+    End Sub
+
+    Private Sub SauveCles()
         ' An empty key leaves the stored MapQuest key unchanged; the config is only saved when the
         ' key differs, not on every opacity step.
         If ApiKey.Text <> "" And (mO.mTileType = Couches.Rasters.MyOpenStreetMap.TileTypeEnum.MapQuestRoads Or mO.mTileType = Couches.Rasters.MyOpenStreetMap.TileTypeEnum.MapQuestSatellite) Then
@@ -93,22 +114,6 @@ Public Class MyOpenStreetMap
                 Call Selrazo.Config.Configuration.MyCONFIG.Save()
             End If
         End If
-        mO.mIsActive = Me.IsOpenStreet.Checked
-
-        ' CInt rounds to the nearest integer, with halves going to the even value.
-        mO.Opacite = CInt(Opac.Value)
-
-        If mO.mIsActive Then
-            mCC.OuvreOpenStreetMap(mO.mTileType, Redessine, Not MessageOpenStreet)
-        Else
-            ' Both handlers pass True, so turning the layer off always redraws.
-            If Redessine Then
-                mO.Redraw()
-                mCC.Carte.RedrawBMPFinal()
-                mCC.Picture.Invalidate()
-            End If
-        End If
-
     End Sub
 
 #End Region
