@@ -64,7 +64,7 @@ Namespace Formes.Dessin.Reseaux
                 For i = 0 To Reseau.Count - 1
                     Me.ListeID.Items.Add(Reseau.Item(i).ID)
                 Next
-                If mReseaux.CleExiste(Me.SelGR.Text) Then
+                If Reseau.ItemExiste(Me.SelID.Text) Then
                     Me.ListeID.Text = Me.SelID.Text
                 ElseIf Reseau.Count > 0 Then
                     Me.ListeID.Text = Me.ListeID.Items(0)
@@ -117,6 +117,7 @@ Namespace Formes.Dessin.Reseaux
         'Ajouter un groupe
         Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
             ' The duplicate check runs before the dialog, so an existing name never opens it.
+            If Me.AddGR.Text = "" Then Me.Info.Text = "Le nom du groupe ne doit pas être vide" : Return
             If mReseaux.CleExiste(Me.AddGR.Text) Then Me.Info.Text = "Le groupe de réseaux existe déjà" : Return
             Dim Reseau As New MyReseaux
             Dim frm As New DessinReseauxProprietes(mCC.mCarte, Reseau)
@@ -127,8 +128,10 @@ Namespace Formes.Dessin.Reseaux
                 ' copied. Cancel returns without adding anything.
                 Reseau.GetProprietesFromReseaux(frm.mReseaux)
                 frm.mReseaux.Dispose()
+                frm.Dispose()
                 Me.Visible = True
             Else
+                frm.Dispose()
                 Me.Visible = True : Return
             End If
             ' The parent map is set before the group goes into mReseaux.
@@ -150,7 +153,7 @@ Namespace Formes.Dessin.Reseaux
                     frm.mReseaux.Dispose()
                     Redraw()
                 End If
-                frm.Close()
+                frm.Dispose()
                 Me.Visible = True
             End If
         End Sub
@@ -247,6 +250,7 @@ Namespace Formes.Dessin.Reseaux
                 If Reseau.ItemExiste(Me.SelID.Text) AndAlso (Not AddID.Text = "") AndAlso (Not Reseau.ItemExiste(AddID.Text)) Then
                     Dim cloneID As MyReseau = Reseau.Item(Me.SelID.Text)
                     cloneID.ID = Me.AddID.Text
+                    SelID.Text = AddID.Text : ReInitLID()
                 End If
             End If
         End Sub
@@ -344,11 +348,11 @@ Namespace Formes.Dessin.Reseaux
             Dim indValeur As Object = pParser.IndiceVariable(MMTV.Valeur)
             'Opération de jointure
             Dim NomColonneID As String
-            ' Without a .selrazo table, a new table pointing at the value file stands in as the
-            ' join's left side.
+            ' Without a .selrazo table there is no left side for the join, so the user is warned
+            ' and nothing is joined.
             If Reseau.TaSELRAZO Is Nothing Then
                 MsgBox("Aucune table .selrazo n'est associée au fond de carte." & vbCrLf & "Vous devez enregistrer le fond de carte et le réouvrir", MsgBoxStyle.Exclamation, "Mauvais format")
-                Reseau.TaSELRAZO = New MyTable : Reseau.TaSELRAZO.Fichier = FichierVar.Fichier
+                FichierVar.CloseTable() : Exit Sub
             End If
 
             ' The identifier column name is read while the table is open. Both tables are then
