@@ -177,13 +177,13 @@ Partial Public Class DessinReseaux
                 mReseaux.Remove(SelGR.Text)
                 mCC.BindNomGroupes()
                 Info.Text = "Le groupe de réseaux a été supprimé"
-                ReInitLGR()
-                ' ReInitLGR has already run, so SelGR is cleared afterwards. An empty SelGR makes
+                ' SelGR is cleared before Redraw and ReInitLGR. An empty SelGR makes
                 ' Redraw take the whole-map branch.
                 SelGR.Text = ""
                 SelID.Text = ""
                 AddID.Text = ""
                 Redraw()
+                ReInitLGR()
             Else
                 Info.Text = "Le groupe de réseaux n'a pas été supprimé"
             End If
@@ -251,6 +251,7 @@ Partial Public Class DessinReseaux
                 GR = mReseaux(SelGR.Text).Clone
                 mReseaux.Remove(SelGR.Text)
                 mReseaux.Add(AddGR.Text, GR)
+                SelGR.Text = AddGR.Text
                 mCC.BindNomGroupes()
                 ReInitLGR()
             End If
@@ -266,6 +267,7 @@ Partial Public Class DessinReseaux
             If RE.ItemExiste(SelID.Text) AndAlso AddID.Text <> "" AndAlso Not RE.ItemExiste(AddID.Text) Then
                 Dim R As Selrazo.Carte.Couches.MyReseau = RE(SelID.Text)
                 R.Identifiant = AddID.Text
+                SelID.Text = AddID.Text
             End If
         End If
     End Sub
