@@ -597,6 +597,7 @@ Public Class DessinReseauxIdentifiant
                 ' reload.
                 IsLock = True
                 NumZone.Value = ActiveZone
+                AddID.Text = mReseau.Identifiant
                 IsLock = False
                 mSelPoints.Clear()
                 ' A clone, so edits stay out of the network until Finalisation.
@@ -853,8 +854,9 @@ Public Class DessinReseauxIdentifiant
             ' Mise à jour du réseau
             mReseau.mPts(NumeroZone.ToString).mOp = mSelPoints.Clone
             mReseau.mPts(NumeroZone.ToString).CalculCentre()
-            mReseau.RecalculBounds()
+            ' Marked drawn first, so RecalculBounds takes the new points rather than reloading the file.
             mReseau.IsDessine = True
+            mReseau.RecalculBounds()
             ' The spatial index is rebuilt so that the new points become snap targets at once.
             mReseaux.ReBuildSpatialIndex()
             ReInitLID()
@@ -891,6 +893,9 @@ Public Class DessinReseauxIdentifiant
             mReseau = LR
             ' Loads the first zone of the selected network.
             mSelPoints = mReseau.mPts.Item(0).mOp.Clone()
+            AddID.Text = ListeID.Text
+            NumZone.Value = mReseau.mPts.Item(0).mZone
+            ActiveZone = mReseau.mPts.Item(0).mZone
         Else
             mReseau = Nothing
             ReInitLID()
