@@ -24,7 +24,6 @@ Partial Public Class Dijkstra
         Dij = New MyDijkstra(Rs, IsAllPoints)
         If Not Dij.IsInit Then
             MsgBox("Un problème est survenu lors de la création des noeuds.", MsgBoxStyle.Information, "Calcul du chemin le plus court")
-            Me.Close()
         End If
         ' Kept on top so the map stays visible and clickable behind the tool window.
         Me.TopMost = True
@@ -42,9 +41,31 @@ Partial Public Class Dijkstra
         ' outlives the window.
         mCC.mSelPointsChemin.Clear()
         mCC.P.Invalidate()
+
+        Dij.oRs.IsModeFenetreDijkstra = False
+        ' Restores the vertex display and selections only if this window switched vertices on. A
+        ' network that already showed them is left as it was, and a map already closed needs none.
+        If Dij.IsInit AndAlso Not oldIsSommet AndAlso mCC.mCarte IsNot Nothing Then
+            Dij.oRs.IsSommet = False
+
+            mCC.mSelSommets.Clear()
+            mCC.mSelSommetsDest.Clear()
+
+            'Reinitialise la carte bmp
+            mCC.mCarte.RedrawReseaux(False)
+            mCC.mCarte.RedrawBMPFinal()
+
+            mCC.P.Invalidate()
+
+            mCC.OpenPtsGroupeSelected()
+        End If
     End Sub
 
     Private Sub Dijkstra_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Not Dij.IsInit Then
+            Me.Close()
+            Return
+        End If
         ' Without an attribute table, no variables or nodes are listed and only the list columns
         ' are set up.
         If Dij.oRs.TableSELRAZO IsNot Nothing Then
@@ -318,24 +339,7 @@ Partial Public Class Dijkstra
     End Sub
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Restores the display only if this window switched vertices on. A network that already
-        ' showed them is left as it was.
-        If Not oldIsSommet Then
-            Dij.oRs.IsSommet = False
-            Dij.oRs.IsModeFenetreDijkstra = False
-
-            mCC.mSelSommets.Clear()
-            mCC.mSelSommetsDest.Clear()
-
-            'Reinitialise la carte bmp
-            mCC.mCarte.RedrawReseaux(False)
-            mCC.mCarte.RedrawBMPFinal()
-
-            mCC.P.Invalidate()
-
-            mCC.OpenPtsGroupeSelected()
-        End If
-
+        ' The display is restored by the FormClosing handler.
         Me.Close()
     End Sub
 
@@ -348,6 +352,7 @@ Partial Public Class Dijkstra
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+        If Dij.oRs.TableSELRAZO Is Nothing Then Return
         Dim ftLegende As New DessinEtiquettesProprietes(Dij.oRs.EtiquetteA, Dij.oRs.TableSELRAZO.VariablesAttributs)
         If ftLegende.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' The network keeps the result of Clone, not the dialog's own label instance.
@@ -361,6 +366,7 @@ Partial Public Class Dijkstra
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
+        If Dij.oRs.TableSELRAZO Is Nothing Then Return
         Dim ftLegende As New DessinEtiquettesProprietes(Dij.oRs.EtiquetteB, Dij.oRs.TableSELRAZO.VariablesAttributs)
         If ftLegende.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Dij.oRs.EtiquetteB = CType(ftLegende.mEtiquette.Clone, MyEtiquette)
