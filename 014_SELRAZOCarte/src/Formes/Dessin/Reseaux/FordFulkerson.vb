@@ -184,11 +184,11 @@ Namespace Formes.Dessin.Reseaux
         End Sub
 
         Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-            ' When node display was already on before opening, closing leaves the display flags
+            ' When node display was already on before opening, closing leaves node display
             ' and highlights as they are.
+            Ford.oRs.IsModeFenetreFordFulkerson = False
             If oldIsSommet = False Then
                 Ford.oRs.IsSommet = False
-                Ford.oRs.IsModeFenetreFordFulkerson = False
                 mCC.mSelSommets.Clear()
                 mCC.mSelSommetsDest.Clear()
                 mCC.mCarte.RedrawReseaux(False)
@@ -335,6 +335,7 @@ Namespace Formes.Dessin.Reseaux
         End Sub
 
         Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
+            If Ford.oRs.TableSELRAZO Is Nothing Then Exit Sub
             Dim oFormEtiquettes As New Etiquettes.DessinEtiquettesProprietes(Ford.oRs.EtiquetteA, Ford.oRs.TableSELRAZO.VariablesAttributs)
             Dim R As DialogResult = oFormEtiquettes.ShowDialog()
             If R = DialogResult.OK Then
@@ -344,9 +345,11 @@ Namespace Formes.Dessin.Reseaux
                 Ford.oRs.ChangeProprietesItems()
                 Redraw()
             End If
+            oFormEtiquettes.Dispose()
         End Sub
 
         Private Sub Button6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button6.Click
+            If Ford.oRs.TableSELRAZO Is Nothing Then Exit Sub
             Dim oFormEtiquettes As New Etiquettes.DessinEtiquettesProprietes(Ford.oRs.EtiquetteB, Ford.oRs.TableSELRAZO.VariablesAttributs)
             Dim R As DialogResult = oFormEtiquettes.ShowDialog()
             If R = DialogResult.OK Then
@@ -354,6 +357,7 @@ Namespace Formes.Dessin.Reseaux
                 Ford.oRs.ChangeProprietesItems()
                 Redraw()
             End If
+            oFormEtiquettes.Dispose()
         End Sub
     End Class
 
