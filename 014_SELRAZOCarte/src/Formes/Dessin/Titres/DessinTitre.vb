@@ -106,6 +106,8 @@ Public Class DessinTitre
                 s = "Fichier trop long"
             End If
             mTitre.mT.MacroTexte = s
+            ' Closing the reader closes the file as well.
+            myReader.Close()
             LoadTitre()
         End If
     End Sub
