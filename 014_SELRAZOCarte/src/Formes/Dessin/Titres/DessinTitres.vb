@@ -80,6 +80,8 @@ Partial Public Class DessinTitres
                 ReInitCL()
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Titre")
+            ReInitCL()
         End Try
 
     End Sub
