@@ -84,8 +84,8 @@ Public Class AllureGPS
     ''' Rejects non-numeric bounds and an end below the start. Equal bounds pass.
     ''' </summary>
     Private Function IsValide() As Boolean
-        Dim lDebDist As Integer = 0
-        Dim lFinDist As Integer = 0
+        Dim lDebDist As Double = 0
+        Dim lFinDist As Double = 0
         ' Dots become commas so either separator is read as the decimal mark under a culture that
         ' uses a comma.
         If Not Double.TryParse(DistanceDeb.Text.Replace(".", ","), lDebDist) Then
