@@ -57,6 +57,7 @@ Namespace Formes.Dessin.Traces
         ''' Paint and RedrawMAP poll it with Sleep until it clears.
         ''' </summary>
         Private LockBMP As Boolean
+        Private LockBMPSync As New Object
         Private LockThread As Boolean
         Private th As Threading.Thread
         Private Mode As ModeEnum
@@ -548,11 +549,13 @@ Namespace Formes.Dessin.Traces
             Dim mPointerP2Temp As Bitmap = New Bitmap(P2.Width, P2.Height)
             Dim tg As Graphics = Drawing.Graphics.FromImage(mPointerP2Temp)
             Dim gs As Drawing2D.GraphicsState = tg.Save()
-            While LockBMP
-                Threading.Thread.Sleep(5)
-            End While
-            ' Set only after the wait, so concurrent redraws take turns building the bitmap.
-            LockBMP = True
+            SyncLock LockBMPSync
+                While LockBMP
+                    Threading.Thread.Sleep(5)
+                End While
+                ' Set only after the wait, so concurrent redraws take turns building the bitmap.
+                LockBMP = True
+            End SyncLock
             ' The new bitmap is drawn at the current CadreBounds, so any drag offset must be
             ' cleared here.
             mPointP2 = New Point(0, 0)
@@ -592,7 +595,11 @@ Namespace Formes.Dessin.Traces
             tg.Dispose()
             ' mBMPCarte is replaced while LockBMP is still set, so Paint never draws a half-built
             ' image.
+            Dim oldBmp As Bitmap = mBMPCarte
             mBMPCarte = New Bitmap(P2.Width, P2.Height)
+            If oldBmp IsNot Nothing AndAlso P2.IsHandleCreated Then
+                P2.BeginInvoke(New MethodInvoker(AddressOf oldBmp.Dispose))
+            End If
             Dim g As Graphics = Drawing.Graphics.FromImage(mBMPCarte)
             g.DrawImage(mPointerP2Temp, 0, 0)
             g.Dispose()
