@@ -68,6 +68,7 @@ Public Class GraphTraceGPS
 		End If
 	End Sub
 	Private Sub GraphTraceGPS_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+		Lock = True
 		VInterDistance.Text = mGraph.mIntervalleDistance.ToString
 		' mIntervalleTemps is a fraction of a day, so 0.0104167 shows as "00:15". Any whole days
 		' are dropped by the HH:mm format.
@@ -133,7 +134,7 @@ Public Class GraphTraceGPS
 			LPasY.Text = "N inter"
 		End If
 		' The graph is only rendered when it has no cached bitmap.
-		If mGraph.mBMPGraph Is Nothing Then RefreshGraph()
+		If mGraph.mBMPGraph Is Nothing Then RefreshGraph() Else mBMPGraph = New Bitmap(mGraph.mBMPGraph)
 		Lock = False
 	End Sub
 	Private Sub RefreshGraph()
@@ -330,9 +331,9 @@ Public Class GraphTraceGPS
 		MaxX.Text = mGraph.mMaxX.ToString
 		MaxY.Text = mGraph.mMaxY.ToString
 
-		' Changing X or the interval mode re-reads the X step as a time. A change to Y alone
-		' re-reads it as a plain number.
-		If (sender Is mVarX Or sender Is IsInter) And mGraph.SerieX.IsDate And Not IsAutoAxe.Checked Then
+		' A date X step in manual mode is re-read as a time, whichever list changed. Otherwise
+		' it is re-read as a plain number.
+		If mGraph.SerieX.IsDate And Not IsAutoAxe.Checked Then
 			Dim oTS As New TimeSpan
 			TimeSpan.TryParse(PasX.Text, oTS)
 			mGraph.mPasX = Math.Max(1 / 24 / 60 / 60, oTS.Ticks / (24 * 60 * 60 * 10 ^ 7))
@@ -348,7 +349,7 @@ Public Class GraphTraceGPS
 				Double.TryParse(VInterDistance.Text, mGraph.mIntervalleDistance)
 			End If
 		End If
-		If (sender Is mVarY Or sender Is IsInter) And mGraph.SerieY.IsDate And Not IsAutoAxe.Checked Then
+		If mGraph.SerieY.IsDate And Not IsAutoAxe.Checked Then
 			Dim oTS As New TimeSpan
 			TimeSpan.TryParse(PasY.Text, oTS)
 			mGraph.mPasY = Math.Max(1 / 24 / 60 / 60, oTS.Ticks / (24 * 60 * 60 * 10 ^ 7))
@@ -478,7 +479,7 @@ Public Class GraphTraceGPS
 			Else
 				Dim oLen As Double = 0
 				' Commas are turned into dots before the distance is checked.
-				If Not Double.TryParse(VInterDistance.Text.Replace(",", "."), oLen) Then
+				If Not Double.TryParse(VInterDistance.Text.Replace(",", "."), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, oLen) Then
 					MsgBox("Vous devez définir un intervalle de distance valide", MsgBoxStyle.Information, "Graphiques")
 					Return False
 				End If
