@@ -85,6 +85,10 @@ Public Class MarkTraceGPS
     ' leaves the control at its current value.
     Try
       OffsetX.Value = CType(mMarks.mOffset.X, Decimal)
+    Catch ex As Exception
+
+    End Try
+    Try
       OffsetY.Value = CType(mMarks.mOffset.Y, Decimal)
     Catch ex As Exception
 
@@ -180,7 +184,7 @@ Public Class MarkTraceGPS
     t = New TimeSpan
     Dim Pas As Double
     System.TimeSpan.TryParse("00:04", t)
-    System.TimeSpan.TryParse(PasY.Text, t)
+    If Not System.TimeSpan.TryParse(PasY.Text, t) Then System.TimeSpan.TryParse("00:04", t)
     ' The step is expressed as a fraction of a day (ticks divided by ticks per day). For example,
     ' 00:04:00 is 2,400,000,000 ticks / 864,000,000,000, which is about 0.00278. The floor of
     ' 0.0000001 s keeps the step above zero when t is zero.
@@ -290,7 +294,7 @@ Public Class MarkTraceGPS
     t = New TimeSpan
     Dim Pas As Double
     System.TimeSpan.TryParse("00:04", t)
-    System.TimeSpan.TryParse(Me.PasY.Text, t)
+    If Not System.TimeSpan.TryParse(Me.PasY.Text, t) Then System.TimeSpan.TryParse("00:04", t)
     Pas = System.Math.Max(0.0000001 / 86400, t.Ticks / (10000000L * 60 * 60 * 24))
     ' Samples the track at a regular time step, with the distance as the paired column.
     Dim serie As MySeries = mTrace.GetSeriesIntervalle(Pas, "TEMPS", "DISTANCE")
