@@ -128,7 +128,7 @@ Namespace Couches.Reseaux
                     If oRs.HasEtiquetteChanged(E.Key, Etiquette) Then
                         sb.Append(Etiquette.GetXML(False, niveau + 2) & vbCrLf)
                     Else
-                        sb.Append(tabs_ & vbTab & "<Etiquette Nom='" & Etiquette.mNom & "' />" & vbCrLf)
+                        sb.Append(tabs_ & vbTab & "<Etiquette Nom='" & System.Security.SecurityElement.Escape(Etiquette.mNom) & "' />" & vbCrLf)
                     End If
                 Next
                 SELRAZO.Config.MyXML.SetBaliseFerme(sb, niveau + 1, "Etiquettes")
