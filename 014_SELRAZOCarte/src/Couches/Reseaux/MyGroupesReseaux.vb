@@ -50,10 +50,8 @@ Namespace Couches.Reseaux
         End Sub
         Public Sub SetXML(It2 As Xpath.XPathNodeIterator)
             Dim idleg As Xpath.XPathNodeIterator = It2.Current.Select("Legendes")
-            ' The legend is read from the next node of It2 itself, so the caller's iterator is
-            ' advanced.
-            If It2.MoveNext Then
-                mLegend.SetXML(It2)
+            If idleg.MoveNext Then
+                mLegend.SetXML(idleg)
             End If
             idleg = It2.Current.Select("IsLegende") : idleg.MoveNext()
             ' Boolean.TryParse writes False when the text is not a valid Boolean, so an unreadable
@@ -67,8 +65,8 @@ Namespace Couches.Reseaux
         End Sub
         Public Sub SetXMLStyle(It2 As Xpath.XPathNodeIterator)
             Dim idleg As Xpath.XPathNodeIterator = It2.Current.Select("Legendes")
-            If It2.MoveNext Then
-                Me.mLegend.SetXMLStyle(It2)
+            If idleg.MoveNext Then
+                Me.mLegend.SetXMLStyle(idleg)
             End If
             idleg = It2.Current.Select("IsLegende") : idleg.MoveNext()
             Boolean.TryParse(idleg.Current.Value, IsLegend)
