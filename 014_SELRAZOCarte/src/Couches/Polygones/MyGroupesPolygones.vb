@@ -356,16 +356,15 @@ Public Class MyGroupesPolygones
                 ' from that source polygon.
                 mLe.mPoly = CType(CType(KVP.Value, MyPolygones).Item(0).Clone(), MyPolygone)
                 mLe.mPoly.oP = CType(KVP.Value, MyPolygones).Item(0).oP
-                ' Positions are matched by enumeration index, not by key. i also advances for
-                ' empty groups, so adding or removing a group can move a saved position onto a
-                ' different entry.
+                ' Positions are matched by legend entry index, not by key. i advances only for
+                ' groups that get an entry.
                 Dim OLDLE As Legendes.MyLegend = OldLeg.Item(i)
                 If OLDLE Is Nothing = False Then
                     mLe.PositionRelative = OLDLE.PositionRelative
                 End If
                 mLegend.Add(mLe)
+                i += 1
             End If
-            i += 1
         Next
 
     End Sub
