@@ -371,8 +371,8 @@ Namespace Couches.Flux
                         Leg.PositionRelative = Leg3.PositionRelative
                     End If
                     mLegend.Add(Leg)
+                    i += 1
                 End If
-                i += 1
             Next
         End Sub
         ''' <summary>
