@@ -2644,7 +2644,6 @@ Namespace Couches.Points
                             If oC.mVilles.IsDrawOnlyIntersect Then
                                 RegionCarte.Intersect(oC.mBackGround.GetRoundedReelRect)
                                 g.SetClip(RegionCarte, CombineMode.Intersect)
-                                RegionCarte.Dispose()
                             Else
                                 g.SetClip(oC.mBackGround.GetRoundedReelRect)
                             End If
@@ -2704,6 +2703,7 @@ Namespace Couches.Points
             Else
                 RemoveCalques()
             End If
+            If RegionCarte IsNot Nothing Then RegionCarte.Dispose()
         End Sub
         Public Function HasMacroTexteItems(ByVal ID As String) As Boolean Implements IEtiquettable.HasMacroTexteItems
             For I As Integer = 0 To List.Count - 1
@@ -2872,7 +2872,6 @@ Namespace Couches.Points
                                     If oC.mVilles.IsDrawOnlyIntersect Then
                                         RegionCarte.Intersect(oC.mBackGround.GetRoundedRectPath)
                                         g.SetClip(RegionCarte, CombineMode.Intersect)
-                                        RegionCarte.Dispose()
                                     Else
                                         g.SetClip(oC.mBackGround.GetRoundedRectPath)
                                     End If
@@ -2892,6 +2891,7 @@ Namespace Couches.Points
             Else
                 RemoveCalques()
             End If
+            If RegionCarte IsNot Nothing Then RegionCarte.Dispose()
         End Sub
         '----------------------------------------------------------------------
         '      Summary
@@ -2935,7 +2935,6 @@ Namespace Couches.Points
                             If oC.mPolygones.IsDrawOnlyIntersect Then
                                 RegionCarte.Intersect(oC.mBackGround.GetRoundedRectPath)
                                 g.SetClip(RegionCarte, CombineMode.Intersect)
-                                RegionCarte.Dispose()
                             Else
                                 g.SetClip(oC.mBackGround.GetRoundedRectPath)
                             End If
@@ -2952,6 +2951,7 @@ Namespace Couches.Points
             Else
                 RemoveCalques()
             End If
+            If RegionCarte IsNot Nothing Then RegionCarte.Dispose()
         End Sub
         Friend Sub RedrawDiagrammes() Implements IDiscretisable.RedrawDiagrammes
             If oC Is Nothing Then Exit Sub
@@ -3013,7 +3013,6 @@ Namespace Couches.Points
                                 If oC.mVilles.IsDrawOnlyIntersect Then
                                     RegionCarte.Intersect(oC.mBackGround.GetRoundedReelRect)
                                     g.SetClip(RegionCarte, CombineMode.Intersect)
-                                    RegionCarte.Dispose()
                                 Else
                                     g.SetClip(oC.mBackGround.GetRoundedReelRect)
                                 End If
@@ -3034,6 +3033,7 @@ Namespace Couches.Points
             Else
                 RemoveCalques()
             End If
+            If RegionCarte IsNot Nothing Then RegionCarte.Dispose()
         End Sub
 
         ''' <summary>
