@@ -1350,6 +1350,7 @@ Fin:
                         End If
                     End If
                     myGraphics.Dispose()
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     ListCalq.Add(objBitmap)
                 End If
             Next
@@ -1440,6 +1441,7 @@ Fin:
                         End If
                     Next
                     myGraphics.Dispose()
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     'sauvegarder l'image
                     oC.SaveCalque(objBitmap, NomX, i - 1)
                     objBitmap.Dispose()

@@ -3496,6 +3496,7 @@ Namespace Couches.Reseaux
 
                         Next
                         g.Dispose()
+                        Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                         oC.SaveCalque(BMP, NomCalque, i - 1)
                         BMP.Dispose()
                     End If
