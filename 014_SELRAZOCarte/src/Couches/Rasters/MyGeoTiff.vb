@@ -237,13 +237,14 @@ Public Class MyGEOTIFF
         End Try
 
         If T = 12 Then
-            If Nb < 0 OrElse Offset < 0 OrElse CLng(Offset) + CLng(Nb) * 8 > B.Length Then
+            If Nb < 0 OrElse Offset < 0 OrElse CLng(Offset) + CLng(Nb) * 8 > Str.Length Then
                 Throw New ArgumentOutOfRangeException("Offset")
             End If
             Dim B2(0 To Nb * 8 - 1) As Byte
-            For i = 0 To Nb * 8 - 1
-                B2(i) = B(Offset + i)
-            Next
+            Dim Courant As Long = Str.Position
+            Str.Position = Offset
+            Str.Read(B2, 0, Nb * 8)
+            Str.Position = Courant
             Props.Add(iD.ToString, B2)
         End If
 
@@ -253,7 +254,7 @@ Public Class MyGEOTIFF
     Friend Function GetValue(ByVal PropID As Integer, ByVal Nb As Integer) As Double
         If Props.Contains(CStr(PropID)) Then
             Dim B As Byte() = Props.Item(CStr(PropID))
-            If B.Length > (Nb * 8) Then
+            If B.Length >= (Nb * 8) Then
                 Dim V As Double = BitConverter.ToDouble(B, (Nb - 1) * 8)
                 Return V
             End If
