@@ -495,12 +495,12 @@ Public Class MyRaster
             Dim posX As Double
             Dim posY As Double
             Try
-                posX = Temp(0).Replace(".", ",")
+                posX = Double.Parse(Temp(0), System.Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
 
             End Try
             Try
-                posY = Temp(1).Replace(".", ",")
+                posY = Double.Parse(Temp(1), System.Globalization.CultureInfo.InvariantCulture)
 
             Catch ex As Exception
 
@@ -519,12 +519,12 @@ Public Class MyRaster
                 Dim posX As Double
                 Dim posY As Double
                 Try
-                    posX = Temp(0).Replace(".", ",")
+                    posX = Double.Parse(Temp(0), System.Globalization.CultureInfo.InvariantCulture)
                 Catch ex As Exception
 
                 End Try
                 Try
-                    posY = Temp(1).Replace(".", ",")
+                    posY = Double.Parse(Temp(1), System.Globalization.CultureInfo.InvariantCulture)
 
                 Catch ex As Exception
 
@@ -545,12 +545,12 @@ Public Class MyRaster
             Dim posX As Double
             Dim posY As Double
             Try
-                posX = Temp(0).Replace(".", ",")
+                posX = Double.Parse(Temp(0), System.Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
 
             End Try
             Try
-                posY = Temp(1).Replace(".", ",")
+                posY = Double.Parse(Temp(1), System.Globalization.CultureInfo.InvariantCulture)
 
             Catch ex As Exception
 
@@ -567,12 +567,12 @@ Public Class MyRaster
                 Dim posX As Double
                 Dim posY As Double
                 Try
-                    posX = Temp(0).Replace(".", ",")
+                    posX = Double.Parse(Temp(0), System.Globalization.CultureInfo.InvariantCulture)
                 Catch ex As Exception
 
                 End Try
                 Try
-                    posY = Temp(1).Replace(".", ",")
+                    posY = Double.Parse(Temp(1), System.Globalization.CultureInfo.InvariantCulture)
 
                 Catch ex As Exception
 
@@ -599,12 +599,12 @@ Public Class MyRaster
                         Dim posX As Double
                         Dim posY As Double
                         Try
-                            posX = Temp3(2).Replace(".", ",").Trim
+                            posX = Double.Parse(Temp3(2), System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             PtOk = False
                         End Try
                         Try
-                            posY = Temp3(3).Replace(".", ",").Trim
+                            posY = Double.Parse(Temp3(3), System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             PtOk = False
                         End Try
@@ -622,12 +622,12 @@ Public Class MyRaster
                         Dim posX As Double
                         Dim posY As Double
                         Try
-                            posX = Temp3(2).Replace(".", ",").Trim
+                            posX = Double.Parse(Temp3(2), System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             PtOk = False
                         End Try
                         Try
-                            posY = Temp3(3).Replace(".", ",").Trim
+                            posY = Double.Parse(Temp3(3), System.Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             PtOk = False
                         End Try
