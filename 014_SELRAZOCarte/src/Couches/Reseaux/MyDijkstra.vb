@@ -1253,9 +1253,8 @@ Partial Public Class MyDijkstra
         Dim LastNoeud As String = NoeudOri.ToString
         'Tant qu'il y a des sommets qui n'ont pas ete Visite
         Do While mSommets.CountVisited(False) > 0
-            ' Candidates are only the vertices the first relaxation gave a positive Distance, that
-            ' is, direct neighbours of the origin. With a full distance matrix that is every
-            ' point.
+            ' Candidates are only the vertices the first relaxation reached, that is, direct
+            ' neighbours of the origin. With a full distance matrix that is every point.
             Dim nextNoeud As String = Me.GetMinimumNoeudNotVisitedFrom(LastNoeud)
             If nextNoeud = "" Then Exit Do
             Dim SommetOri As MySommet = mSommets(LastNoeud)
@@ -1409,11 +1408,11 @@ Partial Public Class MyDijkstra
         Dim distance As Double = 0
         For Each entry As DictionaryEntry In mSommets
             Dim SommetRetourne As MySommet = CType(entry.Value, MySommet)
-            ' Only unvisited vertices with a positive Distance are candidates. Initialise leaves
-            ' Distance at 0 until SetVisite first reaches a vertex, so unreached vertices are
-            ' never chosen. A vertex whose total comes to exactly 0 is excluded too. When no
-            ' candidate is left the result stays "", and that is what ends the main loops.
-            If SommetRetourne.Visited = False And SommetRetourne.Distance > 0 Then
+            ' Only unvisited vertices already reached are candidates, whatever their Distance.
+            ' Initialise leaves IsInfini True until SetVisite first reaches a vertex, so unreached
+            ' vertices are never chosen. When no candidate is left the result stays "", and that
+            ' is what ends the main loops.
+            If SommetRetourne.Visited = False And Not SommetRetourne.IsInfini Then
                 If GetMinimumNoeudNotVisitedDijkstra = "" Then
                     GetMinimumNoeudNotVisitedDijkstra = SommetRetourne.Noeud
                     distance = SommetRetourne.Distance
@@ -1438,7 +1437,7 @@ Partial Public Class MyDijkstra
         Dim distance As Double = 0
         For Each entry As DictionaryEntry In mSommets
             Dim SommetRetourne As MySommet = CType(entry.Value, MySommet)
-            If SommetRetourne.Visited = False And SommetRetourne.Distance > 0 Then
+            If SommetRetourne.Visited = False And Not SommetRetourne.IsInfini Then
                 ' The edge is looked up from the candidate to the last stop, and candidates are
                 ' compared on its raw Distance field, not on Valeur or travel time.
                 Dim ArreteMin As MyArete = mAretes.GetArete(SommetRetourne.Coordonnees, mSommets(Noeud).Coordonnees)
