@@ -372,7 +372,7 @@ Partial Class CartesControl
         Syntaxe = Syntaxe & "Proc COUCHEMSH ;" & vbCrLf
         ' Layer names are wrapped in single quotes in COUCHEMSH blocks.
         Syntaxe = Syntaxe & "  Select Couche = '" & cf.NomCouche & "' ;" & vbCrLf
-        Syntaxe = Syntaxe & "  JointureFichier Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & "' VarID = '" & NomvarID & "' ;" & vbCrLf
+        Syntaxe = Syntaxe & "  JointureFichier Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier)) & "' VarID = '" & NomvarID & "' ;" & vbCrLf
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         If Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then onAffichePGM(Syntaxe)
     End Sub
@@ -479,9 +479,9 @@ Partial Class CartesControl
         If NomCouche <> "" Then
             ' IsFondCarte marks the opened file as the base map. The AJOUTERCOUCHE variant emits
             ' the same line without that flag.
-            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & "' NomCouche = '" & NomCouche & "' IsFondCarte ;" & vbCrLf
+            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier)) & "' NomCouche = '" & NomCouche & "' IsFondCarte ;" & vbCrLf
         Else
-            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & "' IsFondCarte ;" & vbCrLf
+            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier)) & "' IsFondCarte ;" & vbCrLf
         End If
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         ' Affiche
@@ -492,9 +492,9 @@ Partial Class CartesControl
         Dim Syntaxe As String = ""
         Syntaxe = Syntaxe & "Proc COUCHEMSH ;" & vbCrLf
         If NomCouche <> "" Then
-            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & "' NomCouche = '" & NomCouche & "' ;" & vbCrLf
+            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier)) & "' NomCouche = '" & NomCouche & "' ;" & vbCrLf
         Else
-            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier) & "' ;" & vbCrLf
+            Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFileWithOutExtension(Fichier)) & "' ;" & vbCrLf
         End If
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         ' Affiche
@@ -613,7 +613,7 @@ Partial Class CartesControl
         Syntaxe = Syntaxe & "  NoRedraw ;" & vbCrLf
         ' The file name here goes through Get_Librairie_Dot_Nom_FromFile, while the Ouvre and
         ' JointureFichier lines use the WithOutExtension variant.
-        Syntaxe = Syntaxe & "  Sauver Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fichier) & "' " & Typ & " ;" & vbCrLf
+        Syntaxe = Syntaxe & "  Sauver Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fichier)) & "' " & Typ & " ;" & vbCrLf
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         If Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then onAffichePGM(Syntaxe)
     End Sub
@@ -622,7 +622,7 @@ Partial Class CartesControl
         Dim Syntaxe As String = ""
         Syntaxe = Syntaxe & "Proc COUCHEMSH ;" & vbCrLf
         ' MIC is written as a bare keyword after the file name.
-        Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fichier) & "' MIC ;" & vbCrLf
+        Syntaxe = Syntaxe & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement(Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Fichier)) & "' MIC ;" & vbCrLf
         Syntaxe = Syntaxe & "Finproc ;" & vbCrLf & vbCrLf
         If Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM Then onAffichePGM(Syntaxe)
     End Sub

@@ -624,9 +624,9 @@ Partial Public Class CartesControl
         ' An empty NomCouche leaves out the NomCouche argument. IsFondCarte is what separates this
         ' command from the one written by GenereSyntaxeAJOUTERCOUCHE.
         If NomCouche <> "" Then
-            Str = Str & "  Ouvre Fichier = '" & [LIB] & "." & f.Name & "' NomCouche = '" & NomCouche & "' IsFondCarte ;" & vbCrLf
+            Str = Str & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement([LIB] & "." & f.Name) & "' NomCouche = '" & NomCouche & "' IsFondCarte ;" & vbCrLf
         Else
-            Str = Str & "  Ouvre Fichier = '" & [LIB] & "." & f.Name & "' IsFondCarte ;" & vbCrLf
+            Str = Str & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement([LIB] & "." & f.Name) & "' IsFondCarte ;" & vbCrLf
         End If
 
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf
@@ -670,9 +670,9 @@ Partial Public Class CartesControl
         If NomCouche <> "" Then
             ' The file and the layer name are quoted here, unlike in the other commands of this
             ' region.
-            Str = Str & "  Ouvre Fichier = '" & [LIB] & "." & f.Name & "' NomCouche = '" & NomCouche & "' ;" & vbCrLf
+            Str = Str & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement([LIB] & "." & f.Name) & "' NomCouche = '" & NomCouche & "' ;" & vbCrLf
         Else
-            Str = Str & "  Ouvre Fichier = '" & [LIB] & "." & f.Name & "' ;" & vbCrLf
+            Str = Str & "  Ouvre Fichier = '" & Config.MyCodeFonctions.SetEchappement([LIB] & "." & f.Name) & "' ;" & vbCrLf
         End If
 
         Str = Str & "Finproc ;" & vbCrLf & vbCrLf

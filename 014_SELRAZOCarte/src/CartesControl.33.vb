@@ -113,7 +113,7 @@ Partial Public Class CartesControl
         End If
 
         code &= "Proc COUCHEMSH ;" & vbCrLf
-        code &= "  OuvreCarte Fichier = '" & NomLib & "." & f.Name & "' MIC ;" & vbCrLf
+        code &= "  OuvreCarte Fichier = '" & Config.MyCodeFonctions.SetEchappement(NomLib & "." & f.Name) & "' MIC ;" & vbCrLf
         code &= "Finproc ;" & vbCrLf & vbCrLf
 
         ' Removes _TEMP1 only when this script declared it. A registered library is left in
