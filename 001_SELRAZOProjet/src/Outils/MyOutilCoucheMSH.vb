@@ -157,7 +157,7 @@ Namespace Outils
             ' Setting NomCouche is a side effect of generation: "Rues.msh" becomes "Rues" by
             ' dropping the last four characters.
             NomCouche = [lib].Name.Substring(0, [lib].Name.Length - 4)
-            TMP &= "  Ouvre Fichier = '" & vLibTemp & "." & [lib].Name & "' ;" & vbCrLf 'Ouverture du msh de sortie
+            TMP &= "  Ouvre Fichier = '" & config.MyCodeFonctions.SetEchappement(vLibTemp & "." & [lib].Name) & "' ;" & vbCrLf 'Ouverture du msh de sortie
             ' SetID is written only when an identifier has been set.
             If mID <> "" Then
                 TMP &= "  SetID VAR = " & mID & " ;" & vbCrLf

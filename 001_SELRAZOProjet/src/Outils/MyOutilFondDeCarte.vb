@@ -235,14 +235,14 @@ Namespace Outils
 
             Select Case mTP
                 Case Carte.Fonctions.TypeDeParent.Point
-                    lStr &= "  Ouvre Fichier = '" & [lib] & "." & lFi.Name & "' IsFondCarte ;" & vbCrLf
+                    lStr &= "  Ouvre Fichier = '" & config.MyCodeFonctions.SetEchappement([lib] & "." & lFi.Name) & "' IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " ;" & vbCrLf
 
                 Case Else
                     ' This also sets NomCouche as a side effect. The name drops the last four
                     ' characters, so "routes.msh" becomes "routes".
                     Me.NomCouche = lFi.Name.Substring(0, lFi.Name.Length - 4)
-                    lStr &= "  Ouvre Fichier = '" & [lib] & "." & lFi.Name & "' IsFondCarte ;" & vbCrLf
+                    lStr &= "  Ouvre Fichier = '" & config.MyCodeFonctions.SetEchappement([lib] & "." & lFi.Name) & "' IsFondCarte ;" & vbCrLf
                     lStr &= "  Select " & mTP.ToString & " = " & lFi.Name.Substring(0, lFi.Name.Length - 4) & " ;" & vbCrLf
 
             End Select

@@ -310,7 +310,7 @@ Namespace Outils
             Str &= " Width = " & Size.Width.ToString
             Str &= " Height = " & Size.Height.ToString & " ;" & vbCrLf
             'On met une identifiant 'A' pour la carte afin d'eviter les erreurs au cas ou une carte de legende est associée à la carte principale.
-            Str &= "  GraphExterne Fichier = '" & mLibOut & "." & mFicOut & "'"
+            Str &= "  GraphExterne Fichier = '" & config.MyCodeFonctions.SetEchappement(mLibOut & "." & mFicOut) & "'"
             Str &= " Id = 'A'"
             Str &= " IsTransparent"
             Str &= " X = 0"
