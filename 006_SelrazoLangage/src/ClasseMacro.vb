@@ -1320,7 +1320,7 @@ Public Class ClasseMacro
                 Loop
                 StPar &= "'"
             ElseIf Mid(St, i, 1) = """" Then
-                StPar = """"
+                StPar &= """"
                 i += 1
                 Do While Mid(St, i, 1) <> """" And i <= Len(St)
                     StPar &= Mid(St, i, 1)
