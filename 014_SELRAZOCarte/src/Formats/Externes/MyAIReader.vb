@@ -638,7 +638,6 @@ Partial Public Class MyAItoMSH
                         Dim x As Double = CDbl(ss(0))
                         Dim y As Double = CDbl(ss(1))
                         Ville.Coord = New MyTriPoint(x, y)
-                        Cs.mListeCouches.Item(AICouche.LayerName).AddMSH(Ville, False, False)
                     End If
                 End If
             End If
