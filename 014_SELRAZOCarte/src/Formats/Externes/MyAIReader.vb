@@ -296,7 +296,7 @@ Partial Public Class MyAItoMSH
 
     ''' <summary>
     ''' Holds the line read but not yet handled. The Set* methods return with it on the next object
-    ''' or layer-end tag, so TraiteBytes must not read past it.
+    ''' or layer-end tag, or empty at the end of the file, so TraiteBytes must not read past it.
     ''' </summary>
     Private LigneEnCours As String = ""
     Private IndiceLecture As Integer = 0
@@ -479,7 +479,7 @@ Partial Public Class MyAItoMSH
         LigneEnCours = GetLigne()
         Dim RG As New MyTriPointArray
 
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
 
             If LigneEnCours.ToUpper.EndsWith(" M") Then
 
@@ -560,7 +560,7 @@ Partial Public Class MyAItoMSH
         Dim Pt As Integer = -1
         LigneEnCours = GetLigne()
         Reseau.mPts(Pt.ToString).mOp = New MyTriPointArray
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
 
             ' On repère les rupture de réseau
             If LigneEnCours.ToUpper.EndsWith(" M") Then
@@ -626,7 +626,7 @@ Partial Public Class MyAItoMSH
 
         'récupération données
         LigneEnCours = GetLigne()
-        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER))
+        While Not (LigneEnCours.ToUpper.StartsWith(BaliseOBJET) Or LigneEnCours.ToUpper.StartsWith(BaliseENDLAYER) Or (LigneEnCours = "" AndAlso FreadAI.EndOfStream))
             ' Only move-to lines carry the position. With several of them, Coord keeps the last
             ' one.
             If LigneEnCours.ToUpper.EndsWith(" M") Then
