@@ -317,7 +317,11 @@ Partial Public Class MyAItoMSH
 
         'OUVERTURE DU FICHIER
         OpenReader(PathAI)
-        Ouvre()
+        Try
+            Ouvre()
+        Finally
+            FreadAI.Close()
+        End Try
     End Sub
     Private Sub OpenReader(ByVal Path As String)
 
@@ -387,6 +391,7 @@ Partial Public Class MyAItoMSH
         ' Only lines inside the layer range are read, so other layers in the same file are never
         ' touched.
         While IndiceLecture < AICouche.IndexFin
+            Dim IndiceAvant As Integer = IndiceLecture
             Try
                 ' This branch reads no new line. The Set* call leaves LigneEnCours on the next
                 ' header, and the next pass handles that header directly.
@@ -419,6 +424,9 @@ Partial Public Class MyAItoMSH
                 End If
 
             Catch ex As Exception
+                ' An object that fails before any line was read is passed over, so the loop
+                ' moves on.
+                If IndiceLecture = IndiceAvant Then LigneEnCours = GetLigne()
             End Try
         End While
 
