@@ -682,10 +682,10 @@ Partial Public Class MyMGP
                     ' A pt with an unreadable lon or lat is skipped entirely, so the three
                     ' attribute lists keep the same length as the geometry. An unreadable ele
                     ' keeps the point with elevation 0.
-                    If Double.TryParse(TrSegs.Longitude.Replace(".", ","), GeoX) = False Then b = False
-                    If Double.TryParse(TrSegs.Latitude.Replace(".", ","), GeoY) = False Then b = False
+                    If Double.TryParse(TrSegs.Longitude, NumberStyles.Float, CultureInfo.InvariantCulture, GeoX) = False Then b = False
+                    If Double.TryParse(TrSegs.Latitude, NumberStyles.Float, CultureInfo.InvariantCulture, GeoY) = False Then b = False
                     Dim V As Double = 0
-                    Double.TryParse(TrSegs.Elevation.Replace(".", ","), V)
+                    Double.TryParse(TrSegs.Elevation, NumberStyles.Float, CultureInfo.InvariantCulture, V)
 
                     If b = True Then
                         xTrace.mOp.AddSansBounds(New Parseur.GeoProjections.MyTriPoint(GeoX, GeoY, V))
@@ -693,16 +693,16 @@ Partial Public Class MyMGP
                         Dim tm As DateTime
                         Dim Hr As Double
                         Dim seconds As Double = 0
-                        ' tm is parsed as is, without the dot-to-comma change used for the other
-                        ' numbers. A value that does not parse counts as 0 s, which gives the
-                        ' start time itself. Example: a tm of 90 gives a point time 1 min 30 s
-                        ' after StartTime.
+                        ' tm is parsed with the current culture, unlike the other numbers, which
+                        ' are read with the invariant one. A value that does not parse counts as
+                        ' 0 s, which gives the start time itself. Example: a tm of 90 gives a
+                        ' point time 1 min 30 s after StartTime.
                         Double.TryParse(TrSegs.Time, seconds)
                         tm = t.AddSeconds(seconds)
 
                         Hr = 0
                         ' An hr that does not parse gives 0.
-                        Double.TryParse(TrSegs.HeartRate.Replace(".", ","), Hr)
+                        Double.TryParse(TrSegs.HeartRate, NumberStyles.Float, CultureInfo.InvariantCulture, Hr)
 
                         AT.Add(V)
                         ATPS.Add(tm)
@@ -799,8 +799,8 @@ Partial Public Class MyMGP
                         ' Position is read.
                         If TrSegs.Pos IsNot Nothing Then
                             If TrSegs.Pos.Count > 0 Then
-                                If Double.TryParse(TrSegs.Pos(0).Longitude.Replace(".", ","), GEOx) = False Then b = False
-                                If Double.TryParse(TrSegs.Pos(0).Latitude.Replace(".", ","), GEOy) = False Then b = False
+                                If Double.TryParse(TrSegs.Pos(0).Longitude, NumberStyles.Float, CultureInfo.InvariantCulture, GEOx) = False Then b = False
+                                If Double.TryParse(TrSegs.Pos(0).Latitude, NumberStyles.Float, CultureInfo.InvariantCulture, GEOy) = False Then b = False
                             End If
                         Else
                             b = False
@@ -810,7 +810,7 @@ Partial Public Class MyMGP
                         Dim V As Double = 0
                         ' A missing or unreadable AltitudeMeters keeps the point at elevation 0.
                         If TrSegs.Elevation IsNot Nothing Then
-                            Double.TryParse(TrSegs.Elevation.Replace(".", ","), V)
+                            Double.TryParse(TrSegs.Elevation, NumberStyles.Float, CultureInfo.InvariantCulture, V)
                         End If
 
                         If b = True Then
@@ -824,7 +824,7 @@ Partial Public Class MyMGP
                             Dim Hr As Double = 0
                             ' No HeartRateBpm, or an unreadable one, gives 0; only the first one
                             ' is read.
-                            If TrSegs.HeartRate IsNot Nothing AndAlso TrSegs.HeartRate.Count > 0 Then Double.TryParse(TrSegs.HeartRate(0).Value.Replace(".", ","), Hr)
+                            If TrSegs.HeartRate IsNot Nothing AndAlso TrSegs.HeartRate.Count > 0 Then Double.TryParse(TrSegs.HeartRate(0).Value, NumberStyles.Float, CultureInfo.InvariantCulture, Hr)
 
                             AT.Add(V)
                             ATPS.Add(t)
