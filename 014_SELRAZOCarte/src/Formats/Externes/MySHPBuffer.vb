@@ -200,7 +200,7 @@ Namespace Formats.Externes
         End Function
         Private Function GetByteArray(ByVal Path As String) As Byte()
             Dim fs As FileStream
-            fs = New FileStream(Path, FileMode.Open)
+            fs = New FileStream(Path, FileMode.Open, FileAccess.Read)
             fs.Seek(0, SeekOrigin.Begin)
             Dim R As New BinaryReader(fs)
             R.BaseStream.Seek(0, SeekOrigin.Begin)
@@ -213,7 +213,7 @@ Namespace Formats.Externes
 
         Private Function GetByteArray(ByVal Path As String, ByVal Index As Integer, ByVal length As Integer) As Byte()
             Dim fs As FileStream
-            fs = New FileStream(Path, FileMode.Open)
+            fs = New FileStream(Path, FileMode.Open, FileAccess.Read)
             fs.Seek(0, SeekOrigin.Begin)
             Dim R As New BinaryReader(fs)
             R.BaseStream.Seek(Index, SeekOrigin.Begin)
