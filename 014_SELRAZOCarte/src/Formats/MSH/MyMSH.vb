@@ -1129,6 +1129,15 @@ Partial Public Class MyMSH
         X2 = BitConverter.ToDouble(B, Index + 16)
         Y2 = BitConverter.ToDouble(B, Index + 24)
 
+        ' As for points, the old-version flip is made in the file's own coordinates, before
+        ' reprojection.
+        If Version < 91 Then
+            If Bounds.Width > 0 And Bounds.Height > 0 Then
+                Y = (Bounds.Y + (Bounds.Bottom - Y))
+                Y2 = (Bounds.Y + (Bounds.Bottom - Y2))
+            End If
+        End If
+
         IsChanged = False
         If Cs.Projection IsNot Nothing Then
             If Projection IsNot Nothing Then
@@ -1143,15 +1152,6 @@ Partial Public Class MyMSH
                 Y2 = TP2.Y
                 IsChanged = PT.HasTransformed
 
-            End If
-        End If
-
-        ' For circles the old-version flip comes after reprojection, whereas points are flipped
-        ' before it.
-        If Version < 91 Then
-            If Bounds.Width > 0 And Bounds.Height > 0 Then
-                Y = (Bounds.Y + (Bounds.Bottom - Y))
-                Y2 = (Bounds.Y + (Bounds.Bottom - Y2))
             End If
         End If
 
