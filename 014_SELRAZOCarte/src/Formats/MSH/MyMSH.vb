@@ -409,6 +409,8 @@ Partial Public Class MyMSH
 
         End If
 
+        ' A layer file with no record of its shape makes no layer, and leaves nothing to close.
+        If IA Is Nothing Then Exit Sub
         If IA.TableSELRAZO IsNot Nothing Then
             IA.TableSELRAZO.CloseTable()
         End If
