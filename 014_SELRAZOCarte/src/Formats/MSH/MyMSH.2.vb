@@ -852,7 +852,7 @@ Public Class MyMSH
                 If i >= TPart(PosPart) Then
                     PosPart += 1
                     Dim NbPointPerPart As Integer = NbPts(PosPart - 1, TPart, NbPoints)
-                    Flux.PtsChemin = New MyTriPointArray
+                    If PosPart = 1 Then Flux.PtsChemin = New MyTriPointArray
 
                     j = 0
                 End If
