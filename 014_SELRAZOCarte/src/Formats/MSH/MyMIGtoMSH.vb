@@ -1545,6 +1545,7 @@ Namespace Formats.MSH
                 Case ShapesEnum.PolyLine : Me.CloseFiles(False, False)
                 Case ShapesEnum.Polygon : Me.CloseFiles(False, False)
                 Case ShapesEnum.PolyLine3D : Me.CloseFiles(False, False)
+                Case ShapesEnum.Flux, ShapesEnum.Cercle : Me.CloseFiles(False, False)
             End Select
         End Sub
 
