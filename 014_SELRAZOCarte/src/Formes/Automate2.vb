@@ -413,20 +413,23 @@ Partial Public Class Automate2
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If IsApplique = False Then Exit Sub
-        ' IsLock stops ItemCheck from running one identifier query per item.
+        ' IsLock stops ItemCheck from running one identifier query per item. A run in progress
+        ' keeps its own lock.
+        Dim WasLock As Boolean = IsLock
         IsLock = True
         For I As Integer = 0 To ListeClasses.Items.Count - 1
             ListeClasses.Items(I).Checked = True
         Next
-        IsLock = False
+        IsLock = WasLock
     End Sub
     Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
         If IsApplique = False Then Exit Sub
+        Dim WasLock As Boolean = IsLock
         IsLock = True
         For I As Integer = 0 To ListeClasses.Items.Count - 1
             ListeClasses.Items(I).Checked = False
         Next
-        IsLock = False
+        IsLock = WasLock
     End Sub
 
     Private Sub ListVar_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListVar.SelectedIndexChanged
