@@ -64,7 +64,7 @@ Public Class MyDEM
         ' Opens the file on each call. A negative index, a failed read or NODATA (-9999) all
         ' return 0, so 0 also means "no value".
         If Index > -1 Then
-            Dim FS As New System.IO.FileStream(mRep & mName & ".dem", IO.FileMode.Open)
+            Dim FS As New System.IO.FileStream(mRep & mName & ".dem", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             FS.Seek(0, IO.SeekOrigin.Begin)
             Dim myBinary As New BinaryReader(FS)
 
