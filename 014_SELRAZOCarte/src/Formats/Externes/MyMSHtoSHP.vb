@@ -88,7 +88,7 @@ Partial Public Class MyMSHtoSHP
     End Function
 
     Private Function GetByteArray(ByVal Path As String) As Byte()
-        Dim FS As New FileStream(Path, FileMode.Open)
+        Dim FS As New FileStream(Path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
         FS.Seek(0, SeekOrigin.Begin)
 
