@@ -42,11 +42,11 @@ Public Class DessinCalqueProprietes
         ' mBack stays Nothing when the dialog is built without a layer, and the preview then stays
         ' blank.
         If mBack Is Nothing Then Exit Sub
-        Dim r = New RectangleF(e.ClipRectangle.X, e.ClipRectangle.Y, e.ClipRectangle.Width, e.ClipRectangle.Height)
+        Dim r As RectangleF = PApercu.ClientRectangle
         Dim m As New Drawing2D.GraphicsPath
-        ' The background and text are laid out in the clip rectangle, which covers the whole box
-        ' after Invalidate().
-        m.AddRectangle(e.ClipRectangle)
+        ' The background and text are laid out in the whole box, even when only part of it is
+        ' repainted.
+        m.AddRectangle(PApercu.ClientRectangle)
         mBack.Draw(e.Graphics, m, True)
 
         Dim c As Color = Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
