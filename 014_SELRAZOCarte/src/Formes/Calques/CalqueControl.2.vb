@@ -157,7 +157,7 @@ Namespace Formes.Calques
             Dim c As MyCalque = Sender
             c.BMPCalque.IsVisible = c.IsVisible
             If TypeOf c.BMPCalque.oB Is IAttributable Then
-                If IsLock Then Exit Sub
+                If IsLock Then Me.Cursor = Cursors.Default : Exit Sub
                 IsLock = True
                 Dim IA As IAttributable = c.BMPCalque.oB
                 ' Attributable objects also carry their own layer visibility, which is kept in
