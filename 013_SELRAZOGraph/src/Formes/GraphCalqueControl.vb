@@ -158,7 +158,7 @@ Partial Public Class GraphCalqueControl
         ' For graph items, visibility is also copied to the item itself, not only to the layer.
         If TypeOf (c.BMPCalque.oB) Is IGraphItem Then
 
-            If IsLock Then Exit Sub
+            If IsLock Then Me.Cursor = Cursors.Default : Exit Sub
 
             IsLock = True
 
