@@ -1068,9 +1068,12 @@ Public Class DessinPolygonesIdentifiant
             ' The spatial index is rebuilt after the bounds change so that GetPolysPoint snaps to
             ' the new shape on the next query.
             mPolys.ReBuildSpatialIndex()
+            Dim WasLocked As Boolean = IsLock
+            IsLock = True
             ReInitLID()
 
             ListeID.Text = AddID.Text
+            IsLock = WasLocked
             Me.mSelPoints.Clear()
             ' On success mPoly is reset and the working points are cleared, so callers find mPoly
             ' set only when nothing was written.
