@@ -302,9 +302,8 @@ Partial Public Class DessinFlux
         M.Fichier = Cd.MmtOuvre1.Fichier
         If File.Exists(M.Fichier) Then
             Dim Ficinfo As New System.IO.FileInfo(M.Fichier)
-            ' The file name must contain a dot; without one LastIndexOf returns -1 and Substring
-            ' throws.
-            Nom1 = Ficinfo.Name.Substring(0, Ficinfo.Name.LastIndexOf("."))
+            ' A file name with no dot is used whole.
+            Nom1 = System.IO.Path.GetFileNameWithoutExtension(Ficinfo.Name)
             Dim MyNom As String = Nom1
             Dim i As Integer = 0
             ' Makes the group name unique by appending a counter to the base name, not to the last
@@ -371,10 +370,10 @@ Partial Public Class DessinFlux
                 LblP1.TypeAnalyse = TypeAnalyseEnum.Discret_et_Proportionnelle
             End If
             M.CloseTable()
-            ReInitLGR()
-            ' SelGR must name the new group before Button3_Click, which activates the layer by
-            ' that name.
+            ' SelGR must name the new group before ReInitLGR, so the lists show it, and before
+            ' Button3_Click, which activates the layer by that name.
             SelGR.Text = Nom1
+            ReInitLGR()
             Button3_Click(Nothing, Nothing)
             mCC.DataBind(False)
             ' A value column index of -1 means none was found; the map is then only redrawn.
