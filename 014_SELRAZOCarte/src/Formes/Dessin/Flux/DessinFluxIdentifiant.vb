@@ -572,6 +572,15 @@ Partial Public Class DessinFluxIdentifiant
             mIDDest = ""
             IndexOri = -1
             IndexDest = -1
+            ' The next click picks the origin of a new link, on the origin layer.
+            If Mode = ModeEnum.Flux2 Then
+                Mode = ModeEnum.Flux1
+                Dim Fac As Selrazo.Carte.Couches.MyCoucheFactory = mCC.GetCoucheFactory( mFlux.TypeDeFluORI , mFlux.GRORI )
+                If Not Fac Is Nothing Then
+                    Fac.ActiverCouche
+                End If
+                AfficheMode
+            End If
             Redraw
         End If
         Return True
