@@ -136,8 +136,8 @@ Namespace Formes.Dessin.Points
         Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
             If mCC.Mode = Fonctions.ModificationMode.DessinVilles Then Button3_Click(Nothing, Nothing)
 
-            ' Group names are unique keys. An existing name only produces the Carte.132 message.
-            If Not mVilles.CleExiste(AddGR.Text) Then
+            ' Group names are unique, non-empty keys. An existing name only produces the Carte.132 message.
+            If Not mVilles.CleExiste(AddGR.Text) AndAlso AddGR.Text <> "" Then
                 Dim mTmpVille As New MyVilles
                 Dim frmPropVillesDessin As New DessinVillesProprietes(mCC.mCarte, mTmpVille)
                 ' The tool window is hidden while the properties dialog is open and shown again on
@@ -151,6 +151,8 @@ Namespace Formes.Dessin.Points
                     frmPropVillesDessin.mVilles.Dispose()
                     Visible = True
                 Else
+                    frmPropVillesDessin.mVilles.Dispose()
+                    frmPropVillesDessin.Dispose()
                     Visible = True
                     Exit Sub
                 End If
@@ -289,6 +291,7 @@ Namespace Formes.Dessin.Points
                             Dim tmpVille As MyVille = CType(mVilles.Item(SelGR.Text).Item(SelID.Text), MyVille)
 
                             tmpVille.Identifiant = AddID.Text
+                            SelID.Text = AddID.Text
                             ReInitLID()
                         End If
                     End If
