@@ -127,10 +127,10 @@ Public Class NPointsZones
         Dim vars As MyVariables = Vs.TableSELRAZO.VariablesAttributs
         Dim i As Integer
 
-        ' Count mode also needs VPoids to name an existing variable. Otherwise the message below
-        ' is shown and nothing is written.
+        ' Unless counting by number, VPoids must name an existing variable. Otherwise the message
+        ' below is shown and nothing is written.
         Dim VarToAdd As MyVariable = vars.Variable(VPoids.Text)
-        If VarToAdd IsNot Nothing Then
+        If VarToAdd IsNot Nothing OrElse BY_N.Checked Then
             Dim Ligne() As String
             Vs.SetParentCarte(mCarte)
             For i = 0 To Vs.Count - 1
