@@ -58,6 +58,7 @@ Public Class PointsVersCercles
         Dim V As Parseur.MyVariable
         Dim Variab As Parseur.MyVariables = Vs.TableSELRAZO.VariablesAttributs
         V = Variab.Variable(VPoids.Text)
+        If V Is Nothing Then Exit Sub
         For i As Integer = 1 To Vs.Count
             Dim c As Carte.Couches.MyVille = Vs.ItemByPositionDansFichier(i)
             ChampsSelrazo = Vs.TableSELRAZO.RecupLigneTexte(c.IndexPostionDansFichier)
