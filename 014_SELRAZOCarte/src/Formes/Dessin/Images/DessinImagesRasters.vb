@@ -543,7 +543,7 @@ Partial Public Class DessinImagesRasters
         If DalleCreee Then
             Dim File As New System.IO.FileInfo(Me.Path.Text)
             Dim directory As System.IO.DirectoryInfo = File.Directory
-            Dim PathDestination As String = directory.FullName & "\Dalles\" & File.Name.Substring(0, File.Name.LastIndexOf("."))
+            Dim PathDestination As String = System.IO.Path.Combine(directory.FullName, "Dalles", File.Name.Substring(0, File.Name.LastIndexOf(".")))
             MsgBox("Les dalles ont été créées dans le répertoire :" & vbCrLf & PathDestination, MsgBoxStyle.Information, "Crétaion de dalles")
         End If
     End Sub
@@ -568,10 +568,10 @@ Partial Public Class DessinImagesRasters
         Dim directory As System.IO.DirectoryInfo = File.Directory
         ' Tiles go under Dalles\<image name without extension> next to the source image. The
         ' folder is created on first use.
-        If Not System.IO.Directory.Exists(directory.FullName & "\Dalles\" & File.Name.Substring(0, File.Name.LastIndexOf("."))) Then
-            directory.CreateSubdirectory("Dalles\" & File.Name.Substring(0, File.Name.LastIndexOf(".")))
+        If Not System.IO.Directory.Exists(System.IO.Path.Combine(directory.FullName, "Dalles", File.Name.Substring(0, File.Name.LastIndexOf(".")))) Then
+            directory.CreateSubdirectory(System.IO.Path.Combine("Dalles", File.Name.Substring(0, File.Name.LastIndexOf("."))))
         End If
-        Dim PathDestination As String = directory.FullName & "\Dalles\" & File.Name.Substring(0, File.Name.LastIndexOf("."))
+        Dim PathDestination As String = System.IO.Path.Combine(directory.FullName, "Dalles", File.Name.Substring(0, File.Name.LastIndexOf(".")))
         FileName = Selrazo.Config.Fonctions.GetFreeFile(PathDestination, FileName, File.Extension.Substring(1))
         Dim ImgFormat As System.Drawing.Imaging.ImageFormat
         Select Case File.Extension.ToUpper
