@@ -104,6 +104,7 @@ Public Class DessinPolygones
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         'Ajout d'un groupe de polygones
+        If AddGR.Text = "" Then Info.Text = "Le nom du groupe ne doit pas être vide" : Exit Sub
         If mPolys.CleExiste(AddGR.Text) = False Then
             ' The properties dialog edits frm.mPolys; its properties are copied into the new group
             ' and that copy is disposed. Cancel adds nothing, and both paths show this form again.
@@ -113,8 +114,10 @@ Public Class DessinPolygones
             If frm.ShowDialog() = DialogResult.OK Then
                 Poly.GetProprietesFromPolygones(frm.mPolys)
                 frm.mPolys.Dispose()
+                frm.Dispose()
                 Me.Visible = True
             Else
+                frm.Dispose()
                 Me.Visible = True
                 Exit Sub
             End If
@@ -140,13 +143,13 @@ Public Class DessinPolygones
                 mCC.ClearSelected(True)
                 mCC.BindNomGroupes()
                 Info.Text = "Le groupe d'objets a été supprimé"
-                ReInitLGR()
-                ' SelGR is cleared after ReInitLGR has reselected a group, so Redraw finds no
-                ' selected group and redraws every polygon layer.
+                ' SelGR is cleared before Redraw and ReInitLGR, so Redraw finds no selected group
+                ' and redraws every polygon layer, and ReInitLGR then selects the first group left.
                 SelGR.Text = ""
                 SelID.Text = ""
                 AddID.Text = ""
                 Redraw()
+                ReInitLGR()
 
             Else
                 Info.Text = "Le groupe d'objets n'a pas été supprimé"
@@ -166,7 +169,7 @@ Public Class DessinPolygones
                 frm.mPolys.Dispose()
                 Redraw()
             End If
-            frm.Close()
+            frm.Dispose()
             Me.Visible = True
         End If
     End Sub

@@ -124,10 +124,11 @@ Partial Public Class DessinReseaux
     End Sub
 
     ''' <summary>
-    ''' A group is added only under a name that is not already in use. The window stays hidden while
-    ''' the properties dialog is modal and is shown again on both outcomes.
+    ''' A group is added only under a name that is neither empty nor already in use. The window
+    ''' stays hidden while the properties dialog is modal and is shown again on both outcomes.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If AddGR.Text = "" Then Info.Text = "Le nom du groupe ne doit pas être vide" : Exit Sub
         If Not mReseaux.CleExiste(AddGR.Text) Then
             Dim GR As New Selrazo.Carte.Couches.MyReseaux
             Dim DRP As New Reseaux.DessinReseauxProprietes(mCC.mCarte, GR)
@@ -137,8 +138,10 @@ Partial Public Class DessinReseaux
                 ' On Cancel, nothing is added.
                 GR.GetProprietesFromReseaux(DRP.mReseaux)
                 DRP.mReseaux.Dispose()
+                DRP.Dispose()
                 Me.Visible = True
             Else
+                DRP.Dispose()
                 Me.Visible = True
                 Exit Sub
             End If
@@ -165,7 +168,7 @@ Partial Public Class DessinReseaux
                 DRP.mReseaux.Dispose()
                 Redraw()
             End If
-            DRP.Close()
+            DRP.Dispose()
             Me.Visible = True
         End If
 
