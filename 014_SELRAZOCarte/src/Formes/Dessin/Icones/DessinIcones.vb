@@ -432,10 +432,9 @@ Namespace Formes.Dessin.Icones
                 '---------------------------------------------------------------
                 If LANGMESSAGES.GetOkCancel("Carte.128", "GR", SelGR.Text) = DialogResult.OK Then
                     mIcones.Remove(SelGR.Text)
-                    ReInitLGR()
-                    ' Cleared after ReInitLGR. If the list selected its first group, the cleared
-                    ' value still wins.
+                    ' Cleared before ReInitLGR, which then selects the first group left.
                     SelGR.Text = ""
+                    ReInitLGR()
                     Redraw()
                     Dispo.Invalidate()
                 End If

@@ -118,11 +118,10 @@ Public Class DessinRapports
                 ' Drops the map's reference to the selected report, which may be the one just
                 ' removed.
                 mCC.mSelRapp = Nothing
+                ' Cleared before ReInitLGR, which then selects the first report left.
+                SelGR.Text = ""
                 ' Redéfinit la liste:
                 ReInitLGR()
-                ' Cleared after ReInitLGR: the rebuild cannot find the removed name and falls back
-                ' to the first report, but the label stays empty.
-                SelGR.Text = ""
                 ' Redessine:
                 Redraw()
 
