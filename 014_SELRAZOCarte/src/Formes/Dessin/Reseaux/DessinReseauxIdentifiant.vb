@@ -874,9 +874,9 @@ Public Class DessinReseauxIdentifiant
         If IsLock Then Return
         IsLock = True
         mReseau = mReseaux(AddID.Text)
-        If mReseau IsNot Nothing Then
-            ' The draft is saved into the old zone before ActiveZone changes. If the identifier
-            ' has no network yet, the draft is not saved, and ReChargeReseau then empties it.
+        If mReseau IsNot Nothing OrElse (AddID.Text <> "" AndAlso mSelPoints.Count > 1) Then
+            ' The draft is saved into the old zone before ActiveZone changes. A new identifier
+            ' gets its network once the draft has 2 points; a shorter draft is dropped.
             Finalisation(ActiveZone)
         End If
         ' NumZone ranges from 0 to 1000, so the Decimal converts to Integer without overflow.
