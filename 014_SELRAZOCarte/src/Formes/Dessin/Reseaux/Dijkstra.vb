@@ -363,6 +363,7 @@ Partial Public Class Dijkstra
             Dij.oRs.ChangeProprietesItems()
             Redraw()
         End If
+        ftLegende.Dispose()
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
@@ -374,6 +375,7 @@ Partial Public Class Dijkstra
             Dij.oRs.ChangeProprietesItems()
             Redraw()
         End If
+        ftLegende.Dispose()
     End Sub
 
 
