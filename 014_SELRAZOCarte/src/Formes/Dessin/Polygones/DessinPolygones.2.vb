@@ -130,13 +130,13 @@ Partial Public Class DessinPolygones
                 mCC.ClearSelected()
                 mCC.BindNomGroupes()
                 Info.Text = "Le groupe d'objets a été supprimé"
-                ReInitLGR()
                 SelGR.Text = ""
                 SelID.Text = ""
                 AddID.Text = ""
                 ' SelGR is empty here, so Redraw takes the branch that redraws every polygon
-                ' group.
+                ' group; ReInitLGR then selects the first group left.
                 Redraw()
+                ReInitLGR()
             Else
                 Info.Text = "Le groupe d'objets n'a pas été supprimé"
             End If
@@ -304,12 +304,13 @@ Partial Public Class DessinPolygones
                     mmt.Fichier = Fm.MmtOuvre1.Fichier
                     Dim vars As MyVariables = mmt.VariablesAttributs
                     Dim ID As Integer = vars.IndiceVariable(Fm.ID), Valeur As Integer = vars.IndiceVariable(Fm.Valeur)
-                    'Creer variable .selrazo pour jointure
+                    ' Without a .selrazo table there is no left side for the join: the user is warned
+                    ' and nothing is joined.
                     If .TaSELRAZO Is Nothing Then
                         MsgBox("Aucune table .selrazo n'est associée au fond de carte." & vbNewLine & _
                                "Vous devez enregistrer le fond de carte et le réouvrir", MsgBoxStyle.Exclamation, "Mauvais format")
-                        .TaSELRAZO = New SELRAZO.Data.MyTable
-                        .TaSELRAZO.Fichier = mmt.Fichier
+                        mmt.CloseTable()
+                        Return
                     End If
                     ' This is the join key on the group side. It is read from the group's table
                     ' before both tables are closed. It is matched against the column the user

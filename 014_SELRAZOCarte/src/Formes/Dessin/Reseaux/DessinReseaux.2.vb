@@ -168,9 +168,9 @@ Namespace Formes.Dessin.Reseaux
                     'Réinitialisation de la couche des réseaux sélectionnés
                     mCC.BindNomGroupes()
                     Me.Info.Text = "Le groupe de réseaux a été supprimé"
-                    ReInitLGR()
                     SelGR.Text = "" : SelID.Text = "" : AddID.Text = ""
                     Redraw()
+                    ReInitLGR()
                 Else
                     Me.Info.Text = "Le groupe de réseaux n'a pas été supprimé"
                 End If
