@@ -121,6 +121,8 @@ Namespace Formes.Dessin.Polygones
                     Case TypeDePolygone.Carte
 
                         Me.CreerCartes()
+                        ' The map draws the zones its spatial index finds: the two new ones, not the old.
+                        Me.mCC.mCarte.ReBuildSpatialIndex()
 
                         mCC.InitialiseProgressBar(2)
 
@@ -501,6 +503,11 @@ Namespace Formes.Dessin.Polygones
             Next i
 
             NewCarte2.mPts.Add(CType(Me.mOp.Item(CType(Me.NumZone.Value, Integer)).Clone, Selrazo.Carte.Base.MyPoint))
+            ' The two zones hold their points in memory: the map is saved from them.
+            NewCarte1.IsOpenPTS = True
+            NewCarte2.IsOpenPTS = True
+            NewCarte1.Bounds = NewCarte1.mPts.GetBounds
+            NewCarte2.Bounds = NewCarte2.mPts.GetBounds
 
 
             If Not Me.mCC.mCarte.TableSELRAZO Is Nothing Then
