@@ -1063,8 +1063,10 @@ Public Class DessinPolygonesIdentifiant
             End If
             mPoly.mPts.Item(NumeroZone.ToString).mOp = Me.mSelPoints.Clone()
             mPoly.mPts(NumeroZone.ToString).CalculCentre()
-            mPoly.RecalculBounds()
+            ' Marked drawn first: the polygon keeps the new points, which RecalculBounds would
+            ' reload from the file, and its bounds are taken from them.
             mPoly.IsDessine = True
+            mPoly.Bounds = mPoly.mPts.GetBounds
             ' The spatial index is rebuilt after the bounds change so that GetPolysPoint snaps to
             ' the new shape on the next query.
             mPolys.ReBuildSpatialIndex()
