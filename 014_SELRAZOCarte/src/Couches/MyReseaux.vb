@@ -214,6 +214,8 @@ Fin:
     Public Overrides Sub SetParentCarte(ByVal Cs As MyCartes)
         oC = Cs
         Me.Intervals.mLegends.SetParent(Cs, Me)
+        Me.EtiquetteA.ParentObjet = Me
+        Me.EtiquetteB.ParentObjet = Me
         For Each R As MyReseau In Me
             R.Parent = Me
             R.EtiquetteA.ParentObjet = Me
