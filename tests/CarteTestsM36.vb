@@ -330,4 +330,20 @@ Public Class CarteTestsM36
         Assert.Equal({2.5, 0.5}, {P.ParamLoi1, P.ParamLoi2})
     End Sub
 
+    ''' <summary>
+    ''' Couches > Réseaux > Plus court chemin on the network, then Etiquettes des noeuds d'origine, confirmed: the label
+    ''' dialog opens on the layer's origin label (it had no layer to list the labels of, and its opening raised an error).
+    ''' </summary>
+    <Fact>
+    Public Sub EtiquettesDesNoeudsDuPlusCourtChemin()
+        MyMenuManager.MenuOuvreMSH(MSH("reseau"))
+        CarteCouchesM6.Clic(MenuCouches, 2, 8)
+        Dim D = Outil(Of Formes.Dessin.Reseaux.Dijkstra)()
+        Reponses(GetType(Formes.Dessin.Etiquettes.DessinEtiquettesProprietes)) = Sub(P) P.DialogResult = DialogResult.OK
+        Clique(D, "Button5")
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Empty(Reponses)
+    End Sub
+
 End Class
