@@ -415,6 +415,7 @@ Partial Public Class GPSControl
             Case 5 ' Params des Tableaux
                 Dim DTableaux As New Selrazo.Utilities.Formes.Tableaux.DessinTableaux(AppliForm, mCarte.mTableaux)
                 DTableaux.ShowDialog()
+                DTableaux.Dispose()
             Case 6
                 ' The tiles are taken from the table's bounds before it is removed, so its former
                 ' area is repainted.
