@@ -440,15 +440,20 @@ Namespace Base.Divers
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function CloneWithFiles() As MyBMPCalque
-            ' ArrayList.Clone copies only the list of paths, so both layers name the same files on
-            ' disk; disposing either one deletes files the other still lists.
+            ' Each tile file is copied under a new name, so disposing either layer leaves the other's
+            ' files in place.
             CloneWithFiles = New MyBMPCalque
             CloneWithFiles.mNom = mNom
             CloneWithFiles.mLabel = mLabel
             CloneWithFiles.mOpacite = mOpacite
 
             CloneWithFiles.mBack = mBack.Clone
-            CloneWithFiles.Fichier = Fichier.Clone
+            CloneWithFiles.Fichier = New ArrayList
+            For i As Integer = 0 To Fichier.Count - 1
+                Dim fic As String = GetFreeFile("TEMP", Format(i, "000") & "_", "bmp")
+                If File.Exists(Fichier(i)) Then File.Copy(Fichier(i), fic, True)
+                CloneWithFiles.Fichier.Add(fic)
+            Next
             CloneWithFiles.IsFile = IsFile.Clone
             If mThumb IsNot Nothing Then CloneWithFiles.mThumb = CType(mThumb.Clone, System.Drawing.Bitmap)
             CloneWithFiles.mIsVisible = mIsVisible
