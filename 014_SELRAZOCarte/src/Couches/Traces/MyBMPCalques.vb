@@ -494,14 +494,15 @@ Namespace Couches.Traces
         End Function
 
         ''' <summary>
-        ''' Returns the first i whose bounds contain the point, or -1 when none does.
+        ''' Returns the first 0-based i, as in GetFileIDs, whose tile i + 1 contains the point, or -1
+        ''' when none does.
         ''' Rectangle.Contains excludes the right and bottom edges.
         ''' </summary>
         Public Shared Function GetIndexBounds(ByVal x As Integer, ByVal y As Integer, ByVal Width As Integer, ByVal Height As Integer) As Integer
             Dim NbImages As Integer = GetNbImages(Width, Height)
             Dim b As Rectangle
             For i As Integer = 0 To NbImages - 1
-                b = GetBoundsImage(i, Width, Height)
+                b = GetBoundsImage(i + 1, Width, Height)
                 If b.Contains(x, y) Then
                     Return i
                 End If
