@@ -2017,11 +2017,10 @@ Namespace Couches.Traces
             Next i
             Me.onProgressInfoText("Fin du dessin")
             Me.onPerformStep()
-            ' The snapshot starts on a separate thread after every tile has been written. The
-            ' redraw returns without waiting for the XML save.
+            ' The snapshot is recorded on this thread after every tile has been written. The
+            ' redraw returns once the XML save is done.
             If Me.mIsUndoRedoPossible Then
-                Dim th As System.Threading.Thread = New System.Threading.Thread(AddressOf SaveSnapshot)
-                th.Start()
+                Me.SaveSnapshot()
             End If
 
             ' DessinChanged is raised only when a control is attached and its progress is not
@@ -2207,6 +2206,7 @@ Namespace Couches.Traces
                     bg.Clear(Color.Transparent)
                     Me.mBackGround.Draw(bg)
                     bg.Dispose()
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = False
                     Call SaveCalque(bitmap, nom, c - 1)
                     bitmap.Dispose()
                 End If
@@ -2313,6 +2313,7 @@ Namespace Couches.Traces
 
                     Tx.Draw(g)
                     g.Dispose()
+                    Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ModeExport = (False)
                     Call SaveCalque(BitTableau, Calque, i - 1)
                     BitTableau.Dispose()
 
