@@ -505,10 +505,9 @@ Namespace Base
             onProgressInfoText("Fin du dessin")
             onPerformStep()
             If mIsUndoRedoPossible Then
-                ' The snapshot is saved on its own thread, and only when undo is possible. This
-                ' method does not wait for it.
-                Dim oThread As New Thread(New ThreadStart(AddressOf SaveSnapshot))
-                oThread.Start()
+                ' The snapshot is saved on this thread, and only when undo is possible, before the
+                ' method returns.
+                SaveSnapshot()
             End If
             ' DessinChanged is raised only when a control exists and its progress is not locked.
             If CarteControl IsNot Nothing AndAlso Not CarteControl.IsLockProgress Then RaiseEvent DessinChanged()
