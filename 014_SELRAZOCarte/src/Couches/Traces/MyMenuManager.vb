@@ -309,13 +309,14 @@ Partial Public Class MyMenuManager
             Case 8
                 mCC.AfficherMasquerCalques()
             Case 10
-                ' Any failure while copying is swallowed, leaving the clipboard unchanged with no
-                ' message. Nothing is copied while the map is Nothing.
+                ' A failure while copying is shown, leaving the clipboard unchanged. Nothing is
+                ' copied while the map is Nothing.
                 Try
                     If mCC.mCarte IsNot Nothing Then
                         Clipboard.SetDataObject(mCC.mCarte.GetBitmap(True))
                     End If
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
                 End Try
             Case 11
                 mCC.Undo()
