@@ -1631,10 +1631,12 @@ Partial Public Class MyMenuManager
     Private Shared Sub MenuOutil_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim a As ToolStripMenuItem = sender : Select Case a.GetCurrentParent.Items.IndexOf(a)
             Case 7
-                ' The map as drawn goes to the clipboard as a bitmap; a failure leaves it as it was.
+                ' The map as drawn goes to the clipboard as a bitmap; a failure is shown and leaves it as
+                ' it was.
                 Try
                     If mCC.mCarte IsNot Nothing Then Clipboard.SetDataObject(mCC.mCarte.GetBitmap(True))
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
                 End Try
             Case 8 : mCC.Undo()
             Case 9 : mCC.Redo()
