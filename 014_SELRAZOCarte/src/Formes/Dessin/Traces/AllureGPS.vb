@@ -133,10 +133,9 @@ Public Class AllureGPS
             MsgBox("Le temps de parcours saisi n'est pas valide", MsgBoxStyle.Information, "Saisie d'allure")
             Return
         End If
-        ' Ticks divided by ticks per day (10,000,000 × 86,400) gives the time as a fraction of a
-        ' day. For example, 1:30:00 is 54,000,000,000 ticks, which gives 0.0625. The floor is one
-        ' tick in the same unit, so a zero time never reaches SetAllureTemps as zero.
-        Dim lEcartH As Double = Math.Max(1.1574074074074074E-12, lAllure.Ticks / (24 * 60 * 60 * 10000000.0#))
+        ' SetAllureTemps takes the time in ticks. For example, 1:30:00 is 54,000,000,000 ticks. The
+        ' floor is one tick, so a zero time never reaches SetAllureTemps as zero.
+        Dim lEcartH As Double = Math.Max(1, lAllure.Ticks)
         Dim lSerieDistance As MySerie = mTrace.mAttributeSeries("DISTANCE")
         Dim lDebIndex As Integer = mTrace.GetIndexFromSerie(lSerieDistance, lDebDist)
         Dim lFinIndex As Integer = mTrace.GetIndexFromSerie(lSerieDistance, lFinDist)
