@@ -224,12 +224,12 @@ Partial Public Class MyDijkstra
                     Dim V As MyArete = CType(Result(i), MyArete)
                     ' The quad-tree result is filtered to edges whose two end points are exactly
                     ' these two nodes, in either orientation.
-                    If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return True
+                    If V.Relie(NoeudA, NoeudB) Then Return True
                 Next
             Else
                 Dim Results As List(Of MyArete) = FindAll(Function(o As MyArete) o.CoordA.Equals(NoeudA) Or o.CoordB.Equals(NoeudB))
                 For Each V As MyArete In Results
-                    If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return True
+                    If V.Relie(NoeudA, NoeudB) Then Return True
                 Next
             End If
             Return False
@@ -246,7 +246,7 @@ Partial Public Class MyDijkstra
             Dim Result As List(Of IQuadObject) = mTreeQuad.Query(B)
             For i = 0 To Result.Count - 1
                 Dim V As MyArete = CType(Result(i), MyArete)
-                If (V.CoordA.Equals(NoeudA) And V.CoordB.Equals(NoeudB)) Or (V.CoordA.Equals(NoeudB) And V.CoordB.Equals(NoeudA)) Then Return V
+                If V.Relie(NoeudA, NoeudB) Then Return V
             Next
             Return Nothing
         End Function
@@ -340,6 +340,12 @@ Partial Public Class MyDijkstra
 
         Public CoordA As MyTriPoint
         Public CoordB As MyTriPoint
+        ''' <summary>
+        ''' Whether the edge joins exactly these two nodes, in either orientation.
+        ''' </summary>
+        Public Function Relie(ByVal NoeudA As MyTriPoint, ByVal NoeudB As MyTriPoint) As Boolean
+            Return (CoordA.Equals(NoeudA) And CoordB.Equals(NoeudB)) Or (CoordA.Equals(NoeudB) And CoordB.Equals(NoeudA))
+        End Function
 
         Public mBounds As MyRectangleF
 
