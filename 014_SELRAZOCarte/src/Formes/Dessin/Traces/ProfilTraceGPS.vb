@@ -12,6 +12,7 @@ Public Class ProfilTraceGPS
     Public mTrace As MyTraceGPS
     Private Lock As Boolean
     Private LockBMP As Boolean
+    Private ReadOnly mLockBMP As New Object
     Private LockThread As Boolean
     Private th As Thread, thRedraw As Thread
     Private mCarte As Base.Divers.ICarte
@@ -65,6 +66,9 @@ Public Class ProfilTraceGPS
     Private Sub ProfilTraceGPS_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler P.Paint, AddressOf P_Paint
         RemoveHandler P.MouseMove, AddressOf P_MouseMove
+        If Not thRedraw Is Nothing Then
+            thRedraw.Join()
+        End If
         If Not mCarte Is Nothing Then
             mCarte.Dispose()
         End If
@@ -293,10 +297,8 @@ Public Class ProfilTraceGPS
             End If
         End If
 
-        ' Waits until RedrawThread clears LockBMP before reading mBMPCarte.
-        While LockBMP
-            Thread.Sleep(10)
-        End While
+        ' Waits until RedrawThread releases the bitmap lock before reading mBMPCarte.
+        SyncLock mLockBMP
         If Not mBMPCarte Is Nothing Then
             ' Between redraws the cached bitmap is shifted by the drag offset. After a redraw both
             ' points are empty, so the offset is zero.
@@ -304,6 +306,7 @@ Public Class ProfilTraceGPS
             e.Graphics.DrawImage(mBMPCarte, T)
             DrawPoints(e.Graphics)
         End If
+        End SyncLock
     End Sub
 
 
@@ -360,9 +363,7 @@ Public Class ProfilTraceGPS
         Dim bmp As New Bitmap(P2.Width, P2.Height)
         Dim g As Graphics = Graphics.FromImage(bmp)
         Dim GS As Drawing2D.GraphicsState = g.Save
-        While LockBMP
-            Thread.Sleep(5)
-        End While
+        SyncLock mLockBMP
         LockBMP = True
         ' The drag offset is cleared inside the lock, so the new bitmap is painted with no shift.
         mPointP2 = Nothing
@@ -388,12 +389,14 @@ Public Class ProfilTraceGPS
         mTrace.DrawEdition(g, Pts)
         mTrace.mListeMarks.Draw(g, mCarte.Projection, AddressOf GetReelCoordonneesFromPTPBox, AddressOf GetPTPBoxFromReelCoordonnees)
         g.Dispose()
+        If Not mBMPCarte Is Nothing Then mBMPCarte.Dispose()
         mBMPCarte = New Bitmap(P2.Width, P2.Height)
         Dim g2 As Graphics = Graphics.FromImage(mBMPCarte)
         g2.DrawImage(bmp, 0, 0)
         g2.Dispose()
         P2.Invalidate()
         LockBMP = False
+        End SyncLock
         bmp.Dispose()
     End Sub
 
@@ -634,9 +637,11 @@ Public Class ProfilTraceGPS
             ' the edited one.
             mTrace.InvalidateSub = Nothing
             mTrace = PT.mTrace.Clone
+            Dim TileChanged As Boolean = PT.mTileType <> mTileType
             mTileType = PT.mTileType
             IsFond.Checked = PT.mIsFond
             RefreshInfos()
+            If TileChanged Then SetCarteMercator()
             Redraw()
             RefreshGraphs(False)
         End If
