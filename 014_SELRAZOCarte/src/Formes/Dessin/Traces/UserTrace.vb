@@ -24,6 +24,7 @@ Public Class UserTrace
 
     Private Sub ActivationTrace_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Activite.Items.Clear()
+        If Me.mUser Is Nothing Then Exit Sub
         ' The list holds the enum names exactly, so the selected text parses back with
         ' Enum.TryParse.
         For Each a As String In [Enum].GetNames(GetType(Couches.Traces.TypeActiviteEnum))
@@ -51,7 +52,7 @@ Public Class UserTrace
         Single.TryParse(Me.Poids.Text, Me.mUser.mPoids)
     End Sub
 
-    Private Sub Observation_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Observation.TextChanged, Libelle.TextChanged
+    Private Sub Observation_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Observation.TextChanged, Libelle.TextChanged, Nom.TextChanged
         If IsLock Then Exit Sub
         Me.mUser.mObservation = Me.Observation.Text
         Me.mUser.mLibelle = Me.Libelle.Text
