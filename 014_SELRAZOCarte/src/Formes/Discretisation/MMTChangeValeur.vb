@@ -187,6 +187,7 @@ Public Class MMTChangeValeur
         If mMD.NValues > 0 Then
             Dim VDf As New ValeursDistinct(mIA.TableSELRAZO.VariablesAttributs.Variable(mVar.Nom), mMD.TableauDonnees)
             VDf.ShowDialog()
+            VDf.Dispose()
         End If
 
     End Sub
@@ -239,6 +240,7 @@ Public Class MMTChangeValeur
         Dim f As New SchemaCouleurs(mCC)
         f.ShowDialog()
         f.Close()
+        f.Dispose()
         ' The scheme editor may have added or changed schemes, so the list is reloaded. Lock keeps
         ' the reload from applying a scheme.
         Lock = True
@@ -401,6 +403,7 @@ Public Class MMTChangeValeur
     End Sub
 
     Private Sub ListeEtiquettes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListeEtiquettes.SelectedIndexChanged
+        If Lock Or IsLock Then Exit Sub
         If mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.FondEtiquettes _
             Or mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
             ' Must run before EtiquetteInterval is overwritten: it clears the analysis from the
