@@ -303,17 +303,18 @@ Public Class MMTChangeValeurBords
             Case Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes, Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes
                 Frm = New SchemaCouleurs(mCC)
                 Frm.ShowDialog()
-                Frm.Close()
+                Frm.Dispose()
             Case Carte.Base.Divers.TypeDeSchemaEnum.Bordures
                 Frm = New SchemaBords(mCC)
                 Frm.ShowDialog()
-                Frm.Close()
+                Frm.Dispose()
         End Select
         Lock = True
         InitListeSchemas()
         Lock = False
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        If mIA Is Nothing Then Exit Sub
         mIA.SetClasseQuartile()
         ' The class list is reloaded under Lock so that SchBornes_SelectedIndexChanged does not
         ' recompute the classes just set.
@@ -455,8 +456,8 @@ Public Class MMTChangeValeurBords
             For I = 0 To LstEt.Count - 1
                 ListeEtiquettes.Items.Add(LstEt(I))
             Next
-            ' Setting Text to a listed item raises SelectedIndexChanged. During Load, Lock is
-            ' still True, so the SetvariableAnalyse reached that way returns at once.
+            ' Setting Text to a listed item raises SelectedIndexChanged. IsLock is True here, so
+            ' the handler reached that way returns at once.
             If LstEt.Contains(mIA.EtiquetteInterval) Then
                 ListeEtiquettes.Text = mIA.EtiquetteInterval
             End If
@@ -467,6 +468,7 @@ Public Class MMTChangeValeurBords
     Private Sub ListeEtiquettes_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListeEtiquettes.SelectedIndexChanged
         ' The analysis of the previous label layer is cleared before EtiquetteInterval changes.
         ' After that the analysis is run again.
+        If IsLock Or Lock Then Exit Sub
         If mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
             mIA.ClearAnalyseEtiquettes(mIA.EtiquetteInterval, False)
             mIA.EtiquetteInterval = ListeEtiquettes.SelectedItem
