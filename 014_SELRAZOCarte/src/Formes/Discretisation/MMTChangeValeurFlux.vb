@@ -352,6 +352,7 @@ Public Class MMTChangeValeurFlux
     ''' refresh does not recompute them again.
     ''' </summary>
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        If mIA Is Nothing Then Exit Sub
 
         mIA.SetClasseQuartile()
         Lock = True
@@ -387,7 +388,11 @@ Public Class MMTChangeValeurFlux
             If MyVariable.IsTypeNumeric(mVar.mType) And Not (Me.IsDiscrete.Checked) Then
 
                 mIA.CreeClasseQuartilesSansRedraw(mIA.Intervals.mBornes)
-                mIA.OuvreSchemaFleche(mIA.SchemaDeFleches, True, IsInvCol.Checked)
+                If mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
+                    mIA.OuvreSchemaCouleur(mIA.SchemaDeCouleurs, True, IsInvCol.Checked)
+                Else
+                    mIA.OuvreSchemaFleche(mIA.SchemaDeFleches, True, IsInvCol.Checked)
+                End If
             End If
         End If
 
@@ -404,10 +409,12 @@ Public Class MMTChangeValeurFlux
                 Dim M As New SchemaCouleurs(mCC)
                 M.ShowDialog()
                 M.Close()
+                M.Dispose()
             Case Base.Divers.TypeDeSchemaEnum.Fleches
                 Dim M As New SchemaFleches(mCC)
                 M.ShowDialog()
                 M.Close()
+                M.Dispose()
         End Select
         Lock = True
         InitListeSchemas()
