@@ -276,6 +276,7 @@ Public Class MMTChangeValeurPoints
     If temp.NValues > 0 Then
       Dim v As New Selrazo.Data.ValeursDistinct(mIA.TableSELRAZO.VariablesAttributs.Variable(mVar.Nom), temp.TableauDonnees)
       v.ShowDialog()
+      v.Dispose()
     End If
   End Sub
 
@@ -335,7 +336,9 @@ Public Class MMTChangeValeurPoints
   End Sub
 
   Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-
+    If mIA Is Nothing Then
+      Exit Sub
+    End If
     mIA.SetClasseQuartile()
     ' Lock stops the reloaded list from raising SchBornes_SelectedIndexChanged and computing the
     ' classes a second time.
@@ -367,7 +370,11 @@ Public Class MMTChangeValeurPoints
       End If
       If MyVariable.IsTypeNumeric(mVar.mType) And Not IsDiscrete.Checked Then
         mIA.CreeClasseQuartilesSansRedraw(mIA.Intervals.mBornes)
-        mIA.OuvreSchemaPuce(mIA.SchemaDePuces, True, IsInvCol.Checked)
+        If mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
+          mIA.OuvreSchemaCouleur(mIA.SchemaDeCouleurs, True, IsInvCol.Checked)
+        Else
+          mIA.OuvreSchemaPuce(mIA.SchemaDePuces, True, IsInvCol.Checked)
+        End If
 
       End If
     End If
@@ -506,6 +513,7 @@ Public Class MMTChangeValeurPoints
     IsLock = False
   End Sub
   Private Sub ListeEtiquettes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListeEtiquettes.SelectedIndexChanged
+    If Lock = True Or IsLock = True Then Exit Sub
     If mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
       ' The analysis on the previous label layer is cleared before EtiquetteInterval is
       ' overwritten; swapping these two lines would clear the new layer instead.
