@@ -149,7 +149,7 @@ Public Class NbClasses
         Select Case mTypeSchema
             Case Divers.TypeDeSchemaEnum.Couleurs : t = MySchemaCouleurs.GetListe(False) : S = mSchemaC
             Case Divers.TypeDeSchemaEnum.Puces : t = MySchemaPuces.GetListe(False) : S = mSchemaP
-            Case Divers.TypeDeSchemaEnum.Bordures : t = MySchemaPuces.GetListe(False) : S = mSchemaB
+            Case Divers.TypeDeSchemaEnum.Bordures : t = MySchemaBordures.GetListe(False) : S = mSchemaB
         End Select
         SchCoul.Items.Clear()
         For i As Integer = 0 To t.Count - 1
@@ -522,16 +522,15 @@ Public Class NbClasses
             MsgBox("Vous devez sélectionner ""personnalisé"" comme type d'intervalles !", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Réessayez")
             Exit Sub
         End If
-        If IsNumeric(Pas.Text.Replace(".", ",")) Then
+        If IsNumeric(Pas.Text.Replace(".", ",")) AndAlso CDbl(Pas.Text.Replace(".", ",")) > 0 Then
             Dim valPas As Double = CDbl(Pas.Text.Replace(".", ","))
             ' Nb is set before any bound is written, because a changed Nb in Personalisé mode
             ' reinitialises mInter. With Min 0, Max 100 and step 25, x = 100/25+1 = 5 and bounds
-            ' 0, 25, ... 125 are written. A zero step makes the division infinite and CInt throws
-            ' OverflowException.
+            ' 0, 25, ... 125 are written. A step that is not positive is rejected.
             Dim Etendu As Double = Stat.Max - Stat.Min
             ' CInt rounds to nearest. A range of 100 with step 30 gives 4.33, so x = 4 and the
             ' bounds are 0, 30, 60, 90, 120.
-            Dim x As Integer = CInt(Etendu / valPas + 1)
+            Dim x As Integer = CInt(Math.Min(Etendu / valPas + 1, CDbl(Nb.Maximum)))
             If x > Nb.Maximum Then
                 Nb.Value = Nb.Maximum
                 x = CInt(Nb.Maximum)
@@ -550,9 +549,9 @@ Public Class NbClasses
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Select Case mTypeSchema
-            Case Divers.TypeDeSchemaEnum.Couleurs : With New SchemaCouleurs(mCC) : .ShowDialog() : .Close() : End With
-            Case Divers.TypeDeSchemaEnum.Puces : With New SchemaPuces(mCC) : .ShowDialog() : .Close() : End With
-            Case Divers.TypeDeSchemaEnum.Bordures : With New SchemaBordures(mCC) : .ShowDialog() : .Close() : End With
+            Case Divers.TypeDeSchemaEnum.Couleurs : With New SchemaCouleurs(mCC) : .ShowDialog() : .Dispose() : End With
+            Case Divers.TypeDeSchemaEnum.Puces : With New SchemaPuces(mCC) : .ShowDialog() : .Dispose() : End With
+            Case Divers.TypeDeSchemaEnum.Bordures : With New SchemaBordures(mCC) : .ShowDialog() : .Dispose() : End With
         End Select
         ' Reloads the list so schemas created in the editor appear.
         InitListeSchemas()
@@ -612,13 +611,32 @@ Public Class NbClasses
         f.Filter = "Fichier XML (*.xml)|*.xml"
         Dim r As System.Windows.Forms.DialogResult = f.ShowDialog
         If r = System.Windows.Forms.DialogResult.OK Then
-            ' Load errors are ignored, and the dialog is rebuilt from mIntervals either way.
+            ' A load error is reported and the dialog is left as it was.
             Try
                 mIntervals.OpenXML(f.FileName)
             Catch ex As Exception
+                MsgBox("Le fichier n'est pas un fichier d'intervalles valide !", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Réessayez")
+                Exit Sub
             End Try
+            ResetInit()
             Init()
         End If
+    End Sub
+
+    Private Sub ResetInit()
+        For Each P As PictureBox In PCollec
+            RemoveHandler P.Paint, AddressOf PPaint
+        Next
+        For Each Q As SELRAZO.Windows.Forms.TextBoxNumber In QCollec
+            RemoveHandler Q.TextChanged, AddressOf QTextChanged
+        Next
+        For Each V As SELRAZO.Windows.Forms.TextBoxNumber In VCollec
+            RemoveHandler V.TextChanged, AddressOf VTextChanged
+        Next
+        PCollec.Clear()
+        QCollec.Clear()
+        VCollec.Clear()
+        Stat = New Base.Variables.MyStat
     End Sub
 
 #End Region
