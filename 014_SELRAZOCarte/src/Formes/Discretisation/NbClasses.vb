@@ -379,6 +379,7 @@ Public Class NbClasses
     Public Sub QTextChanged(ByVal Sender As Object, ByVal e As System.EventArgs)
         ' Lock is held while SetBornesPCT runs so the Lock-guarded handlers ignore control changes
         ' it may cause.
+        Dim WasLocked As Boolean = Lock
         Lock = True
         Dim V As Windows.Forms.TextBoxNumber
         Dim Db As Double
@@ -392,7 +393,7 @@ Public Class NbClasses
             mBornes.SetBornesPCT(IP + I, Db)
         End If
 
-        Lock = False
+        Lock = WasLocked
     End Sub
 
     Private Function GetP(ByVal I As Short) As PictureBox
@@ -463,6 +464,7 @@ Public Class NbClasses
             If mBornes.TypeIntervalle = Selrazo.Utilities.Dessin.MyBorne.TypeIntervalleEnum.PCT Then
                 mBornes_QuartileChanged(mBornes.GetBornes)
             Else
+                mBornes_ValeursChanged(mBornes.GetBornes)
                 mBornes_QuartileChanged(mBornes.GetBornesVAL(mVecteurValeurs))
             End If
         Catch ex As Exception
