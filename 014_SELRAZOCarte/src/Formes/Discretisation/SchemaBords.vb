@@ -74,7 +74,7 @@ Public Class SchemaBords
         If MySchemaBords.Instance.ContainsKey(NomFic.Text) Then
             If MsgBox("Voulez-vous supprimer le schéma " & NomFic.Text & " ?", MsgBoxStyle.OkCancel, "Schéma de couleurs") = MsgBoxResult.Ok Then
                 If MySchemaBords.Instance.Remove(NomFic.Text) Then
-                    InitListeSchemasBords(NomFic.Text)
+                    InitListeSchemasBords("Defaut")
                 End If
             End If
         End If
