@@ -114,7 +114,7 @@ Partial Class ConfigCarteBack
         'SurvolBord
         '
         Me.SurvolBord.Config = "CARTE"
-        Me.SurvolBord.ConfigProperty = "SelectionBord"
+        Me.SurvolBord.ConfigProperty = "SurvolBord"
         Me.SurvolBord.LabelTexte = "Survol des bords"
         Me.SurvolBord.ListeType = "BORD"
         Me.SurvolBord.Location = New System.Drawing.Point(6, 73)
