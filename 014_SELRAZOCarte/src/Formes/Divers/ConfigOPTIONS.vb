@@ -77,7 +77,7 @@ Public Class ConfigOPTIONS
             InfoEncode.Text = Code.EncodingName & " / " & Code.HeaderName
         Catch ex As Exception
             ' An unknown stored code page is replaced by 1252 in the configuration.
-            Encodage.Text = "1252"
+            CodePage.Text = "1252"
             Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.EncodageSELRAZO = 1252
         End Try
         IsSyntaxe.Checked = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.IsGenereCodePGM
@@ -196,6 +196,7 @@ Public Class ConfigOPTIONS
             MyCONFIG.Save()
         End If
         CBG.Close()
+        CBG.Dispose()
         Me.Visible = True
     End Sub
 
