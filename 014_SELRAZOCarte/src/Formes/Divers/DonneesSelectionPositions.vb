@@ -69,7 +69,7 @@ Public Class DonneesSelectionPositions
                     v.SetValues(mTa.RecupLigne(k), mTa.EncodeIN, True)
                     ii = v.Item(4).GetValue(mTa.EncodeIN)
                     jj = v.Item(5).GetValue(mTa.EncodeIN)
-                    If ii = 0 Then
+                    If ii = 0 OrElse oi Is Nothing Then
                         ' AndAlso skips op.Count on the first row, when op is still Nothing.
                         If k > 1 AndAlso op.Count > 0 Then
                             oi.mPts(id).mOp = op.Clone
