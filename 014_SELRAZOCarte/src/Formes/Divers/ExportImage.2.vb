@@ -525,12 +525,18 @@ Public Class ExportImage
           ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, _
           ByVal cbSizeFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Private Function GetIcon(ByVal Filename As String) As Icon
         Dim hImg As IntPtr
         Dim shinfo As New SHFILEINFO
         ' Only hIcon is read; the flags ask for the small icon.
         hImg = SHGetFileInfo(Filename, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or SHGFI_SMALLICON)
-        Return Icon.FromHandle(shinfo.hIcon)
+        Try
+            Return CType(Icon.FromHandle(shinfo.hIcon).Clone(), Icon)
+        Finally
+            If shinfo.hIcon <> IntPtr.Zero Then DestroyIcon(shinfo.hIcon)
+        End Try
     End Function
 
     Private Sub Liste_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Liste.Click
@@ -598,7 +604,19 @@ Public Class ExportImage
                 Button3_Click(Nothing, Nothing)
             Case 1
                 If MsgBox("Voulez vous réellement supprimer cette librairie :" & vbCrLf & Liste.FocusedItem.Text, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                    Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Liste.FocusedItem.Text)
+                    Dim Supprime As String = Liste.FocusedItem.Text
+                    Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Supprime)
+                    If Supprime = mLibrairie AndAlso Not Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(Supprime) Then
+                        mLibrairie = ""
+                        mRepEnCours = ""
+                        DataPath.Text = ""
+                        Nom.Text = ""
+                        ListFile.Items.Clear()
+                        FIs2.Clear()
+                    End If
+                    IsLock = True
+                    InitListe()
+                    IsLock = False
                 End If
             Case 2
                 Dim Nom As String
@@ -672,7 +690,7 @@ Public Class ExportImage
                                 ' rescanning.
                                 FIs2.Remove(F)
                             Catch ex As Exception
-
+                                MsgBox("Le fichier n'a pas pu être supprimé :" & vbCrLf & mFileName & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Suppression")
                             End Try
                         End If
                     End If
@@ -701,7 +719,7 @@ Public Class ExportImage
             Case 4
                 IsLock = True
                 mRepEnCours = ""
-                SetLibrairie(Liste.FocusedItem.Text)
+                SetLibrairie(mLibrairie)
                 IsLock = False
         End Select
 
@@ -758,7 +776,7 @@ Public Class ExportImage
             ' export succeeds.
             Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = LastVisitedDirectory
             If Exporter(mFileName, mCarte, X.Text, Y.Text) Then
-                If mFileName.ToLower.EndsWith(Ext.ToLower) Then
+                If mFileName.ToLower.EndsWith(".mic") Then
                     mCarte.Picture.onSaveMIC(mFileName)
                 End If
 
