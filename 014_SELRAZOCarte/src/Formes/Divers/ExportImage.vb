@@ -85,6 +85,7 @@ Public Class ExportImage
     ByVal uFlags As Integer) As IntPtr
     Public Const SHGFI_ICON As Integer = &H100
     Public Const SHGFI_SMALLICON As Integer = &H1
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Public Enum SaveType
         Carte
         Image
@@ -101,11 +102,14 @@ Public Class ExportImage
         Ascending
         Descending
     End Enum
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Ansi)> _
     Public Structure SHFILEINFO
         Public hIcon As IntPtr
         Public iIcon As Integer
         Public dwAttributes As Integer
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> _
         Public szDisplayName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> _
         Public szTypeName As String
     End Structure
     Public Property Titre() As String
@@ -422,7 +426,8 @@ Public Class ExportImage
         AfficherContenuDossier()
     End Sub
     ''' <summary>
-    ''' Asks the shell for the small icon associated with the file and wraps the returned handle.
+    ''' Asks the shell for the small icon associated with the file and returns a copy of it; the
+    ''' shell's handle is then released.
     ''' </summary>
     Private Function GetIcon(ByVal Filename As String) As System.Drawing.Icon
 
@@ -432,7 +437,9 @@ Public Class ExportImage
         ' Prise de la petite icône associée au fichier
         hImg = SHGetFileInfo(Filename, 0, shinfo, _
                 Marshal.SizeOf(shinfo), SHGFI_ICON Or SHGFI_SMALLICON)
-        Return System.Drawing.Icon.FromHandle(shinfo.hIcon)
+        Dim ico As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone(), System.Drawing.Icon)
+        DestroyIcon(shinfo.hIcon)
+        Return ico
 
     End Function
     Private Sub Liste_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Liste.Click
@@ -600,7 +607,7 @@ Public Class ExportImage
             Case 4 ' Actualiser
                 Me.IsLock = True
                 mRepEnCours = ""
-                SetLibrairie(Me.Liste.FocusedItem.Text)
+                SetLibrairie(mLibrairie)
                 IsLock = False
         End Select
     End Sub
@@ -645,7 +652,7 @@ Public Class ExportImage
             ' Recorded before exporting, so it is kept even if the export is then refused.
             Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited = IO.Path.GetDirectoryName(mFileName)
             If Exporter(mFileName, mCarte, CInt(Me.X.Text), CInt(Me.Y.Text), Me.IsTransparent.Checked) Then
-                If mFileName.ToLower.EndsWith(mExtension.ToLower) Then
+                If mFileName.ToLower.EndsWith(".mic") Then
                     mCarte.Picture.onSaveMIC(mFileName)
                 End If
 
@@ -816,8 +823,8 @@ Public Class ExportImage
                 Format = Imaging.ImageFormat.Bmp
                 bmp = Cs.GetBitmap(IsTransparent)
                 Select Case Extension
-                    ' Unlike the sized overload, an .mir path is written as is, with no .bmp
-                    ' substitution.
+                    ' As in the sized overload, an .mir path has its pixels written to a .bmp
+                    ' beside it.
                     Case "BMP", "MIR"
                         Format = Imaging.ImageFormat.Bmp
                     Case "PNG"
@@ -829,6 +836,12 @@ Public Class ExportImage
                     Case "GIF"
                         Format = Imaging.ImageFormat.Gif
                 End Select
+                If Extension = "MIR" Then
+                    If Path.ToUpper.EndsWith(".MIR") Then
+                        Path = Path.Remove(Path.Length - 4)
+                    End If
+                    Path &= ".bmp"
+                End If
                 bmp.Save(Path, Format)
                 bmp.Dispose()
                 If Extension = "MIR" Then
