@@ -69,7 +69,7 @@ Namespace Formes.Divers
             ElseIf TypeOf propGrid.SelectedObject Is MyImage Then
                 Me.Liste.Text = DirectCast(propGrid.SelectedObject, MyImage).Calque
             ElseIf TypeOf propGrid.SelectedObject Is MyTitre2 Then
-                Me.Liste.Text = Me.Liste.SelectedIndex.ToString
+                Me.Liste.Text = String.Empty
 
             End If
         End Sub
