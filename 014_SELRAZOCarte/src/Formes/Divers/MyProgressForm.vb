@@ -80,7 +80,7 @@ Public Class MyProgressForm
 
     Public Sub PerformStep()
         If PB.InvokeRequired Then
-            PB.PerformStep()
+            PB.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf PerformStep))
         Else
             PB.PerformStep()
         End If
@@ -91,7 +91,7 @@ Public Class MyProgressForm
         If PB.InvokeRequired Then
             ' Increment clamps the result to the range instead of throwing, so negative amounts
             ' are allowed.
-            PB.Increment(Value)
+            PB.Invoke(New System.Action(Of Integer)(AddressOf Incremente), Value)
         Else
             PB.Increment(Value)
         End If
