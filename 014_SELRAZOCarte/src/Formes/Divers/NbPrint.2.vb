@@ -151,6 +151,7 @@ Public Class NbPrint
             ' reloaded from the document.
             mPDoc = Diag.Document
             SetDefaut()
+            GetFormat()
         End If
     End Sub
     Private Sub Papier_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Papier.SelectedIndexChanged
@@ -200,20 +201,20 @@ Public Class NbPrint
 
             ' Margins are not applied when negative. The box is reset to "0" instead, and the lock
             ' keeps that reset from re-entering this handler.
-            If CDbl(XC.Text) >= 0 Then
-                mPDoc.DefaultPageSettings.Margins.Left = XC.Text
+            If CDbl(XC.Text.Replace(".", ",")) >= 0 Then
+                mPDoc.DefaultPageSettings.Margins.Left = XC.Text.Replace(".", ",")
             Else : XC.Text = "0"
             End If
-            If CDbl(YC.Text) >= 0 Then
-                mPDoc.DefaultPageSettings.Margins.Top = YC.Text
+            If CDbl(YC.Text.Replace(".", ",")) >= 0 Then
+                mPDoc.DefaultPageSettings.Margins.Top = YC.Text.Replace(".", ",")
             Else : YC.Text = "0"
             End If
-            If CDbl(WC.Text) >= 0 Then
-                mPDoc.DefaultPageSettings.Margins.Right = WC.Text
+            If CDbl(WC.Text.Replace(".", ",")) >= 0 Then
+                mPDoc.DefaultPageSettings.Margins.Right = WC.Text.Replace(".", ",")
             Else : WC.Text = "0"
             End If
-            If CDbl(HC.Text) >= 0 Then
-                mPDoc.DefaultPageSettings.Margins.Bottom = HC.Text
+            If CDbl(HC.Text.Replace(".", ",")) >= 0 Then
+                mPDoc.DefaultPageSettings.Margins.Bottom = HC.Text.Replace(".", ",")
             Else : HC.Text = "0"
             End If
 
@@ -287,13 +288,17 @@ Public Class NbPrint
         If (Ajuster.Checked Or BCarte Is Nothing) And Not IsDeplacement Then   'nécessaire pour mesures
             Dim Rect As Rectangle = GetRectangleMarge()
             If Rect.Width > 0 And Rect.Height > 0 Then
+                Dim OldB As Bitmap = BCarte
                 BCarte = mCarte.GetBitmapContour(Rect.Width, Rect.Height, False)   'Redraw
+                If OldB IsNot Nothing AndAlso OldB IsNot BCarte Then OldB.Dispose()
             End If
         ElseIf Not IsDeplacement Then
             Dim ratio As Double = GetRapportCadre()
             ' In tiled mode the bitmap is the full map scaled by the frame ratio, so it lines up
             ' with the page rectangles drawn by DrawCadre.
+            Dim OldB As Bitmap = BCarte
             BCarte = mCarte.GetBitmapContour(mCarte.GetWidth / ratio, mCarte.GetHeight / ratio, False)   'Redraw
+            If OldB IsNot Nothing AndAlso OldB IsNot BCarte Then OldB.Dispose()
         End If
 
     End Sub
@@ -443,10 +448,14 @@ Public Class NbPrint
             SF.LineAlignment = StringAlignment.Center
             SF.Alignment = StringAlignment.Center
 
-            g.DrawRectangle(New Pen(Color.Black, 2), Rect)
+            Using Pn As New Pen(Color.Black, 2)
+                g.DrawRectangle(Pn, Rect)
+            End Using
             Dim Col As Color = OpacityColor(Color.Black, 20)
             Dim Rf As New System.Drawing.RectangleF(Rect.X, Rect.Y, Rect.Width, Rect.Height)
-            g.DrawString("Cadre de la page", New Font("Arial", 14, FontStyle.Bold), New SolidBrush(Col), Rf, SF)
+            Using Fnt As New Font("Arial", 14, FontStyle.Bold), Br As New SolidBrush(Col)
+                g.DrawString("Cadre de la page", Fnt, Br, Rf, SF)
+            End Using
             SF.Dispose()
 
             Dim RectP As RectangleF = mPDoc.DefaultPageSettings.PrintableArea
@@ -464,17 +473,24 @@ Public Class NbPrint
                 B.DrawRectangle(g, RectImage2)
 
                 Dim FontSize As Single = 20
-                Dim SD As SizeF = g.MeasureString("Page " & i.ToString, New Font("Arial", FontSize, FontStyle.Bold))
+                Dim SD As SizeF
+                Using Fnt As New Font("Arial", FontSize, FontStyle.Bold)
+                    SD = g.MeasureString("Page " & i.ToString, Fnt)
+                End Using
                 ' The label shrinks one point at a time until it fits its tile, never below 4
                 ' points.
                 While FontSize > 4 And (SD.Width > RectImage2.Width Or SD.Height > RectImage2.Height)
                     FontSize -= 1
 
-                    SD = g.MeasureString("Page " & i.ToString, New Font("Arial", FontSize, FontStyle.Bold))
+                    Using Fnt As New Font("Arial", FontSize, FontStyle.Bold)
+                        SD = g.MeasureString("Page " & i.ToString, Fnt)
+                    End Using
                 End While
 
 
-                g.DrawString("Page " & i.ToString, New Font("Arial", FontSize, FontStyle.Bold), New SolidBrush(SELRAZO.Utilities.Dessin.MyColor.OpacityColor(Color.Gray, 50)), RectImage2.X + (RectImage2.Width / 2) - SD.Width / 2, RectImage2.Y + (RectImage2.Height / 2) - SD.Height / 2)
+                Using Fnt As New Font("Arial", FontSize, FontStyle.Bold), Br As New SolidBrush(SELRAZO.Utilities.Dessin.MyColor.OpacityColor(Color.Gray, 50))
+                    g.DrawString("Page " & i.ToString, Fnt, Br, RectImage2.X + (RectImage2.Width / 2) - SD.Width / 2, RectImage2.Y + (RectImage2.Height / 2) - SD.Height / 2)
+                End Using
             Next
         End If
     End Sub
