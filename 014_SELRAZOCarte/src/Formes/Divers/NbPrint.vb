@@ -430,6 +430,8 @@ Namespace Formes.Divers
         Private Sub Ajuster_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ajuster.CheckedChanged
             If LockTextChanged Then Exit Sub
             mPrint.IsPage = Ajuster.Checked
+            Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.IsPage = Ajuster.Checked
+            Selrazo.Config.Configuration.MyCONFIG.SavePrinters()
             ' #####################################################
             SetCarteContours()
             ' #####################################################
@@ -581,8 +583,8 @@ Namespace Formes.Divers
                 R1 = RectCarte.Width / RCadre.Width
                 R2 = RectCarte.Height / RCadre.Height
             Else
-                R1 = X.Text / P.Width
-                R2 = Y.Text / P.Height
+                R1 = X.Text / P.Width / (mPDoc.DefaultPageSettings.PrinterResolution.X / 96)
+                R2 = Y.Text / P.Height / (mPDoc.DefaultPageSettings.PrinterResolution.Y / 96)
             End If
             If Not LockTextChanged Then
                 ' C'est un lancement automatique
@@ -783,15 +785,21 @@ Namespace Formes.Divers
                     r2 = New Rectangle(R.X / Rapport, R.Y / Rapport, R.Width / Rapport, R.Height / Rapport)
                     B.DrawRectangle(g, r2)
                     mSize = 20
-                    mTexte = g.MeasureString("Page " & i.ToString, New Font("Arial", mSize, FontStyle.Bold))
+                    Using mFont As New Font("Arial", mSize, FontStyle.Bold)
+                        mTexte = g.MeasureString("Page " & i.ToString, mFont)
+                    End Using
                     ' ###########################################
                     While mSize > 4 And (mTexte.Width > r2.Width Or mTexte.Height > r2.Height)
                         mSize -= 1
-                        mTexte = g.MeasureString("Page " & i.ToString, New Font("Arial", mSize, FontStyle.Bold))
+                        Using mFont As New Font("Arial", mSize, FontStyle.Bold)
+                            mTexte = g.MeasureString("Page " & i.ToString, mFont)
+                        End Using
                     End While
-                    g.DrawString("Page " & i.ToString, New Font("Arial", mSize, FontStyle.Bold), _
-                                 New SolidBrush(Utilities.Dessin.MyColor.OpacityColor(Color.Gray, 50)), _
-                                 r2.X + r2.Width / 2 - mTexte.Width / 2, r2.Y + r2.Height / 2 - mTexte.Height / 2)
+                    Using mFont As New Font("Arial", mSize, FontStyle.Bold), _
+                          mBrush As New SolidBrush(Utilities.Dessin.MyColor.OpacityColor(Color.Gray, 50))
+                        g.DrawString("Page " & i.ToString, mFont, mBrush, _
+                                     r2.X + r2.Width / 2 - mTexte.Width / 2, r2.Y + r2.Height / 2 - mTexte.Height / 2)
+                    End Using
                 Next i
 
             End If
@@ -861,7 +869,9 @@ Namespace Formes.Divers
             End If
         End Sub
         Private Sub DrawCoin(ByVal g As Drawing.Graphics, ByVal R As Rectangle)
-            g.DrawRectangle(New Pen(Color.LightCoral, 2), R)
+            Using mPen As New Pen(Color.LightCoral, 2)
+                g.DrawRectangle(mPen, R)
+            End Using
         End Sub
         Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseMove
             If Not mPrint.IsPage Then Exit Sub
@@ -944,10 +954,14 @@ Namespace Formes.Divers
         Public Function IsValidSansMessage() As Boolean
             ' Same test as IsValid without the message box, for use while typing and painting.
             If IsNumeric(XC.Text.Replace(".", ",")) And IsNumeric(YC.Text.Replace(".", ",")) And IsNumeric(WC.Text.Replace(".", ",")) And IsNumeric(HC.Text.Replace(".", ",")) Then
-                Dim X As Integer = XC.Text.Replace(".", ",")
-                Dim Y As Integer = YC.Text.Replace(".", ",")
-                Dim W As Integer = WC.Text.Replace(".", ",")
-                Dim H As Integer = HC.Text.Replace(".", ",")
+                Try
+                    Dim X As Integer = XC.Text.Replace(".", ",")
+                    Dim Y As Integer = YC.Text.Replace(".", ",")
+                    Dim W As Integer = WC.Text.Replace(".", ",")
+                    Dim H As Integer = HC.Text.Replace(".", ",")
+                Catch ex As OverflowException
+                    Return False
+                End Try
 
                 Return True
             Else
