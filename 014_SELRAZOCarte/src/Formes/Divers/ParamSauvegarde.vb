@@ -22,8 +22,8 @@ Public Class ParamSauvegarde
     End Sub
     Private Function SauveFond() As Boolean
         If IsFile.Checked Then
-            ' If the source .selrazo is missing, no branch returns, the function ends with the
-            ' default False and the dialog stays open.
+            ' If the source .selrazo is missing, the user is told and the function returns
+            ' False, so the dialog stays open.
             If IO.File.Exists(OrigineFile & ".selrazo") Then
                 ' In VB a string compared with Nothing is compared as empty, so this tests for a
                 ' non-empty box.
@@ -62,6 +62,9 @@ Public Class ParamSauvegarde
                         Return False
                     End If
                 End If
+            Else
+                MsgBox("Les données de la carte en cours (.selrazo) sont introuvables, la copie est impossible. Décochez l'option ou réessayez.", MsgBoxStyle.Information, "Info")
+                Return False
             End If
         Else
             ' Pas de copies , juste un avertissement qu'on ne va pas sauver les données
