@@ -15,8 +15,8 @@ Public Class Valeurs
             CL.Items.Add(mCarte(i).Identifiant)
 
         Next i
-        ' This fails when mCarte is empty.
-        CL.Text = CL.Items(0)
+        ' Selects the first entry when mCarte is not empty.
+        If CL.Items.Count > 0 Then CL.Text = CL.Items(0)
 
     End Function
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
