@@ -44,7 +44,7 @@ Public Class AggregationPolygones
         If X.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Filtre.Text = X.GetSyntaxe
         End If
-        X.Close()
+        X.Dispose()
     End Sub
 
     Private Function GetSyntaxe() As String
