@@ -129,8 +129,8 @@ Partial Public Class GroupeFiltre
             Try
                 ' Both sides get the same comma-to-dot change, so "3,5" and "3.5" are read alike.
                 ' If either side fails to convert, the zone is left out of the group.
-                V = CDbl(Valeur.Replace(",", "."))
-                Vf = CDbl(Me.Value.Text.Replace(",", "."))
+                V = Double.Parse(Valeur.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+                Vf = Double.Parse(Me.Value.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
                 Return False
             End Try
