@@ -29,7 +29,7 @@ Public Class GroupeVariable
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Only a typed or picked name that matches a known variable creates groups; any other text
         ' falls through to the message at the end.
-        If IA.TableSELRAZO IsNot Nothing AndAlso IA.TableSELRAZO.VariablesAttributs.VariableExiste(Liste.Text) Then
+        If IA.TableSELRAZO IsNot Nothing AndAlso IA.TableSELRAZO.VariablesAttributs IsNot Nothing AndAlso IA.TableSELRAZO.VariablesAttributs.VariableExiste(Liste.Text) Then
             Dim col As Integer = IA.TableSELRAZO.VariablesAttributs.IndiceVariable(Liste.Text)
             Dim table As SELRAZO.Data.MyTable = IA.TableSELRAZO
             If table IsNot Nothing Then
