@@ -127,6 +127,7 @@ Public Class GroupeVariable
             Me.Filtre.Text = Form.GetSyntaxe
         End If
         Form.Close()
+        Form.Dispose()
     End Sub
     ''' <summary>
     ''' Génère et compile la syntaxe du code mat puis recharge la carte
