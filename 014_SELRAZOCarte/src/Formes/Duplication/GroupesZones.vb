@@ -47,7 +47,9 @@ Public Class GroupesZones
             LZ.Items.Add(UneCarte.Identifiant)
         Next
 
-        LZ.Text = LZ.Items.Item(0)
+        If LZ.Items.Count > 0 Then
+            LZ.Text = LZ.Items.Item(0)
+        End If
 
 
         ' Adds the zones handed in at opening to GrToAdd. IDs not found in the map are skipped,
