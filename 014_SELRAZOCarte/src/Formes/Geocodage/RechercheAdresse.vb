@@ -97,7 +97,7 @@ Public Class RechercheAdresse
                 CC.mListeTemps.RemoveAt(CC.mListeTemps.Count - 1)
                 SetTempsDistance()
             End If
-            If CC.mSelIsolines.Count > 0 And IsIsoline.Checked AndAlso CC.mSelIsolines.Count = CC.mAdresses.Count - 1 Then
+            If CC.mSelIsolines.Count > 0 And IsIsoline.Checked AndAlso CC.mSelIsolines.Count = CC.mAdresses.Count Then
                 CC.mSelIsolines.RemoveAt(CC.mSelIsolines.Count - 1)
             End If
             CC.mAdresses.RemoveAt(CC.mAdresses.Count - 1)
@@ -322,7 +322,7 @@ Public Class RechercheAdresse
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
-        If CC.mAdresses.Count > 1 And CC.mSelPointsCheminLonLat.Count = CC.mAdresses.Count - 1 Then
+        If CC.mAdresses.Count > 1 Then
             If CC.mSelPointsCheminLonLat.Count = CC.mAdresses.Count - 1 Then
                 ' Each route i is named from the city of address i-1 to the city of address i. The
                 ' node lists must be filled before SaveRoutes.
