@@ -56,12 +56,12 @@ Public Class RechercheDistanceAdresse
         End Try
     End Sub
     ''' <summary>
-    ''' Only a Windows shutdown lets the form close; any other close is cancelled and the window
+    ''' A Windows shutdown, an application exit or the owner closing lets the form close; any other close is cancelled and the window
     ''' hidden, clearing its route and address markers from the map.
     ''' </summary>
     Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
         MyBase.OnFormClosing(e)
-        If e.CloseReason = CloseReason.WindowsShutDown Then
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse e.CloseReason = CloseReason.FormOwnerClosing OrElse e.CloseReason = CloseReason.ApplicationExitCall Then
             Return
         End If
         e.Cancel = True
@@ -99,6 +99,8 @@ Public Class RechercheDistanceAdresse
         End If
         Dim dep As MyNetGeocodeFactory = MyNetGeocodeFactory.GetInstance(mAPI)
         dep.mAPI = mAPI
+        dep.ApiKey = ApiKey.Text
+        dep.ApiCode = ApiCode.Text
         dep.ChercheLongLat(Ville1.Text, Adresse1.Text, Pays1.Text, CP1.Text, "")
 
         Dim p1 As MyGeoPosition = dep.BestPosition
