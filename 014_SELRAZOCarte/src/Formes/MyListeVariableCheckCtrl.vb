@@ -65,7 +65,17 @@ Partial Public Class MyListeVariableCheckCtrl
 	End Sub
 
 	Private Sub ChargeCtrl()
+		Dim Anciens(Panel1.Controls.Count - 1) As Control
+		Panel1.Controls.CopyTo(Anciens, 0)
 		Panel1.Controls.Clear()
+		For Each Ctrl As Control In Anciens
+			If TypeOf (Ctrl) Is MyVariableCheckCtrl Then
+				Dim oAncien As MyVariableCheckCtrl = CType(Ctrl, MyVariableCheckCtrl)
+				RemoveHandler oAncien.Selected, AddressOf SelectItem
+				RemoveHandler oAncien.CheckChanged, AddressOf CheckChangedCtrl
+				oAncien.Dispose()
+			End If
+		Next
 
 		If mVars IsNot Nothing Then
 			SuspendLayout()
