@@ -59,6 +59,7 @@ Public Class ArrierePlan
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         mBack.Bord.SetBordureSimple()
+        PDeg.Invalidate()
     End Sub
 
 
