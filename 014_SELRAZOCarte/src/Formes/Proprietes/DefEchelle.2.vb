@@ -32,6 +32,7 @@ Public Class DefEchelle : Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
     ''' The edited fields are written before OK, so mEchelle is complete when the dialog returns.
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        If Not SaisieValide() Then Exit Sub
         SetEchelle()
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
@@ -90,6 +91,7 @@ Public Class DefEchelle : Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
         ' Before Initialisation the controls hold designer defaults, which must not overwrite the
         ' copy.
         If Lock Then Exit Sub
+        If Not SaisieValide() Then Exit Sub
         mEchelle.IsAffiche = IsEchelle.Checked
         mEchelle.VFinal = VMax.Text
         mEchelle.VFormat = VFormat.Text
@@ -97,6 +99,10 @@ Public Class DefEchelle : Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
         mEchelle.Center.Y = Y.Text
         Lock = False
     End Sub
+
+    Private Function SaisieValide() As Boolean
+        Return IsNumeric(VMax.Text) AndAlso IsNumeric(X.Text) AndAlso IsNumeric(Y.Text)
+    End Function
 
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         Dim frm As New SELRAZO.Utilities.Formes.Proprietes.DessinTexteSimpleProprietes(mEchelle.mTexte)
