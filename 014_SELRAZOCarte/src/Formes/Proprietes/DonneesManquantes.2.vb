@@ -52,6 +52,8 @@ Public Class DonneesManquantes
     End Sub
 
     Public Sub Init()
+        Dim OldLock As Boolean = Lock
+        Lock = True
         ' Checked only when both background and border are off; either one on leaves it unchecked.
         If mInter.BackManquant.Back.IsBack = False And mInter.BackManquant.Bord.IsBord = False Then
             IsTransparent.Checked = True
@@ -59,6 +61,7 @@ Public Class DonneesManquantes
             IsTransparent.Checked = False
         End If
         TextManquant.Text = mInter.TEXTManquant
+        Lock = OldLock
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
@@ -66,8 +69,8 @@ Public Class DonneesManquantes
         Select Case TP.Text
             Case "Polygone"
                 If mInter.BackManquant.SetBackground = True Then
-                    ' When Checked changes here, the handler rewrites both IsBack and IsBord from
-                    ' it.
+                    ' Init sets Checked under Lock, so the handler leaves IsBack and IsBord as
+                    ' chosen.
                     Init()
                     PApercu.Invalidate()
                 End If
