@@ -70,14 +70,18 @@ Public Class DonneesManquantes
         Select Case Me.TP.Text
             Case "Polygone"
                 If mInter.BackManquant.SetBackgroundSimple = True Then
-                    ' Lock is False here, so if the editor changed the transparency state, the
-                    ' checkbox event rewrites both opacities.
+                    ' Lock is held while Init runs, so the checkbox event keeps the opacities set
+                    ' in the editor.
+                    Lock = True
                     Init()
+                    Lock = False
                     PApercu.Invalidate()
                 End If
             Case "Bordure"
                 If mInter.BackManquant.SetBorduresSimple = True Then
+                    Lock = True
                     Init()
+                    Lock = False
                     PApercu.Invalidate()
                 End If
             Case "Flux"
@@ -85,7 +89,8 @@ Public Class DonneesManquantes
     End Sub
 
     Private Sub TextManquant_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextManquant.TextChanged
-        ChangeBackGroundProprietes()
+        If Lock = True Then Exit Sub
+        mInter.TEXTManquant = Me.TextManquant.Text
 
     End Sub
 
