@@ -17,7 +17,7 @@ Public Class Effet3D
 
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
         If AP IsNot Nothing Then
-            ' When AP is Nothing, mAP stays Nothing; only the preview paint checks for that.
+            ' When AP is Nothing, mAP stays Nothing; Init, ReinitProprietes and the preview paint check for that.
             mAP = AP.Clone
 
         End If
@@ -31,7 +31,7 @@ Public Class Effet3D
     ''' Edits go only to mAP and repaint the preview; the caller reads mAP after OK.
     ''' </summary>
     Friend Sub ReinitProprietes()
-        If Lock Then Exit Sub
+        If Lock OrElse mAP Is Nothing Then Exit Sub
         mAP.Is3DEffect = IsEffet.Checked
         mAP.ColEffect = PEffect.BackColor
         mAP.OpaciteEffect = CInt(Opacite.Value)
@@ -40,7 +40,7 @@ Public Class Effet3D
 
     End Sub
     Public Sub Init()
-
+        If mAP Is Nothing Then Exit Sub
         IsEffet.Checked = mAP.Is3DEffect
         PEffect.BackColor = mAP.ColEffect
         Opacite.Value = mAP.OpaciteEffect
