@@ -82,7 +82,9 @@ Public Class LegendesProprietes
         Next
 
         Initialisation(mLegend)
+        IsLock = True
         InitListe()
+        IsLock = False
 
     End Sub
 #End Region
@@ -93,8 +95,8 @@ Public Class LegendesProprietes
         ' values.
         Lock = True
         Button6.IsTexte = False
-        XLeg.Value = mLegend.mLeg.mPosition.X
-        YLeg.Value = mLegend.mLeg.mPosition.Y
+        XLeg.Value = Legs.mLeg.mPosition.X
+        YLeg.Value = Legs.mLeg.mPosition.Y
         Tri.Text = Legs.Tri.ToString
         If Legs.OrdreTri = MyLegends.TypeOrdreTri.Ascendant Then TriAsc.Checked = True
         If Legs.OrdreTri = MyLegends.TypeOrdreTri.Descendant Then TriDesc.Checked = True
@@ -197,9 +199,12 @@ Public Class LegendesProprietes
         ' case the fallback is vertical orientation and no sort.
         Try
             Orientelegende = [Enum].Parse(GetType(MyLegends.TypeOrientationLegende), Oriente.Text)
-            TypeTri = [Enum].Parse(GetType(MyLegends.TypeDeTri), Tri.Text)
         Catch ex As Exception
             Orientelegende = MyLegends.TypeOrientationLegende.Verticale
+        End Try
+        Try
+            TypeTri = [Enum].Parse(GetType(MyLegends.TypeDeTri), Tri.Text)
+        Catch ex As Exception
             TypeTri = MyLegends.TypeDeTri.Aucun
         End Try
 
