@@ -136,6 +136,7 @@ Public Class LegendesTextePersonnalise
                     End If
                 Next
             End If
+            frm.Dispose()
         End If
     End Sub
 
