@@ -25,7 +25,7 @@ Public Class SetOrderLegende : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
 #End Region
 
     Private Sub SetOrder_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ListeLegendes()
+        If Not mLs Is Nothing Then ListeLegendes()
     End Sub
     ''' <summary>
     ''' Rebuilds every row from scratch. The first column holds the legend position, and the click
