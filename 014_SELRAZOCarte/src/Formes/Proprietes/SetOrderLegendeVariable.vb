@@ -46,6 +46,9 @@ Public Class SetOrderLegendeVariable : Inherits Selrazo.Windows.Forms.MyToolBoxS
         ChargeControls()
     End Sub
     Private Sub ChargeControls()
+        For i As Integer = Me.Panel4.Controls.Count - 1 To 0 Step -1
+            Me.Panel4.Controls(i).Dispose()
+        Next
         Me.Panel4.Controls.Clear()
         If mLs Is Nothing Then Exit Sub
         Me.SuspendLayout()
