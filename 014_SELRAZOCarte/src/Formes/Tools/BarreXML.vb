@@ -35,7 +35,12 @@ Partial Public Class BarreXML
         ' Handlers come off before the old controls are cleared, and LoadEvents reattaches them
         ' once the new band is added.
         RemoveEvents()
+        Dim OldControls(Controls.Count - 1) As Control
+        Controls.CopyTo(OldControls, 0)
         Controls.Clear()
+        For Each OldControl As Control In OldControls
+            If TypeOf OldControl Is Selrazo.Windows.Forms.HoverButtonBand Then OldControl.Dispose()
+        Next
 
         Bandbutton.SuspendLayout()
         Bandbutton.AutoArrange = True
