@@ -58,8 +58,7 @@ Public Class Distance
 #Region "Methods"
 
     Friend Sub CalculCumul()
-        ' A total needs at least two points. With zero or one point, DCum keeps whatever text it
-        ' showed before.
+        ' A total needs at least two points. With zero or one point, DCum is cleared.
         If ICarteControl.DistancePts.Count > 1 Then
             Dim cumul As Double = 0
             Dim d As Double
@@ -81,6 +80,8 @@ Public Class Distance
                 cumul = res.X
                 DCum.Text = Strings.Format(cumul, Me.Format.Text)
             End If
+        Else
+            DCum.Text = ""
         End If
     End Sub
 
@@ -100,7 +101,7 @@ Public Class Distance
                 Dim res As MyTriPoint = New MyTriPoint(d, d) 'Format du résultat (mètre => Km)
                 d = res.X
                 Dist.Text = Strings.Format(d, Me.Format.Text)
-                Unite.Text = ICarteControl.Carte.Projection.Unite.ToString()
+                If Not mPDest Is Nothing Then Unite.Text = MyProjectionFactory.ToStringUnite(mPDest.Unite)
             End If
         Else
             Dist.Text = ""
@@ -136,10 +137,10 @@ Public Class Distance
             ByVal e As System.Windows.Forms.FormClosingEventArgs)
         MyBase.OnFormClosing(e)
 
-        If e.CloseReason = CloseReason.WindowsShutDown Then Exit Sub
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse e.CloseReason = CloseReason.FormOwnerClosing Then Exit Sub
 
-        ' Closing only hides the window, so the same instance can be shown again. The one
-        ' exception is a Windows shutdown, which is allowed to close normally.
+        ' Closing only hides the window, so the same instance can be shown again. The
+        ' exceptions are a Windows shutdown and the owner closing, which close normally.
         e.Cancel = True
         Config.Déclarations.CONFIG.CARTE.ToolDistanceLocation = Me.Location
         Config.Déclarations.CONFIG.CARTE.ToolDistanceVisible = False
