@@ -55,8 +55,9 @@ Namespace Formes.Tools
 			Else
 				Vs = mCouche.TableSELRAZO.VariablesAttributs
 				Ta = mCouche.TableSELRAZO
-				GroupBox2.Visible = False
-				GroupBox1.Visible = True
+				GroupBox2.Visible = Multi.Checked
+				GroupBox1.Visible = Not Multi.Checked
+				oldSynt = ""
 				iDeb = 1
 				ChargeListe()
 			End If
@@ -84,7 +85,7 @@ Namespace Formes.Tools
 							IDC.VerticalScroll.Value = ArrayMulti.Item(iDeb - 1) + 1
 							If Bas.Checked Then
 								iDeb += 1
-								If iDeb > ArrayMulti.Count - 1 Then
+								If iDeb > ArrayMulti.Count Then
 									iDeb = 1
 									If LANGMESSAGES.GetOkCancel("Data.14") = DialogResult.OK Then
 										' After wrapping to the start, the new call shows
@@ -153,6 +154,7 @@ Namespace Formes.Tools
 			Dim frm As New AssistPHRASE(Vs)
 			If frm.ShowDialog = DialogResult.OK Then Syntaxe.Text = frm.GetSyntaxe()
 			frm.Close()
+			frm.Dispose()
 		End Sub
 
 		Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
