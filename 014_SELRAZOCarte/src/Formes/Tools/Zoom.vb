@@ -135,6 +135,7 @@ Partial Public Class Zoom
                         ' Paint, hit-testing and dragging all depend on it.
                         CsTransformed = CarteGPS.GetTransformedParentForVignetteZoom(P.Width, P.Height)
 
+                        If mVignette IsNot Nothing Then mVignette.Dispose()
                         mVignette = New Bitmap(P.Width, P.Height)
                         Dim T = Graphics.FromImage(mVignette)
                         CsTransformed.BmpListe.DrawGROSMovable(T, 0, 0, 0)
@@ -191,6 +192,7 @@ Partial Public Class Zoom
 
                 CsTransformed = Cartes.GetTransformedParentForVignetteZoom(P.Width, P.Height)
 
+                If mVignette IsNot Nothing Then mVignette.Dispose()
                 mVignette = New Bitmap(P.Width, P.Height)
                 Dim T = Graphics.FromImage(mVignette)
                 CsTransformed.BmpListe.DrawGROSMovable(T, 0, 0, 0)
@@ -213,7 +215,7 @@ Partial Public Class Zoom
 
     End Sub
     Private Sub AfficherBounds(ByVal x As Integer, ByVal y As Integer)
-        If IsInit = False Then Return
+        If IsInit = False OrElse CsTransformed Is Nothing Then Return
         Dim pt As MyTriPoint
         ' Each point goes from thumbnail pixels to real coordinates, then to main view pixels, so
         ' hovering the thumbnail marks the same spot on the main map.
@@ -294,7 +296,7 @@ Partial Public Class Zoom
     End Sub
     Private Sub AppliquerRZoom()
         'déplacement effectif
-        If RZoom.Width > 0 And RZoom.Height > 0 Then
+        If RZoom.Width > 0 And RZoom.Height > 0 AndAlso CsTransformed IsNot Nothing Then
             'on a un rapport entre la carte calculée et la carte d'origine
             'ensuite, il faut appliquer ce rapport à la carte en cours
 
@@ -318,10 +320,10 @@ Partial Public Class Zoom
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
-        ' The conversion below follows the current culture. Turning dots into commas lets either
-        ' separator work where the culture uses a comma.
-        If X.Text <> "" Then X.Text = X.Text.Replace(".", ",")
-        If Y.Text <> "" Then Y.Text = Y.Text.Replace(".", ",")
+        ' The conversion below follows the current culture. Turning dots into the culture's decimal
+        ' separator lets either separator work where the culture uses a comma.
+        If X.Text <> "" Then X.Text = X.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+        If Y.Text <> "" Then Y.Text = Y.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         If IsNumeric(X.Text) And IsNumeric(Y.Text) Then
             Dim Xd As Double = X.Text
             Dim Yd As Double = Y.Text
@@ -356,6 +358,7 @@ Partial Public Class Zoom
         e.Graphics.DrawRectangle(P1, 0, 0, P.Width - 1, P.Height - 1)
         P1.Dispose()
 
+        If CsTransformed Is Nothing Then Return
         Dim R2 As RectangleF = CsTransformed.GetBoundsPBoxFromReelCoordonnees(PBounds)
         Dim P2 As New Pen(Color.Blue, 1)
 
@@ -503,7 +506,7 @@ Partial Public Class Zoom
 
     Private Function IsOn(ByVal x As Integer, ByVal y As Integer) As Boolean
         ' PBounds stays Nothing until SetNewValues has run.
-        If PBounds Is Nothing Then Return False
+        If PBounds Is Nothing OrElse CsTransformed Is Nothing Then Return False
         'le curseur est il sur le point de la vignette?
 
         Dim pt As Point
