@@ -29,7 +29,11 @@ Public Class AjoutFondCarte
         ' Lock must be cleared before Add1 is checked, or Add1_CheckedChanged exits early and no
         ' preview copy is created.
         Lock = False
-        Add1.Checked = True
+        If Add1.Checked Then
+            Add1_CheckedChanged(Add1, EventArgs.Empty)
+        Else
+            Add1.Checked = True
+        End If
     End Sub
 #Region "Handlers"
     Private Sub Add1_CheckedChanged(sender As Object, e As EventArgs) Handles Add1.CheckedChanged
