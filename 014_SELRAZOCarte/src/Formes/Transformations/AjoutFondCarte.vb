@@ -47,9 +47,9 @@ Partial Public Class AjoutFondCarte
                 CsToAddOri.ProjectSansRedraw(T)
             End If
         End If
-        ' Assigned in every case, so the added map carries the base map's projection whether or
+        ' Assigned whenever the base map has a projection, so the added map carries it whether or
         ' not its points were transformed above.
-        CsToAddOri.Projection = CC.mCarte.Projection.Clone
+        If Not CC.mCarte.Projection Is Nothing Then CsToAddOri.Projection = CC.mCarte.Projection.Clone
         TopMost = True
         Me.Owner = Appliform
     End Sub
@@ -62,7 +62,11 @@ Partial Public Class AjoutFondCarte
         ' Unlocked only after handlers are in place, so later radio changes act on a fully built
         ' form.
         Lock = False
-        Add1.Checked = True
+        If Add1.Checked Then
+            Add1_CheckedChanged(Add1, EventArgs.Empty)
+        Else
+            Add1.Checked = True
+        End If
     End Sub
 
     Private Sub Add1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Add1.CheckedChanged
@@ -82,6 +86,7 @@ Partial Public Class AjoutFondCarte
             Me.Mode = 2
             ' Each movable mode starts from a fresh clone of the original, so switching modes
             ' discards earlier drags.
+            If Not CsToAddEnCours Is Nothing Then CsToAddEnCours.Dispose()
             CsToAddEnCours = CsToAddOri.CloneSansSpatialIndex
             CsToAddEnCours.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddEnCours.OrigineBounds))
             mCC.P.Invalidate()
@@ -92,6 +97,7 @@ Partial Public Class AjoutFondCarte
         If Lock Then Exit Sub
         If Add3.Checked = True Then
             Me.Mode = 3
+            If Not CsToAddEnCours Is Nothing Then CsToAddEnCours.Dispose()
             CsToAddEnCours = CsToAddOri.CloneSansSpatialIndex
             CsToAddEnCours.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddEnCours.OrigineBounds))
             mCC.P.Invalidate()
@@ -102,6 +108,7 @@ Partial Public Class AjoutFondCarte
         If Lock Then Exit Sub
         If Add4.Checked = True Then
             Me.Mode = 4
+            If Not CsToAddEnCours Is Nothing Then CsToAddEnCours.Dispose()
             CsToAddEnCours = CsToAddOri.CloneSansSpatialIndex
             CsToAddEnCours.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddEnCours.OrigineBounds))
             mCC.P.Invalidate()
@@ -196,10 +203,15 @@ Partial Public Class AjoutFondCarte
             'Si on doit ajouter en premier
             If Save1.Checked = True Then
                 'On ajoute l'archive à la carte d'origine
+                Dim BoundsAvant As MyRectangleF = mCC.mCarte.OrigineBounds
                 mCC.mCarte.OrigineBounds = Selrazo.Parseur.GeoProjections.MyRectangleF.Union(mCC.mCarte.OrigineBounds, CsToAddEnCours.OrigineBounds)
-                ' Must run before SauverMSH, since it appends the items and table. It also
-                ' disposes CsToAddEnCours and sets it to Nothing.
+                ' Must run before SauverMSH, since it appends the items and table. When it adds
+                ' them it also disposes CsToAddEnCours and sets it to Nothing.
                 AddCSToCartes(F)
+                If Not CsToAddEnCours Is Nothing Then
+                    mCC.mCarte.OrigineBounds = BoundsAvant
+                    Exit Sub
+                End If
                 ' Only the outlines are written: the stacked table is already F.selrazo.
                 Dim MSH As New Selrazo.Carte.Formats.MSH.MyMIGtoMSH
                 MSH.Save(F, mCC.mCarte, Selrazo.Carte.Formats.MSH.MyMIGtoMSH.ShapesEnum.Polygon, False)
@@ -508,11 +520,12 @@ Partial Public Class AjoutFondCarte
         End If
     End Sub
     Public Function DefinitionDeplacementCSTOADDFin()
+        mModeDUPLIQUEES = ModeDeplacementDupliquees.Normal
         mCC.P.Invalidate()
     End Function
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim B As MyRectangleF
-        If Mode = ModeEnum.Position Then
+        If Mode = ModeEnum.PositionDimension Then
             B = MyRectangleF.Union(mCC.mCarte.Bounds, CsToAddOri.Bounds)
         Else
             B = MyRectangleF.Union(mCC.mCarte.Bounds, CsToAddEnCours.Bounds)
@@ -520,9 +533,9 @@ Partial Public Class AjoutFondCarte
         Dim R As New MyZoom(mCC, MyZoom.ModeEnum.Zoom)
         R.ZoomToPBox(B, True, False)
         R.Dispose()
-        If Mode = ModeEnum.Position Then
-            ' The zoom changes the pixel mapping, so Bounds are rebuilt from the real
-            ' OrigineBounds. A move or resize not yet applied returns to the original position.
+        ' The zoom changes the pixel mapping, so Bounds are rebuilt from the real
+        ' OrigineBounds. A move or resize not yet applied returns to the original position.
+        If Mode = ModeEnum.PositionDimension Then
             CsToAddOri.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddOri.OrigineBounds))
         Else
             CsToAddEnCours.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddEnCours.OrigineBounds))
@@ -536,7 +549,7 @@ Partial Public Class AjoutFondCarte
         ' Zooms to the base map only, then rebuilds Bounds from OrigineBounds at the new scale.
         R.ZoomToPBox(B, True, False)
         R.Dispose()
-        If Mode = ModeEnum.Position Then
+        If Mode = ModeEnum.PositionDimension Then
             CsToAddOri.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddOri.OrigineBounds))
         Else
             CsToAddEnCours.Bounds = New Selrazo.Parseur.GeoProjections.MyRectangleF(mCC.mCarte.GetBoundsPBoxFromReelCoordonnees(CsToAddEnCours.OrigineBounds))
