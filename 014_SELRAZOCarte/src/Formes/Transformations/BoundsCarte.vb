@@ -53,25 +53,29 @@ Public Class BoundsCarte
         End If
     End Sub
 
+    Private Function ToDecimal(ByVal s As String) As String
+        Return s.Replace(",", ".").Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+    End Function
+
     Private Function IsValid() As Boolean
         If APPX.Text = "" Then Return False
         If APPY.Text = "" Then Return False
         If APPW.Text = "" Then Return False
         If APPH.Text = "" Then Return False
-        ' The dot becomes a comma, so "12.5" and "12,5" both reach parsing as "12,5", which then
-        ' follows the current culture.
-        If IsNumeric(APPX.Text.Replace(".", ",")) = False Then Return False
-        If IsNumeric(APPY.Text.Replace(".", ",")) = False Then Return False
-        If IsNumeric(APPW.Text.Replace(".", ",")) = False Then Return False
-        If IsNumeric(APPH.Text.Replace(".", ",")) = False Then Return False
+        ' Dots and commas both become the current culture's decimal separator, so "12.5" and "12,5"
+        ' both reach parsing as the same decimal value.
+        If IsNumeric(ToDecimal(APPX.Text)) = False Then Return False
+        If IsNumeric(ToDecimal(APPY.Text)) = False Then Return False
+        If IsNumeric(ToDecimal(APPW.Text)) = False Then Return False
+        If IsNumeric(ToDecimal(APPH.Text)) = False Then Return False
 
         Dim MyX, MyY As Double
         Dim MyW, MyH As Double
 
-        MyX = Double.Parse(APPX.Text.Replace(".", ","))
-        MyY = Double.Parse(APPY.Text.Replace(".", ","))
-        MyW = Double.Parse(APPW.Text.Replace(".", ","))
-        MyH = Double.Parse(APPH.Text.Replace(".", ","))
+        MyX = Double.Parse(ToDecimal(APPX.Text))
+        MyY = Double.Parse(ToDecimal(APPY.Text))
+        MyW = Double.Parse(ToDecimal(APPW.Text))
+        MyH = Double.Parse(ToDecimal(APPH.Text))
 
         If MyW < 0 Or MyH < 0 Then Return False
         Dim myr As New RectangleF(CSng(MyX), CSng(MyY), CSng(MyW), CSng(MyH))
@@ -110,25 +114,25 @@ Public Class BoundsCarte
     ''' </summary>
     Public ReadOnly Property CarteX() As Double
         Get
-            Return Double.Parse(APPX.Text.Replace(".", ","))
+            Return Double.Parse(ToDecimal(APPX.Text))
         End Get
     End Property
 
     Public ReadOnly Property CarteY() As Double
         Get
-            Return Double.Parse(APPY.Text.Replace(".", ","))
+            Return Double.Parse(ToDecimal(APPY.Text))
         End Get
     End Property
 
     Public ReadOnly Property CarteW() As Double
         Get
-            Return Double.Parse(APPW.Text.Replace(".", ","))
+            Return Double.Parse(ToDecimal(APPW.Text))
         End Get
     End Property
 
     Public ReadOnly Property CarteH() As Double
         Get
-            Return Double.Parse(APPH.Text.Replace(".", ","))
+            Return Double.Parse(ToDecimal(APPH.Text))
         End Get
     End Property
 End Class
