@@ -44,7 +44,7 @@ Public Class ChoixBounds
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim rep As DialogResult = MsgBox("Le changement de ces paramètres peut changer le géoréférencement de vos données, voulez-vous continuer ?", MsgBoxStyle.Question, Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Avertissement"))
+        Dim rep As DialogResult = MsgBox("Le changement de ces paramètres peut changer le géoréférencement de vos données, voulez-vous continuer ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Avertissement"))
         ' Only OK or Yes counts as consent; any other answer keeps the original extent.
         If rep = System.Windows.Forms.DialogResult.OK Or rep = System.Windows.Forms.DialogResult.Yes Then
             mCC.Carte.OrigineBounds = mCC.Carte.Bounds
@@ -62,7 +62,7 @@ Public Class ChoixBounds
             ' The dots are turned into commas before CDbl, which reads the current culture, as
             ' IsValid does.
             Dim Bounds As New Selrazo.Parseur.GeoProjections.MyRectangleF(CDbl(APPX.Text.Replace(".", ",")), CDbl(APPY.Text.Replace(".", ",")), CDbl(APPW.Text.Replace(".", ",")), CDbl(APPH.Text.Replace(".", ",")))
-            Dim rep As DialogResult = MsgBox("Le changement de ces paramètres peut changer le géoréférencement de vos données, voulez-vous continuer ?", MsgBoxStyle.Question, Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Avertissement"))
+            Dim rep As DialogResult = MsgBox("Le changement de ces paramètres peut changer le géoréférencement de vos données, voulez-vous continuer ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Avertissement"))
             If rep = System.Windows.Forms.DialogResult.OK Or rep = System.Windows.Forms.DialogResult.Yes Then
                 mCC.Carte.OrigineBounds = Bounds
             End If
