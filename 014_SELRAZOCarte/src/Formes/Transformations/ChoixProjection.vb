@@ -177,9 +177,9 @@ Public Class ChoixProjection
                             Else
                                 ' If the save dialog is cancelled, the data is still written, next
                                 ' to the source, with the projection id appended: carte.msh with
-                                ' ProjID 27 becomes carte_27.msh. The name must contain a dot for
-                                ' Substring to work.
-                                nomfichier = nomfichier.Substring(0, nomfichier.LastIndexOf("."))
+                                ' ProjID 27 becomes carte_27.msh. A name without a dot is kept
+                                ' whole.
+                                If nomfichier.LastIndexOf(".") >= 0 Then nomfichier = nomfichier.Substring(0, nomfichier.LastIndexOf("."))
                                 nomfichier = (nomfichier & "_") & TP1.ProjID.ToString & ".msh"
                                 CType(mCC, CartesControl).mCarte.SauverMSH(nomfichier)
                                 CType(mCC, CartesControl).mCarte.FichierSourceMSH = nomfichier
@@ -335,8 +335,9 @@ Public Class ChoixProjection
     ''' active filters.
     ''' </summary>
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Dim P As New Geo.Projection
-        P.ShowDialog()
+        Using P As New Geo.Projection
+            P.ShowDialog()
+        End Using
         Declarations.SaveCustomPays()
         Declarations.SaveCustomEllipses()
         Declarations.SaveCustomDatums()
