@@ -45,6 +45,10 @@ Public Class DessinCoordonnees
         ' points. RemoveHandlers puts them back.
         mCC.RemoveHandlers()
 
+        RemoveHandler mCC.Picture.MouseDown, AddressOf P_MouseDown
+        RemoveHandler mCC.Picture.MouseUp, AddressOf P_MouseUp
+        RemoveHandler mCC.Picture.MouseMove, AddressOf P_MouseMove
+        RemoveHandler mCC.Picture.Paint, AddressOf P_Paint
         AddHandler mCC.Picture.MouseDown, AddressOf P_MouseDown
         AddHandler mCC.Picture.MouseUp, AddressOf P_MouseUp
         AddHandler mCC.Picture.MouseMove, AddressOf P_MouseMove
@@ -115,10 +119,10 @@ Public Class DessinCoordonnees
         ' click at zero on either axis cannot be added.
         If PtEnCours.X <> 0 And PtEnCours.Y <> 0 Then
             If IsValide() Then
-                ' Dots are turned into commas before parsing with the current culture. IsValide
-                ' checks the same transformed text, so validation and parsing agree.
-                Dim X As Double = CDbl(APPX.Text.Replace(".", ","))
-                Dim Y As Double = CDbl(APPY.Text.Replace(".", ","))
+                ' Dots are turned into the current culture's decimal separator before parsing.
+                ' IsValide checks the same transformed text, so validation and parsing agree.
+                Dim X As Double = CDbl(APPX.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
+                Dim Y As Double = CDbl(APPY.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                 Dim PtRef As New Parseur.GeoProjections.MyTriPoint(X, Y)
 
                 ' Nothing here clears the current point, so pressing the button again adds the
@@ -140,10 +144,10 @@ Public Class DessinCoordonnees
         ElseIf APPY.Text = "" Then
             MsgBox("Vous devez saisir les nouvelles coordonnées correspondant au point de la carte, réessayez.", MsgBoxStyle.Information, "Référencement du fond de carte")
             Return False
-        ElseIf Not IsNumeric(APPX.Text.Replace(".", ",")) Then
+        ElseIf Not IsNumeric(APPX.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
             MsgBox("Les nouvelles coordonnées saisies ne sont pas numériques, réessayez.", MsgBoxStyle.Information, "Référencement du fond de carte")
             Return False
-        ElseIf Not IsNumeric(APPY.Text.Replace(".", ",")) Then
+        ElseIf Not IsNumeric(APPY.Text.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
             MsgBox("Les nouvelles coordonnées saisies ne sont pas numériques, réessayez.", MsgBoxStyle.Information, "Référencement du fond de carte")
             Return False
         Else
@@ -377,7 +381,8 @@ Public Class DessinCoordonnees
             Dim dh As Double = (rFicTxt.X - rBounds.X)
             Dim dv As Double = (rFicTxt.Y - rBounds.Y)
             ' If every clicked point shares the same X (or Y), the width (or height) here is zero.
-            ' These Double divisions then give infinity or NaN instead of raising an error.
+            ' No extent can be computed then, so Nothing is returned.
+            If rFicTxt.Width = 0 OrElse rFicTxt.Height = 0 Then Return Nothing
             Dim rarIMG As Double = rBounds.Width / rFicTxt.Width
             Dim radIMG As Double = rBounds.Height / rFicTxt.Height
             Dim rImgRef As New Parseur.GeoProjections.MyRectangleF( _
