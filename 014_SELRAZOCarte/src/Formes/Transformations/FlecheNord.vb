@@ -109,6 +109,7 @@ Public Class FlecheNord
             Button3.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim Dlg As New BordReseau(mFlecheNord.mTexte.Back.Bord)
@@ -119,6 +120,7 @@ Public Class FlecheNord
             Button6.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim Dlg As New BackZones(mFlecheNord.mTexte.Back.Interieur)
@@ -131,6 +133,7 @@ Public Class FlecheNord
             Button2.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim Dlg As New BackZones(mFlecheNord.mCol2.Interieur)
@@ -141,6 +144,7 @@ Public Class FlecheNord
             Button4.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim Dlg As New BackZones(mFlecheNord.mCol1.Interieur)
@@ -151,6 +155,7 @@ Public Class FlecheNord
             Button5.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         Dim Dlg As New BordReseau(mFlecheNord.mCol1.Bord)
@@ -164,6 +169,7 @@ Public Class FlecheNord
             Button7.Invalidate()
             PApercu.Invalidate()
         End If
+        Dlg.Dispose()
     End Sub
     ''' <summary>
     ''' Handles both Hauteur and FacteurDiagonal.
@@ -172,7 +178,7 @@ Public Class FlecheNord
         If IsLock Then Exit Sub
         Reinitproprietes()
     End Sub
-    Private Sub IsAffiche_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles IsAffiche.CheckedChanged
+    Private Sub IsAffiche_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles IsAffiche.CheckedChanged, IsText.CheckedChanged
         If IsLock Then Exit Sub
         Reinitproprietes()
     End Sub
