@@ -53,7 +53,7 @@ Public Class Datum
         End If
         'On vérifie la clé
         If VerifyKey Then
-            If Declarations.Ellipses.CleExiste(ENom.Text) Then
+            If Declarations.Datums.CleExiste(ENom.Text) Then
                 LANGMESSAGES.GetAvertissement("Carte.85")
                 Return False
             End If
