@@ -51,9 +51,9 @@ Public Class Ellipse
     End Function
 
     Private Function GetDouble(ByVal T As String) As Double
-        ' Dots become commas so either separator parses under a culture whose decimal separator is
-        ' a comma, e.g. "6378137.5" reads as 6378137,5.
-        T = T.Replace(".", ",")
+        ' Dots become the current culture's decimal separator, so either separator parses under a
+        ' culture whose decimal separator is a comma, e.g. "6378137.5" reads as 6378137,5.
+        T = T.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         Dim i As Double
         i = Double.Parse(T)
         Return i
@@ -62,7 +62,7 @@ Public Class Ellipse
     Private Function IsDouble(ByVal T As String) As Boolean
         ' Must apply the same replacement as GetDouble, so any text accepted here also parses
         ' there.
-        T = T.Replace(".", ",")
+        T = T.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         Try
             Dim i As Double
             i = Double.Parse(T)
