@@ -155,24 +155,24 @@ Public Class Projection
     End Function
 
     ''' <summary>
-    ''' Dots become commas before parsing, so under a comma-decimal culture "12.5" and "12,5" both
-    ''' give 12.5. Double.Parse throws on bad text, so callers must pass IsDouble first, as IsValide
+    ''' Commas become dots and the invariant culture is used, so under any culture "12.5" and "12,5"
+    ''' both give 12.5. Double.Parse throws on bad text, so callers must pass IsDouble first, as IsValide
     ''' does before GetParms runs.
     ''' </summary>
     Private Function GetDouble(ByVal T As String) As Double
         Dim D As Double
-        T = T.Replace(".", ",")
-        D = Double.Parse(T)
+        T = T.Replace(",", ".")
+        D = Double.Parse(T, System.Globalization.CultureInfo.InvariantCulture)
 
         Return D
     End Function
     Private Function IsDouble(ByVal T As String) As Boolean
         Dim D As Double
 
-        T = T.Replace(".", ",")
+        T = T.Replace(",", ".")
 
         Try
-            D = Double.Parse(T)
+            D = Double.Parse(T, System.Globalization.CultureInfo.InvariantCulture)
             Return True
         Catch ex As Exception
             Return False
@@ -330,6 +330,7 @@ Public Class Projection
         Dim Dat As New Datum()
 
         Dat.ShowDialog()
+        Dat.Dispose()
         InitDatums()
 
         ' Reloading the selected projection overwrites the fields with its stored values, so
@@ -345,6 +346,7 @@ Public Class Projection
         Dim Pa As New Pays()
 
         Pa.ShowDialog()
+        Pa.Dispose()
         InitPays()
 
         ' Same reload after adding a country; unsaved edits are lost.
