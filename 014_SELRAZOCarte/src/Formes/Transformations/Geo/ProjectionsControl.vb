@@ -41,7 +41,7 @@ Public Class ProjectionsControl
         Else
             If Not CC Is Me.CC Then
                 ' Relation de dépendance différente, il faut reconstruire le lien
-                If Me.CC.Carte IsNot Nothing Then
+                If Me.CC IsNot Nothing Then
                     RemoveHandler Me.CC.ProjectionChanged, AddressOf Me.Initialisation
                 End If
 
