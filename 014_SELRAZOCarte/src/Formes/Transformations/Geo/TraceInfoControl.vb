@@ -94,9 +94,13 @@ Partial Public Class TraceInfoControl
         For i As Integer = 0 To mTrace.mGraphs.Count - 1
             ChangeGraph.Items.Add(mTrace.mGraphs.Item(i).Libelle)
         Next
-        ' At least one graph is required here; an empty mGraphs fails on Item(0).
-        ChangeGraph.Text = mTrace.mGraphs.Item(0).Libelle
-        mActiveGraph = mTrace.mGraphs.Item(0)
+        ' The first graph becomes active when there is one.
+        If mTrace.mGraphs.Count > 0 Then
+            ChangeGraph.Text = mTrace.mGraphs.Item(0).Libelle
+            mActiveGraph = mTrace.mGraphs.Item(0)
+        Else
+            mActiveGraph = Nothing
+        End If
 
         Lock = False
         RefreshGraphs(True)
@@ -186,13 +190,13 @@ Partial Public Class TraceInfoControl
         If mTrace Is Nothing Then Exit Sub
 
 
-        ' Temps is an OLE Automation date in days, and only the time of day is shown: 0.5 gives
-        ' 12:00:00, and 1.25 also gives 06:00:00.
-        Dim Temps As Date = Date.FromOADate(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = Temps.ToLongTimeString
+        ' Temps and TempsTot are durations in days, shown in hours: 0.5 gives 12:00:00, and 1.25
+        ' gives 30:00:00.
+        Dim Duree As TimeSpan = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
+        TempsPos.Text = Math.Floor(Duree.TotalHours).ToString("00") & Duree.ToString("\:mm\:ss")
 
-        Temps = Date.FromOADate(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = Temps.ToLongTimeString
+        Duree = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
+        TempsTot.Text = Math.Floor(Duree.TotalHours).ToString("00") & Duree.ToString("\:mm\:ss")
 
         Dim sUnite As String = mTrace.GetUniteVitesse()
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & sUnite)
