@@ -27,7 +27,7 @@ Public Class MyCartogram
     End Sub
 
     ''' <summary>
-    ''' True only when the combo text exactly matches a variable name of the table; false when there
+    ''' True only when the combo text exactly matches a numeric variable name of the table; false when there
     ''' is no factory or no table.
     ''' </summary>
     Private Function IsValide() As Boolean
@@ -38,7 +38,7 @@ Public Class MyCartogram
                 Dim i As Integer
                 For i = 0 To ArrayVar.Count - 1
                     Dim V As Selrazo.Parseur.MyVariable = ArrayVar(i)
-                    If V.Nom = Me.ListVar.Text Then
+                    If V.Nom = Me.ListVar.Text AndAlso Selrazo.Parseur.MyVariable.IsTypeNumeric((V.mType)) = True Then
                         Return True
                     End If
                 Next
