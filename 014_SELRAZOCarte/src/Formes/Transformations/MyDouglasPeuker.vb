@@ -31,7 +31,7 @@ Public Class MyDouglasPeuker
             Next
 
             ' on exécute l'algorithme de Douglas-Peuker
-            Dim Tolerance As Double = CType(Me.Tolerance.Text.Replace(".", ","), Double)
+            Dim Tolerance As Double = CType(Me.Tolerance.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), Double)
             ' Sans projection, la tolérance est en pixels de la carte affichée : convertie en unités de la carte
             If CC.mCarte.Projection Is Nothing Then Tolerance = CC.mCarte.GetReelBoundsFromPTPBox(New RectangleF(0, 0, CSng(Tolerance), CSng(Tolerance))).Width
             ' Built once and then reused, so the progress handlers are attached only once and do
@@ -44,7 +44,12 @@ Public Class MyDouglasPeuker
                 mDP.mTolerance = Tolerance
                 mDP.mArrayOp = Array
             End If
-            mDP.Execute()
+            Button1.Enabled = False
+            Try
+                mDP.Execute()
+            Finally
+                Button1.Enabled = True
+            End Try
 
             ' Redimmensionne les composites
             Dim C1 As Carte.Base.MyCartes = CC.mCarte.CloneSansSpatialIndex
@@ -108,9 +113,9 @@ Public Class MyDouglasPeuker
             Return False
         End If
 
-        ' Same dot-to-comma conversion as the parse in Button1_Click, so anything accepted here
-        ' also converts there.
-        Dim Tolerance As String = Me.Tolerance.Text.Replace(".", ",")
+        ' Same dot-to-decimal-separator conversion as the parse in Button1_Click, so anything
+        ' accepted here also converts there.
+        Dim Tolerance As String = Me.Tolerance.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         If IsNumeric(Tolerance) = False Then
             Return False
         End If
