@@ -21,7 +21,6 @@ Public Class MyGPS
         If Not CC Is Nothing Then
             If CC.mCarte.Projection Is Nothing Then
                 Config.Déclarations.LANGMESSAGES.GetAvertissement("Carte.95")
-                Me.Close()
             End If
             mCC = CC
             Me.TopMost = True
@@ -33,6 +32,12 @@ Public Class MyGPS
 #Region "Gestion formulaire"
 
     Private Sub MyGPS_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Without a projection, the warning of New was shown: the form closes before it takes the
+        ' map's handlers.
+        If mCC.mCarte.Projection Is Nothing Then
+            Me.Close()
+            Exit Sub
+        End If
         SetHandlers()
         ' The enum names are listed here so the conversions can parse the selected text back into
         ' a unit.
@@ -243,13 +248,14 @@ Public Class MyGPS
     Private Sub RechercheCoordonnees()
         If mCC.mCarte.Projection Is Nothing Then Exit Sub
         Dim mX, mY As String
+        Dim Sep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         If X.Text <> "" Then
-            ' Both '.' and ',' are accepted by turning the point into a comma. IsNumeric and the
-            ' implicit Double conversion then read it with the current culture.
-            mX = X.Text.Replace(".", ",")
+            ' Both '.' and ',' are accepted by turning either into the current culture's decimal
+            ' separator. IsNumeric and the implicit Double conversion then read it with the current culture.
+            mX = X.Text.Replace(".", Sep).Replace(",", Sep)
         End If
         If Y.Text <> "" Then
-            mY = Y.Text.Replace(".", ",")
+            mY = Y.Text.Replace(".", Sep).Replace(",", Sep)
         End If
         ' IsNumeric is false for a box left empty, so nothing is computed until both values are
         ' filled.
@@ -305,11 +311,12 @@ Public Class MyGPS
     Private Sub RechercheLongLat()
         If mCC.mCarte.Projection Is Nothing Then Exit Sub
         Dim mX, mY As String
+        Dim Sep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         If CX.Text <> "" Then
-            mX = CX.Text.Replace(".", ",")
+            mX = CX.Text.Replace(".", Sep).Replace(",", Sep)
         End If
         If CY.Text <> "" Then
-            mY = CY.Text.Replace(".", ",")
+            mY = CY.Text.Replace(".", Sep).Replace(",", Sep)
         End If
         If IsNumeric(mX) And IsNumeric(mY) Then
             Dim LongOrig As Double
