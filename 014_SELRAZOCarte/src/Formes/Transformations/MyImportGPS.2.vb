@@ -158,9 +158,9 @@ Public Class MyImportGPS
 
 
         extension = New System.IO.FileInfo(TaSELRAZO.Fichier)
-        ' This drops the last four characters of the file name, for example "trace.csv" becomes
+        ' This drops the extension of the file name, for example "trace.csv" becomes
         ' "trace".
-        Fichier2 = extension.Name.Substring(0, extension.Name.Length - 4)
+        Fichier2 = Path.GetFileNameWithoutExtension(extension.Name)
 
         Dim NomDuChemin As String = Fichier2
         ' On a name clash, numbers are appended until a free key is found. If "trace" exists,
@@ -293,6 +293,7 @@ Public Class MyImportGPS
                 Reseaux.Add(Reseau)
 
                 VarsA = Points
+                CleResTemp = Points(h)
                 MemeANG = False
                 Reseau = Nothing
                 ' i is the 1-based index of the next network. It must stay in step with the number
@@ -343,7 +344,7 @@ Public Class MyImportGPS
         TaSELRAZO.CloseTable()
 
         extension = New System.IO.FileInfo(TaSELRAZO.Fichier)
-        Fichier2 = extension.Name.Substring(0, extension.Name.Length - 4)
+        Fichier2 = Path.GetFileNameWithoutExtension(extension.Name)
 
         Dim NomDuChemin As String = Fichier2
         If mCC.mCarte.mReseaux.CleExiste(Fichier2) Then
