@@ -338,6 +338,7 @@ Public Class MyVoronoi
                     Return Nothing
                 End If
             Next
+            Return Val
         End If
         Return Nothing
     End Function
