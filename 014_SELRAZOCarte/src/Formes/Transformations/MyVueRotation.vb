@@ -226,6 +226,7 @@ Namespace Formes.Transformations
 
                         e.Graphics.FillPath(brush, GP)
                         brush.Dispose()
+                        GP.Dispose()
                     Next
 
                 Next
@@ -323,8 +324,10 @@ Namespace Formes.Transformations
                 Me.AffecteZ(Me.HValue + Me.RotationPas, Me.HValue)
                 Me.HValue = Me.HValue + Me.RotationPas
             Case SensRotationEnum.HMOINS
-                Me.AffecteZ(Me.HValue - Me.RotationPas, Me.HValue)
-                Me.HValue = Me.HValue - Me.RotationPas
+                If Me.HValue - Me.RotationPas > 0 Then
+                    Me.AffecteZ(Me.HValue - Me.RotationPas, Me.HValue)
+                    Me.HValue = Me.HValue - Me.RotationPas
+                End If
         End Select
 
         If mRotateSens = SensRotationEnum.HMOINS Or mRotateSens = SensRotationEnum.HPLUS Then
