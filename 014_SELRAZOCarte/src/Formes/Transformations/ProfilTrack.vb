@@ -235,10 +235,10 @@ Public Class ProfilTrack
         While LockBMP
             Threading.Thread.Sleep(50)
         End While
-        LockBMP = True
         If mBMPCarte Is Nothing Then
             Redraw()
         End If
+        LockBMP = True
         If Mode = ModeEnum.Main Then
             ' C_MAIN resets both points to (0,0). A zero start means no drag yet, so no offset is
             ' applied.
@@ -260,6 +260,7 @@ Public Class ProfilTrack
         LockBMP = True
 
         'Bitmap---------------------------------------------------------------
+        If Not mBMPCarte Is Nothing Then mBMPCarte.Dispose()
         mBMPCarte = New Bitmap(P2.Width, P2.Height)
         Dim g As Graphics = Graphics.FromImage(mBMPCarte)
         g.Clear(Color.White)
@@ -283,6 +284,7 @@ Public Class ProfilTrack
             B1.Interieur.Draw(g, P)
             B1.Bord.Draw(g, P, False)
         End If
+        g.Dispose()
 
         LockBMP = False
         P.Invalidate()
@@ -434,7 +436,7 @@ Public Class ProfilTrack
         Dim T As New Point(-mPointP2.X, -mPointP2.Y)
         TranslatePoints(T, False)
         Me.CadreBounds = New MyRectangleF(CadreBounds.X / R, CadreBounds.Y / R, CadreBounds.Width / R, CadreBounds.Height / R)
-        T = New Point(mPointP2.X / R, mPointP2.Y / R)
+        T = New Point(P2.Width / 2, P2.Height / 2)
         TranslatePoints(T, False)
         Redraw()
     End Sub
