@@ -17,6 +17,7 @@ Public Class Rapport : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
             Me.X.Text = Me.mCarte.mWidth.ToString
             Me.Y.Text = Me.mCarte.mHeight.ToString
             Me.Rapp.Text = "1"
+            Me.Lock = False
         End If
     End Sub
 
@@ -36,8 +37,8 @@ Public Class Rapport : Inherits Selrazo.Windows.Forms.MyToolBoxStyle
         If Me.Lock Then Exit Sub
 
         If Me.IsValide = True Then
-            Me.X.Text = Me.mCarte.mWidth.ToString
-            Me.Y.Text = Me.mCarte.mHeight.ToString
+            Me.X.Text = (Me.mCarte.mWidth * CDbl(Me.Rapp.Text)).ToString
+            Me.Y.Text = (Me.mCarte.mHeight * CDbl(Me.Rapp.Text)).ToString
         End If
 
     End Sub
