@@ -140,6 +140,7 @@ Public Class ChangeIDIAttributable
         If dvs.NValues <= 0 Then Exit Sub
         Dim V As New Data.ValeursDistinct(mIA.TableSELRAZO.VariablesAttributs.Variable(mVar.Nom), dvs.TableauDonnees)
         V.ShowDialog()
+        V.Dispose()
     End Sub
 
 End Class
