@@ -122,6 +122,7 @@ Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
         ' A True result means the chosen column has no duplicates and can serve directly as a key.
         ' If the user cancels the aggregation prompt, neither IsAgrege nor mNomVar changes.
         If Me.DExcel.DefinirIdentifiant(False) = True Then
+            SetIdExcel(NomVar)
             Me.IsAgrege = False
         Else
             If MsgBox("La variable possède des doublons, souhaitez-vous agréger les données ?", MsgBoxStyle.OkCancel, "Jointure") = MsgBoxResult.Ok Then
@@ -240,8 +241,13 @@ Inherits SELRAZO.Windows.Forms.MyToolBoxStyle
         Ouv.InitialDirectory = Config.Déclarations.CONFIG.GENERAL.LastDirectoryVisited
         Ouv.Filter = "Table Cynorel (*.selrazo)|*.selrazo"
         If Ouv.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            Dim FicPrec As String = mFic
             mFic = Ouv.FileName
             Me.InitDonnees(True)
+            If IsDeleteAfter AndAlso FicPrec <> mFic Then
+                If IO.File.Exists(FicPrec) Then IO.File.Delete(FicPrec)
+                IsDeleteAfter = False
+            End If
             Return True
         End If
         Return False
