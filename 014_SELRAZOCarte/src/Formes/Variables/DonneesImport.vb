@@ -13,6 +13,7 @@ Partial Public Class DonneesImport
     Private mIA As Base.Divers.IAttributable
     Private mFic As String
     Private mNomVar As String = ""
+    Private mFicTemp As String = ""
     Private IsDeleteAfter As Boolean = False
     Private IsAutoIdent As Boolean = True
 
@@ -42,6 +43,7 @@ Partial Public Class DonneesImport
         mCC = CC
         mIA = CC.GetCoucheFactorySelected()
         mFic = Fic
+        mFicTemp = Fic
         Me.IsDeleteAfter = IsDeleteAfter
         AddHandler Me.Load, AddressOf DonneesPanel_Load
         AddHandler Me.Closing, AddressOf DonneesPanel_Closing
@@ -211,14 +213,18 @@ Partial Public Class DonneesImport
                     If mNomVar <> "" Then
                         Dim T As New MyTable
                         T.Fichier = mFic
-                        If T.VariablesAttributs.VariableExiste(mNomVar) Then
-                            Dim VV As MyVariable = T.VariablesAttributs.Variable(mNomVar)
-                            If VV Is Nothing = False Then
-                                Return True
+                        Try
+                            If T.VariablesAttributs.VariableExiste(mNomVar) Then
+                                Dim VV As MyVariable = T.VariablesAttributs.Variable(mNomVar)
+                                If VV Is Nothing = False Then
+                                    Return True
+                                End If
+                            Else
+                                Déclarations.LANGMESSAGES.GetAvertissement("Carte.123", "VAR", mNomVar)
                             End If
-                        Else
-                            Déclarations.LANGMESSAGES.GetAvertissement("Carte.123", "VAR", mNomVar)
-                        End If
+                        Finally
+                            T.CloseTable()
+                        End Try
                     Else
                         Déclarations.LANGMESSAGES.GetAvertissement("Carte.124")
                     End If
@@ -270,6 +276,7 @@ Partial Public Class DonneesImport
                         F = F.Replace("##LONGUEUR##", "Longueur = " & V.Longueur.ToString)
                         F = F.Replace("##FORMAT##", "")
                     End If
+                    T.CloseTable()
                     mCC.onCompile(F, True, True)
                 End If
             End If
@@ -316,9 +323,9 @@ Partial Public Class DonneesImport
     End Sub
 
     Private Sub Fermer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Fermer.Click
-        ' The file deleted is whatever mFic names at close. After Button1 this is the file picked
-        ' in the open dialog, not the one passed to the constructor.
-        If Me.IsDeleteAfter Then If IO.File.Exists(mFic) = True Then IO.File.Delete(mFic)
+        ' The file deleted is the one passed to the constructor, not a file later picked
+        ' in the open dialog.
+        If Me.IsDeleteAfter Then If IO.File.Exists(mFicTemp) = True Then IO.File.Delete(mFicTemp)
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
