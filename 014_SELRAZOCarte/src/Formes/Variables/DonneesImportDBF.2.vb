@@ -169,8 +169,8 @@ Public Class DonneesImportDBF
     Private Sub SelectColonneDonnees(ByVal NomVar As String)
 
         ' DefinirIdentifiant(False) returns False when the clicked column has duplicate values.
-        ' Only when the user confirms with OK is the column kept as the join key and aggregation
-        ' enabled. Cancel leaves mNomVar and IsAgrege as they were.
+        ' Such a column is kept as the join key with aggregation enabled only when the user
+        ' confirms with OK. Cancel leaves mNomVar and IsAgrege as they were.
         If DDBF.DefinirIdentifiant(False) = False Then
             If MsgBox("La variable possède des doublons, souhaitez-vous agréger les données ?", MsgBoxStyle.OkCancel, "Jointure") = MsgBoxResult.Ok Then
                 SetIdExcel(NomVar)
@@ -178,6 +178,7 @@ Public Class DonneesImportDBF
             End If
         Else
             ' A column without duplicates switches the join back to one value per key.
+            SetIdExcel(NomVar)
             IsAgrege = False
         End If
 
@@ -199,8 +200,8 @@ Public Class DonneesImportDBF
                 If mIA.IDIndex > -1 Then
                     Dim V As MyVariable = mIA.TableSELRAZO.VariablesAttributs(mIA.IDIndex)
                     If V IsNot Nothing Then
-                        ' mNomVar stays empty until a column with duplicates has been confirmed
-                        ' for aggregation.
+                        ' mNomVar stays empty until a column of the imported data has been
+                        ' selected as the join key.
                         If mNomVar <> "" Then
                             Dim T As New MyTable
                             T.Fichier = mFicSELRAZO
