@@ -229,10 +229,12 @@ Public Class DonneesImportDBF
             ' otherwise warning Carte.123 names the column.
             If (t.VariablesAttributs.VariableExiste(mNomVar) And t.N > 0) Then
               Dim v2 As MyVariable = t.VariablesAttributs.Variable(mNomVar)
+              t.CloseTable()
               If v2 IsNot Nothing Then
                 Return True
               End If
             Else
+              t.CloseTable()
               LANGMESSAGES.GetAvertissement("Carte.123", "VAR", mNomVar)
             End If
           Else
@@ -258,6 +260,7 @@ Public Class DonneesImportDBF
         t.Fichier = mFicSELRAZO
         If (t.VariablesAttributs.VariableExiste(mNomVar) And t.N > 0) Then
           Dim v2 As MyVariable = t.VariablesAttributs.Variable(mNomVar)
+          t.CloseTable()
           ' No conversion runs when both columns already share a type.
           If v2 IsNot Nothing AndAlso v2.mType <> v1.mType Then
             Dim asm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
@@ -284,6 +287,8 @@ Public Class DonneesImportDBF
             End If
             mCC.onCompile(code, True, True)
           End If
+        Else
+          t.CloseTable()
         End If
       End If
     End If
