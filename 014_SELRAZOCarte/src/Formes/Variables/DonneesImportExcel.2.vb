@@ -154,6 +154,7 @@ Partial Public Class DonneesImportExcel
         ' A unique key clears aggregation. If there are duplicates, the key is recorded only when
         ' the user accepts aggregation. Cancel keeps the previous key and IsAgrege.
         If DExcel.DefinirIdentifiant(False) Then
+            SetIdExcel(NomVar)
             IsAgrege = False
         Else
             If MsgBox("La variable possède des doublons, souhaitez-vous agréger les données ?", MsgBoxStyle.OkCancel, "Jointure") = MsgBoxResult.Ok Then
