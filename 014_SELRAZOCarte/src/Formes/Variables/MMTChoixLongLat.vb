@@ -117,8 +117,8 @@ Public Class MMTChoixLongLat
                 ' after the warning.
                 Etape -= 1
             End Try
+            Etape += 1
         End If
-        Etape += 1
         SetState()
     End Sub
 
