@@ -147,8 +147,12 @@ Public Class MMTChoixXYID
             Try
                 Dim MyTab As New MyTable
                 MyTab.Fichier = Me.MmtOuvre1.Fichier
-                Dim Variables As Selrazo.Parseur.MyVariables = MyTab.VariablesAttributs
-                MyTab.CloseTable()
+                Dim Variables As Selrazo.Parseur.MyVariables
+                Try
+                    Variables = MyTab.VariablesAttributs
+                Finally
+                    MyTab.CloseTable()
+                End Try
                 Dim MyVars As New Base.Variables.MyVariables
                 ' An empty table gives the selection control an empty list.
                 For i As Integer = 0 To Variables.Count - 1
@@ -164,7 +168,7 @@ Public Class MMTChoixXYID
         Me.SetState()
 
         'Check si x et y ok pour envoi du bouton suivant
-        If Me.MmtSelectXY.TX.Text <> "" And Me.MmtSelectXY.TY.Text <> "" AndAlso Me.MmtSelectXY.IsOKForSuivant = "" Then
+        If Etape = EtapeEnum.SelectVariables AndAlso Me.MmtSelectXY.TX.Text <> "" AndAlso Me.MmtSelectXY.TY.Text <> "" AndAlso Me.MmtSelectXY.IsOKForSuivant = "" Then
             Me.MmtBoutons1.State = MMTBoutons.TypeDeBarre.PrecedentOKFinOK
         End If
     End Sub
