@@ -41,6 +41,7 @@ Public Class MMTEnregistrerValeursCategorielles
             ' mV is left unchanged if creation is cancelled.
             mV = Fm.GetVariable()
         End If
+        Fm.Dispose()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
