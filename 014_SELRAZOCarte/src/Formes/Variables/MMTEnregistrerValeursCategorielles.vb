@@ -52,7 +52,7 @@ Public Class MMTEnregistrerValeursCategorielles
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' OK needs a variable created with Button3 or a ListVar text naming a variable in mVs.
         ' Otherwise the dialog stays open.
-        If mV Is Nothing = False Or mVs.VariableExiste(ListVar.Text) = True Then Me.DialogResult = System.Windows.Forms.DialogResult.OK Else MsgBox("Vous devez sélectionner une variable ou en créer une nouvelle.", MsgBoxStyle.Information, "Enregistrement de valeurs")
+        If mV Is Nothing = False OrElse mVs.VariableExiste(ListVar.Text) = True Then Me.DialogResult = System.Windows.Forms.DialogResult.OK Else MsgBox("Vous devez sélectionner une variable ou en créer une nouvelle.", MsgBoxStyle.Information, "Enregistrement de valeurs")
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
