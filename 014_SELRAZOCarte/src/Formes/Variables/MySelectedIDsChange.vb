@@ -33,8 +33,8 @@ Namespace Formes.Variables
 
         Private Sub Open(ByVal Ta As Data.MyTable, ByVal Numligne As Integer)
             If mIA.TableSELRAZO Is Nothing Then
-                mVars = mIA.TableSELRAZO.VariablesAttributs.Clone
-                Fichier = mIA.TableSELRAZO.Fichier
+                mVars = Nothing
+                Fichier = ""
                 StructureVars_Load(Nothing, Nothing)
             Else
                 ' First call, when no file is recorded yet: clone the variable structure and
