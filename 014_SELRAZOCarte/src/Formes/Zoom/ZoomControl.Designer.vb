@@ -10,7 +10,7 @@ Partial Class ZoomControl
             components.Dispose()
         End If
         MyBase.Dispose(disposing)
-        If Not Me.CC Is CC Then
+        If Not Me.CC Is Nothing Then
             If Not CC.Carte Is Nothing Then
                 RemoveHandler CC.Carte.DessinChanged, AddressOf Initialisation
             End If
