@@ -78,6 +78,7 @@ Partial Public Class ZoomControl
                             CsTransformed = Nothing
                         End If
                         CsTransformed = Cs.GetTransformedParentForVignetteZoom(P.Width, P.Height)
+                        If mVignette IsNot Nothing Then mVignette.Dispose()
                         mVignette = New Bitmap(P.Width, P.Height)
                         Dim G As Graphics = Graphics.FromImage(mVignette)
                         ' CsTransformed is kept after drawing; every conversion between thumbnail
@@ -111,6 +112,7 @@ Partial Public Class ZoomControl
                             CsTransformed = Nothing
                         End If
                         CsTransformed = Cs.GetTransformedParentForVignetteZoom(P.Width, P.Height)
+                        If mVignette IsNot Nothing Then mVignette.Dispose()
                         mVignette = New Bitmap(P.Width, P.Height)
                         Dim G As Graphics = Graphics.FromImage(mVignette)
                         CsTransformed.BmpListe.DrawGROSMovable(G, 0, 0, 0)
@@ -224,10 +226,12 @@ Partial Public Class ZoomControl
             If Not Me.CC.Carte Is Nothing Then
                 RemoveHandler Me.CC.Carte.DessinChanged, AddressOf Initialisation
             End If
+            RemoveHandler Me.CC.MainMoved, AddressOf SetNewValues
             Me.CC = CC
             If Not Me.CC Is Nothing Then
                 If Not Me.CC.Carte Is Nothing Then
                     AddHandler Me.CC.Carte.DessinChanged, AddressOf Initialisation
+                    If Me.Visible Then AddHandler Me.CC.MainMoved, AddressOf SetNewValues
                     Initialisation()
                 Else
                     ' A control without a map leaves this panel with no control at all.
@@ -256,6 +260,7 @@ Partial Public Class ZoomControl
         Dim P1 As New Pen(Color.Black, 1)
         e.Graphics.DrawRectangle(P1, 0, 0, P.Width - 1, P.Height - 1)
         P1.Dispose()
+        If CsTransformed Is Nothing Then Exit Sub
 
         Dim RB As RectangleF = CsTransformed.GetBoundsPBoxFromReelCoordonnees(PBounds)
 
