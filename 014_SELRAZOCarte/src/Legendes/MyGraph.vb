@@ -334,8 +334,8 @@ Namespace Legendes
         Public mRGraph As New Rectangle
 
         ''' <summary>
-        ''' DrawSecteur fills this field and DrawSecteurDesign reads it. Because it is not
-        ''' serialized, it is 0 on a new or deserialized instance, and Clone does not copy it.
+        ''' DrawSecteur and DrawSecteurDesign fill this field before they read it. It is not
+        ''' serialized, and Clone does not copy it.
         ''' </summary>
         <NonSerialized()> <NonSerialisable()> Public Somme As Double
 
@@ -358,9 +358,9 @@ Namespace Legendes
                 Dim nPts As Integer
                 If V.mDiag.mTypeDeSemi = TypeDeSemiDePoint.UnPointEgalN Then
                     ' If mTypeDeSemi matches neither case, nPts stays 0.
-                    nPts = CInt(V.mDiag.mDensite * V.GetDouble)
+                    nPts = CInt(V.GetDouble / V.mDiag.mDensite)
                 ElseIf V.mDiag.mTypeDeSemi = TypeDeSemiDePoint.DensiteDePoint Then
-                    nPts = CInt(V.mDiag.mDensite * V.GetDouble / GetValeurMax())
+                    nPts = CInt(V.mDiag.mDensite * V.GetDouble / V.Stat.Max)
                 End If
                 V.mDiag.mPts = GetPointsInPath(nPts, C.GetMajeurPath(C.mPath))
             Else
@@ -787,8 +787,9 @@ Namespace Legendes
             Dim Angle2 As Single = 0
             Dim R As Rectangle = New Rectangle(CInt(x - Width / 2), CInt(y - Width / 2), Width, Width)
             mRGraph = R
-            ' This reads the Somme field left by the last DrawSecteur call and does not recompute
-            ' it. On a new or cloned instance it is 0, so both angles stay 0.
+            ' The sum is recomputed here, as in DrawSecteur, so a new or cloned instance draws
+            ' its sector as well.
+            Somme = GetSomme()
             For j As Integer = 0 To i
                 Dim Add As Double
                 If Somme > 0 Then
@@ -937,7 +938,6 @@ Namespace Legendes
                 R = New Rectangle(CInt(-h / 2 + Var.PositionLibre.X), CInt(-h / 2 + Var.PositionLibre.Y), h, h)
             Else
                 R = GetCase(i, GetCase)
-                R.Offset(x, y)
                 R = New Rectangle(CInt(R.X + (R.Width - h) / 2), CInt(R.Y + (R.Height - h) / 2), h, h)
             End If
 
