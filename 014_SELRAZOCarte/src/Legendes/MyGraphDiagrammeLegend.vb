@@ -120,6 +120,7 @@ Partial Public Class MyGraphDiagrammeLegend
             Me.mFormat = fProp.mGraph.mFormat
 
             fProp.Close()
+            fProp.Dispose()
 
             ' Any existing associated file is removed once new settings are accepted. A missing
             ' file is skipped.
@@ -129,6 +130,7 @@ Partial Public Class MyGraphDiagrammeLegend
             Return True
         Else
             fProp.Close()
+            fProp.Dispose()
             Return False
         End If
     End Function
@@ -143,12 +145,12 @@ Partial Public Class MyGraphDiagrammeLegend
         ' overwritten below.
         Select Case mAncre
             Case Base.Divers.AncreEnum.Haut, Base.Divers.AncreEnum.Bas
-                If Not A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut Then
+                If Not (A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut) Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, CInt(Bounds.Width / 3), Bounds.Height)
                 End If
 
             Case Base.Divers.AncreEnum.Gauche, Base.Divers.AncreEnum.Droite
-                If Not A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite Then
+                If Not (A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite) Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, CInt(Bounds.Height / 3))
                 End If
         End Select
@@ -344,10 +346,10 @@ Partial Public Class MyGraphDiagrammeLegend
             Dim S2 As String
             For i As Integer = 0 To Ele.Length - 1
                 If Ele(i) <> Nothing Then
-                    ' Points become commas before IsNumeric/CDbl, so values are read with a comma
-                    ' decimal separator. Entries that are empty or still not numeric are silently
-                    ' dropped.
-                    S2 = Ele(i).Replace(".", ",")
+                    ' Points and commas become the current decimal separator before IsNumeric/CDbl,
+                    ' so values are read with either as decimal separator. Entries that are empty or
+                    ' still not numeric are silently dropped.
+                    S2 = Ele(i).Replace(",", ".").Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                     If IsNumeric(S2) Then
                         A.Add(CDbl(S2))
                     End If
