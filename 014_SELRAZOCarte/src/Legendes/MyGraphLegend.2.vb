@@ -179,8 +179,10 @@ Namespace Legendes
                 Me.mBMPGraph.SetResolution(Déclarations.CONFIG.CARTE.ImageResolution, _
                                              Déclarations.CONFIG.CARTE.ImageResolution)
 
+                MyG.Dispose()
                 Return True
             Else
+                MyG.Dispose()
                 Return False
             End If
 
@@ -324,7 +326,7 @@ Namespace Legendes
             ' are kept.
             If IO.File.Exists(Me.mFile) Then
                 If Me.MyGr Is Nothing Then
-                    MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                    Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
                 Else
                     Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -384,6 +386,7 @@ Namespace Legendes
                 v = 0
                 While v <= Mr
                     Bounds.Add(v)
+                    If Mr <= 0 Then Exit While
                     v += Mr / 10
                 End While
                 Bounds.RemoveAt(0)
@@ -411,6 +414,7 @@ Namespace Legendes
                 Me.MyGr.AddItem(MyRad)
             End If
             Me.MyGr.ReDraw()
+            If Not Me.mBMPGraph Is Nothing Then Me.mBMPGraph.Dispose()
             Me.mBMPGraph = Me.MyGr.GetBitmap(Me.MyGr.BMP_WIDTH, _
                                              Me.MyGr.BMP_HEIGHT)
             Me.mBMPGraph.SetResolution(Déclarations.CONFIG.CARTE.ImageResolution, _
@@ -426,7 +430,7 @@ Namespace Legendes
 
             If IO.File.Exists(Me.mFile) Then
                 If Me.MyGr Is Nothing Then
-                    MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                    Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
                 Else
                     Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -537,7 +541,7 @@ Namespace Legendes
 
             If IO.File.Exists(Me.mFile) Then
                 If Me.MyGr Is Nothing Then
-                    MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                    Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
                 Else
                     Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
                     Me.MyGr.BMP_HEIGHT = Me.SizeGraph.Height
@@ -723,7 +727,7 @@ Namespace Legendes
 
             If IO.File.Exists(Me.mFile) Then
                 If Me.MyGr Is Nothing Then
-                    MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                    Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
                 Else
                     Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
                     Me.MyGr.BMP_HEIGHT = Me.SizeGraph.Height
@@ -844,10 +848,10 @@ Namespace Legendes
                 If Not Chaine = Nothing Then
                     Dim Ref As String
                     Dim Valeur As Double
-                    ' Dots become commas before CDbl, which follows the current culture. Entries
-                    ' that still don't parse are skipped silently by the empty Catch, and the
-                    ' remaining ones are still drawn.
-                    Ref = Chaine.Replace(".", ",")
+                    ' Dots become the current culture's decimal separator before CDbl, which follows
+                    ' that culture. Entries that still don't parse are skipped silently by the empty
+                    ' Catch, and the remaining ones are still drawn.
+                    Ref = Chaine.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                     Try
                         Valeur = CDbl(Ref)
                         MyGr.AxeY(0, Valeur)
