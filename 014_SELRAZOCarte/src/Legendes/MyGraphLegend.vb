@@ -359,7 +359,7 @@ Public Class MyGraphLegend : Implements ICloneable
         If System.IO.File.Exists(Me.mFile) Then
 
             If Me.MyGr Is Nothing Then
-                MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
             Else
                 Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -479,7 +479,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
         If System.IO.File.Exists(Me.mFile) Then
             If Me.MyGr Is Nothing Then
-                MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
             Else
                 Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -616,7 +616,7 @@ Public Class MyGraphLegend : Implements ICloneable
         ' only the size is reapplied.
         If System.IO.File.Exists(Me.mFile) Then
             If Me.MyGr Is Nothing Then
-                MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
             Else
                 Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -816,7 +816,7 @@ Public Class MyGraphLegend : Implements ICloneable
 
         If System.IO.File.Exists(Me.mFile) Then
             If Me.MyGr Is Nothing Then
-                MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
+                Me.MyGr = MyGraph.Open(Me.mFile, Me.SizeGraph.Width, Me.SizeGraph.Height, False)
 
             Else
                 Me.MyGr.BMP_WIDTH = Me.SizeGraph.Width
@@ -958,9 +958,9 @@ Public Class MyGraphLegend : Implements ICloneable
                 ' X on the zero line.
                 For Each tx1 As String In tx.Split(";")
                     If tx1 <> Nothing Then
-                        ' Dots become commas before CDbl, which reads the current culture. Entries
-                        ' that still fail to convert are skipped by the empty Catch.
-                        tx1 = tx1.Replace(".", ",")
+                        ' Dots become the current culture's decimal mark before CDbl, which reads the
+                        ' current culture. Entries that still fail to convert are skipped by the empty Catch.
+                        tx1 = tx1.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                         Try
 
                             Dim d1 As Double = CDbl(tx1)
