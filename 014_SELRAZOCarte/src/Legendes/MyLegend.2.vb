@@ -392,6 +392,10 @@ Namespace Legendes
                 Leg.mCercle = mCercle.Clone
                 Leg.mCercle.oP = mCercle.oP
             End If
+            If mPoint IsNot Nothing Then
+                Leg.mPoint = mPoint.Clone
+                Leg.mPoint.oVs = mPoint.oVs
+            End If
             If mIcone IsNot Nothing Then Leg.mIcone = mIcone.Clone
             If mGraph IsNot Nothing Then
                 Leg.mGraph = mGraph.Clone
@@ -509,9 +513,11 @@ Namespace Legendes
             If T.ShowDialog = Windows.Forms.DialogResult.OK Then
                 GetProprietesFromObjets(T.mTitre)
                 T.Close()
+                T.Dispose()
                 Return True
             Else
                 T.Close()
+                T.Dispose()
                 Return False
             End If
         End Function
