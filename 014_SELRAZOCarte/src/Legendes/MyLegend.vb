@@ -468,9 +468,11 @@ Public Class MyTitreLegend
         If _F.ShowDialog = DialogResult.OK Then
             GetProprietesFromObjets(_F.mTitre)
             _F.Close()
+            _F.Dispose()
             Return True
         Else
             _F.Close()
+            _F.Dispose()
             Return False
         End If
     End Function
