@@ -331,7 +331,7 @@ Namespace Legendes
                 Item(Index).Dispose()
                 List.RemoveAt(Index)
                 ' Entries whose Index is above the removed position move down by one.
-                For i As Integer = 0 To List.Count
+                For i As Integer = 0 To List.Count - 1
                     If Item(i).Index > Index Then Item(i).Index -= 1
                 Next
             Catch ex As Exception
@@ -564,6 +564,10 @@ Namespace Legendes
                         End Select
                     Case TypeDeTri.Categorie
                         Dim Arr As ArrayList = Me.GetArrayValeurTri
+                        If Tri = TypeDeTri.Aucun Then
+                            If OrdreTri = TypeOrdreTri.Ascendant Then OrderDraw.Add(i) Else OrderDraw.Add(Me.Count - 1 - i)
+                            Continue For
+                        End If
                         Select Case OrdreTri
                             Case TypeOrdreTri.Ascendant
                                 For j As Integer = 0 To Count - 1
@@ -816,6 +820,7 @@ Namespace Legendes
             FirstMacroTexte = R.FirstMacroTexte
             LastMacroTexte = R.LastMacroTexte
             IsTextePerso = R.IsTextePerso
+            ' The type stays this legend's own: a legend file loaded on another kind of layer keeps it.
             mType = mType
             OrdreTri = R.OrdreTri
             Tri = R.Tri
@@ -1070,7 +1075,7 @@ Namespace Legendes
                         ElseIf (i Mod 5) = 3 Then
                             Me.Item(Idx).DrawC3L2(g, CShort(DX + ((i - 3) / 5) * (Size.Width + tmpW)), CShort(DY + 3 * (tmpP + tmpH)), CShort(Size.Width + tmpW), CShort(tmpH + tmpP), isFirst, isLast)
                         ElseIf (i Mod 5) = 4 Then
-                            Me.Item(Idx).DrawC3L2(g, CShort(DX + ((i - 4) / 5) * (Size.Width + tmpW)), CShort(DY + 4 * (tmpP + tmpH)), CShort(Size.Width + tmpW), CShort(tmpP), isFirst, isLast)
+                            Me.Item(Idx).DrawC3L2(g, CShort(DX + ((i - 4) / 5) * (Size.Width + tmpW)), CShort(DY + 4 * (tmpP + tmpH)), CShort(Size.Width + tmpW), CShort(tmpH + tmpP), isFirst, isLast)
                         End If
                     Next
                 ElseIf Orientation = TypeOrientationLegende.SixLignes Then
