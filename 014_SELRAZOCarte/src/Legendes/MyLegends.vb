@@ -279,7 +279,7 @@ Namespace Legendes
                 Item(Index).Dispose()
                 RemoveAt(Index)
 
-                For I As Integer = 0 To Count
+                For I As Integer = 0 To Count - 1
                     If Item(I).Index > Index Then Item(I).Index -= 1
                 Next
 
@@ -434,10 +434,10 @@ Namespace Legendes
             Dim F As New Selrazo.Carte.Formes.Proprietes.SetOrderLegende(Me)
             If F.ShowDialog = DialogResult.OK Then
                 GetIndexFrom(F.mLs)
-                F.Close()
+                F.Close() : F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Close() : F.Dispose()
                 Return False
             End If
         End Function
@@ -445,10 +445,10 @@ Namespace Legendes
             Dim F As New Selrazo.Carte.Formes.Proprietes.SetOrderLegendeVariable(Me)
             If F.ShowDialog = DialogResult.OK Then
                 GetIndexFrom(F.mLs)
-                F.Close()
+                F.Close() : F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Close() : F.Dispose()
                 Return False
             End If
         End Function
@@ -573,6 +573,8 @@ Namespace Legendes
                         End Select
                     Case TypeDeTri.Categorie
                         Dim Val As ArrayList = GetArrayValeurTri()
+                        ' An entry with no category has turned the sort off (Tri Aucun): list order.
+                        If Tri = TypeDeTri.Aucun Then OrderDraw.Add(If(OrdreTri = TypeOrdreTri.Descendant, Count - 1 - I, I)) : Continue For
                         Select Case OrdreTri
                             Case TypeOrdreTri.Ascendant
                                 For J As Integer = 0 To Count - 1
@@ -659,6 +661,7 @@ Namespace Legendes
                             Tri = TypeDeTri.Aucun
                             V.Clear()
                             V = GetArrayValeur()
+                            Exit For
                         Else
                             V.Add(Me.Item(I).Categorie)
                         End If
@@ -707,10 +710,10 @@ Namespace Legendes
                 End If
 
 
-                F.Close()
+                F.Close() : F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Close() : F.Dispose()
                 Return False
             End If
         End Function
@@ -724,10 +727,10 @@ Namespace Legendes
 
                     GetTextePersoFrom(F.mLegends)
 
-                    F.Close()
+                    F.Close() : F.Dispose()
                     Return True
                 Else
-                    F.Close()
+                    F.Close() : F.Dispose()
                     Return False
                 End If
             Else
@@ -741,10 +744,10 @@ Namespace Legendes
                 ' positions. The other layouts compute positions in Draw.
                 Me.Orientation = TypeOrientationLegende.Libre
                 GetPositionsFrom(F.mLegend)
-                F.Close()
+                F.Close() : F.Dispose()
                 Return True
             Else
-                F.Close()
+                F.Close() : F.Dispose()
                 Return False
             End If
         End Function
@@ -886,6 +889,7 @@ Namespace Legendes
             FirstMacroTexte = R.FirstMacroTexte
             LastMacroTexte = R.LastMacroTexte
             IsTextePerso = R.IsTextePerso
+            ' The type stays this legend's own: a legend file loaded on another kind of layer keeps it.
             mType = mType
 
             'Tri
@@ -1151,7 +1155,7 @@ Namespace Legendes
                             ElseIf I Mod 5 = 3 Then
                                 Me.Item(index).DrawC3L2(g, CType(X + (I - 3) / 5 * (Me.Size.Width + lW), Short), CType(Y + 3 * (lE + lH), Short), CType((Me.Size.Width + lW), Short), CType(lH + lE, Short), IsFirst, IsLast)
                             ElseIf I Mod 5 = 4 Then
-                                Me.Item(index).DrawC3L2(g, CType(X + (I - 4) / 5 * (Me.Size.Width + lW), Short), CType(Y + 4 * (lE + lH), Short), CType((Me.Size.Width + lW), Short), CType(lE, Short), IsFirst, IsLast)
+                                Me.Item(index).DrawC3L2(g, CType(X + (I - 4) / 5 * (Me.Size.Width + lW), Short), CType(Y + 4 * (lE + lH), Short), CType((Me.Size.Width + lW), Short), CType(lH + lE, Short), IsFirst, IsLast)
                             End If
                         Next
                     ElseIf Orientation = TypeOrientationLegende.SixLignes Then
@@ -1251,11 +1255,11 @@ Namespace Legendes
         Public Sub SetAncrage(ByVal A As Selrazo.Carte.Base.Divers.AncreEnum) Implements Selrazo.Carte.Base.Divers.IDockable.SetAncrage
             Select Case mAncre
                 Case Selrazo.Carte.Base.Divers.AncreEnum.Haut, Selrazo.Carte.Base.Divers.AncreEnum.Bas
-                    If Not A = Selrazo.Carte.Base.Divers.AncreEnum.Bas Or A = Selrazo.Carte.Base.Divers.AncreEnum.Haut Then
+                    If Not (A = Selrazo.Carte.Base.Divers.AncreEnum.Bas Or A = Selrazo.Carte.Base.Divers.AncreEnum.Haut) Then
                         Me.Bounds = New Rectangle(Me.Bounds.X, Me.Bounds.Y, CInt(Me.Bounds.Width / 3), Me.Bounds.Height)
                     End If
                 Case Selrazo.Carte.Base.Divers.AncreEnum.Gauche, Selrazo.Carte.Base.Divers.AncreEnum.Droite
-                    If Not A = Selrazo.Carte.Base.Divers.AncreEnum.Gauche Or A = Selrazo.Carte.Base.Divers.AncreEnum.Droite Then
+                    If Not (A = Selrazo.Carte.Base.Divers.AncreEnum.Gauche Or A = Selrazo.Carte.Base.Divers.AncreEnum.Droite) Then
                         Me.Bounds = New Rectangle(Me.Bounds.X, Me.Bounds.Y, Me.Bounds.Width, CInt(Me.Bounds.Height / 3))
                     End If
             End Select
