@@ -177,7 +177,7 @@ Public Class MMTSelectXYID
     End Function
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim dlg As New Formes.Transformations.ChoixProj(Nothing)
+        Using dlg As New Formes.Transformations.ChoixProj(Nothing)
         If dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             mPr = dlg.mPr
 
@@ -191,6 +191,7 @@ Public Class MMTSelectXYID
                 CoordSource.Text = ""
             End If
         End If
+        End Using
     End Sub
 
     Friend Sub SetProjection(ByVal PR As GeoProjections.IProjection)
