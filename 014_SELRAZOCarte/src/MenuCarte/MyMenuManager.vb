@@ -1596,7 +1596,7 @@ Partial Public Class MyMenuManager
         miOutils.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5"), a, Keys.None)) 'Fenêtres
         Dim mi4 = DirectCast(miOutils.DropDownItems(4), MyToolStripMenuItem)
         mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.6"), i, Keys.F10)) 'Barre d'état
-        mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.0"), i, Keys.F10)) 'Fenêtres
+        mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.0"), i, Keys.None)) 'Fenêtres
         mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.1"), i, Keys.None)) 'Barre d'état 	 
         mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.2"), i, Keys.None)) 'Info supplémentaire 	 
         mi4.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("Carte.9.5.3"), i, Keys.None)) 'Barre des calques 	 
@@ -1734,7 +1734,10 @@ Partial Public Class MyMenuManager
         Dim x As Integer = a.GetCurrentParent.Items.IndexOf(a)
         Select Case x
             ' Index 0 opens the library dialog modally and returns when the user closes it.
-            Case 0 : Dim l As New Library : l.ShowDialog()
+            Case 0
+                Using l As New Library
+                    l.ShowDialog()
+                End Using
             Case 1 : mCC.OptionsParDefaut()
             Case 2 : mCC.SaveParametresParDefaut()
             Case 3 : Config.Configuration.MyCONFIG.Open()
