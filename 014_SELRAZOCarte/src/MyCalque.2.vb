@@ -31,7 +31,11 @@ Partial Public Class MyCalque
         Set(ByVal value As Boolean)
             mVisible = value
             VisibleCheck2.Checked = mVisible
-            VisibleCheck2.ForeColor = Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+            If mVisible Then
+                VisibleCheck2.ForeColor = Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+            Else
+                VisibleCheck2.ForeColor = Color.Gray
+            End If
             Me.Invalidate()
         End Set
     End Property
@@ -211,11 +215,13 @@ Partial Public Class MyCalque
         S.LineAlignment = StringAlignment.Center
         S.Alignment = StringAlignment.Near
         ' A non-empty label takes precedence over the name.
+        Dim B As New SolidBrush(T)
         If mBMPCalque.Label <> "" Then
-            g.DrawString(mBMPCalque.Label, Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(T), RText, S)
+            g.DrawString(mBMPCalque.Label, Déclarations.CONFIG.GENERAL.ToolWindowsFont, B, RText, S)
         Else
-            g.DrawString(mBMPCalque.Nom, Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(T), RText, S)
+            g.DrawString(mBMPCalque.Nom, Déclarations.CONFIG.GENERAL.ToolWindowsFont, B, RText, S)
         End If
+        B.Dispose()
         S.Dispose()
     End Sub
     Private Sub DrawPoint_old(ByVal g As Graphics)
@@ -262,7 +268,9 @@ Partial Public Class MyCalque
         ' Zero or negative numbers are not shown. The default is 0, so a tile with no number
         ' assigned shows none.
         If mNum > 0 Then
-            g.DrawString(mNum.ToString, Déclarations.CONFIG.GENERAL.ToolWindowsFont, New SolidBrush(T), RNum, S)
+            Dim B As New SolidBrush(T)
+            g.DrawString(mNum.ToString, Déclarations.CONFIG.GENERAL.ToolWindowsFont, B, RNum, S)
+            B.Dispose()
         End If
         S.Dispose()
     End Sub
@@ -308,10 +316,16 @@ Partial Public Class MyCalque
                     g.DrawImage(Bmp, RP)
                     Bmp.Dispose()
                     Dim F As Font = New Font(Déclarations.CONFIG.GENERAL.ToolWindowsFont.Name, 8, FontStyle.Regular)
-                    g.DrawString(O.CalqueOptionName(j - 1), F, New SolidBrush(Déclarations.CONFIG.GENERAL.ToolWindowsCPolice), rT, S)
+                    Dim B As New SolidBrush(Déclarations.CONFIG.GENERAL.ToolWindowsCPolice)
+                    g.DrawString(O.CalqueOptionName(j - 1), F, B, rT, S)
+                    B.Dispose()
+                    F.Dispose()
                 Else
                     Dim F As Font = New Font(Déclarations.CONFIG.GENERAL.ToolWindowsFont.Name, 8, FontStyle.Regular)
-                    g.DrawString("Option " + j.ToString, F, New SolidBrush(T), rT, S)
+                    Dim B As New SolidBrush(T)
+                    g.DrawString("Option " + j.ToString, F, B, rT, S)
+                    B.Dispose()
+                    F.Dispose()
                 End If
 
             Next
