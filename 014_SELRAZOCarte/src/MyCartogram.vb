@@ -202,14 +202,14 @@ Partial Public Class MyCartogram
                     Dim M2 As GeoProjections.MyTriPointArray = ArrayOp(Index)
                     Dim TriPointIndex As GeoProjections.MyTriPoint = M2.Centroid
                     DistanceTotale += M2.Distance(TriPointI, TriPointIndex)
-                    RadiusTotal += Math.Sqrt((Poids(i) / Math.PI) + (Poids(Index) / Math.PI))
+                    RadiusTotal += Math.Sqrt(Poids(i) / Math.PI) + Math.Sqrt(Poids(Index) / Math.PI)
                 End If
             Next
         Next
 
         ' The scale makes radii comparable to the distances between neighbouring centroids. For
-        ' example, one pair 10 apart with weights π and 3π gives sqrt(1 + 3) = 2, so Scale = 0.75
-        ' × 10 / 2 = 3.75. The radii are then 3.75 and about 6.5. With no neighbouring pairs both
+        ' example, one pair 10 apart with weights π and 3π gives 1 + sqrt(3), about 2.73, so Scale
+        ' = 0.75 × 10 / 2.73, about 2.75. The radii are then about 2.75 and 4.75. With no neighbouring pairs both
         ' totals are 0 and Scale becomes NaN.
         Scale = 0.75 * DistanceTotale / RadiusTotal
         Widest = 0
@@ -578,7 +578,7 @@ Partial Public Class MyCartogram
                 ' unusable: the table is closed, Nothing is returned, and the object stays
                 ' uninitialised.
                 If IsNumeric(SplitBuffer(VarInd).Replace(".", ",")) Then
-                    Dim D As Double = CDbl(Double.Parse(SplitBuffer(VarInd).Replace(".", ",")))
+                    Dim D As Double = CDbl(Double.Parse(SplitBuffer(VarInd).Replace(".", ","), System.Globalization.CultureInfo.GetCultureInfo("fr-FR")))
                     result.Add(D)
                 Else
                     mIA.TableSELRAZO.CloseTable()
