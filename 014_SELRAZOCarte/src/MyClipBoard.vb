@@ -159,7 +159,9 @@ Public Class MyClipBoard
         End With
         ' A 9-pixel underlined caption, shown with a hand cursor over RText.
         Dim F3 As New Font(Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont.FontFamily, 9, FontStyle.Underline, GraphicsUnit.Pixel)
-        g.DrawString("Coller", F3, New SolidBrush(BCP), RText, SF)
+        Dim B As New SolidBrush(BCP)
+        g.DrawString("Coller", F3, B, RText, SF)
+        B.Dispose()
         F3.Dispose()
         SF.Dispose()
 
@@ -175,7 +177,9 @@ Public Class MyClipBoard
         m.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Clipboard.Context.1"), h, Keys.None))
         m.Items.Add(New Windows.Forms.MyToolStripMenuItem(Config.Déclarations.NEWLANG.GetItemByNumber("Clipboard.Context.2"), h, Keys.None))
 
+        Dim old As ContextMenuStrip = Me.ContextMenuStrip
         Me.ContextMenuStrip = m
+        If old IsNot Nothing Then old.Dispose()
     End Function
 
 
