@@ -12,9 +12,9 @@ Partial Public Class MySchemaCouleurControl
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        Me.SetStyle(ControlStyles.AllPaintingInWmPaint And _
-            ControlStyles.DoubleBuffer And _
-            ControlStyles.UserPaint And _
+        Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or _
+            ControlStyles.DoubleBuffer Or _
+            ControlStyles.UserPaint Or _
             ControlStyles.ResizeRedraw, True)
         ' The swatches are drawn on P inside the auto-scrolling Panel1. GetColors sets P's height
         ' from the number of colours so that Panel1 can scroll.
@@ -33,9 +33,9 @@ Partial Public Class MySchemaCouleurControl
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        Me.SetStyle(ControlStyles.AllPaintingInWmPaint And _
-            ControlStyles.DoubleBuffer And _
-            ControlStyles.UserPaint And _
+        Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or _
+            ControlStyles.DoubleBuffer Or _
+            ControlStyles.UserPaint Or _
             ControlStyles.ResizeRedraw, True)
         Me.SetStyle(ControlStyles.ResizeRedraw, True)
         Me.AutoScroll = True
