@@ -34,12 +34,13 @@ Partial Public Class MyRasterControl
             Set(ByVal value As Image)
                 If value Is Nothing Then
                     Me.m_OriginalImage = Nothing
+                    Me.Invalidate()
                     Exit Property
                 End If
 
                 Dim SourceRect As New Rectangle(0, 0, value.Width, value.Height)
                 ' Only a Bitmap is accepted; any other Image type fails the cast. Assigning
-                ' Nothing clears the image without a repaint.
+                ' Nothing clears the image and repaints.
                 Me.m_OriginalImage = CType(value, Bitmap)
                 Me.Invalidate()
 
@@ -225,7 +226,7 @@ Partial Public Class MyRasterControl
 			m_Coordonnees.Y = CInt(m_Origin.Y + e.Y / m_ZoomFactor)
 			RaiseEvent ChangeCoordonnees(m_Coordonnees)
 			' The buttons held must equal PanButton exactly.
-			If e.Button = Me.m_MouseButtons Then
+			If e.Button = Me.m_MouseButtons AndAlso Me.m_OriginalImage IsNot Nothing Then
 				' The drag is in screen pixels, and dividing by zoom turns it into image pixels. A
 				' 20 px drag at zoom 2 moves the origin by 10.
 				Dim xMove As Integer = m_PanStartPoint.X - e.X
