@@ -361,6 +361,7 @@ Partial Public Class ClasseProcCOUCHEMSH
 
         If Not mCC.mCarte.mRasters.CleExiste(NomCouche) Then
             onInfoLogATTENTION("La couche de rasters " & NomCouche & " n'existe pas.")
+            Exit Sub
         End If
         Dim MyRasters As Couches.Rasters.MyRasters = mCC.mCarte.mRasters.Item(NomCouche)
         Dim IsTrans As Boolean = Op.Args.Item("ISCOLORTRANSPARENT").IsInit
@@ -552,6 +553,9 @@ Partial Public Class ClasseProcCOUCHEMSH
             Dim Chaines As String = Op.Args.Item("TYPE").GetString("OpenStreetMap")
             Dim TYPES As Couches.Rasters.MyOpenStreetMap.TileTypeEnum = [Enum].Parse(GetType(Couches.Rasters.MyOpenStreetMap.TileTypeEnum), Chaines, True)
 
+            If Me.mCC.mCarte Is Nothing Then
+                Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas ajouter de carte en ligne.", Op)
+            End If
             ' The last argument is True only when no online raster is active yet.
             Me.mCC.OuvreOpenStreetMap(TYPES, False, Not Me.mCC.mCarte.mOpenRaster.IsActive)
 
