@@ -281,6 +281,8 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 If Not IO.File.Exists(path) Then
                     Throw New MyErreurException("La table Cynorel " & lArg.GetString & " n'existe pas", Op)
                 End If
+            Else
+                Throw New MyErreurException("L'option JOINTUREFICHIER requiert la définition d'une table avec l'argument FICHIER.", Op)
             End If
 
             Dim p_varID As String
@@ -593,6 +595,8 @@ Partial Public Class ClasseProcCOUCHEMSH : Implements IDisposable
                 p_var = Op.Args("VAR").GetString
             ElseIf Not Op.Args("SUPPRIMER").IsInit Then
                 Throw New MyAttentionException("L'option SETVARANALYSE requiert la définition d'une variable avec l'argument VAR.", Op)
+            Else
+                Exit Sub
             End If
             If IA.TableSELRAZO Is Nothing Then
                 Throw New MyErreurException("Aucune table d'attributs n'est définie pour le groupe d'objets sélectionné.", Op)
