@@ -256,8 +256,10 @@ Namespace Procedures
 
                 ' FICHIER is split at its first dot into a library key and a file name. For
                 ' example, "MALIB.region.v2" gives [Lib] "MALIB" and "region.v2". A value without
-                ' a dot makes IndexOf return -1, and Substring then throws
-                ' ArgumentOutOfRangeException.
+                ' a dot is reported as an invalid path.
+                If str.IndexOf(".") < 0 Then
+                    Throw New MyErreurException("Le prefix " & str & " n'est pas un chemin valide !", Op)
+                End If
                 Dim [Lib] As String = str.Substring(0, str.IndexOf("."))
                 Dim FullFileWithouExt As String = str.Substring(str.IndexOf(".") + 1)
 
