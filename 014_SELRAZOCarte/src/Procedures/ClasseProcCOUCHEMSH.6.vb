@@ -450,6 +450,7 @@ Implements System.IDisposable
                     Args = True
                 ElseIf Op.Args("SAVEAS").IsInit = True Then
                     'on ne fait rien, on est juste en train de sauvegarder un xml, l'affichage/ajout est fait ailleurs
+                    mT = New MyTitre2
                 Else
                     'Aucun id correct n'a été fourni
                     Me.onInfoLogATTENTION("Vous devez spécifier un des arguments SUPPRIMER, AJOUTER ou TITREID à l'option TITRE.")
@@ -466,12 +467,14 @@ Implements System.IDisposable
 
                 'Cas d'un texte prédéfini
                 If System.IO.File.Exists(StrTextePredefini) Then
-                    Dim fs As Stream = New FileStream(StrTextePredefini, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    Dim sr As StreamReader = New StreamReader(fs, System.Text.Encoding.GetEncoding(Déclarations.CONFIG.GENERAL.EncodageSELRAZO))
                     Dim TsetCaption As String
-                    ' fs.Length counts bytes. A file of 32000 bytes or more is replaced by a
-                    ' placeholder text, not truncated.
-                    If fs.Length < 32000 Then TsetCaption = sr.ReadToEnd Else TsetCaption = "Fichier trop long"
+                    Using fs As Stream = New FileStream(StrTextePredefini, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                        Using sr As StreamReader = New StreamReader(fs, System.Text.Encoding.GetEncoding(Déclarations.CONFIG.GENERAL.EncodageSELRAZO))
+                            ' fs.Length counts bytes. A file of 32000 bytes or more is replaced by a
+                            ' placeholder text, not truncated.
+                            If fs.Length < 32000 Then TsetCaption = sr.ReadToEnd Else TsetCaption = "Fichier trop long"
+                        End Using
+                    End Using
                     mT.mT.MacroTexte = TsetCaption
                     mT.mT.Texte = TsetCaption
                 ElseIf Op.Args("TEXTE").IsInit = True Then
