@@ -648,7 +648,7 @@ Namespace Procedures
 
         Public Sub Dispose() Implements System.IDisposable.Dispose
             ' The map is disposed before the control that holds it.
-            mCC.mCarte.Dispose()
+            If Not mCC.mCarte Is Nothing Then mCC.mCarte.Dispose()
             mCC.Dispose()
         End Sub
 
