@@ -512,6 +512,7 @@ Partial Public Class ClasseProcCOUCHEMSH
         Dim NomGroupe As String = Op.Args("NOMCOUCHE").GetString("")
         If Not mCC.mCarte.mRasters.CleExiste(NomGroupe) Then
             onInfoLogATTENTION("La couche de rasters " + NomGroupe + " n'existe pas.")
+            Exit Sub
         End If
         Dim G As MyRasters = mCC.mCarte.mRasters.Item(NomGroupe)
         Dim IsColorTransparent As Boolean = Op.Args("ISCOLORTRANSPARENT").IsInit
@@ -1710,8 +1711,8 @@ Partial Public Class ClasseProcCOUCHEMSH
                                         'renvoit un chemin graphique ramené à l'origine de la carte (0,0)
                                         Dim ItemPath() As GraphicsPath = ObjCarte.GetPath
                                         For k As Integer = 0 To ItemPath.Length - 1
-                                            If ItemPath(k).IsVisible(Tripoint.ToPointF) AndAlso Not mCC.mSelectedIDs.Contains(j) Then
-                                                mCC.mSelectedIDs.Add(j)
+                                            If ItemPath(k).IsVisible(Tripoint.ToPointF) AndAlso Not mCC.mSelectedIDs.Contains(ItemQuadList(j).Row) Then
+                                                mCC.mSelectedIDs.Add(ItemQuadList(j).Row)
                                                 Exit For
                                             End If
                                         Next
@@ -1726,8 +1727,8 @@ Partial Public Class ClasseProcCOUCHEMSH
                                         'renvoit un chemin graphique ramené à l'origine de la carte (0,0)
                                         Dim ItemPath() As GraphicsPath = ObjCarte.GetPath
                                         For k As Integer = 0 To ItemPath.Length - 1
-                                            If ItemPath(k).IsVisible(Tripoint.ToPointF) AndAlso Not mCC.mSelectedIDs.Contains(j) Then
-                                                mCC.mSelectedIDs.Add(j)
+                                            If ItemPath(k).IsVisible(Tripoint.ToPointF) AndAlso Not mCC.mSelectedIDs.Contains(ItemQuadList(j).Row) Then
+                                                mCC.mSelectedIDs.Add(ItemQuadList(j).Row)
                                                 Exit For
                                             End If
                                         Next
@@ -2680,6 +2681,7 @@ Partial Public Class ClasseProcCOUCHEMSH
                     Else
                         MyProc = "Fichier trop long"
                     End If
+                    myStreamReader.Close()
                     mytitre.mT.MacroTexte = MyProc
                     mytitre.mT.Texte = MyProc
                 Else
