@@ -92,6 +92,7 @@ Namespace Procedures
                     Selrazo.Carte.Base.MyFichier.FusionMSH(Config.Fonctions.RenvoiFichier(FileOut, ".msh", False), ListeFichiers)
                     RemoveHandler Selrazo.Carte.Base.MyFichier.Compile, AddressOf onCompile
                 Catch Excep As Exception
+                    RemoveHandler Selrazo.Carte.Base.MyFichier.Compile, AddressOf onCompile
                     'Interrompt le traitement
                     onInfoLog("ERREUR:" & ControlChars.Tab & Excep.Message)
                     Exit Sub
