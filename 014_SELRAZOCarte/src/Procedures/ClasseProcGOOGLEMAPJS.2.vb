@@ -93,7 +93,7 @@ Public Class ClasseProcGOOGLEMAPJS
                     Dim PrefixFonc As String
                     Dim ListeVars() As String
                     Dim NomTableau As String
-                    Dim MyJS As StreamWriter
+                    Dim MyJS As StreamWriter = Nothing
                     Dim Fichier As String
                     Dim PrefixVars As String
                     Dim JavaScriptString As String = ""
@@ -136,6 +136,8 @@ Public Class ClasseProcGOOGLEMAPJS
                                 If Not IsValidePathMSHorSELRAZO(PrefixF) Then
                                     Throw New MyErreurException("Le prefix " & P("SAVEAS").Args("NOM").GetString("") & " n'est pas un chemin valide !", P("SAVEAS"))
                                 End If
+                            Else
+                                Throw New MyErreurException("Vous devez renseigner l'argument NOM !", P("SAVEAS"))
                             End If
 
                         End If
@@ -158,15 +160,15 @@ Public Class ClasseProcGOOGLEMAPJS
                                     ' INDEX is prepended so entry 0 is always the map index and
                                     ' the user's names start at 1. Names may be separated by
                                     ' spaces or commas.
-                                    ListeVars = ("INDEX " & PrefixFonc).Split(New Char() {" "c, ","c})
+                                    ListeVars = ("INDEX " & PrefixFonc).Split(New Char() {" "c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                                     For i As Integer = 1 To ListeVars.Length - 1
                                         If IA.TableSELRAZO.VariablesAttributs.VariableExiste(ListeVars(i)) = False Then
-                                            Throw New MyErreurException("La variable " & ListeVars(i) & " n'existe pas dans le tableau de données !", mP("DATA"))
+                                            Throw New MyErreurException("La variable " & ListeVars(i) & " n'existe pas dans le tableau de données !", mP("DATAS"))
                                         End If
                                     Next
                                 End If
                             Else
-                                Throw New MyErreurException("Vous devez renseigner des variables pour l'argument LISTEVARS !", mP("DATA"))
+                                Throw New MyErreurException("Vous devez renseigner des variables pour l'argument LISTEVARS !", mP("DATAS"))
                             End If
 
                         End If
@@ -290,9 +292,10 @@ Public Class ClasseProcGOOGLEMAPJS
                                                 StringDatas &= "'" & ListeVars(k) & "' :" & .Valeur.Replace(",", ".")
                                             End If
                                         Else
-                                            ' Single quotes are escaped because the value sits
-                                            ' inside a single-quoted JavaScript string.
-                                            StringDatas &= "'" & ListeVars(k) & "' : '" & .Valeur.Replace("'", "\'") & "'"
+                                            ' Backslashes, single quotes and line breaks are escaped
+                                            ' because the value sits inside a single-quoted
+                                            ' JavaScript string.
+                                            StringDatas &= "'" & ListeVars(k) & "' : '" & .Valeur.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "'"
                                         End If
                                     End With
                                     If k < ListeVars.Length - 1 Then StringDatas &= ","
@@ -345,6 +348,8 @@ Public Class ClasseProcGOOGLEMAPJS
                         Throw New InvalidCastException(Ex.Message)
                     Catch Ex As Exception
                         Throw New InvalidCastException(Ex.Message)
+                    Finally
+                        If MyJS IsNot Nothing Then MyJS.Close()
                     End Try
 
                 Else
