@@ -85,14 +85,16 @@ Namespace Procedures
                             ' The radius comes from VARRAYON. RAYON falls back to 1 when it cannot
                             ' be read.
                             IA = mCC.OuvrePositionsVillesCercles(Table, MSH, VarX, VarY, Pr, True, .Args("VARRAYON").GetString, .Args("RAYON").GetNumber(1), False)
-                            ' A layer built with the circle flag set is used as a circles layer.
-                            cer = IA
-                            ' An unknown background name is ignored and the layer keeps its
-                            ' default.
-                            If Dessin.MyPathBackground.NomExist(.Args("BACKGROUND").GetString) Then
-                                cer.mBack = Dessin.MyPathBackground.Open(.Args("BACKGROUND").GetString)
+                            If IA Is Nothing = False Then
+                                ' A layer built with the circle flag set is used as a circles layer.
+                                cer = IA
+                                ' An unknown background name is ignored and the layer keeps its
+                                ' default.
+                                If Dessin.MyPathBackground.NomExist(.Args("BACKGROUND").GetString) Then
+                                    cer.mBack = Dessin.MyPathBackground.Open(.Args("BACKGROUND").GetString)
+                                End If
+                                cer.ChangeProprietesItems()
                             End If
-                            cer.ChangeProprietesItems()
                         End With
                     Else
                         IA = mCC.OuvrePositionsVillesCercles(Table, MSH, VarX, VarY, Pr, False, "", 0, False)
