@@ -52,9 +52,9 @@ Public Class ClasseProcREGROUPE
                 If Fond IsNot Nothing Then
                     If Not Fond.TableSELRAZO Is Nothing Then
                         Dim FileOrigInit As String = Fond.TableSELRAZO.Fichier
-                        ' Replaces the last four characters of the table path with .msh. This is
+                        ' Replaces the extension of the table path with .msh. This is
                         ' the map reopened once grouping is done.
-                        FileOrigInit = FileOrigInit.Substring(0, FileOrigInit.Length - 4) & ".msh"
+                        FileOrigInit = IO.Path.ChangeExtension(FileOrigInit, ".msh")
 
                         Var = P.Item("GROUPE").Args("VAR").GetString("")
 
@@ -137,8 +137,11 @@ Public Class ClasseProcREGROUPE
                         ' indented in this log. It is detached afterwards so later events from mCC
                         ' do not reach it.
                         AddHandler mCC.AffichePanel, AddressOf onAffichePanel
-                        mCC.CreeGroupeFromVariable(Fond, Var, IsGroupe, IsFond, Prefix)
-                        RemoveHandler mCC.AffichePanel, AddressOf onAffichePanel
+                        Try
+                            mCC.CreeGroupeFromVariable(Fond, Var, IsGroupe, IsFond, Prefix)
+                        Finally
+                            RemoveHandler mCC.AffichePanel, AddressOf onAffichePanel
+                        End Try
                         Fond.TableSELRAZO.CloseTable()
                         ' Statistics and sorting run only when groups were requested and the new
                         ' map exists at Prefix.
