@@ -14,8 +14,8 @@ Namespace Procedures
         Private mCC As CartesControl
 
         ''' <summary>
-        ''' These fields are not reset between runs. Prefix is assigned only by PREFIX+CREEFOND or
-        ''' SAVEAS+CREEGROUPE; otherwise it keeps its earlier value or Nothing.
+        ''' These fields are not reset between runs, except Prefix, which is cleared before it is
+        ''' assigned by PREFIX+CREEFOND or SAVEAS+CREEGROUPE; otherwise it stays Nothing.
         ''' </summary>
         Private Prefix As String
         Private MSH As String
@@ -64,6 +64,7 @@ Namespace Procedures
 
                             ' PREFIX is used only with CREEFOND; failing that, SAVEAS NOM is used
                             ' only with CREEGROUPE. The result is a full path without extension.
+                            Prefix = Nothing
                             If P("GROUPE").Args("PREFIX").IsInit And IsFond Then
                                 Prefix = Selrazo.Config.Fonctions.RenvoiFichier(P("GROUPE").Args("PREFIX").GetString(""), ".msh", False)
                                 Prefix = Selrazo.Config.Fonctions.GetFullPathWithOutExtension(Prefix)
@@ -97,10 +98,13 @@ Namespace Procedures
                             If P("SHOWLOG").IsInit Then
                                 AddHandler mCC.AfficheRegroupe, AddressOf onAfficheRegroupe
                             End If
-                            CreeGroupeFromVariable(mCTF, Var, IsGroupe, IsFond, Prefix)
-                            If P("SHOWLOG").IsInit Then
-                                RemoveHandler mCC.AfficheRegroupe, AddressOf onAfficheRegroupe
-                            End If
+                            Try
+                                CreeGroupeFromVariable(mCTF, Var, IsGroupe, IsFond, Prefix)
+                            Finally
+                                If P("SHOWLOG").IsInit Then
+                                    RemoveHandler mCC.AfficheRegroupe, AddressOf onAfficheRegroupe
+                                End If
+                            End Try
 
                             mCTF.TableSELRAZO.CloseTable()
 
@@ -139,7 +143,7 @@ Namespace Procedures
                                     Dim TableMSH As New MyTable
                                     TableMSH.Fichier = Prefix & ".selrazo"
                                     Dim VariablesEnString As String = P("SAVEAS").Args("SORTBY").GetString("")
-                                    Dim ListeVar() As String = VariablesEnString.Split(" "c)
+                                    Dim ListeVar() As String = VariablesEnString.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                                     For index As Integer = 0 To ListeVar.Length - 1
                                         Dim NomVariable As String = ListeVar(index)
                                         If Not TableMSH.VariablesAttributs.VariableExiste(NomVariable) Then
