@@ -269,6 +269,9 @@ Partial Public Class ClasseProcRAPPORTSTAT
 
         ' The variable is looked up in the current target's table. After a SELECT, that target can
         ' differ from the one the report was added to.
+        If IR Is Nothing Then
+            Throw New MyErreurException("Aucune couche n'est sélectionnée.", Op)
+        End If
         Var = IR.TableSELRAZO.VariablesAttributs.Variable(Op.GetString())
         If Var Is Nothing Then
             Throw New MyErreurException("La variable " & Op.GetString() & " n'appartient pas à la table d'attributs.", Op)
