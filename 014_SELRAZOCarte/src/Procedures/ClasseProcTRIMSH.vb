@@ -135,7 +135,7 @@ Namespace Procedures
                             For i = 0 To lst.Length - 1
                                 vari = lst(i)
                                 If Not CSelrazo.TableSELRAZO.VariablesAttributs.VariableExiste(vari) Then
-                                    Throw New MyErreurException("La variable " & vari & " n'est pas dans la table !", P.Item("GROUPE"))
+                                    Throw New MyErreurException("La variable " & vari & " n'est pas dans la table !", P.Item("BY"))
                                 End If
                             Next
 
@@ -148,7 +148,7 @@ Namespace Procedures
                                     Prefix = GetFullPathWithOutExtension(Prefix)
 
                                     If Not IsValidePathMSHorSELRAZO(Prefix) Then
-                                        Throw New MyErreurException("Le prefix " & P.Item("SAVEAS").Args("NOM").GetString("") & " n'est pas un chemin valide !", P.Item("GROUPE"))
+                                        Throw New MyErreurException("Le prefix " & P.Item("SAVEAS").Args("NOM").GetString("") & " n'est pas un chemin valide !", P.Item("SAVEAS"))
                                     End If
 
                                     CSelrazo.TableSELRAZO.CloseTable()
