@@ -29,7 +29,7 @@ Namespace Serialisation
             If Path <> "" Then
                 ' The file is opened outside the Try. A missing or locked file raises to the
                 ' caller instead of showing the message box.
-                Dim FS As New IO.FileStream(Path, IO.FileMode.Open)
+                Dim FS As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim mL As New MyLegends
                 Try
 
@@ -70,7 +70,7 @@ Namespace Serialisation
             If Path <> "" Then
                 ' The file is opened outside the Try. A missing or locked file raises to the
                 ' caller instead of showing the message box.
-                Dim FS As New IO.FileStream(Path, IO.FileMode.Open)
+                Dim FS As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim mL As New MyRapportStatistique
                 Try
 
