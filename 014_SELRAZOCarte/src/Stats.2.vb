@@ -225,7 +225,7 @@ Friend Module Stats
             Return U(U.Length - 1) + 1
         End If
 
-        Return U(x - 1)
+        Return U(Math.Max(x - 1, 0))
 
     End Function
 
