@@ -12,7 +12,7 @@ Public Class MyProgressGeocodage
 
     Dim mNTrouve As Integer
     Dim mNRejets As Integer
-    Dim mPct As Integer
+    Dim mPct As Single
 
     Public Sub New(ByVal GEO As MyGeocode)
         SetStyle( _
@@ -30,7 +30,7 @@ Public Class MyProgressGeocodage
     Private Sub Geo_Info(ByVal NTrouve As Integer, ByVal NRejets As Integer, ByVal Pct As Single) Handles mGeo.Info
         mNTrouve = NTrouve
         mNRejets = NRejets
-        mPct = CInt(Pct)
+        mPct = Pct
 
         Dim InvokeDelegate As New SetInfosCallBack(AddressOf SetInfos)
         ' Invoke runs SetInfos on the thread that owns the form and waits for it to return, so
