@@ -90,8 +90,8 @@ Public Class Geocodage
             If IsLoad Then
                 FileOut = ""
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-                Exit Sub
             End If
+            Exit Sub
         End If
         ' From here on, progress handlers pump messages and a later cancel no longer closes the
         ' dialog.
@@ -221,6 +221,7 @@ Public Class Geocodage
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Button1.Enabled = False
         Geo.IsBreak = False
         Button3.Visible = True
 
@@ -260,6 +261,7 @@ Public Class Geocodage
             Etape.Text = "Le traitement a échoué"
         End If
         Button3.Visible = False
+        Button1.Enabled = True
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -379,6 +381,8 @@ Public Class Geocodage
             If AppliForm.Width > 400 Then F.Width = AppliForm.Width - 100
         End If
         F.ShowDialog()
+        F.Dispose()
+        T.CloseTable()
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
@@ -389,6 +393,8 @@ Public Class Geocodage
             If AppliForm.Width > 400 Then F.Width = AppliForm.Width - 100
         End If
         F.ShowDialog()
+        F.Dispose()
+        T.CloseTable()
     End Sub
 
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
@@ -567,7 +573,7 @@ Public Class Geocodage
         Syntaxe = StrLibIn & "Proc GEOCODAGE ;" & vbCrLf
         If StrTable <> "" Then Syntaxe &= StrTable & vbCrLf
         If StrType <> "" Then Syntaxe &= StrType & vbCrLf
-        Syntaxe &= "Variables " & StrPays & " "
+        Syntaxe &= "Variables "
         If StrCodeCommune <> "" Then Syntaxe &= StrCodeCommune & " "
         If StrCommune <> "" Then Syntaxe &= StrCommune & " "
         If StrCodePostal <> "" Then Syntaxe &= StrCodePostal & " "
