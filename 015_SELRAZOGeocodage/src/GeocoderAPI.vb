@@ -43,7 +43,11 @@ Public Class MyNetGeocodeHere
         myWriter.Close()
 
         fs = New FileStream(Path, FileMode.Open)
-        xpathDoc = New XPathDocument(fs)
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
 
         xpathNav = xpathDoc.CreateNavigator()
 
