@@ -1,6 +1,7 @@
 Imports Selrazo.Config
 Imports Selrazo.Parseur
 Imports System.IO
+Imports System.Globalization
 Imports System.Xml
 Imports System.Xml.XPath
 Imports Selrazo.Parseur.GeoProjections
@@ -174,8 +175,11 @@ Public MustInherit Class MyNetIsolineFactory
 
         ' If no file arrived, Isoline stays empty.
         If IO.File.Exists(TmpFile) Then
-            SetXML(TmpFile)
-            IO.File.Delete(TmpFile)
+            Try
+                SetXML(TmpFile)
+            Finally
+                IO.File.Delete(TmpFile)
+            End Try
         End If
     End Sub
 
@@ -207,7 +211,12 @@ Public Class MyNetIsolineHere
         'lecture
         Dim fs As New FileStream(Path, FileMode.Open)
         Dim xpathNav As XPathNavigator
-        Dim xpathDoc As New XPathDocument(fs)
+        Dim xpathDoc As XPathDocument
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
         xpathNav = xpathDoc.CreateNavigator()
 
         Dim xpathNodeIter As XPathNodeIterator
@@ -219,22 +228,20 @@ Public Class MyNetIsolineHere
 
         While xpathNodeIter.MoveNext()
             Dim tmpLine As String = xpathNodeIter.Current.Value
-            ' Shape holds space-separated "lat,lon" pairs. Dots are turned into commas before
-            ' parsing, which assumes the current culture uses a decimal comma. Every token
+            ' Shape holds space-separated "lat,lon" pairs. Values are parsed with the invariant
+            ' culture, so the dot is the decimal separator. Every token
             ' must contain a comma, or deuxpoints(1) throws.
             Dim lines() As String = tmpLine.Split(New Char() {" "c})
             For Each uneligne As String In lines
                 Dim deuxpoints() As String = uneligne.Split(New Char() {","c})
                 Dim lon As Double = 0.0
                 Dim lat As Double = 0.0
-                If Double.TryParse(deuxpoints(0).Replace(".", ","), lat) And Double.TryParse(deuxpoints(1).Replace(".", ","), lon) Then
+                If Double.TryParse(deuxpoints(0), NumberStyles.Float, CultureInfo.InvariantCulture, lat) And Double.TryParse(deuxpoints(1), NumberStyles.Float, CultureInfo.InvariantCulture, lon) Then
                     ' MyTriPoint takes longitude first, the reverse of the text order.
                     Me.Isoline.Add(New MyTriPoint(lon, lat))
                 End If
             Next
         End While
-
-        fs.Close()
     End Sub
 
     ''' <summary>
