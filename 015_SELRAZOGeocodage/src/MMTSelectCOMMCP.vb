@@ -222,12 +222,15 @@ Public Class MMTSelectCOMMCP
     ''' </summary>
     ''' <returns>Une chaîne vide si tout est OK, le message si un problème de stotckage des propriétés</returns>
     Private Function IsOKForSuivant() As String
-        ' Only TCommune is checked in every search type; TCP is checked only for commune and
-        ' postal code. TAdresse and TPays are never checked here.
+        ' TCommune is checked in every search type, TCP for commune and postal code and for commune
+        ' and department, TAdresse for address. TCP and TPays may stay empty for an address: the
+        ' geocoder then sends no postal code and the default country.
         If Not Vars Is Nothing Then
             If Not Vars.VariableExiste(TCommune.Text) Then Return "La variable '" & TCommune.Text & "' n'existe pas"
 
-            If IsCOMMCP.Checked Then
+            If IsADRESSE.Checked AndAlso Not Vars.VariableExiste(TAdresse.Text) Then Return "La variable '" & TAdresse.Text & "' n'existe pas"
+
+            If IsCOMMCP.Checked OrElse IsCOMMDEPT.Checked Then
                 If Not Vars.VariableExiste(TCP.Text) Then Return "La variable '" & TCP.Text & "' n'existe pas"
 
                 ' The comparison ignores case, so "Ville" and "VILLE" count as the same variable.
