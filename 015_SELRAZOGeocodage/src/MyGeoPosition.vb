@@ -1,4 +1,5 @@
 Imports System
+Imports System.Globalization
 
 ''' <summary>
 ''' One place found by a geocoding lookup. IsFound is True only when both coordinates parsed, or
@@ -32,13 +33,13 @@ Public Class MyGeoPosition
         Dim la As Boolean
         Dim lg As Boolean
         Dim Str As String
-        ' The text gets a comma instead of a dot so that IsNumeric and the implicit conversion
-        ' read it under a comma-decimal culture. For example, "48.85" becomes "48,85". If
+        ' The text gets a dot instead of a comma and is parsed with the invariant culture,
+        ' whatever the current culture. For example, "48,85" becomes "48.85". If
         ' either coordinate fails to parse, it stays 0 and IsFound is False.
-        Str = Lat.Replace(".", ",")
-        If IsNumeric(Str) Then Latitude = Str : la = True
-        Str = Longi.Replace(".", ",")
-        If IsNumeric(Str) Then Longitude = Str : lg = True
+        Str = Lat.Replace(",", ".")
+        If Double.TryParse(Str, NumberStyles.Float, CultureInfo.InvariantCulture, Latitude) Then la = True
+        Str = Longi.Replace(",", ".")
+        If Double.TryParse(Str, NumberStyles.Float, CultureInfo.InvariantCulture, Longitude) Then lg = True
         Me.City = City : Me.Address = Address : Me.State = State
         CP = Zip
         Me.Country = country
@@ -59,8 +60,8 @@ Public Class MyGeoPosition
     ''' are not compared.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        Dim MyGP As MyGeoPosition = obj
-        If Latitude = MyGP.Latitude And Longitude = MyGP.Longitude Then
+        Dim MyGP As MyGeoPosition = TryCast(obj, MyGeoPosition)
+        If MyGP IsNot Nothing AndAlso Latitude = MyGP.Latitude AndAlso Longitude = MyGP.Longitude Then
             Equals = True
         Else
             Equals = False
