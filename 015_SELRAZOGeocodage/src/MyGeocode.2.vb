@@ -141,6 +141,8 @@ Public Class MyGeocode
                     Return True
                 Case TypeJoin.CommuneDept
                     mCP = mDEPT
+                    NbTrouves2 = 0
+                    NbRejets2 = 0
                     ' CommuneDept has no merge pass, so the department index is built from the
                     ' whole reference before the lookup.
                     CreeListeDeuxiemePassage()
@@ -403,10 +405,10 @@ Public Class MyGeocode
                         RaiseEvent Info(NbTrouves + NbTrouves2, NbRejets - NbTrouves2, (NbTrouves2 + NbRejets2) / .N)
                     Case TypeJoin.Commune
                     Case TypeJoin.CommuneDept ' DEPT
-                        RaiseEvent Info(NbTrouves2, NbRejets, (NbTrouves2 + NbRejets2) / .N)
+                        RaiseEvent Info(NbTrouves2, NbRejets2, (NbTrouves2 + NbRejets2) / .N)
                     Case TypeJoin.Adresse
                 End Select
-                onAffichePanel(0, "Geocodés: " & (NbTrouves + NbTrouves2).ToString & " ; Rejets: " & (NbRejets - NbTrouves2).ToString)
+                onAffichePanel(0, "Geocodés: " & (NbTrouves + NbTrouves2).ToString & " ; Rejets: " & If(mJoint = TypeJoin.CommuneDept, NbRejets2, NbRejets - NbTrouves2).ToString)
                 onAffichePanel(1, "Pct: " & Format((NbTrouves2 + NbRejets2) / .N, "0.0 %"))
             Next
             TaOUT.RempliFin()
@@ -471,6 +473,7 @@ Public Class MyGeocode
                     End If
                 Loop
             End With
+            TaASS.CloseTable()
         End If
     End Sub
 
@@ -744,6 +747,12 @@ Public Class MyGeocode
             TaOUT.CloseTable()
             TaREJ.CloseTable()
             TaASS.CloseTable()
+            Dim Tcompile As String
+            Tcompile = "Tab TEMP._REJETS ;" & vbNewLine
+            Tcompile = Tcompile & "  Ouvre TEMP._REJETS TEMP._REJETS_2 ;" & vbNewLine
+            Tcompile = Tcompile & "FinTab ;" & vbNewLine
+            onCompile(Tcompile, True, True)
+            File.Delete(RenvoiFichier("TEMP._REJETS_2"))
         End With
     End Sub
 
@@ -853,6 +862,12 @@ Public Class MyGeocode
             TaOUT.CloseTable()
             TaREJ.CloseTable()
             TaASS.CloseTable()
+            Dim Tcompile As String
+            Tcompile = "Tab TEMP._REJETS ;" & vbNewLine
+            Tcompile = Tcompile & "  Ouvre TEMP._REJETS TEMP._REJETS_2 ;" & vbNewLine
+            Tcompile = Tcompile & "FinTab ;" & vbNewLine
+            onCompile(Tcompile, True, True)
+            File.Delete(RenvoiFichier("TEMP._REJETS_2"))
         End With
     End Sub
 
@@ -1291,7 +1306,7 @@ Public Class MyGeocode
             TaOUT.NouveauFichier = RenvoiFichier(FICHIER_IN)
             TaOUT.InitTab(Taobs)
             TaREJ = New MyTable
-            TaREJ.NouveauFichier = RenvoiFichier(FICHIER_REJETS)
+            TaREJ.NouveauFichier = RenvoiFichier("TEMP._REJETS_2")
             TaREJ.InitTab(Taobs)
             Dim Mat() As String
             For i = 1 To .N
@@ -1299,8 +1314,8 @@ Public Class MyGeocode
                 If Mat.Length < Taobs.Count Then ReDim Preserve Mat(Taobs.Count - 1)
                 Mat(iCommunebis) = FormatteCommune(Mat(icom))
                 Taobs.SetValues(Mat)
-                ' Empty names go to TEMP._REJETS, the same table pass one later opens as its
-                ' reject output.
+                ' Empty names go to TEMP._REJETS_2, which pass one appends to its reject
+                ' output.
                 If Mat(iCommunebis) = "" Then
                     TaREJ.RempliTab(Taobs, False)
                 Else
@@ -1336,7 +1351,7 @@ Public Class MyGeocode
             TaOUT.NouveauFichier = RenvoiFichier(FICHIER_IN)
             TaOUT.InitTab(Taobs)
             TaREJ = New MyTable
-            TaREJ.NouveauFichier = RenvoiFichier(FICHIER_REJETS)
+            TaREJ.NouveauFichier = RenvoiFichier("TEMP._REJETS_2")
             TaREJ.InitTab(Taobs)
             Dim Mat() As String
             For i = 1 To .N
