@@ -32,8 +32,8 @@ Public Class MyGeocode
     Public mCODECOMMUNE As String      ' Variable CODE COMMUNE
     Public mDEPT As String             ' Variable DEPARTEMENT
     ''' <summary>
-    ''' Besides being sent to the web geocoder, this picks the bundled town list. Only "FRANCE",
-    ''' "BELGIQUE" and "SUISSE" pick one.
+    ''' Besides being sent to the web geocoder, this picks the bundled town list, in any case.
+    ''' "BELGIQUE" and "SUISSE" pick their own; any other value picks the French one.
     ''' </summary>
     Public mPAYS As String = "FRANCE"  ' PAYS cible
     Public mAPI As MyNetGeocodeFactory.TypeGeocodeAPI = MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE
@@ -575,11 +575,11 @@ Public Class MyGeocode
                     RaiseEvent Info(NbTrouves + NbTrouves2, NbRejets - NbTrouves2, (NbTrouves2 + NbRejets2) / TaNormal.N)
                 Case TypeJoin.Commune
                 Case TypeJoin.CommuneDept
-                    RaiseEvent Info(NbTrouves2, NbRejets, (NbTrouves2 + NbRejets2) / TaNormal.N)
+                    RaiseEvent Info(NbTrouves2, NbRejets2, (NbTrouves2 + NbRejets2) / TaNormal.N)
                 Case TypeJoin.Adresse
             End Select
 
-            onAffichePanel(0, "Geocodés: " & (NbTrouves + NbTrouves2).ToString & " ; Rejets: " & (NbRejets - NbTrouves2).ToString)
+            onAffichePanel(0, "Geocodés: " & (NbTrouves + NbTrouves2).ToString & " ; Rejets: " & If(mJoint = TypeJoin.CommuneDept, NbRejets2, NbRejets - NbTrouves2).ToString)
             onAffichePanel(1, "Pct: " & Format((NbTrouves2 + NbRejets2) / TaNormal.N, "0.0 %"))
 
         Next
@@ -597,9 +597,11 @@ Public Class MyGeocode
             Case TypeJoin.Adresse
         End Select
 
-        ' After this line NbTrouves already includes the second pass. A further second pass
-        ' resets only NbTrouves2, so totals keep growing correctly.
+        ' After this line NbTrouves already includes the second pass and NbRejets holds the
+        ' remaining rejects. A further second pass resets only NbTrouves2 and NbRejets2, so
+        ' totals keep growing correctly.
         NbTrouves = NbTrouves + NbTrouves2
+        NbRejets = NbRejets2
 
 
         TaNormal.CloseTable()
@@ -674,6 +676,7 @@ Public Class MyGeocode
                     End If
                 End If
             End While
+            TaASS.CloseTable()
 
         End If
 
@@ -866,6 +869,7 @@ Public Class MyGeocode
                 End If
             Next
             ' on tente la recherche sur le web de l'adresse
+            GEONET.ChercheLongLat(C_Normal, "", mPAYS, CP, "")
             Pos = GEONET.BestPosition
             ' In this path the coordinates come from GEONET rather than the assembly, so
             ' CodeCommune is left empty.
@@ -881,8 +885,9 @@ Public Class MyGeocode
         Else
 
             ' The department key is the first two characters. For example "06000" gives "06",
-            ' and a DEPT value "2A" stays "2A".
+            ' and a DEPT value "2A" or "2B" becomes "20", as in the assembly CP.
             Dim Dept = CP.Substring(0, 2)
+            If Dept.ToUpper = "2A" Or Dept.ToUpper = "2B" Then Dept = "20"
             If Not DeptCourant = Dept Then
                 CreelisteCommuneDept(Dept)
                 DeptCourant = Dept
@@ -932,6 +937,7 @@ Public Class MyGeocode
                 Next
 
                 ' on tente la recherche sur le web de l'adresse
+                GEONET.ChercheLongLat(C_Normal, "", mPAYS, CP, "")
                 Pos = GEONET.BestPosition
                 If Pos.IsFound Then
                     LL.IsFound = True
@@ -1059,10 +1065,10 @@ Public Class MyGeocode
         Dim LL As New LL
 
         ' Vérification du code commune
-        If Not IsNumeric(Commune) Then Return LL
-        ' A non-numeric code returns the default LL, which is not found with zero coordinates.
+        Dim CodeComm As String = Commune.Replace(" ", "").ToUpper
+        ' A code with letters, such as "2A004", is kept as it is.
         ' A numeric code is padded like the sort key, for example "1004" becomes "01004".
-        Dim CodeComm As String = Format(CInt(Commune), "00000")
+        If IsNumeric(CodeComm) Then CodeComm = Format(CInt(CodeComm), "00000")
 
         ' Parcours du fichier temporaire
         VariablesListASS = TaASS.VariablesAttributs()
@@ -1257,6 +1263,7 @@ Public Class MyGeocode
         End If
 
         ' Si la commune n'est pas dans le fichier assembly, on tente la rechercheLL sur le web
+        GEONET.ChercheLongLat(C, "", mPAYS, "", "")
         Dim Pos = GEONET.BestPosition
 
         ' on tente la recherche sur le web de l'adresse
@@ -1421,7 +1428,7 @@ Public Class MyGeocode
 
 
         ' Repeated spaces left by the replacements are reduced to single spaces.
-        Do While Messy.IndexOf("  ") > 0
+        Do While Messy.IndexOf("  ") >= 0
             Messy = Messy.Replace("  ", " ")
         Loop
         ' The result is uppercase with no outer spaces. An empty name, or one made only of
@@ -1475,13 +1482,15 @@ Public Class MyGeocode
         Dim Compile As String
 
         ' Choix du train d'assembly selon le pays
-        Select Case mPAYS
+        Select Case mPAYS.ToUpper
             Case "FRANCE"
                 NomAssembly = ASS_FILE_FRANCE
             Case "BELGIQUE"
                 NomAssembly = ASS_FILE_BELGIQUE
             Case "SUISSE"
                 NomAssembly = ASS_FILE_SUISSE
+            Case Else
+                NomAssembly = ASS_FILE_FRANCE
         End Select
 
         ' Evènement début du tri
@@ -1892,6 +1901,7 @@ Public Class MyGeocode
 
             ' Creation variable CODE_COMM
             champs(IndiceCodeCommune) = FormatteCodePostal(champs(IndiceCodeCommuneNormal))
+            If champs(IndiceCodeCommune) = "" Then champs(IndiceCodeCommune) = champs(IndiceCodeCommuneNormal).Replace(" ", "").ToUpper
             ' The code goes through the same five-digit padding ChercheLLByCodeComm applies.
             ' The sort key and the lookup key therefore agree: "1004" becomes "01004".
             VariablesListNormal.SetValues(champs)
