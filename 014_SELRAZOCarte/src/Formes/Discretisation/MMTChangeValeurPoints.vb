@@ -388,11 +388,11 @@ Public Class MMTChangeValeurPoints
       Case Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes, Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes
         Dim SC As New SchemaCouleurs(mCC)
         SC.ShowDialog()
-        SC.Close()
+        SC.Dispose()
       Case Carte.Base.Divers.TypeDeSchemaEnum.Puces
         Dim SP As New SchemaPuces(mCC)
         SP.ShowDialog()
-        SP.Close()
+        SP.Dispose()
     End Select
     ' The schema list is reloaded under Lock so that a scheme created in the dialog appears
     ' without being applied at once.
