@@ -244,6 +244,7 @@ Public Class MMTChangeValeurBords
         If Val.NValues > 0 Then
             Dim frm As New Selrazo.Data.ValeursDistinct(mIA.TableSELRAZO.VariablesAttributs().Variable(mVar.Nom), Val.TableauDonnees)
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
     ''' <summary>
