@@ -281,6 +281,7 @@ Public Class MMTChangeValeurFlux
         If dis.NValues > 0 Then
             Dim vals As New Selrazo.Data.ValeursDistinct(mIA.TableSELRAZO.VariablesAttributs.Variable(mVar.Nom), dis.TableauDonnees)
             vals.ShowDialog()
+            vals.Dispose()
         End If
     End Sub
 
