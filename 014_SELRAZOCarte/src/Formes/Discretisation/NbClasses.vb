@@ -790,19 +790,19 @@ Public Class NbClasses
             Case TypeDeSchemaEnum.Couleurs, TypeDeSchemaEnum.TexteEtiquettes, TypeDeSchemaEnum.FondEtiquettes
                 Dim SC As New SchemaCouleurs(mCC)
                 SC.ShowDialog()
-                SC.Close()
+                SC.Dispose()
             Case TypeDeSchemaEnum.Puces
                 Dim SP As New SchemaPuces(mCC)
                 SP.ShowDialog()
-                SP.Close()
+                SP.Dispose()
             Case TypeDeSchemaEnum.Bordures
                 Dim SB As New SchemaBords(mCC)
                 SB.ShowDialog()
-                SB.Close()
+                SB.Dispose()
             Case TypeDeSchemaEnum.Fleches
                 Dim SF As New SchemaFleches(mCC)
                 SF.ShowDialog()
-                SF.Close()
+                SF.Dispose()
         End Select
         ' The list is reloaded after the editor closes so a scheme created there appears.
         InitListeSchemas()
