@@ -146,7 +146,7 @@ Partial Public Class SchemaCouleurs
         If Selrazo.Utilities.Schemas.MySchemaCouleurs.Instance.ContainsKey(NomFic.Text) Then
             If MsgBox("Voulez-vous supprimer le schéma " & NomFic.Text & " ?", MsgBoxStyle.OkCancel, "Schéma de couleurs") = MsgBoxResult.Ok Then
                 If Selrazo.Utilities.Schemas.MySchemaCouleurs.Instance.Remove(NomFic.Text) Then
-                    InitListeSchemasCouleurs(NomFic.Text)
+                    InitListeSchemasCouleurs("Defaut")
                 End If
             End If
         End If
