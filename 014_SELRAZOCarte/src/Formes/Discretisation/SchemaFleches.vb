@@ -106,7 +106,7 @@ Public Class SchemaFleches
         If MySchemaFleches.Instance.ContainsKey(NomFic.Text) Then
             If MsgBox("Voulez-vous supprimer le schéma " & NomFic.Text & " ?", MsgBoxStyle.OkCancel, "Schéma de couleurs") = MsgBoxResult.Ok Then
                 If MySchemaFleches.Instance.Remove(NomFic.Text) Then
-                    InitListeSchemasFleches(NomFic.Text)
+                    InitListeSchemasFleches("Defaut")
                 End If
             End If
         End If
