@@ -133,7 +133,7 @@ Public Class SchemaPuces
         If MySchemaPuces.Instance.ContainsKey(NomFic.Text) Then
             If MsgBox("Voulez-vous supprimer le schéma " & NomFic.Text & " ?", MsgBoxStyle.OkCancel, "Schéma de couleurs") = MsgBoxResult.Ok Then
                 If MySchemaPuces.Instance.Remove(NomFic.Text) Then
-                    InitListeSchemasPuces(NomFic.Text)
+                    InitListeSchemasPuces("Defaut")
                 End If
             End If
         End If
