@@ -341,7 +341,11 @@ Public Class MMTChangeValeurBords
             If (mVar Is Nothing) Then Exit Sub
             If Selrazo.Parseur.MyVariable.IsTypeNumeric(mVar.mType) And Not IsDiscrete.Checked Then
                 mIA.CreeClasseQuartilesSansRedraw(mIA.Intervals.mBornes)
-                mIA.OuvreSchemaBordure(mIA.SchemaDeBordures, True, IsInvCol.Checked)
+                If mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.FondEtiquettes Or mIA.TypeDeSchema = Carte.Base.Divers.TypeDeSchemaEnum.TexteEtiquettes Then
+                    mIA.OuvreSchemaCouleur(mIA.SchemaDeCouleurs, True, IsInvCol.Checked)
+                Else
+                    mIA.OuvreSchemaBordure(mIA.SchemaDeBordures, True, IsInvCol.Checked)
+                End If
             End If
         End If
     End Sub
