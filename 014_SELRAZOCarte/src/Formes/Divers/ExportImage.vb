@@ -517,6 +517,12 @@ Public Class ExportImage
             Case 1 ' Supprimer
                 If MsgBox("Voulez vous réellement supprimer cette librairie :" & ControlChars.CrLf & Me.Liste.FocusedItem.Text, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                     Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.Remove(Me.Liste.FocusedItem.Text)
+                    If Not Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.Libs.NomExist(mLibrairie) Then
+                        mLibrairie = ""
+                        Me.DataPath.Text = ""
+                        Me.ListFile.Items.Clear()
+                    End If
+                    InitListe()
                 End If
             Case 2 ' Renommer
                 Dim NN As String = InputBox("Entrez un nouveau nom de librairie à la place de " & Me.Liste.FocusedItem.Text, "Renommer une librairie", "")
@@ -585,7 +591,7 @@ Public Class ExportImage
                             Me.ListFile.FocusedItem.Remove()
                             Me.FIs2.Remove(OldNom)
                         Catch ex As Exception
-
+                            MsgBox("Le fichier n'a pas pu être supprimé :" & ControlChars.CrLf & mFileName & ControlChars.CrLf & ex.Message, MsgBoxStyle.Exclamation, "Suppression")
                         End Try
                     End If
                 End If
