@@ -391,32 +391,32 @@ Namespace Formes.Divers
                 ' Margin texts are compared and assigned through implicit conversion. A negative
                 ' value is reset to "0" and that side of the document's margins is left as it was;
                 ' the "0" is what gets saved below.
-                If XC.Text >= 0 Then
-                    mPDoc.DefaultPageSettings.Margins.Left = XC.Text
+                If XC.Text.Replace(".", ",") >= 0 Then
+                    mPDoc.DefaultPageSettings.Margins.Left = XC.Text.Replace(".", ",")
                 Else
                     XC.Text = "0"
                 End If
 
-                If YC.Text >= 0 Then
-                    mPDoc.DefaultPageSettings.Margins.Top = YC.Text
+                If YC.Text.Replace(".", ",") >= 0 Then
+                    mPDoc.DefaultPageSettings.Margins.Top = YC.Text.Replace(".", ",")
                 Else
                     YC.Text = "0"
                 End If
-                If WC.Text >= 0 Then
-                    mPDoc.DefaultPageSettings.Margins.Right = WC.Text
+                If WC.Text.Replace(".", ",") >= 0 Then
+                    mPDoc.DefaultPageSettings.Margins.Right = WC.Text.Replace(".", ",")
                 Else
                     WC.Text = "0"
                 End If
-                If HC.Text >= 0 Then
-                    mPDoc.DefaultPageSettings.Margins.Bottom = HC.Text
+                If HC.Text.Replace(".", ",") >= 0 Then
+                    mPDoc.DefaultPageSettings.Margins.Bottom = HC.Text.Replace(".", ",")
                 Else
                     HC.Text = "0"
                 End If
 
-                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginLeft = XC.Text
-                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginTop = YC.Text
-                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginRight = WC.Text
-                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginBottom = HC.Text
+                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginLeft = XC.Text.Replace(".", ",")
+                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginTop = YC.Text.Replace(".", ",")
+                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginRight = WC.Text.Replace(".", ",")
+                Selrazo.Config.Déclarations.CONFIG.GENERAL.mPrinters.MarginBottom = HC.Text.Replace(".", ",")
                 Selrazo.Config.Configuration.MyCONFIG.SavePrinters()
 
                 LockTextChanged = False
@@ -938,8 +938,11 @@ Namespace Formes.Divers
             ' Dots become commas before the test and the conversion, so the text is read with a
             ' comma as decimal separator.
             If IsNumeric(XC.Text.Replace(".", ",")) And IsNumeric(YC.Text.Replace(".", ",")) And IsNumeric(WC.Text.Replace(".", ",")) And IsNumeric(HC.Text.Replace(".", ",")) Then
-                ' Rounding into Integer throws OverflowException for numeric text beyond its
-                ' range, even though IsNumeric accepted it.
+                ' Numeric text beyond the Integer range is refused like text that is not numeric.
+                If Not IsValidSansMessage() Then
+                    MsgBox("Les dimensions doivent être numériques", MsgBoxStyle.Information, "Mise en page de l'impression")
+                    Return False
+                End If
                 Dim X As Integer = XC.Text.Replace(".", ",")
                 Dim Y As Integer = YC.Text.Replace(".", ",")
                 Dim W As Integer = WC.Text.Replace(".", ",")
