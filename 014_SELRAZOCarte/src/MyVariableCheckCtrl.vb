@@ -86,11 +86,13 @@ Partial Public Class MyVariableCheckCtrl
 
     ''' <summary>
     ''' Toggles the tick whatever the selection state, then selects the row and raises Selected, even
-    ''' if the row is already selected. Unlike Checked, it reads mVar without a Nothing check.
+    ''' if the row is already selected. Like Checked, it leaves the tick alone with no variable.
     ''' </summary>
     Private Sub PanelCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PanelCheck.Click
-        mVar.IsVariableSupplementaire = Not mVar.IsVariableSupplementaire
-        RaiseEvent CheckChanged(Me)
+        If Not mVar Is Nothing Then
+            mVar.IsVariableSupplementaire = Not mVar.IsVariableSupplementaire
+            RaiseEvent CheckChanged(Me)
+        End If
         SelectItem()
         RaiseEvent Selected(Me)
         PanelCheck.Invalidate()
@@ -109,6 +111,7 @@ Partial Public Class MyVariableCheckCtrl
     ''' selected the row.
     ''' </summary>
     Private Sub Label1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PanelIcone.DoubleClick, Nom.DoubleClick, Label1.DoubleClick
+        If mVar Is Nothing Then Return
         mVar.IsVariableSupplementaire = Not mVar.IsVariableSupplementaire
         RaiseEvent CheckChanged(Me)
         PanelCheck.Invalidate()
