@@ -336,8 +336,8 @@ Public Class FondFiltre
             Try
                 ' A comma is turned into a dot before conversion, so "1,5" and "1.5" are read the
                 ' same way.
-                Arg1 = CDbl(Valeur.Replace(",", "."))
-                Arg2 = CDbl(Me.Value.Text.Replace(",", "."))
+                Arg1 = Double.Parse(Valeur.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
+                Arg2 = Double.Parse(Me.Value.Text.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
                 Return False
             End Try
