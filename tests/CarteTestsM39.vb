@@ -1,0 +1,25 @@
+Imports System.Drawing
+Imports Selrazo.Carte
+Imports Xunit
+
+''' <summary>
+''' Issue 79: the legends of a map's classes, in the grid map of CarteTestsM24 (TYPE: A, B, A, B, A and one empty value).
+''' </summary>
+Partial Public Class CarteTestsM24
+
+    ''' <summary>
+    ''' The legend of the classes of TYPE sorted by category, its missing-value entry last: it draws, in list order (the
+    ''' entry with no category turned the sort off, and the categories, compared with the list positions, threw).
+    ''' </summary>
+    <Fact>
+    Public Sub LegendeTrieeParCategorieAvecValeurManquante()
+        Dim Classes As New Base.Discretisation.MyIntervals(CC.mCarte, "TYPE", False)
+        Dim Legende As Legendes.MyLegends = Classes.mLegends
+        Legende.Tri = Legendes.MyLegends.TypeDeTri.Categorie
+        Using B As New Bitmap(400, 300), G As Graphics = Graphics.FromImage(B)
+            Legende.Draw(G)
+        End Using
+        Assert.Equal({0, 1, 2}, Legende.OrderDraw.Cast(Of Integer))
+    End Sub
+
+End Class
