@@ -30,6 +30,8 @@ Public Class DefEchelle
     End Sub
 
     Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click
+        ' OK waits for numbers in the maximum and the position.
+        If Not (IsNumeric(Me.VMax.Text) And IsNumeric(Me.X.Text) And IsNumeric(Me.Y.Text)) Then Exit Sub
         SetEchelle()
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
@@ -87,7 +89,7 @@ Public Class DefEchelle
         mEchelle.VFinal = Me.VMax.Text
         mEchelle.VFormat = Me.VFormat.Text
         ' CInt parses with the current culture and rounds halves to even, e.g. 2.5 gives 2 and 3.5
-        ' gives 4; empty text throws InvalidCastException.
+        ' gives 4.
         mEchelle.Center.X = CInt(Me.X.Text)
         mEchelle.Center.Y = CInt(Me.Y.Text)
         Lock = False
