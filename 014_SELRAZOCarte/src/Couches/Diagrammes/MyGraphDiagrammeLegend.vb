@@ -268,11 +268,11 @@ Namespace Couches.Diagrammes
 
             Select Case Me.mAncre
                 Case AncreEnum.Haut, AncreEnum.Bas
-                    If Not (A = AncreEnum.Bas) Or A = AncreEnum.Haut Then
+                    If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then
                         Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
                     End If
                 Case AncreEnum.Gauche, AncreEnum.Droite
-                    If Not (A = AncreEnum.Gauche) Or A = AncreEnum.Droite Then
+                    If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then
                         Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
                     End If
             End Select
