@@ -474,13 +474,13 @@ Public Class MyEchelle
         Select Case mAncre
             Case Base.Divers.AncreEnum.Haut, Base.Divers.AncreEnum.Bas
 
-                If Not A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut Then
+                If Not (A = Base.Divers.AncreEnum.Bas Or A = Base.Divers.AncreEnum.Haut) Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
                 End If
 
             Case Base.Divers.AncreEnum.Gauche, Base.Divers.AncreEnum.Droite
 
-                If Not A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite Then
+                If Not (A = Base.Divers.AncreEnum.Gauche Or A = Base.Divers.AncreEnum.Droite) Then
                     Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
                 End If
 
