@@ -101,11 +101,11 @@ Partial Public Class MyFlecheNord
         Public Sub SetAncrage(ByVal A As AncreEnum) Implements Base.Divers.IDockable.SetAncrage
             Select Case mAncre
                 Case AncreEnum.Haut, AncreEnum.Bas
-                    If Not A = AncreEnum.Bas Or A = AncreEnum.Haut Then
+                    If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then
                         Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width / 3, Bounds.Height)
                     End If
                 Case AncreEnum.Gauche, AncreEnum.Droite
-                    If Not A = AncreEnum.Gauche Or A = AncreEnum.Droite Then
+                    If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then
                         Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height / 3)
                     End If
             End Select
