@@ -1162,11 +1162,11 @@ Namespace Legendes
         Public Sub SetAncrage(ByVal A As AncreEnum) Implements IDockable.SetAncrage
             Select Case mAncre
                 Case AncreEnum.Haut, AncreEnum.Bas
-                    If Not (A = AncreEnum.Bas) Or A = AncreEnum.Haut Then
+                    If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then
                         Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, CInt(Bounds.Width / 3), Bounds.Height)
                     End If
                 Case AncreEnum.Gauche, AncreEnum.Droite
-                    If Not (A = AncreEnum.Gauche) Or A = AncreEnum.Droite Then
+                    If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then
                         Me.Bounds = New Rectangle(Bounds.X, Bounds.Y, Bounds.Width, CInt(Bounds.Height / 3))
                     End If
             End Select
