@@ -201,11 +201,11 @@ Namespace Legendes
 
             Select Case Me.mAncre
                 Case AncreEnum.Haut, AncreEnum.Bas
-                    If Not A = AncreEnum.Bas Or A = AncreEnum.Haut Then
+                    If Not (A = AncreEnum.Bas Or A = AncreEnum.Haut) Then
                         Me.Bounds = New Rectangle(Me.Bounds.X, Me.Bounds.Y, CInt(Me.Bounds.Width / 3), Me.Bounds.Height)
                     End If
                 Case AncreEnum.Gauche, AncreEnum.Droite
-                    If Not A = AncreEnum.Gauche Or A = AncreEnum.Droite Then
+                    If Not (A = AncreEnum.Gauche Or A = AncreEnum.Droite) Then
                         Me.Bounds = New Rectangle(Me.Bounds.X, Me.Bounds.Y, Me.Bounds.Width, CInt(Me.Bounds.Height / 3))
                     End If
             End Select
