@@ -430,6 +430,7 @@ Public Class MyGraphLegend : Implements ICloneable
             ' removed. With Ty = 50 the rings are 5, 10, ... 50.
             For J = 0 To Ty Step Ty / 10
                 TabW.Add(J)
+                If Ty <= 0 Then Exit For
             Next
             TabW.RemoveAt(0)
 
