@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.IO
 Imports Selrazo.Carte
 Imports Xunit
 
@@ -20,6 +21,22 @@ Partial Public Class CarteTestsM24
             Legende.Draw(G)
         End Using
         Assert.Equal({0, 1, 2}, Legende.OrderDraw.Cast(Of Integer))
+    End Sub
+
+    ''' <summary>
+    ''' A legend chart saved as the chart editor saves it on OK, taken up by a legend of the classes of TYPE that holds no
+    ''' chart yet (a copy of the legend, or one read from a map file): the legend reads the saved chart and draws it (the
+    ''' chart it read was dropped, and the redraw threw).
+    ''' </summary>
+    <Fact>
+    Public Sub GraphiqueDeLegendeEnregistreRelu()
+        Dim Classes As New Base.Discretisation.MyIntervals(CC.mCarte, "TYPE", False)
+        Dim Enregistre As New Selrazo.Graph.MyGraph With {.BMP_WIDTH = 200, .BMP_HEIGHT = 100}
+        Classes.mGraphLegend.mFile = Path.Combine(Dossier, "radar.mmg")
+        Enregistre.SaveAs(Classes.mGraphLegend.mFile)
+        Classes.mGraphLegend.SetGraph(Classes)
+        Assert.NotNull(Classes.mGraphLegend.MyGr)
+        Assert.NotNull(Classes.mGraphLegend.mBMPGraph)
     End Sub
 
 End Class
