@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.IO
+Imports System.Windows.Forms
 Imports Selrazo.Carte
 Imports Xunit
 
@@ -37,6 +38,26 @@ Partial Public Class CarteTestsM24
         Classes.mGraphLegend.SetGraph(Classes)
         Assert.NotNull(Classes.mGraphLegend.MyGr)
         Assert.NotNull(Classes.mGraphLegend.mBMPGraph)
+    End Sub
+
+    ''' <summary>
+    ''' The legend's background taken from the first background scheme, then its fill made red, and its properties
+    ''' opened (the legend properties dialog): the dialog keeps the red fill that OK hands back (it selected the scheme
+    ''' by its name, and the selection put the scheme's fill back).
+    ''' </summary>
+    <Fact>
+    Public Sub ProprietesDeLegendeGardentLeFondModifie()
+        Selrazo.Utilities.MyInstanceFactory.Instance(Selrazo.Utilities.MyInstanceFactory.TypeXMLObject.Background).Load()
+        Dim Classes As New Base.Discretisation.MyIntervals(CC.mCarte, "TYPE", False)
+        Dim Fond As Selrazo.Utilities.Dessin.MyBackground = Classes.mLegends.mLeg.Back
+        Dim Schemas As Selrazo.Utilities.Dessin.MyBackgrounds = Selrazo.Utilities.Dessin.MyBackgrounds.Instance
+        Fond.GetProprietesFromBackground(CType(Schemas.Item(Schemas.ToStrings(0)), Selrazo.Utilities.Dessin.MyBackground))
+        Fond.Interieur.Col1 = Color.Red
+        Using F As New Formes.Proprietes.LegendesProprietes(Classes, Classes.mLegends)
+            F.Show()
+            Assert.Equal(Schemas.ToStrings(0), CynorelFenetresTests.Controle(Of Control)(F, "SchCoul").Text)
+            Assert.Equal(Color.Red.ToArgb, F.mLegend.mLeg.Back.Interieur.Col1.ToArgb)
+        End Using
     End Sub
 
 End Class
