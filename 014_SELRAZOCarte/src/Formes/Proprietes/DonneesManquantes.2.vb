@@ -90,7 +90,8 @@ Public Class DonneesManquantes
     End Sub
 
     Private Sub TextManquant_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextManquant.TextChanged
-        ChangeBackGroundProprietes()
+        If Lock = True Then Exit Sub
+        mInter.TEXTManquant = TextManquant.Text
     End Sub
 
     Private Sub IsTransparent_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IsTransparent.CheckedChanged
