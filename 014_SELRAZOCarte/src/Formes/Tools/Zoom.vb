@@ -51,9 +51,9 @@ Partial Public Class Zoom
     Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
         MyBase.OnFormClosing(e)
 
-        ' A Windows shutdown is allowed to close the form. Any other close is cancelled so the
-        ' same instance stays alive and can be shown again.
-        If e.CloseReason = CloseReason.WindowsShutDown Then Return
+        ' A Windows shutdown or the owner closing is allowed to close the form. Any other close is
+        ' cancelled so the same instance stays alive and can be shown again.
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse e.CloseReason = CloseReason.FormOwnerClosing Then Return
 
         'on annule la fermeture pour ne pas détruire la form 
         e.Cancel = True
