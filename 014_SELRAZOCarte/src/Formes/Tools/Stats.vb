@@ -218,12 +218,12 @@ Public Class Stats
 #Region "Appels de la Gestion de la boîte de dialogue"
 
     ''' <summary>
-    ''' Except on Windows shutdown, closing is cancelled and the window is hidden, so the same
-    ''' instance is reused; its position and hidden state are saved first.
+    ''' Except on Windows shutdown or the owner closing, closing is cancelled and the window is
+    ''' hidden, so the same instance is reused; its position and hidden state are saved first.
     ''' </summary>
     Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
         MyBase.OnFormClosing(e)
-        If e.CloseReason = CloseReason.WindowsShutDown Then Exit Sub
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse e.CloseReason = CloseReason.FormOwnerClosing Then Exit Sub
         e.Cancel = True
         Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsLocation = Me.Location
         Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.ToolStatsVisible = False
