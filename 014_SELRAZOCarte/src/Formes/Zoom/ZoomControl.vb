@@ -196,10 +196,10 @@ Partial Public Class ZoomControl
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If CC Is Nothing Then Exit Sub
         If CC.Carte Is Nothing Then Exit Sub
-        ' Dots become commas because IsNumeric and CDbl follow the current culture, and this code
-        ' expects a comma as the decimal separator. The text boxes keep the rewritten text.
-        If X.Text <> "" Then X.Text = X.Text.Replace(".", ",")
-        If Y.Text <> "" Then Y.Text = Y.Text.Replace(".", ",")
+        ' Dots become the culture's decimal separator because IsNumeric and CDbl follow the current
+        ' culture. The text boxes keep the rewritten text.
+        If X.Text <> "" Then X.Text = X.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+        If Y.Text <> "" Then Y.Text = Y.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         If IsNumeric(X.Text) And IsNumeric(Y.Text) Then
             Dim X1 As Double = CDbl(X.Text)
             Dim Y1 As Double = CDbl(Y.Text)
