@@ -131,7 +131,7 @@ Partial Public Class ZoomControl
         P.Invalidate()
     End Sub
     Private Sub AfficherBounds(ByVal x As Integer, ByVal y As Integer)
-        If Not IsInit Then Exit Sub
+        If Not IsInit OrElse CsTransformed Is Nothing Then Exit Sub
         ' The thumbnail pixel goes to real coordinates, then to the main map's pixels, so the
         ' marker on the main picture follows the cursor.
         Dim p2 As GeoProjections.MyTriPoint = CsTransformed.GetReelCoordonneesFromPTPBox(x, y)
@@ -183,7 +183,7 @@ Partial Public Class ZoomControl
     Private Sub AppliquerRZoom()
         ' A click without a drag gives an empty box and does nothing. The box goes from thumbnail
         ' pixels to real coordinates, then to main map pixels.
-        If RZoom.Width > 0 And RZoom.Height > 0 Then
+        If RZoom.Width > 0 And RZoom.Height > 0 AndAlso CsTransformed IsNot Nothing Then
             Dim PBoundsZ As GeoProjections.MyRectangleF = CsTransformed.GetReelBoundsFromPTPBox(RZoom)
             Dim RB As RectangleF = CC.Carte.GetBoundsPBoxFromReelCoordonnees(PBoundsZ)
             Dim PBoundsZ2 As New GeoProjections.MyRectangleF(RB.X, RB.Y, RB.Width, RB.Height)
@@ -391,7 +391,7 @@ Partial Public Class ZoomControl
     End Sub
     Private Function IsOn(ByVal x As Integer, ByVal y As Integer) As Boolean
         ' Before SetNewValues has run there is no frame, so there is no handle to grab.
-        If PBounds Is Nothing Then Return False
+        If PBounds Is Nothing OrElse CsTransformed Is Nothing Then Return False
         Dim RB As RectangleF = CsTransformed.GetBoundsPBoxFromReelCoordonnees(PBounds)
 
         Dim PtBounds As New Point(RB.Left + RB.Width / 2, RB.Top + RB.Height / 2)
