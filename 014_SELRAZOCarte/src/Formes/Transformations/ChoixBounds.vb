@@ -59,9 +59,9 @@ Public Class ChoixBounds
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If IsValid() Then
-            ' The dots are turned into commas before CDbl, which reads the current culture, as
-            ' IsValid does.
-            Dim Bounds As New Selrazo.Parseur.GeoProjections.MyRectangleF(CDbl(APPX.Text.Replace(".", ",")), CDbl(APPY.Text.Replace(".", ",")), CDbl(APPW.Text.Replace(".", ",")), CDbl(APPH.Text.Replace(".", ",")))
+            ' The dots are turned into the culture's decimal separator before CDbl, which reads the
+            ' current culture, as IsValid does.
+            Dim Bounds As New Selrazo.Parseur.GeoProjections.MyRectangleF(CDbl(APPX.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)), CDbl(APPY.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)), CDbl(APPW.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)), CDbl(APPH.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)))
             Dim rep As DialogResult = MsgBox("Le changement de ces paramètres peut changer le géoréférencement de vos données, voulez-vous continuer ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Selrazo.Config.Déclarations.LANGMESSAGES.GetStringByNumber("Avertissement"))
             If rep = System.Windows.Forms.DialogResult.OK Or rep = System.Windows.Forms.DialogResult.Yes Then
                 mCC.Carte.OrigineBounds = Bounds
@@ -77,10 +77,10 @@ Public Class ChoixBounds
         If APPW.Text = "" Then Return False
         If APPH.Text = "" Then Return False
 
-        If Not IsNumeric(APPX.Text.Replace(".", ",")) Then Return False
-        If Not IsNumeric(APPY.Text.Replace(".", ",")) Then Return False
-        If Not IsNumeric(APPW.Text.Replace(".", ",")) Then Return False
-        If Not IsNumeric(APPH.Text.Replace(".", ",")) Then Return False
+        If Not IsNumeric(APPX.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then Return False
+        If Not IsNumeric(APPY.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then Return False
+        If Not IsNumeric(APPW.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then Return False
+        If Not IsNumeric(APPH.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then Return False
 
         Return True
 
@@ -88,12 +88,12 @@ Public Class ChoixBounds
 
     Private Sub APPW_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles APPW.TextChanged
         If IsLock Then Exit Sub
-        If IsNumeric(APPW.Text.Replace(".", ",")) Then
+        If IsNumeric(APPW.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
             IsLock = True
 
             ' Keeps the typed width in the current extent's proportion: for a current extent of
             ' 200 by 100, a width of 50 gives a height of 25.
-            APPH.Text = mCC.Carte.Bounds.Height * CDbl(APPW.Text.Replace(".", ",")) / mCC.Carte.Bounds.Width
+            APPH.Text = mCC.Carte.Bounds.Height * CDbl(APPW.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) / mCC.Carte.Bounds.Width
 
             IsLock = False
         End If
@@ -101,11 +101,11 @@ Public Class ChoixBounds
 
     Private Sub APPH_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles APPH.TextChanged
         If IsLock Then Exit Sub
-        If IsNumeric(APPH.Text.Replace(".", ",")) Then
+        If IsNumeric(APPH.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) Then
             IsLock = True
 
             ' Same ratio the other way round: a height of 25 gives a width of 50.
-            APPW.Text = mCC.Carte.Bounds.Width * CDbl(APPH.Text.Replace(".", ",")) / mCC.Carte.Bounds.Height
+            APPW.Text = mCC.Carte.Bounds.Width * CDbl(APPH.Text.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)) / mCC.Carte.Bounds.Height
 
             IsLock = False
         End If
