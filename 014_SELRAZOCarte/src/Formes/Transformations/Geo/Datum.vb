@@ -95,21 +95,22 @@ Public Class Datum
     End Function
 
     ''' <summary>
-    ''' Dots become commas before parsing, so "0.5" and "0,5" reach Double.Parse as the same text.
+    ''' Dots become the culture's decimal separator before parsing, so under a comma culture "0.5"
+    ''' and "0,5" reach Double.Parse as the same text.
     ''' Call only after IsDouble has accepted the text.
     ''' </summary>
     Private Function GetDouble(T As String) As Double
-        T = T.Replace(".", ",")
+        T = T.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         Dim L As Double = Double.Parse(T)
         Return L
     End Function
 
     ''' <summary>
-    ''' Applies the same comma replacement as GetDouble, so any text accepted here will not throw
+    ''' Applies the same replacement as GetDouble, so any text accepted here will not throw
     ''' there. Any parse failure, including empty text, gives False.
     ''' </summary>
     Private Function IsDouble(T As String) As Boolean
-        T = T.Replace(".", ",")
+        T = T.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         Try
             Dim L As Double = Double.Parse(T)
             Return True
