@@ -73,6 +73,7 @@ Namespace Procedures
                         Dim NomFonctionQUERYGeoCoord, NomTableau, NomPolys, NomMap As String
                         Dim Opacite As Double = 100
                         Dim OpaciteFond As Double = 1
+                        Dim F As System.IO.StreamWriter = Nothing
                         Try
                             If P("JAVASCRIPT").IsInit Then
                                 ' Defaults: "coords", "polys", "loadPolys" and "map".
@@ -100,6 +101,8 @@ Namespace Procedures
                                     If Not Config.Fonctions.IsValidePathMSHorSELRAZO(PrefixPoints) Then
                                         Throw New MyErreurException("Le prefix " & P("SAVEAS").Args("NOM").GetString("") & " n'est pas un chemin valide !", P("SAVEAS"))
                                     End If
+                                Else
+                                    Throw New MyErreurException("Vous devez renseigner l'argument NOM !", P("SAVEAS"))
                                 End If
                             End If
 
@@ -135,7 +138,7 @@ Namespace Procedures
 
                             If File.Exists(NomFichier) Then File.Delete(NomFichier)
 
-                            Dim F As System.IO.StreamWriter = File.CreateText(NomFichier)
+                            F = File.CreateText(NomFichier)
                             Dim DataStr As String = ""
 
                             DataStr += "var " & NomPolys & " = [] ;" & ControlChars.CrLf
@@ -215,8 +218,8 @@ Namespace Procedures
                                             End If
                                         Else
                                             ' Text values are single-quoted, with embedded
-                                            ' apostrophes escaped.
-                                            Items += "'" & Vars(J) & "' : '" & E.Valeur.Replace("'", "\'") & "'"
+                                            ' backslashes, apostrophes and line breaks escaped.
+                                            Items += "'" & Vars(J) & "' : '" & E.Valeur.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "'"
                                         End If
                                         ' Commas go only between entries, so the object has no
                                         ' trailing comma.
@@ -249,6 +252,8 @@ Namespace Procedures
                             Throw New InvalidCastException(e.Message)
                         Catch e As Exception
                             Throw New InvalidCastException(e.Message)
+                        Finally
+                            If F IsNot Nothing Then F.Close()
                         End Try
                     Else
                         'Affiche l'erreur
