@@ -10,8 +10,10 @@ Partial Class MyCalque
         End If
         MyBase.Dispose(disposing)
         If Not BMPCalque Is Nothing Then
-            If BMPCalque.Handled Then
+            If mSubscribed Then
                 RemoveHandler BMPCalque.PropertyChanged, AddressOf PropertyChanged
+                BMPCalque.Handled = False
+                mSubscribed = False
             End If
         End If
     End Sub

@@ -24,6 +24,7 @@ Public Class MyCalque
     Public mThumb As Bitmap
     Public IsTemp As Boolean = False
     Private mNum As Int32 = 0
+    Private mSubscribed As Boolean = False
     Public IsLocked As Boolean = False
     Public IsExpended As Boolean = False
     Public IsLockedChanged As Boolean = False
@@ -138,12 +139,13 @@ Public Class MyCalque
         End Get
         Set(ByVal Value As Tableaux.IBmpCalque)
             ' The Handled flag on the layer object allows a single PropertyChanged subscription.
-            ' If another row already set it, this row does not subscribe. Detaching clears the
-            ' flag so the next owner can attach.
+            ' If another row already set it, this row does not subscribe. Only the row that
+            ' attached detaches and clears the flag, so the next owner can attach.
             If Not mBMPCalque Is Nothing Then
-                If mBMPCalque.Handled Then
+                If mSubscribed Then
                     RemoveHandler mBMPCalque.PropertyChanged, AddressOf PropertyChanged
                     mBMPCalque.Handled = False
+                    mSubscribed = False
                 End If
             End If
             mBMPCalque = Value
@@ -151,6 +153,7 @@ Public Class MyCalque
                 If Not mBMPCalque.Handled Then
                     AddHandler mBMPCalque.PropertyChanged, AddressOf PropertyChanged
                     mBMPCalque.Handled = True
+                    mSubscribed = True
                 End If
                 VisibleCheck2.Text = mBMPCalque.Nom
             End If
@@ -397,10 +400,16 @@ Public Class MyCalque
                     g.DrawImage(b, ROPt)
                     b.Dispose()
                     Dim fa As New Font(Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont.Name, 8, FontStyle.Regular)
-                    g.DrawString(ICalque.CalqueOptionName(i - 1), fa, New SolidBrush(Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice), ROText, format)
+                    Dim sb As New SolidBrush(Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice)
+                    g.DrawString(ICalque.CalqueOptionName(i - 1), fa, sb, ROText, format)
+                    sb.Dispose()
+                    fa.Dispose()
                 Else
                     Dim fa As New Font(Config.Déclarations.CONFIG.GENERAL.ToolWindowsFont.Name, 8, FontStyle.Regular)
-                    g.DrawString("Option " & i.ToString, fa, New SolidBrush(sColor), ROText, format)
+                    Dim sb As New SolidBrush(sColor)
+                    g.DrawString("Option " & i.ToString, fa, sb, ROText, format)
+                    sb.Dispose()
+                    fa.Dispose()
                 End If
 
             Next
