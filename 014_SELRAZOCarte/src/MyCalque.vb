@@ -115,7 +115,7 @@ Public Class MyCalque
             mVisible = Value
             ' Assigning Checked raises CheckedChanged only when the value actually changes.
             Me.VisibleCheck2.Checked = mVisible
-            Me.VisibleCheck2.ForeColor = Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice
+            Me.VisibleCheck2.ForeColor = If(mVisible, Config.Déclarations.CONFIG.GENERAL.ToolWindowsCPolice, Color.Gray)
             Me.Invalidate()
         End Set
     End Property
