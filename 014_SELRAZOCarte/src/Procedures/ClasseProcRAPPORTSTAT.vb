@@ -277,6 +277,7 @@ Namespace Procedures
 
         Private Sub GestionVAR(ByVal Op As Selrazo.Config.MyOption)
             If Rapp Is Nothing Then Throw New MyErreurException("Aucun rapport n'est ouvert.", Op)
+            If IR Is Nothing Then Throw New MyErreurException("Aucune couche n'est sélectionnée.", Op)
             ' The variable name is the option's own value. The lookup uses the table of the
             ' current target IR, not the file the report was loaded from.
             Var = IR.TableSELRAZO.VariablesAttributs().Variable(Op.GetString(""))
@@ -337,8 +338,8 @@ Namespace Procedures
 
         Private Sub GestionSELECT(ByVal Op As Selrazo.Config.MyOption)
             If mCC.mCarte Is Nothing Then Throw New MyErreurException("Aucun fond de carte n'est ouvert, vous ne pouvez pas supprimer de couche.", Op)
-            ' An unknown layer name sets IR to Nothing, and later options that use IR will then
-            ' fail.
+            ' An unknown layer name sets IR to Nothing, and a later VAR reports that no layer is
+            ' selected.
             IR = GetIRapportable(Op)
         End Sub
 
