@@ -155,6 +155,11 @@ Namespace Formes.Calques
             ' and mGR must be set.
             ClearTempCalque()
 
+            ' Every row lets go of its layer first, so a row never takes one that another row still
+            ' follows, and each row follows its new layer.
+            For I As Integer = 0 To Math.Min(mGR.Carte.BmpListe.Count, Controls.Count) - 1
+                CType(Controls(I), MyCalque).BMPCalque = Nothing
+            Next
             For I As Integer = 0 To mGR.Carte.BmpListe.Count - 1
                 If I < Controls.Count Then
                     Dim C As MyCalque = Controls(I)

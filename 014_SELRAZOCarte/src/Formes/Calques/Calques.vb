@@ -54,6 +54,10 @@ Public Class Calques
     ''' </summary>
     Public Sub ReInitialisationPartielle()
         Dim C1 As Selrazo.Carte.Base.Divers.MyBMPCalque
+        ' Every row lets go of its layer first, so each row follows its new layer.
+        For I As Integer = 0 To mGR.mCarte.ListeBMP.Count - 1
+            CType(Me.Controls.Item(I), MyCalque).BMPCalque = Nothing
+        Next
         For I As Integer = 0 To mGR.mCarte.ListeBMP.Count - 1
             C1 = mGR.mCarte.ListeBMP.Item(I)
             CType(Me.Controls.Item(I), MyCalque).BMPCalque = mGR.mCarte.ListeBMP.Item(mGR.mCarte.ListeBMP.OrderDraw.Item(I))
