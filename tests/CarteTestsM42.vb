@@ -1,5 +1,6 @@
 Imports System.Globalization
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Selrazo.Config
@@ -21,6 +22,7 @@ Public Class CarteTestsM42
     Private ReadOnly Fenetre As New Form
     Private ReadOnly Carte As New Selrazo.Carte.CartesControl With {.Dock = DockStyle.Fill}
     Private ReadOnly Gardien As New System.Windows.Forms.Timer With {.Interval = 200}
+    Private ReadOnly Calques As New Selrazo.Carte.Formes.Calques.CalqueControl With {.Dock = DockStyle.Right}
 
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
@@ -43,9 +45,7 @@ Public Class CarteTestsM42
         Dim DC As New Selrazo.Data.DonneeControl
         Panel.AddControl(DC)
         Carte.LoadControle(Fenetre, Panel, DC, True, False)
-        Dim PanelCalque As New Selrazo.Windows.Forms.MyDockFormPanelNew
-        Dim Calques As New Selrazo.Carte.Formes.Calques.CalqueControl
-        PanelCalque.Panel1.Controls.Add(Calques)
+        Fenetre.Controls.Add(Calques)
         Carte.AddCalqueControl(Calques)
         Carte.AddProjectionZoomControl(New Selrazo.Carte.Formes.Transformations.Geo.ProjectionsControl, New Selrazo.Carte.Formes.Zoom.ZoomControl, New Selrazo.Windows.Forms.MySplitterHorizontal)
         AddHandler Carte.Compile, AddressOf TextPRG.Compile
@@ -81,6 +81,24 @@ Public Class CarteTestsM42
         TextPRG.Compile(
             "Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; SetVarAnalyse Var=SURFACE ; SetVarAnalyse Supprimer ; FinProc ;")
         Assert.DoesNotContain(Journal, Function(l) l IsNot Nothing AndAlso (l.StartsWith("ERREUR") OrElse l.Contains("n'existe pas")))
+    End Sub
+
+    ''' <summary>
+    ''' The layers panel on the zones: CADRE moved up by its arrow, over the zones' inside, then the zones' outlines
+    ''' hidden by their check box: the inside's row, now another row of the panel, shows it hidden too (after the
+    ''' move, no row followed the inside's changes).
+    ''' </summary>
+    <Fact>
+    Public Sub RangeeDeplaceeSuitSaCouche()
+        TextPRG.Compile("Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; FinProc ;")
+        Calques.SetCarteControl(Carte)
+        Dim Rangee = Function(Nom As String) Calques.Controls.OfType(Of Selrazo.Carte.MyCalque).Single(Function(R) R.BMPCalque.Nom = Nom)
+        Dim Interieur As Selrazo.Carte.MyCalque = Rangee("INTERIEUR DES ZONES")
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(Rangee("CADRE"), {New MouseEventArgs(MouseButtons.Left, 1, 40, 10, 0)})
+        Assert.NotSame(Interieur, Rangee("INTERIEUR DES ZONES"))
+        Rangee("CONTOURS DES ZONES").IsVisible = False
+        Assert.False(Rangee("INTERIEUR DES ZONES").IsVisible)
     End Sub
 
     ''' <summary>
