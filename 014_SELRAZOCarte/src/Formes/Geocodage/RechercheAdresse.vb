@@ -52,13 +52,13 @@ Public Class RechercheAdresse
     End Sub
 
     ''' <summary>
-    ''' Unless Windows is shutting down, closing only hides the form so the same instance can be
+    ''' Unless Windows is shutting down, the application exits or the owner closes, closing only hides the form so the same instance can be
     ''' shown again. All search state is cleared so the map stops drawing it. The user is then
     ''' offered a save of a drawn point layer.
     ''' </summary>
     Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
         MyBase.OnFormClosing(e)
-        If e.CloseReason <> CloseReason.WindowsShutDown Then
+        If e.CloseReason <> CloseReason.WindowsShutDown AndAlso e.CloseReason <> CloseReason.FormOwnerClosing AndAlso e.CloseReason <> CloseReason.ApplicationExitCall Then
             e.Cancel = True
 
             Visible = False
