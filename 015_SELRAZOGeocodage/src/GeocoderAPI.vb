@@ -171,8 +171,11 @@ Public Class MyNetGeocodeMapQuest
         myWriter.Close()
 
         fs = New FileStream(Path, FileMode.Open)
-
-        xpathDoc = New XPathDocument(fs)
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
         xpathNav = xpathDoc.CreateNavigator()
         ' Each location yields one MyGeoPosition with latitude, longitude, street and postal
         ' code. Town, region and country stay empty.
@@ -287,8 +290,11 @@ Public Class MyNetGeocodeYahoo
         myWriter.Close()
 
         fs = New FileStream(Path, FileMode.Open)
-
-        xpathDoc = New XPathDocument(fs)
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
         xpathNav = xpathDoc.CreateNavigator()
         xpathNodeIter1 = xpathNav.Select("/ResultSet/Result")
         ' Each Result yields one MyGeoPosition, with longitude passed first.
