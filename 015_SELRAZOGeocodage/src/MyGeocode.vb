@@ -970,6 +970,7 @@ Public Class MyGeocode
         Dim IndiceCodeCommuneNormal As Integer = -1
         Dim N0 As Integer
         Dim LL As LL
+        Dim Compile As String
 
 
         ' Charge le fichier à géocoder
@@ -1051,6 +1052,12 @@ Public Class MyGeocode
         TaNormalOut.CloseTable()
         TaNormalRejets.CloseTable()
         TaASS.CloseTable()
+        ' The rows set aside under TEMP._REJETS_2 during preparation join the rejects.
+        Compile = "Tab TEMP._REJETS ;" & vbCrLf
+        Compile = Compile & "  Ouvre TEMP._REJETS TEMP._REJETS_2 ;" & vbCrLf
+        Compile = Compile & "FinTab ;" & vbCrLf
+        onCompile(Compile, True, True)
+        File.Delete(RenvoiFichier("TEMP._REJETS_2", ".selrazo", False))
 
     End Sub
 
@@ -1127,6 +1134,7 @@ Public Class MyGeocode
         Dim IndiceCommuneNormal As Integer = -1
         Dim N0 As Integer
         Dim LL As LL
+        Dim Compile As String
 
         ' Charge le fichier à géocoder
         TaNormal = New MyTable
@@ -1207,6 +1215,12 @@ Public Class MyGeocode
         TaNormalOut.CloseTable()
         TaNormalRejets.CloseTable()
         TaASS.CloseTable()
+        ' The rows set aside under TEMP._REJETS_2 during preparation join the rejects.
+        Compile = "Tab TEMP._REJETS ;" & vbCrLf
+        Compile = Compile & "  Ouvre TEMP._REJETS TEMP._REJETS_2 ;" & vbCrLf
+        Compile = Compile & "FinTab ;" & vbCrLf
+        onCompile(Compile, True, True)
+        File.Delete(RenvoiFichier("TEMP._REJETS_2", ".selrazo", False))
 
     End Sub
 
@@ -1810,9 +1824,8 @@ Public Class MyGeocode
         TaNormalOut.NouveauFichier = RenvoiFichier(FICHIER_IN, ".selrazo", False)
         TaNormalOut.InitTab(VariablesListNormal)
         TaNormalRejets = New MyTable
-        ' For the commune and code joins, records with an empty key go to FICHIER_REJETS
-        ' instead of TEMP._REJETS_2.
-        TaNormalRejets.NouveauFichier = RenvoiFichier(FICHIER_REJETS, ".selrazo", False)
+        ' Records with an empty key go to TEMP._REJETS_2, which pass one adds to its rejects.
+        TaNormalRejets.NouveauFichier = RenvoiFichier("TEMP._REJETS_2", ".selrazo", False)
         TaNormalRejets.InitTab(VariablesListNormal)
 
         ' Lecture du fichier à geocoder
@@ -1884,7 +1897,7 @@ Public Class MyGeocode
         TaNormalOut.NouveauFichier = RenvoiFichier(FICHIER_IN, ".selrazo", False)
         TaNormalOut.InitTab(VariablesListNormal)
         TaNormalRejets = New MyTable
-        TaNormalRejets.NouveauFichier = RenvoiFichier(FICHIER_REJETS, ".selrazo", False)
+        TaNormalRejets.NouveauFichier = RenvoiFichier("TEMP._REJETS_2", ".selrazo", False)
         TaNormalRejets.InitTab(VariablesListNormal)
 
         ' Lecture du fichier à geocoder
