@@ -175,6 +175,8 @@ Public Class MyGeocode
                     ' From here on mCP names the department column. It stays that way until
                     ' SetProperties runs again.
                     mCP = mDEPT
+                    NbTrouves2 = 0
+                    NbRejets2 = 0
                     ' This join has no first pass to fill DeptIndex, so it is built here from
                     ' the whole assembly file before the single pass over FICHIER_IN.
                     CreeListeDeuxiemePassage()
