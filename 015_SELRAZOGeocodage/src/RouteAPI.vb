@@ -1,6 +1,7 @@
 Imports Selrazo.Config
 Imports Selrazo.Parseur
 Imports System.IO
+Imports System.Globalization
 Imports System.Xml
 Imports System.Xml.XPath
 Imports Selrazo.Parseur.GeoProjections
@@ -263,10 +264,9 @@ Public Class MyNetRouteHere
                 Dim deuxpoints() As String = uneligne.Split(New Char() {","c})
                 Dim lon As Double = 0.0
                 Dim lat As Double = 0.0
-                ' Same text format as the isoline shape: space-separated "lat,lon" pairs, with
-                ' dots turned into commas for a decimal-comma culture, and longitude passed
-                ' first to MyTriPoint.
-                If Double.TryParse(deuxpoints(0).Replace(".", ","), lat) And Double.TryParse(deuxpoints(1).Replace(".", ","), lon) Then
+                ' Same text format as the isoline shape: space-separated "lat,lon" pairs, read
+                ' with the invariant culture, and longitude passed first to MyTriPoint.
+                If Double.TryParse(deuxpoints(0), NumberStyles.Float, CultureInfo.InvariantCulture, lat) And Double.TryParse(deuxpoints(1), NumberStyles.Float, CultureInfo.InvariantCulture, lon) Then
                     Route.Add(New MyTriPoint(lon, lat))
                 End If
             Next
@@ -342,9 +342,9 @@ Public Class MyNetRouteMapquest
             If xpathNodeIter2.MoveNext Then tmpLat = xpathNodeIter2.Current.Value
             xpathNodeIter2 = xpathNodeIter.Current.Select("latLng/lng")
             If xpathNodeIter2.MoveNext Then tmpLong = xpathNodeIter2.Current.Value
-            ' Dots become commas for a decimal-comma culture. And evaluates both parses, and a
-            ' point is added only when both succeed.
-            If Double.TryParse(tmpLat.Replace(".", ","), lat) And Double.TryParse(tmpLong.Replace(".", ","), lon) Then
+            ' Read with the invariant culture. And evaluates both parses, and a point is added
+            ' only when both succeed.
+            If Double.TryParse(tmpLat, NumberStyles.Float, CultureInfo.InvariantCulture, lat) And Double.TryParse(tmpLong, NumberStyles.Float, CultureInfo.InvariantCulture, lon) Then
                 Route.Add(New MyTriPoint(lon, lat))
             End If
 
