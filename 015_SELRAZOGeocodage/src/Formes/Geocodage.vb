@@ -178,8 +178,9 @@ Public Class Geocodage
             Dept.Text = ""
             StrType = vbTab & "Type Adresse ;"
             StrCommune = "Commune='" & A1 & "'"
-            StrCodePostal = "CodePostal='" & A2 & "'"
-            StrPays = "Pays='" & A4 & "'"
+            ' The postal code and the country may be left out: the geocoder then sends none and France.
+            If A2 <> "" Then StrCodePostal = "CodePostal='" & A2 & "'"
+            If A4 <> "" Then StrPays = "Pays='" & A4 & "'"
             StrAdresse = "Adresse='" & A3 & "'"
         End If
         F.Close()
