@@ -183,7 +183,8 @@ Public Class Geocodage
             If A4 <> "" Then StrPays = "Pays='" & A4 & "'"
             StrAdresse = "Adresse='" & A3 & "'"
         End If
-        F.Close()
+        ' Hidden, not closed: Parcourir shows the same chooser again.
+        F.Hide()
         Me.Invalidate(True)
 
         ' Result and action buttons stay hidden until a run has produced tables.
