@@ -84,7 +84,7 @@ Partial Public Class MarkProprietes
         P.Invalidate()
     End Sub
     Private Sub SetInfoParcours()
-        Dim T As Date
+        Dim T As TimeSpan
         Dim Unite As String = mTrace.InfosParcours.Unite
         ' Fills InfosPositionDistance and InfosPositionVitesse, which the lines below read, so
         ' these calls must come first.
@@ -105,12 +105,12 @@ Partial Public Class MarkProprietes
             Longitude.Text = mTrace.mSelLongLat.X.ToString("0.000000")
             Latitude.Text = mTrace.mSelLongLat.Y.ToString("0.000000")
         End If
-        ' Times are OLE Automation days, so 0.5 shows as 12:00:00. Only the time of day is shown,
-        ' so a duration of 24 hours or more wraps around.
-        T = Date.FromOADate(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = T.ToLongTimeString
-        T = Date.FromOADate(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = T.ToLongTimeString
+        ' Times are durations in OLE Automation days, shown in hours: 0.5 shows as 12:00:00 and
+        ' 1.25 as 30:00:00.
+        T = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
+        TempsPos.Text = Math.Floor(T.TotalHours).ToString("00") & T.ToString("\:mm\:ss")
+        T = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
+        TempsTot.Text = Math.Floor(T.TotalHours).ToString("00") & T.ToString("\:mm\:ss")
         Unite = mTrace.InfosParcours.Unite & "/" & mTrace.InfosPositionVitesse.Unite
 
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & Unite)
