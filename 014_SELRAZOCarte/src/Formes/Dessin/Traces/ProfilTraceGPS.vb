@@ -165,13 +165,13 @@ Public Class ProfilTraceGPS
 
     End Sub
     Private Sub SetInfoPositionVitesse()
-        ' Times are OLE Automation dates, counted in days. Only the time of day is shown, so 0.5
-        ' shows 12:00:00 and 1.25 shows 06:00:00.
-        Dim t1 As Date = Date.FromOADate(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = t1.ToLongTimeString
+        ' Times are durations in OLE Automation days, shown in hours: 0.5 shows 12:00:00 and 1.25
+        ' shows 30:00:00.
+        Dim t1 As TimeSpan = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
+        TempsPos.Text = Math.Floor(t1.TotalHours).ToString("00") & t1.ToString("\:mm\:ss")
 
-        Dim t2 As Date = Date.FromOADate(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = t2.ToLongTimeString
+        Dim t2 As TimeSpan = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
+        TempsTot.Text = Math.Floor(t2.TotalHours).ToString("00") & t2.ToString("\:mm\:ss")
 
         Dim Uni As String = mTrace.GetUniteVitesse
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & Uni)
