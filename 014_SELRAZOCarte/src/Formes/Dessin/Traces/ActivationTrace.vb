@@ -43,9 +43,9 @@ Public Class ActivationTrace
             item = New ListViewItem(Snapshot.mID)
             Dim uniteDistance As String = Snapshot.GetUnite
             Dim uniteVitesse As String = Snapshot.GetUniteVitesse
-            ' TempsTot is an OLE Automation date value. For example, 0.5 shows as 12:00:00, and
-            ' because only the time part is shown, 1.25 shows as 06:00:00.
-            Dim tempsTot As Date = Date.FromOADate(Snapshot.InfosParcours.TempsTot)
+            ' TempsTot is a duration in OLE Automation days, shown in hours: 0.5 shows as 12:00:00
+            ' and 1.25 as 30:00:00.
+            Dim tempsTot As TimeSpan = TimeSpan.FromDays(Snapshot.InfosParcours.TempsTot)
 
             item.SubItems.Add(Snapshot.mLibelle)
             ' The date column takes the first recorded time of the trace.
@@ -54,7 +54,7 @@ Public Class ActivationTrace
             item.SubItems.Add(Snapshot.InfosParcours.DistTot.ToString("# ##0.00" & uniteDistance))
 
 
-            item.SubItems.Add(tempsTot.ToLongTimeString)
+            item.SubItems.Add(Math.Floor(tempsTot.TotalHours).ToString("00") & tempsTot.ToString("\:mm\:ss"))
             item.SubItems.Add(Snapshot.mFileGPX)
             Me.ListFile.Items.Add(item).ImageIndex = 0
         Next
