@@ -221,10 +221,10 @@ Namespace Couches.Traces
                 Case "Altitude max."
                     Return Me.oP.InfosParcours.AltitudeMax.ToString("# ##0 m")
                 Case "Temps"
-                    ' TempsTot is read as an OLE Automation date, in days. 0.5 shows as 12:00:00
-                    ' in the long time format.
-                    Dim localtime As Date = Date.FromOADate(Me.oP.InfosParcours.TempsTot)
-                    Return localtime.ToLongTimeString
+                    ' TempsTot is a duration in OLE Automation days, shown in hours: 0.5 shows as
+                    ' 12:00:00 and 1.25 as 30:00:00.
+                    Dim localtime As TimeSpan = TimeSpan.FromDays(Me.oP.InfosParcours.TempsTot)
+                    Return Math.Floor(localtime.TotalHours).ToString("00") & localtime.ToString("\:mm\:ss")
                 Case "Vitesse moyenne"
                     Return Me.oP.InfosParcours.Vitesse.ToString("0.00 " & UniteVit)
                 Case "Vitesse min."
