@@ -157,9 +157,8 @@ Partial Public Class MyImportGPS
         Next
 
         Dim FileName As String = New IO.FileInfo(T.Fichier).Name
-        ' This drops the last four characters of the file name; a name shorter than four
-        ' characters throws.
-        Dim ShortName = FileName.Substring(0, FileName.Length - 4)
+        ' This drops the extension of the file name: "gps.selrazo" gives "gps".
+        Dim ShortName = IO.Path.GetFileNameWithoutExtension(FileName)
         Dim NomFichier As String = ShortName
         ' The first free key is taken: if "gps" exists, "gps1", "gps2" and so on are tried in
         ' turn.
@@ -339,7 +338,7 @@ Partial Public Class MyImportGPS
 
 
         Dim FileName As String = New IO.FileInfo(M.Fichier).Name
-        Dim ShortName = FileName.Substring(0, FileName.Length - 4)
+        Dim ShortName = IO.Path.GetFileNameWithoutExtension(FileName)
         Dim ClefTable As String = ShortName
         If mCC.mCarte.mListeCouches.CleExiste(ShortName) Then
             Dim Indice As Integer = 1
