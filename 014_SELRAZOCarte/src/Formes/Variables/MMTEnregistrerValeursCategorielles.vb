@@ -47,6 +47,7 @@ Public Class MMTEnregistrerValeursCategorielles
             ' If the creation dialog is cancelled, mV keeps its previous value.
             mV = F.GetVariable
         End If
+        F.Dispose()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
