@@ -104,7 +104,7 @@ Partial Public Class MyImportGPS
 
         Dim LaTrans As Parseur.GeoProjections.MyProjectionTransform
         LaTrans = New Parseur.GeoProjections.MyProjectionTransform
-        Dim ProjSource As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections("WGS_84")
+        Dim ProjSource As Parseur.GeoProjections.IProjection = CType(Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, Parseur.GeoProjections.IProjection)
 
         ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
 
@@ -221,7 +221,7 @@ Partial Public Class MyImportGPS
         LaTrans = New Parseur.GeoProjections.MyProjectionTransform
 
 
-        Dim ProjSource As Parseur.GeoProjections.IProjection = Parseur.GeoProjections.Declarations.Projections("WGS_84")
+        Dim ProjSource As Parseur.GeoProjections.IProjection = CType(Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, Parseur.GeoProjections.IProjection)
         ProjSource.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
         Try
             ProjSource.AngleUnite = [Enum].Parse(GetType(Parseur.GeoProjections.IProjection.UniteAngle), Angle.Text)
