@@ -757,7 +757,7 @@ Public Class MyRaster
                     Dim oMyProjectionTransform As New Parseur.GeoProjections.MyProjectionTransform
                     ' MAP points are WGS 84 degrees, so the extent is converted from there into
                     ' the raster's projection.
-                    Dim SD As Selrazo.Parseur.GeoProjections.IProjection = Selrazo.Parseur.GeoProjections.Declarations.Projections.Item("WGS_84")
+                    Dim SD As Selrazo.Parseur.GeoProjections.IProjection = CType(Selrazo.Parseur.GeoProjections.Declarations.Projections.ProjByID(1000).Clone, Selrazo.Parseur.GeoProjections.IProjection)
                     SD.TypeCoord = Parseur.GeoProjections.IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
                     SD.AngleUnite = Parseur.GeoProjections.IProjection.UniteAngle.DEGRESDECIMAUX
                     Dim SS As Selrazo.Parseur.GeoProjections.IProjection
