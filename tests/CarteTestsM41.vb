@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Selrazo.Carte
@@ -7,7 +8,8 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteTestsM17.
+''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteTestsM17; GPS points
+''' imported from a table of the program, through the fixture of CarteTestsM35.
 ''' </summary>
 Partial Public Class CarteTestsM17
 
@@ -33,6 +35,45 @@ Partial Public Class CarteTestsM17
         Assert.EndsWith("coude1.msh", CC.mCarte.FichierSourceMSH)
         Dim Contour As MyTriPointArray = CType(CC.mCarte.Item(0), Base.MyCarte).mPts(0).mOp
         Assert.Contains(Enumerable.Range(0, Contour.Count), Function(i) Contour(i).Y > 44.005 AndAlso Contour(i).Y < 44.02)
+    End Sub
+
+End Class
+
+Partial Public Class CarteTestsM35
+
+    ''' <summary>
+    ''' GPS > Importer des points GPS from releves.selrazo, the table the converter made of a MIF of LONGITUDE and
+    ''' LATITUDE: the points' layer is named "releves" (the last four characters were cut: "releves.sel").
+    ''' </summary>
+    <Fact>
+    Public Sub PointsGPSImportesDUneTableSelrazo()
+        File.WriteAllLines(Path.Combine(Dossier, "releves.mif"), {"Version 300", "Delimiter "",""", "CoordSys Earth Projection 1, 104", "Columns 2",
+                           "  LONGITUDE Float", "  LATITUDE Float", "Data", "", "Point 2.5 47.5", "Point 3.5 46.5"})
+        File.WriteAllLines(Path.Combine(Dossier, "releves.mid"), {"2.5,47.5", "3.5,46.5"})
+        MSH("releves")
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        ' Longitudes and latitudes, as the Coordinates menu sets them.
+        CC.mCarte.Projection = CType(Declarations.Projections.ProjByID(1000).Clone, IProjection)
+        CC.mCarte.Projection.TypeCoord = IProjection.TypeCoordonnees.LONGITUDES_LATITUDES
+        Reponses(GetType(Formes.Transformations.MyImportGPS)) =
+            Sub(F)
+                Champ(Of Control)(F, "Fichier").Text = Path.Combine(Dossier, "releves.selrazo")
+                Champ(Of Control)(F, "Longitude").Text = "LONGITUDE"
+                Champ(Of Control)(F, "Latitude").Text = "LATITUDE"
+                Clique(F, "Button6")
+                Clique(F, "Button2")
+            End Sub
+        Dim Propose As String = Nothing
+        Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
+            Sub(F)
+                Propose = Champ(Of Control)(F, "Nom").Text
+                Clique(F, "Button2")
+            End Sub
+        CC.ImportGPS()
+
+        Assert.Empty(Messages)
+        Assert.Equal("releves", Propose)
+        Assert.Equal(2, CType(CC.mCarte.mListeCouches("releves"), Couches.MyCoucheFactory).Count)
     End Sub
 
 End Class
