@@ -272,7 +272,7 @@ Public Class MyGPS
             Dim T0 As New MyProjectionTransform
 
             If Datum_WGS84.Checked Then
-                ProjDst0 = DirectCast(Projections.Item(1000).Clone(), IProjection)
+                ProjDst0 = DirectCast(Projections.ProjByID(1000).Clone(), IProjection)
                 ProjDst0.TypeCoord = mCC.mCarte.Projection.TypeCoord
                 ProjDst0.Unite = mCC.mCarte.Projection.Unite
                 ProjDst0.AngleUnite = mCC.mCarte.Projection.AngleUnite
@@ -334,7 +334,7 @@ Public Class MyGPS
             ProjSrc0 = DirectCast(mCC.mCarte.Projection, IProjection)
 
             If Datum_WGS84.Checked Then
-                ProjDst0 = DirectCast(Projections.Item(1000).Clone(), IProjection)
+                ProjDst0 = DirectCast(Projections.ProjByID(1000).Clone(), IProjection)
                 ProjDst0.TypeCoord = mCC.mCarte.Projection.TypeCoord
                 ProjDst0.Unite = mCC.mCarte.Projection.Unite
                 ProjDst0.AngleUnite = mCC.mCarte.Projection.AngleUnite
