@@ -227,6 +227,14 @@ Public Module Fonctions
         Return sH & ":" & sM & ":" & sS & "," & sMS
     End Function
     ''' <summary>
+    ''' A duration in OLE Automation days as hours:mm:ss, hours not wrapped at 24: 0.5 gives
+    ''' "12:00:00" and 1.25 gives "30:00:00".
+    ''' </summary>
+    Public Function FormatDuree(ByVal Jours As Double) As String
+        Dim TSpan As TimeSpan = TimeSpan.FromDays(Jours)
+        Return Math.Floor(TSpan.TotalHours).ToString("00") & TSpan.ToString("\:mm\:ss")
+    End Function
+    ''' <summary>
     ''' Agrandir gives the smallest step strictly above Actuel, and Reduire the largest step
     ''' strictly below it. So 120 gives 150 or 100, and 100 gives 150 or 75. A z of 0 means no step
     ''' found yet, since no step is 0.

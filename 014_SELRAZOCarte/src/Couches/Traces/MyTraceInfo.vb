@@ -223,8 +223,7 @@ Namespace Couches.Traces
                 Case "Temps"
                     ' TempsTot is a duration in OLE Automation days, shown in hours: 0.5 shows as
                     ' 12:00:00 and 1.25 as 30:00:00.
-                    Dim localtime As TimeSpan = TimeSpan.FromDays(Me.oP.InfosParcours.TempsTot)
-                    Return Math.Floor(localtime.TotalHours).ToString("00") & localtime.ToString("\:mm\:ss")
+                    Return Fonctions.FormatDuree(Me.oP.InfosParcours.TempsTot)
                 Case "Vitesse moyenne"
                     Return Me.oP.InfosParcours.Vitesse.ToString("0.00 " & UniteVit)
                 Case "Vitesse min."

@@ -43,9 +43,6 @@ Public Class ActivationTrace
             item = New ListViewItem(Snapshot.mID)
             Dim uniteDistance As String = Snapshot.GetUnite
             Dim uniteVitesse As String = Snapshot.GetUniteVitesse
-            ' TempsTot is a duration in OLE Automation days, shown in hours: 0.5 shows as 12:00:00
-            ' and 1.25 as 30:00:00.
-            Dim tempsTot As TimeSpan = TimeSpan.FromDays(Snapshot.InfosParcours.TempsTot)
 
             item.SubItems.Add(Snapshot.mLibelle)
             ' The date column takes the first recorded time of the trace.
@@ -54,7 +51,8 @@ Public Class ActivationTrace
             item.SubItems.Add(Snapshot.InfosParcours.DistTot.ToString("# ##0.00" & uniteDistance))
 
 
-            item.SubItems.Add(Math.Floor(tempsTot.TotalHours).ToString("00") & tempsTot.ToString("\:mm\:ss"))
+            ' TempsTot is a duration in days, shown in hours: 1.25 shows as 30:00:00.
+            item.SubItems.Add(Fonctions.FormatDuree(Snapshot.InfosParcours.TempsTot))
             item.SubItems.Add(Snapshot.mFileGPX)
             Me.ListFile.Items.Add(item).ImageIndex = 0
         Next

@@ -84,7 +84,6 @@ Partial Public Class MarkProprietes
         P.Invalidate()
     End Sub
     Private Sub SetInfoParcours()
-        Dim T As TimeSpan
         Dim Unite As String = mTrace.InfosParcours.Unite
         ' Fills InfosPositionDistance and InfosPositionVitesse, which the lines below read, so
         ' these calls must come first.
@@ -107,10 +106,8 @@ Partial Public Class MarkProprietes
         End If
         ' Times are durations in OLE Automation days, shown in hours: 0.5 shows as 12:00:00 and
         ' 1.25 as 30:00:00.
-        T = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = Math.Floor(T.TotalHours).ToString("00") & T.ToString("\:mm\:ss")
-        T = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = Math.Floor(T.TotalHours).ToString("00") & T.ToString("\:mm\:ss")
+        TempsPos.Text = Fonctions.FormatDuree(mTrace.InfosPositionVitesse.Temps)
+        TempsTot.Text = Fonctions.FormatDuree(mTrace.InfosParcours.TempsTot)
         Unite = mTrace.InfosParcours.Unite & "/" & mTrace.InfosPositionVitesse.Unite
 
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & Unite)

@@ -167,11 +167,9 @@ Public Class ProfilTraceGPS
     Private Sub SetInfoPositionVitesse()
         ' Times are durations in OLE Automation days, shown in hours: 0.5 shows 12:00:00 and 1.25
         ' shows 30:00:00.
-        Dim t1 As TimeSpan = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = Math.Floor(t1.TotalHours).ToString("00") & t1.ToString("\:mm\:ss")
+        TempsPos.Text = Fonctions.FormatDuree(mTrace.InfosPositionVitesse.Temps)
 
-        Dim t2 As TimeSpan = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = Math.Floor(t2.TotalHours).ToString("00") & t2.ToString("\:mm\:ss")
+        TempsTot.Text = Fonctions.FormatDuree(mTrace.InfosParcours.TempsTot)
 
         Dim Uni As String = mTrace.GetUniteVitesse
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & Uni)

@@ -192,11 +192,9 @@ Partial Public Class TraceInfoControl
 
         ' Temps and TempsTot are durations in days, shown in hours: 0.5 gives 12:00:00, and 1.25
         ' gives 30:00:00.
-        Dim Duree As TimeSpan = TimeSpan.FromDays(mTrace.InfosPositionVitesse.Temps)
-        TempsPos.Text = Math.Floor(Duree.TotalHours).ToString("00") & Duree.ToString("\:mm\:ss")
+        TempsPos.Text = Fonctions.FormatDuree(mTrace.InfosPositionVitesse.Temps)
 
-        Duree = TimeSpan.FromDays(mTrace.InfosParcours.TempsTot)
-        TempsTot.Text = Math.Floor(Duree.TotalHours).ToString("00") & Duree.ToString("\:mm\:ss")
+        TempsTot.Text = Fonctions.FormatDuree(mTrace.InfosParcours.TempsTot)
 
         Dim sUnite As String = mTrace.GetUniteVitesse()
         VInst.Text = mTrace.InfosPositionVitesse.Vitesse.ToString("0.00 " & sUnite)
