@@ -90,9 +90,9 @@ Public Class MyNetDistance
         End Set
     End Property
     ''' <summary>
-    ''' Returns the shortest distance among the results, and the first one on a tie. An element
-    ''' whose distance did not parse keeps 0 and is therefore chosen. Returns Nothing when there
-    ''' are no results.
+    ''' Returns the shortest distance among the found results, and the first one on a tie. A
+    ''' found element whose distance did not parse keeps 0 and is therefore chosen. Returns
+    ''' Nothing when there are no found results.
     ''' </summary>
     Public ReadOnly Property BestPosition() As MyGeoDistance
         Get
@@ -102,7 +102,7 @@ Public Class MyNetDistance
             Dim MyPos As MyGeoDistance
             For i = 0 To Me.A.Count - 1
                 MyPos = Me.A.Item(i)
-                If MyPos.Distance < result Then
+                If MyPos.IsFound And MyPos.Distance < result Then
                     BestIndex = i
                     result = MyPos.Distance
                 End If
@@ -121,7 +121,7 @@ Public Class MyNetDistance
             Case MyGeoDistance.ModeTransport.Voiture
                 Return "driving"
             Case MyGeoDistance.ModeTransport.Velo
-                Return "cycling"
+                Return "bicycling"
             Case MyGeoDistance.ModeTransport.Pieds
                 Return "walking"
             Case MyGeoDistance.ModeTransport.Avion
@@ -133,8 +133,8 @@ Public Class MyNetDistance
     End Function
 
     ''' <summary>
-    ''' Joins the non-empty parts with "|". For example, "12 rue de la Paix", "75002", "Paris",
-    ''' "France" gives "12+rue+de+la+paix|75002|PARIS|FRANCE".
+    ''' Joins the non-empty parts with ",". For example, "12 rue de la Paix", "75002", "Paris",
+    ''' "France" gives "12+rue+de+la+paix,75002,PARIS,FRANCE".
     ''' </summary>
     Private Function GetStringAdresse(ByVal Ville As String, ByVal Adresse As String, ByVal ZipState As String, _
                                       ByVal CodePostal As String) As String
@@ -142,21 +142,20 @@ Public Class MyNetDistance
 
         If Not String.IsNullOrEmpty(Adresse) Then StrAddresse = StrAddresse & FormatteAdresse(Adresse)
         If Not String.IsNullOrEmpty(CodePostal) Then
-            ' The Distance Matrix API reads "|" as the separator between several places. Each
-            ' part is therefore sent as its own origin or destination, and the response holds
-            ' one element per pair; BestPosition keeps the shortest.
-            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & "|"
+            ' The parts are joined with "," so that the Distance Matrix API reads them as one
+            ' place ("|" would separate several origins or destinations).
+            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
             StrAddresse = StrAddresse & CodePostal
         End If
         If Not String.IsNullOrEmpty(Ville) Then
-            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & "|"
+            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
             StrAddresse = StrAddresse & FormatteCommune(Ville)
         End If
         If Not String.IsNullOrEmpty(ZipState) Then
-            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & "|"
+            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
             StrAddresse = StrAddresse & FormatteCommune(ZipState)
         Else
-            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & "|"
+            If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
             StrAddresse = StrAddresse & "FRANCE"
         End If
         Return StrAddresse
@@ -179,8 +178,11 @@ Public Class MyNetDistance
         ' Everything between the root tag name and its ">" is cut out, including any namespace
         ' declaration. A default namespace would make the unprefixed XPath below match
         ' nothing. 23 is the length of "<DistanceMatrixResponse".
-        PosDebut = Str.IndexOf("<DistanceMatrixResponse") + 23
+        PosDebut = Str.IndexOf("<DistanceMatrixResponse")
+        If PosDebut < 0 Then Return
+        PosDebut = PosDebut + 23
         PosFin = Str.IndexOf(">", PosDebut)
+        If PosFin < 0 Then Return
         ' For example, <DistanceMatrixResponse xmlns="x"> becomes <DistanceMatrixResponse>.
         ' The file is rewritten in place with the cleaned text.
         Str = Str.Substring(0, PosDebut) + Str.Substring(PosFin)
@@ -188,6 +190,7 @@ Public Class MyNetDistance
         SW.Write(Str)
         SW.Close()
         file = New System.IO.FileStream(Path, FileMode.Open)
+        Try
 
         ' we use an XPathDocument here to remove the check of the DTD present in the XML
         Dim Settings As New XmlReaderSettings()
@@ -204,9 +207,9 @@ Public Class MyNetDistance
         it = nav.Select("/DistanceMatrixResponse/row/element")
         While it.MoveNext()
             Dim itInt As System.Xml.XPath.XPathNodeIterator
+            Temps = "" : Distance = "" : strtemps = "" : strdistance = ""
             itInt = it.Current.Select("duration/value")
-            ' The variables are declared outside the loop, so a value missing from an element
-            ' keeps the one read for the previous element.
+            ' The variables are declared outside the loop and emptied for each element.
             If itInt.MoveNext Then : strtemps = itInt.Current.Value : End If
             itInt = it.Current.Select("duration/text")
             If itInt.MoveNext Then : Temps = itInt.Current.Value : End If
@@ -217,9 +220,14 @@ Public Class MyNetDistance
             If itInt.MoveNext Then : Distance = itInt.Current.Value : End If
 
             ' Argument order is the numeric values first, then the readable texts.
-            A.Add(New MyGeoDistance(mModeTransport, strtemps, strdistance, Temps, Distance))
+            Dim Geo As New MyGeoDistance(mModeTransport, strtemps, strdistance, Temps, Distance)
+            itInt = it.Current.Select("status")
+            If itInt.MoveNext AndAlso itInt.Current.Value <> "OK" Then Geo.IsFound = False
+            A.Add(Geo)
         End While
-        file.Close()
+        Finally
+            file.Close()
+        End Try
 
     End Sub
 
