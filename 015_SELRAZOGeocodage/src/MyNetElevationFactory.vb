@@ -165,6 +165,7 @@ Public Class MyNetElevationMapquest
         SW.Write(Str)
         SW.Close()
         file = New System.IO.FileStream(Path, FileMode.Open)
+        Try
 
         ' we use an XPathDocument here to remove the check of the DTD present in the XML
         Dim Settings As New XmlReaderSettings()
@@ -182,12 +183,12 @@ Public Class MyNetElevationMapquest
             Dim itInt As System.Xml.XPath.XPathNodeIterator
             itInt = it.Current.Select("height")
             If itInt.MoveNext Then
-                ' The dot is changed to a comma for a comma-decimal culture. On failure
+                ' The value is parsed with the invariant culture. On failure
                 ' TryParse sets D to 0, so Height becomes 0 rather than keeping its previous
                 ' value.
-                Dim str1 As String = itInt.Current.Value.Replace(".", ",")
+                Dim str1 As String = itInt.Current.Value
                 Dim D As Double = Height
-                Double.TryParse(str1, D)
+                Double.TryParse(str1, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, D)
                 Height = D
             End If
         End While
@@ -213,7 +214,9 @@ Public Class MyNetElevationMapquest
 
 
         End While
-        file.Close()
+        Finally
+            file.Close()
+        End Try
 
     End Sub
     ''' <summary>
