@@ -166,6 +166,13 @@ Public MustInherit Class MyNetGeocodeFactory
             Return New MyGeoPosition
         End Get
     End Property
+    ''' <summary>
+    ''' A value for a query string: "&amp;", "#" and the like are escaped, and the "+" that
+    ''' stands for a space stays.
+    ''' </summary>
+    Friend Shared Function EncodeParam(ByVal Valeur As String) As String
+        Return Uri.EscapeDataString(Valeur).Replace("%2B", "+")
+    End Function
     Protected Function FormatteAdresse(ByVal Adresse As String) As String
         Dim Temp As String = Adresse
         Temp = Temp.ToLower
@@ -352,6 +359,7 @@ Public Class MyNetGeocodeGoogle
         SW.Write(Str)
         SW.Close()
         file = New System.IO.FileStream(Path, FileMode.Open)
+        Try
 
         ' we use an XPathDocument here to remove the check of the DTD present in the XML
         Dim Settings As New XmlReaderSettings()
@@ -376,7 +384,9 @@ Public Class MyNetGeocodeGoogle
                                     , county, countycode, zip))
 
         End While
-        file.Close()
+        Finally
+            file.Close()
+        End Try
 
     End Sub
     Protected Overrides Sub SetURL()
@@ -387,27 +397,27 @@ Public Class MyNetGeocodeGoogle
         ' address=12+rue+la+paix,+75002,+PARIS,+France.
         If Not Adresse = "" Then
             If Ajoute Then URL = URL & ",+"
-            URL = URL & FormatteAdresse(Adresse)
+            URL = URL & EncodeParam(FormatteAdresse(Adresse))
             Ajoute = True
         End If
 
         If Not CodePostal = "" Then
             If Ajoute Then URL = URL & ",+"
-            URL = URL & CodePostal
+            URL = URL & EncodeParam(CodePostal)
             Ajoute = True
         End If
 
         If Not Ville = "" Then
             If Ajoute Then URL = URL & ",+"
-            URL = URL & FormatteCommune(Ville)
+            URL = URL & EncodeParam(FormatteCommune(Ville))
             Ajoute = True
         End If
 
 
         If (Not Pays = "") Then
             If Ajoute Then URL = URL & ",+"
-            ' The country is sent as given, without formatting.
-            URL = URL & Pays
+            ' The country is sent as given, without formatting, only URL-encoded.
+            URL = URL & EncodeParam(Pays)
             Ajoute = True
         End If
 
