@@ -123,6 +123,7 @@ Public MustInherit Class MyNetRouteMatrixFactory
     ''' </summary>
     Public Sub ChercheMatrix(ByVal lStart As MyTriPointArray, ByVal ListeDestination As MyTriPointArray)
         mResult = New Tsp.DistanceMatrixResults
+        mIsOk = True
         mListeDestination = ListeDestination
         ' More than 100 destinations are refused before any request is sent.
         If mListeDestination.Count > 100 Then Throw New InvalidCastException("Vous ne pouvez utiliser plus de 100 points")
@@ -130,7 +131,7 @@ Public MustInherit Class MyNetRouteMatrixFactory
         Dim lCompteurMax = 15
         Dim i As Integer = 0
 
-        While i < lStart.Count - 1
+        While i < lStart.Count
 
             'Création de la liste
             '--------------------------
@@ -159,10 +160,9 @@ Public MustInherit Class MyNetRouteMatrixFactory
                 SetXML(f)
             End If
 
-            ' IsOK describes the last batch only, so an earlier failed batch is not reported.
+            ' IsOK becomes false as soon as any batch fails, and stays false for this call.
             If IO.File.Exists(f) Then
                 IO.File.Delete(f)
-                mIsOk = True
             Else
                 mIsOk = False
             End If
