@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.XPath
@@ -23,6 +24,7 @@ Public Class MyNetRouteMatrixHere
         '------------------------------------
 
         fs = New FileStream(Path, FileMode.Open)
+        Try
         Dim settings As New XmlReaderSettings()
         settings.DtdProcessing = DtdProcessing.Prohibit
         settings.XmlResolver = Nothing
@@ -50,15 +52,15 @@ Public Class MyNetRouteMatrixHere
             ns = ni.Current.Select("Route/Summary/Distance")
             If ns.MoveNext Then
 
-                ' TryParse uses the current culture, so the dot is turned into a comma first.
-                ' This expects a comma decimal separator. A value that does not parse stays 0.
-                Single.TryParse(ns.Current.Value.Replace(".", ","), lResult.Distance)
+                ' TryParse uses the invariant culture, so the dot is read as the decimal separator.
+                ' A value that does not parse stays 0.
+                Single.TryParse(ns.Current.Value, NumberStyles.Float, CultureInfo.InvariantCulture, lResult.Distance)
             End If
 
 
             ns = ni.Current.Select("Route/Summary/BaseTime")
             If ns.MoveNext Then
-                Single.TryParse(ns.Current.Value.Replace(".", ","), lResult.Temps)
+                Single.TryParse(ns.Current.Value, NumberStyles.Float, CultureInfo.InvariantCulture, lResult.Temps)
             End If
 
             ' Values are divided by 1000 and 60, so 12500 becomes 12.5 and 930 becomes 15.5
@@ -72,8 +74,9 @@ Public Class MyNetRouteMatrixHere
             ' Entries whose two indexes match are not stored. A missing index counts as 0.
             If lResult.StartID <> lResult.DestinationID Then DistanceMatrix.Add(lResult)
         End While
-
-        fs.Close()
+        Finally
+            fs.Close()
+        End Try
 
     End Sub
     Protected Overrides Sub SetURL()
