@@ -144,6 +144,7 @@ Public Class ClasseProcGEOCODAGE
                 If Vars.VariableExiste(P("VARIABLES").Args("CODECOMMUNE").GetString("")) = False Then Throw New InvalidCastException("ERREUR:" & vbTab & "La variable " & P("VARIABLES").Args("CODECOMMUNE").GetString("") & " de l'argument CODECOMMUNE n'existe pas.")
                 VARCodeComm = P("VARIABLES").Args("CODECOMMUNE").GetString("").ToUpper
             End If
+            FicOut = F
             If P("SORTIES").IsInit Then
                 If P("SORTIES").Args("GEOCODE").IsInit Then
                     FicOut = RenvoiFichier(P("SORTIES").Args("GEOCODE").GetString(""))
@@ -247,7 +248,9 @@ Public Class ClasseProcGEOCODAGE
             iZipState = -1
 
 
-            iComm = Vars.IndiceVariable(VARCommune)
+            If VARCommune <> "" Then
+                iComm = Vars.IndiceVariable(VARCommune)
+            End If
             If VARAdresse <> "" Then
                 iAddr = Vars.IndiceVariable(VARAdresse)
             End If
@@ -321,7 +324,11 @@ Public Class ClasseProcGEOCODAGE
                 Dim T() As String = TabIN.RecupLigneTexte(i)
                 ' CodeCommune holds the value of the COMMUNE variable. It is the value passed
                 ' first to ChercheLongLat.
-                CodeCommune = T(iComm)
+                If iComm > -1 Then
+                    CodeCommune = T(iComm)
+                Else
+                    CodeCommune = ""
+                End If
                 If iAddr > -1 Then
                     Adresse = T(iAddr)
                 Else
@@ -403,9 +410,9 @@ Public Class ClasseProcGEOCODAGE
             If NewG.IsProxy And NewG.IsProxyFailed Then
                 onInfoLogATTENTION("Vous êtes derrière un proxy, vous devez configurer vos paramètres dans les options de configuration.")
             End If
-            v = RenvoiFichier("TEMP._GEOCODAGE")
+            v = FN
             If v.ToUpper <> FicOut.ToUpper Then
-                System.IO.File.Copy(RenvoiFichier("TEMP._GEOCODAGE"), FicOut, True)
+                System.IO.File.Copy(FN, FicOut, True)
             End If
 
             ' Rejected rows are copied out only when a REJETS output was requested.
