@@ -203,6 +203,8 @@ Public Class ClasseProcGEOCODAGE
                 If P("SORTIES").Args("REJETS").IsInit Then
                     FicRejets = RenvoiFichier(P("SORTIES").Args("REJETS").GetString(""), ".selrazo", False)
                 End If
+            Else
+                FicOut = Tab
             End If
 
             ' WEB_API alone also selects the web path. In that case mAPI stays GOOGLE and apiKey
@@ -319,7 +321,7 @@ Public Class ClasseProcGEOCODAGE
             iZipState = -1
 
             'Fetch Variables Indexes
-            iComm = Vars.IndiceVariable(VARCommune)
+            If VARCommune <> "" Then iComm = Vars.IndiceVariable(VARCommune)
             If VARAdresse <> "" Then
                 iAddr = Vars.IndiceVariable(VARAdresse)
             End If
@@ -401,7 +403,7 @@ Public Class ClasseProcGEOCODAGE
         For i = 1 To TabIN.N
             Dim ttdonnees() As String = TabIN.RecupLigneTexte(i)
 
-            Commune = ttdonnees(iComm)
+            If iComm > -1 Then Commune = ttdonnees(iComm) Else Commune = ""
             If iAddr > -1 Then
                 Adresse = ttdonnees(iAddr)
             Else
