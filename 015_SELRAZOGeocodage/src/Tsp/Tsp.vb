@@ -130,6 +130,7 @@ Namespace Tsp
                         j = n
                     End If
                 Next
+                If dist = Double.MaxValue Then Exit For
                 mCloseCities.Add(j)
                 tempDist(j) = Double.MaxValue
             Next
@@ -211,8 +212,8 @@ Namespace Tsp
                     ' neither the previous nor the first city. newCity starts at 0 and carries
                     ' over from the last pick.
                     Do While t(newCity).Connection2 <> -1 OrElse newCity = previousCity OrElse newCity = firstCity
-                        If rand.Next(100) < chanceToUseCloseCity AndAlso cityList(j).CloseCities.Count > 0 Then
-                            newCity = cityList(j).CloseCities(rand.Next(cityList(j).CloseCities.Count))
+                        If rand.Next(100) < chanceToUseCloseCity AndAlso cityList(previousCity).CloseCities.Count > 0 Then
+                            newCity = cityList(previousCity).CloseCities(rand.Next(cityList(previousCity).CloseCities.Count))
                         Else
                             newCity = rand.Next(cityList.Count)
                         End If
