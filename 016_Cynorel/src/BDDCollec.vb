@@ -29,10 +29,12 @@ Public Class BDDCollec
     Default Public ReadOnly Property Item(ByVal Index As Integer) As BaseDeDonnees
         Get
             ' When the index is out of range, a new database window opens inside Champs.Maman and
-            ' is returned. If a window is already held, Add does not store the new one.
+            ' is returned. If a window is already held, that window is returned instead.
             Try
                 Item = CType(List.Item(Index), BaseDeDonnees)
             Catch ex As Exception
+
+                If Count > 0 Then Return CType(List.Item(mIndex), BaseDeDonnees)
 
                 Dim mGr As BaseDeDonnees
 
