@@ -56,6 +56,7 @@ Public Class BDDDataCollec
 		
 		Try
 			List.RemoveAt(Index)
+			If Index < mIndex Then mIndex = CShort(mIndex - 1)
 			
 			'Put cursor on next item
 			If mIndex > List.Count - 1 Then
