@@ -77,6 +77,10 @@ Imports Selrazo.Windows.Forms
         Try
             List.RemoveAt(Index)
 
+            If Index < mIndex Then
+                mIndex = CShort(mIndex - 1)
+            End If
+
             'Put cursor on next item
             If mIndex > List.Count - 1 Then
                 mIndex = CShort(List.Count - 1)
