@@ -35,8 +35,10 @@ Public Class Donnees : Implements IMyForm
             Case "DON_NOUVEAU"
                 Maman.NouvelleFENETREDonnees()
             Case "DON_PROP"
-                Dim mForm As New ProprietesDonnees(DonC(DonC.ActiveIndex).DC)
-                mForm.ShowDialog()
+                If DonC.Count > 0 Then
+                    Dim mForm As New ProprietesDonnees(DonC(DonC.ActiveIndex).DC)
+                    mForm.ShowDialog()
+                End If
             Case "DON_LAB"
                 ' The setting flips even when no data window is open. Only the redraw needs a
                 ' window.
@@ -224,9 +226,9 @@ Public Class Donnees : Implements IMyForm
     ''' order.
     ''' </summary>
     Public Overloads Sub OuvreSHP(ByVal Path As String)
+        Dim B As FileStream = Nothing
         Try
-            Dim B As FileStream
-            B = New FileStream(Path, FileMode.Open)
+            B = New FileStream(Path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             B.Seek(0, SeekOrigin.Begin)
             Dim binReader As New BinaryReader(B)
             binReader.BaseStream.Seek(0, SeekOrigin.Begin)
@@ -278,6 +280,7 @@ Public Class Donnees : Implements IMyForm
         Catch ex As Exception
             ' A missing or unreadable file ends here with a warning. The window is then not
             ' brought to the front.
+            If B IsNot Nothing Then B.Close()
             LANGMESSAGES.GetAvertissement("Data.26")
             Return
         End Try
