@@ -294,6 +294,23 @@ Public Class CynorelFenetresTests
         Assert.Equal(Not E, Explo.Visible)
     End Sub
 
+    ''' <summary>
+    ''' A journal that reaches its 100000 lines goes on in a new file, and the full one keeps its lines (it was emptied
+    ''' and written again, and the new file was never made).
+    ''' </summary>
+    <Fact>
+    Public Sub UnJournalPleinContinueDansUnNouveauFichier()
+        Dim Plein As String = Déclarations.CONFIG.JOURNAL.mFile
+        Dim Lignes As String = File.ReadAllText(Plein)
+        Dim Fonctions As Type = GetType(Cynorel.MyParent).Assembly.GetType("Cynorel.Fonctions")
+        ' As after 100000 lines written in this run.
+        Fonctions.GetField("CountRowsJournal", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, 100000)
+        Fonctions.GetMethod("InfoLog").Invoke(Nothing, {"NOTE:" & vbTab & "suite"})
+        Assert.Equal(Lignes, File.ReadAllText(Plein))
+        Assert.NotEqual(Plein, Déclarations.CONFIG.JOURNAL.mFile)
+        Assert.Equal("NOTE:" & vbTab & "suite", File.ReadAllText(Déclarations.CONFIG.JOURNAL.mFile).Trim)
+    End Sub
+
     <Fact>
     Public Sub LibrairiesOuvreLaGestionDesLibrairies()
         Dim Listees As Integer = -1

@@ -59,6 +59,7 @@ Module Fonctions
             Else
                 If CountRowsJournal > 0 Then
                     CONFIG.JOURNAL.SetNewJournalFile()
+                    FichierLog = CONFIG.JOURNAL.mFile
                 End If
                 CountRowsJournal = 0
                 fs = New System.IO.FileStream(FichierLog, IO.FileMode.Create, System.IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite)
