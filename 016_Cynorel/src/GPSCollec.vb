@@ -26,6 +26,7 @@ Public Class GPSCollec
     ''' <summary>Raccourci pour affecter l'objet actif</summary>
     Public Property SelectedGPS() As GPS
         Get
+            If mIndex < 0 Or mIndex >= List.Count Then Return Nothing
             Return (List(mIndex))
         End Get
         Set(ByVal Value As GPS)
@@ -67,6 +68,7 @@ Public Class GPSCollec
         If Index > Count - 1 Or Index < 0 Then Exit Sub
         Try
             List.RemoveAt(Index)
+            If Index < mIndex Then mIndex -= 1S
             ' Example: with 3 maps and index 2 active, removing one leaves index 1 active.
             If mIndex > List.Count - 1 Then mIndex = List.Count - 1
         Catch
