@@ -675,7 +675,7 @@ Partial Public Class Mother
             End If
         End If
 
-        CC.OuvreGPX()
+        CC.OuvreGPX(Path & Fichier, True)
         CC.AppliForm.BringToFront()
 
     End Sub
