@@ -87,7 +87,7 @@ Partial Public Class Mother
 
     Private Sub Explo_LOG_DblClick(ByVal Path As String, ByVal Fichier As String) Handles Explo.LOG_DblClick
         ' FileMode.Open does not create the file, so the path must point to an existing log.
-        Dim fs As New FileStream(Path & Fichier, FileMode.Open)
+        Dim fs As New FileStream(Path & Fichier, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         ' Read as ISO-8859-1, so each byte maps to one character and accented text in the log is
         ' kept.
         Dim TexteLOG As New StreamReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"))
