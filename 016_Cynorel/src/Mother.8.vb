@@ -379,10 +379,12 @@ Partial Public Class Mother
 
             Case "DON_PROP"
 
-                ' Neither the Count check nor a Try guards this case. ShowDialog is modal, so the
+                ' With no data window open, the click does nothing. ShowDialog is modal, so the
                 ' handler waits until the properties window closes.
-                Dim MyDoFo As New SELRAZO.Data.ProprietesDonnees(Champs.DonC(Champs.DonC.ActiveIndex).DC)
-                MyDoFo.ShowDialog()
+                If Champs.DonC.Count > 0 Then
+                    Dim MyDoFo As New SELRAZO.Data.ProprietesDonnees(Champs.DonC(Champs.DonC.ActiveIndex).DC)
+                    MyDoFo.ShowDialog()
+                End If
 
             Case "DON_LAB"
 
