@@ -1801,13 +1801,21 @@ Public Class MyParent
     End Sub
 
     Private Sub Explo_LOG_DblClick(ByVal Path As String, ByVal Fichier As String) Handles Explo.LOG_DblClick
-        Dim FS As New System.IO.FileStream(Path & Fichier, IO.FileMode.Open)
-        ' The log file is read whole as ISO-8859-1 and written to the journal in one call.
-        Dim SR As New System.IO.StreamReader(FS, System.Text.Encoding.GetEncoding("iso-8859-1"))
-        Dim strFileContent As String = SR.ReadToEnd()
-        SR.Close()
-        FS.Close()
-        Fonctions.InfoLog(strFileContent)
+        Try
+            Dim FS As New System.IO.FileStream(Path & Fichier, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+            ' The log file is read whole as ISO-8859-1 and written to the journal in one call.
+            Dim SR As New System.IO.StreamReader(FS, System.Text.Encoding.GetEncoding("iso-8859-1"))
+            Dim strFileContent As String
+            Try
+                strFileContent = SR.ReadToEnd()
+            Finally
+                SR.Close()
+                FS.Close()
+            End Try
+            Fonctions.InfoLog(strFileContent)
+        Catch ex As Exception
+            Selrazo.Config.Déclarations.LANGMESSAGES.GetAvertissement("Mother.1") 'Impossible de charger le fichier car il est absent ou invalide."
+        End Try
     End Sub
 
     Private Sub Explo_MMG_DblClick(ByVal Path As String, ByVal Fichier As String) Handles Explo.MMG_DblClick
@@ -1857,7 +1865,7 @@ Public Class MyParent
     ''' </summary>
     Private Sub TabPage21_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage22.Resize, TabPage26.Resize, TabPage23.Resize
 
-        If Me.ActiveMdiChild Is GPS Then
+        If TypeOf Me.ActiveMdiChild Is GPS Then
             If Not Champs.GPSC Is Nothing Then
                 If Champs.GPSC.Count > 0 Then
                     If Not Me.ZoomControl Is Nothing Then
@@ -1877,7 +1885,7 @@ Public Class MyParent
                     End If
                 End If
             End If
-        ElseIf Me.ActiveMdiChild Is Cartes Then
+        ElseIf TypeOf Me.ActiveMdiChild Is Cartes Then
             If (Not Champs.CC Is Nothing AndAlso Champs.CC.Count > 0) Then
                 If Not Me.ZoomControl Is Nothing Then
                     Me.ZoomControl.Visible = True
