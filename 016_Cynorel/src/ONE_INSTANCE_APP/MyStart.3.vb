@@ -21,9 +21,16 @@ Namespace ONE_INSTANCE_APP
    Try
     For Each an As System.Reflection.AssemblyName In System.Reflection.Assembly.GetExecutingAssembly().GetReferencedAssemblies()
      If Not an.FullName.ToUpper.StartsWith("SELRAZO.") Then Continue For
-     Dim NewAsm As System.Reflection.Assembly = _
-      System.Reflection.Assembly.Load(an)
-     For Each ty As System.Type In NewAsm.GetTypes
+     Dim NewAsm As System.Reflection.Assembly = Nothing
+     Dim AsmTypes() As System.Type = Nothing
+     Try
+      NewAsm = System.Reflection.Assembly.Load(an)
+      AsmTypes = NewAsm.GetTypes
+     Catch exAsm As Exception
+      System.Diagnostics.Trace.WriteLine(an.FullName & " : " & exAsm.Message)
+      Continue For
+     End Try
+     For Each ty As System.Type In AsmTypes
 
       Try
        If Not ty.BaseType Is Nothing Then
