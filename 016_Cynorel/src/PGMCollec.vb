@@ -26,7 +26,7 @@ Public Class PGMCollec
     ''' <summary>Raccourci pour affecter l'objet actif</summary>
     Public Property SelectPgm() As PgmEdit
         Get
-            Return (List(mIndex))
+            Return (Item(mIndex))
         End Get
         Set(ByVal Value As PgmEdit)
             ' An editor not in the list gives -1, which AfficheFenetres then skips.
@@ -63,6 +63,7 @@ Public Class PGMCollec
         If Index > Count - 1 Or Index < 0 Then Exit Sub
         Try
             List.RemoveAt(Index)
+            If Index < mIndex Then mIndex -= 1S
             ' Keeps the active index within the list. Emptying the list leaves it at -1.
             If mIndex > List.Count - 1 Then mIndex = List.Count - 1
         Catch
