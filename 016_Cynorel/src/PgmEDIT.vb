@@ -70,6 +70,8 @@ Public Class PgmEdit
                 ' From here on, commands act on the entry at PGM.ActiveIndex, not on the active
                 ' MDI child.
                 PGM.Item(PGM.ActiveIndex).DemarreExecution()
+            Case "PGM_INTERROMPRE"
+                IsBreak = True
             Case "PGM_OUVRIRTABLE"
                 DonC(DonC.ActiveIndex).OuvreDONNEES()
             Case "PGM_ANNULER"
@@ -222,7 +224,7 @@ Public Class PgmEdit
             .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.5"), EvClickEdit, Keys.Control Or Keys.V))
             .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.6"), EvClickEdit, Keys.None))
             .DropDownItems.Add(New ToolStripSeparator)
-            .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.7"), EvClickEdit, Keys.Control Or Keys.P))
+            .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.7"), EvClickEdit, Keys.Control Or Keys.Shift Or Keys.P))
             .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.8"), EvClickEdit, Keys.None))
             .DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.9"), EvClickEdit, Keys.None))
         End With
@@ -259,7 +261,7 @@ Public Class PgmEdit
         ItemEdit.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.5"), EvClickEdit, Keys.Control Or Keys.V))
         ItemEdit.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.6"), EvClickEdit, Keys.None))
         ItemEdit.Items.Add(New ToolStripSeparator)
-        ItemEdit.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.7"), EvClickEdit, Keys.Control Or Keys.P))
+        ItemEdit.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.7"), EvClickEdit, Keys.Control Or Keys.Shift Or Keys.P))
         ItemEdit.Items.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("PGM.2.8"), EvClickEdit, Keys.None))
         Me.RT.ContextMenuStrip = ItemEdit
     End Sub
@@ -592,16 +594,17 @@ Public Class PgmEdit
     End Sub
 
     ''' <summary>
-    ''' Answering Cancel to the prompt, or cancelling Save As, does not cancel the close, so the
-    ''' unsaved changes are lost.
+    ''' Answering Cancel to the prompt closes without saving. Cancelling Save As cancels the close,
+    ''' so the unsaved changes are kept.
     ''' </summary>
     Private Sub PgmEdit_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        EnregistreModifs()
+        EnregistreModifs(e)
     End Sub
-    Private Sub EnregistreModifs()
+    Private Sub EnregistreModifs(ByVal e As System.ComponentModel.CancelEventArgs)
         If Me.Text.EndsWith("*") Then
             If Selrazo.Config.Déclarations.LANGMESSAGES.GetOkCancel("Mother.4", "FICHIER", mPath & "\" & mFile) = DialogResult.OK Then
                 EnregistrerUnPGM()
+                e.Cancel = Me.Text.EndsWith("*")
             End If
         End If
     End Sub
