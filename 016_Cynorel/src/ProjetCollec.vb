@@ -61,6 +61,8 @@ Public Class ProjetCollec
         Try
             List.RemoveAt(Index)
 
+            If Index < mIndex Then mIndex = CShort(mIndex - 1)
+
             'Put cursor on next item
             If mIndex > List.Count - 1 Then
                 ' Removing the last remaining project leaves mIndex at -1 until the next Add.
