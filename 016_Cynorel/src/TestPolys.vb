@@ -86,8 +86,10 @@ Public Class TestPolys
             ' Repeat the first point so the ring is closed before Area, Centroid, GetPath and
             ' Bounds are taken.
             S.Add(Pts1(0).Clone)
-            g.DrawString("Aire polygone 1 = " & Format(S.Area, "0"), New Font("Arial", 8, FontStyle.Regular), Brushes.Black, 0, 0)
-            g.DrawString("Centroid polygone 1 = (" & Format(S.Centroid.X, "0") & "," & Format(S.Centroid.Y, "0") & ")", New Font("Arial", 8, FontStyle.Regular), Brushes.Black, 0, 50)
+            Dim F As New Font("Arial", 8, FontStyle.Regular)
+            g.DrawString("Aire polygone 1 = " & Format(S.Area, "0"), F, Brushes.Black, 0, 0)
+            g.DrawString("Centroid polygone 1 = (" & Format(S.Centroid.X, "0") & "," & Format(S.Centroid.Y, "0") & ")", F, Brushes.Black, 0, 50)
+            F.Dispose()
             Me.DrawInterieur(g, S.GetPath, Color.Blue, 50)
             g.DrawRectangle(Pens.OrangeRed, S.Bounds.ToRectangle)
             Me.DrawPoint(g, S.Centroid, Color.Chartreuse)
@@ -102,8 +104,10 @@ Public Class TestPolys
             Dim S As MyTriPointArray
             S = Pts2.Clone()
             S.Add(Pts2(0).Clone)
-            g.DrawString("Aire polygone 2 = " & Format(S.Area, "0"), New Font("Arial", 8, FontStyle.Regular), Brushes.Black, 0, 20)
-            g.DrawString("Centroid polygone 2 = (" & Format(S.Centroid.X, "0") & "," & Format(S.Centroid.Y, "0") & ")", New Font("Arial", 8, FontStyle.Regular), Brushes.Black, 0, 70)
+            Dim F As New Font("Arial", 8, FontStyle.Regular)
+            g.DrawString("Aire polygone 2 = " & Format(S.Area, "0"), F, Brushes.Black, 0, 20)
+            g.DrawString("Centroid polygone 2 = (" & Format(S.Centroid.X, "0") & "," & Format(S.Centroid.Y, "0") & ")", F, Brushes.Black, 0, 70)
+            F.Dispose()
             Me.DrawInterieur(g, S.GetPath, Color.Green, 50)
             g.DrawRectangle(Pens.Green, S.Bounds.ToRectangle)
             Me.DrawPoint(g, S.Centroid, Color.Brown)
@@ -120,9 +124,11 @@ Public Class TestPolys
             Dim PA2 As MyTriPointArray = Pts2.Clone()
             PA2.Add(Pts2(0).Clone)
             Dim I As MyTriPointArray = MyIntersection.Intersect(PA1, PA2)
-            If I IsNot Nothing Then Me.DrawInterieur(g, I.GetPath, Color.Yellow, 255)
-            Me.DrawPoints(g, I, Color.MidnightBlue, True, True)
-            Me.DrawSegmentIndicateur(g, I)
+            If I IsNot Nothing Then
+                Me.DrawInterieur(g, I.GetPath, Color.Yellow, 255)
+                Me.DrawPoints(g, I, Color.MidnightBlue, True, True)
+                Me.DrawSegmentIndicateur(g, I)
+            End If
         End If
 
     End Sub
@@ -131,34 +137,40 @@ Public Class TestPolys
 
         ' Segment C joins points C-1 and C; its label sits at the midpoint, moved 10 pixels up and
         ' left. For (10,20) and (30,40) it starts at (10,20).
+        Dim F As New Font("Arial", 8, FontStyle.Bold)
         For C As Integer = 1 To Pts.Count - 1
             Dim Pt1 As MyTriPoint = Pts(C - 1)
             Dim Pt2 As MyTriPoint = Pts(C)
             Dim X As Integer = (Pt1.X + Pt2.X) / 2
             Dim Y As Integer = (Pt1.Y + Pt2.Y) / 2
-            g.DrawString("/" & C.ToString & "/", New Font("Arial", 8, FontStyle.Bold), Brushes.Red, X - 10, Y - 10)
+            g.DrawString("/" & C.ToString & "/", F, Brushes.Red, X - 10, Y - 10)
         Next
+        F.Dispose()
 
     End Sub
 
     Private Sub DrawPoints(ByVal g As Drawing.Graphics, ByVal Pts As MyTriPointArray, ByVal C As Color, ByVal IsNumber As Boolean, ByVal IsCoord As Boolean)
 
+        Dim F8 As New Font("Arial", 8, FontStyle.Regular)
+        Dim F12 As New Font("Arial", 12, FontStyle.Bold)
         For I As Integer = 0 To Pts.Count - 1
             Me.DrawPoint(g, Pts(I), C)
             If IsCoord And Not IsNumber Then
-                g.DrawString("(" & Pts(I).X.ToString & "," & Pts(I).Y.ToString & ")", New Font("Arial", 8, FontStyle.Regular), Brushes.Black, Pts(I).X, Pts(I).Y)
+                g.DrawString("(" & Pts(I).X.ToString & "," & Pts(I).Y.ToString & ")", F8, Brushes.Black, Pts(I).X, Pts(I).Y)
             ElseIf IsCoord And IsNumber Then
                 Dim sX As String = Format(Pts(I).X, "0")
                 Dim sY As String = Format(Pts(I).Y, "0")
                 ' With numbering on, the last point gets neither gray coordinates nor an index.
                 If I < Pts.Count - 1 Then
-                    g.DrawString("(" & sX & "," & sY & ")", New Font("Arial", 8, FontStyle.Regular), Brushes.Gray, Pts(I).X, Pts(I).Y - 20)
+                    g.DrawString("(" & sX & "," & sY & ")", F8, Brushes.Gray, Pts(I).X, Pts(I).Y - 20)
                 End If
             End If
             If I < Pts.Count - 1 Then
-                If IsNumber Then g.DrawString(I.ToString, New Font("Arial", 12, FontStyle.Bold), Brushes.Red, Pts(I).X, Pts(I).Y + 10)
+                If IsNumber Then g.DrawString(I.ToString, F12, Brushes.Red, Pts(I).X, Pts(I).Y + 10)
             End If
         Next
+        F8.Dispose()
+        F12.Dispose()
 
     End Sub
 
