@@ -170,7 +170,7 @@ Public Class DemandeDeLicence
         End If
         vBmp.MakeTransparent(Color.White)
         g.DrawImage(vBmp, 0, 0)
-        vBmp.Dispose()
+        If vBmp IsNot mBitmap Then vBmp.Dispose()
 
         ' The rectangle starts at y = -5, which lifts the centred title 5 pixels.
         vRect = New RectangleF(0, -5, Me.Width + 5, Me.BarreTitre.Height)
@@ -188,7 +188,9 @@ Public Class DemandeDeLicence
             If (vFont.Size - 2 <= 0) Then
                 Exit Do
             End If
-            vFont = New Font(Me.Font.FontFamily, vFont.Size - 2, FontStyle.Bold)
+            Dim vNewFont As Font = New Font(Me.Font.FontFamily, vFont.Size - 2, FontStyle.Bold)
+            vFont.Dispose()
+            vFont = vNewFont
             vSize = g.MeasureString("Demande de licence Cynorel", vFont)
         Loop
         ' If shrinking stopped at size 2 or below, no title is drawn.
