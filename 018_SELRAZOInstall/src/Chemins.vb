@@ -133,7 +133,7 @@ Public Class Chemins
         m_bmp.MakeTransparent(Color.White)
 
         g.DrawImage(m_bmp, 0, 0)
-        m_bmp.Dispose()
+        If Not m_bmp Is mBitmap Then m_bmp.Dispose()
 
         Dim Rectangle1 As New RectangleF(0, -5, Me.Width + 5, BarreTitre.Height)
         Dim sfLine As New StringFormat()
