@@ -346,9 +346,14 @@ Public Class Main
         FichierIcone = System.IO.Path.Combine(PGMPath, Ico & ".ico")
 
 
-        Dim fs As Stream = File.Create(FichierIcone)
-        CopyStream(holdme, fs)
-        fs.Close()
+        Dim fs As Stream = Nothing
+        Try
+            fs = File.Create(FichierIcone)
+            CopyStream(holdme, fs)
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+            If holdme IsNot Nothing Then holdme.Close()
+        End Try
 
         If File.Exists(FichierIcone) = True Then
             Return True
@@ -398,10 +403,10 @@ Public Class Main
     Private Const SHCNE_ASSOCCHANGED As Int32 = &H8000000
     Private Const SHCNF_IDLIST As Int32 = &H0
     Private Declare Sub SHChangeNotify Lib "shell32.dll" ( _
-        ByVal wEventId As Long, _
-        ByVal uFlags As Long, _
-        ByVal dwItem1 As Object, _
-        ByVal dwItem2 As Object _
+        ByVal wEventId As Integer, _
+        ByVal uFlags As Integer, _
+        ByVal dwItem1 As IntPtr, _
+        ByVal dwItem2 As IntPtr _
     )
 
 
