@@ -92,13 +92,16 @@ Public Class MyCompress
     Public Shared Sub Compress(ByVal ZipFile As String, ByVal di As DirectoryInfo)
 
         Dim MyZipOutputStream As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(System.IO.File.Create(ZipFile))
-        ' Middle level on SharpZipLib's 0 to 9 scale.
-        MyZipOutputStream.SetLevel(5)
-        Compress(ZipFile, di, MyZipOutputStream, "")
-        For Each tdi As DirectoryInfo In di.GetDirectories
-            Compress(ZipFile, tdi, MyZipOutputStream, tdi.Name & "\")
-        Next
-        MyZipOutputStream.Close()
+        Try
+            ' Middle level on SharpZipLib's 0 to 9 scale.
+            MyZipOutputStream.SetLevel(5)
+            Compress(ZipFile, di, MyZipOutputStream, "")
+            For Each tdi As DirectoryInfo In di.GetDirectories
+                Compress(ZipFile, tdi, MyZipOutputStream, tdi.Name & "\")
+            Next
+        Finally
+            MyZipOutputStream.Close()
+        End Try
 
 
     End Sub
@@ -113,14 +116,17 @@ Public Class MyCompress
             ' inside the source folder.
             If ZipFile.ToUpper <> fi.FullName.ToUpper Then
                 fs = System.IO.File.OpenRead(fi.FullName)
-                Dim ZipEntry As New ZipEntry(RefDir & Path.GetFileName(fi.FullName))
-                MyZipOutputStream.PutNextEntry(ZipEntry)
-                Dim size As Integer = fs.Read(buffer, 0, 4096)
-                Do While size > 0
-                    MyZipOutputStream.Write(buffer, 0, size)
-                    size = fs.Read(buffer, 0, 4096)
-                Loop
-                fs.Close()
+                Try
+                    Dim ZipEntry As New ZipEntry(RefDir & Path.GetFileName(fi.FullName))
+                    MyZipOutputStream.PutNextEntry(ZipEntry)
+                    Dim size As Integer = fs.Read(buffer, 0, 4096)
+                    Do While size > 0
+                        MyZipOutputStream.Write(buffer, 0, size)
+                        size = fs.Read(buffer, 0, 4096)
+                    Loop
+                Finally
+                    fs.Close()
+                End Try
 
             End If
 
@@ -137,7 +143,7 @@ Public Class MyCompress
 
             Dim cmp As New clsLZW
             cmp.brInput = New BinaryReader(File.Open(fr.FullName, FileMode.Open))
-            cmp.bwOutput = New BinaryWriter(File.Open("c:\testdir\lzw\" & fr.Name & ".lzw14", FileMode.OpenOrCreate, FileAccess.Write))
+            cmp.bwOutput = New BinaryWriter(File.Open("c:\testdir\lzw\" & fr.Name & ".lzw14", FileMode.Create, FileAccess.Write))
             cmp.compress()
 
             'Close Streams
@@ -149,7 +155,7 @@ Public Class MyCompress
 
 
             Decmp.brInput = New BinaryReader(File.Open("c:\testdir\lzw\" & fr.Name & ".lzw14", FileMode.Open))
-            Decmp.bwOutput = New BinaryWriter(File.Open("c:\testdir\postlzw\" & fr.Name, FileMode.OpenOrCreate, FileAccess.Write))
+            Decmp.bwOutput = New BinaryWriter(File.Open("c:\testdir\postlzw\" & fr.Name, FileMode.Create, FileAccess.Write))
             Decmp.expand()
 
             'Close Streams
@@ -172,13 +178,13 @@ Public Class MyCompress
             And fi.Extension <> ".cmp" Then
                 ' Create the compressed file. 
                 Using outFile = File.Create(fi.FullName + ".cmp")
-                    Using Compress = New DeflateStream(outFile, CompressionMode.Compress)
+                    Using Compress = New DeflateStream(outFile, CompressionMode.Compress, True)
                         ' Copy the source file into the compression stream. 
                         inFile.CopyTo(Compress)
-                        Console.WriteLine("Compressed {0} from {1} to {2} bytes.", _
-                        fi.Name, fi.Length.ToString(), _
-                        outFile.Length.ToString())
                     End Using
+                    Console.WriteLine("Compressed {0} from {1} to {2} bytes.", _
+                    fi.Name, fi.Length.ToString(), _
+                    outFile.Length.ToString())
                 End Using
             End If
         End Using
