@@ -33,6 +33,7 @@ Public Class MyTelechargement
         Try
             Dim httpReq As HttpWebRequest = CType(WebRequest.Create(url), HttpWebRequest)
             Dim httpResp As HttpWebResponse = CType(httpReq.GetResponse(), HttpWebResponse)
+            httpResp.Close()
 
         Catch ex As Exception
 
@@ -127,6 +128,8 @@ Public Class MyTelechargement
                 End If
             Catch ex As Exception
 
+            Finally
+                Machine.Close()
             End Try
 
         End If
@@ -159,6 +162,8 @@ Public Class MyTelechargement
                 End If
             Catch ex As Exception
 
+            Finally
+                Machine.Close()
             End Try
 
         End If
