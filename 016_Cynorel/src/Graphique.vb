@@ -146,7 +146,10 @@ Public Class Graphique
         mm = Champs.Maman.MenuStrip1.Items(3)
         ' With nothing selected, copy, paste, delete and the four selected-object commands are
         ' disabled. An object that is not a MyGraphItemSerie loses only the items at 9, 10 and 11.
-        ' This handler never re-enables anything.
+        ' These items are enabled first, so each selection starts from a fully enabled menu.
+        For Each i As Integer In New Integer() {0, 1, 2, 8, 9, 10, 11}
+            mm.DropDownItems(i).Enabled = True
+        Next
         If ob Is Nothing Then
             mm.DropDownItems(0).Enabled = False
             mm.DropDownItems(1).Enabled = False
@@ -194,7 +197,7 @@ Public Class Graphique
         MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.5"), aMenuFicHandler, Keys.None))
         MenuFic.DropDownItems.Add(New ToolStripSeparator)
         MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.6"), aMenuFicHandler, Keys.Control Or Keys.N))
-        MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.7"), aMenuFicHandler, Keys.Control Or Keys.O))
+        MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.7"), aMenuFicHandler, Keys.None))
         MenuFic.DropDownItems.Add(New ToolStripSeparator)
         MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.8"), aMenuFicHandler, Keys.None))
         MenuFic.DropDownItems.Add(New MyToolStripMenuItem(NEWLANG.GetItemByNumber("GRAPH.1.9"), aMenuFicHandler, Keys.None))
@@ -449,11 +452,11 @@ Public Class Graphique
         Dim MyMenuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
         Select Case MyMenuItem.GetCurrentParent().Items.IndexOf(MyMenuItem)
             Case 0
-                ' VS.Value must stay within 0..Maximum. Stepping past the first or last graph
-                ' makes the ScrollBar throw ArgumentOutOfRangeException.
-                VS.Value = VS.Value + 1
+                ' VS.Value must stay within 0..Maximum, so no step is taken past the first or
+                ' last graph.
+                If VS.Value < VS.Maximum Then VS.Value = VS.Value + 1
             Case 1
-                VS.Value = VS.Value - 1
+                If VS.Value > VS.Minimum Then VS.Value = VS.Value - 1
         End Select
     End Sub
     Private Sub MenuObjet_Click(ByVal sender As Object, ByVal e As System.EventArgs)
