@@ -1696,7 +1696,7 @@ Public Class MyParent
             Ctrl = Champs.GPSC(Champs.GPSC.ActiveIndex).CartesControl1
         End If
 
-        Ctrl.OuvreGPX()
+        Ctrl.OuvreGPX(Path & Fichier, True)
         'Rendre la fenetre gps visible
         Ctrl.AppliForm.BringToFront()
 
