@@ -237,7 +237,9 @@ Public Class SaisieLicence
         While (BoundsSize.Height > 50 Or BoundsSize.Width > Me.Width)
             ' Verifier si c'est possible, sinon stopper
             If fnt.Size - 2 <= 0 Then Exit While
-            fnt = New Font(Me.Font.FontFamily, fnt.Size - 2, FontStyle.Bold)
+            Dim fntPlusPetite As Font = New Font(Me.Font.FontFamily, fnt.Size - 2, FontStyle.Bold)
+            fnt.Dispose()
+            fnt = fntPlusPetite
             BoundsSize = g.MeasureString("Licence Cynorel ", fnt)
         End While
 
