@@ -148,7 +148,9 @@ Public Class Chemins
         ' below is skipped.
         While strSize.Height > 50 Or strSize.Width > Me.Width
             If font1.Size - 2 <= 0 Then Exit While
-            font1 = New Font(Me.Font.FontFamily, font1.Size - 2, System.Drawing.FontStyle.Bold)
+            Dim font2 As New Font(Me.Font.FontFamily, font1.Size - 2, System.Drawing.FontStyle.Bold)
+            font1.Dispose()
+            font1 = font2
             strSize = g.MeasureString("Installation de Cynorel " + GetVersion(), font1)
 
         End While
