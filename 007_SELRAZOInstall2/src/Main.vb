@@ -27,10 +27,10 @@ Public Class Main
     Private Const SHCNE_ASSOCCHANGED = &H8000000
     Private Const SHCNF_IDLIST = &H0
     Private Declare Sub SHChangeNotify Lib "shell32.dll" ( _
-                        ByVal wEventId As Long, _
-                        ByVal uFlags As Long, _
-                        ByVal dwItem1 As Object, _
-                        ByVal dwItem2 As Object)
+                        ByVal wEventId As Integer, _
+                        ByVal uFlags As Integer, _
+                        ByVal dwItem1 As IntPtr, _
+                        ByVal dwItem2 As IntPtr)
 
     Public Shared Sub ac()
         Dim fc As New Chemins()
@@ -354,8 +354,12 @@ Public Class Main
         Dim pathToExtract As String
         pathToExtract = System.IO.Path.Combine(PGMPath, Ico & ".ico")
         fileOutput = System.IO.File.Create(pathToExtract)
-        CopyStream(fileStream, fileOutput)
-        fileOutput.Close()
+        Try
+            CopyStream(fileStream, fileOutput)
+        Finally
+            fileOutput.Close()
+            If fileStream IsNot Nothing Then fileStream.Close()
+        End Try
 
         If System.IO.File.Exists(pathToExtract) = True Then
             Return True
