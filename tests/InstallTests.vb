@@ -71,4 +71,18 @@ Public Class InstallTests
         Assert.Contains("/php/stats.php?var=Installation&Utilisateur=", Serveur.Requetes())
     End Sub
 
+    <Fact>
+    Public Sub NarrowInstallWindowPaintsItsTitleBarAgain()
+        ' At 600 pixels or less the title bar draws the loaded logo itself; the second paint needs it still whole.
+        Using F As New SELRAZO.Install.Chemins
+            F.Width = 500
+            Dim Barre As Control = F.Controls.Find("BarreTitre", True)(0)
+            Using B As New Bitmap(Barre.Width, Barre.Height), g As Graphics = Graphics.FromImage(B)
+                For Fois As Integer = 1 To 2
+                    GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Barre, {New PaintEventArgs(g, Barre.ClientRectangle)})
+                Next
+            End Using
+        End Using
+    End Sub
+
 End Class
