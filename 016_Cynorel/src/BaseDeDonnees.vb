@@ -673,14 +673,15 @@ Public Class BaseDeDonnees
         If Not Me.Text.EndsWith("*") Then Me.Text &= "*"
     End Sub
     Private Sub PgmEdit_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        EnregistreModifs()
+        EnregistreModifs(e)
     End Sub
-    Private Sub EnregistreModifs()
-        ' Only the title marker is checked, and the Closing event is never cancelled here, so the
-        ' window closes whichever button is chosen.
+    Private Sub EnregistreModifs(ByVal e As System.ComponentModel.CancelEventArgs)
+        ' Only the title marker is checked. Answering Cancel closes without saving; a cancelled
+        ' Save As keeps the "*" and cancels the close.
         If Me.Text.EndsWith("*") Then
             If Selrazo.Config.Déclarations.LANGMESSAGES.GetOkCancel("Mother.4", "FICHIER", mPath & "\" & mFile) = DialogResult.OK Then
                 EnregistrerUnPGMSQL()
+                e.Cancel = Me.Text.EndsWith("*")
             End If
         End If
     End Sub
