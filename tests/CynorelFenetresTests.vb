@@ -271,6 +271,17 @@ Public Class CynorelFenetresTests
         MenusSont("GRAPH.1", "GRAPH.2", "GRAPH.3", "GRAPH.4", "GRAPH.5")
     End Sub
 
+    ''' <summary>Édition > Graphique suivant on the last chart, then Graphique précédent on the first: the chart stays (the scroll bar threw).</summary>
+    <Fact>
+    Public Sub GraphiqueSuivantSurLeDernierGardeLeGraphique()
+        Fenetre(5)
+        Dim VS = Controle(Of ScrollBar)(Cynorel.Champs.Graph, "VS")
+        Clic(NEWLANG("GRAPH.2"), 0)
+        Assert.Equal(VS.Maximum, VS.Value)
+        Clic(NEWLANG("GRAPH.2"), 1)
+        Assert.Equal(VS.Minimum, VS.Value)
+    End Sub
+
     <Fact>
     Public Sub ProjetOuvreLOrganigramme()
         Fenetre(6)
