@@ -63,10 +63,11 @@ Public Class DonCollec
 		
 		Try
 			List.RemoveAt(Index)
+			If Index < mIndex Then mIndex = CShort(mIndex - 1)
 			
 			'Put cursor on next item
             If mIndex > List.Count - 1 Then
-                ' With 4 items and mIndex 3, removing index 1 clamps mIndex to 2.
+                ' With 3 items and mIndex 2, removing index 2 leaves mIndex at 1.
                 mIndex = CShort(List.Count - 1)
             End If
 			
