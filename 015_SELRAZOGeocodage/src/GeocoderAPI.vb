@@ -97,28 +97,28 @@ Public Class MyNetGeocodeHere
             If flag Then
                 params &= ",+"
             End If
-            params &= FormatteAdresse(Adresse)
+            params &= EncodeParam(FormatteAdresse(Adresse))
             flag = True
         End If
         If CodePostal <> "" Then
             If flag Then
                 params &= ",+"
             End If
-            params &= CodePostal
+            params &= EncodeParam(CodePostal)
             flag = True
         End If
         If Ville <> "" Then
             If flag Then
                 params &= ",+"
             End If
-            params &= FormatteCommune(Ville)
+            params &= EncodeParam(FormatteCommune(Ville))
             flag = True
         End If
         If Pays <> "" Then
             If flag Then
                 params &= ",+"
             End If
-            params &= Pays
+            params &= EncodeParam(Pays)
             flag = True
         End If
         ' Each placeholder is replaced once, and the key and code are inserted exactly as
@@ -208,7 +208,7 @@ Public Class MyNetGeocodeMapQuest
             If flag Then
                 params &= ",+"
             End If
-            params &= FormatteAdresse(Adresse)
+            params &= EncodeParam(FormatteAdresse(Adresse))
             flag = True
         End If
         ' Unlike the HERE variant, later parts are joined by a bare comma with no "+".
@@ -216,21 +216,21 @@ Public Class MyNetGeocodeMapQuest
             If flag Then
                 params &= ","
             End If
-            params &= CodePostal
+            params &= EncodeParam(CodePostal)
             flag = True
         End If
         If Ville <> "" Then
             If flag Then
                 params &= ","
             End If
-            params &= FormatteCommune(Ville)
+            params &= EncodeParam(FormatteCommune(Ville))
             flag = True
         End If
         If Pays <> "" Then
             If flag Then
                 params &= ","
             End If
-            params &= Pays
+            params &= EncodeParam(Pays)
             flag = True
         End If
         mURL = mURL.Replace("#ADRESSE#", params)

@@ -140,20 +140,20 @@ Public Class MyNetDistance
                                       ByVal CodePostal As String) As String
         Dim StrAddresse As String = ""
 
-        If Not String.IsNullOrEmpty(Adresse) Then StrAddresse = StrAddresse & FormatteAdresse(Adresse)
+        If Not String.IsNullOrEmpty(Adresse) Then StrAddresse = StrAddresse & MyNetGeocodeFactory.EncodeParam(FormatteAdresse(Adresse))
         If Not String.IsNullOrEmpty(CodePostal) Then
             ' The parts are joined with "," so that the Distance Matrix API reads them as one
             ' place ("|" would separate several origins or destinations).
             If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
-            StrAddresse = StrAddresse & CodePostal
+            StrAddresse = StrAddresse & MyNetGeocodeFactory.EncodeParam(CodePostal)
         End If
         If Not String.IsNullOrEmpty(Ville) Then
             If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
-            StrAddresse = StrAddresse & FormatteCommune(Ville)
+            StrAddresse = StrAddresse & MyNetGeocodeFactory.EncodeParam(FormatteCommune(Ville))
         End If
         If Not String.IsNullOrEmpty(ZipState) Then
             If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
-            StrAddresse = StrAddresse & FormatteCommune(ZipState)
+            StrAddresse = StrAddresse & MyNetGeocodeFactory.EncodeParam(FormatteCommune(ZipState))
         Else
             If Not String.IsNullOrEmpty(StrAddresse) Then StrAddresse = StrAddresse & ","
             StrAddresse = StrAddresse & "FRANCE"
