@@ -501,9 +501,9 @@ Public Class ClasseProcGEOCODAGE
         'FICHIER GEOCODE
         Dim oTS As String
 
-        oTS = RenvoiFichier("TEMP._GEOCODAGE", ".selrazo", False)
+        oTS = FichierLLCodage
         If (oTS.ToUpper <> FicOut.ToUpper) Then
-            System.IO.File.Copy(RenvoiFichier("TEMP._GEOCODAGE", ".selrazo", False), FicOut, True)
+            System.IO.File.Copy(FichierLLCodage, FicOut, True)
         End If
         'FICHIER GEOCODE_REJET
         If FicRejets <> "" Then
