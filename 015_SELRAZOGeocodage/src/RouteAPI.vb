@@ -200,10 +200,15 @@ Public MustInherit Class MyNetRouteFactory
         End Try
 
         If IO.File.Exists(TmpFile) Then
-            SetXML(TmpFile)
+            ' IsOK is True once a file was parsed, even when it held no route; an answer that
+            ' does not parse counts as a failed download.
+            Try
+                SetXML(TmpFile)
+                mIsOk = True
+            Catch ex As Exception
+                mIsOk = False
+            End Try
             IO.File.Delete(TmpFile)
-            ' IsOK is True once a file was parsed, even when it held no route.
-            mIsOk = True
         Else
             mIsOk = False
         End If
@@ -236,7 +241,12 @@ Public Class MyNetRouteHere
         'lecture
         Dim fs As New FileStream(Path, FileMode.Open)
         Dim xpathNav As XPathNavigator
-        Dim xpathDoc As New XPathDocument(fs)
+        Dim xpathDoc As XPathDocument
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
         xpathNav = xpathDoc.CreateNavigator()
 
         Dim xpathNodeIter As XPathNodeIterator
@@ -271,8 +281,6 @@ Public Class MyNetRouteHere
                 End If
             Next
         End If
-
-        fs.Close()
     End Sub
 
     ''' <summary>
@@ -314,7 +322,12 @@ Public Class MyNetRouteMapquest
         'lecture
         Dim fs As New FileStream(Path, FileMode.Open)
         Dim xpathNav As XPathNavigator
-        Dim xpathDoc As New XPathDocument(fs)
+        Dim xpathDoc As XPathDocument
+        Try
+            xpathDoc = New XPathDocument(fs)
+        Finally
+            fs.Close()
+        End Try
         xpathNav = xpathDoc.CreateNavigator()
 
         Dim xpathNodeIter As XPathNodeIterator
@@ -349,7 +362,6 @@ Public Class MyNetRouteMapquest
             End If
 
         End While
-        fs.Close()
     End Sub
 
     ''' <summary>
