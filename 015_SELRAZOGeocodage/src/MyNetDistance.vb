@@ -39,7 +39,7 @@ Public Class MyNetDistance
             Dim Str As String = temps.Replace(".", ",")
             If IsNumeric(Str) Then Duration = Str
             Str = distance.Replace(".", ",")
-            If IsNumeric(Str) Then Distance = Str
+            If IsNumeric(Str) Then Me.Distance = Str
             DurationString = Strtemps
             DistanceString = Strdistance
             IsFound = True
