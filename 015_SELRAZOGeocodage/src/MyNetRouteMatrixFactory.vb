@@ -157,7 +157,10 @@ Public MustInherit Class MyNetRouteMatrixFactory
             End Try
 
             If IO.File.Exists(f) Then
+                Dim n As Integer = mResult.Count
                 SetXML(f)
+                ' The service numbers the start points of each batch from 0.
+                For k = n To mResult.Count - 1 : mResult(k).StartID += i : Next
             End If
 
             ' IsOK becomes false as soon as any batch fails, and stays false for this call.
