@@ -104,6 +104,19 @@ Public Class GeocodageTests
         Assert.Equal({"Nulle-Part"}, Lignes("TEMP.REJETES").Select(Function(L) L("VILLE")))
     End Sub
 
+    ''' <summary>
+    ''' Without SORTIES the geocoded table takes the place of the input table.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcGeocodageWithoutSortiesGeocodesTheTableItself()
+        Table("TEMP.VILLES", {"VILLE", "CODE"}, {"St-Étienne", "42000"})
+        ProcGeocodage("Table Fichier='TEMP.VILLES'", "Type Commune_et_CodePostal", "Variables Commune=VILLE CodePostal=CODE")
+
+        Dim Trouves = Lignes("TEMP.VILLES")
+        Assert.Equal({"St-Étienne"}, Trouves.Select(Function(L) L("VILLE")))
+        Assert.Equal(4.3872, CDbl(Trouves(0)("LONGITUDE")), 4)
+    End Sub
+
     <Fact>
     Public Sub ProcGeocodageWithAnUnknownTypeStops()
         Table("TEMP.VILLES", {"VILLE"}, {"Lyon"})
@@ -146,6 +159,20 @@ Public Class GeocodageTests
             Assert.Equal(4.8357, CDbl(Trouves(0)("LONGITUDE")), 4)
             Assert.Equal(45.764, CDbl(Trouves(0)("LATITUDE")), 4)
             Assert.Contains("/maps/api/geocode/xml?address=12+rue+la+republique,+69001,+LYON,+FR", Serveur.Requetes())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The distance between two addresses, as the distance window and the intersection of two tables ask for it:
+    ''' each address is one place of the request, and the bicycle mode is named as the service knows it.
+    ''' </summary>
+    <Fact>
+    Public Sub DistanceSearchGivesTheDistanceBetweenTwoAddresses()
+        Using Serveur As New ServeurLocal
+            Dim N As New MyNetDistance
+            N.ChercheTempsParcours("Lyon", "", "", "69001", "Paris", "", "", "75001", MyNetDistance.MyGeoDistance.ModeTransport.Velo)
+            Assert.Contains("origins=69001,LYON,FRANCE&destinations=75001,PARIS,FRANCE&mode=bicycling", Serveur.Requetes())
+            Assert.Equal(391499.0, N.BestPosition.Distance)
         End Using
     End Sub
 
@@ -199,6 +226,24 @@ Public Class GeocodageTests
             ' Paris, Lyon, Marseille, Bordeaux and back.
             Dim D = Function(a As Integer, b As Integer) M.DistanceMatrix.GetDistanceMatrixResult(a, b).Distance
             Assert.Equal(D(0, 1) + D(1, 2) + D(2, 3) + D(3, 0), Resultat.BestTour.Fitness, 2)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Seventeen points half a degree apart on a meridian: the service is asked 15 start points at a time, and the
+    ''' distances between the points of the second batch are found too.
+    ''' </summary>
+    <Fact>
+    Public Sub RoadDistanceMatrixReadsTheSecondBatchOfStartPoints()
+        Using Serveur As New ServeurLocal
+            Dim Points As New GeoProjections.MyTriPointArray
+            For i As Integer = 0 To 16
+                Points.Add(New GeoProjections.MyTriPoint(2, 43 + i / 2))
+            Next
+            Dim M As MyNetRouteMatrixFactory = MyNetRouteMatrixFactory.GetInstance(MyNetRouteMatrixFactory.TypeGeocodeAPI.HERE)
+            M.ChercheMatrix(Points, Points)
+            Assert.True(M.IsOK)
+            Assert.Equal(55.6, M.DistanceMatrix.GetDistanceMatrixResult(15, 16).Distance, 2)
         End Using
     End Sub
 
