@@ -172,7 +172,7 @@ Public Class CarteTestsM27
         Assert.True(Differences(SansSelection, Deplacee, Zone1) > 50)
     End Sub
 
-    Private Shared Function Peint(ByVal P As Control) As Bitmap
+    Friend Shared Function Peint(ByVal P As Control) As Bitmap
         Dim B As New Bitmap(P.Width, P.Height)
         Using g As Graphics = Graphics.FromImage(B)
             GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(P, {New PaintEventArgs(g, New Rectangle(0, 0, P.Width, P.Height))})

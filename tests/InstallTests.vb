@@ -77,11 +77,9 @@ Public Class InstallTests
         Using F As New SELRAZO.Install.Chemins
             F.Width = 500
             Dim Barre As Control = F.Controls.Find("BarreTitre", True)(0)
-            Using B As New Bitmap(Barre.Width, Barre.Height), g As Graphics = Graphics.FromImage(B)
-                For Fois As Integer = 1 To 2
-                    GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Barre, {New PaintEventArgs(g, Barre.ClientRectangle)})
-                Next
-            End Using
+            For Fois As Integer = 1 To 2
+                CarteTestsM27.Peint(Barre).Dispose()
+            Next
         End Using
     End Sub
 
