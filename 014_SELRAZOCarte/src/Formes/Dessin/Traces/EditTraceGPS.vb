@@ -556,6 +556,8 @@ Namespace Formes.Dessin.Traces
                 ' Set only after the wait, so concurrent redraws take turns building the bitmap.
                 LockBMP = True
             End SyncLock
+            ' The lock is given back whatever happens in the drawing: left set, it held the window's thread forever.
+            Try
             ' The new bitmap is drawn at the current CadreBounds, so any drag offset must be
             ' cleared here.
             mPointP2 = New Point(0, 0)
@@ -603,7 +605,9 @@ Namespace Formes.Dessin.Traces
             Dim g As Graphics = Drawing.Graphics.FromImage(mBMPCarte)
             g.DrawImage(mPointerP2Temp, 0, 0)
             g.Dispose()
+            Finally
             LockBMP = False
+            End Try
             P2.Invalidate()
             mPointerP2Temp.Dispose()
 

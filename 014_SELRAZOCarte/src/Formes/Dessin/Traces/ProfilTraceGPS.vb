@@ -363,6 +363,8 @@ Public Class ProfilTraceGPS
         Dim GS As Drawing2D.GraphicsState = g.Save
         SyncLock mLockBMP
         LockBMP = True
+        ' The lock is given back whatever happens in the drawing: left set, it held the window's thread forever.
+        Try
         ' The drag offset is cleared inside the lock, so the new bitmap is painted with no shift.
         mPointP2 = Nothing
         mPointP2_2 = Nothing
@@ -393,7 +395,9 @@ Public Class ProfilTraceGPS
         g2.DrawImage(bmp, 0, 0)
         g2.Dispose()
         P2.Invalidate()
+        Finally
         LockBMP = False
+        End Try
         End SyncLock
         bmp.Dispose()
     End Sub
