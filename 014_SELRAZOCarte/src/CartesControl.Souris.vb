@@ -12,7 +12,7 @@ Imports Selrazo.Carte.Fonctions
 
 ''' <summary>
 ''' The map's own mouse handling: what a press, a move and a double click do in each mode. The
-''' release is in CartesControl.24.vb (P_MouseUp); each drag started here is ended there by the
+''' release is in CartesControl.Evenements.vb (P_MouseUp); each drag started here is ended there by the
 ''' matching ...Fin member.
 ''' </summary>
 Partial Public Class CartesControl
