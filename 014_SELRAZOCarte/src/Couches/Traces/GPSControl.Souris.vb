@@ -10,7 +10,7 @@ Namespace Couches.Traces
     ''' <summary>
     ''' The GPS window's own mouse handling, the counterpart of CartesControl.Souris.vb for the
     ''' items a GPS map carries (traces, their graphs, information panels and annotations, tables,
-    ''' titles, scale bar, north arrow and insets). The release is in GPSControl.8.vb (P_MouseUp).
+    ''' titles, scale bar, north arrow and insets). The release is in GPSControl.Evenements.vb (P_MouseUp).
     ''' </summary>
     Partial Public Class GPSControl
 
