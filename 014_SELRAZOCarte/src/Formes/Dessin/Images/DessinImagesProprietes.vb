@@ -43,9 +43,9 @@ Public Class DessinImagesProprietes
         If Lock OrElse Not IsProportion.Checked OrElse mImage.OriWidth = 0 OrElse mImage.OriHeight = 0 Then Exit Sub
         Lock = True
         If sender Is L Then
-            H.Value = Math.Max(H.Minimum, Math.Min(H.Maximum, CDec(Math.Round(L.Value * mImage.OriHeight / mImage.OriWidth))))
+            H.Value = Math.Max(H.Minimum, Math.Min(H.Maximum, Math.Round(L.Value * mImage.OriHeight / mImage.OriWidth)))
         Else
-            L.Value = Math.Max(L.Minimum, Math.Min(L.Maximum, CDec(Math.Round(H.Value * mImage.OriWidth / mImage.OriHeight))))
+            L.Value = Math.Max(L.Minimum, Math.Min(L.Maximum, Math.Round(H.Value * mImage.OriWidth / mImage.OriHeight)))
         End If
         Lock = False
     End Sub

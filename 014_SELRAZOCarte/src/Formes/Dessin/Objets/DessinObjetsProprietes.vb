@@ -26,7 +26,7 @@ Public Class DessinObjetsProprietes
         TypeObjet.Items.Clear()
         TypeObjet.Items.AddRange([Enum].GetNames(GetType(MyObjet.TypeObjet)))
         TypeObjet.Text = mObjets.mType.ToString
-        Tension.Value = CDec(Math.Max(Tension.Minimum, Math.Min(Tension.Maximum, CDec(mObjets.Tension))))
+        Tension.Value = Math.Max(Tension.Minimum, Math.Min(Tension.Maximum, CDec(mObjets.Tension)))
         Lock = False
     End Sub
 
