@@ -127,7 +127,7 @@ Namespace Outils
                         f.Width = Parent.Appliform.Width - 100
                     End If
                     CType(f, Form).ShowDialog()
-                    CType(f, Form).Dispose()
+                    f.Dispose()
                 End If
             End If
         End Sub
