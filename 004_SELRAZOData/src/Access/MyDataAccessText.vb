@@ -50,8 +50,7 @@ Namespace Access
 
         Public Overrides Sub ListeDesTables()
             LTables = New List(Of String)
-            Dim Dossier As String = If(Directory.Exists(Base), Base, Path.GetDirectoryName(Base))
-            For Each F As String In Directory.GetFiles(Dossier)
+            For Each F As String In Directory.GetFiles(If(Directory.Exists(Base), Base, Path.GetDirectoryName(Base)))
                 Select Case Path.GetExtension(F).ToUpper
                     Case ".CSV", ".TXT", ".DAT", ".ASC", ".TAB"
                         LTables.Add(Path.GetFileName(F))

@@ -30,8 +30,7 @@ Public Class MyVariablesLabelCtrl
         Panel1.Controls.Clear()
         For Each oAncien As Control In anciens
             If TypeOf oAncien Is MyVariableLabelCtrl Then
-                Dim oLigne As MyVariableLabelCtrl = CType(oAncien, MyVariableLabelCtrl)
-                RemoveHandler oLigne.WidthNomChange, AddressOf WidthNomChange
+                RemoveHandler CType(oAncien, MyVariableLabelCtrl).WidthNomChange, AddressOf WidthNomChange
             End If
             oAncien.Dispose()
         Next
