@@ -1736,7 +1736,7 @@ Namespace Dessin
     T.MacroTexte = STMacroTexte.Replace("\|", vbCrLf)
     Dim STNomPolice As String = Op.Args(Prefix & "NOMPOLICE").GetString(T.F.Name)
     Dim IntTaillePolice As Integer = Op.Args(Prefix & "TAILLEPOLICE").GetInteger(CInt(T.F.Size))
-    Dim STStylePolice As FontStyle = CType(Op.Args(Prefix & "STYLEPOLICE").GetStylePolice(T.F.Style), FontStyle)
+    Dim STStylePolice As FontStyle = Op.Args(Prefix & "STYLEPOLICE").GetStylePolice(T.F.Style)
     T.F = New Font(STNomPolice, IntTaillePolice, STStylePolice)
     If Op.Args(Prefix & "TEXTCOLOR").IsInit Then
       T.BackTexte.Interieur.Col1 = Op.Args(Prefix & "TEXTCOLOR").GetColor(T.BackTexte.Interieur.Col1)
