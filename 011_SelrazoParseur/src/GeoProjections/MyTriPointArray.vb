@@ -683,7 +683,7 @@ Public Class MyTriPointArray
 		Dim mRes As List(Of MyRectangleF) = mQuadIndex.Query(Pt)
 		For k As Integer = 0 To mRes.Count - 1
 			Dim r As MyRectangleF = mRes(k)
-			Dim i As Integer = CType(r, IQuadObject).Row
+			Dim i As Integer = r.Row
 			If Me.IsOnLine(Pt, Me.Item(i), Me.Item(i + 1), pctTol) Then
 				Return True
 			End If
