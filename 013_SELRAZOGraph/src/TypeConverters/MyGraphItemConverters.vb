@@ -25,7 +25,7 @@ Namespace TypeConverters
 
         Public Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
             If destinationType Is GetType(String) AndAlso TypeOf value Is T Then
-                Return CObj(value).Nom
+                Return value.Nom
             End If
             Return MyBase.ConvertTo(context, culture, value, destinationType)
         End Function
