@@ -60,8 +60,7 @@ Public Class FontCONFIGConverter
         If destinationType Is GetType(InstanceDescriptor) And TypeOf value Is FontCONFIG Then
             'Convert a FontCONFIG into an InstanceDescriptor.
             Dim inst As FontCONFIG = CType(value, FontCONFIG)
-            Dim ctor As System.Reflection.ConstructorInfo = GetType(FontCONFIG).GetConstructor(New Type() {GetType(System.Drawing.Color), GetType(System.Drawing.FontStyle)})
-            Return New InstanceDescriptor(ctor, New Object() {inst.Couleur, inst.Style})
+            Return New InstanceDescriptor(GetType(FontCONFIG).GetConstructor(New Type() {GetType(System.Drawing.Color), GetType(System.Drawing.FontStyle)}), New Object() {inst.Couleur, inst.Style})
         End If
 
         If destinationType Is GetType(String) And TypeOf value Is FontCONFIG Then

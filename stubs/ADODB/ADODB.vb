@@ -25,8 +25,7 @@ Namespace ADODB
         End Property
         Default Public ReadOnly Property Item(ByVal Index As Object) As Field
             Get
-                Dim c As Integer = If(TypeOf Index Is String, Rs.Tbl.Columns.IndexOf(CStr(Index)), CInt(Index))
-                Return New Field With {.Tbl = Rs.Tbl, .Col = c, .Rs = Rs}
+                Return New Field With {.Tbl = Rs.Tbl, .Col = If(TypeOf Index Is String, Rs.Tbl.Columns.IndexOf(CStr(Index)), CInt(Index)), .Rs = Rs}
             End Get
         End Property
     End Class

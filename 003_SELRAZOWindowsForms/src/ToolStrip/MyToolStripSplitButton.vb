@@ -77,8 +77,7 @@ Namespace ToolStrip
                                 Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
                                 ' Loads the resource found by the same case-insensitive match
                                 ' as IsAssemblyBMP. Failures are swallowed.
-                                Dim resName = Array.Find(assembly.GetManifestResourceNames(), Function(n) n.ToUpper = assembly.GetName.Name.ToUpper + "." + value.ToUpper + ".BMP")
-                                Image = New Bitmap(assembly.GetManifestResourceStream(resName))
+                                Image = New Bitmap(assembly.GetManifestResourceStream(Array.Find(assembly.GetManifestResourceNames(), Function(n) n.ToUpper = assembly.GetName.Name.ToUpper + "." + value.ToUpper + ".BMP")))
                             Catch ex As Exception
 
                             End Try
