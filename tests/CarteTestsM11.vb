@@ -4,8 +4,8 @@ Imports Selrazo.Carte
 Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
-''' <summary>The network analyses of a map window (J11), on the host of CarteAnalysesM3.</summary>
-Partial Public Class CarteAnalysesM3
+''' <summary>The network analyses of a map window (J11), on the host of CarteAnalysesTests.</summary>
+Partial Public Class CarteAnalysesTests
 
     ''' <summary>
     ''' Flot maximal on a directed network: the roads of tests/data one way only (CAPAB, CAPBA all 0), V5 - V3 turned
@@ -70,8 +70,8 @@ Partial Public Class CarteAnalysesM3
     End Sub
 End Class
 
-''' <summary>Points added to a trace in the GPS window's trace editor (J15), on the host of CarteGPSM5.</summary>
-Partial Public Class CarteGPSM5
+''' <summary>Points added to a trace in the GPS window's trace editor (J15), on the host of CarteEditeurGPSTests.</summary>
+Partial Public Class CarteEditeurGPSTests
 
     ''' <summary>
     ''' Dessiner des points after the trace's last point, then the pointer over the new point: its figures are shown
@@ -106,7 +106,7 @@ Partial Public Class CarteGPSM5
                 CType(F.Controls.Find("Button4", True)(0), System.Windows.Forms.Button).PerformClick()
                 CType(F.Controls.Find("Fermer", True)(0), System.Windows.Forms.Button).PerformClick()
             End Sub
-        CarteGPSM3.Clic(0, 2)
+        CarteGPSTests.Clic(0, 2)
         Assert.True(Prog.Messages.Count = 0, String.Join(vbLf, Prog.Messages))
         Assert.Equal(N + 1, Trace.mOp.Count)
         Assert.Equal(N + 1, Trace.mAttributeSeries(Couches.Traces.MyTraceGPS.VAR_VITESSE).Count)

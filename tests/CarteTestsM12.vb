@@ -5,8 +5,8 @@ Imports Selrazo.Carte
 Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
-''' <summary>The data panel of a map whose layer has no table (J5), on the host of CarteAnalysesM3.</summary>
-Partial Public Class CarteAnalysesM3
+''' <summary>The data panel of a map whose layer has no table (J5), on the host of CarteAnalysesTests.</summary>
+Partial Public Class CarteAnalysesTests
 
     ''' <summary>
     ''' Table attributaire > Panneau des données on a map opened from a network alone, without its table: the data

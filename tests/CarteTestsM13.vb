@@ -6,10 +6,10 @@ Imports Xunit
 
 ''' <summary>
 ''' The legends and the anchored items of a map placed by the dock manager (J6, J8; issue 36 item 4, issue 37 item 2),
-''' in the map window of CarteCouchesM6: a legend at its anchor, below the one before it at that anchor, and the block
+''' in the map window of CarteCouchesTests: a legend at its anchor, below the one before it at that anchor, and the block
 ''' an item leaves drawn again without the group's box.
 ''' </summary>
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>The box of the pixels a legend paints, drawn alone on a transparent image twice the map's width.</summary>
     Private Function Trace(ByVal L As Legendes.MyLegends) As Rectangle

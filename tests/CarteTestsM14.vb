@@ -27,7 +27,7 @@ Partial Public Class DataProceduresTests
 
 End Class
 
-Partial Public Class CarteTestsM8
+Partial Public Class CarteIconesTests
 
     ''' <summary>
     ''' Couches > Icônes, "Dessiner l'intersection uniquement" checked, a group of 60-pixel magenta badges on the

@@ -7,16 +7,16 @@ Imports Xunit
 
 ''' <summary>
 ''' The diagrams' legends and the titles of a map placed by the dock manager (J4, J6, J8; issue 42 items 1 to 3), in
-''' the map window of CarteCouchesM6: the diagram legend of a reopened .mic, the circles' size legend and a title at
+''' the map window of CarteCouchesTests: the diagram legend of a reopened .mic, the circles' size legend and a title at
 ''' their anchors.
 ''' </summary>
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>Analyses > Diagrammes > Cercles proportionnels on the zones, SURFACE ticked.</summary>
     Private Sub CerclesDeLaSurface()
         Reponses(GetType(Formes.Dessin.Diagrammes.DiagrammeVSUP)) =
             Sub(F)
-                CarteTestsM1.Coche(F, "SURFACE")
+                CarteDonneesTests.Coche(F, "SURFACE")
                 Clique(F, "Button1")
             End Sub
         CC.Analyse(Couches.Diagrammes.MyGraphs.TypeDiagramme.Disques)

@@ -7,9 +7,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The map after the 3D view, and dialogs of the map window closed and opened again (J6, J7, J8; issue 42 items 4 to 6),
-''' in the map windows of CarteCouchesM6 and CarteAnalysesM3.
+''' in the map windows of CarteCouchesTests and CarteAnalysesTests.
 ''' </summary>
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>
     ''' Carte > Vue 3D, turned about X, Appliquer à la carte: the map window is painted again once the map is drawn with
@@ -25,13 +25,13 @@ Partial Public Class CarteCouchesM6
             Sub(F)
                 CynorelFenetresTests.Controle(Of NumericUpDown)(F, "Pas").Value = 45
                 Dim Moins As Control = CynorelFenetresTests.Controle(Of Control)(F, "XMoins")
-                CarteTestsM7.Souris(Moins, "OnMouseDown", 1, 1, MouseButtons.Left)
+                CarteGeorefTests.Souris(Moins, "OnMouseDown", 1, 1, MouseButtons.Left)
                 For i As Integer = 1 To 100
                     If CynorelFenetresTests.Controle(Of Control)(F, "RX").Text <> "0" Then Exit For
                     Application.DoEvents()
                     Threading.Thread.Sleep(20)
                 Next
-                CarteTestsM7.Souris(Moins, "OnMouseUp", 1, 1, MouseButtons.Left)
+                CarteGeorefTests.Souris(Moins, "OnMouseUp", 1, 1, MouseButtons.Left)
                 Clique(F, "Button3")
             End Sub
         Clic(MenuCarte, 20)
@@ -85,7 +85,7 @@ Partial Public Class CarteCouchesM6
 
 End Class
 
-Partial Public Class CarteAnalysesM3
+Partial Public Class CarteAnalysesTests
 
     ''' <summary>
     ''' Analyses > Discrétisation > Choix des variables on the towns, then Fermer: the window closes (it stayed open over

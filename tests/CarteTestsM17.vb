@@ -134,7 +134,7 @@ Public Class CarteTestsM17
         Using B As New Bitmap(100, 100)
             B.Save(Path.Combine(Dossier, "photo.png"), Imaging.ImageFormat.Png)
         End Using
-        CarteCouchesM6.Clic(MenuCouches, 7, 1)
+        CarteCouchesTests.Clic(MenuCouches, 7, 1)
         Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Images.DessinImagesRasters).Last
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.OpenFile)) =
             Sub(D)
@@ -142,8 +142,8 @@ Public Class CarteTestsM17
                 Champ(Of System.Windows.Forms.Button)(D, "Button2").PerformClick()
             End Sub
         Champ(Of System.Windows.Forms.Button)(F, "Button6").PerformClick()
-        CarteTestsM7.Souris(Champ(Of Control)(F, "P"), "OnMouseMove", 10, 10, MouseButtons.None)
-        CarteTestsM7.Souris(Champ(Of Control)(F, "P"), "OnMouseUp", 10, 10, MouseButtons.Left)
+        CarteGeorefTests.Souris(Champ(Of Control)(F, "P"), "OnMouseMove", 10, 10, MouseButtons.None)
+        CarteGeorefTests.Souris(Champ(Of Control)(F, "P"), "OnMouseUp", 10, 10, MouseButtons.Left)
         Assert.Equal({"MessageBoxForm: Géoréférencement"}, Messages)
         Assert.Equal("10", Champ(Of Control)(F, "XOri").Text)
     End Sub
@@ -161,7 +161,7 @@ Public Class CarteTestsM17
         Discretisation.ShowDropDown()
         Reponses(GetType(Formes.Discretisation.MMTChangeValeur)) =
             Sub(Choix)
-                CarteTestsM1.Coche(Choix, "V")
+                CarteDonneesTests.Coche(Choix, "V")
                 Choix.Close()
             End Sub
         Discretisation.DropDownItems(1).PerformClick()
@@ -198,7 +198,7 @@ Public Class CarteTestsM17
                 Champ(Of Control)(F, "Nom").Text = "dorling"
                 Champ(Of System.Windows.Forms.Button)(F, "Button2").PerformClick()
             End Sub
-        CarteCouchesM6.Clic(MenuZones, 6)
+        CarteCouchesTests.Clic(MenuZones, 6)
 
         Assert.Empty(Messages)
         Dim Couche = CType(CC.mCarte.mListeCouches("CARTE_CARTOGRAM"), Couches.MyCercles)
@@ -227,7 +227,7 @@ Public Class CarteTestsM17
                 Champ(Of CheckBox)(F, "IsOuvre").Checked = True
                 Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
             End Sub
-        CarteCouchesM6.Clic(MenuZones, 7)
+        CarteCouchesTests.Clic(MenuZones, 7)
 
         Assert.Empty(Messages)
         Assert.Equal(Sortie, CC.mCarte.FichierSourceMSH)
@@ -249,7 +249,7 @@ Public Class CarteTestsM17
         CType(CC.mCarte.mListeCouches("routes"), Couches.MyCoucheFactory).ActiverCouche()
         CC.SetIDORIVar("ORIGINE")
         CC.SetIDDESTVar("DESTINATION")
-        CarteCouchesM6.Clic(MenuCouches, 2, 9)
+        CarteCouchesTests.Clic(MenuCouches, 2, 9)
         Application.DoEvents()
         Dim F = Application.OpenForms.OfType(Of Formes.Dessin.Reseaux.FordFulkerson).Single
         Champ(Of ComboBox)(F, "NoeudA").Text = "V1"

@@ -25,7 +25,7 @@ Partial Public Class CarteTestsM17
                 Champ(Of CheckBox)(F, "IsOuvre").Checked = True
                 Champ(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
             End Sub
-        CarteCouchesM6.Clic(MenuZones, 7)
+        CarteCouchesTests.Clic(MenuZones, 7)
 
         Assert.Empty(Messages)
         Assert.EndsWith("anneau0.msh", CC.mCarte.FichierSourceMSH)

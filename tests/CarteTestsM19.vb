@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 47 (J5, J6): the toolbar's Données palette of a superposed layer, through the fixture of CarteTestsM17; legends
-''' anchored at the map's right edge, through the fixture of CarteCouchesM6.
+''' anchored at the map's right edge, through the fixture of CarteCouchesTests.
 ''' </summary>
 Partial Public Class CarteTestsM17
 
@@ -33,7 +33,7 @@ Partial Public Class CarteTestsM17
 
 End Class
 
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>
     ''' The zones with the towns over them, then Analyses > Diagrammes > Bâtons on SURFACE: the layers' legend and the
@@ -46,7 +46,7 @@ Partial Public Class CarteCouchesM6
         CType(CC.mCarte, Couches.MyCoucheFactory).ActiverCouche()
         Reponses(GetType(Formes.Dessin.Diagrammes.DiagrammeVSUP)) =
             Sub(F)
-                CarteTestsM1.Coche(F, "SURFACE")
+                CarteDonneesTests.Coche(F, "SURFACE")
                 Clique(F, "Button1")
             End Sub
         CC.Analyse(Couches.Diagrammes.MyGraphs.TypeDiagramme.Batons)

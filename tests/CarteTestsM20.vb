@@ -8,9 +8,9 @@ Imports Xunit
 
 ''' <summary>
 ''' An icon group filtered on a text variable and the catchment classes of several points (J7; issue 47 items 3 and 4),
-''' in the map window of CarteCouchesM6.
+''' in the map window of CarteCouchesTests.
 ''' </summary>
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>
     ''' Couches > Icônes: a group on the towns filtered CODE = V2, added: V2 gets its icon, V1 not; the filter made

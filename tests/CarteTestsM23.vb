@@ -137,7 +137,7 @@ Public Class CarteTestsM23
                 Clique(F, "Button1")
                 Clique(F, "Button4")
             End Sub
-        CarteCouchesM6.Clic(MenuCarte, 2)
+        CarteCouchesTests.Clic(MenuCarte, 2)
         Assert.Single(CC.mCarte.mTitre2)
         RouvreEnMIC()
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
@@ -224,7 +224,7 @@ Public Class CarteTestsM23
                 Next
                 Clique(F, "Fin")
             End Sub
-        CarteCouchesM6.Clic(MenuCouches, 4, 0)
+        CarteCouchesTests.Clic(MenuCouches, 4, 0)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.Equal(3, CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux).Count)
         ' A point on the way of V1, V2, V3 in turn, inside a zone, away from its borders.

@@ -89,7 +89,7 @@ Public Class CarteTestsM25
     Public Sub ZoneSelectionneeDeplaceeALaSouris()
         CC.PassageModeSelection()
         Dim Depart As Point = Point.Round(CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(2.5, 47.5)))
-        CarteTestsM7.Souris(CC.Picture, "OnMouseUp", Depart.X, Depart.Y, MouseButtons.Left)
+        CarteGeorefTests.Souris(CC.Picture, "OnMouseUp", Depart.X, Depart.Y, MouseButtons.Left)
         Assert.Equal(1, CC.mCarte.SelectedIDs.Count)
         Dim Zone As Base.MyCarte = CType(CC.mCarte.Item(CC.mCarte.SelectedIDs(0)), Base.MyCarte)
         Dim Voisine As Base.MyCarte = CType(CC.mCarte.Item(If(CC.mCarte.SelectedIDs(0) = 0, 1, 0)), Base.MyCarte)
@@ -99,9 +99,9 @@ Public Class CarteTestsM25
         ' Sélection > Déplacer sets this mode; the press, the drag and the release on the map follow.
         CC.Mode = Selrazo.Carte.Fonctions.ModificationMode.DeplacementSelection
         Reponse = DialogResult.Yes
-        CarteTestsM7.Souris(CC.Picture, "OnMouseDown", Depart.X, Depart.Y, MouseButtons.Left)
-        CarteTestsM7.Souris(CC.Picture, "OnMouseMove", Depart.X + 40, Depart.Y + 30, MouseButtons.Left)
-        CarteTestsM7.Souris(CC.Picture, "OnMouseUp", Depart.X + 40, Depart.Y + 30, MouseButtons.Left)
+        CarteGeorefTests.Souris(CC.Picture, "OnMouseDown", Depart.X, Depart.Y, MouseButtons.Left)
+        CarteGeorefTests.Souris(CC.Picture, "OnMouseMove", Depart.X + 40, Depart.Y + 30, MouseButtons.Left)
+        CarteGeorefTests.Souris(CC.Picture, "OnMouseUp", Depart.X + 40, Depart.Y + 30, MouseButtons.Left)
         Assert.Contains(Messages, Function(M) M.StartsWith("MyAvertissement"))
         Assert.Equal(Attendu.X, Zone.Bounds.X, 6)
         Assert.Equal(Attendu.Y, Zone.Bounds.Y, 6)

@@ -146,8 +146,8 @@ Public Class CarteTestsM29
         Next
         T.RempliFin()
         T.CloseTable()
-        Reponses(GetType(Formes.Variables.MMTChoixFlux)) = CarteCouchesM6.ChoixFlux()
-        CarteCouchesM6.Clic(MenuCouches, 4, 0)
+        Reponses(GetType(Formes.Variables.MMTChoixFlux)) = CarteCouchesTests.ChoixFlux()
+        CarteCouchesTests.Clic(MenuCouches, 4, 0)
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Return CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux)
     End Function
@@ -210,7 +210,7 @@ Public Class CarteTestsM29
     <Fact>
     Public Sub EncartAvecSaLegendeAGauche()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        CarteCouchesM6.Clic(MenuCouches, 13)
+        CarteCouchesTests.Clic(MenuCouches, 13)
         Application.DoEvents()
         Dim Liste = Application.OpenForms.OfType(Of Formes.Dessin.Duplication.DessinEncarts).Single
         CynorelFenetresTests.Controle(Of Control)(Liste, "AddGR").Text = "Paris"

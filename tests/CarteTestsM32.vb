@@ -34,7 +34,7 @@ Public Class CarteTestsM32
                 F.Controls.Find("Nom", True)(0).Text = Nom
                 CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
             End Sub
-        CarteGPSM3.Clic(0, 1)
+        CarteGPSTests.Clic(0, 1)
         Return GPS.SelectedTrace
     End Function
 
@@ -90,7 +90,7 @@ Public Class CarteTestsM32
                 Clique(F, "Button4")
                 Clique(F, "Fermer")
             End Sub
-        CarteGPSM3.Clic(0, 2)
+        CarteGPSTests.Clic(0, 2)
         Assert.Equal({"MessageBoxForm: Saisie des allures"}, Prog.Messages)
         Assert.Equal({0.0, 6, 66, 72}, Enumerable.Range(0, 4).Select(Function(i) Math.Round((Trace.mAttributeSeries.Heure(i) - Trace.mAttributeSeries.Heure(0)).TotalMinutes, 2)))
     End Sub

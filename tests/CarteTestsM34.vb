@@ -154,7 +154,7 @@ Public Class CarteTestsM34
         Assert.True(CC.mCarte.Graphs.IsSameHeight)
         Reponses(GetType(Formes.Dessin.Diagrammes.DiagrammeVSUP)) =
             Sub(F)
-                CarteTestsM1.Coche(F, "SURFACE")
+                CarteDonneesTests.Coche(F, "SURFACE")
                 Clique(F, "Button1")
             End Sub
         CC.Analyse(Couches.Diagrammes.MyGraphs.TypeDiagramme.Batons)
@@ -171,7 +171,7 @@ Public Class CarteTestsM34
     Public Sub DeuxiemeZoneDessineeGardeSesPoints()
         Dim Z5 As Base.MyCarte = Enumerable.Range(0, CC.mCarte.Count).Select(Function(i) CType(CC.mCarte.Item(i), Base.MyCarte)).Single(Function(Z) Z.Identifiant = "Z5")
         Dim Contour As New List(Of MyTriPoint)(Z5.mPts(0).mOp.Cast(Of MyTriPoint).Select(Function(P) CType(P.Clone, MyTriPoint)))
-        CarteCouchesM6.Clic(MenuZones, 1)
+        CarteCouchesTests.Clic(MenuZones, 1)
         Dim F = Outil(Of Formes.Dessin.Cartes.DessinZonesIdentifiant)()
         CynorelFenetresTests.Controle(Of Control)(F, "AddID").Text = "Z5"
         CynorelFenetresTests.Controle(Of NumericUpDown)(F, "NumZone").Value = 2

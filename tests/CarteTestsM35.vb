@@ -276,8 +276,8 @@ Public Class CarteTestsM35
         ' Pixel (40, 40) at (2.1 47.9), pixel (360, 360) at (2.9 47.1): the image spans 2 to 3 and 47 to 48.
         Dim P As Control = Champ(Of Control)(F, "P")
         For Each Paire In {({40, 40}, "2,1", "47,9"), ({360, 360}, "2,9", "47,1")}
-            CarteTestsM7.Souris(P, "OnMouseMove", Paire.Item1(0), Paire.Item1(1), MouseButtons.None)
-            CarteTestsM7.Souris(P, "OnMouseUp", Paire.Item1(0), Paire.Item1(1), MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseMove", Paire.Item1(0), Paire.Item1(1), MouseButtons.None)
+            CarteGeorefTests.Souris(P, "OnMouseUp", Paire.Item1(0), Paire.Item1(1), MouseButtons.Left)
             Champ(Of Control)(F, "XDest").Text = Paire.Item2
             Champ(Of Control)(F, "YDest").Text = Paire.Item3
             Clique(F, "Button1")

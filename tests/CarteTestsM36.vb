@@ -127,7 +127,7 @@ Public Class CarteTestsM36
     ''' <summary>A left click on the map at that place, as the map's picture raises it.</summary>
     Private Sub Clic(ByVal Lon As Double, ByVal Lat As Double)
         Dim Pt As PointF = CC.mCarte.GetPTPBoxFromReelCoordonnees(New MyTriPoint(Lon, Lat))
-        CarteTestsM7.Souris(CC.Picture, "OnMouseUp", CInt(Pt.X), CInt(Pt.Y), MouseButtons.Left)
+        CarteGeorefTests.Souris(CC.Picture, "OnMouseUp", CInt(Pt.X), CInt(Pt.Y), MouseButtons.Left)
     End Sub
 
     Private Function MSH(ByVal Nom As String) As String
@@ -151,7 +151,7 @@ Public Class CarteTestsM36
     <Fact>
     Public Sub PolygoneNouveauGardeQuandLaZoneChange()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        CarteCouchesM6.Clic(MenuCouches, 1, 6)
+        CarteCouchesTests.Clic(MenuCouches, 1, 6)
         Dim D = Outil(Of Formes.Dessin.Polygones.DessinPolygones)()
         AjouteGroupe(D, "G", GetType(Formes.Dessin.Polygones.DessinPolygonesProprietes))
         Clique(D, "Button2")
@@ -176,9 +176,9 @@ Public Class CarteTestsM36
     <Fact>
     Public Sub SuppressionDUnGroupeSelectionneLeGroupeRestant()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        CarteCouchesM6.Clic(MenuCouches, 2, 6)
+        CarteCouchesTests.Clic(MenuCouches, 2, 6)
         Dim R = Outil(Of Formes.Dessin.Reseaux.DessinReseaux)()
-        CarteCouchesM6.Clic(MenuCouches, 1, 6)
+        CarteCouchesTests.Clic(MenuCouches, 1, 6)
         Dim P = Outil(Of Formes.Dessin.Polygones.DessinPolygones)()
         For Each D As Tuple(Of Form, Type, String) In {Tuple.Create(Of Form, Type, String)(R, GetType(Formes.Dessin.Reseaux.DessinReseauxProprietes), "R"),
                                                         Tuple.Create(Of Form, Type, String)(P, GetType(Formes.Dessin.Polygones.DessinPolygonesProprietes), "P")}
@@ -200,7 +200,7 @@ Public Class CarteTestsM36
     <Fact>
     Public Sub DecoupeRefuseeSurUnMemeSommet()
         MyMenuManager.MenuOuvreMSH(MSH("zones"))
-        CarteTestsM7.Retoucher(CC, 1)
+        CarteGeorefTests.Retoucher(CC, 1)
         Dim F = Outil(Of Formes.Dessin.Polygones.DessinPolygonesScinder)()
         Clique(F, "Button5")
         Clic(2, 47)
@@ -225,7 +225,7 @@ Public Class CarteTestsM36
         File.WriteAllLines(Path.Combine(Dossier, "deux.mif"), Lignes)
         File.Copy(Path.Combine(Dossier, "zones.mid"), Path.Combine(Dossier, "deux.mid"))
         MyMenuManager.MenuOuvreMSH(MSH("deux"))
-        CarteTestsM7.Retoucher(CC, 2)
+        CarteGeorefTests.Retoucher(CC, 2)
         Dim F = Outil(Of Formes.Dessin.Polygones.DessinPolygonesScinderZones)()
         Reponses(GetType(MyAvertissement)) = Sub(A) A.DialogResult = DialogResult.Yes
         Reponses(GetType(Selrazo.Windows.Forms.Librairies.SaveFile)) =
@@ -258,7 +258,7 @@ Public Class CarteTestsM36
         ' Finaliser, in the drawing window's toolbar.
         Dim Finaliser = Sub(F As Form) GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle(Of Control)(F, "HGButton119"), {EventArgs.Empty})
 
-        CarteCouchesM6.Clic(MenuCouches, 2, 6)
+        CarteCouchesTests.Clic(MenuCouches, 2, 6)
         Dim D As Form = Outil(Of Formes.Dessin.Reseaux.DessinReseaux)()
         Controle(Of ComboBox)(D, "ListeGR").Text = "reseau"
         Dim ID As String = Controle(Of Control)(D, "SelID").Text
@@ -271,7 +271,7 @@ Public Class CarteTestsM36
         Assert.Equal(7, Reseaux.Count)
         Assert.Equal(Avant + 1, CType(Reseaux(ID), Couches.MyReseau).mPts(0).mOp.Count)
 
-        CarteCouchesM6.Clic(MenuCouches, 1, 6)
+        CarteCouchesTests.Clic(MenuCouches, 1, 6)
         D = Outil(Of Formes.Dessin.Polygones.DessinPolygones)()
         Controle(Of ComboBox)(D, "ListeGR").Text = "couche"
         Controle(Of ComboBox)(D, "ListeID").Text = "Z1"
@@ -296,7 +296,7 @@ Public Class CarteTestsM36
         End Using
         File.WriteAllLines(Path.Combine(Fonds, "fond.pgw"), {"0.01", "0", "0", "-0.01", "2", "48"})
         CC.mCarte.Rasters.Open(Fonds, CC.mCarte, True, "")
-        CarteCouchesM6.Clic(MenuCouches, 7, 0)
+        CarteCouchesTests.Clic(MenuCouches, 7, 0)
         Dim D = Outil(Of Formes.Dessin.Rasters.DessinRasters)()
         Controle(Of ListBox)(D, "LRasters").SelectedIndex = 0
         Clique(D, "ProprietesRaster")
@@ -337,7 +337,7 @@ Public Class CarteTestsM36
     <Fact>
     Public Sub EtiquettesDesNoeudsDuPlusCourtChemin()
         MyMenuManager.MenuOuvreMSH(MSH("reseau"))
-        CarteCouchesM6.Clic(MenuCouches, 2, 8)
+        CarteCouchesTests.Clic(MenuCouches, 2, 8)
         Dim D = Outil(Of Formes.Dessin.Reseaux.Dijkstra)()
         Reponses(GetType(Formes.Dessin.Etiquettes.DessinEtiquettesProprietes)) = Sub(P) P.DialogResult = DialogResult.OK
         Clique(D, "Button5")

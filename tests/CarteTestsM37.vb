@@ -125,7 +125,7 @@ Public Class CarteTestsM37
         Discretisation.ShowDropDown()
         Reponses(GetType(Formes.Discretisation.MMTChangeValeur)) =
             Sub(Choix)
-                CarteTestsM1.Coche(Choix, "SURFACE")
+                CarteDonneesTests.Coche(Choix, "SURFACE")
                 Choix.Close()
             End Sub
         Discretisation.DropDownItems(1).PerformClick()

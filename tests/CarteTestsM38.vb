@@ -133,7 +133,7 @@ Public Class CarteTestsM38
                 Controle(Of Control)(F, "X").Text = "400"
                 Clique(F, "Button2")
             End Sub
-        CarteCouchesM6.Clic(MenuFichier, 2, 5)
+        CarteCouchesTests.Clic(MenuFichier, 2, 5)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.Empty(Reponses)
@@ -186,7 +186,7 @@ Public Class CarteTestsM38
                 Choisi = Liste.Text
                 Clique(F, "Button1")
             End Sub
-        CarteCouchesM6.Clic(MenuOutils, 5, 1)
+        CarteCouchesTests.Clic(MenuOutils, 5, 1)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.Empty(Reponses)

@@ -289,8 +289,8 @@ Public Class ProjetTests
             Using B As New Bitmap(420, 320), g As Graphics = Graphics.FromImage(B)
                 GetType(Control).GetMethod("OnPaint", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(P, {New PaintEventArgs(g, New Rectangle(0, 0, 420, 320))})
             End Using
-            CarteTestsM7.Souris(P, "OnMouseDown", 160, 110, MouseButtons.Left)
-            CarteTestsM7.Souris(P, "OnMouseMove", 200, 130, MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseDown", 160, 110, MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseMove", 200, 130, MouseButtons.Left)
             Assert.Equal("560", Controle(Of Control)(F, "WC").Text)
             Assert.Equal("280", Controle(Of Control)(F, "HC").Text)
         End Using

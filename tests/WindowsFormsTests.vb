@@ -146,9 +146,9 @@ Public Class WindowsFormsTests
             Dim Clic As Form = Nothing
             AddHandler T.Click, Sub(F As Form) Clic = F
             Dim P = T.Controls.OfType(Of PictureBox).Single
-            CarteTestsM7.Souris(P, "OnMouseDown", 5, 22, MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseDown", 5, 22, MouseButtons.Left)
             Assert.Same(B, Clic)
-            CarteTestsM7.Souris(P, "OnMouseMove", 5, 30, MouseButtons.None)
+            CarteGeorefTests.Souris(P, "OnMouseMove", 5, 30, MouseButtons.None)
             T.RemoveItem(B)
             Using Bmp As New Bitmap(100, 50), G = Graphics.FromImage(Bmp)
                 GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(P, {New PaintEventArgs(G, New Rectangle(0, 0, 100, 50))})

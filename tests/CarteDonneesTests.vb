@@ -16,7 +16,7 @@ Imports Xunit
 ''' fr-FR. A warning or question box the job opens is answered (closed) and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM1
+Public Class CarteDonneesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "carte-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM2
+Public Class CarteGeometrieTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem2-" & Guid.NewGuid.ToString("N"))

@@ -8,10 +8,10 @@ Imports Xunit
 
 ''' <summary>
 ''' The map's layout and geometry jobs J8 and J9 drawn where they belong (issue 36, items 4 to 6), in the map window of
-''' CarteCouchesM6 (CartesControl hosted as 016 hosts it, its menus, its answered dialogs): the scale bar and the north
+''' CarteCouchesTests (CartesControl hosted as 016 hosts it, its menus, its answered dialogs): the scale bar and the north
 ''' arrow at their anchors, the 3D view applied to the map, the superposed Voronoi layer.
 ''' </summary>
-Partial Public Class CarteCouchesM6
+Partial Public Class CarteCouchesTests
 
     ''' <summary>
     ''' Zones > Voronoi on the towns, exported to a map and opened in superposition: the layer VILLES_VORONOI is drawn in
@@ -90,13 +90,13 @@ Partial Public Class CarteCouchesM6
                 CynorelFenetresTests.Controle(Of NumericUpDown)(F, "Pas").Value = 45
                 Dim Moins As Control = CynorelFenetresTests.Controle(Of Control)(F, "XMoins")
                 Dim RX As Control = CynorelFenetresTests.Controle(Of Control)(F, "RX")
-                CarteTestsM7.Souris(Moins, "OnMouseDown", 1, 1, MouseButtons.Left)
+                CarteGeorefTests.Souris(Moins, "OnMouseDown", 1, 1, MouseButtons.Left)
                 For i As Integer = 1 To 100
                     If RX.Text <> "0" Then Exit For
                     Application.DoEvents()
                     Threading.Thread.Sleep(20)
                 Next
-                CarteTestsM7.Souris(Moins, "OnMouseUp", 1, 1, MouseButtons.Left)
+                CarteGeorefTests.Souris(Moins, "OnMouseUp", 1, 1, MouseButtons.Left)
                 Clique(F, "Button3")
             End Sub
         Clic(MenuCarte, 20)

@@ -16,7 +16,7 @@ Imports Xunit
 ''' its text kept in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteCouchesM6
+Public Class CarteCouchesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem6-" & Guid.NewGuid.ToString("N"))

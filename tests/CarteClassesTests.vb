@@ -18,7 +18,7 @@ Imports Xunit
 ''' window is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM10
+Public Class CarteClassesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem10-" & Guid.NewGuid.ToString("N"))
@@ -134,7 +134,7 @@ Public Class CarteTestsM10
         Discretisation.ShowDropDown()
         Reponses(GetType(Formes.Discretisation.MMTChangeValeur)) =
             Sub(Choix)
-                CarteTestsM1.Coche(Choix, "SURFACE")
+                CarteDonneesTests.Coche(Choix, "SURFACE")
                 Choix.Close()
             End Sub
         Discretisation.DropDownItems(1).PerformClick()
@@ -164,9 +164,9 @@ Public Class CarteTestsM10
     Public Sub FluxClassesDepuisLeMinimum()
         MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("villes")})
         CType(CC.mCarte.mListeCouches("villes"), Couches.MyVilles).ActiverCouche()
-        CarteCouchesM6.TableDeFlux(Dossier, "120", "300", "75", "500")
-        Reponses(GetType(Formes.Variables.MMTChoixFlux)) = CarteCouchesM6.ChoixFlux()
-        CarteCouchesM6.Clic(MenuCouches, 4, 0)
+        CarteCouchesTests.TableDeFlux(Dossier, "120", "300", "75", "500")
+        Reponses(GetType(Formes.Variables.MMTChoixFlux)) = CarteCouchesTests.ChoixFlux()
+        CarteCouchesTests.Clic(MenuCouches, 4, 0)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim Couche = CType(CC.mCarte.mListeCouches("flux"), Couches.MyFlux)
@@ -210,7 +210,7 @@ Public Class CarteTestsM10
                 Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
                 CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
             End Sub
-        CarteTestsM7.Retoucher(CC, 3)
+        CarteGeorefTests.Retoucher(CC, 3)
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Assert.True(Vert.G > Vert.R + 50 And Vert.G > Vert.B + 50, Vert.ToString)

@@ -16,7 +16,7 @@ Imports Xunit
 ''' kept in Messages, as is an exception of a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM5
+Public Class CarteReseauxTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem5-" & Guid.NewGuid.ToString("N"))
@@ -183,7 +183,7 @@ End Class
 ''' is a library, in the fr-FR culture.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteFormatsM5
+Public Class CarteFormatsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem5f-" & Guid.NewGuid.ToString("N"))
@@ -312,7 +312,7 @@ End Class
 
 ''' <summary>The GPS window's trace editor and profile (J15), started from the window's own menus, on the trace of tests/data.</summary>
 <Collection("Cynorel")>
-Public Class CarteGPSM5
+Public Class CarteEditeurGPSTests
     Implements IClassFixture(Of ProgrammeGPS)
 
     Private ReadOnly Prog As ProgrammeGPS
@@ -339,7 +339,7 @@ Public Class CarteGPSM5
                 F.Controls.Find("Nom", True)(0).Text = "trace.gpx"
                 CType(F.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
             End Sub
-        CarteGPSM3.Clic(0, 1)
+        CarteGPSTests.Clic(0, 1)
     End Sub
 
     ''' <summary>The pixels of a window's control as it paints them.</summary>
@@ -388,7 +388,7 @@ Public Class CarteGPSM5
                 CType(F.Controls.Find("Button4", True)(0), System.Windows.Forms.Button).PerformClick()
                 CType(F.Controls.Find("Fermer", True)(0), System.Windows.Forms.Button).PerformClick()
             End Sub
-        CarteGPSM3.Clic(0, 2)
+        CarteGPSTests.Clic(0, 2)
         Assert.True(Prog.Messages.Count = 0, String.Join(vbLf, Prog.Messages))
         Assert.Equal({200.0, 250}, Trace.mOp.Cast(Of MyTriPoint).Select(Function(P) Math.Round(P.Z, 3)))
         Assert.True(Trace.mOp(1).X > 2.35, Trace.mOp(1).X.ToString)
@@ -415,7 +415,7 @@ Public Class CarteGPSM5
                 End While
                 F.DialogResult = DialogResult.Cancel
             End Sub
-        CarteGPSM3.Clic(1, 1)
+        CarteGPSTests.Clic(1, 1)
         Assert.Empty(Prog.Messages)
         Assert.True(Traces > 300, Traces.ToString)
     End Sub

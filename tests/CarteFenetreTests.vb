@@ -10,12 +10,12 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' The map window's jobs of issue 27 through CartesControl hosted as 016's map window hosts it (CarteTestsM1's
+''' The map window's jobs of issue 27 through CartesControl hosted as 016's map window hosts it (CarteDonneesTests'
 ''' fixture): a map saved as .mic and opened again, a click selection on it, the statistics report and labels, the
 ''' line editor with the selection's data window open. Data: tests/data turned into MSH by the program's converter.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM4
+Public Class CarteFenetreTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem4-" & Guid.NewGuid.ToString("N"))
@@ -223,7 +223,7 @@ End Class
 ''' start, whose map window is the active one).
 ''' </summary>
 <Collection("Cynorel")>
-Public Class CarteTestsM4Programme
+Public Class CarteProgrammeTests
 
     <Fact>
     Public Sub NouvelleCarteDuMenuFichierOuvreUneFenetreDeCarte()

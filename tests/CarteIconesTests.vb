@@ -18,7 +18,7 @@ Imports Xunit
 ''' text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM8
+Public Class CarteIconesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem8-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' reads it. The culture is fr-FR.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM3
+Public Class CarteConversionsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "carte-m3-" & Guid.NewGuid.ToString("N"))
@@ -279,7 +279,7 @@ End Class
 ''' by the test (Reponses); any other modal window is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteAnalysesM3
+Public Class CarteAnalysesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem3-" & Guid.NewGuid.ToString("N"))
@@ -603,7 +603,7 @@ End Class
 
 ''' <summary>The GPS window's jobs (J15), each started from the window's own menus (GPS.CreeMenu on the main menu strip).</summary>
 <Collection("Cynorel")>
-Public Class CarteGPSM3
+Public Class CarteGPSTests
     Implements IClassFixture(Of ProgrammeGPS)
 
     Private ReadOnly Prog As ProgrammeGPS
@@ -736,7 +736,7 @@ Public Class CarteGPSSansTrace
                 Centre = D.GetReelCoordonneesFromPTPBox(P.Width \ 2, P.Height \ 2)
                 F.DialogResult = DialogResult.Cancel
             End Sub
-        CarteGPSM3.Clic(0, 2)
+        CarteGPSTests.Clic(0, 2)
         Assert.Empty(Prog.Messages)
         Assert.InRange(Centre.X, Vue.X, Vue.X + Vue.Width)
         Assert.InRange(Centre.Y, Vue.Y, Vue.Y + Vue.Height)
