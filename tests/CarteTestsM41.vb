@@ -8,10 +8,10 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteTestsM17; GPS points
+''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteZonesTests; GPS points
 ''' imported from a table of the program, through the fixture of CarteTestsM35.
 ''' </summary>
-Partial Public Class CarteTestsM17
+Partial Public Class CarteZonesTests
 
     ''' <summary>
     ''' Zones > Simplification in the en-US culture, a tolerance of "1.5" pixels, on a 2-degree square whose south side

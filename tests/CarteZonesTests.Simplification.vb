@@ -6,9 +6,9 @@ Imports Xunit
 
 ''' <summary>
 ''' J9 and J14: the simplification at a tolerance of 0, PROC MIFTOMSH of a MIF ending on a multiple polyline, through
-''' the fixture of CarteTestsM17.
+''' the fixture of CarteZonesTests.
 ''' </summary>
-Partial Public Class CarteTestsM17
+Partial Public Class CarteZonesTests
 
     ''' <summary>
     ''' Zones > Simplification with a tolerance of 0 on a ring of 20 points in decimal degrees: every point is kept (the

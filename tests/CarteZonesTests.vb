@@ -18,7 +18,7 @@ Imports Xunit
 ''' is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM17
+Public Class CarteZonesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem17-" & Guid.NewGuid.ToString("N"))

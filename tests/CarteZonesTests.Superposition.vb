@@ -4,10 +4,10 @@ Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
 ''' <summary>
-''' Issue 47 (J5, J6): the toolbar's Données palette of a superposed layer, through the fixture of CarteTestsM17; legends
+''' Issue 47 (J5, J6): the toolbar's Données palette of a superposed layer, through the fixture of CarteZonesTests; legends
 ''' anchored at the map's right edge, through the fixture of CarteCouchesTests.
 ''' </summary>
-Partial Public Class CarteTestsM17
+Partial Public Class CarteZonesTests
 
     ''' <summary>
     ''' The map window left inactive (as 016's Cartes_Deactivate leaves it when the script window that made the maps opens
