@@ -5,9 +5,9 @@ Imports Selrazo.Carte
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the legends of a map's classes, in the grid map of CarteTestsM24 (TYPE: A, B, A, B, A and one empty value).
+''' Issue 79: the legends of a map's classes, in the grid map of CarteGrilleTests (TYPE: A, B, A, B, A and one empty value).
 ''' </summary>
-Partial Public Class CarteTestsM24
+Partial Public Class CarteGrilleTests
 
     ''' <summary>
     ''' The legend of the classes of TYPE sorted by category, its missing-value entry last: it draws, in list order (the

@@ -78,7 +78,7 @@ Public Class InstallTests
             F.Width = 500
             Dim Barre As Control = F.Controls.Find("BarreTitre", True)(0)
             For Fois As Integer = 1 To 2
-                CarteTestsM27.Peint(Barre).Dispose()
+                CarteExplorateurTests.Peint(Barre).Dispose()
             Next
         End Using
     End Sub

@@ -16,7 +16,7 @@ Imports Xunit
 ''' in the fr-FR culture. Any modal window is answered with Reponse and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM25
+Public Class CarteDeplacementTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem25-" & Guid.NewGuid.ToString("N"))

@@ -10,10 +10,10 @@ Imports Xunit
 ''' <summary>
 ''' Issue 47 (J14): the lengths PROC MSHTOSHP writes in a polygon shapefile, as the script language runs it on the zones
 ''' of tests/data made .msh by PROC MIFTOMSH, in a new data folder that is a library, in the fr-FR culture (the fixture
-''' of CarteTestsM21). Any modal window is answered OK and its text kept in Messages.
+''' of CarteShpLignesTests). Any modal window is answered OK and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM22
+Public Class CarteShpPolygonesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem22-" & Guid.NewGuid.ToString("N"))

@@ -18,7 +18,7 @@ Imports Xunit
 ''' in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM29
+Public Class CarteDallesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem29-" & Guid.NewGuid.ToString("N"))

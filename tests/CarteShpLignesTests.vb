@@ -13,7 +13,7 @@ Imports Xunit
 ''' modal window is answered OK and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM21
+Public Class CarteShpLignesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem21-" & Guid.NewGuid.ToString("N"))

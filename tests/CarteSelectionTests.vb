@@ -12,11 +12,11 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 75: a selection by several rectangles, a saved map reapplied as a style, a label named with an apostrophe saved
-''' with the map. CartesControl is hosted as in CarteTestsM24, on its grid of six square zones (two rows of three, 1 degree
+''' with the map. CartesControl is hosted as in CarteGrilleTests, on its grid of six square zones (two rows of three, 1 degree
 ''' a side) made by the program's MIF to MSH converter, in a new data folder, in the fr-FR culture.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM30
+Public Class CarteSelectionTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem30-" & Guid.NewGuid.ToString("N"))

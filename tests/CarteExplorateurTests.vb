@@ -17,7 +17,7 @@ Imports Xunit
 ''' modal window is closed and its text kept in Messages; a rotation window is first set to a quarter turn.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM27
+Public Class CarteExplorateurTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem27-" & Guid.NewGuid.ToString("N"))

@@ -18,7 +18,7 @@ Imports Xunit
 ''' other modal window is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM23
+Public Class CarteMiseEnPageTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem23-" & Guid.NewGuid.ToString("N"))

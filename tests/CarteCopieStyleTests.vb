@@ -16,7 +16,7 @@ Imports Xunit
 ''' (Z0 to Z5) is unique, so the map has an identifier index. Any modal window is closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM28
+Public Class CarteCopieStyleTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem28-" & Guid.NewGuid.ToString("N"))

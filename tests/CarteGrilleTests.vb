@@ -19,7 +19,7 @@ Imports Xunit
 ''' text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM24
+Public Class CarteGrilleTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem24-" & Guid.NewGuid.ToString("N"))

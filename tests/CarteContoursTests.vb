@@ -13,7 +13,7 @@ Imports Xunit
 ''' variable saved and read back, a date difference in hours, in the fr-FR culture.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM26
+Public Class CarteContoursTests
     Implements IDisposable
 
     Private ReadOnly Culture As CultureInfo = Thread.CurrentThread.CurrentCulture
