@@ -18,7 +18,7 @@ Imports Xunit
 ''' kept in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM34
+Public Class CarteDiagrammesTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem34-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' closed and its text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM35
+Public Class CartePointsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem35-" & Guid.NewGuid.ToString("N"))

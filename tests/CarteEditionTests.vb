@@ -18,7 +18,7 @@ Imports Xunit
 ''' its text kept in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM36
+Public Class CarteEditionTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem36-" & Guid.NewGuid.ToString("N"))

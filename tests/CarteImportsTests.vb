@@ -14,7 +14,7 @@ Imports Xunit
 ''' library, in the fr-FR culture; a result is read back with the program's own MSH reader.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM33
+Public Class CarteImportsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem33-" & Guid.NewGuid.ToString("N"))

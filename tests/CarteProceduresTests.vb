@@ -14,7 +14,7 @@ Imports Xunit
 ''' the map opens goes to the journal as an error and is closed.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM42
+Public Class CarteProceduresTests
     Implements IDisposable
 
     Private ReadOnly D As String = Path.Combine(Path.GetTempPath(), "cartem42-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' any other modal window is closed and its text kept in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM40
+Public Class CarteOutilsTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem40-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' culture. Any modal window is closed and its text kept in Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM31
+Public Class CarteRastersTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem31-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' Messages, as is an exception raised in a window's event.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM38
+Public Class CarteExportImageTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem38-" & Guid.NewGuid.ToString("N"))

@@ -17,7 +17,7 @@ Imports Xunit
 ''' text kept in Messages.
 ''' </summary>
 <Collection("Config")>
-Public Class CarteTestsM37
+Public Class CarteDiscretisationTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "cartem37-" & Guid.NewGuid.ToString("N"))

@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteZonesTests; GPS points
-''' imported from a table of the program, through the fixture of CarteTestsM35.
+''' imported from a table of the program, through the fixture of CartePointsTests.
 ''' </summary>
 Partial Public Class CarteZonesTests
 
@@ -39,7 +39,7 @@ Partial Public Class CarteZonesTests
 
 End Class
 
-Partial Public Class CarteTestsM35
+Partial Public Class CartePointsTests
 
     ''' <summary>
     ''' GPS > Importer des points GPS from releves.selrazo, the table the converter made of a MIF of LONGITUDE and

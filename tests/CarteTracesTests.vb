@@ -10,7 +10,7 @@ Imports Xunit
 ''' ProgrammeGPS (J15), each started from the window's own menus.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class CarteTestsM32
+Public Class CarteTracesTests
     Implements IClassFixture(Of ProgrammeGPS)
 
     Private ReadOnly Prog As ProgrammeGPS
