@@ -5,7 +5,7 @@ Imports Selrazo.Carte
 Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
-''' <summary>The data panel of a map whose layer has no table (J5), on the host of CarteAnalysesTests.</summary>
+''' <summary>The data panel of a map whose layer has no table, on the host of CarteAnalysesTests.</summary>
 Partial Public Class CarteAnalysesTests
 
     ''' <summary>
@@ -27,7 +27,7 @@ Partial Public Class CarteAnalysesTests
     End Sub
 End Class
 
-''' <summary>The GPS window opened after the map's layer list was shown in its own tool window (J15).</summary>
+''' <summary>The GPS window opened after the map's layer list was shown in its own tool window.</summary>
 Partial Public Class CynorelFenetresTests
 
     ''' <summary>

@@ -4,7 +4,7 @@ Imports Selrazo.Carte
 Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
-''' <summary>The network analyses of a map window (J11), on the host of CarteAnalysesTests.</summary>
+''' <summary>The network analyses of a map window, on the host of CarteAnalysesTests.</summary>
 Partial Public Class CarteAnalysesTests
 
     ''' <summary>
@@ -70,7 +70,7 @@ Partial Public Class CarteAnalysesTests
     End Sub
 End Class
 
-''' <summary>Points added to a trace in the GPS window's trace editor (J15), on the host of CarteEditeurGPSTests.</summary>
+''' <summary>Points added to a trace in the GPS window's trace editor, on the host of CarteEditeurGPSTests.</summary>
 Partial Public Class CarteEditeurGPSTests
 
     ''' <summary>

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Classes and the zone merge in a map window (J6, J7, J9): equal-step classes applied, the classes of a flow
+''' Classes and the zone merge in a map window: equal-step classes applied, the classes of a flow
 ''' layer, the merge dialog's drawing and the map after its Appliquer. CartesControl is hosted as 016's map window
 ''' hosts it, on tests/data turned into MSH by the program's converter in a new data folder, in the fr-FR culture,
 ''' on a new install (the evaluation). The job's dialogs are answered by the test (Reponses); any other modal

@@ -9,7 +9,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 75: merged outlines chained after a short open piece, a moved zone drawn in its new place, a diagram's
+''' Merged outlines chained after a short open piece, a moved zone drawn in its new place, a diagram's
 ''' variable saved and read back, a date difference in hours, in the fr-FR culture.
 ''' </summary>
 <Collection("Config")>

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The format conversions (J14): each PROC runs the way the script language runs PROC name ... FINPROC (the
+''' The format conversions: each PROC runs the way the script language runs PROC name ... FINPROC (the
 ''' option template cloned from the catalogue, the block's lines added, SetProcOptions), on tests/data copied into
 ''' a new data folder, and the result is read back with the program's own MSH reader as CartesControl.OuvreMSH
 ''' reads it. The culture is fr-FR.
@@ -273,7 +273,7 @@ Public Class CarteConversionsTests
 End Class
 
 ''' <summary>
-''' The network and point analyses (J11) through CartesControl hosted as 016's map window hosts it, each started from
+''' The network and point analyses through CartesControl hosted as 016's map window hosts it, each started from
 ''' its menu entry: the zones of tests/data as the map, the network and towns as layers (turned into MSH by the
 ''' program's converter), in a new data folder that is a library, in the fr-FR culture. A job's own dialogs are answered
 ''' by the test (Reponses); any other modal window is closed and its text kept in Messages.
@@ -601,7 +601,7 @@ Public Class ProgrammeGPS
     End Function
 End Class
 
-''' <summary>The GPS window's jobs (J15), each started from the window's own menus (GPS.CreeMenu on the main menu strip).</summary>
+''' <summary>The GPS window's jobs, each started from the window's own menus (GPS.CreeMenu on the main menu strip).</summary>
 <Collection("Cynorel")>
 Public Class CarteGPSTests
     Implements IClassFixture(Of ProgrammeGPS)
@@ -708,7 +708,7 @@ Public Class CarteGPSTests
     End Sub
 End Class
 
-''' <summary>The GPS window of a new start, with no trace open (J15).</summary>
+''' <summary>The GPS window of a new start, with no trace open.</summary>
 <Collection("Cynorel")>
 Public Class CarteGPSSansTrace
     Implements IClassFixture(Of ProgrammeGPS)

@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 75: copying and pasting a zone's style, a split by zones that is refused, an unreadable MSH file opened over a
+''' Copying and pasting a zone's style, a split by zones that is refused, an unreadable MSH file opened over a
 ''' map. CartesControl is hosted as 016's map window hosts it, on a grid of six square zones (two rows of three, 1 degree
 ''' a side) made by the program's MIF to MSH converter, in a new data folder, in the fr-FR culture. Their table's CODE
 ''' (Z0 to Z5) is unique, so the map has an identifier index. Any modal window is closed and its text kept in Messages.

@@ -7,7 +7,7 @@ Imports Selrazo.Config
 Imports Xunit
 
 ''' <summary>
-''' An icon group filtered on a text variable and the catchment classes of several points (J7; issue 47 items 3 and 4),
+''' An icon group filtered on a text variable and the catchment classes of several points,
 ''' in the map window of CarteCouchesTests.
 ''' </summary>
 Partial Public Class CarteCouchesTests

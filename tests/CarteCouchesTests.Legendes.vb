@@ -5,7 +5,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The legends and the anchored items of a map placed by the dock manager (J6, J8; issue 36 item 4, issue 37 item 2),
+''' The legends and the anchored items of a map placed by the dock manager,
 ''' in the map window of CarteCouchesTests: a legend at its anchor, below the one before it at that anchor, and the block
 ''' an item leaves drawn again without the group's box.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
 ''' <summary>
-''' The diagrams' legends and the titles of a map placed by the dock manager (J4, J6, J8; issue 42 items 1 to 3), in
+''' The diagrams' legends and the titles of a map placed by the dock manager, in
 ''' the map window of CarteCouchesTests: the diagram legend of a reopened .mic, the circles' size legend and a title at
 ''' their anchors.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The map's layout and geometry jobs J8 and J9 drawn where they belong (issue 36, items 4 to 6), in the map window of
+''' The map's layout and geometry jobs drawn where they belong, in the map window of
 ''' CarteCouchesTests (CartesControl hosted as 016 hosts it, its menus, its answered dialogs): the scale bar and the north
 ''' arrow at their anchors, the 3D view applied to the map, the superposed Voronoi layer.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
 ''' <summary>
-''' The map after the 3D view, and dialogs of the map window closed and opened again (J6, J7, J8; issue 42 items 4 to 6),
+''' The map after the 3D view, and dialogs of the map window closed and opened again,
 ''' in the map windows of CarteCouchesTests and CarteAnalysesTests.
 ''' </summary>
 Partial Public Class CarteCouchesTests

@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' The map's layers and layout added from the map window's menus (J7, J8), through CartesControl hosted as 016's map
+''' The map's layers and layout added from the map window's menus, through CartesControl hosted as 016's map
 ''' window hosts it: the zones of tests/data as the map, the towns as a layer, in a new data folder that is a library,
 ''' in the fr-FR culture. A job's own dialogs are answered by the test (Reponses); any other modal window is closed and
 ''' its text kept in Messages, as is an exception raised in a window's event.

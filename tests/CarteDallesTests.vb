@@ -11,7 +11,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 75 (J7, J8): flows drawn over several tiles and labelled, meridians and parallels at a small step, an inset with
+''' Flows drawn over several tiles and labelled, meridians and parallels at a small step, an inset with
 ''' its caption on its side. CartesControl is hosted as 016's map window hosts it, wide enough for the map to take two
 ''' tiles: the zones of tests/data as the map, the towns as a layer, in a new data folder that is a library, in the fr-FR
 ''' culture. A job's own dialogs are answered by the test (Reponses); any other modal window is closed and its text kept

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 75: selected zones moved with the mouse, Rétablir with nothing to redo. CartesControl is hosted as 016's map window hosts it, on a grid of six
+''' Selected zones moved with the mouse, Rétablir with nothing to redo. CartesControl is hosted as 016's map window hosts it, on a grid of six
 ''' square zones (two rows of three, 1 degree a side) made by the program's MIF to MSH converter, in a new data folder,
 ''' in the fr-FR culture. Any modal window is answered with Reponse and its text kept in Messages.
 ''' </summary>

@@ -12,7 +12,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 77 (J7, J8): the diagrams window, a zone drawn on a shape, a layer of circles drawn. CartesControl is hosted
+''' The diagrams window, a zone drawn on a shape, a layer of circles drawn. CartesControl is hosted
 ''' as 016's map window hosts it: the zones of tests/data as the map, in a new data folder that is a library, in the
 ''' fr-FR culture. A job's own dialogs are answered by the test (Reponses); any other modal window is closed and its text
 ''' kept in Messages, as is an exception raised in a window's event.

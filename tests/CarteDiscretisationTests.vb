@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the classes dialog (Analyses > Discrétisation > Discrétisation) on a page of value bounds past the tenth,
+''' The classes dialog (Analyses > Discrétisation > Discrétisation) on a page of value bounds past the tenth,
 ''' and a border set saved in its editor, then deleted. CartesControl is hosted as 016's map window hosts it, on
 ''' tests/data turned into MSH by the program's converter in a new data folder, in the fr-FR culture, on a new install
 ''' (the evaluation). The job's dialogs are answered by the test (Reponses); any other modal window is closed and its

@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' The map jobs J4-J6 through CartesControl, hosted as 016's map window hosts it: a shown window, the shared data
+''' The map jobs through CartesControl, hosted as 016's map window hosts it: a shown window, the shared data
 ''' panel, data grid and line editor handed in by LoadControle, the menus filled by MyMenuManager. The data are
 ''' tests/data (MIF/MID turned into MSH by the program's converter), copied into a new data folder; the culture is
 ''' fr-FR. A warning or question box the job opens is answered (closed) and its text kept in Messages.

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 77 (J7, J8, J23): polygons and networks drawn and their groups deleted, a zone cut and a zone of two parts
+''' Polygons and networks drawn and their groups deleted, a zone cut and a zone of two parts
 ''' split, a network edited, a raster's opacity, a report chart's law parameters. CartesControl is hosted as 016's map
 ''' window hosts it, on tests/data turned into MSH by the program's converter in a new data folder that is a library,
 ''' in the fr-FR culture. A job's own dialogs are answered by the test (Reponses); any other modal window is closed and

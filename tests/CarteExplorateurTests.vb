@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 75 (J2, J4, J7, J10): a table checked and unchecked in the explorer, a direct import of points from a table
+''' A table checked and unchecked in the explorer, a direct import of points from a table
 ''' without coordinates, a rotation closed without a choice, the automation asked for with no map, the selection moved
 ''' with the mouse. CartesControl is hosted as 016's map window hosts it, on a grid of six square zones (two rows of
 ''' three, 1 degree a side) made by the program's MIF to MSH converter, in a new data folder, in the fr-FR culture. Any

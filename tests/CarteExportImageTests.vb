@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 79 (helper 2's files): the map saved as an image from its dialog and as a raster by the script language, and
+''' The map saved as an image from its dialog and as a raster by the script language, and
 ''' the hover border of the map's configuration. CartesControl is hosted as 016's map window hosts it, on tests/data
 ''' turned into MSH by the program's converter in a new data folder that is the library SOURCES, in the fr-FR culture.
 ''' A job's own dialogs are answered by the test (Reponses); any other modal window is closed and its text kept in

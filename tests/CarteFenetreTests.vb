@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' The map window's jobs of issue 27 through CartesControl hosted as 016's map window hosts it (CarteDonneesTests'
+''' The map window's jobs through CartesControl hosted as 016's map window hosts it (CarteDonneesTests'
 ''' fixture): a map saved as .mic and opened again, a click selection on it, the statistics report and labels, the
 ''' line editor with the selection's data window open. Data: tests/data turned into MSH by the program's converter.
 ''' </summary>

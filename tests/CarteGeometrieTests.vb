@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The map jobs J7-J10 (layers, layout, geometry, coordinates) through CartesControl hosted as 016's map window hosts
+''' The map jobs (layers, layout, geometry, coordinates) through CartesControl hosted as 016's map window hosts
 ''' it, each started from its menu entry. The data are tests/data turned into MSH by the program's converter, in a new
 ''' data folder, in the fr-FR culture. The job's dialogs are answered by the test (Reponses); any other modal window
 ''' is closed and its text kept in Messages.
@@ -225,7 +225,7 @@ Public Class CarteGeometrieTests
     End Sub
 
     ''' <summary>
-    ''' Issue 54: the zones turned into Lambert 93 and saved under a new name (zonesl93), then the map saved as .mic and
+    ''' The zones turned into Lambert 93 and saved under a new name (zonesl93), then the map saved as .mic and
     ''' opened again: the .mic names zonesl93.msh and its zones come back (it named the degree file, outside the frame).
     ''' </summary>
     <Fact>

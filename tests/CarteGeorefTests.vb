@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The map jobs J9, J10, J12 and J23 met in a map window: the coordinates read-out and points placed from an address,
+''' The map jobs met in a map window: the coordinates read-out and points placed from an address,
 ''' rasters beside their world file, an image georeferenced and imported, the rotation dialog, a zone split (the
 ''' merge dialog is in CarteClassesTests). CartesControl is hosted as 016's map window hosts it, on tests/data turned into
 ''' MSH by the program's converter in a new data folder, in the fr-FR culture. The job's dialogs are answered by the

@@ -5,7 +5,7 @@ Imports Selrazo.Carte
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the legends of a map's classes, in the grid map of CarteGrilleTests (TYPE: A, B, A, B, A and one empty value).
+''' The legends of a map's classes, in the grid map of CarteGrilleTests (TYPE: A, B, A, B, A and one empty value).
 ''' </summary>
 Partial Public Class CarteGrilleTests
 

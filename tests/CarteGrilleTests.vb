@@ -11,7 +11,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 73 (J4, J6): smoothing, a discrete variable with a missing value, the layer list saved and read back, zones
+''' Smoothing, a discrete variable with a missing value, the layer list saved and read back, zones
 ''' looked up after a removal. CartesControl is hosted as 016's map window hosts it, on a grid of six square zones (two
 ''' rows of three, 1 degree a side) made by the program's MIF to MSH converter, in a new data folder, in the fr-FR
 ''' culture. Their table's columns, TYPE (A, B, A, B, A, empty) and RANG (N, N, N, S, S, S), have no unique value, so

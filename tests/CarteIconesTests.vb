@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Icons, a symbol used as bullet and titles drawn on the map (J7, J8, J13, issue 36), read from the drawn map's
+''' Icons, a symbol used as bullet and titles drawn on the map, read from the drawn map's
 ''' pixels where they must be: CartesControl hosted as 016's map window hosts it, the zones and towns of tests/data
 ''' turned into MSH by the program's converter, in a new data folder, in the fr-FR culture, behind the licence check
 ''' of a new install. A job's dialogs are answered by the test (Reponses); any other modal window is closed and its

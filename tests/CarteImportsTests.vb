@@ -9,7 +9,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 77: the imports of the map part on input the reviewer listed. Each PROC runs as the script language runs
+''' The imports of the map part. Each PROC runs as the script language runs
 ''' PROC name ... FINPROC, a trace opens as Fichier > Ouvrir GPX opens it, on files written in a new data folder that is a
 ''' library, in the fr-FR culture; a result is read back with the program's own MSH reader.
 ''' </summary>

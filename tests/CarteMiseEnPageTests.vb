@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 51 items 1 to 3 (J4, J7, J8): a .mic with a title, the scale bar and north arrow read back from a .mic, flows
+''' A .mic with a title, the scale bar and north arrow read back from a .mic, flows
 ''' whose ends share a longitude or a latitude. CartesControl is hosted as 016's map window hosts it, on a grid of six
 ''' square zones P1 to P6 (two rows of three, 1 degree a side) made by the program's MIF to MSH converter, in a new data
 ''' folder that is the library ESSAI, in the fr-FR culture. The job's dialogs are answered by the test (Reponses); any

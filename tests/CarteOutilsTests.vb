@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the map's tools and transformations (distance palette, north arrow, custom datum).
+''' The map's tools and transformations (distance palette, north arrow, custom datum).
 ''' CartesControl is hosted as 016's map window hosts it, on tests/data turned into MSH by the program's converter in a
 ''' new data folder that is a library, in the fr-FR culture. A job's own dialogs are answered by the test (Reponses);
 ''' any other modal window is closed and its text kept in Messages, as is an exception raised in a window's event.

@@ -10,7 +10,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' The point, object and image jobs of the map window (J7, J11, J12; issue 77): points counted per zone, a tour
+''' The point, object and image jobs of the map window: points counted per zone, a tour
 ''' exported, a group of objects deleted, an image cut into tiles. CartesControl is hosted as 016's map window hosts it,
 ''' on the zones of tests/data as the map (turned into MSH by the program's converter) in a new data folder that is a
 ''' library, in the fr-FR culture. A job's own dialogs are answered by the test (Reponses); any other modal window is

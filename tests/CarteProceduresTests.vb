@@ -9,7 +9,7 @@ Imports Selrazo.Langage
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: map procedures run from a script as the program runs them, in a map window as 016 makes it, on the
+''' Map procedures run from a script as the program runs them, in a map window as 016 makes it, on the
 ''' zones of tests/data made a base map Work.zones by PROC MIFTOMSH, numbers read with a comma (fr-FR). A message box
 ''' the map opens goes to the journal as an error and is closed.
 ''' </summary>

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 77 (J10, J11): rasters placed by a GeoTIFF's own tags and by reference files read in a culture whose decimal
+''' Rasters placed by a GeoTIFF's own tags and by reference files read in a culture whose decimal
 ''' separator is a dot, a route along a road that crosses another. CartesControl is hosted as 016's map window hosts it,
 ''' on tests/data turned into MSH by the program's converter in a new data folder that is a library, in the fr-FR
 ''' culture. Any modal window is closed and its text kept in Messages, as is an exception raised in a window's event.

@@ -10,7 +10,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' The network analyses (J11) and the Google Maps page (J14) on the maps of tests/data converted from MIF, through
+''' The network analyses and the Google Maps page on the maps of tests/data converted from MIF, through
 ''' CartesControl hosted as 016's map window hosts it, each started from its menu entry or run as the script language
 ''' runs its PROC, in a new data folder that is a library, in the fr-FR culture. Any modal window is closed and its text
 ''' kept in Messages, as is an exception of a window's event.
@@ -178,7 +178,7 @@ Public Class CarteReseauxTests
 End Class
 
 ''' <summary>
-''' The format conversions (J14), each PROC run as the script language runs PROC name ... FINPROC (the option template
+''' The format conversions, each PROC run as the script language runs PROC name ... FINPROC (the option template
 ''' cloned from the catalogue, the block's lines added, SetProcOptions), on tests/data copied into a new data folder that
 ''' is a library, in the fr-FR culture.
 ''' </summary>
@@ -310,7 +310,7 @@ Public Class CarteFormatsTests
     End Sub
 End Class
 
-''' <summary>The GPS window's trace editor and profile (J15), started from the window's own menus, on the trace of tests/data.</summary>
+''' <summary>The GPS window's trace editor and profile, started from the window's own menus, on the trace of tests/data.</summary>
 <Collection("Cynorel")>
 Public Class CarteEditeurGPSTests
     Implements IClassFixture(Of ProgrammeGPS)

@@ -11,7 +11,7 @@ Imports Selrazo.Config.Configuration
 Imports Xunit
 
 ''' <summary>
-''' Issue 75: a selection by several rectangles, a saved map reapplied as a style, a label named with an apostrophe saved
+''' A selection by several rectangles, a saved map reapplied as a style, a label named with an apostrophe saved
 ''' with the map. CartesControl is hosted as in CarteGrilleTests, on its grid of six square zones (two rows of three, 1 degree
 ''' a side) made by the program's MIF to MSH converter, in a new data folder, in the fr-FR culture.
 ''' </summary>

@@ -8,7 +8,7 @@ Imports Selrazo.Langage
 Imports Xunit
 
 ''' <summary>
-''' Issue 47 (J14): PROC MSHTOSHP as the script language runs it (TextPRG.Compile, as `Cynorel.exe file.mat 1` does), on
+''' PROC MSHTOSHP as the script language runs it (TextPRG.Compile, as `Cynorel.exe file.mat 1` does), on
 ''' the MIF of tests/data made .msh by PROC MIFTOMSH, in a new data folder that is a library, in the fr-FR culture. Any
 ''' modal window is answered OK and its text kept in Messages.
 ''' </summary>

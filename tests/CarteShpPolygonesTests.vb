@@ -8,7 +8,7 @@ Imports Selrazo.Langage
 Imports Xunit
 
 ''' <summary>
-''' Issue 47 (J14): the lengths PROC MSHTOSHP writes in a polygon shapefile, as the script language runs it on the zones
+''' The lengths PROC MSHTOSHP writes in a polygon shapefile, as the script language runs it on the zones
 ''' of tests/data made .msh by PROC MIFTOMSH, in a new data folder that is a library, in the fr-FR culture (the fixture
 ''' of CarteShpLignesTests). Any modal window is answered OK and its text kept in Messages.
 ''' </summary>

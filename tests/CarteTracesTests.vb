@@ -6,8 +6,8 @@ Imports Selrazo.Carte
 Imports Xunit
 
 ''' <summary>
-''' Issue 77: the paces of a trace set in the trace editor, and a trace chosen by a rectangle, in the GPS window of
-''' ProgrammeGPS (J15), each started from the window's own menus.
+''' The paces of a trace set in the trace editor, and a trace chosen by a rectangle, in the GPS window of
+''' ProgrammeGPS, each started from the window's own menus.
 ''' </summary>
 <Collection("Cynorel")>
 Public Class CarteTracesTests

@@ -8,7 +8,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: the simplification's tolerance in the en-US culture, through the fixture of CarteZonesTests; GPS points
+''' The simplification's tolerance in the en-US culture, through the fixture of CarteZonesTests; GPS points
 ''' imported from a table of the program, through the fixture of CartePointsTests.
 ''' </summary>
 Partial Public Class CarteZonesTests

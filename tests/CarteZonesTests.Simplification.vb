@@ -5,7 +5,7 @@ Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
 ''' <summary>
-''' J9 and J14: the simplification at a tolerance of 0, PROC MIFTOMSH of a MIF ending on a multiple polyline, through
+''' The simplification at a tolerance of 0, PROC MIFTOMSH of a MIF ending on a multiple polyline, through
 ''' the fixture of CarteZonesTests.
 ''' </summary>
 Partial Public Class CarteZonesTests

@@ -4,7 +4,7 @@ Imports Selrazo.Carte.MenuCarte
 Imports Xunit
 
 ''' <summary>
-''' Issue 47 (J5, J6): the toolbar's Données palette of a superposed layer, through the fixture of CarteZonesTests; legends
+''' The toolbar's Données palette of a superposed layer, through the fixture of CarteZonesTests; legends
 ''' anchored at the map's right edge, through the fixture of CarteCouchesTests.
 ''' </summary>
 Partial Public Class CarteZonesTests

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Issue 43 (J6, J9, J11, J12): the georeferencing window's first click, equal-count classes, the Dorling cartogram on
+''' The georeferencing window's first click, equal-count classes, the Dorling cartogram on
 ''' a Lambert 93 map, the simplification tolerance in pixels, the maximum flow after its export. CartesControl is hosted
 ''' as 016's map window hosts it, on maps made by the program's MIF to MSH converter from the test's own MIF/MID, in a
 ''' new data folder, in the fr-FR culture. The job's dialogs are answered by the test (Reponses); any other modal window
