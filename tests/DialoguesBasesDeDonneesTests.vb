@@ -11,7 +11,7 @@ Imports Xunit
 ''' key moved to another table.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class DialoguesTestsM2
+Public Class DialoguesBasesDeDonneesTests
     Implements IDisposable
 
     Private ReadOnly Programme As New CynorelFenetresTests

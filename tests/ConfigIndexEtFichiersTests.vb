@@ -11,7 +11,7 @@ Imports Xunit
 ''' Config keeps its state in the shared module Déclarations: these tests run one after another.
 ''' </summary>
 <Collection("Config")>
-Public Class ConfigTestsM2
+Public Class ConfigIndexEtFichiersTests
 
     Private Shared Function DossierVide() As String
         Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoConfig_" & Guid.NewGuid().ToString("N"))

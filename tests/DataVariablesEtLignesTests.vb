@@ -16,7 +16,7 @@ Imports Xunit
 ''' would.
 ''' </summary>
 <Collection("Config")>
-Public Class DataTestsM6
+Public Class DataVariablesEtLignesTests
 
     Private ReadOnly D As String
 

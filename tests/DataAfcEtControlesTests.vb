@@ -11,7 +11,7 @@ Imports Xunit
 ''' table picker.
 ''' </summary>
 <Collection("Config")>
-Public Class DataTestsM5
+Public Class DataAfcEtControlesTests
     Private ReadOnly Donnees As New DataTests
 
     ''' <summary>

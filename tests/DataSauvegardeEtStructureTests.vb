@@ -10,7 +10,7 @@ Imports Xunit
 ''' changed in the data table window.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class DataTestsM2
+Public Class DataSauvegardeEtStructureTests
 
     ''' <summary>
     ''' Base active > Sauvegarder with "Syntaxe SQL" and without "Inclure les DROP", then Restaurer: the Create Table,

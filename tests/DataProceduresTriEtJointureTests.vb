@@ -13,7 +13,7 @@ Imports Xunit
 ''' keys or columns meet the cases that went wrong, in a new data folder as in DataProceduresTests.
 ''' </summary>
 <Collection("Config")>
-Public Class DataProceduresTestsM2
+Public Class DataProceduresTriEtJointureTests
     Implements IDisposable
 
     Private ReadOnly D As String

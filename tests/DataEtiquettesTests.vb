@@ -8,7 +8,7 @@ Imports Xunit
 ''' Table attributaire menu once the map's labels are drawn.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class DataTestsM3
+Public Class DataEtiquettesTests
 
     ''' <summary>
     ''' A map opened (zones.msh), Analyses > Étiquettes..., Ajouter, NOM, Appliquer; then Table attributaire >

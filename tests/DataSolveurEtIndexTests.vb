@@ -4,7 +4,7 @@ Imports Xunit
 ''' Issue 69: the embedded database's WHERE solver and its indexes kept in step with an edited row.
 ''' </summary>
 <Collection("Config")>
-Public Class DataTestsM4
+Public Class DataSolveurEtIndexTests
 
     ''' <summary>
     ''' A row of a base's table edited in the data table window (Modifs hands it to UpdateRow with the changed
