@@ -12,7 +12,7 @@ Public Class DataSolveurEtIndexTests
     ''' </summary>
     <Fact>
     Public Sub UneLigneModifieeSeRetrouveParSesIndex()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("ALTER TABLE ARTICLES ADD INDEX IDX_RAYON (RAYON)")
         Dim Articles = SELRAZO.Data.Declarations.DataBases.Item("BOUTIQUE").Item("ARTICLES")
         Dim Changees As New SELRAZO.Data.Database.Index.MyRowIDArray
@@ -32,7 +32,7 @@ Public Class DataSolveurEtIndexTests
     ''' </summary>
     <Fact>
     Public Sub UnEtQueLeSolveurNeLitPasGardeSaPremierePartie()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("SELECT REF FROM ARTICLES WHERE PRIX + 0 > 3 And NOT (RAYON = 'HYG')")
         Assert.Equal("A02", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
     End Sub

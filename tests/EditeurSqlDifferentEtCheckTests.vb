@@ -6,7 +6,7 @@ Imports Xunit
 ''' Issue 46: '&lt;&gt;' in a WHERE of the embedded database, and a CHECK constraint added by ALTER TABLE.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM3
+Public Class EditeurSqlDifferentEtCheckTests
 
     ''' <summary>A base of 7 articles, one of RAYON 'BOU', indexed on REF.</summary>
     Friend Shared Function Articles() As DataTests

@@ -12,7 +12,7 @@ Imports Xunit
 ''' key at a time in the SQL editor.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class EditeurSqlTestsM2
+Public Class EditeurSqlFenetresTests
 
     ''' <summary>
     ''' Données: a search (right click > Rechercher, NOM, 'ren', Rechercher, Fermer), then right click > Structure de

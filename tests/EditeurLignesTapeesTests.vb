@@ -8,7 +8,7 @@ Imports Xunit
 ''' ';' sent as Mono sends the key of the French layout (Oem1; Windows sends OemPeriod).
 ''' </summary>
 <Collection("Cynorel")>
-Public Class EditeurTestsM3
+Public Class EditeurLignesTapeesTests
 
     ''' <summary>Types Texte in an editor a key at a time, each text box event raised as the key raises it.</summary>
     Private Shared Sub Tape(ByVal RT As RichTextBox, ByVal Texte As String)

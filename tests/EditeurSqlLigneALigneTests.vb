@@ -5,14 +5,14 @@ Imports Xunit
 ''' fr-FR culture of DataTests does not take as a number), with the indexed column REF selected.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM6
+Public Class EditeurSqlLigneALigneTests
 
     ''' <summary>
     ''' The index of the source table is rebuilt on the result at the selected column's number, counted from 1.
     ''' </summary>
     <Fact>
     Public Sub UnWhereAvecUnNombreAPointDonneLesLignesEtLeurIndex()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         For Each Cas As String() In {New String() {"PRIX > 3.3", "A03 A04"},
                                       New String() {"PRIX < 2.5 And RAYON = 'FRU'", "A01"}}
             T.Sql("SELECT REF FROM ARTICLES WHERE " & Cas(0))

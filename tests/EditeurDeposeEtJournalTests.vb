@@ -10,7 +10,7 @@ Imports Xunit
 ''' from another program, Copy then Undo, a journal longer than one page, one line of the journal copied.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurTestsM5
+Public Class EditeurDeposeEtJournalTests
 
     ''' <summary>Raises a drag event of the text box with Data, as a drop from another program raises it.</summary>
     Private Shared Sub Depose(ByVal RT As RichTextBox, ByVal Evenement As String, ByVal Data As DragEventArgs)

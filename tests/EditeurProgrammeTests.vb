@@ -7,7 +7,7 @@ Imports Xunit
 ''' (Activer la colorisation), a script typed a key at a time.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class EditeurTestsM2
+Public Class EditeurProgrammeTests
 
     ''' <summary>Types Texte in the script editor a key at a time, each text box event raised as the key raises it.</summary>
     Private Shared Function Tape(ByVal Texte As String) As RichTextBox

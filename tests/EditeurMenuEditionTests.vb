@@ -8,7 +8,7 @@ Imports Xunit
 ''' Effacer tout after a run, then statements typed a key at a time; a right click in the editors.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class EditeurTestsM4
+Public Class EditeurMenuEditionTests
 
     ''' <summary>Types Texte in the SQL editor a key at a time, each text box event raised as the key raises it.</summary>
     Private Shared Sub Tape(ByVal RT As RichTextBox, ByVal Texte As String)

@@ -5,7 +5,7 @@ Imports Xunit
 ''' the index solves to an expression that only the parser reads.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM7
+Public Class EditeurSqlJointureEtIndexTests
 
     ''' <summary>
     ''' With an index on a column of ON, the join copies each side's row as bytes, row number included:
@@ -14,7 +14,7 @@ Public Class EditeurSqlTestsM7
     ''' </summary>
     <Fact>
     Public Sub UneJointureSurUneTableIndexeeDonneDesLignesEntieres()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOMRAYON VARCHAR(20))", "ALTER TABLE RAYONS ADD INDEX IDX_RAYON (RAYON)")
         For Each R As String In {"'FRU','Fruits'", "'HYG','Hygiene'", "'BOU','Boulangerie'"}
             T.Sql("INSERT INTO RAYONS (RAYON,NOMRAYON) VALUES (" & R & ")")
@@ -33,7 +33,7 @@ Public Class EditeurSqlTestsM7
     ''' </summary>
     <Fact>
     Public Sub UnUpdateDeLaColonneIndexeeEstTrouveParLIndex()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("UPDATE ARTICLES SET REF = 'A99' WHERE LIBELLE = 'Pomme'", "SELECT LIBELLE FROM ARTICLES WHERE REF = 'A99'")
         Assert.Equal("Pomme", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
     End Sub
@@ -43,7 +43,7 @@ Public Class EditeurSqlTestsM7
     ''' </summary>
     <Fact>
     Public Sub UnBulkValuesSuitLOrdreDesColonnesListees()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("INSERT INTO ARTICLES (LIBELLE,RAYON,REF,PRIX) BULK VALUES ('Miel','EPI','A08',6)",
               "SELECT REF, LIBELLE FROM ARTICLES WHERE RAYON = 'EPI'")
         Assert.Equal("A06 Riz|A07 Sel|A08 Miel", String.Join("|", T.Resultat().Select(Function(L) L(0).Trim & " " & L(1).Trim)))
@@ -76,7 +76,7 @@ Public Class EditeurSqlTestsM7
     ''' </summary>
     <Fact>
     Public Sub UnOuAvecUneExpressionGardeSesLignes()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("SELECT REF FROM ARTICLES WHERE RAYON = 'FRU' Or PRIX + 0 > 3")
         Assert.Equal("A01 A02 A03 A04", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim)))
     End Sub

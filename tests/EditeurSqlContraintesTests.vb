@@ -9,12 +9,12 @@ Imports Xunit
 ''' again, by the program's start too; a DEFAULT goes on its own column.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM8
+Public Class EditeurSqlContraintesTests
 
     ''' <summary>A CHECK added, then dropped, each time kept once the bases are opened again.</summary>
     <Fact>
     Public Sub UneContrainteCheckAjouteeResteApresReouverture()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("CREATE TABLE STOCKS (REF VARCHAR(3), QTE DOUBLE)",
               MyEditeurFonctions.NettoyeSyntaxe("Alter Table STOCKS Add Constraint CK_Q Check (QTE >= 0)", True))
         T.NouvellesBases()
@@ -31,7 +31,7 @@ Public Class EditeurSqlTestsM8
     ''' </summary>
     <Fact>
     Public Sub UneValeurParDefautAjouteeVaSurSaColonneEtReste()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("CREATE TABLE STK2 (REF VARCHAR(3), QTE DOUBLE, DEPOT VARCHAR(10))",
               MyEditeurFonctions.NettoyeSyntaxe("Alter Table STK2 Add Constraint DF_Q Default (0) For QTE", True),
               MyEditeurFonctions.NettoyeSyntaxe("Alter Table STK2 Add Constraint DF_D Default ('Nord') For DEPOT", True))
@@ -47,7 +47,7 @@ Public Class EditeurSqlTestsM8
     ''' </summary>
     <Fact>
     Public Sub UnDumpSansDropGardeLesLonguesContraintes()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         Dim Dossier2 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique2")
         IO.Directory.CreateDirectory(Dossier2)
         T.Sql("CREATE TABLE LIVRAISONS_ENTREPOT_PORT (CODE VARCHAR(3), QUANTITE_LIVREE DOUBLE, ZONE_LIVRAISON VARCHAR(20))",
@@ -66,7 +66,7 @@ Public Class EditeurSqlTestsM8
     ''' </summary>
     <Fact>
     Public Sub UnDumpBinaireSansDropGardeLaLongueVueEtLIndex()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         Dim Dossier3 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique3")
         IO.Directory.CreateDirectory(Dossier3)
         T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOM VARCHAR(20))", "INSERT INTO RAYONS (RAYON,NOM) VALUES ('FRU','Fruits')",
@@ -90,7 +90,7 @@ Public Class EditeurSqlTestsM8
     ''' </summary>
     <Fact>
     Public Sub DesClesFaitesParScriptPassentLeDumpEtLaReouverture()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         Dim Dossier4 As String = IO.Path.Combine(Déclarations.AppRacine, "Boutique4")
         IO.Directory.CreateDirectory(Dossier4)
         T.Sql("CREATE TABLE RAYONS (RAYON VARCHAR(3), NOM VARCHAR(20))", "CREATE TABLE PRODUITS (CODE VARCHAR(3), RAYON VARCHAR(3))",
@@ -112,7 +112,7 @@ Public Class EditeurSqlTestsM8
     ''' </summary>
     <Fact>
     Public Sub UneContrainteLueAuDemarrageDuProgrammeSApplique()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         T.Sql("CREATE TABLE STOCKS (REF VARCHAR(3), QTE DOUBLE)", "ALTER TABLE STOCKS ADD CONSTRAINT CK_Q CHECK (QTE < 100)")
         ' What the start sets for the whole process, put back for the tests that follow.
         Dim Etat As Object() = {Déclarations.CONFIG, Selrazo.Langage.m_FonctionsDivers.TextPRG, Déclarations.Encodings,

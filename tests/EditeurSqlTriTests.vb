@@ -8,7 +8,7 @@ Imports Xunit
 ''' PROC TRI and views' statements come back to the language as the program's start joins them (MyStart).
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM4
+Public Class EditeurSqlTriTests
 
     ''' <summary>Runs the statements on base GEO (VILLES, 4 towns); gives the journal and the rows of each result shown.</summary>
     Private Shared Function Execute(ParamArray Instructions() As String) As (Journal As List(Of String), Resultats As List(Of String))

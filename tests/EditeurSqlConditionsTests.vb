@@ -4,7 +4,7 @@ Imports Xunit
 ''' Several conditions on one column in one AND of a WHERE of the embedded database.
 ''' </summary>
 <Collection("Config")>
-Public Class EditeurSqlTestsM5
+Public Class EditeurSqlConditionsTests
 
     ''' <summary>
     ''' Each condition keeps its rows: a second one that does not close a range with the first is not lost, nor is
@@ -12,7 +12,7 @@ Public Class EditeurSqlTestsM5
     ''' </summary>
     <Fact>
     Public Sub DeuxConditionsSurUneColonneGardentChacuneLeursLignes()
-        Dim T As DataTests = EditeurSqlTestsM3.Articles()
+        Dim T As DataTests = EditeurSqlDifferentEtCheckTests.Articles()
         For Each Cas As String() In {New String() {"RAYON <> 'BOU' And RAYON <> 'EPI'", "A01 A02 A03 A04"},
                                       New String() {"PRIX > 4 And PRIX > 2", "A03 A04"},
                                       New String() {"RAYON = 'BOU' And RAYON = 'EPI'", ""},
