@@ -14,7 +14,7 @@ Imports Xunit
 ''' run one after another with the other Config tests.
 ''' </summary>
 <Collection("Config")>
-Public Class UtilitiesTestsM4
+Public Class UtilitiesStylesTests
 
     Private Shared Sub DossierVide()
         Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoUtilitiesM4_" & Guid.NewGuid().ToString("N"))

@@ -13,7 +13,7 @@ Imports Xunit
 ''' state: these tests run one after another with the other Config tests.
 ''' </summary>
 <Collection("Config")>
-Public Class UtilitiesTestsM2
+Public Class UtilitiesBornesEtTextesTests
 
     Private Shared Function Bibliotheque() As String
         Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")

@@ -15,7 +15,7 @@ Imports Xunit
 ''' by the stand-in server (ServeurLocal).
 ''' </summary>
 <Collection("Config")>
-Public Class GeocodageTestsM2
+Public Class GeocodageJointuresTests
     Implements IDisposable
 
     Private ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "geocodagem2-" & Guid.NewGuid.ToString("N"))

@@ -9,7 +9,7 @@ Imports Xunit
 ''' mouse readout, through the program's own controls.
 ''' </summary>
 <Collection("Config")>
-Public Class GraphTestsM5
+Public Class GraphAssistantEtSourisTests
 
     ''' <summary>
     ''' The scatter tab: the Y variables chosen are taken and written in the procedure (the point items were looked up as

@@ -11,7 +11,7 @@ Imports Xunit
 ''' fields set, their handlers raised.
 ''' </summary>
 <Collection("Config")>
-Public Class UtilitiesTestsM3
+Public Class UtilitiesDialoguesTests
 
     Private Shared Function DossierVide() As String
         Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoUtilitiesM3_" & Guid.NewGuid().ToString("N"))

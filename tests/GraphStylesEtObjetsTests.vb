@@ -8,7 +8,7 @@ Imports Xunit
 ''' named with an ampersand, and moving an item after a press beside it.
 ''' </summary>
 <Collection("Config")>
-Public Class GraphTestsM6
+Public Class GraphStylesEtObjetsTests
 
     ''' <summary>
     ''' Removing the active graph, or one before it, leaves the active index on a graph of the list (the index was

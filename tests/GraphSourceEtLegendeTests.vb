@@ -13,10 +13,10 @@ Imports Xunit
 ''' <summary>
 ''' Issue 51 (J22): a bar chart of PROC GRAPH from an own table of fruits (ABRICOTS, POMME, POIRE by year), with its
 ''' series legend, saved as .mmg and named on the command line: the program started as Main starts it opens it in the
-''' main window's Load (see GraphTestsM2). The modal windows are answered as the user answers them.
+''' main window's Load (see GraphAnnulerEtExportTests). The modal windows are answered as the user answers them.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class GraphTestsM4
+Public Class GraphSourceEtLegendeTests
     Implements IDisposable
 
     Private ReadOnly Cle As New CleCynorel

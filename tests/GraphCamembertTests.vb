@@ -11,11 +11,11 @@ Imports Xunit
 
 ''' <summary>
 ''' A pie of PROC GRAPH without MinMax, from an own table, with a title, saved as .mmg and named on the command line:
-''' the program started as Main starts it opens it in the main window's Load (see GraphTestsM2). Each test then uses it
+''' the program started as Main starts it opens it in the main window's Load (see GraphAnnulerEtExportTests). Each test then uses it
 ''' from the chart window; the modal windows are answered as the user answers them, and their titles kept.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class GraphTestsM3
+Public Class GraphCamembertTests
     Implements IDisposable
 
     Private ReadOnly Cle As New CleCynorel

@@ -12,7 +12,7 @@ Imports Xunit
 ''' configuration, loaded once.
 ''' </summary>
 <Collection("Config")>
-Public Class ParseurTestsM2
+Public Class ParseurFormulesEtStructuresTests
     Private Shared Verrou As New Object
 
     Public Sub New()

@@ -15,7 +15,7 @@ Imports Xunit
 ''' window; the modal windows are answered as the user answers them.
 ''' </summary>
 <Collection("Cynorel")>
-Public Class GraphTestsM2
+Public Class GraphAnnulerEtExportTests
     Implements IDisposable
 
     Private ReadOnly Cle As New CleCynorel

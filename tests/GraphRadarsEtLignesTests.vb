@@ -7,7 +7,7 @@ Imports Xunit
 ''' COULEURS library they are named after.
 ''' </summary>
 <Collection("Config")>
-Public Class GraphTestsM7
+Public Class GraphRadarsEtLignesTests
 
     ''' <summary>
     ''' A second series shorter than the axes (YValues2 is not counted against XValues) is drawn, its missing values

@@ -13,7 +13,7 @@ Imports Xunit
 ''' in LangageTests: TextPRG.Compile in a new data folder, numbers read with a comma.
 ''' </summary>
 <Collection("Config")>
-Public Class LangageTestsM2
+Public Class LangageBranchesTests
     Implements IDisposable
 
     Private ReadOnly Journal As New List(Of String)

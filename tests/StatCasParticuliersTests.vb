@@ -14,7 +14,7 @@ Imports Xunit
 ''' hierarchical classification after its first merges. The procedures run as in StatTests.
 ''' </summary>
 <Collection("Config")>
-Public Class StatTestsM2
+Public Class StatCasParticuliersTests
 
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
