@@ -6,7 +6,7 @@ Imports SELRAZO.Graph
 Imports Xunit
 
 ''' <summary>
-''' Issue 35: AND in a WHERE of the embedded database, Enter in the SQL editor, Undo and Redo of the
+''' AND in a WHERE of the embedded database, Enter in the SQL editor, Undo and Redo of the
 ''' chart window.
 ''' </summary>
 <Collection("Config")>

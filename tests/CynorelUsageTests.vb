@@ -128,8 +128,8 @@ Public Class CynorelUsageTests
     End Function
 
     ''' <summary>
-    ''' Issue 58: on a table of the database tree, Contraintes > Valeur par défaut... and Contrainte de vérification...
-    ''' act on the next insert of the same session; Supprimer on their nodes (issue 64: and on a foreign key's and a
+    ''' On a table of the database tree, Contraintes > Valeur par défaut... and Contrainte de vérification...
+    ''' act on the next insert of the same session; Supprimer on their nodes (and on a foreign key's and a
     ''' stored query's) lasts once the bases are opened again.
     ''' </summary>
     <Fact>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 69: the embedded database's WHERE solver and its indexes kept in step with an edited row.
+''' The embedded database's WHERE solver and its indexes kept in step with an edited row.
 ''' </summary>
 <Collection("Config")>
 Public Class DataSolveurEtIndexTests

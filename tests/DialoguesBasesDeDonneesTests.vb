@@ -6,7 +6,7 @@ Imports Selrazo.Data.Formes.Database
 Imports Xunit
 
 ''' <summary>
-''' Issue 69: the database window's tree and the dialogs its menus open, on the main window started as Main starts it
+''' The database window's tree and the dialogs its menus open, on the main window started as Main starts it
 ''' (the fixture of CynorelFenetresTests): tables imported from the base's folder, names a base already uses, a foreign
 ''' key moved to another table.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports SELRAZO.Config
 Imports Xunit
 
 ''' <summary>
-''' Issue 50 item 2: a CHECK or DEFAULT added by ALTER TABLE ... ADD CONSTRAINT, as the SQL editor writes it, is
+''' A CHECK or DEFAULT added by ALTER TABLE ... ADD CONSTRAINT, as the SQL editor writes it, is
 ''' saved to the base's system files (and so is a DROP CONSTRAINT) and still in force once the bases are opened
 ''' again, by the program's start too; a DEFAULT goes on its own column.
 ''' </summary>
@@ -42,7 +42,7 @@ Public Class EditeurSqlContraintesTests
     End Sub
 
     ''' <summary>
-    ''' Issues 55 and 58: a dump with NODROP SQL keeps a text default and a CHECK whose lines are longer than 127
+    ''' A dump with NODROP SQL keeps a text default and a CHECK whose lines are longer than 127
     ''' characters, and the base restored from it has them in force (the default as the text it was).
     ''' </summary>
     <Fact>
@@ -61,7 +61,7 @@ Public Class EditeurSqlContraintesTests
     End Sub
 
     ''' <summary>
-    ''' Issue 61: a binary dump with NODROP keeps a view and an index header longer than 127 characters, and the
+    ''' A binary dump with NODROP keeps a view and an index header longer than 127 characters, and the
     ''' table dumped after that index; the restored base has all three.
     ''' </summary>
     <Fact>
@@ -84,7 +84,7 @@ Public Class EditeurSqlContraintesTests
     End Sub
 
     ''' <summary>
-    ''' Issue 61: a primary key and a foreign key made by ALTER TABLE are saved, carried by a dump (the child table,
+    ''' A primary key and a foreign key made by ALTER TABLE are saved, carried by a dump (the child table,
     ''' made after its parent, comes first in it), and the restored base, opened again, still refuses a duplicate
     ''' key and a row with no parent.
     ''' </summary>

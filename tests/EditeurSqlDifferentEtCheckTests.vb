@@ -3,7 +3,7 @@ Imports SELRAZO.Config
 Imports Xunit
 
 ''' <summary>
-''' Issue 46: '&lt;&gt;' in a WHERE of the embedded database, and a CHECK constraint added by ALTER TABLE.
+''' '&lt;&gt;' in a WHERE of the embedded database, and a CHECK constraint added by ALTER TABLE.
 ''' </summary>
 <Collection("Config")>
 Public Class EditeurSqlDifferentEtCheckTests

@@ -10,7 +10,7 @@ Imports Selrazo.Parseur
 Imports Xunit
 
 ''' <summary>
-''' Issue 79: a table geocoded as the geocoding window runs it (MyGeocode with the window's arguments), against the
+''' A table geocoded as the geocoding window runs it (MyGeocode with the window's arguments), against the
 ''' bundled town list, in the TEMP library of a new data folder, in the fr-FR culture. The web service is answered
 ''' by the stand-in server (ServeurLocal).
 ''' </summary>

@@ -5,7 +5,7 @@ Imports Selrazo.Graph
 Imports Xunit
 
 ''' <summary>
-''' Issue 73 (J22): the chart assistant's scatter and function tabs, a new axis made from the chart's menu, and the
+''' The chart assistant's scatter and function tabs, a new axis made from the chart's menu, and the
 ''' mouse readout, through the program's own controls.
 ''' </summary>
 <Collection("Config")>

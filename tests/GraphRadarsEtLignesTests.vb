@@ -3,7 +3,7 @@ Imports Selrazo.Graph
 Imports Xunit
 
 ''' <summary>
-''' Charts (J22): radars, lines and points as PROC GRAPH and the chart window use them, and the style files of the
+''' Charts: radars, lines and points as PROC GRAPH and the chart window use them, and the style files of the
 ''' COULEURS library they are named after.
 ''' </summary>
 <Collection("Config")>

@@ -11,7 +11,7 @@ Imports Selrazo.Parseur
 Imports Xunit
 
 ''' <summary>
-''' Issue 51 (J22): a bar chart of PROC GRAPH from an own table of fruits (ABRICOTS, POMME, POIRE by year), with its
+''' A bar chart of PROC GRAPH from an own table of fruits (ABRICOTS, POMME, POIRE by year), with its
 ''' series legend, saved as .mmg and named on the command line: the program started as Main starts it opens it in the
 ''' main window's Load (see GraphAnnulerEtExportTests). The modal windows are answered as the user answers them.
 ''' </summary>
@@ -122,7 +122,7 @@ Public Class GraphSourceEtLegendeTests
     End Function
 
     ''' <summary>
-    ''' Item 4: the bars selected, Objets > Propriétés..., Données, Source de données: the window shows the chart's
+    ''' The bars selected, Objets > Propriétés..., Données, Source de données: the window shows the chart's
     ''' table, WORK.fruits (TableDrop split the table's path at its last backslash, which a path of this machine has not:
     ''' ArgumentOutOfRangeException in the window's Load, the program ended).
     ''' </summary>
@@ -140,7 +140,7 @@ Public Class GraphSourceEtLegendeTests
     End Sub
 
     ''' <summary>
-    ''' Item 5: the series legend, as the opened chart drew it, is as wide as its bullet and its longest label,
+    ''' The series legend, as the opened chart drew it, is as wide as its bullet and its longest label,
     ''' ABRICOTS (each label was measured by the text drawn last, so the box was as wide as that one).
     ''' </summary>
     <Fact>
