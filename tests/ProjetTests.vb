@@ -296,4 +296,26 @@ Public Class ProjetTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The menu of a link, right-clicked while the link is selected, does nothing once a click
+    ''' elsewhere has dropped the link.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuDuLienApresDeselectionNeFaitRien()
+        Dim Don As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Filtre As IOutil = Ajoute(TypeOutil.Filtre, 380, 60)
+        Lie(Don, Filtre)
+        For Each Bouton As MouseButtons In {MouseButtons.Left, MouseButtons.Right}
+            Souris("OnMouseDown", Bouton, 220, 60)
+            Souris("OnMouseUp", Bouton, 220, 60)
+        Next
+        Dim Menu As ContextMenuStrip = Canevas.ContextMenuStrip
+        Souris("OnMouseDown", MouseButtons.Left, 220, 300)
+        Souris("OnMouseUp", MouseButtons.Left, 220, 300)
+        Menu.Show(0, 0)
+        Menu.Items(0).PerformClick()
+        Menu.Close()
+        Assert.Null(Canevas.mSelLien)
+    End Sub
+
 End Class

@@ -863,7 +863,7 @@ Private Shared Function SendScrollPosMessage(ByVal hWnd As IntPtr, ByVal Msg As 
         ' ContexteMenuLien.
         Dim Index As Integer = TM.GetCurrentParent.Items.IndexOf(TM)
         Select Case Index
-            Case 0 : mSelLien.SetProprietes()
+            Case 0 : If mSelLien IsNot Nothing Then mSelLien.SetProprietes()
             Case 1
                 If mSelLien IsNot Nothing Then
                     mOutils.RemoveLien(mSelLien)
