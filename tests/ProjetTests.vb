@@ -318,4 +318,23 @@ Public Class ProjetTests
         Assert.Null(Canevas.mSelLien)
     End Sub
 
+    ''' <summary>
+    ''' A join of a background and a data source gives later steps the variables of both, and
+    ''' leaves the background's own list as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub JointureDonneSesVariablesSansChangerLeFond()
+        Dim Fond As IOutil = Ajoute(TypeOutil.FondDeCarte, 60, 60)
+        Dim Don As IOutil = Ajoute(TypeOutil.FichierDonnees, 60, 250)
+        Dim Jointure As IOutil = Ajoute(TypeOutil.Jointure, 300, 150)
+        Dim VarsFond As New MyVariables
+        VarsFond.Add("CODE", "C", "", "Code", 4)
+        CType(Fond, IDiscretisable).Variables = VarsFond
+        CType(Don, IJointurable).Variables = Villes.VariablesAttributs
+        Lie(Fond, Jointure)
+        Lie(Don, Jointure)
+        Assert.Equal(3, CType(Jointure, IDiscretisable).Variables.Count)
+        Assert.Equal(1, VarsFond.Count)
+    End Sub
+
 End Class

@@ -384,7 +384,7 @@ Namespace Outils
                 ' names. Returns Nothing unless both steps are linked and both lists are defined.
                 If Parent.CleExiste(IOFond) AndAlso Parent.CleExiste(IODonnees) Then
                     If GetIOFond.Variables IsNot Nothing And GetIODonnees.Variables IsNot Nothing Then
-                        Dim FondVariables As Parseur.MyVariables = GetIOFond.Variables
+                        Dim FondVariables As Parseur.MyVariables = CType(GetIOFond.Variables.Clone, Parseur.MyVariables)
                         For i = 0 To GetIODonnees.Variables.Count - 1
                             If Not FondVariables.VariableExiste(GetIODonnees.Variables.Item(i).Nom) Then
                                 FondVariables.Add(GetIODonnees.Variables.Item(i))
