@@ -337,4 +337,24 @@ Public Class ProjetTests
         Assert.Equal(1, VarsFond.Count)
     End Sub
 
+    ''' <summary>
+    ''' The colours of a copied fill-colour tool, changed through its dialog, leave the original's
+    ''' script as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub CopieDesCouleursSeRegleSeule()
+        Dim Fond As IOutil = Ajoute(TypeOutil.FondDeCarte, 60, 60)
+        Dim Couleurs As IOutil = Ajoute(TypeOutil.RemplissageCouleurs, 300, 60)
+        CType(Fond, IDiscretisable).Variables = New MyVariables
+        Lie(Fond, Couleurs)
+        Dim Copie As IOutil = CType(Couleurs.Clone, IOutil)
+        Repondre(Of SELRAZO.Utilities.Formes.Proprietes.BackZonesSimple)(Sub(F)
+                                                                            F.mBack.Interieur.IsBack = True
+                                                                            F.mBack.Interieur.Col1 = Color.Red
+                                                                        End Sub)
+        Copie.SetProprietes()
+        Assert.Contains("COLOR1 = Red", CType(Copie, ISelectionnable).GenereSyntaxe)
+        Assert.DoesNotContain("COLOR1 = Red", CType(Couleurs, ISelectionnable).GenereSyntaxe)
+    End Sub
+
 End Class

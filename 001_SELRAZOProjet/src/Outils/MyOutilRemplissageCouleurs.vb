@@ -192,7 +192,7 @@ Namespace Outils
             Dim Outil As New MyOutilRemplissageCouleurs
             '-- Propriétés de MyOutilFactory --
             Outil.IOFond = Me.IOFond
-            Outil.mBack = Me.mBack
+            Outil.mBack = CType(Me.mBack.Clone, MyBackground)
             '-- Propriétés de MyIO --
             Outil.Oc = Parent
             Outil.Cle = Cle
