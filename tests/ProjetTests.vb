@@ -319,6 +319,29 @@ Public Class ProjetTests
     End Sub
 
     ''' <summary>
+    ''' The Propriétés item of a selected link opens its dialog, whose label comes back to the link.
+    ''' </summary>
+    <Fact>
+    Public Sub ProprietesDuLienSelectionneRenommentLeLien()
+        Lie(Ajoute(TypeOutil.FichierDonnees, 60, 60), Ajoute(TypeOutil.Filtre, 380, 60))
+        For Each Bouton As MouseButtons In {MouseButtons.Left, MouseButtons.Right}
+            Souris("OnMouseDown", Bouton, 220, 60)
+            Souris("OnMouseUp", Bouton, 220, 60)
+        Next
+        Dim Lien As MyLien = Canevas.mSelLien
+        Repondre(Of Formes.Proprietes.Lien)(
+            Sub(F)
+                F.TLibelle.Text = "Vers le filtre"
+                CType(Controle(Of Control)(F, "Button1"), IButtonControl).PerformClick()
+            End Sub)
+        Dim Menu As ContextMenuStrip = Canevas.ContextMenuStrip
+        Menu.Show(0, 0)
+        Menu.Items(0).PerformClick()
+        Menu.Close()
+        Assert.Equal("Vers le filtre", Lien.Texte)
+    End Sub
+
+    ''' <summary>
     ''' A join of a background and a data source gives later steps the variables of both, and
     ''' leaves the background's own list as it was.
     ''' </summary>

@@ -13,7 +13,7 @@ Public Class Lien
         If Not L Is Nothing Then
             ' Later edits are made on the result of L.Clone.
             mLien = L.Clone
-            Back.Back = mLien.F.Interieur
+            Back.Back = New Utilities.Dessin.MyBackground(False) With {.Interieur = mLien.F.Interieur}
             TLibelle.Text = mLien.Texte
         End If
     End Sub
@@ -33,7 +33,7 @@ Public Class Lien
     Private Sub Back_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Back.Click
         ' The button image is refreshed only when SetFlecheSimple returns True.
         If mLien IsNot Nothing AndAlso mLien.F.SetFlecheSimple Then
-            Me.Back.Back = mLien.F.Interieur
+            Me.Back.Back = New Utilities.Dessin.MyBackground(False) With {.Interieur = mLien.F.Interieur}
         End If
     End Sub
 End Class
