@@ -80,6 +80,15 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' The open dialog's shell record has the fixed name buffers the shell writes into, so the
+    ''' size it passes covers them.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenFileReserveLesNomsDuShell()
+        Assert.True(Runtime.InteropServices.Marshal.SizeOf(GetType(Selrazo.Windows.Forms.Librairies.OpenFile.SHFILEINFO)) >= IntPtr.Size + 8 + 260 + 80)
+    End Sub
+
+    ''' <summary>
     ''' The import assistant's preview draws a table of more lines than a 16-bit offset holds.
     ''' </summary>
     <Fact>

@@ -32,8 +32,8 @@ Public Class OpenFile
         Public hIcon As IntPtr ' : icône
         Public iIcon As Integer ' : index de l'icône
         Public dwAttributes As Integer ' : SFGAO_ flags
-        Public szDisplayName As String ' : nom d'affichage (ou chemin)
-        Public szTypeName As String ' : type de fichier
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String ' : nom d'affichage (ou chemin)
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String ' : type de fichier
     End Structure
 
     Public Declare Function SHGetFileInfo Lib "shell32.dll" _
