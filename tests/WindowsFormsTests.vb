@@ -89,6 +89,24 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' With a single file type, a name typed with another extension gets the type's extension.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveFileAjouteLExtensionDuTypeUnique()
+        Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoLib_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(D)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("PLANS", D)
+        Using S As New Selrazo.Windows.Forms.Librairies.SaveFile
+            S.Filter = Déclarations.LANGMESSAGES.GetStringByNumber("Filtre.1")
+            S.InitialLibrairie = "PLANS"
+            S.NomFichier = "Lyon.2024"
+            S.Show()
+            CType(S.Controls.Find("Button2", True)(0), System.Windows.Forms.Button).PerformClick()
+            Assert.Equal(Path.Combine(D, "Lyon.2024.mic"), S.FileName)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The import assistant's preview draws a table of more lines than a 16-bit offset holds.
     ''' </summary>
     <Fact>

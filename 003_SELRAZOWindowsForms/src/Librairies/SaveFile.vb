@@ -444,10 +444,10 @@ Namespace Librairies
 
             Dim IsExtValide As Boolean = False
 
-            If Me.mFilter <> "*" And Tab.Length = 1 Then
+            If Me.mFilter = "*" And Tab.Length = 1 Then
                 IsExtValide = True
             ElseIf Me.mFilter <> "*.*" And Tab.Length = 1 Then
-                If Me.mFileName.ToLower.EndsWith(ExtActif) Then
+                If Me.IsExtensionOK(Path.GetExtension(Me.mFileName)) Then
                     IsExtValide = True
                 Else
                     Me.mFileName &= ExtActif
