@@ -107,6 +107,22 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' A file index built in descending order sorts the names from Z to A.
+    ''' </summary>
+    <Fact>
+    Public Sub IndexDeFichiersDansLOrdreDescendant()
+        Dim Desc As New Selrazo.Config.Index.MyOrderValueArray
+        Desc.Add(Selrazo.Config.Index.MyIndexValueFactory.SortOrder.Desc)
+        Dim D As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "SelrazoLib_" & Guid.NewGuid().ToString("N"))).FullName
+        Dim V = {"Albi.mic", "Caen.mic", "Brest.mic"}.Select(Function(N)
+                                                                 File.WriteAllText(Path.Combine(D, N), "x")
+                                                                 Return New Selrazo.Windows.Forms.MyFileInfoIndexValue(New Selrazo.Windows.Forms.MyFileInfo(New FileInfo(Path.Combine(D, N))), Desc)
+                                                             End Function).ToArray
+        Array.Sort(V, New Selrazo.Windows.Forms.MyFileInfoIndexValueComparer)
+        Assert.Equal({"Caen.mic", "Brest.mic", "Albi.mic"}, V.Select(Function(I) CType(I.Item(0), Selrazo.Windows.Forms.MyFileInfo).Name))
+    End Sub
+
+    ''' <summary>
     ''' The import assistant's preview draws a table of more lines than a 16-bit offset holds.
     ''' </summary>
     <Fact>

@@ -458,7 +458,7 @@ Public Class MyFileInfoIndexValue
         ' Fi is stored as it is, without a copy.
         T.Add(Fi)
         TOrder = New MyOrderValueArray()
-        TOrder.Add(MyIndexValueFactory.SortOrder.Asc)
+        TOrder.Add(Order(0))
     End Sub
     ''' <summary>
     ''' Retourne l'élément i
