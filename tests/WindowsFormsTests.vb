@@ -123,6 +123,25 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' A toolbar button whose text is on the left draws its icon on its right side.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolBarDessineLIconeADroiteDuTexteAGauche()
+        Using Il As New ImageList, Rouge As New Bitmap(16, 16), T As New Selrazo.Windows.Forms.ToolBar, Img As New Bitmap(300, 40)
+            Using G = Graphics.FromImage(Rouge)
+                G.Clear(Color.Red)
+            End Using
+            Il.Images.Add(Rouge)
+            T.ImageList = Il
+            T.Size = New Size(300, 40)
+            Dim B = T.Items.Add("Zoom", Color.Black, 0, "ZOOM", Selrazo.Windows.Forms.ToolBarButton.TailleImages.T16, Selrazo.Windows.Forms.ToolBarButton.TextPosition.Left)
+            T.DrawToBitmap(Img, New Rectangle(0, 0, 300, 40))
+            Dim P As Color = Img.GetPixel(B.Rectangle.Right - 12, B.Rectangle.Y + B.Rectangle.Height \ 2)
+            Assert.True(P.R > 200 AndAlso P.G < 80, P.ToString)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The import assistant's preview draws a table of more lines than a 16-bit offset holds.
     ''' </summary>
     <Fact>

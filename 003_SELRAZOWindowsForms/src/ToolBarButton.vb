@@ -342,7 +342,7 @@ Imports Selrazo.Config.Déclarations
                         stringF.Alignment = StringAlignment.Near
                         stringF.LineAlignment = StringAlignment.Center
                         Dim Bmp As New Bitmap(_oImageList.Images(mImageIndex), mTaille, mTaille)
-                        g.DrawImage(Bmp, (mR.X - 4 - mTaille) \ 2, mR.Y + ((mR.Height - mTaille) \ 2))
+                        g.DrawImage(Bmp, mR.X + mR.Width - 4 - mTaille, mR.Y + ((mR.Height - mTaille) \ 2))
                         Bmp.Dispose()
                     Case TextPosition.Right
                         stringF.Alignment = StringAlignment.Far
@@ -354,7 +354,7 @@ Imports Selrazo.Config.Déclarations
                         stringF.Alignment = StringAlignment.Center
                         stringF.LineAlignment = StringAlignment.Near
                         Dim Bmp As New Bitmap(_oImageList.Images(mImageIndex), mTaille, mTaille)
-                        g.DrawImage(Bmp, mR.X + ((mR.Width - mTaille) \ 2), (mR.Y - 4 - mTaille) \ 2)
+                        g.DrawImage(Bmp, mR.X + ((mR.Width - mTaille) \ 2), mR.Y + mR.Height - 4 - mTaille)
                         Bmp.Dispose()
                 End Select
 
@@ -417,7 +417,7 @@ Imports Selrazo.Config.Déclarations
                     Case TextPosition.Left
                         stringF.Alignment = StringAlignment.Near
                         stringF.LineAlignment = StringAlignment.Center
-                        g.DrawImage(BMP, (Rct.X - 4 - mTaille) \ 2, Rct.Y + ((Rct.Height - mTaille) \ 2))
+                        g.DrawImage(BMP, Rct.X + Rct.Width - 4 - mTaille, Rct.Y + ((Rct.Height - mTaille) \ 2))
                     Case TextPosition.Right
                         stringF.Alignment = StringAlignment.Far
                         stringF.LineAlignment = StringAlignment.Center
@@ -425,7 +425,7 @@ Imports Selrazo.Config.Déclarations
                     Case TextPosition.Top
                         stringF.Alignment = StringAlignment.Center
                         stringF.LineAlignment = StringAlignment.Near
-                        g.DrawImage(BMP, Rct.X + ((Rct.Width - mTaille) \ 2), (Rct.Y - 4 - mTaille) \ 2)
+                        g.DrawImage(BMP, Rct.X + ((Rct.Width - mTaille) \ 2), Rct.Y + Rct.Height - 4 - mTaille)
                 End Select
                 BMP.Dispose()
             Else
