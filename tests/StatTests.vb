@@ -161,6 +161,20 @@ Public Class StatTests
     End Sub
 
     ''' <summary>
+    ''' GROUPBY without an output table writes its result to TEMP._ResStat, the table it shows.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupBySansTableDeSortieMontreSonResultat()
+        Table("NOTES", "CLASSE:C X", "A 1", "A 3", "B 10")
+        Dim Proc As New ClassGROUPBY, Montre As String = ""
+        AddHandler Proc.CopieFicSansDecomp, AddressOf Copie
+        AddHandler Proc.Compile, Sub(Code As String, Silent As Boolean, Forced As Boolean) Montre = Code
+        Proc.SetProcOptions(Options("GROUPBY", "Table WORK.NOTES", "Class CLASSE", "Stats MEAN(X) AS MX"))
+        Assert.Contains("Table TEMP._ResStat", Montre)
+        Assert.Equal({"A", "2"}, Lignes("TEMP._ResStat")(0).Select(Function(S) S.Trim).ToArray)
+    End Sub
+
+    ''' <summary>
     ''' Compares numbers to 6 decimals and text as it is.
     ''' </summary>
     Private Class NombreOuTexte
