@@ -62,4 +62,36 @@ Public Class DataSolveurEtIndexTests
             Assert.Equal(Cas(1), String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim & "/" & L(1).Trim)))
         Next
     End Sub
+
+    ''' <summary>
+    ''' A cell of a base's table typed into in the data table window, then Escape: the cell gets its value back and no change
+    ''' is left to write, also once the key is released.
+    ''' </summary>
+    <Fact>
+    Public Sub UneSaisieAnnuleeParEchapNeLaisseRienAEcrire()
+        EditeurSqlDifferentEtCheckTests.Articles()
+        Using F As New System.Windows.Forms.Form With {.Width = 600, .Height = 400}, DC As New SELRAZO.Data.Formes.Database.DatabaseDonneeControl
+            DC.Dock = System.Windows.Forms.DockStyle.Fill
+            F.Controls.Add(DC)
+            F.Show()
+            DC.OuvreDonnees(SELRAZO.Data.Declarations.DataBases.Item("BOUTIQUE").Item("ARTICLES"))
+            System.Windows.Forms.Application.DoEvents()
+            Dim Evenement = Sub(C As System.Windows.Forms.Control, Nom As String, E As EventArgs) GetType(System.Windows.Forms.Control).GetMethod(Nom, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(C, {E})
+            Dim Edit As System.Windows.Forms.Control = DC.Controls.Find("TEdit", True)(0)
+            ' A double click on each place of the grid until the editor opens on Pomme.
+            For Each P As System.Drawing.Point In Enumerable.Range(0, 40 * 15).Select(Function(i) New System.Drawing.Point(2 + 6 * (i Mod 40), 2 + 4 * (i \ 40)))
+                Evenement(DC.Pold, "OnMouseDown", New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, P.X, P.Y, 0))
+                Evenement(DC.Pold, "OnDoubleClick", EventArgs.Empty)
+                If Edit.Visible AndAlso Edit.Text = "Pomme" Then Exit For
+            Next
+            Assert.Equal("Pomme", Edit.Text)
+            Edit.Text = "Kiwi"
+            Evenement(Edit, "OnKeyUp", New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.I))
+            Assert.True(DC.HasChanges)
+            Evenement(Edit, "OnKeyPress", New System.Windows.Forms.KeyPressEventArgs(ChrW(System.Windows.Forms.Keys.Escape)))
+            Evenement(Edit, "OnKeyUp", New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.Escape))
+            Assert.Equal("Pomme", Edit.Text)
+            Assert.False(DC.HasChanges)
+        End Using
+    End Sub
 End Class

@@ -1176,6 +1176,8 @@ Public Class DatabaseDonneeControl
 
                     End Try
                 End If
+            Case Keys.Escape
+                ' Escape was handled on KeyPress, which dropped the change.
             Case Else
                 ' Any other key copies the editor text into the cell as typed, with no type
                 ' warning.
@@ -1206,9 +1208,12 @@ Public Class DatabaseDonneeControl
                 e.Handled = True
                 RaiseEvent Modified()
                 Exit Sub
-            ' Escape puts back the text from before editing and hides the editor.
+            ' Escape puts back the text from before editing, drops the cell's pending change and hides
+            ' the editor.
             Case System.Convert.ToChar(Keys.Escape)
                 C.Text = C.TextAvantModif
+                C.Modified = False
+                mModif.Remove(mModif.GetModif(mSelectedCol.Nom, C.NumLigne))
                 TEdit.Text = C.Text
                 RedrawCell(C)
                 TEdit.Visible = False
