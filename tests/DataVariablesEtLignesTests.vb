@@ -143,4 +143,20 @@ Public Class DataVariablesEtLignesTests
             Assert.True(ED.Controls.Find("Button1", True)(0).Visible)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Rows copied from a spreadsheet (a tab between fields, CR LF after each row) pasted into the data control: the
+    ''' table made from them keeps every character of the last field.
+    ''' </summary>
+    <Fact>
+    Public Sub UnCollerGardeLeDernierChampEntier()
+        Using C As New DonneeControl
+            AddHandler C.CompileSilent, Sub(Code, Silent) TextPRG.Compile(Code, Silent)
+            Clipboard.SetDataObject("NOM" & vbTab & "POP" & vbCrLf & "Lyon" & vbTab & "513" & vbCrLf & "Brest" & vbTab & "139" & vbCrLf, True)
+            C.CollerDuPressePapier()
+        End Using
+        Dim T As MyTable = Table("TEMP.ImportCopierColler")
+        Assert.Equal({"Lyon|513", "Brest|139"}, {1, 2}.Select(Function(i) String.Join("|", T.RecupLigneTexte(i).Select(Function(V) V.Trim))).ToArray)
+        T.CloseTable()
+    End Sub
 End Class

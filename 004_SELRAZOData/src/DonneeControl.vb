@@ -310,7 +310,7 @@ Partial Public Class DonneeControl
                         If Types(k) = "N" Then T1(k) = T1(k).Replace(" ", "")
                         Entete += T1(k) + "§"
                     Next
-                    Entete = Entete.Substring(0, Entete.Length - 2) + " ;" + vbNewLine
+                    Entete = Entete.Substring(0, Entete.Length - 1) + " ;" + vbNewLine
 
                 End If
             Next
