@@ -159,4 +159,25 @@ Public Class DataVariablesEtLignesTests
         Assert.Equal({"Lyon|513", "Brest|139"}, {1, 2}.Select(Function(i) String.Join("|", T.RecupLigneTexte(i).Select(Function(V) V.Trim))).ToArray)
         T.CloseTable()
     End Sub
+
+    ''' <summary>
+    ''' Structure de la table: a variable added, moved up with its arrow, then Appliquer: the table has it between NOM and
+    ''' POP, and keeps its rows.
+    ''' </summary>
+    <Fact>
+    Public Sub UneVariableAjouteeMonteDansLaStructure()
+        Using S As New Formes.Variables.StructureTable(Table("Work.Villes"))
+            Dim Ajouter As Control = S.Controls.Find("Button1", True)(0)
+            Dim Lignes As Control = S.Controls.Find("Panel1", True)(0)
+            S.Show()
+            CType(Ajouter, System.Windows.Forms.Button).PerformClick()
+            CType(Lignes.Controls(2).Controls.Find("Button3", True)(0), System.Windows.Forms.Button).PerformClick()
+            CType(S.Controls.Find("Appliquer", True)(0), System.Windows.Forms.Button).PerformClick()
+        End Using
+        Dim T As MyTable = Table("Work.Villes")
+        Dim V As Selrazo.Parseur.MyVariables = T.VariablesAttributs()
+        Assert.Equal({"NOM", "VAR1", "POP"}, {V(0).Nom, V(1).Nom, V(2).Nom})
+        Assert.Equal("Lyon||513,3", String.Join("|", T.RecupLigneTexte(1).Select(Function(x) x.Trim)))
+        T.CloseTable()
+    End Sub
 End Class

@@ -89,6 +89,8 @@ Public Class StructureTable
         ' Counted before Add, so the new row goes below the last one.
         Ctrl.Location = New Point(0, Me.Panel1.Controls.Count * Ctrl.Height)
         AddHandler Ctrl.Suppression, AddressOf SuppressionVariable
+        AddHandler Ctrl.Up, AddressOf UpVariable
+        AddHandler Ctrl.Down, AddressOf DownVariable
         Me.Panel1.Controls.Add(Ctrl)
         Me.ResumeLayout()
     End Sub
