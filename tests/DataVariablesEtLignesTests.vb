@@ -180,4 +180,19 @@ Public Class DataVariablesEtLignesTests
         Assert.Equal("Lyon||513,3", String.Join("|", T.RecupLigneTexte(1).Select(Function(x) x.Trim)))
         T.CloseTable()
     End Sub
+
+    ''' <summary>
+    ''' The variable chooser given a table's variables, POP picked for removal: the variables it gives back lack POP, and
+    ''' its own still hold it, still picked.
+    ''' </summary>
+    <Fact>
+    Public Sub LeChoixDeVariablesRendUneCopieSansCellesOtees()
+        Using C As New MyChoixVariable
+            C.Variables = Table("Work.Villes").VariablesAttributs()
+            C.VariablesSelectionnees = New ArrayList From {"POP"}
+            Assert.Equal(1, C.GetNewVariables(C.Variables).Count)
+            Assert.Equal(2, C.Variables.Count)
+            Assert.Equal({"POP"}, C.GetListeVSSelectionnees())
+        End Using
+    End Sub
 End Class

@@ -95,7 +95,7 @@ Partial Public Class MyChoixVariable
     ''' </summary>
     Public Function GetNewVariables(ByVal Vars As MyVariables) As MyVariables
         Dim tmpVars As MyVariables
-        tmpVars = Vars
+        tmpVars = CType(Vars.Clone, MyVariables)
         Dim i As Integer
         For i = 0 To mSuppr.Count - 1
             If tmpVars.VariableExiste(CStr(mSuppr(i))) Then
