@@ -195,4 +195,18 @@ Public Class DataVariablesEtLignesTests
             Assert.Equal({"POP"}, C.GetListeVSSelectionnees())
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The attribute wizard's removals (AssistMMT2), POP picked: the variables it gives back lack POP, and the
+    ''' background's or table's own list handed in still holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub LAssistantOteUneVariableDUneCopie()
+        Using A As New MMTSupprime
+            Dim Vars As Selrazo.Parseur.MyVariables = Table("Work.Villes").VariablesAttributs()
+            GetType(MMTSupprime).GetField("mSuppr", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(A, New ArrayList From {"POP"})
+            Assert.Equal(1, A.GetNewVariables(Vars).Count)
+            Assert.Equal(2, Vars.Count)
+        End Using
+    End Sub
 End Class

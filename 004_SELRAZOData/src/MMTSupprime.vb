@@ -52,7 +52,7 @@ Public Class MMTSupprime
         End Get
     End Property
     Public Function GetNewVariables(ByVal Vars As MyVariables) As MyVariables
-        Dim VarTemp As MyVariables = Vars
+        Dim VarTemp As MyVariables = CType(Vars.Clone, MyVariables)
         For i As Integer = 0 To mSuppr.Count - 1
             If VarTemp.VariableExiste(CStr(mSuppr(i))) Then
                 VarTemp.Remove(CStr(mSuppr(i)))
