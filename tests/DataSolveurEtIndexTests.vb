@@ -38,6 +38,31 @@ Public Class DataSolveurEtIndexTests
     End Sub
 
     ''' <summary>
+    ''' An inner join and an inner merge of two tables of two rows each, indexed on the column that joins them: each
+    ''' gives its pairs.
+    ''' </summary>
+    <Fact>
+    Public Sub UneJointureDeDeuxTablesDeMemeTailleDonneSesPaires()
+        Dim T As New DataTests
+        T.NouvellesBases()
+        Dim Dossier As String = IO.Path.Combine(SELRAZO.Config.Déclarations.AppRacine, "Geo")
+        IO.Directory.CreateDirectory(Dossier)
+        T.Sql("CREATE DATABASE GEO PATH '" & Dossier & "'", "USE GEO",
+              "CREATE TABLE VILLES (NOM VARCHAR(20), DEP VARCHAR(3))",
+              "CREATE TABLE DEPS (DEP VARCHAR(3), REGION VARCHAR(20))",
+              "ALTER TABLE VILLES ADD INDEX IDX_VDEP (DEP)",
+              "ALTER TABLE DEPS ADD INDEX IDX_DEP (DEP)",
+              "INSERT INTO VILLES (NOM,DEP) VALUES ('Lyon','69')",
+              "INSERT INTO VILLES (NOM,DEP) VALUES ('Brest','29')",
+              "INSERT INTO DEPS (DEP,REGION) VALUES ('69','Rhone-Alpes')",
+              "INSERT INTO DEPS (DEP,REGION) VALUES ('29','Bretagne')")
+        For Each Jointure As String In {"INNER JOIN", "INNER MERGE"}
+            T.Sql("SELECT V.NOM, D.REGION FROM VILLES AS V " & Jointure & " DEPS AS D ON V.DEP = D.DEP ORDER BY V.NOM")
+            Assert.Equal("Brest/Bretagne Lyon/Rhone-Alpes", String.Join(" ", T.Resultat().Select(Function(L) L(0).Trim & "/" & L(1).Trim)))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A join whose ON is an OR of a condition between the tables and one on the second table alone, and one whose ON
     ''' is the NOT of such an AND: each gives the pairs of rows it names.
     ''' </summary>

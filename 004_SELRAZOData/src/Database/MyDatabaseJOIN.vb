@@ -341,7 +341,7 @@ Namespace Database
                         End If
                     Next
                 Next
-            ElseIf (IPS1.IsValide And RIDs2.Count < RIDs1.Count) Or Not IPS2.IsValide Then
+            ElseIf (IPS1.IsValide And RIDs2.Count <= RIDs1.Count) Or Not IPS2.IsValide Then
                 Dim ABytes2 As MyVariablesBytesArray
                 Dim RowIDs As MyRowIDArray
                 Dim ABytes1 As MyVariablesBytesArray
@@ -771,7 +771,7 @@ Namespace Database
                         End If
                     Next
                 Next
-            ElseIf (IPS1.IsValide And RIDs2.Count < RIDs1.Count) Or Not IPS2.IsValide Then
+            ElseIf (IPS1.IsValide And RIDs2.Count <= RIDs1.Count) Or Not IPS2.IsValide Then
                 Dim ABytes2 As MyVariablesBytesArray
                 Dim RowIDs As MyRowIDArray
                 Dim ABytes1 As MyVariablesBytesArray
