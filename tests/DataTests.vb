@@ -219,6 +219,20 @@ Public Class DataTests
     End Sub
 
     ''' <summary>
+    ''' A UTF-8 dump whose text holds a character outside the basic plane, restored: the base is left unlocked.
+    ''' </summary>
+    <Fact>
+    Public Sub UnDumpInterrompuLaisseSaBaseDeverrouillee()
+        NouvellesBases()
+        Dim Dossier As String = Path.Combine(D, "Notes")
+        Directory.CreateDirectory(Dossier)
+        File.WriteAllBytes(Fonctions.RenvoiFichier("WORK.notes", ".sql", False), BitConverter.GetBytes(65001).Concat(Text.Encoding.UTF8.GetBytes(
+            "CREATE TABLE NOTES (TEXTE VARCHAR(10));INSERT INTO NOTES (TEXTE) VALUES ('a" & Char.ConvertFromUtf32(&H1F600) & "');")).ToArray)
+        Sql("RESTORE DATABASE NOTES PATH '" & Dossier & "' DUMP 'WORK.notes'")
+        Assert.False(Declarations.DataBases.Item("NOTES").LockChange)
+    End Sub
+
+    ''' <summary>
     ''' A script template of 004 filled as its wizard fills it (pairs of marker and value).
     ''' </summary>
     Protected Shared Function Modele(ByVal Nom As String, ParamArray Valeurs() As String) As String

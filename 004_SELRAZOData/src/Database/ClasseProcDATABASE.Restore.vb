@@ -227,7 +227,7 @@ Namespace Database
 							Catch ex As Exception
 								Dim valeur As String
 								valeur = outPut.ToString
-								valeur = valeur.Substring(valeur.Length - 200)
+								valeur = valeur.Substring(Math.Max(0, valeur.Length - 200))
 							Finally
 								br.Close()
 								fs.Close()
@@ -457,7 +457,7 @@ Namespace Database
 							Catch ex As Exception
 								Dim valeur As String
 								valeur = outPut.ToString
-								valeur = valeur.Substring(valeur.Length - 200)
+								valeur = valeur.Substring(Math.Max(0, valeur.Length - 200))
 							Finally
 								BR.Close()
 								fs.Close()
