@@ -82,6 +82,28 @@ Public Class DataVariablesEtLignesTests
     End Sub
 
     ''' <summary>
+    ''' A map's data (the data control as its background, ID NOM) > Valeurs distinctes: a value with an apostrophe
+    ''' selected, Rechercher finds its row.
+    ''' </summary>
+    <Fact>
+    Public Sub UneValeurDistincteAvecApostropheSeRetrouve()
+        TextPRG.Compile("Tab Work.Iles ; Length NOM = 10 ; NOM = 'Lyon' ; Stock ; NOM = 'L\'Isle' ; Stock ; FinTab ;")
+        Dim Trouvees As Selrazo.Config.Index.MyRowIDArray = Nothing
+        Using DC As New DonneeControl
+            DC.OuvreDonnees(Table("Work.Iles").Fichier)
+            DC.IsFond = True
+            DC.SetID("NOM")
+            AddHandler DC.ResultatRechercheMultiple, Sub(A) Trouvees = A
+            Using F As New ValeursDistinctDC(DC, Table("Work.Iles").VariablesAttributs.Variable("NOM"), New ArrayList From {"Lyon", "L'Isle"})
+                F.Show()
+                CType(F.Controls.Find("Liste", True)(0), ListBox).SetSelected(1, True)
+                CType(F.Controls.Find("Button1", True)(0), System.Windows.Forms.Button).PerformClick()
+            End Using
+        End Using
+        Assert.Equal({1}, Trouvees.Cast(Of Integer).ToArray)
+    End Sub
+
+    ''' <summary>
     ''' The attribute wizard's added variables (AssistMMT2): a text variable whose default holds a quote, opened again
     ''' and applied as it is, keeps its type, and PROC ATTRIBUTS2 adds it with that default.
     ''' </summary>

@@ -88,9 +88,10 @@ Partial Public Class ValeursDistinctDC : Inherits MyToolBoxStyle
         If Me.Liste.SelectedIndices.Count = 1 Then
             Ph = mVar.Nom & " = "
             If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
-                ' Text values are wrapped in single quotes and other types are inserted as
-                ' they are, so one selected text value "abc" gives "Nom = 'abc'".
-                Ph = Ph + ("'" + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(0)) + "'")
+                ' Text values are wrapped in single quotes, with their own quotes escaped as \',
+                ' and other types are inserted as they are, so one selected text value "l'eau"
+                ' gives "Nom = 'l\'eau'".
+                Ph = Ph + ("'" + Replace(Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(0)), "'", "\'") + "'")
             Else
                 Ph = Ph + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(0))
             End If
@@ -99,7 +100,7 @@ Partial Public Class ValeursDistinctDC : Inherits MyToolBoxStyle
             Ph = mVar.Nom & " IN ("
             For i As Integer = 0 To Me.Liste.SelectedIndices.Count - 1
                 If mVar.mType = Parseur.MyVariable.TypeDeVariable.C Then
-                    Ph = Ph + ("'" + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(i)) + "'")
+                    Ph = Ph + ("'" + Replace(Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(i)), "'", "\'") + "'")
                 Else
                     Ph = Ph + Me.Liste.Items.Item(Me.Liste.SelectedIndices.Item(i))
                 End If
