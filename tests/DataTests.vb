@@ -409,6 +409,16 @@ Public Class DataTests
     End Sub
 
     ''' <summary>
+    ''' The columns of a table that the MariaDB base of tests/mariadb.env does not hold: none.
+    ''' </summary>
+    <Fact>
+    Public Sub LesColonnesDUneTableMySQLAbsenteSontVides()
+        Dim M As Dictionary(Of String, String) = MariaDB()
+        Dim Bdd As New Access.MyDataAccessMySQL With {.Server = M("SERVEUR"), .Base = M("BASE"), .User = M("UTILISATEUR"), .PassWord = M("MOTDEPASSE")}
+        Assert.Empty(Bdd.ListeColonnes("absente"))
+    End Sub
+
+    ''' <summary>
     ''' The code the attribute wizards (AssistMMT, AssistMMT2) write: PROC ATTRIBUTS2.
     ''' </summary>
     <Fact>

@@ -229,7 +229,7 @@ Namespace Access
 			Me.RequeteSql("SELECT * FROM `" & Replace(table, "`", "``") & "` limit 1")
 			Dim dt As DataTable
 			Dim dc As DataColumn
-			If dsData IsNot Nothing Then
+			If dsData IsNot Nothing AndAlso dsData.Tables.Count > 0 Then
 				dt = dsData.Tables(0)
 				For Each dc In dt.Columns
 					listCols.Add(dc)
