@@ -419,6 +419,18 @@ Public Class DataTests
     End Sub
 
     ''' <summary>
+    ''' my.ini written from its template my_saved.ini for the bundled MySQL server: every line, the section first, with
+    ''' basedir under the program's folder.
+    ''' </summary>
+    <Fact>
+    Public Sub MyIniGardeChaqueLigneDeSonModele()
+        Directory.CreateDirectory(Path.Combine(D, "mysql"))
+        File.WriteAllLines(Path.Combine(D, "my_saved.ini"), {"[mysqld]", "basedir=C:/Selrazo/mysql/", "port=3306"})
+        Declarations.MySQL.CreateFileMyINI()
+        Assert.Equal({"[mysqld]", "basedir=" & D & "/mysql/", "port=3306"}, File.ReadAllLines(Path.Combine(D, "mysql", "my.ini")))
+    End Sub
+
+    ''' <summary>
     ''' The code the attribute wizards (AssistMMT, AssistMMT2) write: PROC ATTRIBUTS2.
     ''' </summary>
     <Fact>

@@ -36,7 +36,6 @@ Public Class ConfigMySQL
         Try
             Dim VSplit() As String
             While IsNothing(Ligne) = False
-                Ligne = FRead.ReadLine()
                 VSplit = Ligne.Split("="c)
                 ' Only the text before the first "=" is compared, case-insensitively, so "basedir
                 ' " with a trailing space is copied unchanged.
@@ -48,6 +47,7 @@ Public Class ConfigMySQL
                     Ligne = "datadir=" & Global.SELRAZO.Config.Déclarations.CONFIG.GENERAL.mAppRacine.Replace("\", "/") & "/mysql/Data/"
                 End If
                 FWrite.WriteLine(Ligne)
+                Ligne = FRead.ReadLine()
             End While
         Catch ex As Exception
         End Try
