@@ -128,6 +128,37 @@ Public Class DataTests
         Assert.Equal({"Paris", "Lyon", "Brest"}, Lit(Fonctions.RenvoiFichier("WORK.TRIEE", ".selrazo", False)).Select(Function(L) L(0).Trim).ToArray)
     End Sub
 
+    ''' <summary>
+    ''' The smallest and largest value of a numeric column whose first row is missing, in a table of the old format
+    ''' (the .mmt that MMTTOMIG reads) and in a table.
+    ''' </summary>
+    <Fact>
+    Public Sub MinEtMaxPassentUnePremiereValeurManquante()
+        Dim Ancienne As New ClasseTable_old
+        Ancienne.FichierSansCalcul = Fonctions.RenvoiFichier("WORK.ANCIENNE", ".mmt", False)
+        Dim V As New Selrazo.Parseur.MyVariables_old
+        V.Add(New Selrazo.Parseur.MyVariable_old With {.Nom = "POP", .mType = Selrazo.Parseur.MyVariable_old.TypeDeVariable.N})
+        Ancienne.InitTab(V)
+        For Each Valeur As String In {"", "513,3", "139"}
+            Ancienne.RempliTabF(Valeur)
+        Next
+        Ancienne.RempliFin()
+        Ancienne.Fichier = Ancienne.Fichier
+        Assert.Equal({"139", "513,3"}, {Ancienne.MinVar("POP"), Ancienne.MaxVar("POP")})
+        Dim T As New MyTable
+        T.NouveauFichier = Fonctions.RenvoiFichier("WORK.MANQUE", ".selrazo", False)
+        Dim Vars As New MyVariables
+        Vars.Add("POP", "N", "", "Population")
+        T.InitTab(Vars)
+        For Each Valeur As String In {"", "513,3", "139"}
+            Vars.SetValues({Valeur})
+            T.RempliTab(Vars, False)
+        Next
+        T.RempliFin()
+        T.Fichier = T.Fichier
+        Assert.Equal({"139", "513,3"}, {T.MinVar("POP"), T.MaxVar("POP")})
+    End Sub
+
     Private Base As SELRAZO.Data.Database.MyDatabase
     Private ReadOnly Codes As New List(Of String)
 

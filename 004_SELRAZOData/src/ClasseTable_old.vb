@@ -255,7 +255,7 @@ Public Class ClasseTable_old
             ' Skips missing values, stored as ",". Character columns compare as strings,
             ' others as Double.
             If Val <> "," Then
-                If L = 1 Then
+                If Min Is Nothing Then
                     Min = Val
 
                 Else
@@ -302,7 +302,7 @@ Public Class ClasseTable_old
             Ligne = Split(RecupLigne(L), mSepVar)
             Val = Ligne(NumCol)
             If Val <> "," Then
-                If L = 1 Then
+                If Max Is Nothing Then
                     Max = Format(Val)
 
                 Else

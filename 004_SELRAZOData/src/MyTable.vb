@@ -246,7 +246,8 @@ Public Class MyTable
 
     ''' <summary>
     ''' Scans every row as text and skips cells equal to ",". String columns compare as text, others
-    ''' as Double. Only row 1 seeds the result. Returns Nothing when the column does not exist.
+    ''' as Double. The first value that is not missing seeds the result. Returns Nothing when the
+    ''' column does not exist.
     ''' </summary>
     Public Function MinVar(ByVal NomCol As String) As String
         If Not mVariables.VariableExiste(NomCol) Then
@@ -260,7 +261,7 @@ Public Class MyTable
                 St = RecupLigneTexte(j)
                 S = St(mIndice)
                 If S <> "," Then
-                    If j = 1 Then
+                    If MinVar Is Nothing Then
                         MinVar = S
                     Else
                         If V.mType = MyVariable.TypeDeVariable.C Then
@@ -293,7 +294,7 @@ Public Class MyTable
                 St = RecupLigneTexte(i)
                 S = St(mIndice)
                 If S <> "," Then
-                    If i = 1 Then
+                    If MaxVar Is Nothing Then
                         MaxVar = Format(S, "")
                     Else
                         If V.mType = MyVariable.TypeDeVariable.C Then
