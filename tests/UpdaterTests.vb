@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
+Imports System.Security.Cryptography.X509Certificates
 Imports Microsoft.Win32
 Imports Xunit
 
@@ -11,25 +12,92 @@ Public Class CynorelCollection
 End Class
 
 ''' <summary>
-''' The stand-in update and statistics server on a free port of this machine, serving a folder of its own;
-''' the programs' host names reach it through a proxy setting.
+''' The stand-in update and statistics server on free ports of this machine, serving a folder of its own;
+''' the programs' host names reach it through a proxy setting. The proxy hands plain HTTP on to the server and opens
+''' a tunnel (CONNECT) to its HTTPS port, whose self-signed certificate for the update host names (certificat.sh)
+''' this process trusts while the server runs: that certificate alone, and only for its untrusted root.
 ''' </summary>
 Public Class ServeurLocal
     Implements IDisposable
 
     Public ReadOnly Site As String = Path.Combine(Path.GetTempPath(), "site-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly ProxyAvant As IWebProxy = WebRequest.DefaultWebProxy
+    Private ReadOnly ValidationAvant As Security.RemoteCertificateValidationCallback = ServicePointManager.ServerCertificateValidationCallback
     Private ReadOnly Serveur As UpdateServer.UpdateServer
+    Private ReadOnly Proxy As New Sockets.TcpListener(IPAddress.Loopback, 0)
+    Private ReadOnly Port As Integer = PortLibre()
+    Private ReadOnly PortHttps As Integer = PortLibre()
+    Private ReadOnly Certificat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "httplistener", PortHttps & ".cer")
 
     Public Sub New()
         Directory.CreateDirectory(Site)
+        Directory.CreateDirectory(Path.GetDirectoryName(Certificat))
+        Dim Script As String = """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "certificat.sh") & """ """ & Path.GetDirectoryName(Certificat) & """ " & PortHttps
+        Using P As Process = Process.Start(New ProcessStartInfo("bash", Script) With {.UseShellExecute = False})
+            P.WaitForExit()
+        End Using
+        Dim Empreinte As String = New X509Certificate(Certificat).GetCertHashString()
+        ServicePointManager.ServerCertificateValidationCallback = Function(Emetteur, C, Chaine, Erreurs) Erreurs = Security.SslPolicyErrors.None OrElse
+            (Erreurs = Security.SslPolicyErrors.RemoteCertificateChainErrors AndAlso C.GetCertHashString() = Empreinte)
+        Serveur = New UpdateServer.UpdateServer(Site, Port, PortHttps)
+        Serveur.Start()
+        Proxy.Start()
+        Dim T As New Threading.Thread(AddressOf Accepte) With {.IsBackground = True}
+        T.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("localhost", CType(Proxy.LocalEndpoint, IPEndPoint).Port)
+    End Sub
+
+    Private Shared Function PortLibre() As Integer
         Dim Libre As New Sockets.TcpListener(IPAddress.Loopback, 0)
         Libre.Start()
-        Dim Port As Integer = CType(Libre.LocalEndpoint, IPEndPoint).Port
+        PortLibre = CType(Libre.LocalEndpoint, IPEndPoint).Port
         Libre.Stop()
-        Serveur = New UpdateServer.UpdateServer(Site, Port)
-        Serveur.Start()
-        WebRequest.DefaultWebProxy = New WebProxy("localhost", Port)
+    End Function
+
+    Private Sub Accepte()
+        Try
+            Do
+                Dim Client As Sockets.TcpClient = Proxy.AcceptTcpClient()
+                Dim T As New Threading.Thread(Sub() Relaie(Client)) With {.IsBackground = True}
+                T.Start()
+            Loop
+        Catch ex As Exception
+            ' the proxy is stopped
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' One connection to the proxy: a CONNECT request opens a tunnel to the HTTPS port, any other request goes on to the
+    ''' HTTP port; then the bytes pass both ways until a side closes.
+    ''' </summary>
+    Private Sub Relaie(ByVal Client As Sockets.TcpClient)
+        Try
+            Dim Flux As Stream = Client.GetStream()
+            Dim Entete As String = ""
+            While Not Entete.EndsWith(vbCrLf & vbCrLf)
+                Dim Octet As Integer = Flux.ReadByte()
+                If Octet < 0 Then Exit Try
+                Entete &= ChrW(Octet)
+            End While
+            Dim Tunnel As Boolean = Entete.StartsWith("CONNECT ")
+            Using Serveur As New Sockets.TcpClient("127.0.0.1", If(Tunnel, PortHttps, Port))
+                Dim Vers As Stream = Serveur.GetStream()
+                Dim Octets() As Byte = Text.Encoding.GetEncoding(28591).GetBytes(If(Tunnel, "HTTP/1.1 200 OK" & vbCrLf & vbCrLf, Entete))
+                If Tunnel Then Flux.Write(Octets, 0, Octets.Length) Else Vers.Write(Octets, 0, Octets.Length)
+                Dim Retour As New Threading.Thread(Sub()
+                                                       Try
+                                                           Vers.CopyTo(Flux)
+                                                       Catch ex As Exception
+                                                       End Try
+                                                       Client.Close()
+                                                   End Sub) With {.IsBackground = True}
+                Retour.Start()
+                Flux.CopyTo(Vers)
+            End Using
+        Catch ex As Exception
+            ' a side closed its connection
+        End Try
+        Client.Close()
     End Sub
 
     Public Function Requetes() As String
@@ -38,7 +106,11 @@ Public Class ServeurLocal
 
     Public Sub Dispose() Implements IDisposable.Dispose
         WebRequest.DefaultWebProxy = ProxyAvant
+        ServicePointManager.ServerCertificateValidationCallback = ValidationAvant
+        Proxy.Stop()
         Serveur.Stop()
+        File.Delete(Certificat)
+        File.Delete(Path.ChangeExtension(Certificat, ".pvk"))
         Directory.Delete(Site, True)
     End Sub
 End Class

@@ -1,10 +1,12 @@
 ' Stand-in for the update and statistics web server that the programs call (www.updates.example,
-' updates.example, www.stats.example, www.stats-carto.example): a local HTTP server that answers
+' updates.example, www.stats.example, www.stats-carto.example): a local HTTP and HTTPS server that answers
 ' GET /fichiers/install/<file> with the file of that name from the folder it is given (version.txt,
 ' Majx86.zip, with Content-Length) and GET /php/<page>.php (Update.php, stats.php) with 200 "OK".
+' HTTPS takes the certificate and key that Mono's HttpListener reads for its port from
+' ~/.config/.mono/httplistener/<port>.cer and <port>.pvk (certificat.sh makes them).
 ' The web services of the geocoding part and the map tiles are answered by ServicesWeb.vb.
 ' Every request is written to the console and to hits.log in that folder.
-' Usage: mono UpdateServer.exe <folder> [port, 80 by default]
+' Usage: mono UpdateServer.exe <folder> [port, 80 by default] [HTTPS port, 443 by default]
 Imports System.IO
 Imports System.Net
 Imports System.Threading
@@ -14,9 +16,10 @@ Public Class UpdateServer
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly Folder As String
 
-    Public Sub New(ByVal Folder As String, ByVal Port As Integer)
+    Public Sub New(ByVal Folder As String, ByVal Port As Integer, ByVal PortHttps As Integer)
         Me.Folder = Folder
         Listener.Prefixes.Add("http://*:" & Port & "/")
+        Listener.Prefixes.Add("https://*:" & PortHttps & "/")
     End Sub
 
     Public Sub Start()
@@ -49,7 +52,7 @@ Public Class UpdateServer
     Private Sub Repond(ByVal Context As HttpListenerContext)
         Dim Requete As HttpListenerRequest = Context.Request
         Dim Reponse As HttpListenerResponse = Context.Response
-        Dim Ligne As String = Now.ToString("s") & " " & Requete.HttpMethod & " " & Requete.Url.Host & Requete.RawUrl
+        Dim Ligne As String = Now.ToString("s") & " " & Requete.HttpMethod & " " & Requete.Url.Scheme & "://" & Requete.Url.Host & Requete.RawUrl
         Console.WriteLine(Ligne)
         SyncLock Listener
             File.AppendAllText(Path.Combine(Folder, "hits.log"), Ligne & vbLf)
@@ -76,13 +79,14 @@ Public Class UpdateServer
 
     Public Shared Sub Main(ByVal Args() As String)
         If Args.Length = 0 Then
-            Console.WriteLine("Usage: UpdateServer.exe <folder> [port]")
+            Console.WriteLine("Usage: UpdateServer.exe <folder> [port] [HTTPS port]")
             Return
         End If
         Dim Port As Integer = If(Args.Length > 1, CInt(Args(1)), 80)
-        Dim Serveur As New UpdateServer(Path.GetFullPath(Args(0)), Port)
+        Dim PortHttps As Integer = If(Args.Length > 2, CInt(Args(2)), 443)
+        Dim Serveur As New UpdateServer(Path.GetFullPath(Args(0)), Port, PortHttps)
         Serveur.Start()
-        Console.WriteLine("Listening on port " & Port & ", serving " & Args(0))
+        Console.WriteLine("Listening on ports " & Port & " and " & PortHttps & " (HTTPS), serving " & Args(0))
         Thread.Sleep(Timeout.Infinite)
     End Sub
 
