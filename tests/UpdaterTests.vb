@@ -220,12 +220,13 @@ Public Class UpdaterTests
         Assert.False(File.Exists(Path.Combine(SolbeZo.MyMain.MajPath, "Maj.zip")))
         Assert.Contains("/php/Update.php?var=MiseAJour&Utilisateur=", Serveur.Requetes())
         Assert.Contains("&Version=10.0.9&architecture=x86", Serveur.Requetes())
+        Assert.Contains("GET https://www.updates.example/fichiers/install/Majx86.zip", Serveur.Requetes())
     End Sub
 
     <Fact>
     Public Sub SameVersionOffersNoUpdate()
         File.WriteAllText(Path.Combine(Serveur.Site, "version.txt"), "10.0.9" & vbCrLf)
-        Assert.False(SolbeZo.MyTelechargement.CheckVersion("http://www.updates.example/fichiers/install/", Programme, Programme))
+        Assert.False(SolbeZo.MyTelechargement.CheckVersion("https://www.updates.example/fichiers/install/", Programme, Programme))
         Assert.Equal("10.0.9", File.ReadAllLines(Path.Combine(Programme, "version_new.txt"))(0))
     End Sub
 

@@ -137,7 +137,7 @@ Public Class MyMain
         If MyTelechargement.IsConnected() Then
 
             ' ------- ' 
-            Dim URLInstall As String = "http://www.updates.example/fichiers/install/"
+            Dim URLInstall As String = "https://www.updates.example/fichiers/install/"
 
             ' Ajout des dossiers ... ' 
             If Directory.Exists(Path.Combine(DataPath, "Maj")) = False Then
