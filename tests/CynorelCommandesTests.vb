@@ -256,7 +256,7 @@ Public Class CynorelCommandesTests
                 LigneDeCommande(Script())
                 ' The answer Cancel leaves the update for later: the updater is not started.
                 Aide(5)
-                Assert.Contains("/fichiers/install/version.txt", Serveur.Requetes())
+                Assert.Contains("GET https://updates.example/fichiers/install/version.txt", Serveur.Requetes())
             End Using
             Assert.Contains(Messages, Function(m) m.StartsWith("MajDispo:") AndAlso m.Contains("La mise à jour 10.0.10 est disponible"))
         Finally

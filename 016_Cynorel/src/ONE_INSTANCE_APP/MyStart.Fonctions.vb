@@ -146,7 +146,7 @@ Namespace ONE_INSTANCE_APP
      If Not System.IO.Directory.Exists(TempPath) Then
       MakeLibrary(TempPath)
      End If
-     Dim URLHost As String = "http://updates.example/fichiers/install/"
+     Dim URLHost As String = "https://updates.example/fichiers/install/"
      If MyTelechargement.CheckVersion(URLHost, TempPath, VerNow) Then
       Dim sr As New StreamReader(Path.Combine(TempPath, "version_new.txt"))
       VersionLct = sr.ReadLine
