@@ -230,4 +230,12 @@ Public Class UpdaterTests
         Assert.Equal("10.0.9", File.ReadAllLines(Path.Combine(Programme, "version_new.txt"))(0))
     End Sub
 
+    ''' <summary>
+    ''' A version file the server does not give is a connection problem for the updater, not an up-to-date version.
+    ''' </summary>
+    <Fact>
+    Public Sub UnreadVersionIsNoUpToDateAnswer()
+        Assert.Throws(Of WebException)(Function() SolbeZo.MyTelechargement.CheckVersion("https://www.updates.example/fichiers/absent/", Programme, Programme))
+    End Sub
+
 End Class

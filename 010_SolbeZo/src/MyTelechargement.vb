@@ -117,7 +117,7 @@ Public Class MyTelechargement
                 End If
             End If
         Catch ex As Exception
-
+            If TypeOf ex Is WebException Then Throw
         End Try
         Return False
     End Function
