@@ -16,6 +16,16 @@ Public Class MyCompress
         Dim msCab As Object = sc.NameSpace(zipFilename)
         ' Do the actual UnZipping
         Call msExtractTo.CopyHere(msCab.Items, 4)
+        ' CopyHere returns before the shell has written the files, so each file of the archive is
+        ' waited for until it stands at its full size.
+        Using Zip As Compression.ZipArchive = Compression.ZipFile.OpenRead(zipFilename)
+            For Each Entree As Compression.ZipArchiveEntry In Zip.Entries
+                Dim Cible As String = Path.Combine(extractDir, Entree.FullName.Replace("\", "/"))
+                Do Until Entree.Name = "" OrElse (File.Exists(Cible) AndAlso New FileInfo(Cible).Length = Entree.Length)
+                    Threading.Thread.Sleep(100)
+                Loop
+            Next
+        End Using
     End Sub
 
 End Class
