@@ -89,4 +89,17 @@ Public Class UtilitiesBornesEtTextesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TitreAvecUneDateRedessineGardeSaMacro()
+        ' A chart title drawn at its place keeps its placeholder for the next draw and for saving; a text handed in is drawn.
+        Dim T As New MyTexte(False) With {.MacroTexte = "Annee &annee"}
+        Using B As New Bitmap(200, 100), G As Graphics = Graphics.FromImage(B)
+            T.DrawTitre(G, 100, 50)
+            Assert.Equal("Annee &annee", T.MacroTexte)
+            Assert.Equal("Annee " & Now.Year, T.Texte)
+            T.DrawTitre(G, "Autre", 100, 50)
+            Assert.Equal("Autre", T.Texte)
+        End Using
+    End Sub
+
 End Class

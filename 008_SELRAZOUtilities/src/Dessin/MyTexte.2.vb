@@ -680,7 +680,7 @@ Namespace Dessin
             If Texte = "" Then
                 Exit Sub
             End If
-            Me.MacroTexte = Texte
+            Me.Texte = Texte
 
             F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
             Dim Rect, RForme As Rectangle

@@ -765,7 +765,7 @@ Namespace Dessin
       Exit Sub
     End If
 
-    MacroTexte = Texte
+    Me.Texte = Texte
 
     F = Global.SELRAZO.Config.Déclarations.CONFIG.CARTE.GetFontExport(F)
 
