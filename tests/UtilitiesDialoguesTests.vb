@@ -139,4 +139,18 @@ Public Class UtilitiesDialoguesTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The border dialogs opened with no border: they show a new default border to edit.
+    ''' </summary>
+    <Fact>
+    Public Sub BordureSansBordSOuvre()
+        DossierVide()
+        For Each F As Form In New Form() {New BordReseauSimple(Nothing), New BordReseau(Nothing)}
+            Using F
+                F.Show()
+                Assert.NotNull(Membre(F, "mBord"))
+            End Using
+        Next
+    End Sub
+
 End Class

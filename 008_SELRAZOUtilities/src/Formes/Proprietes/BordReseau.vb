@@ -24,6 +24,8 @@ Public Class BordReseau
         If Not (B Is Nothing) Then
             ' Edits go to a clone, so the border passed in is not changed by this dialog.
             mBord = CType(B.Clone, MyBord)
+        Else
+            mBord = New MyBord
         End If
 
         AddHandler PApercu.Paint, AddressOf PApercu_Paint

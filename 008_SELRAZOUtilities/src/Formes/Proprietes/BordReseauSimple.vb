@@ -14,7 +14,7 @@ Partial Public Class BordReseauSimple
 
         MyBase.New()
         InitializeComponent()
-        If B IsNot Nothing Then mBord = B.Clone
+        If B IsNot Nothing Then mBord = B.Clone Else mBord = New MyBord
 
         AddHandler PApercu.Paint, AddressOf PApercu_Paint
     End Sub
