@@ -153,4 +153,16 @@ Public Class UtilitiesDialoguesTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The title dialog opened with no title: it shows a new title to edit.
+    ''' </summary>
+    <Fact>
+    Public Sub TitreSansTitreSOuvre()
+        DossierVide()
+        Using F As New DessinTitreProprietes(Nothing)
+            F.Show()
+            Assert.Equal("Center", CType(Membre(F, "Alignement"), Control).Text)
+        End Using
+    End Sub
+
 End Class

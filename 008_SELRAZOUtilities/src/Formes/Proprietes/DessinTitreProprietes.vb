@@ -20,6 +20,8 @@ Public Class DessinTitreProprietes
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
         If Not T Is Nothing Then
             mTitre = T.Clone
+        Else
+            mTitre = New MyTitre
         End If
         AddHandler P.Paint, AddressOf P_Paint
     End Sub
