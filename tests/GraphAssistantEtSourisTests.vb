@@ -52,6 +52,31 @@ Public Class GraphAssistantEtSourisTests
     End Sub
 
     ''' <summary>
+    ''' The function tab: the function typed, edited, then the procedure asked for: the preview's spline keeps the points
+    ''' of its first preview (two more were added to it at each edit and at each procedure asked for).
+    ''' </summary>
+    <Fact>
+    Public Sub FonctionModifieeNAjoutePasDePointsALApercu()
+        GraphTests.Bibliotheque()
+        Using F As New Form, D As New DiagFonc
+            F.Controls.Add(D)
+            F.Show()
+            D.Init()
+            For Each Nom As String In {"MinX", "MinY", "MaxX", "MaxY"}
+                CynorelFenetresTests.Controle(Of Control)(D, Nom).Text = If(Nom.StartsWith("Min"), "0", "10")
+            Next
+            CynorelFenetresTests.Controle(Of Control)(D, "Pas").Text = "1"
+            Dim Fonc As Control = CynorelFenetresTests.Controle(Of Control)(D, "Fonc")
+            Fonc.Text = "Y = X"
+            Dim Spline = CType(CynorelFenetresTests.Controle(Of GraphControl)(D, "GR").Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Spline, 0), MySpline)
+            Dim Points As Integer = Spline.mSeries.mX.Count
+            Fonc.Text = "Y = 2*X"
+            D.GetSyntaxe()
+            Assert.Equal(Points, Spline.mSeries.mX.Count)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Objets > Abscisse, its properties closed by OK: the chart has one more axis (it was added twice).
     ''' </summary>
     <Fact>

@@ -78,6 +78,9 @@ Public Class DiagFonc
                 ' Requires mSpline to hold at least Fonc.Lines.Length items.
                 lSpline = mSpline(i)
                 lSpline.Groupe = i
+                ' A spline taken back from the graph is reset to the points of a new one before its
+                ' two points are added, so each preview draws as the first one.
+                lSpline.mSeries.SetDefaultSerie(lSpline.Type)
                 ' The preview does not evaluate the typed functions. Spline i runs from x=i+1
                 ' to x=i+2 on y = 10 - (x-1-sqrt 5)^2, e.g. i=0 gives (1; 5) and (2; 8.47).
                 lSpline.AddPoint(New PointF(i + 1, 10 - (i - Math.Sqrt(5)) ^ 2))
