@@ -134,6 +134,24 @@ Public Class GraphTests
         Assert.Equal("Essai", CType(G.mItems.GetGraphItem(IGraphItem.TypeItem.Titre, 0), MyLabelTitre).Texte.MacroTexte)
     End Sub
 
+    ''' <summary>
+    ''' A pie narrower than a pixel (a radius of 0,01) hands the graphics back as it found them, so what is drawn after it
+    ''' is neither shifted nor clipped (it left them moved to its frame and clipped to it).
+    ''' </summary>
+    <Fact>
+    Public Sub CamembertMinusculeRendLeDessinIntact()
+        TableVentes(Bibliotheque())
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "Series Type=Pie Table=WORK.ventes Vars=A VarX=X", "Pie Rayon=0.01")
+        Dim Pie As MyPie = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Pie, 0), MyPie)
+        Using B As New Bitmap(400, 300), G As Graphics = Graphics.FromImage(B)
+            Pie.Draw(G)
+            Assert.True(G.Transform.IsIdentity)
+            Assert.True(G.Clip.IsInfinite(G))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ExportPngALaTailleDemandee()
         Dim D As String = Bibliotheque()
