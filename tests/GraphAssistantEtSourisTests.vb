@@ -77,6 +77,23 @@ Public Class GraphAssistantEtSourisTests
     End Sub
 
     ''' <summary>
+    ''' The series tab: a second Y variable chosen: the first one's preview spline keeps its points (two more were added to
+    ''' it at each choice).
+    ''' </summary>
+    <Fact>
+    Public Sub SerieAjouteeNAjoutePasDePointsALApercu()
+        GraphTests.Bibliotheque()
+        Using D As New DiagSerie
+            D.Init()
+            Dim Points = Function() CType(CynorelFenetresTests.Controle(Of GraphControl)(D, "GR").Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Spline, 0), MySpline).mSeries.mX.Count
+            D.SetVarOrdo({"A"})
+            Dim Avant As Integer = Points()
+            D.SetVarOrdo({"B"})
+            Assert.Equal(Avant, Points())
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Objets > Abscisse, its properties closed by OK: the chart has one more axis (it was added twice).
     ''' </summary>
     <Fact>

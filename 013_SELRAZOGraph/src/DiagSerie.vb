@@ -75,6 +75,9 @@ Public Class DiagSerie
                 Spline = mSpline.Item(i)
                 Spline.Groupe = i
                 With Spline
+                    ' A spline taken back from the graph is reset to the points of a new one, so
+                    ' each preview draws as the first one.
+                    .mSeries.SetDefaultSerie(.Type)
                     ' Both sample points lie on y = 10 - (x - 1 - √5)². For example, i = 0 gives
                     ' (1, 5) and (2, about 8.47), and i = 1 gives (2, about 8.47) and (3, about
                     ' 9.94).
