@@ -145,6 +145,13 @@ Public Class CarteReseauxTests
         ' The cut {V2-V3, V4-V3, V1-V5} holds 10 + 25 + 12.
         Assert.Contains("47", CynorelFenetresTests.Controle(Of Label)(F, "Resultat").Text)
     End Sub
+    ''' <summary>An edge whose end vertex repeats its central one is placed between its two distinct vertices.</summary>
+    <Fact>
+    Public Sub PositionDUnTronconAuSommetRepete()
+        Dim R = CType(Ouvre()(0), Couches.MyReseau)
+        R.mPts(0).mOp = New MyTriPointArray From {New MyTriPoint(2.5, 47.5), New MyTriPoint(3.5, 46.5), New MyTriPoint(3.5, 46.5)}
+        Assert.Equal(New MyTriPoint(3, 47).ToString, R.GetPosition.ToString)
+    End Sub
     ''' <summary>
     ''' PROC GOOGLEMAPJS on the zones map, as ClasseLangage.ProcGOOGLEMAPJS runs it: the page's numbers are written with a
     ''' decimal point; a variable of LISTEVARS that the table lacks is named in the journal.

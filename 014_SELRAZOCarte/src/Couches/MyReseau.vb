@@ -247,11 +247,11 @@ Namespace Couches
             Dim mPt2 As MyTriPoint = mPtsMajeur.Item(n2)
             ' Duplicate vertices are skipped, first forward and then backward, so the midpoint
             ' falls between two distinct points.
-            Do While mPt2.Equals(mPt1) And n2 < mPtsMajeur.Count
+            Do While mPt2.Equals(mPt1) And n2 < mPtsMajeur.Count - 1
                 n2 += 1
                 mPt2 = mPtsMajeur.Item(n2)
             Loop
-            Do While mPt2.Equals(mPt1) And n >= 0
+            Do While mPt2.Equals(mPt1) And n > 0
                 n -= 1
                 mPt1 = mPtsMajeur.Item(n)
             Loop
@@ -578,11 +578,11 @@ Namespace Couches
 
                 Dim mPt1 As MyTriPoint = mPTO.Item(n)
                 Dim mPt2 As MyTriPoint = mPTO.Item(n2)
-                Do While mPt2.Equals(mPt1) And n2 < mPTO.Count
+                Do While mPt2.Equals(mPt1) And n2 < mPTO.Count - 1
                     n2 += 1
                     mPt2 = mPTO.Item(n2)
                 Loop
-                Do While mPt2.Equals(mPt1) And n >= 0
+                Do While mPt2.Equals(mPt1) And n > 0
                     n -= 1
                     mPt1 = mPTO.Item(n)
                 Loop
@@ -692,11 +692,11 @@ Namespace Couches
                 Dim mPt2 As PointF = mPath.PathPoints(n2)
 
                 ' Duplicate path points are skipped so that the angle for position 12 is defined.
-                Do While mPt2.Equals(mPt1) And n2 < mPath.PathPoints.Length
+                Do While mPt2.Equals(mPt1) And n2 < mPath.PathPoints.Length - 1
                     n2 += 1
                     mPt2 = mPath.PathPoints(n2)
                 Loop
-                Do While mPt2.Equals(mPt1) And n >= 0
+                Do While mPt2.Equals(mPt1) And n > 0
                     n -= 1
                     mPt1 = mPath.PathPoints(n)
                 Loop

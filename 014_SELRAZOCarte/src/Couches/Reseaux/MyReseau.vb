@@ -835,11 +835,11 @@ Namespace Couches.Reseaux
                     Dim PT2 As MyTriPoint = mGeoPts.Item(B)
                     ' Duplicate points are skipped outward from the middle so that PT1 and PT2
                     ' differ and the angle of the segment is defined.
-                    While (PT2.Equals(PT1) And B < mGeoPts.Count)
+                    While (PT2.Equals(PT1) And B < mGeoPts.Count - 1)
                         B += 1
                         PT2 = mGeoPts.Item(B)
                     End While
-                    While (PT2.Equals(PT1) And A >= 0)
+                    While (PT2.Equals(PT1) And A > 0)
                         A -= 1
                         PT1 = mGeoPts.Item(A)
                     End While
@@ -942,11 +942,11 @@ Namespace Couches.Reseaux
                 End If
                 Dim PT1 As PointF = mGP.PathPoints(A)
                 Dim PT2 As PointF = mGP.PathPoints(B)
-                While (PT2.Equals(PT1) And B < mGP.PathPoints.Length)
+                While (PT2.Equals(PT1) And B < mGP.PathPoints.Length - 1)
                     B += 1
                     PT2 = mGP.PathPoints(B)
                 End While
-                While (PT2.Equals(PT1) And A >= 0)
+                While (PT2.Equals(PT1) And A > 0)
                     A -= 1
                     PT1 = mGP.PathPoints(A)
                 End While
