@@ -273,6 +273,12 @@ Public Class MyCarroyage
 
             draw(gr)
             gr.Dispose()
+            ' The whole-map image is cut into the layer's tiles, each saved under its 0-based index.
+            For i As Integer = 1 To MyBMPCalques.GetNbImages(Oc.mWidth, Oc.mHeight)
+                Dim Tuile As Bitmap = bm.Clone(MyBMPCalques.GetBoundsImage(i, Oc.mWidth, Oc.mHeight), bm.PixelFormat)
+                Oc.SaveCalque(Tuile, Cle, i - 1)
+                Tuile.Dispose()
+            Next
             bm.Dispose()
 
             ' The grid is freed once drawn, so it exists only during Redraw.
