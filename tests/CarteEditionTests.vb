@@ -330,6 +330,18 @@ Public Class CarteEditionTests
         Assert.Equal({2.5, 0.5}, {P.ParamLoi1, P.ParamLoi2})
     End Sub
 
+    ''' <summary>A sample of 50 drawn from the uniform law holds 50 values, all above 0 (a 51st slot stayed 0).</summary>
+    <Fact>
+    Public Sub EchantillonGenereDeLaTailleDemandee()
+        Dim E As New Couches.Rapports.ClasseECH(New Base.Variables.MyStat With {.TVal = {1.0, 2.0}})
+        E.Taille = 50
+        E.LoiDeProba = Selrazo.Stat.NomLoiProba.UNIF
+        E.GenereLoi()
+        Dim S = CType(GetType(Couches.Rapports.ClasseECH).GetField("Stat", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(E), Base.Variables.MyStat)
+        Assert.Equal(50, S.N)
+        Assert.True(S.Min > 0)
+    End Sub
+
     ''' <summary>
     ''' Couches > Réseaux > Plus court chemin on the network, then Etiquettes des noeuds d'origine, confirmed: the label
     ''' dialog opens on the layer's origin label (it had no layer to list the labels of, and its opening raised an error).

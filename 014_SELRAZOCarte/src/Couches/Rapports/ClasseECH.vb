@@ -188,7 +188,7 @@ Namespace Couches.Rapports
         'Génère un échantillon à partir des lois de probabilités existantes
         Dim i As Long
         Stat = New Base.Variables.MyStat
-        ReDim Stat.TVal(0 To mN)
+        ReDim Stat.TVal(0 To mN - 1)
         For i = 0 To mN - 1
             ' Uniforme, Gumbel and Cauchy ignore mP1 and mP2; a law without a case leaves 0 in its
             ' slot.
