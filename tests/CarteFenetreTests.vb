@@ -150,7 +150,11 @@ Public Class CarteFenetreTests
         MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("villes")})
         CType(CC.mCarte.Points.Item("VILLES"), Couches.MyCoucheFactory).Puce.mPuce.Back.Interieur.Col1 = Color.Blue
         CC.mCarte.mListeCouches.Legende.Titre.mTexte.MacroTexte = "POINTS"
+        ' Classes on SURFACE (Valeurs), their chart legend set to 7 classes.
+        CC.SetValeurVar("SURFACE")
+        CC.mCarte.Intervals.mGraphLegend.mGraphParams.NbClasses = 7
         RouvreEnMIC()
+        Assert.Equal(7, CC.mCarte.Intervals.mGraphLegend.mGraphParams.NbClasses)
         Assert.Equal(Color.Blue.ToArgb, CType(CC.mCarte.Points.Item("VILLES"), Couches.MyCoucheFactory).Puce.mPuce.Back.Interieur.Col1.ToArgb)
         Assert.Equal("POINTS", CC.mCarte.mListeCouches.Legende.Titre.mTexte.MacroTexte)
     End Sub

@@ -189,6 +189,7 @@ Namespace Couches.Rapports
                 MyXML.SetBalise(SB, Niveau + 1, "Loi", Loi.ToString)
                 MyXML.SetBalise(SB, Niveau + 1, "ParamLoi1", ParamLoi1.ToString)
                 MyXML.SetBalise(SB, Niveau + 1, "ParamLoi2", ParamLoi2.ToString)
+                MyXML.SetBalise(SB, Niveau + 1, "NClasses", NbClasses.ToString)
 
                 ' Only ListeHRef and FormatValeur are passed through GetXMLString before being
                 ' written.
