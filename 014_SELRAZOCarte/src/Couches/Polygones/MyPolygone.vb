@@ -74,8 +74,8 @@ Namespace Couches.Polygones
                     Dim Etiquette As MyEtiquette = mEtiquettes(mKET)
                     Etiquette.SetXML(ITLABEL)
                 Else
-                    ' An unknown name gets a base MyEtiquette, not a MyPolygoneEtiquette.
-                    Dim Etiquette As New MyEtiquette
+                    ' An unknown name gets a new MyPolygoneEtiquette, the type DrawEtiquette reads.
+                    Dim Etiquette As New MyPolygoneEtiquette
                     Etiquette.mNom = mKET
                     Etiquette.SetXML(ITLABEL)
                     mEtiquettes.Add(mKET, Etiquette)
