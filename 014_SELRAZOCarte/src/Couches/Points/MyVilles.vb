@@ -2932,7 +2932,7 @@ Namespace Couches.Points
                             Dim g As Graphics = Graphics.FromImage(BMP)
                             g.TranslateTransform(CSng(-BV.X), CSng(-BV.Y))
                             g.Clear(Color.Transparent)
-                            If oC.mPolygones.IsDrawOnlyIntersect Then
+                            If oC.mVilles.IsDrawOnlyIntersect Then
                                 RegionCarte.Intersect(oC.mBackGround.GetRoundedRectPath)
                                 g.SetClip(RegionCarte, CombineMode.Intersect)
                             Else
