@@ -342,6 +342,19 @@ Public Class CarteEditionTests
         Assert.True(S.Min > 0)
     End Sub
 
+    ''' <summary>Classes given as 0.5 for a uniform sample: three bounds, low end, 0.5 and high end (a fourth stayed 0).</summary>
+    <Fact>
+    Public Sub ClassesDonneesSansBorneNulle()
+        Dim E As New Couches.Rapports.ClasseECH(New Base.Variables.MyStat With {.TVal = {1.0, 2.0}})
+        E.Classes = "0.5"
+        E.Taille = 50
+        E.LoiDeProba = Selrazo.Stat.NomLoiProba.UNIF
+        E.GenereLoi()
+        Dim T = CType(GetType(Couches.Rapports.ClasseECH).GetField("mTClasses", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(E), Double())
+        Assert.Equal(3, T.Length)
+        Assert.True(T(0) < 0.5 And T(2) > 0.5)
+    End Sub
+
     ''' <summary>
     ''' Couches > Réseaux > Plus court chemin on the network, then Etiquettes des noeuds d'origine, confirmed: the label
     ''' dialog opens on the layer's origin label (it had no layer to list the labels of, and its opening raised an error).

@@ -80,7 +80,7 @@ Namespace Couches.Rapports
                 A = Split(value, ",")
                 ' Slot 0 is left for the lower bound, which Histogramme fills with mDeb; the
                 ' parsed bounds go in slots 1 onward.
-                ReDim mTClasses(0 To UBound(A) + 2)
+                ReDim mTClasses(0 To UBound(A) + 1)
                 For i = 0 To A.Length - 1
                     mTClasses(i + 1) = CDbl(Replace(A(i), ".", ","))
                 Next
