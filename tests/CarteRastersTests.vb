@@ -183,6 +183,24 @@ Public Class CarteRastersTests
     End Sub
 
     ''' <summary>
+    ''' An image beside its .tab in longitudes and latitudes, opened as a group of rasters on the zones in Mercator: the
+    ''' .mir written beside it keeps the .tab's points (they were taken for the map's metres and projected once more).
+    ''' </summary>
+    <Fact>
+    Public Sub MirEcritGardeLesPointsDeSaProjection()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        CC.mCarte.Projection = CType(Projections.ProjByID(1019).Clone, IProjection)
+        Dim Png As String = Image("tab")
+        ' A .tab's file name is read in capitals.
+        File.Move(Png, Path.Combine(Path.GetDirectoryName(Png), "FOND.PNG"))
+        Dim Points As String() = {"(2.1,47.9) (10,10) Label ""Pt 0""", "(2.9,47.1) (90,90) Label ""Pt 1"""}
+        File.WriteAllLines(Path.ChangeExtension(Png, ".tab"), {"CoordSys Earth Projection 1000,DEGRESDECIMAUX,METRES,LONGITUDES_LATITUDES", "File ""fond.png""", "Type ""RASTER"""}.Concat(Points))
+        CC.mCarte.Rasters.Open(Path.GetDirectoryName(Png), CC.mCarte, True, "")
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Assert.Equal(Points, File.ReadAllLines(Path.ChangeExtension(Png, ".mir")).Skip(2))
+    End Sub
+
+    ''' <summary>
     ''' Réseaux > Dijkstra on the roads of tests/data and one more, V6 (2,5 46,5) - V7 (3,5 47,5), that crosses V1 - V2 as
     ''' the other diagonal of their square: the route from V6 to V7 takes it (an edge was known by its bounds, so the
     ''' second diagonal was taken for the first, left out, and no route was found).

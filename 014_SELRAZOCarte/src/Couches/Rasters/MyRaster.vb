@@ -845,21 +845,9 @@ Public Class MyRaster
     End Function
 
     Private Function GetLigne(ByVal i As Integer) As String
+        ' Points are already in the raster's projection, the one written on the Projection line.
         Dim P As Selrazo.Parseur.GeoProjections.MyTriPoint = Pts(i)
         Dim PREF As Drawing.PointF = PtsREF(i)
-        ' Points are converted from the map's projection into the raster's before writing.
-        If mProjection IsNot Nothing And oP IsNot Nothing AndAlso oP.oC IsNot Nothing Then
-            If oP.oC.Projection IsNot Nothing Then
-                Dim oMyProjectionTransform As New Parseur.GeoProjections.MyProjectionTransform
-                Dim SD As Selrazo.Parseur.GeoProjections.IProjection
-                SD = oP.oC.Projection
-                Dim SS As Selrazo.Parseur.GeoProjections.IProjection
-                SS = mProjection
-                oMyProjectionTransform.ProjectionSource = SD
-                oMyProjectionTransform.ProjectionDestination = SS
-                P = oMyProjectionTransform.Transform(Pts(i))
-            End If
-        End If
 
         ' ToString follows the current culture; the comma swap makes the written decimal separator
         ' always a dot.

@@ -184,7 +184,8 @@ Partial Public Class DessinImagesRasters
         ' mPts and mPtsRef are read at the same index. mPtsRef needs at least as many entries as
         ' mPts.
         For i = 0 To Me.mPts.Count - 1
-            Dim Pt As PointF = Me.mCC.Carte.GetPTPBoxFromReelCoordonnees(mPtsRef(i))
+            ' An existing raster's points are in its own projection.
+            Dim Pt As PointF = Me.mCC.Carte.GetPTPBoxFromReelCoordonnees(If(mRaster Is Nothing, mPtsRef(i), mPtsRef(i).GetTransfromProjection(mRaster.mProjection, mCC.Carte.Projection)))
             g.DrawLine(pRouge, Pt.X - 4, Pt.Y, Pt.X + 4, Pt.Y)
             g.DrawLine(pRouge, Pt.X, Pt.Y - 4, Pt.X, Pt.Y + 4)
         Next
@@ -279,7 +280,7 @@ Partial Public Class DessinImagesRasters
             Exit Sub
         End If
         mPts.Add(PtEnCours)
-        mPtsRef.Add(PtRefEnCours.Clone)
+        mPtsRef.Add(If(mRaster Is Nothing, PtRefEnCours.Clone, PtRefEnCours.GetTransfromProjection(mCC.Carte.Projection, mRaster.mProjection)))
         PtEnCours = New PointF
         P.PtEnCours = PtEnCours
         PtRefEnCours = Nothing
