@@ -116,4 +116,18 @@ Public Class CarteTracesTests
         Assert.Contains(Trace.Row, Choisies(Centre, Fonctions.TypeIntersection.Centroid))
         Assert.Contains(Trace.Row, Choisies(Quart, Fonctions.TypeIntersection.Intersection))
     End Sub
+
+    ''' <summary>
+    ''' Projections > Flèche du nord..., after the submenu's separator, in the window's menu and in the map's right-click menu:
+    ''' each opens the north arrow's dialog (neither did anything).
+    ''' </summary>
+    <Fact>
+    Public Sub FlecheDuNordDepuisLesProjections()
+        CarteGPSTests.Clic(4, 0, 9)
+        GPS.ContexteMenuGeneral()
+        Dim Projections = CType(CType(GPS.P.ContextMenuStrip.Items(4), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem)
+        Projections.DropDown.PerformLayout()
+        Projections.DropDownItems(9).PerformClick()
+        Assert.True(Prog.Messages.Where(Function(M) M.StartsWith("FlecheNord:")).Count = 2, String.Join(vbLf, Prog.Messages))
+    End Sub
 End Class

@@ -558,6 +558,8 @@ Public Class GPS
                 Me.CartesControl1.CreerEllipse()
             Case 4
                 Me.CartesControl1.CreerPays()
+            Case 9
+                Me.CartesControl1.GestionFlecheNord()
 
         End Select
     End Sub

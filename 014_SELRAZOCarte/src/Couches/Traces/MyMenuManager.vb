@@ -408,6 +408,8 @@ Partial Public Class MyMenuManager
                 mCC.CreerEllipse()
             Case 4
                 mCC.CreerPays()
+            Case 9
+                mCC.GestionFlecheNord()
         End Select
     End Sub
 
