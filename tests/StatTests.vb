@@ -286,6 +286,17 @@ Public Class StatTests
     End Sub
 
     <Fact>
+    Public Sub EchantillonClassesDonneesParValeurs()
+        Table("ECH", "V", "1", "2", "3", "4", "5", "6", "7", "8", "9", "10")
+        Dim Proc As New ClasseECH
+        Proc.SetProcOptions(Options("ECHANTILLON", "Table Fichier=WORK.ECH Var=V", "Loi", "Classes Values=4,7", "Sorties Histogramme=WORK.HISTO"))
+        ' Bounds 4 and 7 between the ends 1 and 10: three classes, the last holding 4 values.
+        Dim H = Lignes("WORK.HISTO")
+        Assert.Equal({"1-4", "4-7", "7-10"}, H.Select(Function(L) Nombre(L(0)) & "-" & Nombre(L(1))).ToArray)
+        Assert.Equal(4 / 30, Nombre(H(2)(2)), 3)
+    End Sub
+
+    <Fact>
     Public Sub PrevisionLineaireProlongeLaDroite()
         ' Y = 10 + 2 t, one value a month from January 2000: the adjusted series is Y itself and the
         ' linear forecast goes on along the line.

@@ -78,9 +78,9 @@ Public Class ClasseECH
                 Dim T() As String
                 Dim I As Integer
                 T = Split(Valeurs, ",")
-                ' For n values the array gets indices 0 to n + 1. The values go into 1..n, and
+                ' For n values the array gets indices 0 to n. The values go into 1..n, and
                 ' slot 0 is left for Histogramme to fill with mDeb.
-                ReDim mTClasses(UBound(T) + 2)
+                ReDim mTClasses(UBound(T) + 1)
                 For I = 0 To T.Length - 1
                     ' Commas separate the values, so decimals arrive with a dot, which is
                     ' swapped for a comma before the implicit conversion to Double.
