@@ -99,4 +99,17 @@ Public Class LangageBranchesTests
         Assert.Empty(Erreurs())
         Assert.Equal(20.0, CDbl(Lit("Work.R").Single))
     End Sub
+
+    ''' <summary>
+    ''' A run with no program text still ends, so the next run is not refused as busy.
+    ''' </summary>
+    <Fact>
+    Public Sub CompileSansProgrammeNeBloquePasLaSuite()
+        Dim Fins As Integer
+        AddHandler TextPRG.FinProgramme, Sub() Fins += 1
+        TextPRG.Compile()
+        TextPRG.Compile("Tab Work.Apres ; X = 1 ; Stock ; FinTab ;")
+        Assert.Equal(2, Fins)
+        Assert.Equal({"1"}, Lit("Work.Apres"))
+    End Sub
 End Class

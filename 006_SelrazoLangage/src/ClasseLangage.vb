@@ -149,8 +149,8 @@ Public Class ClasseLangage
             IsBusy = True
             IsBreak = False
         End If
-        ' Code that is Nothing is not run.
-        If IsNothing(Code) Then Exit Sub
+        ' Code that is Nothing runs as an empty program, so the run still ends below.
+        If IsNothing(Code) Then Code = ""
         Dim newCode As String = MyCodeFonctions.NettoyeCode(Code)
 
         'Test supplémentaire
