@@ -112,4 +112,22 @@ Public Class LangageBranchesTests
         Assert.Equal(2, Fins)
         Assert.Equal({"1"}, Lit("Work.Apres"))
     End Sub
+
+    ''' <summary>
+    ''' An %IF body of several statements whose last one stands before %ENDIF: each statement before
+    ''' it runs, and the last is joined to the text after the block (here, a KEEP list).
+    ''' </summary>
+    <Fact>
+    Public Sub EtapeTabCorpsDeSiFiniAvantEndIf()
+        TextPRG.Compile(
+            "Tab Work.Si ;" & vbCrLf &
+            "  X = 1 ;" & vbCrLf &
+            "  %If 1 = 1 %Then ;" & vbCrLf &
+            "    Y = 2 ; Keep X %EndIf ;" & vbCrLf &
+            "  Y ;" & vbCrLf &
+            "  Stock ;" & vbCrLf &
+            "FinTab ;")
+        Assert.Empty(Erreurs())
+        Assert.Equal({"1|2"}, Lit("Work.Si"))
+    End Sub
 End Class

@@ -554,6 +554,8 @@ Public Class ClasseMacro
                 If Mid(St2, Len(St2), 1) = Chr(252) Then
                     ResStr &= SolveMac(Temp(i)) & " ;"
                     St2 = ""
+                Else
+                    ResStr &= SolveMac(Temp(i)) & " ;"
                 End If
             ElseIf i < UBound(Temp) Then
                 ResStr &= SolveMac(Temp(i)) & " ;"
