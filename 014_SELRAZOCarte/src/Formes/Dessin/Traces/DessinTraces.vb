@@ -49,6 +49,7 @@ Partial Public Class DessinTraces
     ''' Set by the redraw thread while it builds mBMPCarte. P_Paint and RedrawMAP wait on it.
     ''' </summary>
     Private LockBMP As Boolean
+    Private LockBMPSync As New Object
 #End Region
 
 #Region " Initialisation "
@@ -299,10 +300,13 @@ Partial Public Class DessinTraces
             Dim G As Graphics = Graphics.FromImage(mBMP)
             Dim gs As System.Drawing.Drawing2D.GraphicsState = G.Save
 
+            SyncLock LockBMPSync
             Do While LockBMP
                 Threading.Thread.Sleep(5)
             Loop
+            ' Set only after the wait, so concurrent redraws take turns building the bitmap.
             LockBMP = True
+            End SyncLock
             ' The lock is given back whatever happens in the drawing: left set, it held the window's thread forever.
             Try
 
