@@ -146,6 +146,40 @@ Public Class CarteMiseEnPageTests
     End Sub
 
     ''' <summary>
+    ''' Carte > Titres..., a title made, 200 x 40; Carte > Mise en page (behind its licence gate) on a preview of 420 x
+    ''' 320: the title's handle dragged with the left button across two moves moves the title and keeps its size (each
+    ''' move multiplied it by the page's ratio, until it overflowed).
+    ''' </summary>
+    <Fact>
+    Public Sub MiseEnPageTitreDeplaceGardeSaTaille()
+        OuvreGrille()
+        Reponses(GetType(Formes.Dessin.Titres.DessinTitres)) =
+            Sub(F)
+                Reponses(GetType(Formes.Dessin.Titres.DessinTitre)) = Sub(T) Clique(T, "Button5")
+                Clique(F, "Button1")
+                Clique(F, "Button4")
+            End Sub
+        CarteCouchesTests.Clic(MenuCarte, 2)
+        CC.mCarte.mTitre2(0).ChangeSize(New Size(200, 40))
+        ' The dialog as MyPrint.MiseEnPage opens it on the map, its page the map window's size (the map's print settings
+        ' read the printer, and none is installed here).
+        Using F As New Formes.Divers.MiseEnPage With {.Titre = CC.mCarte.Titres, .IsTitre = True}
+            Dim P As Control = CynorelFenetresTests.Controle(Of PictureBox)(F, "P")
+            P.Size = New Size(420, 320)
+            For Each V As String() In {New String() {"X", "1600"}, New String() {"Y", "1200"}, New String() {"XC", "0"}, New String() {"YC", "0"}, New String() {"WC", "1600"}, New String() {"HC", "1200"}}
+                CynorelFenetresTests.Controle(Of Control)(F, V(0)).Text = V(1)
+            Next
+            Dim Titre = F.Titre(0)
+            ' The page at 4 frame pixels a preview pixel: the title's handle at 10 + its centre / 4.
+            Dim Poignee As New Point(10 + CInt(Titre.Centre.X / 4), 10 + CInt(Titre.Centre.Y / 4))
+            CarteGeorefTests.Souris(P, "OnMouseDown", Poignee.X, Poignee.Y, MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseMove", Poignee.X + 20, Poignee.Y + 10, MouseButtons.Left)
+            CarteGeorefTests.Souris(P, "OnMouseMove", Poignee.X + 40, Poignee.Y + 20, MouseButtons.Left)
+            Assert.Equal(New RectangleF(4 * (Poignee.X + 40) - 20, 4 * (Poignee.Y + 20) - 20, 200, 40), Titre.mBounds)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' PROC CARTE's TITRE AJOUTER TEXTE run by the script language for the active map window: the title is added with
     ''' its text (a title made there had no text object: "Object reference not set", no title).
     ''' </summary>

@@ -936,7 +936,7 @@ Partial Public Class MiseEnPage
     Public Sub DeplacementTitreEnCours(ByVal x As Short, ByVal y As Short)
         P.Cursor = Cursors.SizeAll
         Dim HC_ As Single = GetRapport()
-        onTitre.mBounds = New Rectangle(CInt(x * HC_) - 20, CInt(y * HC_) - 20, CInt(Me.onTitre.mBounds.Width * HC_), CInt(Me.onTitre.mBounds.Height * HC_))
+        onTitre.mBounds = New Rectangle(CInt(x * HC_) - 20, CInt(y * HC_) - 20, CInt(Me.onTitre.mBounds.Width), CInt(Me.onTitre.mBounds.Height))
         P.Invalidate()
     End Sub
 
