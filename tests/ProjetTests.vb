@@ -275,6 +275,29 @@ Public Class ProjetTests
     End Sub
 
     ''' <summary>
+    ''' Fichier > Imprimer on a project of one tool: the print dialog opens on the project's document, then Annuler (its
+    ''' load read the bounds of a map it has none of: "Object reference not set", and the program closed).
+    ''' </summary>
+    <Fact>
+    Public Sub ImprimerOuvreLeDialogueDImpression()
+        Ajoute(TypeOutil.FichierDonnees, 60, 60)
+        Dim Ouvert As Boolean = False
+        Dim Minuterie As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Minuterie.Tick,
+            Sub()
+                Dim F = Application.OpenForms.OfType(Of SELRAZO.Carte.Formes.Divers.NbPrint).FirstOrDefault
+                If F Is Nothing Then Return
+                Minuterie.Stop()
+                Ouvert = True
+                F.DialogResult = DialogResult.Cancel
+            End Sub
+        Minuterie.Start()
+        Canevas.ImprimerPORJET()
+        Minuterie.Stop()
+        Assert.True(Ouvert)
+    End Sub
+
+    ''' <summary>
     ''' The page layout preview at 4 frame pixels a preview pixel: the map's bottom-right handle
     ''' dragged 40 px right and 20 px down stays under the pointer.
     ''' </summary>

@@ -25,6 +25,8 @@ Public Class NbPrint
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         mPDoc = PDoc
+        ' A document printed without a map gets the saved print settings, as a map's print does.
+        mPrint = New SELRAZO.Carte.Base.Divers.MyPrint()
         AddHandler P.MouseDown, AddressOf P_MouseDown
     End Sub
     Public Sub New(ByVal Print As SELRAZO.Carte.Base.Divers.MyPrint)
@@ -89,7 +91,7 @@ Public Class NbPrint
 
         ' The map bounds at 100% are read once. Margin ratios and the tiled layout are computed
         ' from this copy.
-        RectCarte = mCarte.GetBoundsAt100Pct
+        If mCarte IsNot Nothing Then RectCarte = mCarte.GetBoundsAt100Pct
 
         SetDefaut()
     End Sub
@@ -283,6 +285,8 @@ Public Class NbPrint
 #End Region
 
     Private Sub SetCarteContours()
+        ' A document printed without a map has no map outline.
+        If mCarte Is Nothing Then Exit Sub
         ' In fit-to-page mode, or when no bitmap exists yet, the outline is rendered at the margin
         ' rectangle's pixel size. Nothing is rebuilt while IsDeplacement is set.
         If (Ajuster.Checked Or BCarte Is Nothing) And Not IsDeplacement Then   'nécessaire pour mesures

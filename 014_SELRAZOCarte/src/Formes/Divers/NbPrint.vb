@@ -131,6 +131,8 @@ Namespace Formes.Divers
 
             ' Add any initialization after the InitializeComponent() call.
             Me.mPDoc = PDoc
+            ' A document printed without a map gets the saved print settings, as a map's print does.
+            Me.mPrint = New Carte.Base.Divers.MyPrint()
 
             AddHandler P.MouseDown, AddressOf P_MouseDown
         End Sub
@@ -221,7 +223,7 @@ Namespace Formes.Divers
             ' ######################
             ' Le rectangle de la carte
             ' ######################
-            RectCarte = mCarte.GetBoundsAt100Pct
+            If mCarte IsNot Nothing Then RectCarte = mCarte.GetBoundsAt100Pct
             ' ######################
             ' Paramettrage par défaut
             ' ######################
@@ -513,6 +515,8 @@ Namespace Formes.Divers
         '**************************************************
         '**************************************************
         Private Sub SetCarteContours()
+            ' A document printed without a map has no map outline.
+            If mCarte Is Nothing Then Exit Sub
             If (Ajuster.Checked Or BCarte Is Nothing) And Not IsDeplacement Then
                 Dim RC As Rectangle = GetRectangleMarge()
                 If RC.Width > 0 And RC.Height > 0 Then
