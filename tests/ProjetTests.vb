@@ -275,8 +275,10 @@ Public Class ProjetTests
     End Sub
 
     ''' <summary>
-    ''' Fichier > Imprimer on a project of one tool: the print dialog opens on the project's document, then Annuler (its
-    ''' load read the bounds of a map it has none of: "Object reference not set", and the program closed).
+    ''' Fichier > Imprimer on a project of one tool: the print dialog opens on the project's document, letters typed in a
+    ''' margin, the pointer over the preview, then Annuler (its load read the bounds of a map it has none of: "Object
+    ''' reference not set"; the pointer measured the handles on the letters: "Conversion from string"; and the program
+    ''' closed).
     ''' </summary>
     <Fact>
     Public Sub ImprimerOuvreLeDialogueDImpression()
@@ -288,6 +290,8 @@ Public Class ProjetTests
                 Dim F = Application.OpenForms.OfType(Of SELRAZO.Carte.Formes.Divers.NbPrint).FirstOrDefault
                 If F Is Nothing Then Return
                 Minuterie.Stop()
+                Controle(Of Control)(F, "XC").Text = "abc"
+                CarteGeorefTests.Souris(Controle(Of Control)(F, "P"), "OnMouseMove", 60, 40, MouseButtons.None)
                 Ouvert = True
                 F.DialogResult = DialogResult.Cancel
             End Sub

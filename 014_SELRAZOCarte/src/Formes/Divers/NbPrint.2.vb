@@ -597,8 +597,9 @@ Public Class NbPrint
     End Enum
 
     Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseMove
-        ' Handles exist only in fit-to-page mode, and tiled mode ignores the pointer.
-        If Not mPrint.IsPage Then Exit Sub
+        ' Handles exist only in fit-to-page mode, and tiled mode ignores the pointer. As the preview
+        ' is drawn, they are measured only on numeric margins.
+        If Not mPrint.IsPage OrElse Not IsValidSansMessage() Then Exit Sub
         If e.Button = Windows.Forms.MouseButtons.None And mPrint.IsPage Then
 
             'Coin uniquement pour les tailles.
@@ -632,7 +633,7 @@ Public Class NbPrint
 
     End Sub
     Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
-        If Not mPrint.IsPage Then Exit Sub
+        If Not mPrint.IsPage OrElse Not IsValidSansMessage() Then Exit Sub
         'Coin uniquement pour les tailles.
         Dim Rect As Rectangle = GetRectangleMarge()
 

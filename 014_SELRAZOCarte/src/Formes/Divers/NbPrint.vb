@@ -878,7 +878,8 @@ Namespace Formes.Divers
             End Using
         End Sub
         Private Sub P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseMove
-            If Not mPrint.IsPage Then Exit Sub
+            ' As the preview is drawn, the handles are measured only on numeric margins.
+            If Not mPrint.IsPage OrElse Not IsValidSansMessage() Then Exit Sub
             If e.Button = MouseButtons.None And mPrint.IsPage Then
                 '############################
                 Dim RF As Rectangle
@@ -909,7 +910,7 @@ Namespace Formes.Divers
         ''' is fixed for the drag.
         ''' </summary>
         Private Sub P_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-            If mPrint Is Nothing OrElse Not mPrint.IsPage OrElse e.Button <> MouseButtons.Left Then Exit Sub
+            If mPrint Is Nothing OrElse Not mPrint.IsPage OrElse e.Button <> MouseButtons.Left OrElse Not IsValidSansMessage() Then Exit Sub
             Dim T As TypeDeBord = IsOnBorder(GetRectangleMarge(), e.X, e.Y)
             If T = TypeDeBord.NullePart Then Exit Sub
             RapportFixe = GetRapport()
@@ -918,7 +919,7 @@ Namespace Formes.Divers
             IsDeplacement = True
         End Sub
         Private Sub P_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P.MouseUp
-            If Not mPrint.IsPage Then Exit Sub
+            If Not mPrint.IsPage OrElse Not IsValidSansMessage() Then Exit Sub
             Dim T As TypeDeBord
             Dim RF As Rectangle
             RF = GetRectangleMarge()
