@@ -171,6 +171,20 @@ Public Class CarteOutilsTests
     End Sub
 
     ''' <summary>
+    ''' The map's toolbar Carte shown beside Outils as floating bars, then all of them closed at once: every bar is
+    ''' closed and none is left (the first bar's close broke the loop over the others).
+    ''' </summary>
+    <Fact>
+    Public Sub BarresXMLToutesFermees()
+        CC.AfficherBarreOutils("Carte")
+        Dim Barres = Formes.Tools.ToolWindowFactory.DToolsXML.Values.ToList
+        Assert.Equal(2, Barres.Count)
+        Formes.Tools.ToolWindowFactory.CloseEvent(Formes.Tools.ToolWindowEnum.XML)
+        Assert.True(Barres.All(Function(B) B.IsDisposed))
+        Assert.Empty(Formes.Tools.ToolWindowFactory.DToolsXML)
+    End Sub
+
+    ''' <summary>
     ''' A custom datum named as an ellipsoid that no datum bears, added: it stands among the datums (it was refused as
     ''' an existing one).
     ''' </summary>

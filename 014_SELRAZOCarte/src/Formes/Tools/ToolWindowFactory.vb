@@ -237,7 +237,7 @@ Public Class ToolWindowFactory
                 If DToolsDonneesEditeurLigne IsNot Nothing Then DToolsDonneesEditeurLigne.Close()
                 DToolsDonneesEditeurLigne = Nothing
             Case ToolWindowEnum.XML
-                Dim DKC As Dictionary(Of String, BarreXML).KeyCollection = DToolsXML.Keys
+                Dim DKC As New List(Of String)(DToolsXML.Keys)
                 For Each Title In DKC
                     If Not DToolsXML(Title).IsDisposed Then DToolsXML(Title).Close()
                 Next
@@ -274,7 +274,7 @@ Public Class ToolWindowFactory
             Case ToolWindowEnum.EditeurLigne
                 DToolsDonneesEditeurLigne = Nothing
             Case ToolWindowEnum.XML
-                Dim DKC As Dictionary(Of String, BarreXML).KeyCollection = DToolsXML.Keys
+                Dim DKC As New List(Of String)(DToolsXML.Keys)
                 For Each Title In DKC
                     If Not DToolsXML(Title).IsDisposed Then DToolsXML(Title).Close()
                 Next
