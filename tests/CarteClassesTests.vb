@@ -180,6 +180,25 @@ Public Class CarteClassesTests
     End Sub
 
     ''' <summary>
+    ''' The zones-to-regroup dialog on the map: a zone added twice to the group, then taken out of it: it is no longer
+    ''' in the group (one of its two tags stayed).
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneAjouteeDeuxFoisPuisRetireeQuitteLeGroupe()
+        MyMenuManager.MenuOuvreMSH(MSH("zones"))
+        Using F As New Formes.Duplication.ZonesARegrouper
+            GetType(Formes.Duplication.ZonesARegrouper).GetMethod("SetCarteControl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {CC})
+            F.Show()
+            Dim Bouton = Function(Nom As String) CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, Nom)
+            Bouton("Button5").PerformClick()
+            Bouton("Button5").PerformClick()
+            Assert.True(CC.mCarte.GRExiste("TEMPORAIRE"))
+            Bouton("Button1").PerformClick()
+            Assert.False(CC.mCarte.GRExiste("TEMPORAIRE"))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The merge dialog on Z1 (Retoucher > Regrouper) of the zones in degrees: Z1 filled in the selection's green, its
     ''' neighbour Z2 in blue, a disc on the vertex the four zones share; Appliquer, confirmed: the map drawn again at once,
     ''' fitted to its frame.

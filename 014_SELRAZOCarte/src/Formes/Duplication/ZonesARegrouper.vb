@@ -71,7 +71,7 @@ Public Class ZonesARegrouper
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         If mCC.mCarte.IDExiste(LZ.Text) Then
             Dim c As MyCarte = mCC.mCarte(LZ.Text)
-            c.Groupes.Add("TEMPORAIRE")
+            If Not c.Groupes.Contains("TEMPORAIRE") Then c.Groupes.Add("TEMPORAIRE")
             ReInitLZSel()
         End If
     End Sub
