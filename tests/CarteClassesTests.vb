@@ -242,4 +242,35 @@ Public Class CarteClassesTests
             Assert.True(Enumerable.Range(-1, 3).Any(Function(d) Apres.GetPixel(CInt(Bord.X), CInt(Bord.Y) + d).R < 200), Bord.ToString)
         Next
     End Sub
+
+    ''' <summary>
+    ''' The merge dialog on Z1, a zone of two squares (the second one north of the first), beside Z2: the first square
+    ''' deleted (Supprimer, confirmed), then Appliquer, confirmed: Z1 is written back to the map file as the second
+    ''' square alone.
+    ''' </summary>
+    <Fact>
+    Public Sub FusionDeZonesSansLaPartieSupprimee()
+        File.WriteAllLines(Path.Combine(Dossier, "iles.mif"), {"Version 300", "Delimiter "",""", "CoordSys Earth Projection 1, 104",
+                           "Columns 1", "  NOM Char(4)", "Data", "Region 2", "5", "2 46", "3 46", "3 47", "2 47", "2 46",
+                           "5", "2 47", "3 47", "3 48", "2 48", "2 47", "Region 1", "5", "3 46", "4 46", "4 47", "3 47", "3 46"})
+        File.WriteAllLines(Path.Combine(Dossier, "iles.mid"), {"""Z1""", """Z2"""})
+        MyMenuManager.MenuOuvreMSH(MSH("iles"))
+        Dim Boite As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")
+        Reponses(GetType(Formes.Transformations.MyFusionZones)) =
+            Sub(F)
+                Reponses(Boite) = Sub(M) M.DialogResult = DialogResult.OK
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+                Reponses(Boite) = Sub(M) M.DialogResult = DialogResult.OK
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        CarteGeorefTests.Retoucher(CC, 3)
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' Z1's record, at the offset the .msx gives: type, 32 flags, parts (at 36), points, one start a part, then X
+        ' and Y of each point.
+        Dim Octets As Byte() = File.ReadAllBytes(Path.Combine(Dossier, "iles.msh"))
+        Dim Debut As Integer = BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(Dossier, "iles.msx")), 4)
+        Assert.Equal(1, BitConverter.ToInt32(Octets, Debut + 36))
+        Assert.Equal(47.0, BitConverter.ToDouble(Octets, Debut + 48 + 8))
+    End Sub
 End Class

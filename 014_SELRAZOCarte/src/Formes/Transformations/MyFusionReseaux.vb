@@ -393,11 +393,18 @@ Public Class MyFusionReseaux
     End Function
 
     ''' <summary>
-    ''' Applies the working copies: C1's parts by position, then every neighbour and hidden network,
-    ''' and finally saves the whole collection to its source file.
+    ''' Applies the working copies: C1's parts by position, once those deleted in the dialog are
+    ''' dropped, then every neighbour and hidden network, and finally saves the whole collection to
+    ''' its source file.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If MsgBox("Voulez-vous définitivement enregistrer la modification dans le fond de carte " & vbCrLf & Cs.FichierSourceMSH & " ?", MsgBoxStyle.OkCancel, "Modification du dessin") = MsgBoxResult.Ok Then
+            ' The parts of C1 deleted in the dialog go first, found by the position each part had
+            ' at load (mIndice), so the parts left stand in the order of mCadreOp1.
+            Dim Restants As List(Of Integer) = mCadreOp1.ConvertAll(Function(Op) Op.mIndice)
+            For index As Integer = mC1.mPts.Count - 1 To 0 Step -1
+                If Not Restants.Contains(index) Then mC1.mPts.Remove(index)
+            Next
             For index As Integer = 0 To mCadreOp1.Count - 1
                 Dim OpO As MyTriPointArray = mCadreOp1(index).Clone
                 OpO.CalculBounds()

@@ -201,6 +201,12 @@ SUITE:
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If MsgBox("Voulez-vous définitivement enregistrer la modification dans le fond de carte " & ChrW(13) & ChrW(10) & CC.mCarte.FichierSourceMSH & " ?", MsgBoxStyle.OkCancel, "Modification du dessin") = MsgBoxResult.Ok Then
+            ' The zone parts of rings deleted in the dialog go first, found by the position each
+            ' ring had at load (mIndice), so the parts left stand in the order of mCadreOp1.
+            Dim Restants As List(Of Integer) = mCadreOp1.ConvertAll(Function(Op) Op.mIndice)
+            For i1 = mC1.mPts.Count - 1 To 0 Step -1
+                If Not Restants.Contains(i1) Then mC1.mPts.Remove(i1)
+            Next
             ' Rings are kept open while editing; the first point is re-appended as a clone to
             ' close each ring, and ring i1 replaces mC1.mPts(i1).
             For i1 = 0 To mCadreOp1.Count - 1
