@@ -244,6 +244,45 @@ Public Class CarteClassesTests
     End Sub
 
     ''' <summary>
+    ''' The network merge dialog (Sélection > Regrouper) on R1, a network closed on its first point, beside R2 and away
+    ''' from R3, closed too; Appliquer, confirmed: the three networks are written back to their file closed.
+    ''' </summary>
+    <Fact>
+    Public Sub FusionDeReseauxLesGardeFermes()
+        File.WriteAllLines(Path.Combine(Dossier, "anneaux.mif"), {"Version 300", "Delimiter "",""", "CoordSys Earth Projection 1, 104",
+                           "Columns 1", "  NOM Char(4)", "Data", "Pline 5", "2 46", "3 46", "3 47", "2 47", "2 46",
+                           "Pline 5", "3 46", "4 46", "4 47", "3 47", "3 46", "Pline 5", "4 45", "5 45", "5 46", "4 46", "4 45"})
+        File.WriteAllLines(Path.Combine(Dossier, "anneaux.mid"), {"""R1""", """R2""", """R3"""})
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("anneaux")})
+        CC.mCarte.Reseaux("anneaux").ActiverCouche()
+        Reponses(GetType(Formes.Transformations.MyFusionReseaux)) =
+            Sub(F)
+                Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        Dim Ligne As New Selrazo.Data.Database.Index.MyRowIDArray
+        Ligne.Add(1)
+        CC.SelectLignes(Ligne)
+        CC.ContexteMenuSELECTION()
+        Dim Contexte As ContextMenuStrip = CC.Picture.ContextMenuStrip
+        Contexte.Show(CC.Picture, New Point(50, 50))
+        Contexte.Items(Contexte.Items.Count - 1).PerformClick()
+        Contexte.Close()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        Dim Octets As Byte() = File.ReadAllBytes(Path.Combine(Dossier, "anneaux.msh"))
+        Dim Msx As Byte() = File.ReadAllBytes(Path.Combine(Dossier, "anneaux.msx"))
+        For k As Integer = 0 To 2
+            ' A record, at the offset the .msx gives: type, 32 flags, parts, points (at 40), one start a part, then
+            ' X and Y of each point (from 48).
+            Dim Debut As Integer = BitConverter.ToInt32(Msx, 8 * k + 4)
+            Assert.Equal(5, BitConverter.ToInt32(Octets, Debut + 40))
+            Assert.Equal(BitConverter.ToDouble(Octets, Debut + 48), BitConverter.ToDouble(Octets, Debut + 48 + 64))
+            Assert.Equal(BitConverter.ToDouble(Octets, Debut + 56), BitConverter.ToDouble(Octets, Debut + 56 + 64))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' The merge dialog on Z1, a zone of two squares (the second one north of the first), beside Z2: the first square
     ''' deleted (Supprimer, confirmed), then Appliquer, confirmed: Z1 is written back to the map file as the second
     ''' square alone.

@@ -42,6 +42,11 @@ Public Class MyFusionReseaux
     Private mQuadTreeOp1 As MyQuadTripointIndex(Of MyTriPointArray)
     Private mQuadTreeOp2 As MyQuadTripointIndex(Of MyTriPointArray)
     Private mQuadTreeOp3 As MyQuadTripointIndex(Of MyTriPointArray)
+    ''' <summary>
+    ''' Working parts whose closing point, equal to the first, was dropped at load; Button1 closes
+    ''' them again.
+    ''' </summary>
+    Private mOpFermes As New List(Of MyTriPointArray)
 
     ''' <summary>
     ''' Map-coordinate extent of C1 and its neighbours, computed at load and not changed afterwards.
@@ -407,6 +412,7 @@ Public Class MyFusionReseaux
             Next
             For index As Integer = 0 To mCadreOp1.Count - 1
                 Dim OpO As MyTriPointArray = mCadreOp1(index).Clone
+                If mOpFermes.Contains(mCadreOp1(index)) Then AddLastPoint(OpO)
                 OpO.CalculBounds()
                 mC1.mPts.Item(index).mOp = OpO
             Next
@@ -417,6 +423,7 @@ Public Class MyFusionReseaux
                 mVoisin.mPts.Clear()
                 For index2 As Integer = 0 To mCadreOp2(index1).Count - 1
                     Dim OpO As MyTriPointArray = mCadreOp2(index1)(index2).Clone
+                    If mOpFermes.Contains(mCadreOp2(index1)(index2)) Then AddLastPoint(OpO)
                     OpO.CalculBounds()
                     Dim NP As New Base.MyPoint
                     NP.mOp = New MyTriPointArray
@@ -432,6 +439,7 @@ Public Class MyFusionReseaux
                 mVoisin.mPts.Clear()
                 For index2 As Integer = 0 To mCadreOp3(index0).Count - 1
                     Dim OpO As MyTriPointArray = mCadreOp3(index0)(index2).Clone
+                    If mOpFermes.Contains(mCadreOp3(index0)(index2)) Then AddLastPoint(OpO)
                     OpO.CalculBounds()
                     Dim NP As New Base.MyPoint
                     NP.mOp = New MyTriPointArray
@@ -489,8 +497,11 @@ Public Class MyFusionReseaux
             Dim OpC As MyTriPointArray = OpO.Clone
             OpC.CalculBounds()
             ' A closing point equal to the first is dropped, so each vertex of a ring appears once
-            ' while editing.
-            If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then OpC.RemoveAt(OpC.Count - 1)
+            ' while editing; mOpFermes keeps the part for Button1.
+            If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then
+                OpC.RemoveAt(OpC.Count - 1)
+                mOpFermes.Add(OpC)
+            End If
             mCadreOp1.Add(OpC)
             ' mIndice holds the part's position in mCadreOp1.
             OpC.mIndice = n
@@ -506,7 +517,10 @@ Public Class MyFusionReseaux
                 Dim OpO As MyTriPointArray = mVoisin.mPts.Item(IndexPt).mOp
                 Dim OpC As MyTriPointArray = OpO.Clone
                 OpC.CalculBounds()
-                If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then OpC.RemoveAt(OpC.Count - 1)
+                If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then
+                    OpC.RemoveAt(OpC.Count - 1)
+                    mOpFermes.Add(OpC)
+                End If
                 mOp2.Add(OpC)
                 ' Index numbers neighbour parts consecutively across all neighbours, not per
                 ' neighbour. GetCoupleIndiceOp2 turns that flat number back into (neighbour,
@@ -527,7 +541,10 @@ Public Class MyFusionReseaux
                 Dim OpO As MyTriPointArray = mVoisin.mPts.Item(IndexPt).mOp
                 Dim OpC As MyTriPointArray = OpO.Clone
                 OpC.CalculBounds()
-                If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then OpC.RemoveAt(OpC.Count - 1)
+                If OpC.Item(OpC.Count - 1).Equals(OpC.Item(0)) Then
+                    OpC.RemoveAt(OpC.Count - 1)
+                    mOpFermes.Add(OpC)
+                End If
                 mOp2.Add(OpC)
                 OpC.mIndice = idc
                 mQuadTreeOp3.Insert(OpC)
