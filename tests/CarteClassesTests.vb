@@ -11,8 +11,8 @@ Imports Selrazo.Parseur.GeoProjections
 Imports Xunit
 
 ''' <summary>
-''' Classes and the zone merge in a map window: equal-step classes applied, the classes of a flow
-''' layer, the merge dialog's drawing and the map after its Appliquer. CartesControl is hosted as 016's map window
+''' Classes and the zone and network merges in a map window: equal-step classes applied, the classes of a flow
+''' layer, the merge dialogs, their drawing and the map file after their Appliquer. CartesControl is hosted as 016's map window
 ''' hosts it, on tests/data turned into MSH by the program's converter in a new data folder, in the fr-FR culture,
 ''' on a new install (the evaluation). The job's dialogs are answered by the test (Reponses); any other modal
 ''' window is closed and its text kept in Messages.
@@ -260,14 +260,7 @@ Public Class CarteClassesTests
                 Reponses(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")) = Sub(M) M.DialogResult = DialogResult.OK
                 CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
             End Sub
-        Dim Ligne As New Selrazo.Data.Database.Index.MyRowIDArray
-        Ligne.Add(1)
-        CC.SelectLignes(Ligne)
-        CC.ContexteMenuSELECTION()
-        Dim Contexte As ContextMenuStrip = CC.Picture.ContextMenuStrip
-        Contexte.Show(CC.Picture, New Point(50, 50))
-        Contexte.Items(Contexte.Items.Count - 1).PerformClick()
-        Contexte.Close()
+        RegrouperLeReseau()
 
         Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
         Dim Octets As Byte() = File.ReadAllBytes(Path.Combine(Dossier, "anneaux.msh"))
@@ -311,5 +304,50 @@ Public Class CarteClassesTests
         Dim Debut As Integer = BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(Dossier, "iles.msx")), 4)
         Assert.Equal(1, BitConverter.ToInt32(Octets, Debut + 36))
         Assert.Equal(47.0, BitConverter.ToDouble(Octets, Debut + 48 + 8))
+    End Sub
+
+    ''' <summary>Sélection > Regrouper les zones sélectionnées (the context menu's last entry) on the active layer's first network.</summary>
+    Private Sub RegrouperLeReseau()
+        Dim Ligne As New Selrazo.Data.Database.Index.MyRowIDArray
+        Ligne.Add(1)
+        CC.SelectLignes(Ligne)
+        CC.ContexteMenuSELECTION()
+        Dim Contexte As ContextMenuStrip = CC.Picture.ContextMenuStrip
+        Contexte.Show(CC.Picture, New Point(50, 50))
+        Contexte.Items(Contexte.Items.Count - 1).PerformClick()
+        Contexte.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The network merge dialog on R1, of a closed part and a line, beside R2: the line deleted (its entry in Zone,
+    ''' Supprimer, confirmed), then Appliquer, confirmed: R1 is written back to the map file as its closed part alone.
+    ''' </summary>
+    <Fact>
+    Public Sub FusionDeReseauxSansLaPartieSupprimee()
+        File.WriteAllLines(Path.Combine(Dossier, "lignes.mif"), {"Version 300", "Delimiter "",""", "CoordSys Earth Projection 1, 104",
+                           "Columns 1", "  NOM Char(4)", "Data", "Pline 5", "2 46", "3 46", "3 47", "2 47", "2 46",
+                           "Pline 2", "3 46", "4 47"})
+        File.WriteAllLines(Path.Combine(Dossier, "lignes.mid"), {"""R1""", """R2"""})
+        MyMenuManager.MenuOuvreMSH(New List(Of String) From {MSH("zones"), MSH("lignes")})
+        CC.mCarte.Reseaux("lignes").ActiverCouche()
+        ' R1's line, its second part.
+        CC.mCarte.Reseaux("lignes")(0).mPts.Add(New Base.MyPoint With {.mOp = New MyTriPointArray From {New MyTriPoint(2, 47), New MyTriPoint(3, 48)}})
+        Dim Boite As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")
+        Reponses(GetType(Formes.Transformations.MyFusionReseaux)) =
+            Sub(F)
+                CynorelFenetresTests.Controle(Of ComboBox)(F, "Zone").SelectedIndex = 1
+                Reponses(Boite) = Sub(M) M.DialogResult = DialogResult.OK
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button3").PerformClick()
+                Reponses(Boite) = Sub(M) M.DialogResult = DialogResult.OK
+                CynorelFenetresTests.Controle(Of System.Windows.Forms.Button)(F, "Button1").PerformClick()
+            End Sub
+        RegrouperLeReseau()
+
+        Assert.True(Messages.Count = 0, String.Join(vbLf, Messages))
+        ' R1's record, at the offset the .msx gives: type, 32 flags, parts (at 36), points (at 40).
+        Dim Octets As Byte() = File.ReadAllBytes(Path.Combine(Dossier, "lignes.msh"))
+        Dim Debut As Integer = BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(Dossier, "lignes.msx")), 4)
+        Assert.Equal(1, BitConverter.ToInt32(Octets, Debut + 36))
+        Assert.Equal(5, BitConverter.ToInt32(Octets, Debut + 40))
     End Sub
 End Class
