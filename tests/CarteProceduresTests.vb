@@ -113,4 +113,19 @@ Public Class CarteProceduresTests
         Assert.Contains("La variable POPULATION n'est pas dans la table", Texte)
         Assert.False(File.Exists(Fonctions.RenvoiFichier("Work.tri", ".msh", False)))
     End Sub
+
+    ''' <summary>
+    ''' PROC COUCHEMSH's AJOUTERFLUX without VARID, on a table of four flows: the flows' layer is made, on an identifier
+    ''' column added to the table (VARID was demanded, so the column was never added and no layer made).
+    ''' </summary>
+    <Fact>
+    Public Sub AjouterFluxSansVarId()
+        CarteCouchesTests.TableDeFlux(Déclarations.RepTemp, "60", "30", "20", "10")
+        TextPRG.Compile("Proc CoucheMsh ; Ouvre Fichier=Work.zones IsFondCarte ; AjouterFlux Fichier=TEMP.flux VarIdOri=ORI VarIdDest=DEST ; FinProc ;")
+        Assert.DoesNotContain(Journal, Function(l) l IsNot Nothing AndAlso l.StartsWith("ERREUR"))
+        Assert.Equal(4, CType(Carte.mCarte.mListeCouches("flux"), Selrazo.Carte.Couches.MyFlux).Count)
+        Dim Table As New Selrazo.Data.MyTable With {.Fichier = Path.Combine(Déclarations.RepTemp, "flux.selrazo")}
+        Assert.Equal(5, Table.VariablesAttributs.Count)
+        Table.CloseTable()
+    End Sub
 End Class

@@ -250,7 +250,7 @@ Partial Public Class ClasseProcCOUCHEMSH
         Dim IDDest As String
         Dim Valeur As String
         Dim Variables As Selrazo.Parseur.MyVariables = MyTable.VariablesAttributs
-        If Not Variables.VariableExiste(Op.Args("VARID").GetString("")) Then
+        If Op.Args("VARID").IsInit AndAlso Not Variables.VariableExiste(Op.Args("VARID").GetString("")) Then
             Throw New MyErreurException("La variable " & Op.Args("VARID").GetString("") & " de l'argument VARID n'est pas dans la table " & Op.Args("FICHIER").GetString(""), Op)
         End If
         ID = Op.Args("VARID").GetString("")
