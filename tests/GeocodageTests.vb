@@ -147,6 +147,23 @@ Public Class GeocodageTests
         Assert.Equal({"Nulle-Part"}, Lignes(MyGeocode.FICHIER_REJETS).Select(Function(L) L("VILLE")))
     End Sub
 
+    ''' <summary>
+    ''' With the country SUISSE the towns are looked for in the Swiss town list.
+    ''' </summary>
+    <Fact>
+    Public Sub SwissTownsAreFoundInTheSwissTownList()
+        Table("TEMP.ADRESSES", {"VILLE", "CODE"}, {"Genève", "1201"}, {"Zurich", "8001"})
+        Dim G As New MyGeocode
+        AddHandler G.Compile, AddressOf TextPRG.Compile
+        G.SetProperties(Fonctions.RenvoiFichier("TEMP.ADRESSES", ".selrazo", False), MyGeocode.TypeJoin.CommuneCP,
+                        MyNetGeocodeFactory.TypeGeocodeAPI.GOOGLE, "", "", "VILLE", "CODE", "VILLE", "CODE", "SUISSE", "", False)
+        Assert.True(G.ExecuteGeocodeFile(MyGeocode.TypePassage.Premier))
+
+        Dim Trouves = Lignes(MyGeocode.FICHIER_OUT)
+        Assert.Equal({"Genève", "Zurich"}, Trouves.Select(Function(L) L("VILLE")))
+        Assert.Equal(6.1432, CDbl(Trouves(0)("LONGITUDE")), 4)
+    End Sub
+
     <Fact>
     Public Sub ProcGeocodageFindsAnAddressThroughTheWebService()
         Using Serveur As New ServeurLocal

@@ -50,7 +50,7 @@ Public Class MyGeocode
 
     Private Const ASS_FILE_FRANCE As String = "Selrazo.Geocodage.VillesFrance.selrazo" ' Fichier Selrazo assembly du géocodage
     Private Const ASS_FILE_BELGIQUE As String = "Selrazo.Geocodage.VillesBelgique.selrazo" ' Fichier Selrazo assembly du géocodage
-    Private Const ASS_FILE_SUISSE As String = "Selrazo.Geocodage.VillesFrance.selrazo" ' Fichier Selrazo assembly du géocodage
+    Private Const ASS_FILE_SUISSE As String = "Selrazo.Geocodage.VillesSuisse.selrazo" ' Fichier Selrazo assembly du géocodage
     ''' <summary>
     ''' These names also appear literally in the script strings built below. Renaming a constant
     ''' means changing those strings too.
