@@ -168,6 +168,28 @@ Public Class CynorelFenetresTests
         Assert.NotEmpty(Barre("ToolBarCarte"))
     End Sub
 
+    ''' <summary>
+    ''' A strip of the map toolbar dragged by its grip floats in its own window; that window, moved with the mouse
+    ''' over the toolbar, puts the strip back, wherever the main window stands on the screen.
+    ''' </summary>
+    <Fact>
+    Public Sub UneBarreDetacheeRevientSurLaBarreDeLaCarte()
+        Cynorel.Champs.Maman.Location = New System.Drawing.Point(300, 150)
+        Dim Panneau = Controle(Of FlowLayoutPanel)(Cynorel.Champs.Maman, "ToolBarCarte")
+        Dim Strip = Barre("ToolBarCarte")(0)
+        Dim Souris = Sub(Nom As String, P As System.Drawing.Point) GetType(Control).GetMethod(Nom, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Strip, {New MouseEventArgs(MouseButtons.Left, 1, P.X, P.Y, 0)})
+        Dim Grip = Strip.GripRectangle.Location + New System.Drawing.Size(2, 2)
+        Souris("OnMouseDown", Grip)
+        Souris("OnMouseMove", Grip + New System.Drawing.Size(10, 10))
+        Dim Hote = Application.OpenForms.OfType(Of Cynorel.frmToolStripHost).Single
+        Assert.False(Panneau.Controls.Contains(Strip))
+        ' Moved by its caption (as the window system reports a drag) with the mouse over the toolbar.
+        Cursor.Position = Panneau.PointToScreen(New System.Drawing.Point(20, 5))
+        GetType(Control).GetMethod("OnMove", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Hote, {EventArgs.Empty})
+        Application.DoEvents()
+        Assert.True(Panneau.Controls.Contains(Strip))
+    End Sub
+
     Private Shared Function NEWLANG(ByVal Id As String) As String
         Return Déclarations.NEWLANG.GetItemByNumber(Id).ToString
     End Function

@@ -181,8 +181,7 @@ Partial Public Class Cartes
                 s = mFLOW.ClientRectangle.Size
                 Dim r As Rectangle
                 Dim p1 As Point
-                p1 = Champs.Maman.PointToClient(mFLOW.ClientRectangle.Location)
-                p1 = New Point(-p1.X, -p1.Y)
+                p1 = Champs.Maman.PointToClient(mFLOW.PointToScreen(mFLOW.ClientRectangle.Location))
                 Dim t As Integer
                 t = s.Width
                 Dim rr As New Rectangle
