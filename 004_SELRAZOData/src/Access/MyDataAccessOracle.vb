@@ -215,7 +215,7 @@ Public Class MyDataAccessOracle
         If table Is Nothing OrElse Not System.Text.RegularExpressions.Regex.IsMatch(table, "^[\w$#.]+$") Then Return _liste
         RequeteSql("SELECT * FROM " & table)
 
-        If dsData IsNot Nothing Then
+        If dsData IsNot Nothing AndAlso dsData.Tables.Count > 0 Then
             Dim dt As DataTable = dsData.Tables(0)
             For Each column As DataColumn In dt.Columns
                 _liste.Add(column)
