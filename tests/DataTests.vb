@@ -450,6 +450,14 @@ Public Class DataTests
     End Sub
 
     ''' <summary>
+    ''' A connection to an Oracle base where its data provider is not installed: refused, and the program goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub UneConnexionOracleSansSonPiloteEstRefusee()
+        Assert.False(New Access.MyDataAccessOracle With {.Base = "XE"}.Connexion())
+    End Sub
+
+    ''' <summary>
     ''' my.ini written from its template my_saved.ini for the bundled MySQL server: every line, the section first, with
     ''' basedir under the program's folder.
     ''' </summary>

@@ -23,10 +23,9 @@ Public Class MyDataAccessOracle
 
         ConnectionString = GetConnectionString()
 
-        Dim factory = System.Data.Common.DbProviderFactories.GetFactory("Oracle.DataAccess.Client")
-
-        Dim conn = factory.CreateConnection()
+        Dim conn As System.Data.Common.DbConnection
         Try
+            conn = System.Data.Common.DbProviderFactories.GetFactory("Oracle.DataAccess.Client").CreateConnection()
             conn.ConnectionString = ConnectionString
         Catch ex As Exception
             Connected = False
