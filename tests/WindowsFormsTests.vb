@@ -80,6 +80,28 @@ Public Class WindowsFormsTests
     End Sub
 
     ''' <summary>
+    ''' Refresh in the file list's menu reads the library shown again, also when none was clicked in the
+    ''' library list, as when the dialog opens on its initial directory.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveFileActualiseLaLibrairieOuverte()
+        Dim D As String = Path.Combine(Path.GetTempPath(), "SelrazoLib_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(D)
+        Déclarations.CONFIG.GENERAL.mLibs.Add("PROGRAMMES", D)
+        Using S As New Selrazo.Windows.Forms.Librairies.SaveFile
+            S.Filter = Déclarations.LANGMESSAGES.GetStringByNumber("Filtre.10")
+            S.InitialDirectory = D
+            S.Show()
+            File.WriteAllText(Path.Combine(D, "Essai.mat"), "x")
+            S.ContexteMenuListFile()
+            Dim L = CType(S.Controls.Find("ListFile", True)(0), Selrazo.Windows.Forms.ListView)
+            L.ContextMenuStrip.Show(L, Point.Empty)
+            L.ContextMenuStrip.Items(4).PerformClick()
+            Assert.Equal({"Essai.mat"}, From I As ListViewItem In L.Items Select I.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The open dialog's shell record has the fixed name buffers the shell writes into, so the
     ''' size it passes covers them.
     ''' </summary>

@@ -641,7 +641,7 @@ Namespace Librairies
                 Case 4 'Raffraichir
                     IsLock = True
                     mRepEnCours = ""
-                    SetLibrairie(Me.Liste.FocusedItem.Text)
+                    SetLibrairie(mLibrairie)
                     IsLock = False
             End Select
         End Sub
