@@ -72,6 +72,25 @@ Public Class InstallTests
     End Sub
 
     <Fact>
+    Public Sub InstallFoldersAreCheckedByWritingInThem()
+        ' A folder still to be made is written in the nearest one above it; the test file is not kept.
+        Assert.True(SELRAZO.Install.MyTelechargement.CheckWritePermission(Path.Combine(Programme, "Cynorel", "Program")))
+        Assert.Empty(Directory.GetFileSystemEntries(Programme))
+        ' /sys takes no file, whatever the account: the installer warns, and the folder is not taken.
+        Dim Avertissement As String = ""
+        Using Gardien As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+            AddHandler Gardien.Tick, Sub()
+                                         For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(B) B.Modal).ToArray
+                                             Avertissement = F.Text
+                                             F.DialogResult = DialogResult.OK
+                                         Next
+                                     End Sub
+            Assert.False(SELRAZO.Install.MyTelechargement.CheckWritePermission("/sys/Cynorel"))
+        End Using
+        Assert.Equal("Installation de Cynorel", Avertissement)
+    End Sub
+
+    <Fact>
     Public Sub NarrowInstallWindowPaintsItsTitleBarAgain()
         ' At 600 pixels or less the title bar draws the loaded logo itself; the second paint needs it still whole.
         Using F As New SELRAZO.Install.Chemins

@@ -138,10 +138,15 @@ Public Class MyTelechargement
 
     End Function
     Public Shared Function CheckWritePermission(ByVal Path As String) As Boolean
-        Dim fp = New FileIOPermission(FileIOPermissionAccess.Write, System.IO.Path.GetFullPath(Path))
+        ' The folder, or the nearest one above it that exists, must take a file: the account's
+        ' rights show only when it writes.
+        Dim Dossier As String = System.IO.Path.GetFullPath(Path)
+        Do Until Directory.Exists(Dossier) Or System.IO.Path.GetDirectoryName(Dossier) Is Nothing
+            Dossier = System.IO.Path.GetDirectoryName(Dossier)
+        Loop
         Try
-            fp.Demand()
-        Catch exErreur As SecurityException
+            File.Create(System.IO.Path.Combine(Dossier, System.IO.Path.GetRandomFileName()), 1, FileOptions.DeleteOnClose).Close()
+        Catch exErreur As Exception
             MsgBox("Vous n'êtes pas admistrateur de votre poste." & vbCrLf & "Vous devez exécuter ce programme d'installation en tant qu'administrateur." & vbCrLf & vbCrLf & exErreur.Message, MsgBoxStyle.Exclamation, "Installation de Cynorel")
             Return False
         End Try
