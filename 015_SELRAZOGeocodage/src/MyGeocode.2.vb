@@ -22,7 +22,7 @@ Public Class MyGeocode
 
     Private Const ASS_FILE_FRANCE As String = "SELRAZO.Geocodage.VillesFrance.selrazo"
     Private Const ASS_FILE_BELGIQUE As String = "SELRAZO.Geocodage.VillesBelgique.selrazo"
-    Private Const ASS_FILE_SUISSE As String = "SELRAZO.Geocodage.VillesFrance.selrazo"
+    Private Const ASS_FILE_SUISSE As String = "SELRAZO.Geocodage.VillesSuisse.selrazo"
 
     ''' <summary>
     ''' These names are also written literally in the compile scripts. Renaming a constant requires
