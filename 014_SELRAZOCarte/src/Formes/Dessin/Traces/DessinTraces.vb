@@ -301,11 +301,11 @@ Partial Public Class DessinTraces
             Dim gs As System.Drawing.Drawing2D.GraphicsState = G.Save
 
             SyncLock LockBMPSync
-            Do While LockBMP
-                Threading.Thread.Sleep(5)
-            Loop
-            ' Set only after the wait, so concurrent redraws take turns building the bitmap.
-            LockBMP = True
+                Do While LockBMP
+                    Threading.Thread.Sleep(5)
+                Loop
+                ' Set only after the wait, so concurrent redraws take turns building the bitmap.
+                LockBMP = True
             End SyncLock
             ' The lock is given back whatever happens in the drawing: left set, it held the window's thread forever.
             Try
