@@ -33,6 +33,7 @@ Public Class DataVariablesEtLignesTests
         Déclarations.CONFIG.GENERAL.mLibs.Add("TEMP", Path.Combine(D, "Temp"))
         Déclarations.RepTemp = Path.Combine(D, "Temp")
         MyCONFIG.LoadProcedures()
+        If Déclarations.TabFonctions.Count = 0 Then MyCONFIG.LoadFonctions()
         LangageTests.DeclareBases()
         m_FonctionsDivers.TextPRG = New ClasseLangage
         TextPRG.Compile("Tab Work.Villes ; Length NOM = 10 ; NOM = 'Lyon' ; POP = 513.3 ; Stock ; NOM = 'Brest' ; POP = 139 ; Stock ; FinTab ;")
