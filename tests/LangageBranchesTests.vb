@@ -130,4 +130,18 @@ Public Class LangageBranchesTests
         Assert.Empty(Erreurs())
         Assert.Equal({"1|2"}, Lit("Work.Si"))
     End Sub
+
+    ''' <summary>
+    ''' An empty %THEN branch, then an empty %ELSE branch, expands to nothing: the script is not run
+    ''' again from its start, so &N, which each run lengthens by one digit, stays 11.
+    ''' </summary>
+    <Fact>
+    Public Sub BrancheVideAvantEndIfNeRelancePasLeScript()
+        For Each Si As String In {"%If &N = 11 %Then ; %Else ; %Out Non ; %EndIf ;", "%If &N = 111 %Then ; %Out Non ; %Else ; %EndIf ;"}
+            TextPRG.Compile("%Let N = 1 ;")
+            TextPRG.Compile("%Let N = 1&N ;" & Si & "Tab Work.N ; X = &N ; Stock ; FinTab ;")
+            Assert.Empty(Erreurs())
+            Assert.Equal({"11"}, Lit("Work.N"))
+        Next
+    End Sub
 End Class

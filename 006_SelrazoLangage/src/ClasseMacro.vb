@@ -58,9 +58,8 @@ Public Class ClasseMacro
 
     ''' <summary>
     ''' Expands the given text, or the statements stored through syntaxe when no text is given.
-    ''' Returns what is still pending after finished blocks have been raised through the events. In
-    ''' Visual Basic "" compares equal to Nothing, so an empty argument also selects the stored
-    ''' statements.
+    ''' Returns what is still pending after finished blocks have been raised through the events. An
+    ''' empty argument, such as an empty %THEN or %ELSE branch, expands to nothing.
     ''' </summary>
     Public Function ResoudMacro(Optional ByVal str As String = Nothing) As String
         'Exemple Chaine = "MaVar= BilanFin + 2 ;
@@ -79,7 +78,7 @@ Public Class ClasseMacro
         If IsBreak = True Then
             Throw New InvalidCastException("ATTENTION:" & vbTab & "Le traitement a été interrompu !")
         End If
-        If str = Nothing Then
+        If str Is Nothing Then
             If UBound(Synt) = -1 Then Return ""
             ReDim Temp(UBound(Synt))
             For I = 0 To UBound(Synt)
