@@ -205,6 +205,18 @@ Public Class DataVariablesEtLignesTests
     End Sub
 
     ''' <summary>
+    ''' Structure de la table opened without a table: Ajouter, with no structure loaded, adds no row and throws nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub SansTableAjouterNeFaitRien()
+        Using S As New Formes.Variables.StructureTable(Nothing)
+            S.Show()
+            CType(S.Controls.Find("Button1", True)(0), System.Windows.Forms.Button).PerformClick()
+            Assert.Empty(S.Controls.Find("Panel1", True)(0).Controls)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The variable chooser given a table's variables, POP picked for removal: the variables it gives back lack POP, and
     ''' its own still hold it, still picked.
     ''' </summary>

@@ -79,6 +79,7 @@ Public Class StructureTable
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If Vars Is Nothing Then Exit Sub
         Me.SuspendLayout()
         Dim Var As New Selrazo.Parseur.MyVariable
         Var.Nom = Vars.GetFreeName("VAR")
