@@ -211,6 +211,19 @@ Public Class StatTests
         Assert.Equal(1.0, Nombre(R(0)(8)), 6)
     End Sub
 
+    <Fact>
+    Public Sub RegToutesLesColonnesSaufYEnRegresseurs()
+        ' Y = 2 + 3 X1 - X2 exactly; _ALL_ with no IND: ID is the index, X1 and X2 the regressors.
+        Table("MESURES", "ID:C X1 X2 Y", "a 1 2 3", "b 2 1 7", "c 3 4 7", "d 4 3 11", "e 5 6 11", "f 6 5 15")
+        Dim Proc As New ClasseREG
+        AddHandler Proc.CopieFicSansDecomp, AddressOf Copie
+        AddHandler Proc.Compile, AddressOf Etape
+        Proc.SetProcOptions(Options("REG", "Table WORK.MESURES", "Y Y", "X _ALL_", "Sorties Estimes=WORK.ESTIMES"))
+        Dim E = Lignes("WORK.ESTIMES")
+        Assert.Equal({"X1", "X2", "_CSTE_"}, E.Select(Function(L) L(0).Trim).ToArray)
+        Assert.Equal(3.0, Nombre(E(0)(1)), 6)
+    End Sub
+
     ''' <summary>
     ''' Reads the first column of a table while the procedure still holds it: the temporary tables
     ''' of ACP, AFC and AFD are deleted when the procedure ends.

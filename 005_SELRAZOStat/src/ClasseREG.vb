@@ -160,18 +160,18 @@ Public Class ClasseREG
             IsX = P.Item("X").IsInit
             ModaP = P.Item("MOD").IsInit
 
-            ' _ALL_ takes every column except the index; with no IND option, column 1 becomes the
-            ' index and columns 2 to P the regressors.
+            ' _ALL_ takes every column except the index and Y; with no IND option, column 1 becomes
+            ' the index and the other columns but Y the regressors.
             If P.Item("X").IsInit AndAlso P.Item("X").GetString().ToUpper() = "_ALL_" Then
                 P.Item("X").Texte = ""
                 If P.Item("IND").GetString() = "" Then
                     For i = 2 To TabTemp.P
-                        P.Item("X").Texte &= TabTemp.NomVar(i) & " "
+                        If P.Item("Y").GetString().ToUpper() <> TabTemp.NomVar(i) Then P.Item("X").Texte &= TabTemp.NomVar(i) & " "
                     Next i
                     P.Item("IND").Texte = TabTemp.NomVar(1)
                 Else
                     For i = 1 To TabTemp.P
-                        If P.Item("IND").Texte.ToUpper() <> TabTemp.NomVar(i) Then P.Item("X").Texte &= TabTemp.NomVar(i) & " "
+                        If P.Item("IND").Texte.ToUpper() <> TabTemp.NomVar(i) And P.Item("Y").GetString().ToUpper() <> TabTemp.NomVar(i) Then P.Item("X").Texte &= TabTemp.NomVar(i) & " "
                     Next i
                 End If
             End If
