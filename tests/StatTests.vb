@@ -310,6 +310,15 @@ Public Class StatTests
     End Sub
 
     <Fact>
+    Public Sub EchantillonGenereUneLoiDeParametreDecimal()
+        Dim Proc As New ClasseECH
+        Proc.SetProcOptions(Options("ECHANTILLON", "Loi Nom=Bernouilli P1=0.3 Taille=1000 Genere", "Sorties Histogramme=WORK.HISTO Repartition=WORK.REPART"))
+        ' A Bernoulli sample of probability 0.3: about 300 ones among 1000 draws.
+        Dim Uns As Integer = Lignes("WORK.REPART").Where(Function(L) Nombre(L(0)) = 1).Count
+        Assert.InRange(Uns, 200, 400)
+    End Sub
+
+    <Fact>
     Public Sub PrevisionLineaireProlongeLaDroite()
         ' Y = 10 + 2 t, one value a month from January 2000: the adjusted series is Y itself and the
         ' linear forecast goes on along the line.

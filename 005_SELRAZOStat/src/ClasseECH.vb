@@ -209,8 +209,8 @@ L0:
                 ' P1 and P2 default to 0 and 1 when absent. mIsParam records whether P1 was
                 ' given, which decides whether the theoretical curve is drawn on the histogram
                 ' and CDF graphs.
-                mP1 = L.Args("P1").GetInteger(0)
-                mP2 = L.Args("P2").GetInteger(1)
+                mP1 = L.Args("P1").GetNumber(0)
+                mP2 = L.Args("P2").GetNumber(1)
                 mN = L.Args("TAILLE").GetInteger(mN)
                 mCste = L.Args("CONSTANTELISSAGE").GetNumber(mCste)
             Else
@@ -303,8 +303,8 @@ L0:
                     mLoi = NomLoiProba.NORMALE
                 End Try
                 mIsParam = L.Args("P1").IsInit
-                mP1 = L.Args("P1").GetInteger(0)
-                mP2 = L.Args("P2").GetInteger(1)
+                mP1 = L.Args("P1").GetNumber(0)
+                mP2 = L.Args("P2").GetNumber(1)
                 mN = L.Args("TAILLE").GetInteger(mN)
                 mCste = L.Args("CONSTANTELISSAGE").GetNumber(mCste)
             End If
@@ -376,8 +376,8 @@ L0:
                     mLoi = NomLoiProba.NORMALE
                 End Try
                 mIsParam = L.Args("P1").IsInit
-                mP1 = L.Args("P1").GetInteger(0)
-                mP2 = L.Args("P2").GetInteger(1)
+                mP1 = L.Args("P1").GetNumber(0)
+                mP2 = L.Args("P2").GetNumber(1)
                 mN = L.Args("TAILLE").GetInteger(mN)
                 mCste = L.Args("CONSTANTELISSAGE").GetNumber(mCste)
             End If
