@@ -425,4 +425,19 @@ Public Class LangageTests
         Assert.Contains(Erreurs(), Function(l) l.Contains("La procédure INCONNUE n'existe pas"))
     End Sub
 
+    ''' <summary>
+    ''' PROC REG on category columns (MOD) whose values hold a space, an apostrophe or a decimal
+    ''' separator: one indicator a value, the first value of each column the reference.
+    ''' </summary>
+    <Fact>
+    Public Sub ProcRegModalitesAvecEspaceApostropheEtDecimale()
+        TextPRG.Compile(
+            "Tab Work.T ; Length V = 10 ;" &
+            "  V = 'Paris' ; N = 1 ; Y = 1 ; Stock ; V = 'Le Mans' ; N = 2.5 ; Y = 3 ; Stock ; V = 'L\'Isle' ; N = 1 ; Y = 6 ; Stock ;" &
+            "  V = 'Paris' ; N = 2.5 ; Y = 1 ; Stock ; V = 'Le Mans' ; N = 1 ; Y = 3 ; Stock ; V = 'L\'Isle' ; N = 2.5 ; Y = 6 ; Stock ; FinTab ;" &
+            "Proc Reg ; Table Work.T ; Y Y ; Mod V N ; Sorties Estimes=Work.E ; FinProc ;")
+        Assert.Empty(Erreurs())
+        Assert.Equal({"VLE_MANS|2", "VL_ISLE|5", "N2_5|0", "_CSTE_|1"}, Lit("Work.E").Select(Function(L) L(0) & "|" & Math.Round(CDbl(L(1)), 6)).ToArray)
+    End Sub
+
 End Class

@@ -603,16 +603,16 @@ Suivant:
             For K = 1 To Moda.P
                 ReDim JModa(0 To 1) : JModa(1) = Moda.Cell(1, K)
                 If MyVariable.IsTypeNumeric(Moda.mVariables(K - 1).mType) Then
-                    Str = Str & Moda.NomVar(K) & JModa(1) & " = (" & JModa(1) & "=" & Moda.NomVar(K) & ") ; "
+                    Str = Str & NomIndicatrice(Moda.NomVar(K), JModa(1)) & " = (" & JModa(1).Replace(",", ".") & "=" & Moda.NomVar(K) & ") ; "
                     ' The indicator of the first value seen for each variable goes into the drop
                     ' list as the reference level. Without a constant, the first variable keeps
                     ' all its indicators, and together they play the role of the intercept.
                     ' Keeping every indicator alongside the constant would make them sum to the
                     ' constant column and leave the cross-product matrix singular.
-                    If IsCste Or K > 1 Then Cste = Cste & " " & Moda.NomVar(K) & JModa(1)
+                    If IsCste Or K > 1 Then Cste = Cste & " " & NomIndicatrice(Moda.NomVar(K), JModa(1))
                 Else
-                    Str = Str & Moda.NomVar(K) & JModa(1) & " = ('" & JModa(1) & "' = " & Moda.NomVar(K) & ") ; "
-                    If IsCste Or K > 1 Then Cste = Cste & " " & Moda.NomVar(K) & JModa(1)
+                    Str = Str & NomIndicatrice(Moda.NomVar(K), JModa(1)) & " = ('" & JModa(1).Replace("'", "\'") & "' = " & Moda.NomVar(K) & ") ; "
+                    If IsCste Or K > 1 Then Cste = Cste & " " & NomIndicatrice(Moda.NomVar(K), JModa(1))
                 End If
                 For j = 2 To Moda.N
                     ValModa = Moda.Cell(j, K) : FirstX = True
@@ -625,9 +625,9 @@ Suivant:
                         ReDim Preserve JModa(0 To UBound(JModa) + 1)
                         JModa(UBound(JModa)) = ValModa
                         If MyVariable.IsTypeNumeric(Moda.mVariables(K - 1).mType) Then
-                            Str = Str & Moda.NomVar(K) & ValModa & " = (" & ValModa & " = " & Moda.NomVar(K) & ") ; "
+                            Str = Str & NomIndicatrice(Moda.NomVar(K), ValModa) & " = (" & ValModa.Replace(",", ".") & " = " & Moda.NomVar(K) & ") ; "
                         Else
-                            Str = Str & Moda.NomVar(K) & ValModa & " = ('" & ValModa & "' = " & Moda.NomVar(K) & ") ; "
+                            Str = Str & NomIndicatrice(Moda.NomVar(K), ValModa) & " = ('" & ValModa.Replace("'", "\'") & "' = " & Moda.NomVar(K) & ") ; "
                         End If
                     End If
                 Next
@@ -647,4 +647,12 @@ Suivant:
 
         RaiseEvent Compile(Str, True, True)
     End Sub
+
+    ''' <summary>
+    ''' The indicator column of a category value: the variable's name followed by the value, whose
+    ''' characters that a name can't hold (a space, an apostrophe, a decimal separator) become "_".
+    ''' </summary>
+    Private Shared Function NomIndicatrice(ByVal NomVar As String, ByVal Valeur As String) As String
+        Return NomVar & System.Text.RegularExpressions.Regex.Replace(Valeur, "[^A-Za-z0-9_]", "_")
+    End Function
 End Class
