@@ -186,6 +186,22 @@ Public Class GraphTests
         Assert.Contains("VAR", Ex.Message)
     End Sub
 
+    ''' <summary>
+    ''' Automatic axis labels without GROUPE are selected, as the labels of FROM and TO are, so the option
+    ''' that follows styles them and not the bars before them.
+    ''' </summary>
+    <Fact>
+    Public Sub EtiquettesAutomatiquesSelectionnees()
+        Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=50", "Series Type=Barre YValues=10,20,30",
+                      "LabelAxe Type=LabelOrdonnee IsAuto", "SeriesBack Color1=Red")
+        Dim Labels As MyGraphItems = GR.Graph.mItems.GetGraphItems(IGraphItem.TypeItem.LabelOrdonnee)
+        Assert.Equal(Color.Red.ToArgb, Labels(Labels.Count - 1).ArrierePlan.Interieur.Col1.ToArgb)
+        Assert.NotEqual(Color.Red.ToArgb, GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Barre, 0).ArrierePlan.Interieur.Col1.ToArgb)
+    End Sub
+
     <Fact>
     Public Sub AnnulerPuisRetablir()
         Bibliotheque()

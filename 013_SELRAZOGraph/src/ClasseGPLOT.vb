@@ -1153,6 +1153,10 @@ Partial Public Class ClasseGPLOT
         'GESTION DES VALEURS
         If D1 Then
             mGR.Graph.SetAutomatiqueLabelAxe(CType(Se, ILabelAxe), Nint, CType(Se, ILabelAxe).RefValue)
+            If NEWGROUP Then
+                ISer = Se
+                ILab = Nothing
+            End If
         Else
             Dim FO As MyArg = Op.Args("FORMAT")
             FROM = Op.Args("FROM")
