@@ -135,6 +135,28 @@ Public Class GraphTests
     End Sub
 
     ''' <summary>
+    ''' A series' marker scheme comes back from the .mmg file as it was saved (it was neither written nor read).
+    ''' </summary>
+    <Fact>
+    Public Sub MmgRelitLesSchemasDeLaSerie()
+        Dim D As String = Bibliotheque()
+        Dim GR As New GraphControl
+        GR.NouveauGraph()
+        ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=10", "Series Type=Point XValues=1,2,3 YValues=2,5,3")
+        Dim P As MyPoint = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Point, 0), MyPoint)
+        Dim Puces As New Selrazo.Utilities.Schemas.MySchemaPuce(False)
+        Puces.Add(CType(Selrazo.Utilities.Dessin.MyPuces.Instance("Vierge").Clone, Selrazo.Utilities.Dessin.MyPuce))
+        P.SchemaPuce = Puces
+        Dim Fichier As String = Path.Combine(D, "schemas.mmg")
+        GR.Graph.SaveAs(Fichier)
+
+        Dim Relu As New GraphControl
+        Relu.OuvrirGraph(Fichier)
+        P = CType(Relu.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Point, 0), MyPoint)
+        Assert.True(P.SchemaPuce.Egale(Puces))
+    End Sub
+
+    ''' <summary>
     ''' A pie narrower than a pixel (a radius of 0,01) hands the graphics back as it found them, so what is drawn after it
     ''' is neither shifted nor clipped (it left them moved to its frame and clipped to it).
     ''' </summary>

@@ -187,6 +187,11 @@ Imports Selrazo.Config
         If Ito.MoveNext Then
             mSchemaBordure.SetXMLAll(Ito)
         End If
+        Ito = It.Current.Select("SchemaPuce")
+        If Ito.MoveNext Then
+            mSchemaPuce = New MySchemaPuce(False)
+            mSchemaPuce.SetXMLAll(Ito)
+        End If
 
         Ito = It.Current.Select("Legende")
         If Ito.MoveNext Then
@@ -241,6 +246,7 @@ Imports Selrazo.Config
         Else
             s.Append(mSchemaBordure.GetXML(False, niveau))
         End If
+        s.Append(mSchemaPuce.GetXMLAll(niveau))
         If mLegend.IsNamed Then
             s.Append(mLegend.GetXMLNamed(niveau))
         Else
