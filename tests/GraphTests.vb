@@ -135,7 +135,8 @@ Public Class GraphTests
     End Sub
 
     ''' <summary>
-    ''' A series' marker scheme comes back from the .mmg file as it was saved (it was neither written nor read).
+    ''' A series' colour, border and marker schemes come back from the .mmg file as they were saved (the colours
+    ''' came after the default ones, the borders and markers were not read).
     ''' </summary>
     <Fact>
     Public Sub MmgRelitLesSchemasDeLaSerie()
@@ -144,6 +145,12 @@ Public Class GraphTests
         GR.NouveauGraph()
         ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=10", "Series Type=Point XValues=1,2,3 YValues=2,5,3")
         Dim P As MyPoint = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Point, 0), MyPoint)
+        P.Schema = New Selrazo.Utilities.Schemas.MySchemaCouleur("Mosaique")
+        Dim Bords As New Selrazo.Utilities.Schemas.MySchemaBord(False)
+        Dim Bord As New Selrazo.Utilities.Dessin.MyBord
+        Bord.Color1 = Color.Red
+        Bords.Add(Bord)
+        P.SchemaBordure = Bords
         Dim Puces As New Selrazo.Utilities.Schemas.MySchemaPuce(False)
         Puces.Add(CType(Selrazo.Utilities.Dessin.MyPuces.Instance("Vierge").Clone, Selrazo.Utilities.Dessin.MyPuce))
         P.SchemaPuce = Puces
@@ -153,6 +160,9 @@ Public Class GraphTests
         Dim Relu As New GraphControl
         Relu.OuvrirGraph(Fichier)
         P = CType(Relu.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Point, 0), MyPoint)
+        Assert.Equal(8, P.Schema.Count)
+        Assert.Equal(Color.FromArgb(141, 211, 199).ToArgb, P.GetBack(0).Interieur.Col1.ToArgb)
+        Assert.True(P.SchemaBordure.Egale(Bords))
         Assert.True(P.SchemaPuce.Egale(Puces))
     End Sub
 

@@ -181,10 +181,12 @@ Imports Selrazo.Config
         End If
         Ito = It.Current.Select("Schema")
         If Ito.MoveNext Then
+            mSchema = New MySchemaCouleur(Ito.Current.GetAttribute("Nom", ""))
             mSchema.SetXMLAll(Ito)
         End If
-        Ito = It.Current.Select("SchemaBordure")
+        Ito = It.Current.Select("SchemaBord")
         If Ito.MoveNext Then
+            mSchemaBordure = New MySchemaBord(Ito.Current.GetAttribute("Nom", ""))
             mSchemaBordure.SetXMLAll(Ito)
         End If
         Ito = It.Current.Select("SchemaPuce")
