@@ -183,11 +183,18 @@ Public MustInherit Class MyGraphItemSerie
         End If
         ittmp = It.Current.Select("Schema")
         If ittmp.MoveNext Then
+            mSchema = New MySchemaCouleurs(ittmp.Current.GetAttribute("Nom", ""))
             mSchema.SetXML(ittmp)
         End If
-        ittmp = It.Current.Select("SchemaBordure")
+        ittmp = It.Current.Select("SchemaBord")
         If ittmp.MoveNext Then
+            mSchemaBordure = New MySchemaBordures(ittmp.Current.GetAttribute("Nom", ""))
             mSchemaBordure.SetXML(ittmp)
+        End If
+        ittmp = It.Current.Select("SchemaPuces")
+        If ittmp.MoveNext Then
+            mSchemaPuce = New MySchemaPuces(ittmp.Current.GetAttribute("Nom", ""))
+            mSchemaPuce.SetXML(ittmp)
         End If
         ittmp = It.Current.Select("Legende")
         If ittmp.MoveNext Then
@@ -245,6 +252,11 @@ Public MustInherit Class MyGraphItemSerie
             sb.Append(mSchemaBordure.GetXMLNamed(niveau))
         Else
             sb.Append(mSchemaBordure.GetXML(False, niveau))
+        End If
+        If mSchemaPuce.IsNamed Then
+            sb.Append(mSchemaPuce.GetXMLNamed(niveau))
+        Else
+            sb.Append(mSchemaPuce.GetXML(False, niveau))
         End If
         If mLegend.IsNamedLegende Then
             sb.Append(mLegend.GetXMLNamed(niveau))
