@@ -614,6 +614,7 @@ Namespace Dessin
                     Dim PC1 As Single()
                     PC1 = PC2
                     p.CompoundArray = PC1
+                    Return p
             End Select
             Return Nothing
         End Function
