@@ -137,6 +137,29 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub FondVideResteVideEnregistreReluEtCopie()
+        DossierVide()
+        ' An empty fill keeps a colour for when it is turned on again.
+        Dim Vide As New MyInterieur(False)
+        Vide.Col1 = Color.Red
+        Vide.IsBack = False
+        MyInterieurs.Instance.Add("Essai", Vide)
+        MyInterieurs.Instance.Open()
+        Assert.False(CType(MyInterieurs.Instance.Item("Essai"), MyInterieur).IsBack, "relu")
+        ' A drawing that names the preset copies it.
+        Dim It As XPath.XPathNodeIterator = New XPath.XPathDocument(New StringReader("<Back Nom=""Essai""/>")).CreateNavigator.Select("Back")
+        It.MoveNext()
+        Dim Nomme As New MyInterieur(False)
+        Nomme.SetXMLBulk(It)
+        Assert.False(Nomme.IsBack, "nom")
+        ' A graph stores its fills in binary records.
+        Dim Octets(99) As Byte
+        Vide.SetBytes(Octets)
+        Assert.False(MyInterieur.GetFromBytes(Octets, 0).IsBack, "octets")
+        Assert.True(MyInterieurs.Instance.Remove("Essai"), "remove")
+    End Sub
+
+    <Fact>
     Public Sub TableauDessineSesCellulesSurLaCarte()
         DossierVide()
         Dim T As New Selrazo.Utilities.Tableaux.MyTableau

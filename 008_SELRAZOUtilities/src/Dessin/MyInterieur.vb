@@ -357,7 +357,6 @@ Namespace Dessin
     End Sub
     Public Sub GetProprietesFromBackground(ByVal B As MyInterieur)
         Nom = B.Nom
-        IsBack = B.IsBack
         BackDegradeVitesse = B.BackDegradeVitesse
         BackDegradeSigma = B.BackDegradeSigma
         BackDegrade = B.BackDegrade
@@ -366,6 +365,8 @@ Namespace Dessin
         ' Opacite must be copied after Col1, because the Col1 setter rewrites the opacity from the
         ' colour's alpha.
         Opacite = B.Opacite
+        ' Copied after Col1 because the Col1 setter forces IsBack to True.
+        IsBack = B.IsBack
         IsDegrade = B.IsDegrade
         IsHachure = B.IsHachure
         TypeHachure = B.TypeHachure
@@ -1053,12 +1054,6 @@ Namespace Dessin
                 Nom = N
             End If
         End If
-        ' Définit si c'est un fond ou une coupure
-        It1 = It.Current.Select("IsBack")
-        If It1.MoveNext Then
-            IsBack = Boolean.Parse(It1.Current.Value)
-        End If
-
         It1 = It.Current.Select("BackDegradeVitesse")
         If It1.MoveNext Then
             BackDegradeVitesse = Single.Parse(It1.Current.Value)
@@ -1077,6 +1072,12 @@ Namespace Dessin
         It1 = It.Current.Select("Col1")
         If It1.MoveNext Then
             Col1 = Config.MyXML.GetColorFromXML(It1)
+        End If
+
+        ' Définit si c'est un fond ou une coupure. Read after Col1, whose setter turns the fill on.
+        It1 = It.Current.Select("IsBack")
+        If It1.MoveNext Then
+            IsBack = Boolean.Parse(It1.Current.Value)
         End If
 
         It1 = It.Current.Select("Col2")
@@ -1274,7 +1275,6 @@ Namespace Dessin
         Bl1 = MyConvert.GetBool(B(Index + 29))
         ' When the first flag is off, the record has no fill and a default interior is returned.
         If Bl1(0) Then
-            Back.IsBack = Bl1(1)
             Back.Col1 = Color.FromArgb(B(Index + 69), B(Index + 70), B(Index + 71))
             Back.Col2 = Color.FromArgb(B(Index + 72), B(Index + 73), B(Index + 74))
             If Bl1(2) Then
@@ -1283,6 +1283,8 @@ Namespace Dessin
             If Bl1(3) Then
                 Back.Col2 = Color.Transparent
             End If
+            ' Set after Col1, whose setter turns the fill on.
+            Back.IsBack = Bl1(1)
             Back.IsHachure = Bl1(4)
             Back.IsDegrade = Bl1(5)
             Back.BackDegrade = CType(B(Index + 75), Config.IInterieur.TypeDegrade)
