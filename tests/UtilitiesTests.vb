@@ -160,6 +160,12 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub FlecheFaiteDUnPresetEnPrendLeNom()
+        DossierVide()
+        Assert.Equal("Survol", New MyFleche("Survol").Nom)
+    End Sub
+
+    <Fact>
     Public Sub TableauDessineSesCellulesSurLaCarte()
         DossierVide()
         Dim T As New Selrazo.Utilities.Tableaux.MyTableau

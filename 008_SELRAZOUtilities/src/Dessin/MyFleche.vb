@@ -456,6 +456,7 @@ Namespace Dessin
         'ICloneable
         Public Overrides Function Clone() As Object Implements ICloneable.Clone
             Dim F As New MyFleche()
+            F.Nom = Nom
             F.Interieur = CType(Interieur.Clone, MyInterieur)
             F.IsFleche = mIsFleche
             F.Width = mWidth
