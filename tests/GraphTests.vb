@@ -252,6 +252,33 @@ Public Class GraphTests
         Assert.Equal("3,4", CType(L.mSeries.mSeries.Item("Serie_1"), Selrazo.Utilities.MySerie).GetListeValues)
     End Sub
 
+    ''' <summary>
+    ''' A line whose markers went from a symbol back to a disc keeps the symbol aside, and one whose symbol box is
+    ''' ticked has none loaded: an undo brings back the line and the title after it (the symbol's bytes were
+    ''' written under the other flag, and the records after them were read at a wrong place).
+    ''' </summary>
+    <Fact>
+    Public Sub AnnulerGardeLesPucesSansSymbole()
+        Dim D As String = Bibliotheque()
+        Dim Mis As New Selrazo.Utilities.Formats.MIS.MyMIS
+        Mis.SaveSymbol(Path.Combine(D, "marque.mis"), Selrazo.Utilities.Symboles.MySymbole.Open("MissingFile", True))
+        For Each Puce As String In New String() {"Puces Puce=Disque", "Puces Symbole=WORK.marque"}
+            Dim GR As New GraphControl
+            GR.NouveauGraph()
+            ProcGraph(GR, "MinMax XMin=0 XMax=4 YMin=0 YMax=10", "Series Type=Ligne XValues=1,2,3 YValues=2,5,3",
+                          "Puces Symbole=WORK.marque", Puce, "Titre Texte='Essai'")
+            Dim Ligne As MyLigne = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
+            If Ligne.Puce.IsSymbol Then Ligne.Puce.Symbol = Nothing
+            GR.Graph.SaveSnapshot()
+            ProcGraph(GR, "Series Type=Barre YValues=1,2")
+            GR.Graph.SaveSnapshot()
+            GR.Undo()
+            Dim Relue As MyLigne = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
+            Assert.Equal(Ligne.Puce.IsSymbol, Relue.Puce.IsSymbol)
+            Assert.Equal("Essai", CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Titre, 0), MyLabelTitre).Texte.MacroTexte)
+        Next
+    End Sub
+
     <Fact>
     Public Sub EditeurEnregistreParSonMenuFichier()
         Dim D As String = Bibliotheque()

@@ -475,7 +475,7 @@ End Enum
  ''' <summary>
  ''' The write order must stay identical to GetFromBytes: 8 bytes of bounds, 1 type byte, 1 flag
  ''' byte and a 100-byte background block, 110 bytes in all, then the symbol's length and bytes
- ''' whenever a Symbol is set.
+ ''' whenever IsSymbol is set, as GetFromBytes reads them: a length of 0 when no Symbol is loaded.
  ''' </summary>
  Public Sub WriteBytes(ByVal FW As System.IO.BinaryWriter)
   Dim O(0 To 7) As Boolean
@@ -502,12 +502,14 @@ End Enum
    Bt(30) = 0
   End If
   FW.Write(Bt)
-  If Not MyClass.Symbol Is Nothing Then
+  If Me.IsSymbol AndAlso Not MyClass.Symbol Is Nothing Then
    With MyClass.Symbol
     Dim B() As Byte = .GetBytes
     FW.Write(BitConverter.GetBytes(B.Length))
     FW.Write(B)
    End With
+  ElseIf Me.IsSymbol Then
+   FW.Write(BitConverter.GetBytes(0))
   End If
  End Sub
 #End Region
