@@ -737,13 +737,14 @@ Lb:         'CONSTRUCTION DES ELEMENTS
             End If
             FW.Write(bytes)
 
-            ' GetFromBytes reads symbol bytes only when the IsSymbol bit is set. mSymbol must
-            ' therefore be Nothing whenever IsSymbol is False, or every later record is read from
-            ' the wrong offset.
-            If Not Me.mSymbol Is Nothing Then 'on suppose que IsSymbol est vrai, on enregistre le symbole
+            ' GetFromBytes reads symbol bytes only when the IsSymbol bit is set, so they are
+            ' written under the same bit: a length of 0 when no symbol is loaded.
+            If IsSymbol AndAlso Not Me.mSymbol Is Nothing Then 'on suppose que IsSymbol est vrai, on enregistre le symbole
                 Dim B As Byte() = mSymbol.GetBytes()
                 FW.Write(BitConverter.GetBytes(B.Length))
                 FW.Write(B)
+            ElseIf IsSymbol Then
+                FW.Write(BitConverter.GetBytes(0))
             End If
         End Sub
 #End Region
