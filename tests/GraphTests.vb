@@ -254,11 +254,12 @@ Public Class GraphTests
 
     ''' <summary>
     ''' A line whose markers went from a symbol back to a disc keeps the symbol aside, and one whose symbol box is
-    ''' ticked has none loaded: an undo brings back the line and the title after it (the symbol's bytes were
-    ''' written under the other flag, and the records after them were read at a wrong place).
+    ''' ticked has none loaded: saved as .mmg, the line is reopened (it was left out of the file), and an undo brings
+    ''' back the line and the title after it (the symbol's bytes were written under the other flag, and the records
+    ''' after them were read at a wrong place).
     ''' </summary>
     <Fact>
-    Public Sub AnnulerGardeLesPucesSansSymbole()
+    Public Sub PucesSansSymboleEnregistreesEtAnnulees()
         Dim D As String = Bibliotheque()
         Dim Mis As New Selrazo.Utilities.Formats.MIS.MyMIS
         Mis.SaveSymbol(Path.Combine(D, "marque.mis"), Selrazo.Utilities.Symboles.MySymbole.Open("MissingFile", True))
@@ -269,6 +270,10 @@ Public Class GraphTests
                           "Puces Symbole=WORK.marque", Puce, "Titre Texte='Essai'")
             Dim Ligne As MyLigne = CType(GR.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne)
             If Ligne.Puce.IsSymbol Then Ligne.Puce.Symbol = Nothing
+            GR.Graph.SaveAs(Path.Combine(D, "puces.mmg"))
+            Dim Enregistre As New GraphControl
+            Enregistre.OuvrirGraph(Path.Combine(D, "puces.mmg"))
+            Assert.Equal(Ligne.Puce.IsSymbol, CType(Enregistre.Graph.mItems.GetGraphItem(IGraphItem.TypeItem.Ligne, 0), MyLigne).Puce.IsSymbol)
             GR.Graph.SaveSnapshot()
             ProcGraph(GR, "Series Type=Barre YValues=1,2")
             GR.Graph.SaveSnapshot()

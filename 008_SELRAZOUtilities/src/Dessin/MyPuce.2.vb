@@ -324,12 +324,11 @@ Namespace Dessin
             MyXML.SetBalise(s, niveau + 1, "Bounds", MyXML.GetXMLSizeF(Bounds.Size))
             s.Append(mBack.GetXML(False, niveau + 1))
             MyXML.SetBalise(s, niveau + 1, "IsSymbol", IsSymbol.ToString)
-            ' IsSymbol True requires mSymbol to be set, since its file name is read here.
-            If IsSymbol Then
+            If IsSymbol AndAlso Me.mSymbol IsNot Nothing Then
                 MyXML.SetBalise(s, niveau + 1, "Symbole", Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.mSymbol.Fichier))
             Else
                 ' An empty Symbole element keeps the same element list whether or not a symbol is
-                ' used.
+                ' used, or loaded.
                 s.Append(nv2 & "<Symbole />" & vbCrLf)
             End If
             MyXML.SetBaliseFerme(s, niveau, "Puce")

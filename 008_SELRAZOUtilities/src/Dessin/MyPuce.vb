@@ -206,7 +206,7 @@ End Enum
   MyXML.SetBalise(L, niveau + 1, "Bounds", MyXML.GetXMLSizeF(Me.Bounds.Size))
   L.Append(Back.GetXML(False, niveau + 1))
   MyXML.SetBalise(L, niveau + 1, "IsSymbol", Me.IsSymbol.ToString)
-  If Me.IsSymbol Then
+  If Me.IsSymbol AndAlso Me.Symbol IsNot Nothing Then
    MyXML.SetBalise(L, niveau + 1, "Symbole", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Symbol.Fichier))
   Else
    L.Append(Kt & "<Symbole />" & vbCrLf)
@@ -309,7 +309,7 @@ End Enum
   MyXML.SetBalise(L, niveau + 1, "Bounds", MyXML.GetXMLSizeF(Me.Bounds.Size))
   L.Append(Back.GetXML(False, niveau + 1))
   MyXML.SetBalise(L, niveau + 1, "IsSymbol", Me.IsSymbol.ToString)
-  If Me.IsSymbol Then
+  If Me.IsSymbol AndAlso Me.Symbol IsNot Nothing Then
    MyXML.SetBalise(L, niveau + 1, "Symbole", Selrazo.Config.Fonctions.Get_Librairie_Dot_Nom_FromFile(Me.Symbol.Fichier))
   Else
    L.Append(Kt & "<Symbole />" & vbCrLf)
