@@ -652,7 +652,7 @@ Suivant:
     ''' The indicator column of a category value: the variable's name followed by the value, whose
     ''' characters that a name can't hold (a space, an apostrophe, a decimal separator) become "_".
     ''' </summary>
-    Private Shared Function NomIndicatrice(ByVal NomVar As String, ByVal Valeur As String) As String
+    Friend Shared Function NomIndicatrice(ByVal NomVar As String, ByVal Valeur As String) As String
         Return NomVar & System.Text.RegularExpressions.Regex.Replace(Valeur, "[^A-Za-z0-9_]", "_")
     End Function
 End Class

@@ -316,16 +316,16 @@ Public Class ClasseREG_old
                 ReDim temp(1)
                 temp(1) = Moda.Cell(1, J)
                 If Selrazo.Parseur.MyVariable.IsTypeNumeric(Moda.mVariables(J - 1).mType) Then
-                    exec = exec & NomIndicatrice(Moda.NomVar(J), temp(1)) & " = (" & temp(1).Replace(",", ".") & "=" & Moda.NomVar(J) & ") ; "
+                    exec = exec & ClasseREG.NomIndicatrice(Moda.NomVar(J), temp(1)) & " = (" & temp(1).Replace(",", ".") & "=" & Moda.NomVar(J) & ") ; "
                     ' Each category column drops the indicator of the first value seen, so its
                     ' indicators cannot add up to the constant column. Without a constant, column
                     ' 1 keeps all its indicators, which then sum to 1 and take the constant's
                     ' place. Example: SEXE with values M then F gives SEXEM and SEXEF, and with a
                     ' constant SEXEM is dropped.
-                    If IsCste Or J > 1 Then cste = cste & " " & NomIndicatrice(Moda.NomVar(J), temp(1))
+                    If IsCste Or J > 1 Then cste = cste & " " & ClasseREG.NomIndicatrice(Moda.NomVar(J), temp(1))
                 Else
-                    exec = exec & NomIndicatrice(Moda.NomVar(J), temp(1)) & " = ('" & temp(1).Replace("'", "\'") & "' = " & Moda.NomVar(J) & ") ; "
-                    If IsCste Or J > 1 Then cste = cste & " " & NomIndicatrice(Moda.NomVar(J), temp(1))
+                    exec = exec & ClasseREG.NomIndicatrice(Moda.NomVar(J), temp(1)) & " = ('" & temp(1).Replace("'", "\'") & "' = " & Moda.NomVar(J) & ") ; "
+                    If IsCste Or J > 1 Then cste = cste & " " & ClasseREG.NomIndicatrice(Moda.NomVar(J), temp(1))
                 End If
                 For I = 2 To Moda.N
                     val = Moda.Cell(I, J)
@@ -342,9 +342,9 @@ Public Class ClasseREG_old
                         ReDim Preserve temp(UBound(temp) + 1)
                         temp(UBound(temp)) = val
                         If Selrazo.Parseur.MyVariable.IsTypeNumeric(Moda.mVariables(J - 1).mType) Then
-                            exec = exec & NomIndicatrice(Moda.NomVar(J), val) & " = (" & val.Replace(",", ".") & " = " & Moda.NomVar(J) & ") ; "
+                            exec = exec & ClasseREG.NomIndicatrice(Moda.NomVar(J), val) & " = (" & val.Replace(",", ".") & " = " & Moda.NomVar(J) & ") ; "
                         Else
-                            exec = exec & NomIndicatrice(Moda.NomVar(J), val) & " = ('" & val.Replace("'", "\'") & "' = " & Moda.NomVar(J) & ") ; "
+                            exec = exec & ClasseREG.NomIndicatrice(Moda.NomVar(J), val) & " = ('" & val.Replace("'", "\'") & "' = " & Moda.NomVar(J) & ") ; "
                         End If
                     End If
                 Next I
@@ -368,14 +368,6 @@ Public Class ClasseREG_old
         End If
         RaiseEvent Compile(exec, True, True)
     End Sub
-
-    ''' <summary>
-    ''' The indicator column of a category value: the variable's name followed by the value, whose
-    ''' characters that a name can't hold (a space, an apostrophe, a decimal separator) become "_".
-    ''' </summary>
-    Private Shared Function NomIndicatrice(ByVal NomVar As String, ByVal Valeur As String) As String
-        Return NomVar & System.Text.RegularExpressions.Regex.Replace(Valeur, "[^A-Za-z0-9_]", "_")
-    End Function
     Private Sub ResultatsRegression()
         Dim I As Integer
         Dim hDiag, Var, Residu As Double
